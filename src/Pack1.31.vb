@@ -1,0 +1,424 @@
+Option Strict Off
+Option Explicit On
+
+Imports ADODB
+Partial Module Pack1
+	
+	''' <summary>
+	''' Runs upgrade 570: creates CES_QL_VAGA and CES_QL_REQUISICAO_PESSOAL and adds two columns to
+	''' RES_PROC_SELETIVO. It returns "" on success, or the error text or tablespace message when
+	''' the run stops.
+	''' </summary>
+	Function fSvcPack570() As String
+		
+		' Return stack for the shared proximo_passo block. Each step pushes its own number before
+		' jumping there, and the Select Case at the end pops it to jump to the next step label.
+		Dim pilha567 As Stack(Of Integer) = New Stack(Of Integer)
+		
+		On Error GoTo Trata_Erro
+		
+		Dim S As String
+		Dim wInicio As Short
+		Dim wFim As Short
+		Dim wProcesso As String
+		Dim wTabela As String
+		Dim wTabTemp As String
+		Dim mContador As Short
+		Dim mPercentual As Double
+		Dim mOriInstrucaoSQL As String
+		Dim mPosInstrucaoSQL As String
+		Dim mTagInstrucaoSQL As String
+		Dim mTagEncerraInstrucaoSQL As String
+		
+		With oProg
+			.CR_iAtivaGlobal = False
+			.CR_iPermiteInterromper = False
+			.CR_iTituloJanela = "Atualização 570"
+			.CR_iTituloProcesso = "Atualizando tabelas..."
+		End With
+		mPercentual = 100
+		mContador = 0
+		
+		'Inicializar processo
+		oProg.CR_SetProgresso("Verificação", (mPercentual * 1))
+		DoEvents6()
+		
+		' Only mClasseBD = 1 adds tablespace clauses to CREATE, and it needs both names. The modal
+		' form asks for them, and the run stops before any DDL if they are not supplied.
+		If (mClasseBD = 1) And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+			wProcesso = "Solicitação Tablespaces"
+			SPTablespace.Show(1, Nothing)
+			If Not gfTSStatus Then
+				fSvcPack570 = "Tablespaces não informadas!"
+				Exit Function
+			End If
+		End If
+		Call InicializaVariaveis(mTagInstrucaoSQL, mOriInstrucaoSQL, mPosInstrucaoSQL, mTagEncerraInstrucaoSQL)
+		
+		'Projeto questões laboral - Pendência 216 - Criar tabela de requisição de vagas
+		If Not fSeJaExisteTabela("CES_QL_VAGA") Then
+			wProcesso = "Criando CES_QL_VAGA"
+			wTabela = "CREATE " & mTableComplemento & " TABLE CES_QL_VAGA ("
+			wTabela = wTabela & "CodEmpresa " & fTpDado(10, 3, True, 0)
+			wTabela = wTabela & "NroVaga " & fTpDado(4, 0, True, 0)
+			wTabela = wTabela & "CodEmpLotacao " & fTpDado(10, 3, False, 0)
+			wTabela = wTabela & "CodLotacao " & fTpDado(10, 17, False, 0)
+			wTabela = wTabela & "TipoPessoa " & fTpDado(10, 2, False, 0)
+			wTabela = wTabela & "CodEmpCargo " & fTpDado(10, 3, False, 0)
+			wTabela = wTabela & "CodCargo " & fTpDado(10, 8, False, 0)
+			wTabela = wTabela & "NroFilial " & fTpDado(3, 0, False, 0)
+			wTabela = wTabela & "CompetenciaCriacao " & fTpDado(4, 0, False, 0)
+			wTabela = wTabela & "DataCriacao " & fTpDado(8, 0, False, 0)
+			wTabela = wTabela & "Descricao1Vaga " & fTpDado(10, 250, False, 0)
+			wTabela = wTabela & "Descricao2Vaga " & fTpDado(10, 250, False, 0)
+			wTabela = wTabela & "Descricao3Vaga " & fTpDado(10, 250, False, 0)
+			wTabela = wTabela & "Descricao4Vaga " & fTpDado(10, 250, False, 0)
+			wTabela = wTabela & "Observacao1 " & fTpDado(10, 250, False, 0)
+			wTabela = wTabela & "Observacao2 " & fTpDado(10, 250, False, 0)
+			wTabela = wTabela & "Observacao3 " & fTpDado(10, 250, False, 0)
+			wTabela = wTabela & "Observacao4 " & fTpDado(10, 250, False, 0)
+			wTabela = wTabela & "Desabilitada " & fTpDado(3, 0, False, 0)
+			wTabela = wTabela & "CompetDesabilitacao " & fTpDado(4, 0, False, 0)
+			wTabela = wTabela & "DataDesabilitacao " & fTpDado(8, 0, False, 0)
+			wTabela = wTabela & "Situacao " & fTpDado(3, 0, False, 0)
+			wTabela = wTabela & "DataAprovacao " & fTpDado(8, 0, False, 0)
+			wTabela = wTabela & "CodAprovador " & fTpDado(4, 0, False, 0)
+			wTabela = wTabela & "Ocupada " & fTpDado(3, 0, False, 0)
+			' The primary key and tablespace clauses follow the last column directly. New columns
+			' go above this line.
+			wTabela = wTabela & "Constraint PK_QLVAGA "
+			wTabela = wTabela & "Primary Key(CodEmpresa, NroVaga)"
+			If mClasseBD = 1 Then
+				wTabela = wTabela & " USING INDEX TABLESPACE " & gsTSINDEX
+				wTabela = wTabela & ") TABLESPACE " & gsTSDADOS
+			Else
+				wTabela = wTabela & ")"
+			End If
+			' The pushed number must match a Case below that jumps to the label after this step.
+			pilha567.Push(1)
+			GoTo proximo_passo
+		End If
+		
+Proximo_Passo_1: 
+		'Projeto questões laboral - Pendência 216 - Criar tabela de requisição de pessoal
+		If Not fSeJaExisteTabela("CES_QL_REQUISICAO_PESSOAL") Then
+			wProcesso = "Criando CES_QL_REQUISICAO_PESSOAL"
+			wTabela = "CREATE " & mTableComplemento & " TABLE CES_QL_REQUISICAO_PESSOAL ("
+			wTabela = wTabela & "CodEmpresa " & fTpDado(10, 3, True, 0)
+			wTabela = wTabela & "NroRequisicao " & fTpDado(4, 0, True, 0)
+			wTabela = wTabela & "DataInclusao " & fTpDado(8, 0, False, 0)
+			wTabela = wTabela & "TipoRequisicao " & fTpDado(3, 0, False, 0)
+			wTabela = wTabela & "TipoSubstituicao " & fTpDado(3, 0, False, 0)
+			wTabela = wTabela & "CodPessoaSubstituido " & fTpDado(4, 0, False, 0)
+			wTabela = wTabela & "Justificativa1 " & fTpDado(10, 250, False, 0)
+			wTabela = wTabela & "Justificativa2 " & fTpDado(10, 250, False, 0)
+			wTabela = wTabela & "Justificativa3 " & fTpDado(10, 250, False, 0)
+			wTabela = wTabela & "Justificativa4 " & fTpDado(10, 250, False, 0)
+			wTabela = wTabela & "NroVaga " & fTpDado(4, 0, False, 0)
+			wTabela = wTabela & "OrigemRequisicao " & fTpDado(3, 0, False, 0)
+			wTabela = wTabela & "CodRequisitante " & fTpDado(4, 0, False, 0)
+			wTabela = wTabela & "Turno " & fTpDado(3, 0, False, 0)
+			wTabela = wTabela & "TipoSalario " & fTpDado(10, 1, False, 0)
+			wTabela = wTabela & "Salario " & fTpDado(7, 0, False, 0)
+			wTabela = wTabela & "CodHorario " & fTpDado(10, 8, False, 0)
+			wTabela = wTabela & "ObservacaoRequis1 " & fTpDado(10, 250, False, 0)
+			wTabela = wTabela & "ObservacaoRequis2 " & fTpDado(10, 250, False, 0)
+			wTabela = wTabela & "ObservacaoRequis3 " & fTpDado(10, 250, False, 0)
+			wTabela = wTabela & "ObservacaoRequis4 " & fTpDado(10, 250, False, 0)
+			wTabela = wTabela & "CodAprovador " & fTpDado(4, 0, False, 0)
+			wTabela = wTabela & "DataAprovacao " & fTpDado(8, 0, False, 0)
+			wTabela = wTabela & "ObservacaoAprov1 " & fTpDado(10, 250, False, 0)
+			wTabela = wTabela & "ObservacaoAprov2 " & fTpDado(10, 250, False, 0)
+			wTabela = wTabela & "ObservacaoAprov3 " & fTpDado(10, 250, False, 0)
+			wTabela = wTabela & "ObservacaoAprov4 " & fTpDado(10, 250, False, 0)
+			wTabela = wTabela & "CodEmpProcSeletivo " & fTpDado(10, 3, False, 0)
+			wTabela = wTabela & "CodProcSeletivo " & fTpDado(10, 8, False, 0)
+			wTabela = wTabela & "Situacao " & fTpDado(3, 0, False, 0)
+			wTabela = wTabela & "Constraint PK_QLREQPESS "
+			wTabela = wTabela & "Primary Key(CodEmpresa, NroRequisicao)"
+			If mClasseBD = 1 Then
+				wTabela = wTabela & " USING INDEX TABLESPACE " & gsTSINDEX
+				wTabela = wTabela & ") TABLESPACE " & gsTSDADOS
+			Else
+				wTabela = wTabela & ")"
+			End If
+			pilha567.Push(2)
+			GoTo proximo_passo
+		End If
+		
+Proximo_Passo_2: 
+		'Projeto questões laboral - Pendência 216 - Inserir coluna pslVincRequisVaga na tabela RES_PROC_SELETIVO
+		If Not fSeJaExisteColuna("RES_PROC_SELETIVO", "pslVincRequisVaga") Then
+			wProcesso = "Alterando RES_PROC_SELETIVO"
+			' The ALTER prefix and suffix come from InicializaVariaveis, so the same text works
+			' for each database class.
+			wTabela = "ALTER TABLE RES_PROC_SELETIVO" & mOriInstrucaoSQL & mPosInstrucaoSQL
+			wTabela = wTabela & "pslVincRequisVaga " & fTpDado(3, 0, False, 2)
+			wTabela = wTabela & mTagEncerraInstrucaoSQL
+			pilha567.Push(3)
+			GoTo proximo_passo
+		End If
+		
+Proximo_Passo_3: 
+		'Projeto questões laboral - Pendência 216
+		If Not fSeJaExisteColuna("RES_PROC_SELETIVO", "pslCodPessoaConsResp") Then
+			wProcesso = "Alterando RES_PROC_SELETIVO"
+			wTabela = "ALTER TABLE RES_PROC_SELETIVO" & mOriInstrucaoSQL & mPosInstrucaoSQL
+			wTabela = wTabela & "pslCodPessoaConsResp " & fTpDado(4, 0, False, 2)
+			wTabela = wTabela & mTagEncerraInstrucaoSQL
+			pilha567.Push(4)
+			GoTo proximo_passo
+		End If
+Proximo_Passo_4: 
+		
+		fSvcPack570 = ""
+		
+SAIDA: 
+		oProg.CR_Termina()
+		Exit Function
+		
+' Yes resumes at the statement after the failure. A failed Execute then still reaches the pop and
+' the next step. No returns the message and goes to SAIDA, which closes the progress window.
+Trata_Erro: 
+		
+		S = "(" & CStr(Err.Number) & ")-" & Err.Description & vbNewLine & "Processo: " & wProcesso & vbNewLine & wTabela
+		If MsgBox6(S & "!Continua atualização?", vbYesNo, "Confirmação") = vbYes Then Resume Next
+		fSvcPack570 = S
+		Resume SAIDA
+		
+proximo_passo: 
+		AtualizaPostgres(wTabela)
+		mHdlADO.Execute(wTabela)
+		
+		' For mClasseBD = 0, a CREATE statement also passes the new table's name to
+		' sSetPermiteStrNula. ALTER statements skip this.
+		If mClasseBD = 0 Then
+			
+			wInicio = InStr(wTabela, "CREATE " & mTableComplemento & " TABLE")
+			If wInicio Then
+				wFim = InStr(wTabela, "(")
+				wTabTemp = Trim(Mid(wTabela, 13, wFim - wInicio))
+				sSetPermiteStrNula(wTabTemp)
+			End If
+		End If
+		
+		' Progress is the step count times mPercentual. After two statements the value passed is
+		' 200.
+		mContador = mContador + 1
+		
+		wInicio = oProg.CR_SetProgresso(wProcesso, mContador * mPercentual)
+		
+		' Lets the progress window repaint between DDL statements.
+		DoEvents6()
+		
+		' An empty stack means proximo_passo was reached without a step pushing a return point.
+		' Error 3 sends this to Trata_Erro.
+		If pilha567.Count = 0 Then
+			Err.Raise(3)
+		End If
+		
+		Select Case pilha567.Pop()
+			Case 1
+				GoTo Proximo_Passo_1
+			Case 2
+				GoTo Proximo_Passo_2
+			Case 3
+				GoTo Proximo_Passo_3
+			Case 4
+				GoTo Proximo_Passo_4
+		End Select
+		
+	End Function
+	
+	''' <summary>
+	''' Runs upgrade 571: adds crsDescricao5 to crsDescricao11 to TRN_CURSO in a single ALTER
+	''' statement. It returns "" on success or the error or tablespace text.
+	''' </summary>
+	Function fSvcPack571() As String
+		
+		Dim pilha568 As Stack(Of Integer) = New Stack(Of Integer)
+		
+		On Error GoTo Trata_Erro
+		
+		Dim S As String
+		Dim wInicio As Short
+		Dim wFim As Short
+		Dim wProcesso As String
+		Dim wTabela As String
+		Dim wTabTemp As String
+		Dim mContador As Short
+		Dim mPercentual As Double
+		Dim mOriInstrucaoSQL As String
+		Dim mPosInstrucaoSQL As String
+		Dim mTagInstrucaoSQL As String
+		Dim mTagEncerraInstrucaoSQL As String
+		
+		With oProg
+			.CR_iAtivaGlobal = False
+			.CR_iPermiteInterromper = False
+			.CR_iTituloJanela = "Atualização 571"
+			.CR_iTituloProcesso = "Atualizando tabelas..."
+		End With
+		mPercentual = 100
+		mContador = 0
+		
+		'Inicializar processo
+		oProg.CR_SetProgresso("Verificação", (mPercentual * 1))
+		DoEvents6()
+		
+		If (mClasseBD = 1) And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+			wProcesso = "Solicitação Tablespaces"
+			SPTablespace.Show(1, Nothing)
+			If Not gfTSStatus Then
+				fSvcPack571 = "Tablespaces não informadas!"
+				Exit Function
+			End If
+		End If
+		
+		Call InicializaVariaveis(mTagInstrucaoSQL, mOriInstrucaoSQL, mPosInstrucaoSQL, mTagEncerraInstrucaoSQL)
+		
+		'Projeto questões laboral - Deve se inserir as 7 novas descrições ao cadastro de curso.
+		If Not fSeJaExisteColuna("TRN_CURSO", "crsDescricao5") Then
+			wProcesso = "Alterando TRN_CURSO"
+			wTabela = "ALTER TABLE TRN_CURSO" & mOriInstrucaoSQL & mPosInstrucaoSQL
+			wTabela = wTabela & "crsDescricao5 " & fTpDado(10, 250, False, 3)
+			wTabela = wTabela & "crsDescricao6 " & fTpDado(10, 250, False, 3)
+			wTabela = wTabela & "crsDescricao7 " & fTpDado(10, 250, False, 3)
+			wTabela = wTabela & "crsDescricao8 " & fTpDado(10, 250, False, 3)
+			wTabela = wTabela & "crsDescricao9 " & fTpDado(10, 250, False, 3)
+			wTabela = wTabela & "crsDescricao10 " & fTpDado(10, 250, False, 3)
+			' The last column passes 4 to fTpDado where the others pass 3. Keep that pattern when
+			' adding or reordering columns.
+			wTabela = wTabela & "crsDescricao11 " & fTpDado(10, 250, False, 4)
+			wTabela = wTabela & mTagEncerraInstrucaoSQL
+			' Must match Case 1 below, which resumes at Proximo_Passo_1.
+			pilha568.Push(1)
+			GoTo proximo_passo
+		End If
+		
+Proximo_Passo_1: 
+		
+		fSvcPack571 = ""
+		
+SAIDA: 
+		oProg.CR_Termina()
+		Exit Function
+		
+Trata_Erro: 
+		
+		S = "(" & CStr(Err.Number) & ")-" & Err.Description & vbNewLine & "Processo: " & wProcesso & vbNewLine & wTabela
+		If MsgBox6(S & "!Continua atualização?", vbYesNo, "Confirmação") = vbYes Then Resume Next
+		fSvcPack571 = S
+		Resume SAIDA
+		
+proximo_passo: 
+		AtualizaPostgres(wTabela)
+		mHdlADO.Execute(wTabela)
+		
+		If mClasseBD = 0 Then
+			wInicio = InStr(wTabela, "CREATE " & mTableComplemento & " TABLE")
+			If wInicio Then
+				wFim = InStr(wTabela, "(")
+				wTabTemp = Trim(Mid(wTabela, 13, wFim - wInicio))
+				sSetPermiteStrNula(wTabTemp)
+			End If
+		End If
+		
+		mContador = mContador + 1
+		wInicio = oProg.CR_SetProgresso(wProcesso, mContador * mPercentual)
+		
+		DoEvents6()
+		
+		If pilha568.Count = 0 Then
+			Err.Raise(3)
+		End If
+		
+		Select Case pilha568.Pop()
+			Case 1
+				GoTo Proximo_Passo_1
+		End Select
+		
+	End Function
+	
+	''' <summary>
+	''' Upgrade 572 has no DDL steps. It shows progress, checks tablespaces and returns "".
+	''' </summary>
+	Function fSvcPack572() As String
+		
+		On Error GoTo Trata_Erro
+		
+		Dim S As String
+		Dim wInicio As Short
+		Dim wFim As Short
+		Dim wProcesso As String
+		Dim wTabela As String
+		Dim wTabTemp As String
+		Dim mContador As Short
+		Dim mPercentual As Double
+		Dim mOriInstrucaoSQL As String
+		Dim mPosInstrucaoSQL As String
+		Dim mTagInstrucaoSQL As String
+		Dim mTagEncerraInstrucaoSQL As String
+		
+		With oProg
+			.CR_iAtivaGlobal = False
+			.CR_iPermiteInterromper = False
+			.CR_iTituloJanela = "Atualização 572"
+			.CR_iTituloProcesso = "Atualizando tabelas..."
+		End With
+		mPercentual = 100
+		mContador = 0
+		
+		'Inicializar processo
+		oProg.CR_SetProgresso("Verificação", (mPercentual * 1))
+		DoEvents6()
+		
+		If (mClasseBD = 1) And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+			wProcesso = "Solicitação Tablespaces"
+			SPTablespace.Show(1, Nothing)
+			If Not gfTSStatus Then
+				fSvcPack572 = "Tablespaces não informadas!"
+				Exit Function
+			End If
+		End If
+		
+		Call InicializaVariaveis(mTagInstrucaoSQL, mOriInstrucaoSQL, mPosInstrucaoSQL, mTagEncerraInstrucaoSQL)
+		
+		fSvcPack572 = ""
+		
+SAIDA: 
+		oProg.CR_Termina()
+		Exit Function
+		
+Trata_Erro: 
+		
+		S = "(" & CStr(Err.Number) & ")-" & Err.Description & vbNewLine & "Processo: " & wProcesso & vbNewLine & wTabela
+		If MsgBox6(S & "!Continua atualização?", vbYesNo, "Confirmação") = vbYes Then Resume Next
+		fSvcPack572 = S
+		Resume SAIDA
+		
+proximo_passo: 
+		AtualizaPostgres(wTabela)
+		mHdlADO.Execute(wTabela)
+		
+		If mClasseBD = 0 Then
+			wInicio = InStr(wTabela, "CREATE " & mTableComplemento & " TABLE")
+			If wInicio Then
+				wFim = InStr(wTabela, "(")
+				wTabTemp = Trim(Mid(wTabela, 13, wFim - wInicio))
+				sSetPermiteStrNula(wTabTemp)
+			End If
+		End If
+		
+		mContador = mContador + 1
+		wInicio = oProg.CR_SetProgresso(wProcesso, mContador * mPercentual)
+		
+		DoEvents6()
+		
+		' This function pushes no return points, so reaching here always raises error 3 and goes
+		' to Trata_Erro.
+		Err.Raise(3)
+		
+	End Function
+	
+End Module

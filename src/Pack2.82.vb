@@ -1,0 +1,630 @@
+Imports VBLibrary
+
+Partial Module Pack2
+    ''' <summary>
+    ''' Adds Habilitado to RGL_GRUPO_HORARIO if it is missing and records step 845 under version
+    ''' '7770'. Returns an empty string on success, or the error text when the user stops after an
+    ''' error.
+    ''' </summary>
+    Public Function fSvcPack845() As String
+        ' U takes the place of GoSub. Each caller pushes a code for where to continue, jumps to
+        ' Executa_SQL, and the pop there sends control back. Every GoTo Executa_SQL needs a push
+        ' first, or the pop raises error 3.
+        Dim U As New Stack(Of Integer)
+        On Error GoTo Trata_Erro
+        Dim vSQL As String = ""
+        Dim sBanco As String = ""
+        Dim iRet As Short
+        Dim sErro As String = ""
+        Dim iPos1 As Short
+        Dim iPos2 As Short
+        Dim sTabela As String = ""
+        Dim vNroVersao As Double
+
+        With oProg
+            .CR_iAtivaGlobal = False
+            .CR_iPermiteInterromper = False
+            .CR_iTituloJanela = "Atualização #845"
+            .CR_iTituloProcesso = "Atualizando tabelas..."
+        End With
+
+        iRet = 0
+        oProg.CR_SetProgresso("Verificação", vNroVersao * 1)
+        VB6Methods.DoEvents6()
+
+        ' With mClasseBD 1 the CREATE statements need both tablespace names, and the modal dialog
+        ' is shown only while either name is empty. Returning here happens before any SQL runs, so
+        ' nothing changes and the step is not recorded.
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+            sBanco = "Solicitação Tablespaces"
+            SPTablespace.Show(1, Nothing)
+            If Not gfTSStatus Then
+                Return "Tablespaces não informadas!"
+            End If
+        End If
+
+        Dim sCriterio2 As String = ""
+        Dim sCriterio3 As String = ""
+        Dim sCriterio4 As String = ""
+        Dim sCriterio5 As String = ""
+
+        ' Fills the sCriterio strings by reference. ALTER TABLE puts sCriterio2 and sCriterio4
+        ' between the table name and the column, and sCriterio5 after the column.
+        InicializaVariaveis(sCriterio3, sCriterio2, sCriterio4, sCriterio5)
+
+        'ALTER TABLE RGL_GRUPO_HORARIO
+        If Not fSeJaExisteColuna("RGL_GRUPO_HORARIO", "Habilitado") Then
+            ' sBanco names the current action in the progress window and in the error text built
+            ' by Trata_Erro.
+            sBanco = "Alterando RGL_GRUPO_HORARIO"
+            vSQL = "ALTER TABLE RGL_GRUPO_HORARIO" & sCriterio2 & sCriterio4
+            vSQL = vSQL & "Habilitado " & fTpDado(3, 0, False, 4)
+            vSQL = vSQL & sCriterio5
+            U.Push(1)
+            GoTo Executa_SQL
+        End If
+
+' When the column already exists, control falls through to here with the stack still empty, and
+' only the record is rewritten.
+Atualiza_Servico:
+        'Apagar registros inseridos por engano nesta versao de fix
+        vSQL = "DELETE FROM SIS_CONTROLE_SERVICO WHERE Versao = '7770' AND NroServico = 845"
+        U.Push(2)
+        GoTo Executa_SQL
+
+Proximo_Servico:
+        vSQL = "INSERT INTO SIS_CONTROLE_SERVICO"
+        vSQL = vSQL & " VALUES "
+        vSQL = vSQL & "("
+        vSQL = vSQL & "'7770'"                                                         'versao
+        vSQL = vSQL & "," & 845
+        ' The date is formatted dd/mm/yyyy and then passed through CR_fFormatDataEdit with
+        ' mClasseBD, so the literal suits the connected database.
+        vSQL = vSQL & "," & oLib.CR_fFormatDataEdit(VB6Methods.Format6(Today, "dd/mm/yyyy", 0, 0), mClasseBD, "")
+        vSQL = vSQL & ")"
+        U.Push(3)
+        GoTo Executa_SQL
+
+StatusAtualização:
+        Call oProg.CR_SetProgresso("Setando Versão", 100)
+        fSvcPack845 = ""
+
+FIM:
+        Call oProg.CR_Termina()
+        Exit Function
+
+Trata_Erro:
+        sErro = "(" & Err.Number & ")-" & Err.Description & vbNewLine & _
+                "Processo: " & sBanco & vbNewLine & _
+                vSQL
+        ' Yes resumes at the statement after the one that failed. When the failure is inside
+        ' Executa_SQL, the counter and the pop still run, so the step moves on to its next label
+        ' with the failed statement skipped.
+        If vbYes = VB6Methods.MsgBox6(sErro & "!Continua atualização?", vbYesNo, "Confirmação") Then
+            Resume Next
+        End If
+        ' On No the step ends here. If the DELETE already ran and the INSERT did not, the step has
+        ' no row in SIS_CONTROLE_SERVICO until it runs again.
+        fSvcPack845 = sErro
+        Resume FIM
+
+Executa_SQL:
+        AtualizaPostgres(vSQL)
+        mHdlADO.Execute(vSQL)
+        ' Only CREATE TABLE statements reach sSetPermiteStrNula, and only when mClasseBD is 0. The
+        ' ALTER, DELETE and INSERT of this step skip it.
+        If mClasseBD = 0 Then
+            iPos1 = InStr(vSQL, "CREATE " & mTableComplemento & " TABLE")
+            If iPos1 Then
+                iPos2 = InStr(vSQL, "(")
+                sTabela = Trim(Mid(vSQL, 13, iPos2 - iPos1))
+                sSetPermiteStrNula(sTabela)
+            End If
+        End If
+        iRet = iRet + 1
+        iPos1 = oProg.CR_SetProgresso(sBanco, iRet * vNroVersao)
+        VB6Methods.DoEvents6()
+        ' An empty stack means Executa_SQL was reached with no return code pushed. Error 3 then
+        ' goes through Trata_Erro like any failed statement.
+        If U.Count = 0 Then Err.Raise(3)
+        ' Code 1 resumes at Atualiza_Servico, 2 at Proximo_Servico and 3 at StatusAtualização. A
+        ' new step needs its own code here and a push before its jump.
+        Select Case U.Pop()
+            Case 1 : GoTo Atualiza_Servico
+            Case 2 : GoTo Proximo_Servico
+            Case 3 : GoTo StatusAtualização
+        End Select
+    End Function
+    ''' <summary>
+    ''' Creates WEB_PESSOA_ESTCIVIL and HIST_WEB_PESSOA_ESTCIVIL if they are missing and records
+    ''' step 846. Returns an empty string, or the error text when the user stops after an error.
+    ''' </summary>
+    Public Function fSvcPack846() As String
+        'create Table WEB_PESSOA_ESTCIVIL
+        'create Table HIST_WEB_PESSOA_ESTCIVIL
+        Dim U As New Stack(Of Integer)
+        On Error GoTo Trata_Erro
+        Dim vSQL As String = ""
+        Dim sBanco As String = ""
+        Dim iRet As Short
+        Dim sErro As String = ""
+        Dim vNroVersao As Double
+
+        With oProg
+            .CR_iAtivaGlobal = False
+            .CR_iPermiteInterromper = False
+            .CR_iTituloJanela = "Atualização #846"
+            .CR_iTituloProcesso = "Atualizando tabelas..."
+        End With
+
+        iRet = 0
+        oProg.CR_SetProgresso("Verificação", vNroVersao * 1)
+        VB6Methods.DoEvents6()
+
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+            sBanco = "Solicitação Tablespaces"
+            SPTablespace.Show(1, Nothing)
+            If Not gfTSStatus Then
+                Return "Tablespaces não informadas!"
+            End If
+        End If
+
+        Dim sCriterio2 As String = ""
+        Dim sCriterio3 As String = ""
+        Dim sCriterio4 As String = ""
+        Dim sCriterio5 As String = ""
+
+        InicializaVariaveis(sCriterio3, sCriterio2, sCriterio4, sCriterio5)
+
+        ' Each table is created only if it is missing, so running the step again changes nothing
+        ' but its record.
+        If Not fSeJaExisteTabela("WEB_PESSOA_ESTCIVIL") Then
+            sBanco = "Criando WEB_PESSOA_ESTCIVIL"
+            vSQL = "CREATE " & mTableComplemento & " TABLE WEB_PESSOA_ESTCIVIL("
+            vSQL = vSQL & "CodPessoa " & fTpDado(4, 0, True, 0)
+            vSQL = vSQL & "EstadoCivil " & fTpDado(10, 2, False, 0)
+            vSQL = vSQL & "wpdDocAnexo " & fTpDado(10, 250, False, 0)
+            vSQL = vSQL & "Constraint PK_WEBPESESTCIV "
+            vSQL = vSQL & "Primary Key(CodPessoa)"
+            ' With mClasseBD 1 the index tablespace goes inside the column list after the key, and
+            ' the closing parenthesis comes before the data tablespace. Moving either clause
+            ' breaks the statement.
+            If mClasseBD = 1 Then
+                vSQL = vSQL & " USING INDEX TABLESPACE " & gsTSINDEX
+                vSQL = vSQL & ") TABLESPACE " & gsTSDADOS
+            Else
+                vSQL = vSQL & ")"
+            End If
+            Executa(vSQL, sErro, iRet, sBanco, vNroVersao, 0)
+        End If
+
+        If Not fSeJaExisteTabela("HIST_WEB_PESSOA_ESTCIVIL") Then
+            sBanco = "Criando HIST_WEB_PESSOA_ESTCIVIL"
+            vSQL = "CREATE " & mTableComplemento & " TABLE HIST_WEB_PESSOA_ESTCIVIL("
+            vSQL = vSQL & "NroSolic " & fTpDado(4, 0, True, 0)
+            vSQL = vSQL & "CodPessoa " & fTpDado(4, 0, True, 0)
+            vSQL = vSQL & "EstadoCivil " & fTpDado(10, 2, False, 0)
+            vSQL = vSQL & "DataEnvio " & fTpDado(8, 0, False, 0)
+            vSQL = vSQL & "CodPessoaAprov " & fTpDado(4, 0, False, 0)
+            vSQL = vSQL & "DataAprov " & fTpDado(8, 0, False, 0)
+            vSQL = vSQL & "Status " & fTpDado(3, 0, False, 0)
+            vSQL = vSQL & "Constraint PK_HWEBPESESTCIV "
+            ' The key is the pair, so one NroSolic may repeat for different people.
+            vSQL = vSQL & "Primary Key(NroSolic, CodPessoa)"
+            If mClasseBD = 1 Then
+                vSQL = vSQL & " USING INDEX TABLESPACE " & gsTSINDEX
+                vSQL = vSQL & ") TABLESPACE " & gsTSDADOS
+            Else
+                vSQL = vSQL & ")"
+            End If
+            Executa(vSQL, sErro, iRet, sBanco, vNroVersao, 0)
+        End If
+
+' Nothing jumps to these labels in this step; control runs straight through them.
+Atualiza_Servico:
+        vSQL = "DELETE FROM SIS_CONTROLE_SERVICO WHERE Versao = '7770' AND NroServico = 846"
+        Executa(vSQL, sErro, iRet, sBanco, vNroVersao, 0)
+
+Proximo_Servico:
+        vSQL = "INSERT INTO SIS_CONTROLE_SERVICO"
+        vSQL = vSQL & " VALUES "
+        vSQL = vSQL & "("
+        vSQL = vSQL & "'7770'"                                                         'versao
+        vSQL = vSQL & "," & 846
+        vSQL = vSQL & "," & oLib.CR_fFormatDataEdit(VB6Methods.Format6(Today, "dd/mm/yyyy", 0, 0), mClasseBD, "")
+        vSQL = vSQL & ")"
+        Executa(vSQL, sErro, iRet, sBanco, vNroVersao, 0)
+
+StatusAtualização:
+        Call oProg.CR_SetProgresso("Setando Versão", 100)
+        fSvcPack846 = ""
+
+FIM:
+        Call oProg.CR_Termina()
+        Exit Function
+
+Trata_Erro:
+        sErro = "(" & Err.Number & ")-" & Err.Description & vbNewLine & _
+                "Processo: " & sBanco & vbNewLine & _
+                vSQL
+        If vbYes = VB6Methods.MsgBox6(sErro & "!Continua atualização?", vbYesNo, "Confirmação") Then
+            Resume Next
+        End If
+        fSvcPack846 = sErro
+        Resume FIM
+
+        Resume
+    End Function
+    ''' <summary>
+    ''' Runs a fixed set of earlier steps together and then records step 847.
+    ''' </summary>
+    Public Function fSvcPack847() As String
+        'Consolidação
+        Dim U As New Stack(Of Integer)
+        On Error GoTo Trata_Erro
+        Dim vSQL As String = ""
+        Dim sBanco As String = ""
+        Dim iRet As Short
+        Dim sErro As String = ""
+        Dim vNroVersao As Double
+
+        With oProg
+            .CR_iAtivaGlobal = False
+            .CR_iPermiteInterromper = False
+            .CR_iTituloJanela = "Atualização #847"
+            .CR_iTituloProcesso = "Atualizando tabelas..."
+        End With
+
+        iRet = 0
+        oProg.CR_SetProgresso("Verificação", vNroVersao * 1)
+        VB6Methods.DoEvents6()
+
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+            sBanco = "Solicitação Tablespaces"
+            SPTablespace.Show(1, Nothing)
+            If Not gfTSStatus Then
+                Return "Tablespaces não informadas!"
+            End If
+        End If
+
+        Dim sCriterio2 As String = ""
+        Dim sCriterio3 As String = ""
+        Dim sCriterio4 As String = ""
+        Dim sCriterio5 As String = ""
+
+        InicializaVariaveis(sCriterio3, sCriterio2, sCriterio4, sCriterio5)
+
+
+        ' Runs the earlier steps in this order. Each one shows its own progress, asks on its own
+        ' errors and records its own number. Their return values are not checked, so the sequence
+        ' goes on after a step that returned an error text.
+        fSvcPack819()
+        fSvcPack820()
+        fSvcPack821()
+        fSvcPack825()
+        fSvcPack827()
+        fSvcPack828()
+        fSvcPack830()
+        fSvcPack835()
+        fSvcPack836()
+        fSvcPack838()
+        fSvcPack839()
+        fSvcPack840()
+        fSvcPack843()
+        fSvcPack845()
+        fSvcPack846()
+' The row for 847 is written whatever the steps above returned.
+Atualiza_Servico:
+        vSQL = "DELETE FROM SIS_CONTROLE_SERVICO WHERE Versao = '7770' AND NroServico = 847"
+        Executa(vSQL, sErro, iRet, sBanco, vNroVersao, 0)
+
+Proximo_Servico:
+        vSQL = "INSERT INTO SIS_CONTROLE_SERVICO"
+        vSQL = vSQL & " VALUES "
+        vSQL = vSQL & "("
+        vSQL = vSQL & "'7770'"                                                         'versao
+        vSQL = vSQL & "," & 847
+        vSQL = vSQL & "," & oLib.CR_fFormatDataEdit(VB6Methods.Format6(Today, "dd/mm/yyyy", 0, 0), mClasseBD, "")
+        vSQL = vSQL & ")"
+        Executa(vSQL, sErro, iRet, sBanco, vNroVersao, 0)
+
+StatusAtualização:
+        Call oProg.CR_SetProgresso("Setando Versão", 100)
+        fSvcPack847 = ""
+
+FIM:
+        Call oProg.CR_Termina()
+        Exit Function
+
+Trata_Erro:
+        sErro = "(" & Err.Number & ")-" & Err.Description & vbNewLine & _
+                "Processo: " & sBanco & vbNewLine & _
+                vSQL
+        If vbYes = VB6Methods.MsgBox6(sErro & "!Continua atualização?", vbYesNo, "Confirmação") Then
+            Resume Next
+        End If
+        fSvcPack847 = sErro
+        Resume FIM
+
+        Resume
+    End Function
+    ''' <summary>
+    ''' Adds AdmAtualizacoes to SIS_USUARIO if it is missing and records step 848.
+    ''' </summary>
+    Public Function fSvcPack848() As String
+        'ALTER TABLE SIS_USUARIO
+        Dim U As New Stack(Of Integer)
+        On Error GoTo Trata_Erro
+        Dim vSQL As String = ""
+        Dim sBanco As String = ""
+        Dim iRet As Short
+        Dim sErro As String = ""
+        Dim vNroVersao As Double
+
+        With oProg
+            .CR_iAtivaGlobal = False
+            .CR_iPermiteInterromper = False
+            .CR_iTituloJanela = "Atualização #848"
+            .CR_iTituloProcesso = "Atualizando tabelas..."
+        End With
+
+        iRet = 0
+        oProg.CR_SetProgresso("Verificação", vNroVersao * 1)
+        VB6Methods.DoEvents6()
+
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+            sBanco = "Solicitação Tablespaces"
+            SPTablespace.Show(1, Nothing)
+            If Not gfTSStatus Then
+                Return "Tablespaces não informadas!"
+            End If
+        End If
+
+        Dim sCriterio2 As String = ""
+        Dim sCriterio3 As String = ""
+        Dim sCriterio4 As String = ""
+        Dim sCriterio5 As String = ""
+
+        InicializaVariaveis(sCriterio3, sCriterio2, sCriterio4, sCriterio5)
+
+        'ALTER TABLE SIS_USUARIO
+        If Not fSeJaExisteColuna("SIS_USUARIO", "AdmAtualizacoes") Then
+            sBanco = "Alterando SIS_USUARIO"
+            vSQL = "ALTER TABLE SIS_USUARIO" & sCriterio2 & sCriterio4
+            vSQL = vSQL & "AdmAtualizacoes " & fTpDado(3, 0, False, 4)
+            vSQL = vSQL & sCriterio5
+            Executa(vSQL, sErro, iRet, sBanco, vNroVersao, 0)
+        End If
+
+Atualiza_Servico:
+        vSQL = "DELETE FROM SIS_CONTROLE_SERVICO WHERE Versao = '7770' AND NroServico = 848"
+        Executa(vSQL, sErro, iRet, sBanco, vNroVersao, 0)
+
+Proximo_Servico:
+        vSQL = "INSERT INTO SIS_CONTROLE_SERVICO"
+        vSQL = vSQL & " VALUES "
+        vSQL = vSQL & "("
+        vSQL = vSQL & "'7770'"                                                         'versao
+        vSQL = vSQL & "," & 848
+        vSQL = vSQL & "," & oLib.CR_fFormatDataEdit(VB6Methods.Format6(Today, "dd/mm/yyyy", 0, 0), mClasseBD, "")
+        vSQL = vSQL & ")"
+        Executa(vSQL, sErro, iRet, sBanco, vNroVersao, 0)
+
+StatusAtualização:
+        Call oProg.CR_SetProgresso("Setando Versão", 100)
+        fSvcPack848 = ""
+
+FIM:
+        Call oProg.CR_Termina()
+        Exit Function
+
+Trata_Erro:
+        sErro = "(" & Err.Number & ")-" & Err.Description & vbNewLine & _
+                "Processo: " & sBanco & vbNewLine & _
+                vSQL
+        If vbYes = VB6Methods.MsgBox6(sErro & "!Continua atualização?", vbYesNo, "Confirmação") Then
+            Resume Next
+        End If
+        fSvcPack848 = sErro
+        Resume FIM
+
+        Resume
+    End Function
+    ''' <summary>
+    ''' Adds NroConvenioFornecedor to BANCO_CONTA_DEBITO if it is missing and records step 849.
+    ''' </summary>
+    Public Function fSvcPack849() As String
+        'ALTER TABLE BANCO_CONTA_DEBITO
+        Dim U As New Stack(Of Integer)
+        On Error GoTo Trata_Erro
+        Dim vSQL As String = ""
+        Dim sBanco As String = ""
+        Dim iRet As Short
+        Dim sErro As String = ""
+        Dim iPos1 As Short
+        Dim iPos2 As Short
+        Dim sTabela As String = ""
+        Dim vNroVersao As Double
+
+        With oProg
+            .CR_iAtivaGlobal = False
+            .CR_iPermiteInterromper = False
+            .CR_iTituloJanela = "Atualização #849"
+            .CR_iTituloProcesso = "Atualizando tabelas..."
+        End With
+
+        iRet = 0
+        oProg.CR_SetProgresso("Verificação", vNroVersao * 1)
+        VB6Methods.DoEvents6()
+
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+            sBanco = "Solicitação Tablespaces"
+            SPTablespace.Show(1, Nothing)
+            If Not gfTSStatus Then
+                Return "Tablespaces não informadas!"
+            End If
+        End If
+
+        Dim sCriterio2 As String = ""
+        Dim sCriterio3 As String = ""
+        Dim sCriterio4 As String = ""
+        Dim sCriterio5 As String = ""
+
+        InicializaVariaveis(sCriterio3, sCriterio2, sCriterio4, sCriterio5)
+
+        'ALTER TABLE BANCO_CONTA_DEBITO
+        If Not fSeJaExisteColuna("BANCO_CONTA_DEBITO", "NroConvenioFornecedor") Then
+            sBanco = "Alterando BANCO_CONTA_DEBITO"
+            vSQL = "ALTER TABLE BANCO_CONTA_DEBITO" & sCriterio2 & sCriterio4
+            vSQL = vSQL & "NroConvenioFornecedor " & fTpDado(10, 20, False, 4)
+            vSQL = vSQL & sCriterio5
+            U.Push(1)
+            GoTo Executa_SQL
+        End If
+
+' When the column already exists, control falls through to here with the stack still empty, and
+' only the record is rewritten.
+Atualiza_Servico:
+        'Apagar registros inseridos por engano nesta versao de fix
+        vSQL = "DELETE FROM SIS_CONTROLE_SERVICO WHERE Versao = '7770' AND NroServico = 849"
+        U.Push(2)
+        GoTo Executa_SQL
+
+Proximo_Servico:
+        vSQL = "INSERT INTO SIS_CONTROLE_SERVICO"
+        vSQL = vSQL & " VALUES "
+        vSQL = vSQL & "("
+        vSQL = vSQL & "'7770'"                                                         'versao
+        vSQL = vSQL & "," & 849
+        vSQL = vSQL & "," & oLib.CR_fFormatDataEdit(VB6Methods.Format6(Today, "dd/mm/yyyy", 0, 0), mClasseBD, "")
+        vSQL = vSQL & ")"
+        U.Push(3)
+        GoTo Executa_SQL
+
+StatusAtualização:
+        Call oProg.CR_SetProgresso("Setando Versão", 100)
+        fSvcPack849 = ""
+
+FIM:
+        Call oProg.CR_Termina()
+        Exit Function
+
+Trata_Erro:
+        sErro = "(" & Err.Number & ")-" & Err.Description & vbNewLine & _
+                "Processo: " & sBanco & vbNewLine & _
+                vSQL
+        If vbYes = VB6Methods.MsgBox6(sErro & "!Continua atualização?", vbYesNo, "Confirmação") Then
+            Resume Next
+        End If
+        fSvcPack849 = sErro
+        Resume FIM
+
+Executa_SQL:
+        AtualizaPostgres(vSQL)
+        mHdlADO.Execute(vSQL)
+        ' Only CREATE TABLE statements reach sSetPermiteStrNula, and only when mClasseBD is 0. The
+        ' ALTER, DELETE and INSERT of this step skip it.
+        If mClasseBD = 0 Then
+            iPos1 = InStr(vSQL, "CREATE " & mTableComplemento & " TABLE")
+            If iPos1 Then
+                iPos2 = InStr(vSQL, "(")
+                sTabela = Trim(Mid(vSQL, 13, iPos2 - iPos1))
+                sSetPermiteStrNula(sTabela)
+            End If
+        End If
+        iRet = iRet + 1
+        iPos1 = oProg.CR_SetProgresso(sBanco, iRet * vNroVersao)
+        VB6Methods.DoEvents6()
+        If U.Count = 0 Then Err.Raise(3)
+        Select Case U.Pop()
+            Case 1 : GoTo Atualiza_Servico
+            Case 2 : GoTo Proximo_Servico
+            Case 3 : GoTo StatusAtualização
+        End Select
+    End Function
+    ''' <summary>
+    ''' Adds StepFixo to CES_TABSAL_HEADER, sets it to 1 on the existing rows and records step 850.
+    ''' </summary>
+    Public Function fSvcPack850() As String
+        Dim U As New Stack(Of Integer)
+        On Error GoTo Trata_Erro
+        Dim vSQL As String = ""
+        Dim sBanco As String = ""
+        Dim iRet As Short
+        Dim sErro As String = ""
+        Dim vNroVersao As Double
+
+        With oProg
+            .CR_iAtivaGlobal = False
+            .CR_iPermiteInterromper = False
+            .CR_iTituloJanela = "Atualização #850"
+            .CR_iTituloProcesso = "Atualizando tabelas..."
+        End With
+
+        iRet = 0
+        oProg.CR_SetProgresso("Verificação", vNroVersao * 1)
+        VB6Methods.DoEvents6()
+
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+            sBanco = "Solicitação Tablespaces"
+            SPTablespace.Show(1, Nothing)
+            If Not gfTSStatus Then
+                Return "Tablespaces não informadas!"
+            End If
+        End If
+
+        Dim sCriterio2 As String = ""
+        Dim sCriterio3 As String = ""
+        Dim sCriterio4 As String = ""
+        Dim sCriterio5 As String = ""
+
+        InicializaVariaveis(sCriterio3, sCriterio2, sCriterio4, sCriterio5)
+
+        If Not fSeJaExisteColuna("CES_TABSAL_HEADER", "StepFixo") Then
+            sBanco = "Alterando CES_TABSAL_HEADER"
+            vSQL = "ALTER TABLE CES_TABSAL_HEADER" & sCriterio2 & sCriterio4
+            vSQL = vSQL & "StepFixo " & fTpDado(3, 0, False, 4)
+            vSQL = vSQL & sCriterio5
+            Executa(vSQL, sErro, iRet, sBanco, vNroVersao, 0)
+            ' The UPDATE runs only right after the column is added, so rows changed later are not
+            ' reset to 1 when the step runs again.
+            vSQL = "UPDATE CES_TABSAL_HEADER set StepFixo = 1"
+            Executa(vSQL, sErro, iRet, sBanco, vNroVersao, 0)
+        End If
+
+Atualiza_Servico:
+        vSQL = "DELETE FROM SIS_CONTROLE_SERVICO WHERE Versao = '7770' AND NroServico = 850"
+        Executa(vSQL, sErro, iRet, sBanco, vNroVersao, 0)
+
+Proximo_Servico:
+        vSQL = "INSERT INTO SIS_CONTROLE_SERVICO"
+        vSQL = vSQL & " VALUES "
+        vSQL = vSQL & "("
+        vSQL = vSQL & "'7770'"                                                         'versao
+        vSQL = vSQL & "," & 850
+        vSQL = vSQL & "," & oLib.CR_fFormatDataEdit(VB6Methods.Format6(Today, "dd/mm/yyyy", 0, 0), mClasseBD, "")
+        vSQL = vSQL & ")"
+        Executa(vSQL, sErro, iRet, sBanco, vNroVersao, 0)
+
+StatusAtualização:
+        Call oProg.CR_SetProgresso("Setando Versão", 100)
+        fSvcPack850 = ""
+
+FIM:
+        Call oProg.CR_Termina()
+        Exit Function
+
+Trata_Erro:
+        sErro = "(" & Err.Number & ")-" & Err.Description & vbNewLine & _
+                "Processo: " & sBanco & vbNewLine & _
+                vSQL
+        If vbYes = VB6Methods.MsgBox6(sErro & "!Continua atualização?", vbYesNo, "Confirmação") Then
+            Resume Next
+        End If
+        fSvcPack850 = sErro
+        Resume FIM
+
+        Resume
+    End Function
+
+End Module

@@ -1,0 +1,257 @@
+Option Strict Off
+Option Explicit On
+
+Imports System.Collections.Generic
+
+Partial Module Pack1
+	
+	
+	''' <summary>
+	''' Adds any missing tables and columns and returns "" on success, or the error text if the user
+	''' stops after a failure. Each step first checks whether its object exists, so steps already
+	''' applied are skipped on a rerun.
+	''' </summary>
+	Function fSvcPack507() As String
+		Dim lPilha As New Stack(Of Integer)
+		On Error GoTo fErro
+		
+		Dim lProcesso As String = ""
+		Dim lNomeProcesso As String = ""
+		Dim lContador As Short
+		Dim lQtdeSteps As Double
+		Dim lNomeFisico As String = ""
+		Dim p As Short
+		Dim q As Short
+		Dim lSQL As String = ""
+		Dim lBlocoAdiciona As String = ""
+		Dim lBlocoInicio As String = ""
+		Dim lAtributos As String = ""
+		Dim lBlocoFim As String = ""
+		
+		CRRotinas.oProg.CR_iAtivaGlobal = False 
+		CRRotinas.oProg.CR_iPermiteInterromper = False
+		CRRotinas.oProg.CR_iTituloJanela = "Atualização #7"
+		CRRotinas.oProg.CR_iTituloProcesso = "Atualizando tabelas..."
+		
+		'INICIALIZA ALGUMAS VARIAVEIS
+		Const cStepsDif As Double = 20
+		lQtdeSteps = cStepsDif
+		
+		lContador = 0
+		
+		' INICIANDO BARRA
+		CRRotinas.oProg.CR_SetProgresso("Verificação", lQtdeSteps * 1)
+		VBLibrary.VB6Methods.DoEvents6()
+		
+		' When mClasseBD is 1, both tablespace names are needed before any statement is built. If
+		' the dialog does not confirm them, the function returns without running any step.
+		If (mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "")) Then
+			lNomeProcesso = "Solicitação Tablespaces"
+			SPTablespace.Show(1, Nothing)
+			
+			If gfTSStatus = False Then
+				fSvcPack507 = "Tablespaces não informadas!"
+				Exit Function
+			End If
+		End If
+		
+		Call InicializaVariaveis(lBlocoInicio, lBlocoAdiciona, lAtributos, lBlocoFim)
+		
+		'REM_CONTROLE_CALCULO
+		If Not fSeJaExisteColuna("REM_CONTROLE_CALCULO", "SelCodLotacao") Then
+			lNomeProcesso = "Alterando REM_CONTROLE_CALCULO"
+			lProcesso = "ALTER TABLE REM_CONTROLE_CALCULO" & lBlocoInicio & lAtributos
+			lProcesso = lProcesso & "SelCodLotacao " & fTpDado(10, 50, False, 2)
+			lProcesso = lProcesso & lBlocoFim
+			' Each step pushes the number of its return label and jumps to ExecutaProcesso. The
+			' Select Case at the end pops that number and jumps back to the check that follows.
+			lPilha.Push(1)
+			GoTo ExecutaProcesso
+		End If
+		
+Retorno1:
+		If Not fSeJaExisteTabela("DOCUMENTO_GRUPO") Then
+			lNomeProcesso = "Criando DOCUMENTO_GRUPO"
+			lProcesso = "CREATE " & mTableComplemento & " TABLE DOCUMENTO_GRUPO ("
+			lProcesso = lProcesso & "CodGrupo " & fTpDado(10, 10, True, 0)
+			lProcesso = lProcesso & "Denominacao " & fTpDado(10, 70, False, 0)
+			lProcesso = lProcesso & "Constraint PK_DOCCOLGRUPO "
+			lProcesso = lProcesso & "Primary Key(CodGrupo)"
+			If mClasseBD = 1 Then
+				lProcesso = lProcesso & " USING INDEX TABLESPACE " & gsTSINDEX
+				lProcesso = lProcesso & ") TABLESPACE " & gsTSDADOS
+			Else
+				lProcesso = lProcesso & ")"
+			End If
+			
+			lPilha.Push(2)
+			GoTo ExecutaProcesso
+			
+		End If
+		
+Retorno2:
+		If Not fSeJaExisteTabela("DOCUMENTO_DETALHE") Then
+			lNomeProcesso = "Criando DOCUMENTO_DETALHE"
+			lProcesso = "CREATE " & mTableComplemento & " TABLE DOCUMENTO_DETALHE ("
+			lProcesso = lProcesso & "CodGrupo " & fTpDado(10, 10, True, 0)
+			lProcesso = lProcesso & "CodDocumento " & fTpDado(10, 10, True, 0)
+			lProcesso = lProcesso & "Denominacao " & fTpDado(10, 70, False, 0)
+			lProcesso = lProcesso & "CodIdentificacao " & fTpDado(10, 10, False, 0)
+			lProcesso = lProcesso & "Localizacao " & fTpDado(10, 250, False, 0)
+			lProcesso = lProcesso & "Constraint PK_DOCCOLDETALH "
+			lProcesso = lProcesso & "Primary Key(CodGrupo,CodDocumento)"
+			If mClasseBD = 1 Then
+				lProcesso = lProcesso & " USING INDEX TABLESPACE " & gsTSINDEX
+				lProcesso = lProcesso & ") TABLESPACE " & gsTSDADOS
+			Else
+				lProcesso = lProcesso & ")"
+			End If
+			
+			lPilha.Push(3)
+			GoTo ExecutaProcesso
+			
+		End If
+		
+Retorno3:
+		If Not fSeJaExisteTabela("DOCUMENTO_PARAMETROS") Then
+			lNomeProcesso = "Criando DOCUMENTO_PARAMETROS"
+			lProcesso = "CREATE " & mTableComplemento & " TABLE DOCUMENTO_PARAMETROS ("
+			lProcesso = lProcesso & "TipoArquivo " & fTpDado(10, 10, True, 0)
+			lProcesso = lProcesso & "Denominacao " & fTpDado(10, 70, False, 0)
+			lProcesso = lProcesso & "ProgramaVisualizador " & fTpDado(10, 250, False, 0)
+			lProcesso = lProcesso & "Constraint PK_DOCCOLPARAM "
+			lProcesso = lProcesso & "Primary Key(TipoArquivo)"
+			If mClasseBD = 1 Then
+				lProcesso = lProcesso & " USING INDEX TABLESPACE " & gsTSINDEX
+				lProcesso = lProcesso & ") TABLESPACE " & gsTSDADOS
+			Else
+				lProcesso = lProcesso & ")"
+			End If
+			lPilha.Push(4)
+			GoTo ExecutaProcesso
+		End If
+		
+Retorno4:
+		If Not fSeJaExisteColuna("CES_CARGO", "IdCotaMenorAprendiz") Then
+			lNomeProcesso = "Alterando CES_CARGO"
+			lProcesso = "ALTER TABLE CES_CARGO" & lBlocoAdiciona & lAtributos
+			lProcesso = lProcesso & "IdCotaMenorAprendiz " & fTpDado(3, 0, False, 4)
+			lProcesso = lProcesso & lBlocoFim
+			lPilha.Push(5)
+			GoTo ExecutaProcesso
+		End If
+
+Retorno5:
+		If Not fSeJaExisteColuna("CES_CARGO", "IdCargo1") Then
+			lNomeProcesso = "Alterando CES_CARGO"
+			lProcesso = "ALTER TABLE CES_CARGO" & lBlocoAdiciona & lAtributos
+			lProcesso = lProcesso & "IdCargo1 " & fTpDado(3, 0, False, 4)
+			lProcesso = lProcesso & lBlocoFim
+			lPilha.Push(6)
+			GoTo ExecutaProcesso
+		End If
+
+Retorno6:
+		If Not fSeJaExisteColuna("CES_CARGO", "IdCargo2") Then
+			lNomeProcesso = "Alterando CES_CARGO"
+			lProcesso = "ALTER TABLE CES_CARGO" & lBlocoAdiciona & lAtributos
+			lProcesso = lProcesso & "IdCargo2 " & fTpDado(3, 0, False, 4)
+			lProcesso = lProcesso & lBlocoFim
+			lPilha.Push(7)
+			GoTo ExecutaProcesso
+		End If
+
+Retorno7:
+		If Not fSeJaExisteTabela("TPCONHEN") Then
+			lNomeProcesso = "Criando TPCONHEN"
+			lProcesso = "CREATE " & mTableComplemento & " TABLE TPCONHEN ("
+			lProcesso = lProcesso & "CodTipoConhecimento " & fTpDado(10, 10, True, 0)
+			lProcesso = lProcesso & "tceDenominacao " & fTpDado(10, 100, False, 0)
+			lProcesso = lProcesso & "tceReserva " & fTpDado(10, 20, False, 0)
+			lProcesso = lProcesso & "Constraint PK_TPCONHEN "
+			lProcesso = lProcesso & "Primary Key(CodTipoConhecimento)"
+			If mClasseBD = 1 Then
+				lProcesso = lProcesso & " USING INDEX TABLESPACE " & gsTSINDEX
+				lProcesso = lProcesso & ") TABLESPACE " & gsTSDADOS
+			Else
+				lProcesso = lProcesso & ")"
+			End If
+			lPilha.Push(8)
+			GoTo ExecutaProcesso
+		End If
+
+Retorno8:
+		CRRotinas.oProg.CR_SetProgresso("Setando Versão", 100)
+		fSvcPack507 = ""
+		
+Finaliza:
+		CRRotinas.oProg.CR_Termina()
+		Exit Function
+		
+fErro: 
+		' The message holds the error, the step name and the full statement so the failing SQL can
+		' be seen.
+		lSQL = "(" & Err.Number & ")-" & Err.Description & vbNewLine & "Processo: " & lNomeProcesso & vbNewLine & lProcesso
+		
+		If VBLibrary.VB6Methods.MsgBox6(lSQL & "!Continua atualização?", vbYesNo, "Confirmação") = vbYes Then
+			' Resume Next continues after the failing statement. A failed Execute therefore still
+			' counts the step and returns through the stack to the next check.
+			Resume Next
+		End If
+		
+		fSvcPack507 = lSQL
+		' Going through Finaliza makes sure CR_Termina runs on this path.
+		Resume Finaliza
+		
+		'**********************************************************************************
+		'  INICIO ROTINA EXECUCAO
+		'**********************************************************************************
+ExecutaProcesso:
+		Call AtualizaPostgres(lProcesso)
+		
+		mHdlADO.Execute((lProcesso))
+		
+		If mClasseBD = 0 Then
+			' Only CREATE TABLE statements match here. ALTER statements give p = 0 and are
+			' skipped.
+			p = InStr(lProcesso, "CREATE " & mTableComplemento & " TABLE")
+			If p <> 0 Then
+				q = InStr(lProcesso, "(")
+				lNomeFisico = Trim(Mid(lProcesso, 13, q - p))
+				Call sSetPermiteStrNula(lNomeFisico)
+			End If
+		End If
+		
+		lContador = lContador + 1
+		' The bar grows by cStepsDif for each executed step. For example, the third executed step
+		' reports 3 * 20 = 60.
+		p = CRRotinas.oProg.CR_SetProgresso((lNomeProcesso), lContador * lQtdeSteps)
+		VBLibrary.VB6Methods.DoEvents6()
+		
+RetornaProcesso:
+		' An empty stack means no step is waiting for a return, so this raises an error and goes
+		' to fErro.
+		If lPilha.Count = 0 Then
+			Err.Raise(3)
+		End If
+		Select Case lPilha.Pop()
+			Case 1
+				GoTo Retorno1
+			Case 2
+				GoTo Retorno2
+			Case 3
+				GoTo Retorno3
+			Case 4
+				GoTo Retorno4
+			Case 5
+				GoTo Retorno5
+			Case 6
+				GoTo Retorno6
+			Case 7
+				GoTo Retorno7
+			Case 8
+				GoTo Retorno8
+		End Select
+		
+	End Function
+End Module
