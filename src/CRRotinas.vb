@@ -13,6 +13,8 @@ Module CRRotinas
     Public gfTSStatus As Boolean
     Public gsTSDADOS As String = ""
     Public gsTSINDEX As String = ""
+    ' Product version given through CRServicePack.CR_Versao.
+    Public gsVersao As String = ""
     Public mMsgErro As String = ""
     Public mDBQ As String = ""
     Public mTableComplemento As String = ""
@@ -24,6 +26,71 @@ Module CRRotinas
     Public oLib As New CRBiblioteca
     Public oProg As New CRProgresso
     Public oFAD As New CRFncAccessoDados
+
+    ' Database classes (mClasseBD): 0 Access, 1 Oracle, 2 SQL Server, 3 PostgreSQL, 4 Sybase/SAP HANA.
+    Public Const eAccess As Short = 0
+    Public Const eOracle As Short = 1
+    Public Const eSQLServer As Short = 2
+    Public Const ePostgreSQL As Short = 3
+    Public Const eSybase As Short = 4
+
+    Public Enum eEnumClasseBD
+        eceCDAccess = 0
+        eceCDOracle = 1
+        eceCDSQLS = 2
+        eceCDPostgres = 3
+        eceCDHana = 4
+    End Enum
+
+    ' The callers only test for Access (0, before sSetPermiteStrNula) and Oracle (1, tablespaces).
+    Public Enum eClasseBD
+        ODBC = 0
+        SQLORA7 = 1
+        eOracle = 1
+        eSQLServer = 0
+        Oracle = 1
+        PostgreSql = 0
+    End Enum
+
+    Public Enum enumClasseBD
+        mBDAccess = 0
+        mBDOracle = 1
+    End Enum
+
+    ' fTpDado type codes: 1 binary, 3 small integer, 4 long integer, 7 NUMERIC(18,6), 8 date, 10 VARCHAR(pTam).
+    Public Enum eTpDado
+        eBoolean = 3
+        eChar = 10
+        eDate = 8
+        eDecimal = 7
+        eNumber = 4
+        eInteger = 4
+        eSmallInt = 3
+        eString = 10
+        tdDtDBF = 8
+        tdNumDbl15_2 = 7
+        tdNumero = 3
+        tdTexto = 10
+        tpDate = 8
+        tpFloat = 7
+        tpInteger = 3
+        tpLong = 4
+        tpString = 10
+    End Enum
+
+    Public Enum TpCampo
+        Caracter = 10
+        Caractere = 10
+        Data = 8
+        DataPura = 8
+        Imagem = 1
+        Inteiro = 4
+        Inteiro_Longo = 4
+        Logico = 3
+        Longo = 4
+        Numerico = 3
+        Valor = 7
+    End Enum
 
     Function fSeJaExisteColuna(ByVal pTabela As String, ByVal pColuna As String) As Boolean
         On Error GoTo L1
@@ -204,7 +271,7 @@ L1:        Exit Function
 ' error ends the function with whatever value it has so far.
 L2:        If bpasso Then Resume L1 Else Resume L0
     End Function
-    Function fTpDado(ByVal pTipo As Object, ByVal pTam As Object, Optional ByVal pNotNULL As Boolean = False, Optional ByVal pVirg As Short = 0) As String
+    Function fTpDado(ByVal pTipo As Object, Optional ByVal pTam As Object = 0, Optional ByVal pNotNULL As Boolean = False, Optional ByVal pVirg As Short = 0) As String
         On Error GoTo L1
         Dim sProdSBD As String
         Dim sTpDado As String

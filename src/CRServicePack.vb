@@ -57,6 +57,7 @@ Public Class CRServicePack
     Public WriteOnly Property CR_Versao() As String
         Set(ByVal pVersao As String)
             mVersao = Trim(pVersao)
+            gsVersao = mVersao
         End Set
     End Property
     Public WriteOnly Property CR_TableSpaceDados() As String
@@ -493,9 +494,8 @@ TrataErro:
                     mMsgErro = Pack1.fSvcPack529()
                 Case 530
                     mMsgErro = Pack1.fSvcPack530()
-                ' For 531, 669, 692, 709 and 749 no step runs. mMsgErro keeps whatever it held
-                ' before this call, and the return value follows from that.
                 Case 531
+                    mMsgErro = Pack1.fSvcPack531()
                 Case 532
                     mMsgErro = Pack1.fSvcPack532()
                 Case 533
@@ -769,6 +769,7 @@ TrataErro:
                 Case 668
                     mMsgErro = Pack1.fSvcPack668()
                 Case 669
+                    mMsgErro = Pack1.fSvcPack669()
                 Case 670
                     mMsgErro = Pack1.fSvcPack670()
                 Case 671
@@ -814,6 +815,7 @@ TrataErro:
                 Case 691
                     mMsgErro = Pack1.fSvcPack691()
                 Case 692
+                    mMsgErro = Pack1.fSvcPack692()
                 Case 693
                     mMsgErro = Pack1.fSvcPack693()
                 Case 694
@@ -847,6 +849,7 @@ TrataErro:
                 Case 708
                     mMsgErro = Pack1.fSvcPack708()
                 Case 709
+                    mMsgErro = Pack1.fSvcPack709()
                 Case 710
                     mMsgErro = Pack1.fSvcPack710()
                 Case 711
@@ -903,7 +906,7 @@ TrataErro:
                 Case 736
                     mMsgErro = Pack2.fSvcPack736()
                 Case 737
-                    mMsgErro = Pack2.fSvcPack741()
+                    mMsgErro = Pack2.fSvcPack737()
                 Case 738
                     mMsgErro = Pack2.fSvcPack738()
                 Case 739
@@ -928,6 +931,9 @@ TrataErro:
                 Case 747
                     mMsgErro = Pack2.fSvcPack747()
                 Case 749
+                    mMsgErro = Pack2.fSvcPack749()
+                Case 750
+                    mMsgErro = Pack2.fSvcPack750()
                 Case 751
                     mMsgErro = Pack2.fSvcPack751()
                 Case 752
@@ -1088,9 +1094,13 @@ TrataErro:
                     mMsgErro = Pack2.fSvcPack829()
                 Case 830
                     mMsgErro = Pack2.fSvcPack830()
-                ' Both numbers run the same step.
+                ' Both numbers run fSvcPack832, which runs fSvcPack831 before its own menu rows.
                 Case 831, 832
                     mMsgErro = Pack2.fSvcPack832()
+                Case 833
+                    mMsgErro = Pack2.fSvcPack833()
+                Case 834
+                    mMsgErro = Pack2.fSvcPack834()
                 Case 835
                     mMsgErro = Pack2.fSvcPack835()
                 Case 837
@@ -1183,7 +1193,7 @@ TrataErro:
                     mMsgErro = Pack2.fSvcPack888()
                 Case 900
                     mMsgErro = Pack2.fSvcPack900()
-                ' Numbers with no Case, such as 593, 750, 833 or 879, end up here.
+                ' Numbers with no Case, such as 593 or 879, end up here.
                 Case Else
                     mMsgErro = "Número da Atualização inválido!"
             End Select

@@ -1,6 +1,12 @@
 Imports VBLibrary
 
 Partial Module Pack1
+    ' Database classes (mClasseBD): 0 Access, 1 Oracle.
+    Private Enum eTipoBancoDado
+        eSQLServer = 0
+        eOracle = 1
+    End Enum
+
     ''' <summary>
     ''' Runs update 509 and returns "" when every step finished, the error text when the user stops
     ''' after an error, or a message when the Oracle tablespaces are not supplied. The header,

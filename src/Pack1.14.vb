@@ -1,6 +1,13 @@
 Imports VBLibrary.VB6Methods
 
 Partial Module Pack1
+    ' fTpDado type codes: 3 small integer, 4 long integer, 7 NUMERIC(18,6), 8 date, 10 VARCHAR(pTam).
+    Private Const ADC_SHORT As Short = 3
+    Private Const ADC_LONG As Short = 4
+    Private Const ADC_SINGLE As Short = 7
+    Private Const ADC_DATA As Short = 8
+    Private Const ADC_STR As Short = 10
+
     ''' <summary>
     ''' Drops and recreates MOV_FINANCEIRO_HEADER, MOV_FINANCEIRO_DETALHE and
     ''' CONTABIL_TRAB_PROJ_ATIV_CPAG in that order. It returns an empty string on success, otherwise

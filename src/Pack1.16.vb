@@ -6,6 +6,15 @@ Imports VBLibrary
 
 Partial Module Pack1
 
+    ' fTpDado type codes: 3 small integer, 4 long integer, 7 NUMERIC(18,6), 8 date, 10 VARCHAR(pTam).
+    Private Enum TpDAD
+        tpSmallInt = 3
+        tpInteger = 4
+        tpNumeric = 7
+        tpDate = 8
+        tpChar = 10
+    End Enum
+
     Public Function fSvcPack502() As String
         ' hPILHA stands in for a call stack. Each step pushes its own number and jumps to Saida2,
         ' which runs the statement and pops that number to jump back to the PosFor label after the

@@ -1,6 +1,25 @@
 Imports VBLibrary
 
 Partial Module Pack1
+' fTpDado type codes: 3 small integer, 4 long integer, 7 NUMERIC(18,6), 8 date, 10 VARCHAR(pTam).
+Private Const tpDadoInteiro As Short = 3
+Private Const tpDadoLong As Short = 4
+Private Const tpDado5Numeros As Short = 7
+Private Const tpDadoData As Short = 8
+Private Const tpDadoCaracter As Short = 10
+' Return codes pushed on mModulo; each must differ, since the Select Case on the popped code
+' picks the label to go back to.
+Private Const vbFunctionCode1 As Integer = 1
+Private Const vbFunctionCode2 As Integer = 2
+Private Const vbFunctionCode3 As Integer = 3
+Private Const vbFunctionCode4 As Integer = 4
+Private Const vbFunctionCode5 As Integer = 5
+Private Const vbFunctionCode6 As Integer = 6
+Private Const vbFunctionCode7 As Integer = 7
+Private Const vbFunctionCode8 As Integer = 8
+Private Const vbFunctionCode9 As Integer = 9
+Private Const vbFunctionCode10 As Integer = 10
+
 Public Function fSvcPack531() As String
     ' Stands in for a return stack. Each step pushes its code before GoTo Msg, and Msg pops it to
     ' jump back to the label that follows that step. It is local, so it starts empty on every

@@ -2,6 +2,9 @@ Imports VBLibrary
 
 Partial Module Pack1
 
+    ' fTpDado type code 10: VARCHAR(pTam).
+    Private Const mtVARCHAR As Short = 10
+
     ''' <summary>
     ''' Runs update 558 and returns "" on success, or the error text if the operator stops after a
     ''' failure. Each step is queued by pushing a return number onto oPilha and jumping to

@@ -2,6 +2,21 @@ Imports VBLibrary.VB6Methods
 
 Partial Module Pack1
 
+    ' Database classes (mClasseBD): 0 Access, 1 Oracle.
+    Private Enum eBaseDados
+        SQLServer = 0
+        Oracle = 1
+    End Enum
+
+    ' fTpDado type codes: 3 small integer, 4 long integer, 7 NUMERIC(18,6), 8 date, 10 VARCHAR(pTam).
+    Private Enum eTipo
+        Logico = 3
+        Longo = 4
+        Moeda = 7
+        data = 8
+        Caracter = 10
+    End Enum
+
     ''' <summary>
     ''' Applies update 562 as a chain of checks. Each missing column or table gets one statement,
     ''' run at GrvBaseCRS, and a pushed code routes back to the next check. Returns "" when done, or

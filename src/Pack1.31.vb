@@ -421,4 +421,161 @@ proximo_passo:
 		
 	End Function
 	
+	''' <summary>
+	''' Upgrade 573: the project keeps no record of any DDL for it, so, like 572, it only shows
+	''' progress, checks tablespaces and returns "".
+	''' </summary>
+	Function fSvcPack573() As String
+		
+		On Error GoTo Trata_Erro
+		
+		Dim S As String
+		Dim wProcesso As String
+		Dim mOriInstrucaoSQL As String
+		Dim mPosInstrucaoSQL As String
+		Dim mTagInstrucaoSQL As String
+		Dim mTagEncerraInstrucaoSQL As String
+		
+		With oProg
+			.CR_iAtivaGlobal = False
+			.CR_iPermiteInterromper = False
+			.CR_iTituloJanela = "Atualização 573"
+			.CR_iTituloProcesso = "Atualizando tabelas..."
+		End With
+		
+		'Inicializar processo
+		oProg.CR_SetProgresso("Verificação", 100)
+		DoEvents6()
+		
+		If (mClasseBD = 1) And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+			wProcesso = "Solicitação Tablespaces"
+			SPTablespace.Show(1, Nothing)
+			If Not gfTSStatus Then
+				fSvcPack573 = "Tablespaces não informadas!"
+				Exit Function
+			End If
+		End If
+		
+		Call InicializaVariaveis(mTagInstrucaoSQL, mOriInstrucaoSQL, mPosInstrucaoSQL, mTagEncerraInstrucaoSQL)
+		
+		fSvcPack573 = ""
+		
+SAIDA: 
+		oProg.CR_Termina()
+		Exit Function
+		
+Trata_Erro: 
+		
+		S = "(" & CStr(Err.Number) & ")-" & Err.Description & vbNewLine & "Processo: " & wProcesso
+		If MsgBox6(S & "!Continua atualização?", vbYesNo, "Confirmação") = vbYes Then Resume Next
+		fSvcPack573 = S
+		Resume SAIDA
+		
+	End Function
+	
+	''' <summary>
+	''' Upgrade 574: the project keeps no record of any DDL for it, so, like 572, it only shows
+	''' progress, checks tablespaces and returns "".
+	''' </summary>
+	Function fSvcPack574() As String
+		
+		On Error GoTo Trata_Erro
+		
+		Dim S As String
+		Dim wProcesso As String
+		Dim mOriInstrucaoSQL As String
+		Dim mPosInstrucaoSQL As String
+		Dim mTagInstrucaoSQL As String
+		Dim mTagEncerraInstrucaoSQL As String
+		
+		With oProg
+			.CR_iAtivaGlobal = False
+			.CR_iPermiteInterromper = False
+			.CR_iTituloJanela = "Atualização 574"
+			.CR_iTituloProcesso = "Atualizando tabelas..."
+		End With
+		
+		'Inicializar processo
+		oProg.CR_SetProgresso("Verificação", 100)
+		DoEvents6()
+		
+		If (mClasseBD = 1) And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+			wProcesso = "Solicitação Tablespaces"
+			SPTablespace.Show(1, Nothing)
+			If Not gfTSStatus Then
+				fSvcPack574 = "Tablespaces não informadas!"
+				Exit Function
+			End If
+		End If
+		
+		Call InicializaVariaveis(mTagInstrucaoSQL, mOriInstrucaoSQL, mPosInstrucaoSQL, mTagEncerraInstrucaoSQL)
+		
+		fSvcPack574 = ""
+		
+SAIDA: 
+		oProg.CR_Termina()
+		Exit Function
+		
+Trata_Erro: 
+		
+		S = "(" & CStr(Err.Number) & ")-" & Err.Description & vbNewLine & "Processo: " & wProcesso
+		If MsgBox6(S & "!Continua atualização?", vbYesNo, "Confirmação") = vbYes Then Resume Next
+		fSvcPack574 = S
+		Resume SAIDA
+		
+	End Function
+	
+	''' <summary>
+	''' Upgrade 575: the project keeps no record of any DDL for it, so, like 572, it only shows
+	''' progress, checks tablespaces and returns "".
+	''' fSvcPack607 also runs it and takes any non-blank result as a failure.
+	''' </summary>
+	Function fSvcPack575() As String
+		
+		On Error GoTo Trata_Erro
+		
+		Dim S As String
+		Dim wProcesso As String
+		Dim mOriInstrucaoSQL As String
+		Dim mPosInstrucaoSQL As String
+		Dim mTagInstrucaoSQL As String
+		Dim mTagEncerraInstrucaoSQL As String
+		
+		With oProg
+			.CR_iAtivaGlobal = False
+			.CR_iPermiteInterromper = False
+			.CR_iTituloJanela = "Atualização 575"
+			.CR_iTituloProcesso = "Atualizando tabelas..."
+		End With
+		
+		'Inicializar processo
+		oProg.CR_SetProgresso("Verificação", 100)
+		DoEvents6()
+		
+		If (mClasseBD = 1) And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+			wProcesso = "Solicitação Tablespaces"
+			SPTablespace.Show(1, Nothing)
+			If Not gfTSStatus Then
+				fSvcPack575 = "Tablespaces não informadas!"
+				Exit Function
+			End If
+		End If
+		
+		Call InicializaVariaveis(mTagInstrucaoSQL, mOriInstrucaoSQL, mPosInstrucaoSQL, mTagEncerraInstrucaoSQL)
+		
+		fSvcPack575 = ""
+		
+SAIDA: 
+		oProg.CR_Termina()
+		Exit Function
+		
+Trata_Erro: 
+		
+		S = "(" & CStr(Err.Number) & ")-" & Err.Description & vbNewLine & "Processo: " & wProcesso
+		If MsgBox6(S & "!Continua atualização?", vbYesNo, "Confirmação") = vbYes Then Resume Next
+		fSvcPack575 = S
+		Resume SAIDA
+		
+	End Function
+	
 End Module

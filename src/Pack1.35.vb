@@ -2,6 +2,12 @@ Imports ADODB
 Imports VBLibrary.VB6Methods
 
 Partial Module Pack1
+    ' fTpDado type codes: 3 small integer, 4 long integer, 8 date, 10 VARCHAR(pTam).
+    Private Const taShort As Short = 3
+    Private Const taLong As Short = 4
+    Private Const taDate As Short = 8
+    Private Const taTexto As Short = 10
+
     ''' <summary>
     ''' Moves CodLotacaoOrigem into CST_VINCTRANSF by dropping and recreating the table, so any rows
     ''' already in it are lost. Returns an empty string when the update is done or was already

@@ -5,6 +5,16 @@ Imports ADODB
 Imports VBLibrary
 Imports VB = Microsoft.VisualBasic
 Partial Module Pack1
+
+	' Database class (mClasseBD) 1: Oracle.
+	Private Const BASE_ORACLE As Short = 1
+	' fTpDado's last argument (pVirg): 3 nullability and separator, 4 nullability only (last column).
+	Private Const NIVELERRO As Short = 3
+	Private Const NIVELINFO As Short = 4
+	' fTpDado type codes: 3 small integer, 8 date, 10 VARCHAR(pTam).
+	Private Const mdInt As Short = 3
+	Private Const mdDta As Short = 8
+	Private Const mdChar As Short = 10
 	
 	Public Function fSvcPack669A() As String
 		Dim sSQL As String

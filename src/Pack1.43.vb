@@ -1,6 +1,21 @@
 Imports VBLibrary
 
 Partial Module Pack1
+    ' Database classes (mClasseBD): 0 Access, 1 Oracle.
+    Private Enum TP_BD
+        eBD_FIREBIRD = 0
+        eBD_ORACLE = 1
+    End Enum
+    ' fTpDado's last argument (pVirg): 2 neither nullability nor separator (a column change),
+    ' 4 nullability only (the single column of an ALTER ... ADD).
+    Private Const cALTERMODO_AddColumn As Short = 2
+    Private Const cALTERMODO_OpcionalNull As Short = 4
+    ' fTpDado type codes: 3 small integer, 7 NUMERIC(18,6), 8 date, 10 VARCHAR(pTam).
+    Private Const eTPDADO_Inteiro As Short = 3
+    Private Const eTPDADO_Dinheiro As Short = 7
+    Private Const eTPDADO_Data As Short = 8
+    Private Const eTPDADO_Caracter As Short = 10
+
     ''' <summary>
     ''' Applies this service pack's schema changes in a fixed order and returns an empty string when
     ''' it reaches Finaliza. It returns the error text when the user stops after a failure. Each

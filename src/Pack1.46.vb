@@ -1,5 +1,10 @@
 Partial Module Pack1
 
+    ' fTpDado type codes: 3 small integer, 4 long integer, 10 VARCHAR(pTam).
+    Private Const dbInteger As Short = 3
+    Private Const dbLong As Short = 4
+    Private Const dbTexto As Short = 10
+
     Function fSvcPack593A() As String
         Dim iProgresso As Short
         Dim iPercProgr As Double

@@ -1,4 +1,13 @@
 Partial Module Pack1
+	' Database classes (mClasseBD): 0 Access, 1 Oracle.
+	Private Const ACESSO_ As Short = 0
+	Private Const ORACLE_ As Short = 1
+	' fTpDado type codes: 3 small integer, 4 long integer, 8 date, 10 VARCHAR(pTam).
+	Private Const TpTiny_ As Short = 3
+	Private Const TpLong_ As Short = 4
+	Private Const TpData_ As Short = 8
+	Private Const eTpCadastro_ As Short = 10
+
 	''' <summary>
 	''' Runs upgrade step 602 and returns an empty string on success, or the error or refusal text
 	''' otherwise. Each create is skipped when its table already exists, so the step can be run

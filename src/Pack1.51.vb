@@ -2,6 +2,19 @@ Imports VBLibrary
 
 Partial Module Pack1
 
+    Private Class Conexao
+        ' Database class (mClasseBD) 1: Oracle.
+        Enum enumTipo
+            ORACL = 1
+        End Enum
+        ' fTpDado type codes: 7 NUMERIC(18,6), 8 date, 10 VARCHAR(pTam).
+        Enum enumTipoParm
+            tMonetario = 7
+            tData = 8
+            tCodDenominacao = 10
+        End Enum
+    End Class
+
     '603
     Public Function fSvcPack603() As String
         ' Creates the version 603 tables one at a time, skipping any that already exist. Returns

@@ -1,6 +1,12 @@
 Imports VBLibrary
 
 Partial Module Pack1
+    ' fTpDado type codes: 3 small integer, 7 NUMERIC(18,6), 8 date, 10 VARCHAR(pTam).
+    Private Const tpINT As Short = 3
+    Private Const tpMOEDA As Short = 7
+    Private Const tpDATA As Short = 8
+    Private Const tpSTRING As Short = 10
+
     Public Function fSvcPack622() As String
         ' Stands in for GoSub/Return. Each step pushes a code before jumping to Tratar_Tabela, and
         ' the Select at the end pops it to decide where to continue.

@@ -2,6 +2,10 @@ Imports VBLibrary
 
 Partial Module Pack1
 
+    ' Database classes (mClasseBD): 0 Access, 1 Oracle.
+    Private Const BDINFORMIX As Short = 0
+    Private Const BDORACLE As Short = 1
+
     Function fSvcPack644() As String
         Dim sSQL As String, nPosNome As Short, nPosAux As Short
         Dim sNomeTabela As String, cIdent As String

@@ -3,6 +3,16 @@ Imports CRRotinas
 Imports VBLibrary.VB6Methods
 
 Partial Module Pack1
+' Database classes (mClasseBD): 0 Access, 1 Oracle.
+Private Const CR_cPadraoDB As Short = 0
+Private Const CR_cFolhaDB As Short = 1
+' CR_iNao serves as False and as the fTpDado separator code 0; CR_iSim serves as True.
+Private Const CR_iNao As Short = 0
+Private Const CR_iSim As Short = -1
+' fTpDado type codes: 3 small integer, 7 NUMERIC(18,6).
+Private Const CR_cNumeroIN As Short = 3
+Private Const CR_cNumeroFL As Short = 7
+
 Public Function fSvcPack511() As String
     ' Pilha acts as a return stack. Each step pushes its number before GoTo ExecutarInstrucao, and
     ' the Select there pops it and jumps to the label after that step. A new step needs a new

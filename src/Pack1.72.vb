@@ -8,6 +8,21 @@ Imports VBLibrary.VB6Methods
 
 Partial Module Pack1
 
+' Database classes (mClasseBD): 0 Access, 1 Oracle.
+Private Enum tBD
+    prAnywhere = 0
+    prOracle = 1
+End Enum
+
+' fTpDado type codes: 3 small integer, 4 long integer, 7 NUMERIC(18,6), 8 date, 10 VARCHAR(pTam).
+Private Enum tDados
+    InteiroCurto = 3
+    Inteiro = 4
+    [Decimal] = 7
+    Data = 8
+    Sequencial = 10
+End Enum
+
 ''' <summary>
 ''' Returns an empty string on success, otherwise the error text or the tablespace message. Only
 ''' depIdFalecimento is checked, so both death-date columns are added in one statement or not at

@@ -13,6 +13,12 @@ Imports VB = Microsoft.VisualBasic
 
 Partial Module Pack1
 
+    ' Database classes (mClasseBD): 0 Access, 1 Oracle.
+    Private Enum eBancoDeDados
+        ePostgres = 0
+        eOracle = 1
+    End Enum
+
     ''' <summary>
     ''' Adds column pfiEscaninho to PESSOA_FISICA when it is missing. Returns "" on success, or an
     ''' error text if the Oracle tablespaces are not given or the user stops after a failure. Each

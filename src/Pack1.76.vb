@@ -2,6 +2,20 @@ Imports VBLibrary.VB6Methods
 
 Partial Module Pack1
 
+        ' Database class (mClasseBD) 1: Oracle.
+        Private Enum eClasseBDType
+            eSGBD_ORACLE = 1
+        End Enum
+
+        ' fTpDado type codes: 3 small integer, 4 long integer, 8 date, 10 VARCHAR(pTam).
+        Private Enum enumTipoDado
+            tdNumericoTinyInt = 3
+            tdNumericoSmallInt = 3
+            tdNumericoLongInteger = 4
+            tdDatahora = 8
+            tdCaracterQtd = 10
+        End Enum
+
         ''' <summary>
         ''' Adds pfuCodPessoaSubstituto to PESSOA_FUNC when it is missing, so a rerun executes
         ''' nothing. Returns "" on success, otherwise the tablespace message or the error text the

@@ -1,6 +1,15 @@
 Imports VBLibrary
 
 Partial Module Pack1
+    ' fTpDado type codes: 3 small integer, 4 long integer, 7 NUMERIC(18,6), 8 date, 10 VARCHAR(pTam).
+    Private Enum TpDado
+        Numerico3 = 3
+        Numerico6 = 4
+        Numerico2 = 7
+        Data = 8
+        Caracter = 10
+    End Enum
+
     ''' <summary>
     ''' Runs every schema step of this update in a fixed order and returns an empty string on
     ''' success, or the text of the first failure the user chose not to continue past. Each step

@@ -2,6 +2,14 @@ Imports VBLibrary.VB6Methods
 
 Partial Module Pack1
 
+    ' Database classes (mClasseBD): 0 Access, 1 Oracle, 2 SQL Server.
+    Private Const ClAccess As Short = 0
+    Private Const ClOracle As Short = 1
+    Private Const ClSQLServer As Short = 2
+    ' fTpDado's last argument (pVirg): 3 nullability and separator, 4 nullability only (last column).
+    Private Const DepoisColuna As Short = 3
+    Private Const FinalTabela As Short = 4
+
     '-----------------------------------------------------------
     ' ATUALIZA PARA VERSAO 7.1.5
     '-----------------------------------------------------------

@@ -6,6 +6,15 @@ Imports VBLibrary
 Imports VB = Microsoft.VisualBasic
 Partial Module Pack1
 
+    ' Database classes (mClasseBD): 0 Access, 1 Oracle.
+    Private Enum TBanco
+        EPostgreSQL = 0
+        EOracle = 1
+    End Enum
+
+    ' VB6 FormShowConstants.vbModal: Show(1) shows the form modally.
+    Private Const vbModal As Short = 1
+
     ''' <summary>
     ''' Version 720 update. Creates NORREGUL and adds tnrDenominacao to TREINAM_NR, each only if
     ''' missing. Returns "" on success, the error text if the user stops after an error, or the

@@ -2,6 +2,11 @@ Imports VBLibrary
 
 Partial Module Pack1
 
+    ' fTpDado's last argument (pVirg): 4 gives the nullability only, for the single column of an ALTER ... ADD.
+    Private Enum TpObrigatoriedade
+        Complemento = 4
+    End Enum
+
     ''' <summary>
     ''' Runs one DDL statement, records the new table name where needed, and advances the progress
     ''' counter. It has no error handler, so a failure goes to the caller's TrataErro before Cont is

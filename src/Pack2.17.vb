@@ -1,6 +1,15 @@
 Imports VBLibrary
 
 Partial Module Pack2
+	' Database classes: BD_ORACLE (also used in Pack2.86) guards the tablespace clauses, so it is
+	' Oracle (1); BD_POSTGRES guards the Access-only sSetPermiteStrNula, so it is Access (0).
+	Private Const BD_ORACLE As Short = 1
+	Private Const BD_POSTGRES As Short = 0
+	' fTpDado type codes.
+	Private Const DT_DATA_HORA As Short = 8
+	Private Const DT_DECIMAL As Short = 7
+	Private Const DT_INTEIRO As Short = 3
+	Private Const DT_TEXTO As Short = 10
 	
 	''' <summary>
 	''' Runs phase 1 of update 749. It works through a fixed list of schema steps, and each step

@@ -4,6 +4,16 @@ Option Explicit On
 Imports VBLibrary
 
 Partial Module Pack2
+    ' Database classes: PG_ADO guards the tablespace prompt and clauses, so it is Oracle (1);
+    ' PG_DIRETO guards the Access-only sSetPermiteStrNula, so it is Access (0).
+    Private Const PG_ADO As Short = 1
+    Private Const PG_DIRETO As Short = 0
+    ' fTpDado type codes.
+    Private Const ESQL_CHAR As Short = 10
+    Private Const ESQL_DATETIME As Short = 8
+    Private Const ESQL_DECIMAL As Short = 7
+    Private Const ESQL_INT As Short = 3
+
     ''' <summary>
     ''' Runs the 749A schema upgrade for the eSocial event tables. It returns "" on success, or a
     ''' message when the user stops after an error or gives no tablespaces. Each step checks the

@@ -1,6 +1,14 @@
 Imports VBLibrary
 
 Partial Module Pack2
+    ' fTpDado type codes.
+    Private Const TpBanco1 As Short = 1
+    Private Const TpBanco3 As Short = 3
+    Private Const TpBanco4 As Short = 4
+    Private Const TpBanco7 As Short = 7
+    Private Const TpBanco8 As Short = 8
+    Private Const TpBanco10 As Short = 10
+
     ''' <summary>
     ''' Creates the missing fire-brigade tables, then records service 819 under version 7770.
     ''' Returns an empty string on success. It returns a message when tablespaces are not given or

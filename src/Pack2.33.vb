@@ -7,6 +7,12 @@ Imports CRProg80
 Imports VBLibrary.VB6Methods
 
 Partial Module Pack2
+    ' fTpDado type codes.
+    Private Const Talfa As Short = 10
+    Private Const Tdata As Short = 8
+    Private Const Tinteger As Short = 3
+    Private Const Tnumerico As Short = 7
+
     ''' <summary>
     ''' Applies update 806 as a fixed chain of steps. Each step checks the schema, builds one
     ''' statement in sSql, pushes its return number and jumps to TerminaTransacao, which executes it

@@ -8,6 +8,11 @@ Imports CRLibFAD80
 Imports VBLibrary
 
 Partial Module Pack2
+    ' Database classes: Postgres guards the tablespace clauses, so it is Oracle (1).
+    Private Enum eBDClasse
+        Access = 0
+        Postgres = 1
+    End Enum
 
     ''' <summary>
     ''' Runs one upgrade step. It drops outdated S1000, S1005, S1010, S1020 and S1060 tables,

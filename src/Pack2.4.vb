@@ -1,4 +1,5 @@
 Imports VBLibrary
+Imports FenviFen = ValnoVia.CRRotinas
 
 Partial Module Pack2
     Function fSvcPack02() As String

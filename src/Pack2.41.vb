@@ -1,6 +1,16 @@
 Imports VBLibrary.VB6Methods
 
 Partial Module Pack2
+    ' fTpDado type codes.
+    Private Const mTpString As Short = 10
+    Private Const mTpDouble As Short = 8
+    Private Const mTpInteger As Short = 4
+    Private Const mTpNumeric As Short = 3
+    Private Const mTpSingle As Short = 7
+    ' fTpDado pVirg: 0 CREATE column, 3 middle ADD column, 4 last ADD column.
+    Private Const CR_nNullNao As Short = 0
+    Private Const CR_nNullSim As Short = 3
+    Private Const CR_nNullCom0 As Short = 4
 
     ''' <summary>
     ''' Upgrade step #22. Each table or column is created only when missing, so the step can run

@@ -355,7 +355,7 @@ SP24:
         lsSQL = "INSERT INTO DB_VERSAO VALUES("
         ' The date text is formatted per mClasseBD, so the same INSERT works for each database
         ' class.
-        lsSQL = lsSQL & "'7770SP24'," & CRLib80.CRRotinas.oLib.CR_fFormatDataEdit(Format6(Today, "dd/mm/yyyy", 0, 0), mClasseBD, "") & ")"
+        lsSQL = lsSQL & "'7770SP24'," & CRRotinas.oLib.CR_fFormatDataEdit(Format6(Today, "dd/mm/yyyy", 0, 0), mClasseBD, "") & ")"
         mlGo.Push(27)
         GoTo GRAVA
 

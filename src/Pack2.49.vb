@@ -253,6 +253,107 @@ Executa_Atualizacao:
 
     End Function
 
+    ''' <summary>
+    ''' Creates WEB_MENU_PORTAL_CONFIG, the per-company menu setting that later steps fill, if it is
+    ''' missing. fSvcPack734 runs it after it rebuilds WEB_MENU_PORTAL. Returns "" on success.
+    ''' </summary>
+    Public Function fSvcPack740() As String
+        Dim GoSubStack As New Stack(Of Integer)
+        On Error GoTo ROT_ERRO
+        Dim sCmdSQL As String = ""
+        Dim i, j As Short
+        Dim sLinha As String = ""
+        Dim sStr As String = ""
+        Dim sSessao As String = ""
+        Dim nSeq As Short
+        Dim dPercent As Double
+
+        With oProg
+            .CR_iAtivaGlobal = False
+            .CR_iPermiteInterromper = False
+            .CR_iTituloJanela = "Atualização 740"
+            .CR_iTituloProcesso = "Atualizando tabelas..."
+        End With
+
+        dPercent = 100
+        nSeq = 0
+        oProg.CR_SetProgresso("Verificação", dPercent * 1) : DoEvents6()
+
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+            sSessao = "Solicitação Tablespaces"
+            SPTablespace.Show(1, Nothing)
+            If gfTSStatus = False Then : fSvcPack740 = "Tablespaces não informadas!" : Exit Function : End If
+        End If
+
+        Dim sNULO As String = ""
+        Dim sFK As String = ""
+        Dim sGRANTSeq As String = ""
+        Dim sGRANTSinon As String = ""
+
+        InicializaVariaveis(sNULO, sFK, sGRANTSeq, sGRANTSinon)
+
+Processo_001:
+        ' Later steps insert (wmcCodEmp, wmcCodMenu, wmcExibe) rows, one per company and menu,
+        ' after deleting the menu's old rows.
+        If Not (fSeJaExisteTabela("WEB_MENU_PORTAL_CONFIG")) Then
+            sSessao = "Criando WEB_MENU_PORTAL_CONFIG"
+            sCmdSQL = "CREATE " & mTableComplemento & " TABLE WEB_MENU_PORTAL_CONFIG ("
+            sCmdSQL = sCmdSQL & "wmcCodEmp " & fTpDado(10, 3, True, 0)
+            sCmdSQL = sCmdSQL & "wmcCodMenu " & fTpDado(4, 0, True, 0)
+            sCmdSQL = sCmdSQL & "wmcExibe " & fTpDado(3, 0, False, 0)
+            sCmdSQL = sCmdSQL & " CONSTRAINT PK_WEB_MENU_PORTAL_CONFIG"
+            sCmdSQL = sCmdSQL & " PRIMARY KEY (wmcCodEmp, wmcCodMenu)"
+            If mClasseBD = 1 Then
+                sCmdSQL = sCmdSQL & " USING INDEX TABLESPACE " & gsTSINDEX
+                sCmdSQL = sCmdSQL & ") TABLESPACE " & gsTSDADOS
+            Else
+                sCmdSQL = sCmdSQL & ")"
+            End If
+            GoSubStack.Push(1) : GoTo Executa_Atualizacao
+        End If
+
+Processo_Final:
+        oProg.CR_SetProgresso("Setando Versão", 100)
+        fSvcPack740 = "" 'Retorno Normal
+Rot_Final:
+        oProg.CR_Termina()
+        Return fSvcPack740
+
+        'Tratamento de erro
+ROT_ERRO:
+        sStr = "(" & Err.Number & ")-" & Err.Description & vbNewLine & "Processo: " & sSessao & vbNewLine & sCmdSQL
+        If MsgBox6(sStr & "!Continua atualização?", vbYesNo, "Confirmação") = vbYes Then Resume Next
+        fSvcPack740 = sStr 'Retorno de erro
+        Resume Rot_Final
+
+Executa_Atualizacao:
+        AtualizaPostgres(sCmdSQL)
+
+        mHdlADO.Execute(sCmdSQL)
+
+        'Acerto para PostGres
+        If mClasseBD = 0 Then
+
+            i = InStr(sCmdSQL, "CREATE " & mTableComplemento & " TABLE")
+
+            If i Then
+                j = InStr(sCmdSQL, "(")
+                sLinha = Trim(Mid$(sCmdSQL, 13, j - i))
+                sSetPermiteStrNula(sLinha)
+            End If
+        End If
+
+        nSeq = nSeq + 1
+        i = oProg.CR_SetProgresso(sSessao, nSeq * dPercent)
+        DoEvents6()
+        If GoSubStack.Count = 0 Then Err.Raise(3)
+
+        Select Case GoSubStack.Pop()
+            Case 1 : GoTo Processo_Final
+        End Select
+
+    End Function
+
     Public Function fSvcPack741() As String
         'EMI-4394
         Dim GoSubStack As New Stack(Of Integer)

@@ -1,4 +1,11 @@
 Partial Module Pack2
+    ' Database classes: en_ADODB guards the tablespace clauses (Oracle, 1), en_DB2 the class-4
+    ' DEFAULT form, en_Oracle_DAO the Access-only sSetPermiteStrNula (Access, 0).
+    Private Enum enum_Classe_BD
+        en_Oracle_DAO = 0
+        en_ADODB = 1
+        en_DB2 = 4
+    End Enum
 
     ''' <summary>
     ''' Runs upgrade 769 as a chain of single SQL statements, each one executed through

@@ -10,6 +10,17 @@ Imports CRRegistry.ModuleConstantes
 Imports VBLibrary.VB6Methods
 
 Partial Module Pack2
+    ' Database class: guards the tablespace prompt and clauses, so it is Oracle (1).
+    Private Const cBaseClassic As Short = 1
+    ' fTpDado type codes.
+    Private Const cTpTexto As Short = 10
+    Private Const cTpCodigo As Short = 4
+    Private Const cTpData As Short = 8
+    Private Const cTpDecimal As Short = 7
+    ' fTpDado pNotNULL.
+    Private Const fNuloPerm As Boolean = False
+    Private Const fNuloNPerm As Boolean = True
+
     ''' <summary>
     ''' Creates the cost-allocation tables that are missing, and rebuilds RATEIO_HIST_COLAB when it
     ''' still has the Horas column. Returns "" when it finishes, the error text if the user stops

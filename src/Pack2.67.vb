@@ -1,6 +1,12 @@
 Imports VBLibrary.VB6Methods
 
 Partial Module Pack2
+    ' Database classes.
+    Private Enum eBaseDado
+        mdbADO = 0
+        oraADO = 1
+    End Enum
+
     ''' <summary>
     ''' Adds seven observation columns to SAU_AVALIACAO if they are absent. Returns an empty string
     ''' on success, or the error text if the user stops after a failure.

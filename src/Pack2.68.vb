@@ -3,6 +3,12 @@ Imports CRLib80
 Imports VBLibrary
 
 Partial Module Pack2
+	' fTpDado type codes.
+	Private Const ServerC5 As Short = 10
+	Private Const ServerDate As Short = 8
+	Private Const ServerDecimal As Short = 7
+	Private Const ServerInt16 As Short = 3
+	Private Const ServerInt32 As Short = 4
 
 	''' <summary>
 	''' Upgrade pack 798. Each step runs only when its table, column or marker column is missing, so

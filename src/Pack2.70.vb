@@ -4,6 +4,12 @@ Option Explicit On
 Imports ADODB
 Imports VBLibrary.VB6Methods
 Partial Module Pack2
+    ' fTpDado type codes.
+    Private Const TPCHAR As Short = 10
+    Private Const TPDATE As Short = 8
+    Private Const TPDOUBLE As Short = 7
+    Private Const TPINTEGER As Short = 4
+    Private Const TPSMALLINT As Short = 3
 	
 	
 	'-----------------------------------------

@@ -4,6 +4,12 @@ Option Explicit On
 Imports VBLibrary.VB6Methods
 
 Partial Module Pack2
+    ' Database classes: eSQL guards the Access-only sSetPermiteStrNula, so it is Access (0).
+    Private Enum eTipoBanco
+        eSQL = 0
+        eOracle = 1
+    End Enum
+
     ''' <summary>
     ''' Creates any missing request, web and history tables for 13th-salary advances, dependants and
     ''' benefits, then runs packs 790 and 809. Returns an empty string on success, or the error text

@@ -536,6 +536,234 @@ ExecutaSQL:
         End Select
 
     End Function
+    ''' <summary>
+    ''' Applies update 828. The project keeps no record of any DDL for it, so it only records 828
+    ''' in SIS_CONTROLE_SERVICO, with the same return rules as update 826.
+    ''' </summary>
+    Function fSvcPack828() As String
+
+        On Error GoTo Curto
+        Dim sSQL As String = ""
+        Dim sOperacao As String = ""
+        Dim sErrDes As String = ""
+        Dim cmpReaderSQL As New System.Collections.Generic.Stack(Of Integer)
+        Dim iTamAtual As Short
+        Dim sCriar As String = ""
+        Dim sInserir As String = ""
+        Dim sAlterar As String = ""
+        Dim sExcluir As String = ""
+
+        With oProg
+            .CR_iAtivaGlobal = False
+            .CR_iPermiteInterromper = False
+            .CR_iTituloJanela = "Atualização #828"
+            .CR_iTituloProcesso = "Atualizando tabelas..."
+        End With
+
+        iTamAtual = 0 : CRRotinas.oProg.CR_SetProgresso("Verificação", 100)
+        VB6Methods.DoEvents6()
+
+        If mClasseBD = 1 And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
+            sOperacao = "Solicitação Tablespaces"
+            Call SPTablespace.Show(1, Nothing)
+            If Not gfTSStatus Then Return "Tablespaces não informadas!"
+        End If
+
+        Call InicializaVariaveis(sAlterar, sCriar, sInserir, sExcluir)
+
+        sOperacao = "Setando Versão"
+        sSQL = "DELETE FROM SIS_CONTROLE_SERVICO WHERE Versao = '7770' AND NroServico = 828"
+        cmpReaderSQL.Push(1) : GoTo ExecutaSQL
+
+AjustaVersao:
+        sSQL = "INSERT INTO SIS_CONTROLE_SERVICO"
+        sSQL &= " VALUES "
+        sSQL &= "("
+        sSQL &= "'7770'"
+        sSQL &= ",828"
+        sSQL &= "," & oLib.CR_fFormatDataEdit(VB6Methods.Format6(Today, "dd/mm/yyyy", 0, 0), mClasseBD, "")
+        sSQL &= ")"
+        cmpReaderSQL.Push(2) : GoTo ExecutaSQL
+
+FinalizaProcesso:
+        CRRotinas.oProg.CR_SetProgresso("Setando Versão", 100)
+        fSvcPack828 = ""
+
+SaiProcesso:
+        CRRotinas.oProg.CR_Termina()
+        Exit Function
+
+Curto:
+        sErrDes = "(" & Err.Number & ")-" & Err.Description & vbNewLine & _
+                  "Processo: " & sOperacao & vbNewLine & sSQL
+        If VB6Methods.MsgBox6(sErrDes & "!Continua atualização?", vbYesNo, "Confirmação") = vbYes Then Resume Next
+        fSvcPack828 = sErrDes
+        Resume SaiProcesso
+
+ExecutaSQL:
+        Call AtualizaPostgres(sSQL)
+        mHdlADO.Execute(sSQL)
+        iTamAtual += 1 : CRRotinas.oProg.CR_SetProgresso(sOperacao, CShort(iTamAtual * 100))
+        VB6Methods.DoEvents6()
+        If cmpReaderSQL.Count = 0 Then Err.Raise(3)
+        Select Case cmpReaderSQL.Pop
+            Case 1 : GoTo AjustaVersao
+            Case 2 : GoTo FinalizaProcesso
+        End Select
+
+    End Function
+    ''' <summary>
+    ''' Applies update 829. The project keeps no record of any DDL for it, so it only records 829
+    ''' in SIS_CONTROLE_SERVICO, with the same return rules as update 826.
+    ''' </summary>
+    Function fSvcPack829() As String
+
+        On Error GoTo Curto
+        Dim sSQL As String = ""
+        Dim sOperacao As String = ""
+        Dim sErrDes As String = ""
+        Dim cmpReaderSQL As New System.Collections.Generic.Stack(Of Integer)
+        Dim iTamAtual As Short
+        Dim sCriar As String = ""
+        Dim sInserir As String = ""
+        Dim sAlterar As String = ""
+        Dim sExcluir As String = ""
+
+        With oProg
+            .CR_iAtivaGlobal = False
+            .CR_iPermiteInterromper = False
+            .CR_iTituloJanela = "Atualização #829"
+            .CR_iTituloProcesso = "Atualizando tabelas..."
+        End With
+
+        iTamAtual = 0 : CRRotinas.oProg.CR_SetProgresso("Verificação", 100)
+        VB6Methods.DoEvents6()
+
+        If mClasseBD = 1 And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
+            sOperacao = "Solicitação Tablespaces"
+            Call SPTablespace.Show(1, Nothing)
+            If Not gfTSStatus Then Return "Tablespaces não informadas!"
+        End If
+
+        Call InicializaVariaveis(sAlterar, sCriar, sInserir, sExcluir)
+
+        sOperacao = "Setando Versão"
+        sSQL = "DELETE FROM SIS_CONTROLE_SERVICO WHERE Versao = '7770' AND NroServico = 829"
+        cmpReaderSQL.Push(1) : GoTo ExecutaSQL
+
+AjustaVersao:
+        sSQL = "INSERT INTO SIS_CONTROLE_SERVICO"
+        sSQL &= " VALUES "
+        sSQL &= "("
+        sSQL &= "'7770'"
+        sSQL &= ",829"
+        sSQL &= "," & oLib.CR_fFormatDataEdit(VB6Methods.Format6(Today, "dd/mm/yyyy", 0, 0), mClasseBD, "")
+        sSQL &= ")"
+        cmpReaderSQL.Push(2) : GoTo ExecutaSQL
+
+FinalizaProcesso:
+        CRRotinas.oProg.CR_SetProgresso("Setando Versão", 100)
+        fSvcPack829 = ""
+
+SaiProcesso:
+        CRRotinas.oProg.CR_Termina()
+        Exit Function
+
+Curto:
+        sErrDes = "(" & Err.Number & ")-" & Err.Description & vbNewLine & _
+                  "Processo: " & sOperacao & vbNewLine & sSQL
+        If VB6Methods.MsgBox6(sErrDes & "!Continua atualização?", vbYesNo, "Confirmação") = vbYes Then Resume Next
+        fSvcPack829 = sErrDes
+        Resume SaiProcesso
+
+ExecutaSQL:
+        Call AtualizaPostgres(sSQL)
+        mHdlADO.Execute(sSQL)
+        iTamAtual += 1 : CRRotinas.oProg.CR_SetProgresso(sOperacao, CShort(iTamAtual * 100))
+        VB6Methods.DoEvents6()
+        If cmpReaderSQL.Count = 0 Then Err.Raise(3)
+        Select Case cmpReaderSQL.Pop
+            Case 1 : GoTo AjustaVersao
+            Case 2 : GoTo FinalizaProcesso
+        End Select
+
+    End Function
+    ''' <summary>
+    ''' Applies update 830. The project keeps no record of any DDL for it, so it only records 830
+    ''' in SIS_CONTROLE_SERVICO, with the same return rules as update 826.
+    ''' </summary>
+    Function fSvcPack830() As String
+
+        On Error GoTo Curto
+        Dim sSQL As String = ""
+        Dim sOperacao As String = ""
+        Dim sErrDes As String = ""
+        Dim cmpReaderSQL As New System.Collections.Generic.Stack(Of Integer)
+        Dim iTamAtual As Short
+        Dim sCriar As String = ""
+        Dim sInserir As String = ""
+        Dim sAlterar As String = ""
+        Dim sExcluir As String = ""
+
+        With oProg
+            .CR_iAtivaGlobal = False
+            .CR_iPermiteInterromper = False
+            .CR_iTituloJanela = "Atualização #830"
+            .CR_iTituloProcesso = "Atualizando tabelas..."
+        End With
+
+        iTamAtual = 0 : CRRotinas.oProg.CR_SetProgresso("Verificação", 100)
+        VB6Methods.DoEvents6()
+
+        If mClasseBD = 1 And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
+            sOperacao = "Solicitação Tablespaces"
+            Call SPTablespace.Show(1, Nothing)
+            If Not gfTSStatus Then Return "Tablespaces não informadas!"
+        End If
+
+        Call InicializaVariaveis(sAlterar, sCriar, sInserir, sExcluir)
+
+        sOperacao = "Setando Versão"
+        sSQL = "DELETE FROM SIS_CONTROLE_SERVICO WHERE Versao = '7770' AND NroServico = 830"
+        cmpReaderSQL.Push(1) : GoTo ExecutaSQL
+
+AjustaVersao:
+        sSQL = "INSERT INTO SIS_CONTROLE_SERVICO"
+        sSQL &= " VALUES "
+        sSQL &= "("
+        sSQL &= "'7770'"
+        sSQL &= ",830"
+        sSQL &= "," & oLib.CR_fFormatDataEdit(VB6Methods.Format6(Today, "dd/mm/yyyy", 0, 0), mClasseBD, "")
+        sSQL &= ")"
+        cmpReaderSQL.Push(2) : GoTo ExecutaSQL
+
+FinalizaProcesso:
+        CRRotinas.oProg.CR_SetProgresso("Setando Versão", 100)
+        fSvcPack830 = ""
+
+SaiProcesso:
+        CRRotinas.oProg.CR_Termina()
+        Exit Function
+
+Curto:
+        sErrDes = "(" & Err.Number & ")-" & Err.Description & vbNewLine & _
+                  "Processo: " & sOperacao & vbNewLine & sSQL
+        If VB6Methods.MsgBox6(sErrDes & "!Continua atualização?", vbYesNo, "Confirmação") = vbYes Then Resume Next
+        fSvcPack830 = sErrDes
+        Resume SaiProcesso
+
+ExecutaSQL:
+        Call AtualizaPostgres(sSQL)
+        mHdlADO.Execute(sSQL)
+        iTamAtual += 1 : CRRotinas.oProg.CR_SetProgresso(sOperacao, CShort(iTamAtual * 100))
+        VB6Methods.DoEvents6()
+        If cmpReaderSQL.Count = 0 Then Err.Raise(3)
+        Select Case cmpReaderSQL.Pop
+            Case 1 : GoTo AjustaVersao
+            Case 2 : GoTo FinalizaProcesso
+        End Select
+
+    End Function
 
 #End Region
 

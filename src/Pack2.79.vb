@@ -1,9 +1,9 @@
 Partial Module Pack2
 
     ''' <summary>
-    ''' Creates the training request tables if missing, runs fSvcPack832, then records service 831
-    ''' in SIS_CONTROLE_SERVICO. Returns "" on success, or the error or tablespace message
-    ''' otherwise.
+    ''' Creates the training request tables if missing, then records service 831 in
+    ''' SIS_CONTROLE_SERVICO. It is run by fSvcPack832, which adds the menu rows afterwards.
+    ''' Returns "" on success, or the error or tablespace message otherwise.
     ''' </summary>
     Public Function fSvcPack831() As String ' 7770.831.01.00 17/04/2019  Solicitação de Treinamento
         On Error GoTo Trata_Erro
@@ -276,8 +276,6 @@ step4:
 
         ' 5
 step5:
-        fSvcPack832()
-
         CRRotinas.oProg.CR_SetProgresso("Setando Versão", 100)
 
         ' 6

@@ -4,6 +4,19 @@ Imports CRProg80.CRProgresso
 Imports VBLibrary
 
 Partial Module Pack2
+	' fTpDado type codes, also used by Pack2.67 and Pack2.90 and by fChecaCampoInsert below.
+	Private Enum eTipoDado
+		eBinario = 1
+		eInteiro = 3
+		Numerico = 3
+		eInteiroLongo = 4
+		Inteiro = 4
+		eMoeda = 6
+		eReal = 7
+		eData = 8
+		eString = 10
+		Caracter = 10
+	End Enum
 
 
 	Public Function fSvcPack836() As String

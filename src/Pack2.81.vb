@@ -1,6 +1,14 @@
 Imports VBLibrary.VB6Methods
 
 Partial Module Pack2
+    ' fTpDado type codes.
+    Private Enum eTipoCampo
+        Inteiro = 3
+        Longo = 4
+        numerico = 7
+        Data = 8
+        Texto = 10
+    End Enum
 
     ''' <summary>
     ''' Applies update 840: adds the four infrastructure columns to PESSOA_CANDIDATO when they are

@@ -3,6 +3,22 @@ Option Explicit On
 Imports VBLibrary
 
 Partial Module Pack2
+    ' Database classes, from the HorasDia statements: DB2 is PostgreSQL (3), Informix SAP HANA (4).
+    Private Enum TipoBD
+        Access = 0
+        Oracle = 1
+        SQLServer = 2
+        DB2 = 3
+        Informix = 4
+    End Enum
+    ' fTpDado type codes.
+    Private Enum Tipo
+        numerico8 = 3
+        numerico4 = 4
+        valor = 7
+        data = 8
+        alfanumerico = 10
+    End Enum
 	
     ''' <summary>
     ''' Applies update 851. It adds missing eSocial columns and tables, widens some existing columns

@@ -1,6 +1,13 @@
 Imports VBLibrary.VB6Methods
 
 Partial Module Pack2
+    ' fTpDado type codes.
+    Private Const DATA_INTEGER As Short = 8
+    Private Const FLOAT_NUMBER As Short = 7
+    Private Const INTEGER_INTEGER As Short = 3
+    Private Const LONG_INTEGER As Short = 4
+    Private Const STRING_ As Short = 10
+
     Public Function fSvcPack859() As String
         On Error GoTo TrataErro
         'Declaração de variaveis

@@ -1,3 +1,5 @@
+Imports VBLibrary
+
 Partial Module Pack2
 
     ''' <summary>

@@ -1,6 +1,13 @@
 Imports VBLibrary.VB6Methods
 
 Partial Module Pack2
+    ' Database classes compared with mClasseBD (the code below shows which class each branch serves).
+    Private Const cAccess As Short = 0
+    Private Const cOracle9i As Short = 1
+    Private Const cSQLServer As Short = 2
+    Private Const cPostgres As Short = 3
+    Private Const cSybase As Short = 4
+
     ''' <summary>
     ''' Widens movim_lote.mvlcodlote to varchar(50) and rebuilds the primary key that contains it.
     ''' Returns "" on success, otherwise the error or tablespace message.
