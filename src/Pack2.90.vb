@@ -1,5 +1,3 @@
-Imports VBLibrary
-
 Partial Module Pack2
 
     ''' <summary>
