@@ -235,7 +235,7 @@ L1:        Resume L0
             posF = InStr(posI, pConexao.ConnectionString, ";")
 
             If posF = 0 Then
-                posF = (Len6(pConexao.ConnectionString) - (posI + 4))
+                posF = (Len6(pConexao.ConnectionString) - (posI + 3))
             Else
                 posF = posF - (posI + 4)
             End If
@@ -257,7 +257,7 @@ L0:        bpasso = True
             posF = InStr(posI, CompExtendido, ";")
 
             If posF = 0 Then
-                posF = Len6(CompExtendido) - (posI + 4)
+                posF = Len6(CompExtendido) - (posI + 3)
             Else
                 posF = posF - (posI + 4)
             End If
@@ -404,7 +404,7 @@ L2:        If bpasso Then Resume L1 Else Resume L0
                 Case 12, 13, 14
                     sTpDado = " TEXT "
                 Case 51
-                    sTpDado = "NUMERIC(18,7)"
+                    sTpDado = " NUMERIC (18,7)"
                 Case Else
                     sTpDado = ""
             End Select

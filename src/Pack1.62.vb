@@ -491,13 +491,6 @@ TrataTIPO_PLANO:
             xSQL = xSQL & xParam3
         End If
         '
-        If mClasseBD = 1 Then
-            xSQL = xSQL & " USING INDEX TABLESPACE " & gsTSINDEX
-            xSQL = xSQL & ") TABLESPACE " & gsTSDADOS
-        Else
-            xSQL = xSQL & ")"
-        End If
-        '
         xPilhaRetorno.Push(2)
         '
 Executa_SQL:

@@ -73,6 +73,8 @@ Partial Module Pack2
 		
 		' Values are given by position with no column list, so they must follow the column order
 		' of SIS_CONTROLE_SERVICO: version, step number, date.
+		sSql = "DELETE FROM SIS_CONTROLE_SERVICO WHERE Versao = '7770' AND NroServico = " & "852"
+		Call Executa(sSql, sErro, nConta, sProcesso, nProgress, 0)
 		sSql = "INSERT INTO SIS_CONTROLE_SERVICO"
 		sSql = sSql & " VALUES "
 		sSql = sSql & "("

@@ -1,4 +1,5 @@
 -- Base database for the update steps (PostgreSQL): product tables and columns the steps use but no step creates first.
+CREATE EXTENSION IF NOT EXISTS lo;
 CREATE TABLE AGCAUAC (
     cadDenominacao VARCHAR(100)
 );
@@ -158,6 +159,7 @@ CREATE TABLE DEPENDENTE_SAL_FAMILIA (
     dsfNroFolhaRegistro VARCHAR(70)
 );
 CREATE TABLE DEPENDENTE_SAL_FAMILIA_ADM (
+    dsaCartorio VARCHAR(70),
     dsaNroRegistroDep VARCHAR(70),
     dsaNroLivroRegistro VARCHAR(70),
     dsaNroFolhaRegistro VARCHAR(70)
