@@ -5,7 +5,8 @@ Public Class Janelas
     Const Linha = "INSERT INTO DB_VERSAO VALUES ('7770', NULL)"
 
     ' The dialog of step 546 on class 1 (which blank tablespace names call up), answered by pDialogo;
-    ' message boxes get pBotao. Returns the message-box texts.
+    ' message boxes get pBotao. Returns the message-box texts. The dialog is answered after the
+    ' timer's tick returns, so that the boxes its buttons open get answered by the next ticks.
     Private Function Dialogo(oSP As ValnoVia.CRServicePack, pBotao As DialogResult, pDialogo As Action(Of ValnoVia.SPTablespace)) As List(Of String)
         Return Respondendo(
             Sub(f)
@@ -50,6 +51,7 @@ Public Class Janelas
                 Next
                 d.cmdCancela.PerformClick()
                 aAberta.Add(Not d.IsDisposed)
+                If Not d.IsDisposed Then d.Close()
             End Sub)
         Assert.Equal({"Falta nome da Tablespace!", "Falta nome da Tablespace!"}, oTextos)
         Assert.Equal({True, True, False}, aAberta)
