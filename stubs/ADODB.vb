@@ -30,6 +30,11 @@ Namespace ADODB
         adVarChar = 200
     End Enum
 
+    Public Enum ObjectStateEnum
+        adStateClosed = 0
+        adStateOpen = 1
+    End Enum
+
     ''' <summary>
     ''' Does the work of a connection. Callers declare Connection and create it with New Connection;
     ''' Pack2.75 assigns that object to a ConnectionClass variable, so Connection derives from this
@@ -127,6 +132,28 @@ Namespace ADODB
         ''' </summary>
         Public Sub Open(ByVal Source As String, ByVal ActiveConnection As ConnectionClass, ByVal CursorType As CursorTypeEnum, ByVal LockType As LockTypeEnum)
             Carrega(ActiveConnection, Source)
+        End Sub
+
+        ''' <summary>
+        ''' Open while it holds the result of a query (a statement without rows gives a closed one)
+        ''' and until Close.
+        ''' </summary>
+        Public ReadOnly Property State As ObjectStateEnum
+            Get
+                If mNomes.Length = 0 Then Return ObjectStateEnum.adStateClosed
+                Return ObjectStateEnum.adStateOpen
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' Lets the rows go; closing a recordset that is not open raises an error, as in ADO.
+        ''' </summary>
+        Public Sub Close()
+            If State = ObjectStateEnum.adStateClosed Then Throw New InvalidOperationException("Operation is not allowed when the object is closed.")
+            mNomes = {}
+            mTipos = {}
+            mLinhas.Clear()
+            mPos = 0
         End Sub
 
         Public ReadOnly Property EOF As Boolean
