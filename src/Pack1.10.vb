@@ -55,7 +55,7 @@ Partial Module Pack1
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 fSvcPack522 = "Tablespaces não informadas!"
-                Exit Function
+                GoTo Saida
             End If
         End If
 
@@ -122,7 +122,7 @@ ProcessaTry:
             lIndice2 = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If lIndice2 <> 0 Then
                 lIndice1 = InStr(sSql, "(")
-                sDml = Trim(Mid(sSql, 13, lIndice1 - lIndice2))
+                sDml = Trim(Mid(sSql, lIndice2 + Len("CREATE " & mTableComplemento & " TABLE"), lIndice1 - lIndice2 - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(sDml)
             End If
         End If
@@ -173,7 +173,7 @@ ProcessaTry:
         End With
         '</CR-SCHEMA>-------------------------
 
-        liIncremento = 100 / 1
+        liIncremento = 100 / 2
         lTamArray = 0
         '<CR-SCHEMA>-------------------------
         oProg.CR_SetProgresso("Verificação", liIncremento * 1)
@@ -183,7 +183,7 @@ ProcessaTry:
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 fSvcPack525 = "Tablespaces não informadas!"
-                Exit Function
+                GoTo Saida
             End If
         End If
 
@@ -260,7 +260,7 @@ ProcessaTry:
             lIndice2 = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If lIndice2 <> 0 Then
                 lIndice1 = InStr(sSql, "(")
-                sDml = Trim(Mid(sSql, 13, lIndice1 - lIndice2))
+                sDml = Trim(Mid(sSql, lIndice2 + Len("CREATE " & mTableComplemento & " TABLE"), lIndice1 - lIndice2 - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(sDml)
             End If
         End If
