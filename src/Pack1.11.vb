@@ -37,7 +37,7 @@ Partial Module Pack1
 			
 		End With 
 		
-		dPerc = 100
+		dPerc = 100 / 27
 		iContaItens = 0
 		
 		' Lets the progress window paint before the first check or the tablespace dialog.
@@ -57,6 +57,7 @@ Partial Module Pack1
 				' Leaves before any statement is run against the database. A non-empty return
 				' means the update did not finish.
 				fSvcPack526 = "Tablespaces não informadas!"
+				CRRotinas.oProg.CR_Termina()
 				Exit Function
 			End If
 		End If
@@ -746,21 +747,20 @@ procapos:
 
 
             ' Only CREATE statements match here; ALTER steps skip this branch. The table name is
-            ' cut out by position, so every CREATE text must keep the same prefix up to the table
-            ' name.
+            ' cut out between the matched prefix and the first parenthesis.
             Pos1 = InStr(sSQL, "CREATE " & CRRotinas.mTableComplemento & " TABLE")
             If Pos1 <> 0 Then
                 Pos2 = InStr(sSQL, "(")
-                sTabela = Trim(Mid(sSQL, 13, Pos2 - Pos1))
+                sTabela = Trim(Mid(sSQL, Pos1 + Len("CREATE " & CRRotinas.mTableComplemento & " TABLE"), Pos2 - Pos1 - Len("CREATE " & CRRotinas.mTableComplemento & " TABLE")))
                 Call CRRotinas.sSetPermiteStrNula(sTabela)
             End If
         End If
 
 
         iContaItens = iContaItens + 1
-        ' The value passed is the number of executed statements times dPerc, e.g. 300 after the
-        ' third. Checks that find the change already present add nothing to the count. Pos1 only
-        ' receives the return value here.
+        ' The value passed is the number of executed statements times dPerc, one share for each of
+        ' the 27 statements this update can run, so it stays within 100. Checks that find the change
+        ' already present add nothing to the count. Pos1 only receives the return value here.
         Pos1 = CRRotinas.oProg.CR_SetProgresso(sEtapa, iContaItens * dPerc)
 
         VB6Methods.DoEvents6()
