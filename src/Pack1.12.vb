@@ -38,9 +38,9 @@ Partial Module Pack1
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        ' Progress shown is lPosicao * lPercent, so with 50 the first statement reports 50 and the
-        ' second reports 100.
-        lPercent = 50
+        ' Progress shown is lPosicao * lPercent, so with 25 each of the up to four statements adds
+        ' 25 and the last one reports 100.
+        lPercent = 25
         lPosicao = 0
 
         oProg.CR_SetProgresso("Verificação", lPercent * 1)
@@ -53,6 +53,7 @@ Partial Module Pack1
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 fSvcPack524 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -175,7 +176,8 @@ Prox_Comando:
             If lIniTable Then
                 lEndTable = InStr(lSql, "(")
 
-                lNomeTable = Trim(Mid(lSql, 13, lEndTable - lIniTable))
+                lIniTable = lIniTable + Len("CREATE " & mTableComplemento & " TABLE")
+                lNomeTable = Trim(Mid(lSql, lIniTable, lEndTable - lIniTable))
 
                 Call sSetPermiteStrNula(lNomeTable)
             End If
@@ -239,7 +241,7 @@ Prox_Comando:
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        lPercent = 50
+        lPercent = 100 / 6
         lPosicao = 0
 
         oProg.CR_SetProgresso("Verificação", lPercent * 1)
@@ -250,6 +252,7 @@ Prox_Comando:
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 fSvcPack523 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -417,7 +420,8 @@ Prox_Comando:
             If lIniTable Then
                 lEndTable = InStr(lSql, "(")
 
-                lNomeTable = Trim(Mid(lSql, 13, lEndTable - lIniTable))
+                lIniTable = lIniTable + Len("CREATE " & mTableComplemento & " TABLE")
+                lNomeTable = Trim(Mid(lSql, lIniTable, lEndTable - lIniTable))
 
                 Call sSetPermiteStrNula(lNomeTable)
             End If
@@ -492,6 +496,7 @@ Prox_Comando:
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 fSvcPack510 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -561,7 +566,8 @@ Prox_Comando:
             If lIniTable Then
                 lEndTable = InStr(lSql, "(")
 
-                lNomeTable = Trim(Mid(lSql, 13, lEndTable - lIniTable))
+                lIniTable = lIniTable + Len("CREATE " & mTableComplemento & " TABLE")
+                lNomeTable = Trim(Mid(lSql, lIniTable, lEndTable - lIniTable))
 
                 Call sSetPermiteStrNula(lNomeTable)
             End If
