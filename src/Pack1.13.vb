@@ -42,10 +42,9 @@ On Error GoTo Trata_Erro
     oProg.CR_iTituloJanela = "Atualização 509"
     oProg.CR_iTituloProcesso = "Atualizando tabelas..."
 
-    ' Each executed step moves the progress by sPasso, so after the third executed step the value
-    ' sent is 3 * 100 = 300. With at most nine steps the largest value is 900, well inside the
-    ' Short range of CShort.
-    sPasso = MAX
+    ' Each executed step moves the progress by sPasso, one ninth of MAX, so with all nine steps
+    ' run the value sent reaches 100.
+    sPasso = MAX / 9
     iPasso = 0
     'Requisita Tablespace
     oProg.CR_SetProgresso("Verificação", CShort(sPasso * 1))
@@ -59,6 +58,7 @@ On Error GoTo Trata_Erro
         ' nothing in the database is changed.
         If gfTSStatus = False Then
             fSvcPack509 = "Tablespaces não informadas!"
+            oProg.CR_Termina()
             Exit Function
         End If
 
@@ -340,14 +340,13 @@ Exec_Proc:
     If mClasseBD = eTipoBancoDado.eSQLServer Then
 
         ' Only for SQL Server, and only for CREATE statements: the table name is cut from the SQL
-        ' text starting at a fixed position 13 and passed to sSetPermiteStrNula. The fixed start
-        ' depends on the length of the text before the name, so changing the CREATE prefix changes
-        ' what is cut.
+        ' text between the CREATE prefix and the opening parenthesis and passed to
+        ' sSetPermiteStrNula. The start is taken from the length of the CREATE prefix.
         lLinCab = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
 
         If lLinCab <> 0 Then
             lLenNome = InStr(sSQL, "(")
-            sNomeTable = Trim(Mid(sSQL, 13, lLenNome - lLinCab))
+            sNomeTable = Trim(Mid(sSQL, lLinCab + Len("CREATE " & mTableComplemento & " TABLE"), lLenNome - lLinCab - Len("CREATE " & mTableComplemento & " TABLE")))
             Call sSetPermiteStrNula(sNomeTable)
 
         End If
