@@ -47,11 +47,11 @@ Partial Module Pack1
 
         Dim pct_pasta As Double
         Dim pct_pas As Short
-        pct_pasta = 100
+        pct_pasta = 100 / 6
         pct_pas = 0
 
-        ' pct_pasta is 100 and pct_pas counts executed statements, so the progress value is 100
-        ' per statement, e.g. 300 after the third.
+        ' pct_pasta is one share for each of the six statements this update can run, and pct_pas
+        ' counts executed statements, so the progress value stays within 100.
         oProg.CR_SetProgresso("Verificação", pct_pasta * 1)
         DoEvents6()
 
@@ -62,10 +62,10 @@ Partial Module Pack1
             ' both must be known before any DDL runs.
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
-            ' This Exit Function skips Fim, so CR_Termina is not called on this path.
+            ' This path goes to Fim, so CR_Termina is called here too.
             If (Not gfTSStatus) Then
                 fSvcPack519 = "Tablespaces não informadas!"
-                Exit Function
+                GoTo Fim
             End If
         End If
 
@@ -332,9 +332,9 @@ ExecutaDDL:
             lInStr = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If lInStr <> 0 Then
                 lInStr1 = InStr(sSQL, "(")
-                ' The text is cut between fixed position 13 and the first "(", and Trim removes
+                ' The text is cut between the end of the CREATE prefix and the first "(", and Trim removes
                 ' the surrounding spaces.
-                sNomeTab = Trim(Mid(sSQL, 13, lInStr1 - lInStr))
+                sNomeTab = Trim(Mid(sSQL, lInStr + Len("CREATE " & mTableComplemento & " TABLE"), lInStr1 - lInStr - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(sNomeTab)
             End If
         End If
