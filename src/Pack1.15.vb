@@ -57,13 +57,12 @@ Partial Module Pack1
 
         'PASSO INICIAL PARA CALCULAR PERCENTUAL PONDERADO
         'numero de passos de inclusao de tabelas
-        dPercent = 100 / (26 + 4)
-        ' 100 / 30 gives about 3.33 points for each executed statement. Steps skipped by an
-        ' existence check do not advance iPasso, so 30 executed statements are needed to reach
-        ' 100.
+        dPercent = 100 / 34
+        ' 100 / 34 gives about 2.94 points for each executed statement, one share for each of the 34
+        ' statements this update can run. Steps skipped by an existence check do not advance iPasso.
         iPasso = 0
 
-        ' The first tick already shows about 3.33 before any SQL runs. The first executed
+        ' The first tick already shows about 2.94 before any SQL runs. The first executed
         ' statement sets the same value again, because iPasso starts at 0.
         oProg.CR_SetProgresso("Verificação", dPercent * 1)
         VB6Methods.DoEvents6()
@@ -79,6 +78,7 @@ Partial Module Pack1
                 ' Leaves without touching the schema. The caller gets this text instead of an
                 ' empty string.
                 fSvcPack503 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -1066,7 +1066,7 @@ ExecutaSQL:
             lPos1 = InStr(strSQL, "CREATE " & mTableComplemento & " TABLE")
             If lPos1 <> 0 Then
                 lPos2 = InStr(strSQL, "(")
-                sTabela = Trim(Mid(strSQL, 13, lPos2 - lPos1))
+                sTabela = Trim(Mid(strSQL, lPos1 + Len("CREATE " & mTableComplemento & " TABLE"), lPos2 - lPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sTabela)
             End If
         End If
