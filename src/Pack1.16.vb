@@ -45,7 +45,7 @@ Partial Module Pack1
 
         ' Amount added to the reported progress for each executed statement. The opening
         ' "Verificação" report and the first executed statement both report 100.
-        mProgresso = 100
+        mProgresso = 100 / 45
         J = 0
 
         oProg.CR_SetProgresso("Verificação", mProgresso * 1)
@@ -57,7 +57,7 @@ Partial Module Pack1
         If (mClasseBD = 1) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
             mObjeto = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
-            If gfTSStatus = False Then Return "Tablespaces não informadas!"
+            If gfTSStatus = False Then oProg.CR_Termina() : Return "Tablespaces não informadas!"
         End If
 
         ' The ALTER steps below concatenate mALTERIni, mNaoNuloDef and mNaoNuloSemDef as they
@@ -991,13 +991,12 @@ PosFor44:
         mHdlADO.Execute(mExecuta)
 
 Pos_CadCodigoEspecial:
-        ' This drop runs on every execution, outside any existence check, so any rows in
+        ' This drop runs on every execution when the table exists, so any rows in
         ' CPA_BANCO_HORAS are lost each time and the table is rebuilt below. It goes straight to
-        ' mHdlADO.Execute rather than through Saida2, so it adds no progress. When the table does
-        ' not exist, the drop raises an error and the user is asked. Answering Yes resumes at the
-        ' existence check.
+        ' mHdlADO.Execute rather than through Saida2, so it adds no progress. A missing table is
+        ' not dropped.
         mExecuta = "DROP TABLE CPA_BANCO_HORAS"
-        mHdlADO.Execute(mExecuta)
+        If fSeJaExisteTabela("CPA_BANCO_HORAS") Then mHdlADO.Execute(mExecuta)
 
         ' After the drop this check is expected to be false, so the table is recreated. If the
         ' table still exists, because the drop failed and the user continued, the run ends at
@@ -1071,13 +1070,13 @@ Saida2:
             I = InStr(mExecuta, "CREATE " & mTableComplemento & " TABLE")
             If I Then
                 M = InStr(mExecuta, "(")
-                mTabela = Trim(Mid(mExecuta, 13, M - I))
+                mTabela = Trim(Mid(mExecuta, I + Len("CREATE " & mTableComplemento & " TABLE"), M - I - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(mTabela)
             End If
         End If
 
         ' J counts only statements that reached Saida2, so skipped steps do not move the progress
-        ' value. With mProgresso at 100, the third executed statement reports 300.
+        ' value. mProgresso is one share for each of the 45 possible statements, so it stays within 100.
         J = J + 1
         I = oProg.CR_SetProgresso(mObjeto, (J * mProgresso))
         VB6Methods.DoEvents6()
