@@ -53,6 +53,7 @@ Partial Module Pack1
             If gfTSStatus = False Then
                 ' Returns before InicializaVariaveis and before any statement, so the database is
                 ' left unchanged.
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -104,20 +105,21 @@ TrataSql:
         mHdlADO.Execute(sSql)
 
         ' This runs only for mClasseBD = 0 and only for CREATE TABLE statements. The table name is
-        ' cut from a fixed offset up to the first "(" and passed to sSetPermiteStrNula. It relies
+        ' cut from after the prefix up to the first "(" and passed to sSetPermiteStrNula. It relies
         ' on each CREATE statement starting with this text and having "(" right after the table
         ' name.
         If mClasseBD = 0 Then
             iInstr = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If iInstr Then
                 iInstrAux = InStr(sSql, "(")
-                sNomeObjeto = Trim(Mid$(sSql, 13, iInstrAux - iInstr))
+                iInstr = iInstr + Len("CREATE " & mTableComplemento & " TABLE")
+                sNomeObjeto = Trim(Mid$(sSql, iInstr, iInstrAux - iInstr))
                 Call sSetPermiteStrNula(sNomeObjeto)
             End If
         End If
 
-        ' Counts executed statements, not checked ones. With dPercent = 100, each statement adds
-        ' 100 to the value sent: the third statement executed in pack 543 sends 300.
+        ' Counts executed statements, not checked ones. Each statement adds dPercent to the value
+        ' sent; pack 543, which can run six statements, uses 100 / 6 so it also ends at 100.
         iLinOrigem = iLinOrigem + 1
 
         ' The return value stored in iInstr is not used.
@@ -176,6 +178,7 @@ TrataSql:
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -236,7 +239,8 @@ TrataSql:
             iInstr = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If iInstr Then
                 iInstrAux = InStr(sSql, "(")
-                sNomeObjeto = Trim(Mid$(sSql, 13, iInstrAux - iInstr))
+                iInstr = iInstr + Len("CREATE " & mTableComplemento & " TABLE")
+                sNomeObjeto = Trim(Mid$(sSql, iInstr, iInstrAux - iInstr))
                 Call sSetPermiteStrNula(sNomeObjeto)
             End If
         End If
@@ -293,6 +297,7 @@ TrataSql:
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -350,7 +355,8 @@ TrataSql:
             iInstr = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If iInstr Then
                 iInstrAux = InStr(sSql, "(")
-                sNomeObjeto = Trim(Mid$(sSql, 13, iInstrAux - iInstr))
+                iInstr = iInstr + Len("CREATE " & mTableComplemento & " TABLE")
+                sNomeObjeto = Trim(Mid$(sSql, iInstr, iInstrAux - iInstr))
                 Call sSetPermiteStrNula(sNomeObjeto)
             End If
         End If
@@ -407,6 +413,7 @@ TrataSql:
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -463,7 +470,8 @@ TrataSql:
             iInstr = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If iInstr Then
                 iInstrAux = InStr(sSql, "(")
-                sNomeObjeto = Trim(Mid$(sSql, 13, iInstrAux - iInstr))
+                iInstr = iInstr + Len("CREATE " & mTableComplemento & " TABLE")
+                sNomeObjeto = Trim(Mid$(sSql, iInstr, iInstrAux - iInstr))
                 Call sSetPermiteStrNula(sNomeObjeto)
             End If
         End If
@@ -510,7 +518,7 @@ TrataSql:
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With 'Progresso
 
-        dPercent = 100
+        dPercent = 100 / 6
         iLinOrigem = 0
         oProg.CR_SetProgresso("Verificação", dPercent * 1)
         VB6Methods.DoEvents6()
@@ -520,6 +528,7 @@ TrataSql:
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -674,7 +683,7 @@ TrataSql:
 
 6:
         ' Sends 100 no matter how many statements ran. With all six executed, the values sent
-        ' above reach 600 before this.
+        ' above already reach 100.
         oProg.CR_SetProgresso("Setando Versão", 100)
 
         fSvcPack543 = ""
@@ -701,7 +710,8 @@ TrataSql:
             iInstr = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If iInstr Then
                 iInstrAux = InStr(sSql, "(")
-                sNomeObjeto = Trim(Mid$(sSql, 13, iInstrAux - iInstr))
+                iInstr = iInstr + Len("CREATE " & mTableComplemento & " TABLE")
+                sNomeObjeto = Trim(Mid$(sSql, iInstr, iInstrAux - iInstr))
                 Call sSetPermiteStrNula(sNomeObjeto)
             End If
         End If
