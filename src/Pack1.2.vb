@@ -29,6 +29,7 @@ Partial Module Pack1
         ' user continue or stop.
         On Error GoTo Trata_Erro
         sSql = ""
+        lPorcProgItem = 8
 
         Call CRRotinas.InicializaVariaveis(sTpBDCplCR, sTpBDCplUD, sTpBDCplSN, sTpBDCompl)
 
@@ -421,11 +422,11 @@ EXECUTA_SQL_1:
             lPos = InStr(sSql, "CREATE " & CRRotinas.mTableComplemento & " TABLE")
             If lPos <> 0 Then
                 lPosVir = InStr(sSql, "(")
-                ' Start position 13 is fixed, while the prefix length depends on
+                ' The name starts right after the CREATE prefix, whose length depends on
                 ' mTableComplemento. Changing how the CREATE prefix is built changes the name
-                ' passed on. The length taken is measured from the CREATE match up to the first
+                ' passed on. The length taken runs from the end of that prefix up to the first
                 ' "(".
-                sTabPktP = Trim(Mid(sSql, 13, (lPosVir - lPos)))
+                sTabPktP = Trim(Mid(sSql, lPos + Len("CREATE " & CRRotinas.mTableComplemento & " TABLE"), (lPosVir - lPos - Len("CREATE " & CRRotinas.mTableComplemento & " TABLE"))))
                 Call CRRotinas.sSetPermiteStrNula(sTabPktP)
             End If
         End If
