@@ -31,7 +31,7 @@ Partial Module Pack1
             .CR_iTituloJanela = "Atualização 537"
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
-        dIncremento = 100
+        dIncremento = 100 / 2
         dProg = 0
 
         CRRotinas.oProg.CR_SetProgresso("Verificação", dIncremento * 1)
@@ -46,6 +46,7 @@ Partial Module Pack1
             If (CRRotinas.gfTSStatus = False) Then
                 ' Leaves before any statement runs, so the schema is untouched when no tablespaces
                 ' are given.
+                CRRotinas.oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -58,6 +59,7 @@ Partial Module Pack1
             sProcesso = "Alterando BXD_BAIXADA_DET"
             sSql = "ALTER TABLE BXD_BAIXADA_DET" & sTab & sAllColunas
             sSql &= "IdSelecao " & CRRotinas.fTpDado(10, 20, False, 2)
+            sSql &= sCmpTamEsp
             oPilha.Push(1)
             GoTo Executa
         End If
@@ -110,7 +112,7 @@ Executa:
             iPosConfigName = InStr(sSql, "CREATE " & CRRotinas.mTableComplemento & " TABLE")
             If iPosConfigName <> 0 Then
                 iPosConfig = InStr(sSql, "(")
-                sTableName = Trim(Mid(sSql, 13, iPosConfig - iPosConfigName))
+                sTableName = Trim(Mid(sSql, iPosConfigName + Len("CREATE " & CRRotinas.mTableComplemento & " TABLE"), iPosConfig - iPosConfigName - Len("CREATE " & CRRotinas.mTableComplemento & " TABLE")))
                 CRRotinas.sSetPermiteStrNula(sTableName)
             End If
         End If
@@ -164,6 +166,7 @@ Executa:
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If (CRRotinas.gfTSStatus = False) Then
+                CRRotinas.oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -199,7 +202,7 @@ Executa:
             iPosConfigName = InStr(sSql, "CREATE " & CRRotinas.mTableComplemento & " TABLE")
             If iPosConfigName <> 0 Then
                 iPosConfig = InStr(sSql, "(")
-                sTableName = Trim(Mid(sSql, 13, iPosConfig - iPosConfigName))
+                sTableName = Trim(Mid(sSql, iPosConfigName + Len("CREATE " & CRRotinas.mTableComplemento & " TABLE"), iPosConfig - iPosConfigName - Len("CREATE " & CRRotinas.mTableComplemento & " TABLE")))
                 CRRotinas.sSetPermiteStrNula(sTableName)
             End If
         End If
@@ -248,6 +251,7 @@ Executa:
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If (CRRotinas.gfTSStatus = False) Then
+                CRRotinas.oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -304,7 +308,7 @@ Executa:
             iPosConfigName = InStr(sSql, "CREATE " & CRRotinas.mTableComplemento & " TABLE")
             If iPosConfigName <> 0 Then
                 iPosConfig = InStr(sSql, "(")
-                sTableName = Trim(Mid(sSql, 13, iPosConfig - iPosConfigName))
+                sTableName = Trim(Mid(sSql, iPosConfigName + Len("CREATE " & CRRotinas.mTableComplemento & " TABLE"), iPosConfig - iPosConfigName - Len("CREATE " & CRRotinas.mTableComplemento & " TABLE")))
                 CRRotinas.sSetPermiteStrNula(sTableName)
             End If
         End If
@@ -345,7 +349,7 @@ Executa:
             .CR_iTituloJanela = "Atualização 544"
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
-        dIncremento = 100
+        dIncremento = 100 / 8
         dProg = 0
 
         CRRotinas.oProg.CR_SetProgresso("Verificação", dIncremento * 1)
@@ -355,6 +359,7 @@ Executa:
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If (CRRotinas.gfTSStatus = False) Then
+                CRRotinas.oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -451,7 +456,7 @@ Executa:
             iPosConfigName = InStr(sSql, "CREATE " & CRRotinas.mTableComplemento & " TABLE")
             If iPosConfigName <> 0 Then
                 iPosConfig = InStr(sSql, "(")
-                sTableName = Trim(Mid(sSql, 13, iPosConfig - iPosConfigName))
+                sTableName = Trim(Mid(sSql, iPosConfigName + Len("CREATE " & CRRotinas.mTableComplemento & " TABLE"), iPosConfig - iPosConfigName - Len("CREATE " & CRRotinas.mTableComplemento & " TABLE")))
                 CRRotinas.sSetPermiteStrNula(sTableName)
             End If
         End If
