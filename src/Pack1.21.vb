@@ -37,7 +37,7 @@ Partial Module Pack1
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        nProg = 100
+        nProg = 100 / 17
         nCont = 0
         oProg.CR_SetProgresso("Verificação", (nProg * 1))
         DoEvents6()
@@ -51,6 +51,7 @@ Partial Module Pack1
             If Not gfTSStatus Then
 
                 fSvcPack539 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -366,20 +367,20 @@ AtualizaPostgres_:
         ' goes to the handler with lExec still set.
         mHdlADO.Execute(lExec)
         ' This runs only on SQL Server (mClasseBD = 0) and only for CREATE commands; drops skip
-        ' it. The table name is taken from the command text, starting at fixed position 13 and
+        ' it. The table name is taken from the command text, starting after the CREATE prefix and
         ' ending before the first "(", trimmed, then passed to sSetPermiteStrNula.
         If mClasseBD = 0 Then
             nProx = InStr(lExec, "CREATE " & mTableComplemento & " TABLE")
             If nProx Then
                 nPos = InStr(lExec, "(")
-                sTabela = Trim(Mid(lExec, 13, nPos - nProx))
+                sTabela = Trim(Mid(lExec, nProx + Len("CREATE " & mTableComplemento & " TABLE"), nPos - nProx - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sTabela)
             End If
         End If
         ''Atualizar barra de progresso
         nCont = nCont + 1
-        ' nCont counts only the commands actually sent. With nProg = 100, the third one reports
-        ' 300. Steps whose table is already in the wanted state add nothing.
+        ' nCont counts only the commands actually sent. nProg is one share for each of the 17
+        ' possible commands, so the value stays within 100. Steps whose table is already in the wanted state add nothing.
         nProx = oProg.CR_SetProgresso(sProcesso, (nCont * nProg))
         DoEvents6()
 
@@ -470,6 +471,7 @@ AtualizaPostgres_:
             If Not gfTSStatus Then
 
                 fSvcPack540 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -518,7 +520,7 @@ AtualizaPostgres_:
             nProx = InStr(lExec, "CREATE " & mTableComplemento & " TABLE")
             If nProx Then
                 nPos = InStr(lExec, "(")
-                sTabela = Trim(Mid(lExec, 13, nPos - nProx))
+                sTabela = Trim(Mid(lExec, nProx + Len("CREATE " & mTableComplemento & " TABLE"), nPos - nProx - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sTabela)
             End If
         End If
