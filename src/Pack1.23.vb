@@ -36,7 +36,7 @@ Partial Module Pack1
 
         mUltFunc$ = ""
         mMsg_Erro$ = ""
-        IncTot# = 100
+        IncTot# = 100 / 7
         IQtd_Nao = 0
         oProg.CR_SetProgresso("Verificação", IncTot# * 1)
         DoEvents6()
@@ -50,6 +50,7 @@ Partial Module Pack1
             'processa só estes 2 para os demais o windev cuida disso
             If gfTSStatus = False Then
                 fSvcPack553 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -195,7 +196,7 @@ Prox_Operacao2:
             mPs1 = InStr(SQL$, "CREATE " & mTableComplemento & " TABLE")
             If mPs1 Then
                 mPs2 = InStr(SQL$, "(")
-                mTable$ = Trim(Mid$(SQL$, 13, mPs2 - mPs1))
+                mTable$ = Trim(Mid$(SQL$, mPs1 + Len("CREATE " & mTableComplemento & " TABLE"), mPs2 - mPs1 - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(mTable$)
             End If
         End If
