@@ -37,7 +37,7 @@ Partial Module Pack1
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        Dim nSomaTot As Double = 100    '---- Total em 100%
+        Dim nSomaTot As Double = 100 / 14    '---- Total em 100%
         nTot = 0    '---- Total percorrido até agora
         oProg.CR_SetProgresso("Verificação", nSomaTot * 1)
         VB6Methods.DoEvents6()
@@ -48,6 +48,7 @@ Partial Module Pack1
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 fSvcPack554 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -394,17 +395,17 @@ Atualiza:
             n1 = InStr(tSQL, "CREATE " & mTableComplemento & " TABLE")
             If n1 <> 0 Then
                 n2 = InStr(tSQL, "(")
-                ' The table name is cut from a fixed start position up to the first "(". This
+                ' The table name is cut from just after the CREATE prefix up to the first "(". This
                 ' depends on the exact CREATE prefix text and on no "(" appearing before the
                 ' column list.
-                tTabela = Trim(Mid(tSQL, 13, n2 - n1))
+                tTabela = Trim(Mid(tSQL, n1 + Len("CREATE " & mTableComplemento & " TABLE"), n2 - n1 - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(tTabela)
             End If
         End If
 
         nTot = nTot + 1
-        ' The value grows by 100 per executed step, so after three steps it is 300. Skipped steps
-        ' add nothing. There are at most 14 steps, so nTot stays far inside the Short range.
+        ' The value grows by nSomaTot (100 / 14) per executed step, so it reaches 100 only when all
+        ' 14 steps run. Skipped steps add nothing.
         n1 = oProg.CR_SetProgresso(tEtapa, nTot * nSomaTot)
         VB6Methods.DoEvents6()
 
@@ -496,6 +497,7 @@ Atualiza:
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 fSvcPack555 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -547,11 +549,11 @@ Atualiza:
 
         If mClasseBD = 0 Then
             ' Only CREATE statements get sSetPermiteStrNula, and only when mClasseBD is 0. The
-            ' name is cut from a fixed start position up to the first "(".
+            ' name is cut from just after the CREATE prefix up to the first "(".
             n1 = InStr(tSQL, "CREATE " & mTableComplemento & " TABLE")
             If n1 <> 0 Then
                 n2 = InStr(tSQL, "(")
-                tTabela = Trim(Mid(tSQL, 13, n2 - n1))
+                tTabela = Trim(Mid(tSQL, n1 + Len("CREATE " & mTableComplemento & " TABLE"), n2 - n1 - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(tTabela)
             End If
         End If
