@@ -40,7 +40,7 @@ Partial Module Pack1
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        dQtAtual = 100
+        dQtAtual = 100 / 3
         iConta = 0
         oProg.CR_SetProgresso("Verificação", dQtAtual * 1)
         VB6Methods.DoEvents6()
@@ -55,6 +55,7 @@ Partial Module Pack1
 
             If gfTSStatus = False Then
                 fSvcPack558 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
 
@@ -163,13 +164,13 @@ ExecutaAtualizacao:
             vPos = InStr(vProcura, "CREATE " & mTableComplemento & " TABLE")
             If vPos Then
                 vPos1 = InStr(vProcura, "(")
-                sTabela = Trim(Mid(vProcura, 13, vPos1 - vPos))
+                sTabela = Trim(Mid(vProcura, vPos + Len("CREATE " & mTableComplemento & " TABLE"), vPos1 - vPos - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sTabela)
             End If
         End If
 
-        ' Each statement advances the progress by dQtAtual. For example, the third statement
-        ' reports 3 * 100 = 300.
+        ' Each statement advances the progress by dQtAtual (100 / 3), so the third statement
+        ' reports 100.
         iConta = iConta + 1
         vPos = oProg.CR_SetProgresso(sDescrOcorrencia, iConta * dQtAtual)
         VB6Methods.DoEvents6()
@@ -221,7 +222,7 @@ ExecutaAtualizacao:
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        dQtAtual = 100
+        dQtAtual = 100 / 2
         iConta = 0
         oProg.CR_SetProgresso("Verificação", dQtAtual * 1)
         VB6Methods.DoEvents6()
@@ -233,6 +234,7 @@ ExecutaAtualizacao:
 
             If gfTSStatus = False Then
                 fSvcPack559 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
 
@@ -287,7 +289,7 @@ ExecutaAtualizacao:
             vPos = InStr(vProcura, "CREATE " & mTableComplemento & " TABLE")
             If vPos Then
                 vPos1 = InStr(vProcura, "(")
-                sTabela = Trim(Mid(vProcura, 13, vPos1 - vPos))
+                sTabela = Trim(Mid(vProcura, vPos + Len("CREATE " & mTableComplemento & " TABLE"), vPos1 - vPos - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sTabela)
             End If
         End If
@@ -352,6 +354,7 @@ ExecutaAtualizacao:
 
             If gfTSStatus = False Then
                 fSvcPack560 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
 
@@ -402,7 +405,7 @@ ExecutaAtualizacao:
             vPos = InStr(vProcura, "CREATE " & mTableComplemento & " TABLE")
             If vPos Then
                 vPos1 = InStr(vProcura, "(")
-                sTabela = Trim(Mid(vProcura, 13, vPos1 - vPos))
+                sTabela = Trim(Mid(vProcura, vPos + Len("CREATE " & mTableComplemento & " TABLE"), vPos1 - vPos - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sTabela)
             End If
         End If
@@ -454,7 +457,7 @@ ExecutaAtualizacao:
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        dQtAtual = 100
+        dQtAtual = 100 / 10
         iConta = 0
         oProg.CR_SetProgresso("Verificação", dQtAtual * 1)
         VB6Methods.DoEvents6()
@@ -466,6 +469,7 @@ ExecutaAtualizacao:
 
             If gfTSStatus = False Then
                 fSvcPack561 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
 
@@ -602,7 +606,7 @@ ExecutaAtualizacao:
             vPos = InStr(vProcura, "CREATE " & mTableComplemento & " TABLE")
             If vPos Then
                 vPos1 = InStr(vProcura, "(")
-                sTabela = Trim(Mid(vProcura, 13, vPos1 - vPos))
+                sTabela = Trim(Mid(vProcura, vPos + Len("CREATE " & mTableComplemento & " TABLE"), vPos1 - vPos - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sTabela)
             End If
         End If
