@@ -32,7 +32,7 @@ Partial Module Pack1
         End With
 
         'UPGRADE-----------------------
-        sProg = 100
+        sProg = 100 / 2
         iCont = 0
 
         ' The first bar value equals the value reported after the first executed statement,
@@ -47,6 +47,7 @@ Partial Module Pack1
             msg1 = "Solicitação Tablespaces"
             My.Forms.SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -132,13 +133,13 @@ Proximo:
             iPos1 = InStr(mSQL, "CREATE " & mTableComplemento & " TABLE")
             If iPos1 Then
                 iPos2 = InStr(mSQL, "(")
-                mTabela = Trim(Mid(mSQL, 13, iPos2 - iPos1))
+                mTabela = Trim(Mid(mSQL, iPos1 + Len6("CREATE " & mTableComplemento & " TABLE"), iPos2 - iPos1 - Len6("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(mTabela)
             End If
         End If
 
-        ' iCont counts only the statements that actually ran. With sProg = 100, the second
-        ' executed statement reports 2 * 100 = 200.
+        ' iCont counts only the statements that actually ran. With sProg = 100 / 2, the second
+        ' executed statement reports 100.
         iCont = iCont + 1
         iPos1 = oProg.CR_SetProgresso(msg1, iCont * sProg)
         DoEvents6()
@@ -187,11 +188,11 @@ Proximo:
         End With
 
         'UPGRADE-----------------------
-        sProg = 20
+        sProg = 100 / 6
         iCont = 0
 
-        ' With six steps and sProg = 20, executed statements report 20, 40, … up to 120 when all
-        ' six run.
+        ' With six steps and sProg = 100 / 6, executed statements report one sixth each, up to 100
+        ' when all six run.
         oProg.CR_SetProgresso("Verificação", sProg * 1)
         DoEvents6()
 
@@ -199,6 +200,7 @@ Proximo:
             msg1 = "Solicitação Tablespaces"
             My.Forms.SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -414,7 +416,7 @@ Proximo:
             iPos1 = InStr(mSQL, "CREATE " & mTableComplemento & " TABLE")
             If iPos1 Then
                 iPos2 = InStr(mSQL, "(")
-                mTabela = Trim(Mid(mSQL, 13, iPos2 - iPos1))
+                mTabela = Trim(Mid(mSQL, iPos1 + Len6("CREATE " & mTableComplemento & " TABLE"), iPos2 - iPos1 - Len6("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(mTabela)
             End If
         End If
