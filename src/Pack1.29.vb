@@ -48,9 +48,9 @@ Partial Module Pack1
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        ' Progress grows by 100 per created table. The check step reports 100, then the first,
-        ' second and third tables report 100, 200 and 300.
-        nPasso = 100
+        ' Progress grows by nPasso (100 / 8) per executed statement. The check step reports one
+        ' share, and the value reaches 100 only when all eight statements run.
+        nPasso = 100 / 8
         iProgresso = 0
         Call oProg.CR_SetProgresso("Verificação", nPasso * 1)
         VB6Methods.DoEvents6()
@@ -63,6 +63,7 @@ Partial Module Pack1
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 fSvcPack567 = "Tablespaces não informadas!"
+                Call oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -300,14 +301,15 @@ Continua_Pack:
         mHdlADO.Execute(sSql)
 
         ' Only for mClasseBD = 0 is the new table's name cut out of sSql and passed to
-        ' sSetPermiteStrNula. The cut starts at the fixed position 13 and runs for lProx - lRet
-        ' characters, so it depends on the length of the text before the table name, including
-        ' mTableComplemento.
+        ' sSetPermiteStrNula. The cut starts right after "CREATE ", mTableComplemento and " TABLE"
+        ' and runs up to the first "(", so it follows the length of the text before the table
+        ' name, including mTableComplemento.
         If mClasseBD = 0 Then
             lRet = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If lRet Then
                 lProx = InStr(sSql, "(")
-                sTabela = Trim(Mid(sSql, 13, (lProx - lRet)))
+                lRet = lRet + Len("CREATE " & mTableComplemento & " TABLE")
+                sTabela = Trim(Mid(sSql, lRet, (lProx - lRet)))
                 Call sSetPermiteStrNula(sTabela)
             End If
         End If
@@ -386,7 +388,7 @@ Continua_Pack:
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        nPasso = 100
+        nPasso = 100 / 4
         iProgresso = 0
         Call oProg.CR_SetProgresso("Verificação", nPasso * 1)
         VB6Methods.DoEvents6()
@@ -397,6 +399,7 @@ Continua_Pack:
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 fSvcPack568 = "Tablespaces não informadas!"
+                Call oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -528,13 +531,14 @@ Continua_Pack:
         Call AtualizaPostgres(sSql)
         mHdlADO.Execute(sSql)
 
-        ' As in fSvcPack567, the cut from position 13 depends on the length of "CREATE " plus
-        ' mTableComplemento.
+        ' As in fSvcPack567, the cut starts right after "CREATE ", mTableComplemento and " TABLE"
+        ' and runs up to the first "(".
         If mClasseBD = 0 Then
             lRet = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If lRet Then
                 lProx = InStr(sSql, "(")
-                sTabela = Trim(Mid(sSql, 13, (lProx - lRet)))
+                lRet = lRet + Len("CREATE " & mTableComplemento & " TABLE")
+                sTabela = Trim(Mid(sSql, lRet, (lProx - lRet)))
                 Call sSetPermiteStrNula(sTabela)
             End If
         End If
