@@ -33,9 +33,9 @@ Partial Module Pack1
 		oProg.CR_iTituloJanela = "Atualização " & baseVersao
 		oProg.CR_iTituloProcesso = "Atualizando tabelas..."
 
-		' Each executed statement advances progress by iVlr. For example, the fourth statement
-		' reports 400.
-		iVlr = 100
+		' Each executed statement advances progress by iVlr (100 / 10). For example, the fourth
+		' statement reports 40.
+		iVlr = 100 / 10
 		iRef = 0
 		oProg.CR_SetProgresso("Verificação", iVlr * 1)
 		DoEvents6()
@@ -47,6 +47,7 @@ Partial Module Pack1
 			SPTablespace.Show(1, Nothing)
 			If Not gfTSStatus Then
 				fSvcPack569 = "Tablespaces não informadas!"
+				oProg.CR_Termina()
 				Exit Function
 			End If
 		End If
@@ -113,14 +114,15 @@ CopiaOcorrencia:
 			' Quotes are doubled to keep the SQL literal intact. Prefixing "" turns a Null field
 			' into an empty string.
 			sSQL = sSQL & ",'" & Replace("" & oRs.Fields("Descricao").Value, "'", "''")
-			sSQL = sSQL & "'," & oRs.Fields("Duracao").Value
-			sSQL = sSQL & "," & oRs.Fields("Opcional").Value
-			sSQL = sSQL & "," & oRs.Fields("CodRubrica").Value
+			sSQL = sSQL & "'," & IIf(IsDBNull(oRs.Fields("Duracao").Value), "Null", oRs.Fields("Duracao").Value)
+			sSQL = sSQL & "," & IIf(IsDBNull(oRs.Fields("Opcional").Value), "Null", oRs.Fields("Opcional").Value)
+			sSQL = sSQL & "," & IIf(IsDBNull(oRs.Fields("CodRubrica").Value), "Null", oRs.Fields("CodRubrica").Value)
 			' Val turns an empty or Null CausaExcecao into 0.
 			sSQL = sSQL & "," & Val("" & oRs.Fields("CausaExcecao").Value) & ")"
 			mHdlADO.Execute(sSQL)
 			oRs.MoveNext()
 		End While
+		oRs.Close()
 
 		sSQL = "DROP TABLE T_CPA_OCORRENCIA"
 		pilhaRetorno.Push(2)
@@ -211,6 +213,7 @@ CopiaMovimento:
 			mHdlADO.Execute(sSQL)
 			oRs.MoveNext()
 		End While
+		If Not oRs Is Nothing AndAlso oRs.State <> ADODB.ObjectStateEnum.adStateClosed Then oRs.Close()
 
 		sSQL = "DROP TABLE T_CPA_MOVIMENTO_APURADO"
 		pilhaRetorno.Push(5)
@@ -294,7 +297,7 @@ ExecutaSQL:
 			i = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
 			If i <> 0 Then
 				j = InStr(sSQL, "(")
-				sTS = Trim(Mid(sSQL, 13, j - i))
+				sTS = Trim(Mid(sSQL, i + Len("CREATE " & mTableComplemento & " TABLE"), j - i - Len("CREATE " & mTableComplemento & " TABLE")))
 				sSetPermiteStrNula(sTS)
 			End If
 		End If
