@@ -56,6 +56,7 @@ Partial Module Pack1
 			SPTablespace.Show(1, Nothing)
 			If gfTSStatus = False Then
 				fSvcPack576 = "Tablespaces não informadas!"
+				oProg.CR_Termina()
 				Exit Function
 			End If
 		End If
@@ -128,7 +129,7 @@ proximo_comando:
 			lPosIni = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
 			If lPosIni Then
 				lPosFim = InStr(sSQL, "(")
-				mTabela = Trim(Mid(sSQL, 13, lPosFim - lPosIni))
+				mTabela = Trim(Mid(sSQL, lPosIni + Len("CREATE " & mTableComplemento & " TABLE"), lPosFim - lPosIni - Len("CREATE " & mTableComplemento & " TABLE")))
 				sSetPermiteStrNula(mTabela)
 			End If
 		End If
@@ -212,6 +213,7 @@ proximo_comando:
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 fSvcPack577 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -254,6 +256,9 @@ L1:
         oProg.CR_SetProgresso("Setando Versão", 100)
         fSvcPack577 = ""
 Fim_Funcao:
+        If Not oTabPessoa Is Nothing Then
+            If (oTabPessoa.State And ADODB.ObjectStateEnum.adStateOpen) <> 0 Then oTabPessoa.Close()
+        End If
         oProg.CR_Termina()
         Exit Function
 
@@ -275,7 +280,7 @@ proximo_comando:
             lPosIni = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If lPosIni Then
                 lPosFim = InStr(sSQL, "(")
-                mTabela = Trim(Mid(sSQL, 13, lPosFim - lPosIni))
+                mTabela = Trim(Mid(sSQL, lPosIni + Len("CREATE " & mTableComplemento & " TABLE"), lPosFim - lPosIni - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(mTabela)
             End If
         End If
@@ -336,7 +341,7 @@ proximo_comando:
         End With
 
         '100% --- com 4 Decimais
-        dPercentual = 10000 / 100
+        dPercentual = 100 / 9
 
         iCounter = 0
 
@@ -349,6 +354,7 @@ proximo_comando:
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 fSvcPack578 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -613,14 +619,14 @@ proximo_comando:
             lPosIni = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If lPosIni Then
                 lPosFim = InStr(sSQL, "(")
-                mTabela = Trim(Mid(sSQL, 13, lPosFim - lPosIni))
+                mTabela = Trim(Mid(sSQL, lPosIni + Len("CREATE " & mTableComplemento & " TABLE"), lPosFim - lPosIni - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(mTabela)
             End If
         End If
 
         iCounter = iCounter + 1
         ' Progress grows by dPercentual for each statement that was run, and steps that were
-        ' skipped add nothing. With dPercentual at 100, the third statement reports 300.
+        ' skipped add nothing. With dPercentual at 100 / 9, all nine statements reach 100.
         lErro = oProg.CR_SetProgresso(vPrompt, dPercentual * iCounter)
 
         DoEvents6()
