@@ -53,10 +53,11 @@ VB6Methods.DoEvents6()
 If (mClasseBD = 1) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
     sProcesso = "Solicitação Tablespaces"
     My.Forms.SPTablespace.Show(1, Nothing)
-    ' Only gfTSStatus is checked after the form. When it is False, the function returns before any
-    ' DDL and skips CR_Termina at TerminaSVCPack.
+    ' Only gfTSStatus is checked after the form. When it is False, the function closes the progress
+    ' window and returns before any DDL.
     If gfTSStatus = False Then
         fSvcPack579 = "Tablespaces não informadas!"
+        oProg.CR_Termina()
         Exit Function
     End If
 End If
@@ -111,10 +112,9 @@ ExecutaComando:
         iPos1 = InStr(sComando, "CREATE " & mTableComplemento & " TABLE")
         If iPos1 <> 0 Then
             iPos2 = InStr(sComando, "(")
-            ' The name is cut from fixed start position 13 up to the first "(" and then trimmed. A
-            ' CREATE text with a different prefix length, or a "(" before the column list, changes
-            ' what gets passed.
-            sTabela = Trim$(Mid$(sComando, 13, iPos2 - iPos1))
+            ' The name is cut from the end of the CREATE prefix up to the first "(" and then trimmed.
+            ' A "(" before the column list changes what gets passed.
+            sTabela = Trim$(Mid$(sComando, iPos1 + Len("CREATE " & mTableComplemento & " TABLE"), iPos2 - iPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
             sSetPermiteStrNula(sTabela)
         End If
     End If
@@ -177,6 +177,7 @@ If (mClasseBD = 1) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
     My.Forms.SPTablespace.Show(1, Nothing)
     If gfTSStatus = False Then
         fSvcPack590 = "Tablespaces não informadas!"
+        oProg.CR_Termina()
         Exit Function
     End If
 End If
@@ -224,7 +225,7 @@ ExecutaComando:
         iPos1 = InStr(sComando, "CREATE " & mTableComplemento & " TABLE")
         If iPos1 <> 0 Then
             iPos2 = InStr(sComando, "(")
-            sTabela = Trim$(Mid$(sComando, 13, iPos2 - iPos1))
+            sTabela = Trim$(Mid$(sComando, iPos1 + Len("CREATE " & mTableComplemento & " TABLE"), iPos2 - iPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
             sSetPermiteStrNula(sTabela)
         End If
     End If
@@ -273,7 +274,7 @@ With oProg
 .CR_iTituloProcesso = "Atualizando tabelas..."
 End With
 ' Inicializando controle de nro sequencial
-nInc = 100
+nInc = 100 / 12
 iSeq = 0
 oProg.CR_SetProgresso("Verificação", CShort(nInc * 1))
 VB6Methods.DoEvents6()
@@ -285,6 +286,7 @@ If (mClasseBD = 1) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
     My.Forms.SPTablespace.Show(1, Nothing)
     If gfTSStatus = False Then
         fSvcPack580 = "Tablespaces não informadas!"
+        oProg.CR_Termina()
         Exit Function
     End If
 End If
@@ -477,6 +479,7 @@ sComando = sComando & " AND " & "ItemKey = 'M18.01.025.000'"
 rsADO = mHdlADO.Execute(sComando, , 0)
 ' When the row already exists, execution falls through to Rotina_Erro, the normal end.
 If rsADO.EOF Then
+    If Not rsADO Is Nothing Then rsADO.Close()
     sComando = "INSERT INTO " & "SIS_RECURSO_SISTEMA "
     sComando = sComando & "("
     sComando = sComando & "NroModulo,"
@@ -504,6 +507,7 @@ If rsADO.EOF Then
     CR_SVCPACK_TMP_Arquivo1.Push(12)
     GoTo ExecutaComando
 End If
+rsADO.Close()
 
 Rotina_Erro:
 fSvcPack580 = ""
@@ -532,7 +536,7 @@ ExecutaComando:
         iPos1 = InStr(sComando, "CREATE " & mTableComplemento & " TABLE")
         If iPos1 <> 0 Then
             iPos2 = InStr(sComando, "(")
-            sTabela = Trim$(Mid$(sComando, 13, iPos2 - iPos1))
+            sTabela = Trim$(Mid$(sComando, iPos1 + Len("CREATE " & mTableComplemento & " TABLE"), iPos2 - iPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
             sSetPermiteStrNula(sTabela)
         End If
     End If
@@ -606,6 +610,7 @@ If (mClasseBD = 1) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
     My.Forms.SPTablespace.Show(1, Nothing)
     If gfTSStatus = False Then
         fSvcPack581 = "Tablespaces não informadas!"
+        oProg.CR_Termina()
         Exit Function
     End If
 End If
@@ -667,7 +672,7 @@ ExecutaComando:
         iPos1 = InStr(sComando, "CREATE " & mTableComplemento & " TABLE")
         If iPos1 <> 0 Then
             iPos2 = InStr(sComando, "(")
-            sTabela = Trim$(Mid$(sComando, 13, iPos2 - iPos1))
+            sTabela = Trim$(Mid$(sComando, iPos1 + Len("CREATE " & mTableComplemento & " TABLE"), iPos2 - iPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
             sSetPermiteStrNula(sTabela)
         End If
     End If
