@@ -20,6 +20,7 @@ Partial Module Pack1
 
         Dim nCont As Short
         Dim nIt As Double
+        nIt = 100 / 78
         Dim lSecurity As Boolean
 
         Dim sCampos As String
@@ -264,7 +265,7 @@ Partial Module Pack1
             GoTo ExecutarSQL
         End If
 
-6:      If Not fSeJaExisteColuna("ESO_S1200_REMUN_REC_ITENS", "ideEstabLotTpInsc") Then
+6:      If fSeJaExisteTabela("ESO_S1200_REMUN_REC_ITENS") AndAlso Not fSeJaExisteColuna("ESO_S1200_REMUN_REC_ITENS", "ideEstabLotTpInsc") Then
             ' A ESO_S1200_REMUN_REC_ITENS without ideEstabLotTpInsc has an older layout. It is
             ' dropped together with its rows and recreated at label 7. The new layout includes
             ' that column, so the drop happens once. Removing the column from the CREATE would
@@ -355,7 +356,7 @@ Partial Module Pack1
             GoTo ExecutarSQL
         End If
 
-9:      If Not fSeJaExisteColuna("ESO_S1200_REMUN_REC_PLSAUOP", "ideEstabLotTpInsc") Then
+9:      If fSeJaExisteTabela("ESO_S1200_REMUN_REC_PLSAUOP") AndAlso Not fSeJaExisteColuna("ESO_S1200_REMUN_REC_PLSAUOP", "ideEstabLotTpInsc") Then
             ' Same one-time replacement as for ESO_S1200_REMUN_REC_ITENS. The tested column is
             ' part of the CREATE at label 10, so a table built by this code is never dropped here.
             sTabela = "Alterando ESO_S1200_REMUN_REC_PLSAUOP"
@@ -403,7 +404,7 @@ Partial Module Pack1
             GoTo ExecutarSQL
         End If
 
-11:     If Not fSeJaExisteColuna("ESO_S1200_REMUN_REC_PLSAUOPDP", "ideEstabLotTpInsc") Then
+11:     If fSeJaExisteTabela("ESO_S1200_REMUN_REC_PLSAUOPDP") AndAlso Not fSeJaExisteColuna("ESO_S1200_REMUN_REC_PLSAUOPDP", "ideEstabLotTpInsc") Then
             ' Same one-time replacement for ESO_S1200_REMUN_REC_PLSAUOPDP, which is rebuilt at
             ' label 12 with the tested column.
             sTabela = "Alterando ESO_S1200_REMUN_REC_PLSAUOPDP"
@@ -2014,7 +2015,7 @@ ExecutarSQL:
 
             If nPosSupres Then
                 nPosTabela = InStr(sSQL, "(")
-                sNomeTabela = Trim(Mid(sSQL, 13, nPosTabela - nPosSupres))
+                sNomeTabela = Trim(Mid(sSQL, nPosSupres + Len("CREATE " & mTableComplemento & " TABLE"), nPosTabela - nPosSupres - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(sNomeTabela)
             End If
         End If
