@@ -29,6 +29,7 @@ Partial Module Pack1
 
         Dim iSeq As Short
         Dim dProgresso As Double
+        dProgresso = 100 / 91
 
         Dim sTabela As String = ""
         ' Holds the table name cut back out of a CREATE statement inside Continuar.
@@ -1963,9 +1964,10 @@ EndUpdates:
 
         ' These run after every schema step and under the same error handler. An error inside them
         ' reports the sProcesso and sSQL of the last step here.
-        Call fSvcPack593A()
+        fSvcPack593 = fSvcPack593A()
 
-        Call fSvcPack593AA()
+        If fSvcPack593 = "" Then fSvcPack593 = fSvcPack593AA()
+        If fSvcPack593 <> "" Then GoTo Terminar
 
         CRRotinas.oProg.CR_SetProgresso("Setando Versão", 100)
 
@@ -2017,10 +2019,9 @@ Continuar:
 
             If iPos1 <> 0 Then
                 iPos2 = InStr(sSQL, "(")
-                ' The slice starts at the fixed position 13 and uses the first "(" as its end, and
-                ' Trim removes the surrounding spaces. The CREATE prefix built in each step and
-                ' this offset must change together.
-                sTabAux = Trim(Mid(sSQL, 13, iPos2 - iPos1))
+                ' The slice starts right after the CREATE prefix and uses the first "(" as its end,
+                ' and Trim removes the surrounding spaces.
+                sTabAux = Trim(Mid(sSQL, iPos1 + Len("CREATE " & CRRotinas.mTableComplemento & " TABLE"), iPos2 - iPos1 - Len("CREATE " & CRRotinas.mTableComplemento & " TABLE")))
 
                 Call CRRotinas.sSetPermiteStrNula(sTabAux)
             End If
