@@ -23,6 +23,7 @@ Partial Module Pack1
         ' IncIndice starts at 10 and grows by one per executed statement. Skipped steps do not
         ' advance it.
         Dim IncIndice As Short = 10, TFinal As Double
+        TFinal = 100 / 76
 
         Dim mComplColuna1 As String = ""
         Dim mComplColuna2 As String = ""
@@ -284,7 +285,10 @@ Partial Module Pack1
         Label10:
         ' Runs only after the ALTER at Label9 has executed, so the new column is present when it
         ' is called.
-        fTrasfColLotacaoReduzido()
+        If Not fTrasfColLotacaoReduzido() Then
+            fSvcPack669 = mMsgErro
+            GoTo Final
+        End If
         Label11:
         If Not fSeJaExisteColuna("SAU_CAD_RISCO", "srsCodAgenteInsPerPen") Then
             Processo = "Alterando SAU_CAD_RISCO"
@@ -356,7 +360,7 @@ Partial Module Pack1
         ' If the column is missing, the whole table is dropped so that Label24A recreates it in
         ' the same run with the new columns. Existing rows in ESO_GPS_AQS_PRODUCAO are not carried
         ' over. This drop must stay ahead of the existence check at Label24A.
-        If Not fSeJaExisteColuna("ESO_GPS_AQS_PRODUCAO", "espVrCPNRet") Then
+        If fSeJaExisteTabela("ESO_GPS_AQS_PRODUCAO") AndAlso Not fSeJaExisteColuna("ESO_GPS_AQS_PRODUCAO", "espVrCPNRet") Then
             'Refazendo a tabela incluindo os campos notificado e retido
             Stm = "DROP TABLE ESO_GPS_AQS_PRODUCAO"
             Tabelas.Push(17)
@@ -403,7 +407,7 @@ Partial Module Pack1
         Label25:
         ' Same drop-and-recreate pattern as ESO_GPS_AQS_PRODUCAO. The rows are lost, and Label25A
         ' must follow so the table exists again before the next step.
-        If Not fSeJaExisteColuna("ESO_GPS_COM_PRODUCAO", "espNrProcJud") Then
+        If fSeJaExisteTabela("ESO_GPS_COM_PRODUCAO") AndAlso Not fSeJaExisteColuna("ESO_GPS_COM_PRODUCAO", "espNrProcJud") Then
             'Refazendo a tabela incluindo os campos de processos judiciais
             Stm = "DROP TABLE ESO_GPS_COM_PRODUCAO"
             Tabelas.Push(19)
@@ -697,7 +701,11 @@ Partial Module Pack1
         ' Runs on every pass that reaches this label, both after ESO_CONTR_SIND_PATRONAL is
         ' created and when it already existed. It comes after the TIPO_DEPEND column step at
         ' Label18.
-        fAtualizaTipoDependESoclial()
+        mMsgErro = ""
+        If Not fAtualizaTipoDependESoclial() AndAlso mMsgErro <> "" Then
+            fSvcPack669 = mMsgErro
+            GoTo Final
+        End If
 
         If Not fSeJaExisteColuna("GRATIF_VALOR", "gvlIdFuncaoConfESocial") Then
             Processo = "Alterando GRATIF_VALOR"
@@ -859,10 +867,11 @@ Partial Module Pack1
 
         AtualizaVers:
         'Fim da alteração de banco
-        fSvcPack669A()
-        fSvcPack669B()
-        fSvcPack669C()
-        fSvcPack669D()
+        fSvcPack669 = fSvcPack669A()
+        If fSvcPack669 = "" Then fSvcPack669 = fSvcPack669B()
+        If fSvcPack669 = "" Then fSvcPack669 = fSvcPack669C()
+        If fSvcPack669 = "" Then fSvcPack669 = fSvcPack669D()
+        If fSvcPack669 <> "" Then GoTo Final
 
         '==============================
         'Setar versão. 
@@ -905,15 +914,15 @@ Partial Module Pack1
             PosPCreate = InStr(Stm, "CREATE " & mTableComplemento & " TABLE")
             If PosPCreate Then
                 PosPTrunc = InStr(Stm, "(")
-                TabelaDestino = Trim(Mid(Stm, 13, PosPTrunc - PosPCreate))
+                TabelaDestino = Trim(Mid(Stm, PosPCreate + Len("CREATE " & mTableComplemento & " TABLE"), PosPTrunc - PosPCreate - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(TabelaDestino)
             End If
         End If
 
         IncIndice = IncIndice + 1
         ' Progress is IncIndice multiplied by TFinal, capped at 100. IncIndice starts at 10, so
-        ' after the nth statement it is 10 + n. For example, with TFinal = 1.5, the 50th statement
-        ' gives 90 and the 57th gives 100.5, which is shown as 100. The return value overwrites
+        ' after the nth statement it is 10 + n. TFinal is 100 / 76, so the 66th statement, the last
+        ' one this update can run, gives 100. The return value overwrites
         ' PosPCreate, which is only needed again for the next CREATE.
         PosPCreate = oProg.CR_SetProgresso(Processo, If(IncIndice * TFinal > 100, 100, IncIndice * TFinal))
         DoEvents6()
