@@ -45,7 +45,7 @@ Partial Module Pack1
         With oProg
             .CR_iAtivaGlobal = False
             .CR_iPermiteInterromper = False
-            .CR_iTituloJanela = "Atualização #7"
+            .CR_iTituloJanela = "Atualização #508"
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
@@ -68,7 +68,8 @@ Partial Module Pack1
             vDescrFase = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
-                Return "Tablespaces não informadas!"
+                fSvcPack508 = "Tablespaces não informadas!"
+                GoTo PROC_EXIT
             End If
         End If
 
@@ -255,7 +256,7 @@ NEXT_COMANDO:
             vNomeIndex = InStr(vSql, "CREATE " & mTableComplemento & " TABLE")
             If vNomeIndex <> 0 Then
                 vPIniPrim = InStr(vSql, "(")
-                vAux = Trim(Mid(vSql, 13, vPIniPrim - vNomeIndex))
+                vAux = Trim(Mid(vSql, vNomeIndex + Len("CREATE " & mTableComplemento & " TABLE"), vPIniPrim - vNomeIndex - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(vAux)
             End If
 
@@ -352,7 +353,7 @@ RETORNA_COMANDO:
         End With
 
         'Calcula o fator de incremento
-        vPercInc = 20
+        vPercInc = 100 / 6
 
         vProgrIndex = 0
 
@@ -365,7 +366,8 @@ RETORNA_COMANDO:
             vDescrFase = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
-                Return "Tablespaces não informadas!"
+                fSvcPack04 = "Tablespaces não informadas!"
+                GoTo PROC_EXIT
             End If
         End If
 
@@ -463,14 +465,14 @@ NEXT_COMANDO:
             vNomeIndex = InStr(vSql, "CREATE " & mTableComplemento & " TABLE")
             If vNomeIndex <> 0 Then
                 vPIniPrim = InStr(vSql, "(")
-                vAux = Trim(Mid(vSql, 13, vPIniPrim - vNomeIndex))
+                vAux = Trim(Mid(vSql, vNomeIndex + Len("CREATE " & mTableComplemento & " TABLE"), vPIniPrim - vNomeIndex - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(vAux)
             End If
 
         End If
 
         ' As in fSvcPack508, only executed statements advance the bar. If all columns already
-        ' exist, just the two version statements move it, to 20 and then 40.
+        ' exist, just the two version statements move it, to about 17 and then 33.
         vProgrIndex = vProgrIndex + 1
         vNomeIndex = oProg.CR_SetProgresso(vDescrFase, CShort(vProgrIndex * vPercInc))
         VB6Methods.DoEvents6()
