@@ -6,7 +6,7 @@ Partial Module Pack1
 
 	''' <summary>
 	''' Runs one upgrade pack. It creates each missing ESO_ table, rebuilds ESO_CAD_TRABALHADOR when
-	''' it lacks depRPPS, and last runs the ALTER on idEventoContr. Each block only builds nSQL,
+	''' it lacks nrReciboContr, and last runs the ALTER on idEventoContr. Each block only builds nSQL,
 	''' pushes its resume number and jumps to executaSQL, which executes the statement and jumps
 	''' back. The result is an empty string when the end is reached, or the error text when the user
 	''' declines to continue.
@@ -15,6 +15,7 @@ Partial Module Pack1
 
 		Dim nAtuBilhetes As Short
 		Dim nPercentual As Double
+		nPercentual = 100 / 21
 		' Holds the resume point of the block whose statement is running. On the normal path each
 		' Push is matched by exactly one Pop in executaSQL, so the stack never holds more than one
 		' number.
@@ -1000,11 +1001,12 @@ L14:
 		End If
 L15:
 
-		' A worker table that exists without the depRPPS column is dropped rather than altered,
-		' and every row in it is discarded. This check has to come before the next block, which
-		' then finds the table missing and creates it again in the same run.
+		' A worker table that exists without nrReciboContr, which the layout created below
+		' carries, is dropped rather than altered, and every row in it is discarded. This check has
+		' to come before the next block, which then finds the table missing and creates it again
+		' in the same run.
 		If CRRotinas.fSeJaExisteTabela("ESO_CAD_TRABALHADOR") Then
-			If CRRotinas.fSeJaExisteColuna("ESO_CAD_TRABALHADOR", "depRPPS") = False Then
+			If CRRotinas.fSeJaExisteColuna("ESO_CAD_TRABALHADOR", "nrReciboContr") = False Then
 				' vProc is not set for this statement. The progress label and any error message
 				' show whatever step label the previous block left.
 				nSQL = "DROP TABLE ESO_CAD_TRABALHADOR"
@@ -1420,7 +1422,7 @@ executaSQL:
 			nPos1 = InStr(nSQL, "CREATE " & CRRotinas.mTableComplemento & " TABLE")
 			If nPos1 Then
 				nPos2 = InStr(nSQL, "(")
-				nTabela = Trim(Mid(nSQL, 13, nPos2 - nPos1))
+				nTabela = Trim(Mid(nSQL, nPos1 + Len("CREATE " & CRRotinas.mTableComplemento & " TABLE"), nPos2 - nPos1 - Len("CREATE " & CRRotinas.mTableComplemento & " TABLE")))
 				CRRotinas.sSetPermiteStrNula(nTabela)
 			End If
 		End If
