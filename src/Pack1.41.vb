@@ -22,12 +22,12 @@ Partial Module Pack1
         Dim P As Short
         Dim P1 As Short
         Dim nContador As Short
-        Dim nNroItens As Double
+        Dim nNroItens As Double = 100 / 31
         Dim sTable As String = ""
         Dim sMensagem As String = ""
 
         ' sMotivo is the progress text and the "Processo" line of the error message. Only the
-        ' CREATE steps assign it.
+        ' CREATE steps and the first DROP assign it.
         Dim sMotivo As String = ""
 
         Dim sIdentPeriodo As String = ""
@@ -48,6 +48,7 @@ Partial Module Pack1
         ' rows. The three ESO_S1000_TAB_EMPR_* tables are not dropped with it.
         If fSeJaExisteTabela("ESO_S1000_TAB_EMPREGADOR") Then
             If fSeJaExisteColuna("ESO_S1000_TAB_EMPREGADOR", "indSegmento") Then
+                sMotivo = "Removendo ESO_S1000_TAB_EMPREGADOR"
                 sSQL = "DROP TABLE ESO_S1000_TAB_EMPREGADOR"
                 ' Number n resumes at label MLinha n, and 31 resumes at MUpdtVersao. A new step
                 ' needs its own number, its own label and its own Case in MDml, all in the same
@@ -1213,7 +1214,7 @@ MDml:
             ' newly created tables get past this test.
             If P Then
                 P1 = InStr(sSQL, "(")
-                sTable = Trim(Mid(sSQL, 13, P1 - P))
+                sTable = Trim(Mid(sSQL, P + Len("CREATE " & mTableComplemento & " TABLE"), P1 - P - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(sTable)
             End If
         End If
