@@ -42,6 +42,9 @@ Partial Module Pack1
 		sMsg = ""
 		sTabelaNOVA = ""
 		
+		' Spreads the progress evenly over the 14 steps of this pack.
+		dIncremento = 100 / 14
+		
 		sCampoAux1 = ""
 		sCampoAux2 = ""
 		sCampoAux3 = ""
@@ -296,7 +299,7 @@ CONTINUA:
 			If iErro <> 0 Then
 				iAux = InStr(sSQL, "(")
 				
-				sTabelaNOVA = VB.Trim(Mid(sSQL, 13, iAux - iErro))
+				sTabelaNOVA = VB.Trim(Mid(sSQL, iErro + Len("CREATE " & mTableComplemento & " TABLE"), iAux - iErro - Len("CREATE " & mTableComplemento & " TABLE")))
 				Call sSetPermiteStrNula((sTabelaNOVA))
 			End If
 		End If
