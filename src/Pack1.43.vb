@@ -32,6 +32,7 @@ Partial Module Pack1
         Dim sTab As String = ""
         Dim nCont As Short
         Dim nMult As Double
+        nMult = 100 / 100
 
         Dim sBegin As String
         Dim sEnd As String
@@ -63,6 +64,7 @@ Partial Module Pack1
         ' table are not kept.
         If fSeJaExisteTabela("ESO_ACID_TRABALHO") Then
             If fSeJaExisteColuna("ESO_ACID_TRABALHO", "indSegmento") Then
+                sTbl = "Removendo ESO_ACID_TRABALHO"
                 sSQL = "DROP TABLE ESO_ACID_TRABALHO"
                 vSqlExc.Push(1)
                 GoTo Proximo
@@ -267,215 +269,374 @@ Volta5:
 Volta6:
         If fSeJaExisteTabela("ESO_ACID_TRAB_TESTEMUNHA") Then
             sSQL = "DROP TABLE ESO_ACID_TRAB_TESTEMUNHA"
+            vSqlExc.Push(46)
+            GoTo Proximo
         End If
+Volta46:
 
         If fSeJaExisteTabela("ESO_ADESAO_ANTECIPADA") Then
             sSQL = "DROP TABLE ESO_ADESAO_ANTECIPADA"
+            vSqlExc.Push(47)
+            GoTo Proximo
         End If
+Volta47:
 
         If fSeJaExisteTabela("ESO_ASO_RISCOS") Then
             sSQL = "DROP TABLE ESO_ASO_RISCOS"
+            vSqlExc.Push(48)
+            GoTo Proximo
         End If
+Volta48:
 
         If fSeJaExisteTabela("ESO_ATIV_DESEMP") Then
             sSQL = "DROP TABLE ESO_ATIV_DESEMP"
+            vSqlExc.Push(49)
+            GoTo Proximo
         End If
+Volta49:
 
         If fSeJaExisteTabela("ESO_ATIV_DESEMP_SEQL") Then
             sSQL = "DROP TABLE ESO_ATIV_DESEMP_SEQL"
+            vSqlExc.Push(50)
+            GoTo Proximo
         End If
+Volta50:
 
         If fSeJaExisteTabela("ESO_COND_DIF_INICIO") Then
             sSQL = "DROP TABLE ESO_COND_DIF_INICIO"
+            vSqlExc.Push(51)
+            GoTo Proximo
         End If
+Volta51:
 
         If fSeJaExisteTabela("ESO_COND_DIF_INICIO_EPI") Then
             sSQL = "DROP TABLE ESO_COND_DIF_INICIO_EPI"
+            vSqlExc.Push(52)
+            GoTo Proximo
         End If
+Volta52:
 
         If fSeJaExisteTabela("ESO_COND_DIF_TERMINO") Then
             sSQL = "DROP TABLE ESO_COND_DIF_TERMINO"
+            vSqlExc.Push(53)
+            GoTo Proximo
         End If
+Volta53:
 
         If fSeJaExisteTabela("ESO_ESTABIL_INICIO") Then
             sSQL = "DROP TABLE ESO_ESTABIL_INICIO"
+            vSqlExc.Push(54)
+            GoTo Proximo
         End If
+Volta54:
 
         If fSeJaExisteTabela("ESO_ESTABIL_TERMINO") Then
             sSQL = "DROP TABLE ESO_ESTABIL_TERMINO"
+            vSqlExc.Push(55)
+            GoTo Proximo
         End If
+Volta55:
 
         If fSeJaExisteTabela("ESO_GPS_COMPLEMENTO") Then
             sSQL = "DROP TABLE ESO_GPS_COMPLEMENTO"
+            vSqlExc.Push(56)
+            GoTo Proximo
         End If
+Volta56:
 
         If fSeJaExisteTabela("ESO_GPS_ESPETAC_DESP_DESP_MO") Then
             sSQL = "DROP TABLE ESO_GPS_ESPETAC_DESP_DESP_MO"
+            vSqlExc.Push(57)
+            GoTo Proximo
         End If
+Volta57:
 
         If fSeJaExisteTabela("ESO_GPS_ESPETAC_DESP_DESPESAS") Then
             sSQL = "DROP TABLE ESO_GPS_ESPETAC_DESP_DESPESAS"
+            vSqlExc.Push(58)
+            GoTo Proximo
         End If
+Volta58:
 
         If fSeJaExisteTabela("ESO_GPS_ESPETAC_DESP_INGRESSOS") Then
             sSQL = "DROP TABLE ESO_GPS_ESPETAC_DESP_INGRESSOS"
+            vSqlExc.Push(59)
+            GoTo Proximo
         End If
+Volta59:
 
         If fSeJaExisteTabela("ESO_GPS_ESPETAC_DESP_OUTR_REC") Then
             sSQL = "DROP TABLE ESO_GPS_ESPETAC_DESP_OUTR_REC"
+            vSqlExc.Push(60)
+            GoTo Proximo
         End If
+Volta60:
 
         If fSeJaExisteTabela("ESO_GPS_ESPETAC_DESP_REC_INGR") Then
             sSQL = "DROP TABLE ESO_GPS_ESPETAC_DESP_REC_INGR"
+            vSqlExc.Push(61)
+            GoTo Proximo
         End If
+Volta61:
 
         If fSeJaExisteTabela("ESO_GPS_ESPETAC_DESPORT") Then
             sSQL = "DROP TABLE ESO_GPS_ESPETAC_DESPORT"
+            vSqlExc.Push(62)
+            GoTo Proximo
         End If
+Volta62:
 
         If fSeJaExisteTabela("ESO_GPS_REC_REC_CLUBE") Then
             sSQL = "DROP TABLE ESO_GPS_REC_REC_CLUBE"
+            vSqlExc.Push(63)
+            GoTo Proximo
         End If
+Volta63:
 
         If fSeJaExisteTabela("ESO_GPS_REC_REP_CLUBE") Then
             sSQL = "DROP TABLE ESO_GPS_REC_REP_CLUBE"
+            vSqlExc.Push(64)
+            GoTo Proximo
         End If
+Volta64:
 
         If fSeJaExisteTabela("ESO_GPS_SERV_PREST_COOP") Then
             sSQL = "DROP TABLE ESO_GPS_SERV_PREST_COOP"
+            vSqlExc.Push(65)
+            GoTo Proximo
         End If
+Volta65:
 
         If fSeJaExisteTabela("ESO_GPS_SERV_PRESTADOS") Then
             sSQL = "DROP TABLE ESO_GPS_SERV_PRESTADOS"
+            vSqlExc.Push(66)
+            GoTo Proximo
         End If
+Volta66:
 
         If fSeJaExisteTabela("ESO_GPS_SERV_PRESTADOS_ITEM_NF") Then
             sSQL = "DROP TABLE ESO_GPS_SERV_PRESTADOS_ITEM_NF"
+            vSqlExc.Push(67)
+            GoTo Proximo
         End If
+Volta67:
 
         If fSeJaExisteTabela("ESO_GPS_SERV_TOM_COOP") Then
             sSQL = "DROP TABLE ESO_GPS_SERV_TOM_COOP"
+            vSqlExc.Push(68)
+            GoTo Proximo
         End If
+Volta68:
 
         If fSeJaExisteTabela("ESO_GPS_SERV_TOMADOS") Then
             sSQL = "DROP TABLE ESO_GPS_SERV_TOMADOS"
+            vSqlExc.Push(69)
+            GoTo Proximo
         End If
+Volta69:
 
         If fSeJaExisteTabela("ESO_GPS_SERV_TOMADOS_ITEM_NF") Then
             sSQL = "DROP TABLE ESO_GPS_SERV_TOMADOS_ITEM_NF"
+            vSqlExc.Push(70)
+            GoTo Proximo
         End If
+Volta70:
 
         If fSeJaExisteTabela("ESO_PAGTO_DIVERSOS") Then
             sSQL = "DROP TABLE ESO_PAGTO_DIVERSOS"
+            vSqlExc.Push(71)
+            GoTo Proximo
         End If
+Volta71:
 
         If fSeJaExisteTabela("ESO_PAGTO_DIVERSOS_BPJ") Then
             sSQL = "DROP TABLE ESO_PAGTO_DIVERSOS_BPJ"
+            vSqlExc.Push(72)
+            GoTo Proximo
         End If
+Volta72:
 
         If fSeJaExisteTabela("ESO_PAGTO_DIVERSOS_NRES") Then
             sSQL = "DROP TABLE ESO_PAGTO_DIVERSOS_NRES"
+            vSqlExc.Push(73)
+            GoTo Proximo
         End If
+Volta73:
 
         If fSeJaExisteTabela("ESO_PAGTO_DIVERSOS_PRJUD") Then
             sSQL = "DROP TABLE ESO_PAGTO_DIVERSOS_PRJUD"
+            vSqlExc.Push(74)
+            GoTo Proximo
         End If
+Volta74:
 
         If fSeJaExisteTabela("ESO_PAGTO_DIVERSOS_PRJUD_ADV") Then
             sSQL = "DROP TABLE ESO_PAGTO_DIVERSOS_PRJUD_ADV"
+            vSqlExc.Push(75)
+            GoTo Proximo
         End If
+Volta75:
 
         If fSeJaExisteTabela("ESO_PAGTO_DIVERSOS_PRJUD_VLR") Then
             sSQL = "DROP TABLE ESO_PAGTO_DIVERSOS_PRJUD_VLR"
+            vSqlExc.Push(76)
+            GoTo Proximo
         End If
+Volta76:
 
         If fSeJaExisteTabela("ESO_PAGTO_DIVERSOS_RRA") Then
             sSQL = "DROP TABLE ESO_PAGTO_DIVERSOS_RRA"
+            vSqlExc.Push(77)
+            GoTo Proximo
         End If
+Volta77:
 
         If fSeJaExisteTabela("ESO_PAGTO_DIVERSOS_RRA_ADV") Then
             sSQL = "DROP TABLE ESO_PAGTO_DIVERSOS_RRA_ADV"
+            vSqlExc.Push(78)
+            GoTo Proximo
         End If
+Volta78:
 
         If fSeJaExisteTabela("ESO_PAGTO_DIVERSOS_RRA_VLR") Then
             sSQL = "DROP TABLE ESO_PAGTO_DIVERSOS_RRA_VLR"
+            vSqlExc.Push(79)
+            GoTo Proximo
         End If
+Volta79:
 
         If fSeJaExisteTabela("ESO_S1100_MENSAL_ABERTURA") Then
             sSQL = "DROP TABLE ESO_S1100_MENSAL_ABERTURA"
+            vSqlExc.Push(80)
+            GoTo Proximo
         End If
+Volta80:
 
         If fSeJaExisteTabela("ESO_S1310_MENSAL_SERV_TOM") Then
             sSQL = "DROP TABLE ESO_S1310_MENSAL_SERV_TOM"
+            vSqlExc.Push(81)
+            GoTo Proximo
         End If
+Volta81:
 
         If fSeJaExisteTabela("ESO_S1310_MENSAL_SERV_TOM_NF") Then
             sSQL = "DROP TABLE ESO_S1310_MENSAL_SERV_TOM_NF"
+            vSqlExc.Push(82)
+            GoTo Proximo
         End If
+Volta82:
 
         If fSeJaExisteTabela("ESO_S1320_MENSAL_SERV_PREST") Then
             sSQL = "DROP TABLE ESO_S1320_MENSAL_SERV_PREST"
+            vSqlExc.Push(83)
+            GoTo Proximo
         End If
+Volta83:
 
         If fSeJaExisteTabela("ESO_S1320_MENSAL_SERV_PREST_NF") Then
             sSQL = "DROP TABLE ESO_S1320_MENSAL_SERV_PREST_NF"
+            vSqlExc.Push(84)
+            GoTo Proximo
         End If
+Volta84:
 
         If fSeJaExisteTabela("ESO_S1330_MENSAL_SERV_TOM_COOP") Then
             sSQL = "DROP TABLE ESO_S1330_MENSAL_SERV_TOM_COOP"
+            vSqlExc.Push(85)
+            GoTo Proximo
         End If
+Volta85:
 
         If fSeJaExisteTabela("ESO_S1340_MENSAL_SRV_PRST_COOP") Then
             sSQL = "DROP TABLE ESO_S1340_MENSAL_SRV_PRST_COOP"
+            vSqlExc.Push(86)
+            GoTo Proximo
         End If
+Volta86:
 
         If fSeJaExisteTabela("ESO_S1370_MENSAL_RECURSO_CLUBE") Then
             sSQL = "DROP TABLE ESO_S1370_MENSAL_RECURSO_CLUBE"
+            vSqlExc.Push(87)
+            GoTo Proximo
         End If
+Volta87:
 
         If fSeJaExisteTabela("ESO_S1380_MENSAL_INF_DESON") Then
             sSQL = "DROP TABLE ESO_S1380_MENSAL_INF_DESON"
+            vSqlExc.Push(88)
+            GoTo Proximo
         End If
+Volta88:
 
         If fSeJaExisteTabela("ESO_S1390_MENSAL_ATIV_CONC") Then
             sSQL = "DROP TABLE ESO_S1390_MENSAL_ATIV_CONC"
+            vSqlExc.Push(89)
+            GoTo Proximo
         End If
+Volta89:
 
         If fSeJaExisteTabela("ESO_S1399_MENSAL_FECHAMENTO") Then
             sSQL = "DROP TABLE ESO_S1399_MENSAL_FECHAMENTO"
+            vSqlExc.Push(90)
+            GoTo Proximo
         End If
+Volta90:
 
         If fSeJaExisteTabela("ESO_S1800_ESP_DESPOR_DESP_MO") Then
             sSQL = "DROP TABLE ESO_S1800_ESP_DESPOR_DESP_MO"
+            vSqlExc.Push(91)
+            GoTo Proximo
         End If
+Volta91:
 
         If fSeJaExisteTabela("ESO_S1800_ESP_DESPOR_DESPESAS") Then
             sSQL = "DROP TABLE ESO_S1800_ESP_DESPOR_DESPESAS"
+            vSqlExc.Push(92)
+            GoTo Proximo
         End If
+Volta92:
 
         If fSeJaExisteTabela("ESO_S1800_ESP_DESPOR_INGRESSOS") Then
             sSQL = "DROP TABLE ESO_S1800_ESP_DESPOR_INGRESSOS"
+            vSqlExc.Push(93)
+            GoTo Proximo
         End If
+Volta93:
 
         If fSeJaExisteTabela("ESO_S1800_ESP_DESPOR_OUTR_REC") Then
             sSQL = "DROP TABLE ESO_S1800_ESP_DESPOR_OUTR_REC"
+            vSqlExc.Push(94)
+            GoTo Proximo
         End If
+Volta94:
 
         If fSeJaExisteTabela("ESO_S1800_ESP_DESPOR_REC_INGR") Then
             sSQL = "DROP TABLE ESO_S1800_ESP_DESPOR_REC_INGR"
+            vSqlExc.Push(95)
+            GoTo Proximo
         End If
+Volta95:
 
         If fSeJaExisteTabela("ESO_S1800_ESP_DESPORTIVO") Then
             sSQL = "DROP TABLE ESO_S1800_ESP_DESPORTIVO"
+            vSqlExc.Push(96)
+            GoTo Proximo
         End If
+Volta96:
 
         If fSeJaExisteTabela("ESO_ESTABIL_INICIO") Then
             sSQL = "DROP TABLE ESO_ESTABIL_INICIO"
+            vSqlExc.Push(97)
+            GoTo Proximo
         End If
+Volta97:
 
         If fSeJaExisteTabela("ESO_ESTABIL_TERMINO") Then
             sSQL = "DROP TABLE ESO_ESTABIL_TERMINO"
+            vSqlExc.Push(98)
+            GoTo Proximo
         End If
+Volta98:
 
         sTbl = "Alterando HIST_ACIDTRAB_DOENCA_OCUP"
         ' The column clause sits between the fragments filled by InicializaVariaveis. Both steps
@@ -558,11 +719,17 @@ Volta10:
 Volta11:
         If fSeJaExisteTabela("ESO_AFAST_TEMP_ALTERACAO") Then
             sSQL = "DROP TABLE ESO_AFAST_TEMP_ALTERACAO"
+            vSqlExc.Push(99)
+            GoTo Proximo
         End If
+Volta99:
 
         If fSeJaExisteTabela("ESO_AFAST_TEMP_RETORNO") Then
             sSQL = "DROP TABLE ESO_AFAST_TEMP_RETORNO"
+            vSqlExc.Push(100)
+            GoTo Proximo
         End If
+Volta100:
 
         If Not fSeJaExisteTabela("ESO_AFAST_TEMPORARIO") Then
             'OSP 66.409 - Redesenho da tabela.
@@ -1698,7 +1865,7 @@ Passar:
                 ' The table name is taken from the statement text that comes before the first
                 ' opening parenthesis.
                 J = InStr(sSQL, "(")
-                sTab = Trim(Mid(sSQL, 13, J - I))
+                sTab = Trim(Mid(sSQL, I + Len("CREATE " & mTableComplemento & " TABLE"), J - I - Len("CREATE " & mTableComplemento & " TABLE")))
                 CRRotinas.sSetPermiteStrNula(sTab) 'chamado 85.135
             End If
         End If
@@ -1758,6 +1925,61 @@ Despacha:
             Case 42 : GoTo Volta42
             Case 43 : GoTo Volta43
             Case 44 : GoTo Volta44
+            Case 46 : GoTo Volta46
+            Case 47 : GoTo Volta47
+            Case 48 : GoTo Volta48
+            Case 49 : GoTo Volta49
+            Case 50 : GoTo Volta50
+            Case 51 : GoTo Volta51
+            Case 52 : GoTo Volta52
+            Case 53 : GoTo Volta53
+            Case 54 : GoTo Volta54
+            Case 55 : GoTo Volta55
+            Case 56 : GoTo Volta56
+            Case 57 : GoTo Volta57
+            Case 58 : GoTo Volta58
+            Case 59 : GoTo Volta59
+            Case 60 : GoTo Volta60
+            Case 61 : GoTo Volta61
+            Case 62 : GoTo Volta62
+            Case 63 : GoTo Volta63
+            Case 64 : GoTo Volta64
+            Case 65 : GoTo Volta65
+            Case 66 : GoTo Volta66
+            Case 67 : GoTo Volta67
+            Case 68 : GoTo Volta68
+            Case 69 : GoTo Volta69
+            Case 70 : GoTo Volta70
+            Case 71 : GoTo Volta71
+            Case 72 : GoTo Volta72
+            Case 73 : GoTo Volta73
+            Case 74 : GoTo Volta74
+            Case 75 : GoTo Volta75
+            Case 76 : GoTo Volta76
+            Case 77 : GoTo Volta77
+            Case 78 : GoTo Volta78
+            Case 79 : GoTo Volta79
+            Case 80 : GoTo Volta80
+            Case 81 : GoTo Volta81
+            Case 82 : GoTo Volta82
+            Case 83 : GoTo Volta83
+            Case 84 : GoTo Volta84
+            Case 85 : GoTo Volta85
+            Case 86 : GoTo Volta86
+            Case 87 : GoTo Volta87
+            Case 88 : GoTo Volta88
+            Case 89 : GoTo Volta89
+            Case 90 : GoTo Volta90
+            Case 91 : GoTo Volta91
+            Case 92 : GoTo Volta92
+            Case 93 : GoTo Volta93
+            Case 94 : GoTo Volta94
+            Case 95 : GoTo Volta95
+            Case 96 : GoTo Volta96
+            Case 97 : GoTo Volta97
+            Case 98 : GoTo Volta98
+            Case 99 : GoTo Volta99
+            Case 100 : GoTo Volta100
             ' The last step finishes the pack instead of returning to a label.
             Case 45 : GoTo Finaliza
         End Select
