@@ -34,6 +34,7 @@ Partial Module Pack1
         Dim sChaveExc As String = ""
 
         InicializaVariaveis(sChaveOrigem, sChaveDestino, sChaveAlt, sChaveExc)
+        dFator = 100 / 29
 
         'Atualização de Versão
         If Not fSeJaExisteTabela("ESO_ACID_TRABALHO") Then
@@ -1597,9 +1598,9 @@ Proximo:
                 ' The name ends at the first "(" in the statement, which here is always the one
                 ' that opens the column list.
                 iRDestino = InStr(sSql, "(")
-                ' The name is cut from fixed position 13 up to that "(", and Trim removes the
-                ' surrounding spaces.
-                sTabela = Trim(Mid(sSql, 13, iRDestino - iROrigem))
+                ' The name is cut from the end of the matched opening up to that "(", and Trim
+                ' removes the surrounding spaces.
+                sTabela = Trim(Mid(sSql, iROrigem + Len("CREATE " & mTableComplemento & " TABLE"), iRDestino - iROrigem - Len("CREATE " & mTableComplemento & " TABLE")))
 
                 ' Runs after Execute, so the table already exists when it is called.
                 Call sSetPermiteStrNula(sTabela)
