@@ -33,6 +33,7 @@ Partial Module Pack1
         Dim wvCodErr As Short
         Dim wvCnt As Short
         Dim wvQtdeProgresso As Double
+        wvQtdeProgresso = 100 / 8
 
         ' An existing table is skipped and control falls through to the next label, so the update
         ' can be run again after a partial run.
@@ -387,7 +388,7 @@ lb_Executa:
             lvPosDot = InStr(lvDDL, "CREATE " + mTableComplemento + " TABLE")
             If lvPosDot Then
                 lvPosCha = InStr(lvDDL, "(")
-                lvNmObj = Trim(Mid(lvDDL, 13, lvPosCha - lvPosDot))
+                lvNmObj = Trim(Mid(lvDDL, lvPosDot + Len("CREATE " + mTableComplemento + " TABLE"), lvPosCha - lvPosDot - Len("CREATE " + mTableComplemento + " TABLE")))
                 sSetPermiteStrNula(lvNmObj)
             End If
         End If
