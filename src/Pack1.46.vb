@@ -12,6 +12,7 @@ Partial Module Pack1
         ' to continue afterwards. Normal flow pushes one number and pops it before the next push,
         ' so the stack holds at most one entry at a time.
         Dim sSeqCmds As New Stack(Of Integer)
+        iPercProgr = 100 / 35
 
         'Define tratamento de erro
         On Error GoTo ErrorHandler
@@ -863,15 +864,14 @@ EXECUTA_SQL:
         AtualizaPostgres(sSQL)
         mHdlADO.Execute(sSQL)
         ' Only when mClasseBD is 0, every newly created table is also passed to
-        ' sSetPermiteStrNula. Its name is cut from the statement text starting at the fixed
-        ' position 13, so this depends on the exact text that CREATE steps put before the table
-        ' name.
+        ' sSetPermiteStrNula. Its name is cut from the statement text starting right after the
+        ' CREATE prefix, up to the first "(".
         If mClasseBD = 0 Then
             iAux1 = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iAux1 <> 0 Then
                 iAux2 = InStr(sSQL, "(")
                 ' iAux1 and iAux2 are positions found by InStr. The result is trimmed before use.
-                sNomeTabela = Trim(Mid(sSQL, 13, iAux2 - iAux1))
+                sNomeTabela = Trim(Mid(sSQL, iAux1 + Len("CREATE " & mTableComplemento & " TABLE"), iAux2 - iAux1 - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sNomeTabela)
             End If
         End If
