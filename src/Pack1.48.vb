@@ -66,6 +66,7 @@ Partial Module Pack1
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
                 fSvcPack597 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -205,6 +206,7 @@ Partial Module Pack1
         fSvcPack597 = ""
 
 Termina:
+        If Not rs Is Nothing AndAlso rs.State <> ObjectStateEnum.adStateClosed Then rs.Close()
 
         'Termina o aplicativo de progresso
         rs = Nothing
@@ -238,14 +240,14 @@ AddTabelaSvcPack:
         'Create / Alter - BDs
         mHdlADO.Execute(sSQL)
 
-        ' Only for mClasseBD 0 and only for CREATE statements. The table name is cut out by the
-        ' fixed offset 13 and the position of the first "(", so it depends on the exact text these
-        ' statements start with.
+        ' Only for mClasseBD 0 and only for CREATE statements. The table name is cut out between
+        ' the end of the "CREATE ... TABLE" prefix and the first "(", so it depends on the exact
+        ' text these statements start with.
         If mClasseBD = 0 Then
             iPos = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iPos Then
                 iPos1 = InStr(sSQL, "(")
-                sNomeTabela = Trim(Mid(sSQL, 13, iPos1 - iPos))
+                sNomeTabela = Trim(Mid(sSQL, iPos + Len("CREATE " & mTableComplemento & " TABLE"), iPos1 - iPos - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sNomeTabela)
             End If
         End If
@@ -316,7 +318,7 @@ AddTabelaSvcPack:
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        lQtd = 100
+        lQtd = 100 / 3
         iProg = 0
 
         oProg.CR_SetProgresso("Verificação", CShort(lQtd * 1))
@@ -328,6 +330,7 @@ AddTabelaSvcPack:
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
                 fSvcPack598 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -408,7 +411,7 @@ SQLExec:
             iPos = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iPos Then
                 iPos1 = InStr(sSQL, "(")
-                sNomeTabela = Trim(Mid(sSQL, 13, iPos1 - iPos))
+                sNomeTabela = Trim(Mid(sSQL, iPos + Len("CREATE " & mTableComplemento & " TABLE"), iPos1 - iPos - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sNomeTabela)
             End If
         End If
@@ -469,7 +472,7 @@ SQLExec:
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        lQtd = 100
+        lQtd = 100 / 4
         iProg = 0
 
         oProg.CR_SetProgresso("Verificação", CShort(lQtd * 1))
@@ -481,6 +484,7 @@ SQLExec:
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
                 fSvcPack599 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -619,7 +623,7 @@ SQLExec:
             iPos = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iPos Then
                 iPos1 = InStr(sSQL, "(")
-                sNomeTabela = Trim(Mid(sSQL, 13, iPos1 - iPos))
+                sNomeTabela = Trim(Mid(sSQL, iPos + Len("CREATE " & mTableComplemento & " TABLE"), iPos1 - iPos - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sNomeTabela)
             End If
         End If
