@@ -47,9 +47,9 @@ Partial Module Pack1
 		End With
 
 
-		' With two possible steps, the progress value goes 100 after the drop and 200 after the
+		' With two possible steps, the progress value goes 50 after the drop and 100 after the
 		' create.
-		iIntervalo = 100
+		iIntervalo = 100 / 2
 
 		iConta = 0
 		' 2. Fase
@@ -62,6 +62,7 @@ Partial Module Pack1
 			sProcesso = "Solicitação Tablespaces"
 			SPTablespace.Show(1, Nothing)
 			If gfTSStatus = False Then
+				oProg.CR_Termina()
 				Return "Tablespaces não informadas!"
 			End If
 		End If
@@ -159,7 +160,7 @@ Partial Module Pack1
 			i = InStr(sComando, "CREATE " & mTableComplemento & " TABLE")
 			If i <> 0 Then
 				j = InStr(sComando, "(")
-				sTbTemp = Trim(Mid(sComando, 13, j - i))
+				sTbTemp = Trim(Mid(sComando, i + Len("CREATE " & mTableComplemento & " TABLE"), j - i - Len("CREATE " & mTableComplemento & " TABLE")))
 				sSetPermiteStrNula(sTbTemp)
 			End If
 		End If
@@ -243,6 +244,7 @@ Partial Module Pack1
 			sProcesso = "Solicitação Tablespaces"
 			SPTablespace.Show(1, Nothing)
 			If gfTSStatus = False Then
+				oProg.CR_Termina()
 				Return "Tablespaces não informadas!"
 			End If
 		End If
@@ -259,7 +261,7 @@ Partial Module Pack1
 		'¨
 		'--------------------------------------------------------------------------------------------------
 
-		If fSeJaExisteColuna("CPA_IMAGEM_PONTO", "Cracha") = True Then Exit Function
+		If fSeJaExisteColuna("CPA_IMAGEM_PONTO", "Cracha") = True Then GoTo FIM
 		'
 		'--------------------------------------------------
 		' >> TABELA: CPA_CRACHA
@@ -499,7 +501,7 @@ Partial Module Pack1
 			i = InStr(sComando, "CREATE " & mTableComplemento & " TABLE")
 			If i <> 0 Then
 				j = InStr(sComando, "(")
-				sTbTemp = Trim(Mid(sComando, 13, j - i))
+				sTbTemp = Trim(Mid(sComando, i + Len("CREATE " & mTableComplemento & " TABLE"), j - i - Len("CREATE " & mTableComplemento & " TABLE")))
 				sSetPermiteStrNula(sTbTemp)
 			End If
 		End If
@@ -521,14 +523,16 @@ Partial Module Pack1
 		RENOMEAR_TABELA: 
 		'¨ Exclui a temporária antes de (SQL-SERVER c.ex.pode já ter criado uma tabela com mesmo nome)
 		'¨ Para Access, não tem problema em estar fixo aqui.
-		'¨ ORACLE - esse comando irá gerar erro a cada renomeação
 		'¨
 		' 1. Fazendo uma cópia EXATA de tabela
 		' *Fazendo assim para que qualquer programa (ou atualização *nunca*, mude a estrutura
 		' *da tabela T_xxx, pois essa tabela chave é que é usada para reconstrução das tabelas...
+		' Without the table an earlier run already copied and dropped it, so its T_ copy holds the
+		' only rows: it is kept for the reinsert after the table is created again.
+		If Not fSeJaExisteTabela(sNomeNovo) Then GoTo RETORNO
 		If mClasseBD = 1 Then
 			' * A renomeação usando create é mais rápida que usando "insert into xxx"
-			mHdlADO.Execute("DROP TABLE T_" & sNomeNovo)
+			If fSeJaExisteTabela("T_" & sNomeNovo) Then mHdlADO.Execute("DROP TABLE T_" & sNomeNovo)
 			' Oracle copies with CREATE TABLE AS SELECT. The original is dropped only after the
 			' copy succeeds, unless the user continued past an error.
 			sComando = "CREATE " & mTableComplemento & " TABLE T_" & sNomeNovo & " AS SELECT * FROM " & sNomeNovo
@@ -537,7 +541,7 @@ Partial Module Pack1
 		Else
 			' Other engines copy with SELECT INTO. A leftover T_ table from an earlier run is
 			' dropped first so the copy can be created.
-			mHdlADO.Execute("DROP TABLE T_" & sNomeNovo)
+			If fSeJaExisteTabela("T_" & sNomeNovo) Then mHdlADO.Execute("DROP TABLE T_" & sNomeNovo)
 			sComando = "SELECT * INTO T_" & sNomeNovo & " FROM " & sNomeNovo
 			mHdlADO.Execute(sComando)
 			mHdlADO.Execute("DROP TABLE " & sNomeNovo)
