@@ -23,7 +23,7 @@ Partial Module Pack1
 		oProgVerif.CR_iPermiteInterromper = False
 		oProgVerif.CR_iTituloJanela = "Atualização #500"
 		oProgVerif.CR_iTituloProcesso = "Atualizando tabelas..."
-		Prog = 100
+		Prog = 100 / 16
 		TTMov = 0
 		CRRotinas.oProg.CR_SetProgresso("Verificação", 1 * Prog)
 		VBLibrary.VB6Methods.DoEvents6()
@@ -34,6 +34,7 @@ Partial Module Pack1
 			My.Forms.SPTablespace.Show(1, Nothing)
 			If Not gfTSStatus Then
 				fSvcPack500 = "Tablespaces não informadas!"
+				CRRotinas.oProg.CR_Termina()
 				Exit Function
 			End If
 		End If
@@ -246,18 +247,18 @@ ConfimaSvcPack:
 		AtualizaPostgres(xSql)
         mHdlADO.Execute(xSql)
 		' Only class-0 databases get this follow-up. It runs only for CREATE TABLE statements, and
-		' the text between the fixed offset and the first "(" is passed to sSetPermiteStrNula.
+		' the text between the word TABLE and the first "(" is passed to sSetPermiteStrNula.
 		If mClasseBD = 0 Then
 			CtaV = InStr(xSql, "CREATE " & mTableComplemento & " TABLE")
 			If CtaV <> 0 Then
 				CtaT = InStr(xSql, "(")
-				sSql = Trim(Mid(xSql, 13, CtaT - CtaV))
+				sSql = Trim(Mid(xSql, CtaV + Len("CREATE " & mTableComplemento & " TABLE"), CtaT - CtaV - Len("CREATE " & mTableComplemento & " TABLE")))
 				sSetPermiteStrNula(sSql)
 			End If
 		End If
 		TTMov = TTMov + 1
-		' Progress grows by Prog (100) per executed statement; for example, the third statement
-		' sets 300. CtaV is reused here only to hold the return value.
+		' Progress grows by Prog (100 / 16) per executed statement, reaching 100 only when all 16
+		' run. CtaV is reused here only to hold the return value.
 		CtaV = CRRotinas.oProg.CR_SetProgresso(sTask, TTMov * Prog)
 		VBLibrary.VB6Methods.DoEvents6()
         ' An empty stack means no step is waiting for a return. Error 3 sends control to
