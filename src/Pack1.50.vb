@@ -33,9 +33,9 @@ Partial Module Pack1
 		' label before jumping there, and Executa0 pops it to jump back.
 		Dim Pilha As New Stack(Of Integer)
 		
-		' Each executed statement advances progress by this amount, e.g. the third statement
-		' reports 300.
-		nCountProg = 100
+		' Each executed statement advances progress by this amount, one sixth, so the sixth
+		' statement reports 100.
+		nCountProg = 100 / 6
 		
 		sPack60 = ""
 		With oProg
@@ -56,6 +56,7 @@ Partial Module Pack1
 			SPTablespace.ShowDialog()
 			If Not gfTSStatus Then
 				fSvcPack602 = "Tablespaces não informadas!"
+				oProg.CR_Termina()
 				Exit Function
 			End If
 		End If
@@ -207,7 +208,7 @@ Executa0:
             nPos1 = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If nPos1 Then
                 nPos2 = InStr(sSql, "(")
-                sOldTabela = Trim(Mid(sSql, 13, nPos2 - nPos1)) 'CREATE TABLE tabela()
+                sOldTabela = Trim(Mid(sSql, nPos1 + Len("CREATE " & mTableComplemento & " TABLE"), nPos2 - nPos1 - Len("CREATE " & mTableComplemento & " TABLE"))) 'CREATE TABLE tabela()
                 sSetPermiteStrNula(sOldTabela)
             End If
         End If
