@@ -46,7 +46,7 @@ Partial Module Pack1
             .CR_iTituloJanela = "Atualização 603"
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
-        viMax = 100
+        viMax = 100 / 11
         viCount = 0
         oProg.CR_SetProgresso("Verificação", 1 * viMax)
 
@@ -57,9 +57,10 @@ Partial Module Pack1
 
             SPTablespace.Show(1)
 
-            ' This return happens before any DDL runs and skips Sair.
+            ' This exit happens before any DDL runs and still passes through Sair.
             If gfTSStatus = False Then
-                Return "Tablespaces não informadas!"
+                fSvcPack603 = "Tablespaces não informadas!"
+                GoTo Sair
             End If
         End If
 
@@ -400,14 +401,14 @@ FimTable:
 
             If vPosIni Then
                 vPosFin = InStr(vSql, "(")
-                vTabNome = Trim(Mid(vSql, 13, vPosFin - vPosIni))
+                vTabNome = Trim(Mid(vSql, vPosIni + Len("CREATE " & mTableComplemento & " TABLE"), vPosFin - vPosIni - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(vTabNome)
 
             End If
         End If
 
-        ' Progress grows by 100 for each executed step. The first table reports 100, the third
-        ' 300, and Fim sets 100 again.
+        ' Progress grows by viMax (100 / 11) for each executed step, reaching 100 only when all
+        ' eleven run, and Fim sets 100 again.
         viCount = viCount + 1
         vPosIni = oProg.CR_SetProgresso(vProcesso, viCount * viMax)
         ' Lets the progress window repaint between DDL statements, since the whole update runs on
@@ -492,7 +493,8 @@ FimTable:
             SPTablespace.Show(1)
 
             If gfTSStatus = False Then
-                Return "Tablespaces não informadas!"
+                fSvcPack604 = "Tablespaces não informadas!"
+                GoTo Sair
             End If
         End If
 
@@ -577,7 +579,7 @@ FimTable:
 
             If vPosIni Then
                 vPosFin = InStr(vSql, "(")
-                vTabNome = Trim(Mid(vSql, 13, vPosFin - vPosIni))
+                vTabNome = Trim(Mid(vSql, vPosIni + Len("CREATE " & mTableComplemento & " TABLE"), vPosFin - vPosIni - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(vTabNome)
 
             End If
