@@ -50,6 +50,7 @@ Partial Module Pack1
             SPTablespace.Show(1)
             If Not gfTSStatus Then
                 fSvcPack605 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -118,6 +119,9 @@ Linha_Setando_Versao:
         fSvcPack605 = ""
 Linha_Final_Depois:
 
+        If Not hdlRsTabela Is Nothing Then
+            If (hdlRsTabela.State And ObjectStateEnum.adStateOpen) <> 0 Then hdlRsTabela.Close()
+        End If
         hdlRsTabela = Nothing
         oProg.CR_Termina()
         Exit Function
@@ -143,7 +147,7 @@ Linha_Executa:
             iPosIni = InStr(I_Sql, "CREATE " & mTableComplemento & " TABLE")
             If iPosIni <> 0 Then
                 iPosFim = InStr(I_Sql, "(")
-                sTabelaCriar = Trim(Mid$(I_Sql, 1 + 12, iPosFim - iPosIni))
+                sTabelaCriar = Trim(Mid$(I_Sql, iPosIni + Len("CREATE " & mTableComplemento & " TABLE"), iPosFim - iPosIni - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sTabelaCriar)
             End If
         End If
@@ -194,7 +198,7 @@ Linha_Executa:
             .CR_iTituloJanela = "Atualização 606"
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
-        dContador = 100
+        dContador = 100 / 2
         iProgress = 0
 
         oProg.CR_SetProgresso("Verificação", dContador * 1)
@@ -204,6 +208,7 @@ Linha_Executa:
             SPTablespace.Show(1)
             If Not gfTSStatus Then
                 fSvcPack606 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -262,7 +267,7 @@ Linha_Executa:
             iPosIni = InStr(I_Sql, "CREATE " & mTableComplemento & " TABLE")
             If iPosIni <> 0 Then
                 iPosFim = InStr(I_Sql, "(")
-                sTabelaCriar = Trim(Mid$(I_Sql, 1 + 12, iPosFim - iPosIni))
+                sTabelaCriar = Trim(Mid$(I_Sql, iPosIni + Len("CREATE " & mTableComplemento & " TABLE"), iPosFim - iPosIni - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sTabelaCriar)
             End If
         End If
