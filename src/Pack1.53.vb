@@ -64,7 +64,7 @@ Partial Module Pack1
             .CR_iTituloJanela = "Atualização 607"
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
-        mPercent = 100
+        mPercent = 100 / 29
         X = 0
         CRRotinas.oProg.CR_SetProgresso("Verificação", mPercent * 1)
         DoEvents6()
@@ -76,6 +76,7 @@ Partial Module Pack1
 
             If gfTSStatus = False Then
                 fSvcPack607 = "Tablespaces não informadas!"
+                CRRotinas.oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -476,20 +477,20 @@ PROCESSA_SQL:
         'Atualizando Permite String Nula (somente SQL Server)
         '---------------------------------------------------
         If mClasseBD = 0 Then
-            ' The table name is cut from a fixed offset up to the first parenthesis. It depends on
+            ' The table name is cut from the end of the prefix up to the first parenthesis. It depends on
             ' the "CREATE ... TABLE name (" layout built by each step. A parenthesis placed before
             ' the column list, or a change to that prefix, changes the name passed to
             ' sSetPermiteStrNula.
             vPosicao = InStr(vSql, "CREATE " & mTableComplemento & " TABLE")
             If vPosicao <> 0 Then
                 vTamanho = InStr(vSql, "(")
-                vNomTabela = Trim(Mid(vSql, 13, vTamanho - vPosicao))
+                vNomTabela = Trim(Mid(vSql, vPosicao + Len("CREATE " & mTableComplemento & " TABLE"), vTamanho - vPosicao - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(vNomTabela)
             End If
         End If
 
         ' X counts only statements actually executed, so skipped steps do not advance progress.
-        ' For example, the third executed statement reports 3 * 100 = 300.
+        ' Each adds mPercent (100 / 29), so the value stays within 100.
         X = X + 1
         vPosicao = CRRotinas.oProg.CR_SetProgresso(vNomeServico, X * mPercent)
         DoEvents6()
@@ -580,6 +581,7 @@ PROCESSA_SQL:
 
             If gfTSStatus = False Then
                 fSvcPack608 = "Tablespaces não informadas!"
+                CRRotinas.oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -642,7 +644,7 @@ PROCESSA_SQL:
             vPosicao = InStr(vSql, "CREATE " & mTableComplemento & " TABLE")
             If vPosicao <> 0 Then
                 vTamanho = InStr(vSql, "(")
-                vNomTabela = Trim(Mid(vSql, 13, vTamanho - vPosicao))
+                vNomTabela = Trim(Mid(vSql, vPosicao + Len("CREATE " & mTableComplemento & " TABLE"), vTamanho - vPosicao - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(vNomTabela)
             End If
         End If
