@@ -61,6 +61,7 @@ Partial Module Pack1
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 fSvcPack609 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -80,11 +81,12 @@ Partial Module Pack1
             ' the progress step.
             lrsAux.Open(lsSQL, mHdlADO, 1, 3)
             If Not lrsAux.EOF Then
-                ' Each executed statement advances progress by this amount; 4 rows give 25 per
-                ' statement.
-                liNumReg = (100% / lrsAux.RecordCount)
+                ' Each executed statement advances progress by this amount; each row may run two
+                ' statements and the version two more, so 4 rows give 10 per statement.
+                liNumReg = (100% / (lrsAux.RecordCount * 2 + 2))
             Else
-                ' With no rows the clause fix is skipped, but the version is still recorded.
+                ' With no rows the clause fix is skipped, but the version is still recorded in two statements.
+                liNumReg = (100% / 2)
                 GoTo Remove_SCS_609
             End If
             Do While Not lrsAux.EOF
@@ -172,11 +174,11 @@ ProcessaSQL:
 
         If mClasseBD = 0 Then
             ' Only for mClasseBD 0, and only after a CREATE TABLE. The name passed on is the text
-            ' from position 13 up to the first "(", so it depends on the fixed CREATE prefix.
+            ' from the end of the CREATE prefix up to the first "(", trimmed.
             liPos1 = InStr(lsSQL, "CREATE " & mTableComplemento & " TABLE")
             If liPos1 Then
                 liPos2 = InStr(lsSQL, "(")
-                lsEntidades = Trim(Mid(lsSQL, 13, liPos2 - liPos1))
+                lsEntidades = Trim(Mid(lsSQL, liPos1 + Len("CREATE " & mTableComplemento & " TABLE"), liPos2 - liPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(lsEntidades)
             End If
         End If
@@ -215,6 +217,9 @@ TrataErro:
 
 Final:
         ' Every exit through Final closes the progress window.
+        If Not lrsAux Is Nothing AndAlso lrsAux.State <> ObjectStateEnum.adStateClosed Then
+            lrsAux.Close()
+        End If
         lrsAux = Nothing
         oProg.CR_Termina()
         Exit Function
@@ -252,7 +257,7 @@ Final:
             .CR_iTituloJanela = "Atualização 610"
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
-        liNumReg = 100
+        liNumReg = 100 / 2
         liNumAux = 0
         oProg.CR_SetProgresso("Verificação", liNumReg * 1)
         VB6Methods.DoEvents6()
@@ -262,6 +267,7 @@ Final:
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 fSvcPack610 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -365,7 +371,7 @@ DoSQL:
             liPos1 = InStr(lsSQL, "CREATE " & mTableComplemento & " TABLE")
             If liPos1 Then
                 liPos2 = InStr(lsSQL, "(")
-                lsEntidades = Trim(Mid(lsSQL, 13, liPos2 - liPos1))
+                lsEntidades = Trim(Mid(lsSQL, liPos1 + Len("CREATE " & mTableComplemento & " TABLE"), liPos2 - liPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(lsEntidades)
             End If
         End If
@@ -437,6 +443,7 @@ Final:
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 fSvcPack611 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -456,7 +463,7 @@ DoSQL:
             liPos1 = InStr(lsSQL, "CREATE " & mTableComplemento & " TABLE")
             If liPos1 Then
                 liPos2 = InStr(lsSQL, "(")
-                lsEntidades = Trim(Mid(lsSQL, 13, liPos2 - liPos1))
+                lsEntidades = Trim(Mid(lsSQL, liPos1 + Len("CREATE " & mTableComplemento & " TABLE"), liPos2 - liPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(lsEntidades)
             End If
         End If
@@ -525,6 +532,7 @@ Final:
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 fSvcPack612 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -565,7 +573,7 @@ DoSQL:
             liPos1 = InStr(lsSQL, "CREATE " & mTableComplemento & " TABLE")
             If liPos1 Then
                 liPos2 = InStr(lsSQL, "(")
-                lsEntidades = Trim(Mid(lsSQL, 13, liPos2 - liPos1))
+                lsEntidades = Trim(Mid(lsSQL, liPos1 + Len("CREATE " & mTableComplemento & " TABLE"), liPos2 - liPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(lsEntidades)
             End If
         End If
