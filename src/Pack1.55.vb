@@ -51,8 +51,8 @@ Partial Module Pack1
         End With
 
         ' Each executed statement adds mTaxa to the progress value. In 613, running all three
-        ' steps reports 100, 200 and 300.
-        mTaxa = 100
+        ' steps reports about 33, 67 and 100.
+        mTaxa = 100 / 3
         J = 0
         oProg.CR_SetProgresso("Verificação", CShort(mTaxa * 1))
         VB6Methods.DoEvents6()
@@ -64,6 +64,7 @@ Partial Module Pack1
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 fSvcPack613 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -252,7 +253,7 @@ setverssao:
 
             If I Then
                 mRow = InStr(mSQL, "(")
-                mTable = Trim(Mid(mSQL, 13, mRow - I))
+                mTable = Trim(Mid(mSQL, I + Len("CREATE " & mTableComplemento & " TABLE"), mRow - I - Len("CREATE " & mTableComplemento & " TABLE")))
 
                 sSetPermiteStrNula(mTable)
             End If
@@ -321,7 +322,7 @@ setverssao:
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        mTaxa = 100
+        mTaxa = 100 / 2
         J = 0
         oProg.CR_SetProgresso("Verificação", CShort(mTaxa * 1))
         VB6Methods.DoEvents6()
@@ -331,6 +332,7 @@ setverssao:
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 fSvcPack614 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -415,7 +417,7 @@ setverssao:
 
             If I Then
                 mRow = InStr(mSQL, "(")
-                mTable = Trim(Mid(mSQL, 13, mRow - I))
+                mTable = Trim(Mid(mSQL, I + Len("CREATE " & mTableComplemento & " TABLE"), mRow - I - Len("CREATE " & mTableComplemento & " TABLE")))
 
                 sSetPermiteStrNula(mTable)
             End If
@@ -479,7 +481,7 @@ setverssao:
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        mTaxa = 100
+        mTaxa = 100 / 3
         J = 0
         oProg.CR_SetProgresso("Verificação", CShort(mTaxa * 1))
         VB6Methods.DoEvents6()
@@ -489,6 +491,7 @@ setverssao:
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 fSvcPack615 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -561,7 +564,7 @@ setverssao:
 
             If I Then
                 mRow = InStr(mSQL, "(")
-                mTable = Trim(Mid(mSQL, 13, mRow - I))
+                mTable = Trim(Mid(mSQL, I + Len("CREATE " & mTableComplemento & " TABLE"), mRow - I - Len("CREATE " & mTableComplemento & " TABLE")))
 
                 sSetPermiteStrNula(mTable)
             End If
