@@ -54,7 +54,7 @@ Partial Module Pack1
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        nTotal = 100
+        nTotal = 100 / 38
         nCarga = 0
         oProg.CR_SetProgresso("Verificação", CShort(nTotal * 1))
         DoEvents6()
@@ -69,35 +69,40 @@ Partial Module Pack1
             ' Leaving the dialog without tablespaces stops here, before any schema change.
             If gfTSStatus = False Then
                 fSvcPack642 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
         ' ComCompeten, ComCompos, ComPK and ComCompletCmd start as "" and are not assigned
         ' anywhere else here. Every ALTER below is built from what this call leaves in them.
         InicializaVariaveis(ComCompeten, ComCompos, ComPK, ComCompletCmd)
-        fSvcPack502()
+        fSvcPack642 = fSvcPack502()
+        If fSvcPack642 <> "" Then GoTo Finaliza
 
-        ' Spins until Timer6 has advanced by more than 3. There is no DoEvents6 in the loop, so
-        ' the window does not repaint while it waits.
+        ' Waits until Timer6 has advanced by more than 3, across midnight as well. DoEvents6 in
+        ' the loop keeps the window repainting and the short sleep keeps it from using the CPU.
         Dim tempoEspera As Object = Timer6()
-        Do Until Timer6() > tempoEspera + 3
+        Do Until (Timer6() - tempoEspera + 86400) Mod 86400 > 3
+            DoEvents6()
+            System.Threading.Thread.Sleep(50)
         Loop
         ' In ADO, 0 removes the command time limit for every later Execute on mHdlADO. fSvcPack502
         ' has already run under the earlier value.
         mHdlADO.CommandTimeout = 0
-        fSvcPack536()
-        fSvcPack542()
+        fSvcPack642 = fSvcPack536()
+        If fSvcPack642 = "" Then fSvcPack642 = fSvcPack542()
 
-        fSvcPack550()
-        fSvcPack551()
-        fSvcPack569()
-        fSvcPack577()
-        fSvcPack601()
-        fSvcPack618()
-        fSvcPack663()
-        fSvcPack680()
-        fSvcPack687()
-        fSvcPack718()
+        If fSvcPack642 = "" Then fSvcPack642 = fSvcPack550()
+        If fSvcPack642 = "" Then fSvcPack642 = fSvcPack551()
+        If fSvcPack642 = "" Then fSvcPack642 = fSvcPack569()
+        If fSvcPack642 = "" Then fSvcPack642 = fSvcPack577()
+        If fSvcPack642 = "" Then fSvcPack642 = fSvcPack601()
+        If fSvcPack642 = "" Then fSvcPack642 = fSvcPack618()
+        If fSvcPack642 = "" Then fSvcPack642 = fSvcPack663()
+        If fSvcPack642 = "" Then fSvcPack642 = fSvcPack680()
+        If fSvcPack642 = "" Then fSvcPack642 = fSvcPack687()
+        If fSvcPack642 = "" Then fSvcPack642 = fSvcPack718()
+        If fSvcPack642 <> "" Then GoTo Finaliza
 
         ' The presence of T4Entrada alone decides this step. All six columns go in one statement,
         ' so finding T4Entrada skips the other five as well.
@@ -405,9 +410,10 @@ MsgTrataErro15:
 
         ' These run between steps 13 and 14 without a Pilha entry. Their errors reach PrivErro
         ' here, and Yes moves on to the next call.
-        fSvcPack725()
-        fSvcPack729()
-        fSvcPack855()
+        fSvcPack642 = fSvcPack725()
+        If fSvcPack642 = "" Then fSvcPack642 = fSvcPack729()
+        If fSvcPack642 = "" Then fSvcPack642 = fSvcPack855()
+        If fSvcPack642 <> "" Then GoTo Finaliza
 
         If Not fSeJaExisteTabela("CPA_OCORRENCIA_BH") Then
             mTitulo = "Criando CPA_OCORRENCIA_BH"
@@ -617,7 +623,8 @@ MsgTrataErro28:
         End If
 MsgTrataErro29:
 
-        fSvcPack765()
+        fSvcPack642 = fSvcPack765()
+        If fSvcPack642 <> "" Then GoTo Finaliza
 
         If Not fSeJaExisteTabela("CPA_REL_JORNADA_TRAB") Then
             mTitulo = "Criando CPA_REL_JORNADA_TRAB"
@@ -710,14 +717,16 @@ MsgTrataErro34:
                 ' person in MATRICULA_EXTERNA.
                 mSql = "SELECT TPPCODAGRUPMATR FROM TIPO_PESSOA where TPPCODTIPOPESSOA='" & Replace("" & RsRelac1.Fields("CAATPPESSABONADO").Value, "'", "''") & "'"
                 RsRelac2 = mHdlADO.Execute(mSql, , 0)
-                mValorAux = "" & RsRelac2.Fields("TPPCODAGRUPMATR").Value
-                mSql = "SELECT MTECODPESSOA FROM MATRICULA_EXTERNA"
-                mSql = mSql & " where MTECODEMPRESA='" & Replace("" & RsRelac1.Fields("CAACODEMPRESA").Value, "'", "''") & "'"
-                ' CAAFILIAL and CAAMATRICULAABONADO are concatenated unquoted and must be numeric.
-                mSql = mSql & " and MTENROFILIAL=" & RsRelac1.Fields("CAAFILIAL").Value
-                mSql = mSql & " and MTECODAGRUPMATR='" & Replace(mValorAux, "'", "''") & "'"
-                mSql = mSql & " and MTENROMATREXTERNO=" & RsRelac1.Fields("CAAMATRICULAABONADO").Value
-                RsRelac2 = mHdlADO.Execute(mSql, , 0)
+                If Not RsRelac2.EOF Then
+                    mValorAux = "" & RsRelac2.Fields("TPPCODAGRUPMATR").Value
+                    mSql = "SELECT MTECODPESSOA FROM MATRICULA_EXTERNA"
+                    mSql = mSql & " where MTECODEMPRESA='" & Replace("" & RsRelac1.Fields("CAACODEMPRESA").Value, "'", "''") & "'"
+                    ' CAAFILIAL and CAAMATRICULAABONADO are concatenated unquoted and must be numeric.
+                    mSql = mSql & " and MTENROFILIAL=" & RsRelac1.Fields("CAAFILIAL").Value
+                    mSql = mSql & " and MTECODAGRUPMATR='" & Replace(mValorAux, "'", "''") & "'"
+                    mSql = mSql & " and MTENROMATREXTERNO=" & RsRelac1.Fields("CAAMATRICULAABONADO").Value
+                    RsRelac2 = mHdlADO.Execute(mSql, , 0)
+                End If
                 ' With no matching MATRICULA_EXTERNA row, that group's caaCodPessoa is left
                 ' unchanged.
                 If Not RsRelac2.EOF Then
@@ -855,10 +864,10 @@ DMLErro:
             nPosIni = InStr(mSql, "CREATE " & mTableComplemento & " TABLE")
             If nPosIni <> 0 Then
                 nPosFim = InStr(mSql, "(")
-                ' The start offset 13 and the length are fixed against that prefix and the first
-                ' "(". Trim drops the extra space in the "TABLE  WEB_..." statements. Changing the
-                ' prefix shifts the extracted name.
-                mNomeTabela = Trim(Mid(mSql, 13, nPosFim - nPosIni))
+                ' The start offset and the length are taken from that prefix and the first
+                ' "(". Trim drops the extra space in the "TABLE  WEB_..." statements. The search
+                ' text must keep matching the prefix.
+                mNomeTabela = Trim(Mid(mSql, nPosIni + Len("CREATE " & mTableComplemento & " TABLE"), nPosFim - nPosIni - Len("CREATE " & mTableComplemento & " TABLE")))
                 ' The extra parentheses pass a copy, so the call cannot change mNomeTabela.
                 sSetPermiteStrNula((mNomeTabela))
             End If
@@ -866,10 +875,9 @@ DMLErro:
 
         nCarga = nCarga + 1
 
-        ' The progress value grows by nTotal per executed statement: after the third statement it
-        ' is 3 * 100 = 300. With 38 steps plus a possible recreate of CPA_DIA_PONTE, the value
-        ' stays far inside the Short range. The return value lands in nPosIni, which is only
-        ' reused as a scratch position.
+        ' The progress value grows by nTotal (100 / 38) per executed statement. A recreated
+        ' CPA_DIA_PONTE is created only once, so the value stays within 100. The return value lands
+        ' in nPosIni, which is only reused as a scratch position.
         nPosIni = oProg.CR_SetProgresso(mTitulo, CShort(nCarga * nTotal))
         DoEvents6()
 
