@@ -7,8 +7,8 @@ Imports VB = Microsoft.VisualBasic
 Partial Module Pack1
 
     ''' <summary>
-    ''' Runs three earlier steps in order. Their return values are discarded, so this step returns
-    ''' "" unless the user stops at an error prompt.
+    ''' Runs three earlier steps in order. It returns "" unless the user stops at an error prompt,
+    ''' here or in one of those steps, whose message is then returned.
     ''' </summary>
     Public Function fSvcPack641() As String
         On Error GoTo TrataErro
@@ -48,6 +48,7 @@ Partial Module Pack1
             Call SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
                 fSvcPack641 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -55,9 +56,10 @@ Partial Module Pack1
         Call InicializaVariaveis(sCmdGRANT, sCmdSIN, sCmdSYN, sCmdGRT)
 
         ' fSvcPack593B, C and D run in this order.
-        Call fSvcPack593B()
-        Call fSvcPack593C()
-        Call fSvcPack593D()
+        fSvcPack641 = fSvcPack593B()
+        If fSvcPack641 = "" Then fSvcPack641 = fSvcPack593C()
+        If fSvcPack641 = "" Then fSvcPack641 = fSvcPack593D()
+        If fSvcPack641 <> "" Then GoTo EXIT_PROCEDURE
 
         ' An empty string is the success result. Otherwise the error text is returned when the
         ' user stops.
@@ -122,6 +124,7 @@ TrataErro:
             Call SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
                 fSvcPack640 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -184,10 +187,10 @@ begin:
             iInStr1 = InStr(sTabela, "CREATE " & mTableComplemento & " TABLE")
             If iInStr1 <> 0 Then
                 iInStr2 = InStr(sTabela, "(")
-                ' The name is cut from fixed character 13 up to just before the first "(". Trim
-                ' removes surrounding spaces. It depends on the length of the text before the
-                ' name.
-                sNomeTabela = Trim(Mid(sTabela, 13, iInStr2 - iInStr1))
+                ' The name is cut from the end of the matched CREATE ... TABLE text up to just
+                ' before the first "(". Trim removes surrounding spaces. It follows the length of
+                ' the text before the name.
+                sNomeTabela = Trim(Mid(sTabela, iInStr1 + Len("CREATE " & mTableComplemento & " TABLE"), iInStr2 - iInStr1 - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(sNomeTabela)
             End If
         End If
@@ -249,6 +252,7 @@ begin:
             Call SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
                 fSvcPack619 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -304,7 +308,7 @@ begin:
             iInStr1 = InStr(sTabela, "CREATE " & mTableComplemento & " TABLE")
             If iInStr1 <> 0 Then
                 iInStr2 = InStr(sTabela, "(")
-                sNomeTabela = Trim(Mid(sTabela, 13, iInStr2 - iInStr1))
+                sNomeTabela = Trim(Mid(sTabela, iInStr1 + Len("CREATE " & mTableComplemento & " TABLE"), iInStr2 - iInStr1 - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(sNomeTabela)
             End If
         End If
@@ -349,7 +353,7 @@ begin:
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        iPrc = 100
+        iPrc = 100 / 3
         I = 0
 
         Call oProg.CR_SetProgresso("Verificação", iPrc * 1)
@@ -361,6 +365,7 @@ begin:
             Call SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
                 fSvcPack620 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -443,7 +448,7 @@ begin:
             iInStr1 = InStr(sTabela, "CREATE " & mTableComplemento & " TABLE")
             If iInStr1 <> 0 Then
                 iInStr2 = InStr(sTabela, "(")
-                sNomeTabela = Trim(Mid(sTabela, 13, iInStr2 - iInStr1))
+                sNomeTabela = Trim(Mid(sTabela, iInStr1 + Len("CREATE " & mTableComplemento & " TABLE"), iInStr2 - iInStr1 - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(sNomeTabela)
             End If
         End If
@@ -491,7 +496,7 @@ begin:
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        iPrc = 100
+        iPrc = 100 / 2
         I = 0
 
         Call oProg.CR_SetProgresso("Verificação", iPrc * 1)
@@ -503,6 +508,7 @@ begin:
             Call SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
                 fSvcPack621 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -511,6 +517,7 @@ begin:
 
         ' The DROP runs without checking that the table exists. On a database without it the DROP
         ' fails and the user is asked whether to continue. Yes still leads to the create step.
+        sTitulo = "Removendo PES_SOLICITACAO_MOVIMENTO"
         sTabela = "DROP TABLE PES_SOLICITACAO_MOVIMENTO "
         oPilha.Push(1)
 
@@ -593,7 +600,7 @@ begin:
             iInStr1 = InStr(sTabela, "CREATE " & mTableComplemento & " TABLE")
             If iInStr1 <> 0 Then
                 iInStr2 = InStr(sTabela, "(")
-                sNomeTabela = Trim(Mid(sTabela, 13, iInStr2 - iInStr1))
+                sNomeTabela = Trim(Mid(sTabela, iInStr1 + Len("CREATE " & mTableComplemento & " TABLE"), iInStr2 - iInStr1 - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(sNomeTabela)
             End If
         End If
