@@ -45,7 +45,7 @@ Partial Module Pack1
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
                 fSvcPack622 = "Tablespaces não informadas!"
-                Exit Function
+                GoTo Fechar_Progresso
             End If
         End If
 
@@ -103,7 +103,7 @@ Tratar_Tabela:
             iPos1 = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If iPos1 <> 0 Then
                 lPos2 = InStr(sSql, "(")
-                sNomeTabela = Trim(Mid(sSql, 13, lPos2 - iPos1))
+                sNomeTabela = Trim(Mid(sSql, iPos1 + Len("CREATE " & mTableComplemento & " TABLE"), lPos2 - iPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sNomeTabela)
             End If
         End If
@@ -146,7 +146,7 @@ Public Function fSvcPack623() As String
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        nQtdeReg = 100
+        nQtdeReg = 100 / 4
         i = 0
         Call oProg.CR_SetProgresso("Verificação", nQtdeReg * 1)
         VB6Methods.DoEvents6()
@@ -156,7 +156,7 @@ Public Function fSvcPack623() As String
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
                 fSvcPack623 = "Tablespaces não informadas!"
-                Exit Function
+                GoTo Fechar_Progresso
             End If
         End If
 
@@ -275,7 +275,7 @@ Tratar_Tabela:
             iPos1 = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If iPos1 <> 0 Then
                 lPos2 = InStr(sSql, "(")
-                sNomeTabela = Trim(Mid(sSql, 13, lPos2 - iPos1))
+                sNomeTabela = Trim(Mid(sSql, iPos1 + Len("CREATE " & mTableComplemento & " TABLE"), lPos2 - iPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sNomeTabela)
             End If
         End If
@@ -330,7 +330,7 @@ Public Function fSvcPack624() As String
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
                 fSvcPack624 = "Tablespaces não informadas!"
-                Exit Function
+                GoTo Fechar_Progresso
             End If
         End If
 
@@ -374,7 +374,7 @@ Tratar_Tabela:
             iPos1 = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If iPos1 <> 0 Then
                 lPos2 = InStr(sSql, "(")
-                sNomeTabela = Trim(Mid(sSql, 13, lPos2 - iPos1))
+                sNomeTabela = Trim(Mid(sSql, iPos1 + Len("CREATE " & mTableComplemento & " TABLE"), lPos2 - iPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sNomeTabela)
             End If
         End If
@@ -414,7 +414,7 @@ Public Function fSvcPack625() As String
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        nQtdeReg = 100
+        nQtdeReg = 100 / 3
         i = 0
         Call oProg.CR_SetProgresso("Verificação", nQtdeReg * 1)
         VB6Methods.DoEvents6()
@@ -424,7 +424,7 @@ Public Function fSvcPack625() As String
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
                 fSvcPack625 = "Tablespaces não informadas!"
-                Exit Function
+                GoTo Fechar_Progresso
             End If
         End If
 
@@ -503,7 +503,7 @@ Tratar_Tabela:
             iPos1 = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If iPos1 <> 0 Then
                 lPos2 = InStr(sSql, "(")
-                sNomeTabela = Trim(Mid(sSql, 13, lPos2 - iPos1))
+                sNomeTabela = Trim(Mid(sSql, iPos1 + Len("CREATE " & mTableComplemento & " TABLE"), lPos2 - iPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sNomeTabela)
             End If
         End If
@@ -558,7 +558,7 @@ Public Function fSvcPack626() As String
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
                 fSvcPack626 = "Tablespaces não informadas!"
-                Exit Function
+                GoTo Fechar_Progresso
             End If
         End If
 
@@ -586,6 +586,7 @@ Vinculo_Final:
         fSvcPack626 = ""
 
 Fechar_Progresso:
+        If Not rRs Is Nothing AndAlso rRs.State <> ADODB.ObjectStateEnum.adStateClosed Then rRs.Close()
         Call oProg.CR_Termina
 
         Exit Function
@@ -607,7 +608,7 @@ Tratar_Tabela:
             iPos1 = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If iPos1 <> 0 Then
                 lPos2 = InStr(sSql, "(")
-                sNomeTabela = Trim(Mid(sSql, 13, lPos2 - iPos1))
+                sNomeTabela = Trim(Mid(sSql, iPos1 + Len("CREATE " & mTableComplemento & " TABLE"), lPos2 - iPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sNomeTabela)
             End If
         End If
