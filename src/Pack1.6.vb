@@ -36,9 +36,9 @@ Partial Module Pack1
       .CR_iTituloProcesso = "Atualizando tabelas..."
     End With
     
-    ' Each executed statement adds 50 to the progress value. On an empty database four CREATEs run
-    ' and pass 50, 100, 150 and 200, then "Setando Versão" passes 100.
-    dPassoProg = 50
+    ' Each executed statement adds dPassoProg (100 / 9, one share for each statement the update
+    ' can run), so the value stays within 100 before "Setando Versão" passes 100.
+    dPassoProg = 100 / 9
     iPasso = 0
     oProg.CR_SetProgresso("Verificação", dPassoProg * 1)
     VB6Methods.DoEvents6()
@@ -51,6 +51,7 @@ Partial Module Pack1
             
       If Not gfTSStatus Then
         fSvcPack505 = "Tablespaces não informadas!"
+        oProg.CR_Termina()
         Exit Function
       End If
     End If
@@ -62,7 +63,7 @@ Partial Module Pack1
     If Not fSeJaExisteTabela("LOTE_INFO_ADM") Then
       sPrefixoFMT = "Criando LOTE_INFO_ADM"
       sSQL = "CREATE " & mTableComplemento & " TABLE LOTE_INFO_ADM ("
-      sSQL = sSQL & "liaCodLote " & fTpDado(10, 10)
+      sSQL = sSQL & "liaCodLote " & fTpDado(10, 10, True)
       sSQL = sSQL & "liaDenomLote " & fTpDado(10, 70, False)
       sSQL = sSQL & "liaCodEmpresa " & fTpDado(10, 3, False)
       sSQL = sSQL & "liaNroFilial " & fTpDado(3, 0, False)
@@ -184,11 +185,11 @@ CodGratif:
     If Not fSeJaExisteTabela("GRATIF_PESSOA_ADM") Then
       sPrefixoFMT = "Criando GRATIF_PESSOA_ADM"
       sSQL = "CREATE " & mTableComplemento & " TABLE GRATIF_PESSOA_ADM ("
-      sSQL = sSQL & "gpaCodPreCad " & fTpDado(4, 0)
-      sSQL = sSQL & "gpaCodLote " & fTpDado(10, 10)
-      sSQL = sSQL & "gpaCodTabela " & fTpDado(10, 8)
-      sSQL = sSQL & "gpaDataVigencia " & fTpDado(8, 0)
-      sSQL = sSQL & "gpaCodGratificacao " & fTpDado(10, 8)
+      sSQL = sSQL & "gpaCodPreCad " & fTpDado(4, 0, True)
+      sSQL = sSQL & "gpaCodLote " & fTpDado(10, 10, True)
+      sSQL = sSQL & "gpaCodTabela " & fTpDado(10, 8, True)
+      sSQL = sSQL & "gpaDataVigencia " & fTpDado(8, 0, True)
+      sSQL = sSQL & "gpaCodGratificacao " & fTpDado(10, 8, True)
       sSQL = sSQL & "gpaCodRubrica " & fTpDado(3, 0, False)
       sSQL = sSQL & "Constraint PK_GRATPESSADM "
       sSQL = sSQL & "Primary Key(gpaCodPreCad,gpaCodLote,gpaCodTabela,gpaDataVigencia,gpaCodGratificacao)"
@@ -209,9 +210,9 @@ CodCampoUsuario:
     If Not fSeJaExisteTabela("CAMPO_USUARIO_ADM") Then
       sPrefixoFMT = "Criando CAMPO_USUARIO_ADM"
       sSQL = "CREATE " & mTableComplemento & " TABLE CAMPO_USUARIO_ADM ("
-      sSQL = sSQL & "cuaCodPreCad " & fTpDado(4, 0)
-      sSQL = sSQL & "cuaUsuNroSeql " & fTpDado(3, 0)
-      sSQL = sSQL & "cuaCodLote " & fTpDado(10, 10)
+      sSQL = sSQL & "cuaCodPreCad " & fTpDado(4, 0, True)
+      sSQL = sSQL & "cuaUsuNroSeql " & fTpDado(3, 0, True)
+      sSQL = sSQL & "cuaCodLote " & fTpDado(10, 10, True)
       sSQL = sSQL & "cuaString " & fTpDado(10, 250, False)
       sSQL = sSQL & "cuaData " & fTpDado(8, 0, False)
       sSQL = sSQL & "cuaValorInt " & fTpDado(4, 0, False)
@@ -247,13 +248,13 @@ CodBnfOpcao:
     If Not fSeJaExisteTabela("BNF_OPCAO_PESSOA_ADM") Then
       sPrefixoFMT = "Criando BNF_OPCAO_PESSOA_ADM"
       sSQL = "CREATE " & mTableComplemento & " TABLE BNF_OPCAO_PESSOA_ADM ("
-      sSQL = sSQL & "bpaCodPreCad " & fTpDado(4, 0)
-      sSQL = sSQL & "bpaNroDependente " & fTpDado(3, 0)
-      sSQL = sSQL & "bpaCodBeneficio " & fTpDado(10, 8)
-      sSQL = sSQL & "bpaCodPlano " & fTpDado(10, 8, False)
-      sSQL = sSQL & "bpaCodLote " & fTpDado(10, 10, False)
+      sSQL = sSQL & "bpaCodPreCad " & fTpDado(4, 0, True)
+      sSQL = sSQL & "bpaNroDependente " & fTpDado(3, 0, True)
+      sSQL = sSQL & "bpaCodBeneficio " & fTpDado(10, 8, True)
+      sSQL = sSQL & "bpaCodPlano " & fTpDado(10, 8, True)
+      sSQL = sSQL & "bpaCodLote " & fTpDado(10, 10, True)
       sSQL = sSQL & "bpaNroFaixa " & fTpDado(3, 0, False)
-      sSQL = sSQL & "bpaTipoBeneficiario " & fTpDado(10, 2, False)
+      sSQL = sSQL & "bpaTipoBeneficiario " & fTpDado(10, 2, True)
       sSQL = sSQL & "bpaLocalRepasse " & fTpDado(10, 10, False)
       sSQL = sSQL & "bpaNegociacao " & fTpDado(10, 10, False)
       sSQL = sSQL & "bpaEnquadramento " & fTpDado(3, 0, False)
@@ -310,12 +311,12 @@ AtualizaPostgreSQL:
     
     If mClasseBD = 0 Then
       ' Only CREATE statements reach sSetPermiteStrNula, and only when mClasseBD is 0. ALTER
-      ' statements never do. The table name is cut from sSQL at fixed character 13, so the text in
-      ' front of the table name must keep its current shape.
+      ' statements never do. The table name is cut from sSQL between the CREATE prefix and the
+      ' first bracket, so the text in front of the table name must keep its current shape.
       iLenPrefixo = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
       If iLenPrefixo <> 0 Then
         iPosPrefixo = InStr(sSQL, "(")
-        sMsgAux = Trim(Mid(sSQL, 13, CShort(iPosPrefixo - iLenPrefixo)))
+        sMsgAux = Trim(Mid(sSQL, iLenPrefixo + Len("CREATE " & mTableComplemento & " TABLE"), CShort(iPosPrefixo - iLenPrefixo - Len("CREATE " & mTableComplemento & " TABLE"))))
         Call sSetPermiteStrNula(sMsgAux)
       End If
     End If
@@ -400,7 +401,7 @@ AtualizaPostgreSQL:
       .CR_iTituloProcesso = "Atualizando tabelas..."
     End With
     
-    dPassoProg = 50
+    dPassoProg = 100 / 3
     iPasso = 0
     oProg.CR_SetProgresso("Verificação", dPassoProg * 1)
     VB6Methods.DoEvents6()
@@ -411,6 +412,7 @@ AtualizaPostgreSQL:
             
       If Not gfTSStatus Then
         fSvcPack506 = "Tablespaces não informadas!"
+        oProg.CR_Termina()
         Exit Function
       End If
     End If
@@ -420,7 +422,7 @@ AtualizaPostgreSQL:
     If Not fSeJaExisteTabela("DOCUMENTO_GRUPO") Then
       sPrefixoFMT = "Criando DOCUMENTO_GRUPO"
       sSQL = "CREATE " & mTableComplemento & " TABLE DOCUMENTO_GRUPO ("
-      sSQL = sSQL & "CodGrupo " & fTpDado(10, 10)
+      sSQL = sSQL & "CodGrupo " & fTpDado(10, 10, True)
       sSQL = sSQL & "Denominacao " & fTpDado(10, 70, False)
       sSQL = sSQL & "Constraint PK_DOCCOLGRUPO "
       sSQL = sSQL & "Primary Key(CodGrupo)"
@@ -441,8 +443,8 @@ CodDocDetalhe:
     If Not fSeJaExisteTabela("DOCUMENTO_DETALHE") Then
       sPrefixoFMT = "Criando DOCUMENTO_DETALHE"
       sSQL = "CREATE " & mTableComplemento & " TABLE DOCUMENTO_DETALHE ("
-      sSQL = sSQL & "CodGrupo " & fTpDado(10, 10)
-      sSQL = sSQL & "CodDocumento " & fTpDado(10, 10)
+      sSQL = sSQL & "CodGrupo " & fTpDado(10, 10, True)
+      sSQL = sSQL & "CodDocumento " & fTpDado(10, 10, True)
       sSQL = sSQL & "Denominacao " & fTpDado(10, 70, False)
       sSQL = sSQL & "CodIdentificacao " & fTpDado(10, 10, False)
       sSQL = sSQL & "Localizacao " & fTpDado(10, 250, False)
@@ -465,7 +467,7 @@ CodDocParametros:
     If Not fSeJaExisteTabela("DOCUMENTO_PARAMETROS") Then
       sPrefixoFMT = "Criando DOCUMENTO_PARAMETROS"
       sSQL = "CREATE " & mTableComplemento & " TABLE DOCUMENTO_PARAMETROS ("
-      sSQL = sSQL & "TipoArquivo " & fTpDado(10, 10)
+      sSQL = sSQL & "TipoArquivo " & fTpDado(10, 10, True)
       sSQL = sSQL & "Denominacao " & fTpDado(10, 70, False)
       sSQL = sSQL & "ProgramaVisualizador " & fTpDado(10, 250, False)
       sSQL = sSQL & "Constraint PK_DOCCOLPARAM "
@@ -518,7 +520,7 @@ AtualizaPostgreSQL:
       iLenPrefixo = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
       If iLenPrefixo <> 0 Then
         iPosPrefixo = InStr(sSQL, "(")
-        sMsgAux = Trim(Mid(sSQL, 13, CShort(iPosPrefixo - iLenPrefixo)))
+        sMsgAux = Trim(Mid(sSQL, iLenPrefixo + Len("CREATE " & mTableComplemento & " TABLE"), CShort(iPosPrefixo - iLenPrefixo - Len("CREATE " & mTableComplemento & " TABLE"))))
         Call sSetPermiteStrNula(sMsgAux)
       End If
     End If
