@@ -48,6 +48,7 @@ Partial Module Pack1
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
                 fSvcPack627 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -176,13 +177,13 @@ JUMP:
         mHdlADO.Execute(sSQL)
 
         ' Only for mClasseBD 0, and only for CREATE TABLE statements, the new table is passed to
-        ' sSetPermiteStrNula. The name is cut from a fixed start position up to the first "(" in
+        ' sSetPermiteStrNula. The name is cut from just after the TABLE keyword up to the first "(" in
         ' sSQL.
         If (mClasseBD = 0) Then
             iPos = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iPos Then
                 iParenteses = InStr(sSQL, "(")
-                sTabela = Trim(Mid(sSQL, 13, iParenteses - iPos))
+                sTabela = Trim(Mid(sSQL, iPos + Len("CREATE " & mTableComplemento & " TABLE"), iParenteses - iPos - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sTabela)
             End If
         End If
@@ -242,8 +243,8 @@ JUMP:
             .CR_iTituloJanela = "Atualização " & "628"
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
-        ' nRegra is 100 here, so the first executed statement already fills the progress bar.
-        nRegra = 100
+        ' nRegra is 100 / 6, one share for each of the six statements this update can run.
+        nRegra = 100 / 6
         i = 0
         oProg.CR_SetProgresso("Verificação", nRegra * 1)
         VB6Methods.DoEvents6()
@@ -253,6 +254,7 @@ JUMP:
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
                 fSvcPack628 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -391,7 +393,7 @@ JUMP:
             iPos = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iPos Then
                 iParenteses = InStr(sSQL, "(")
-                sTabela = Trim(Mid(sSQL, 13, iParenteses - iPos))
+                sTabela = Trim(Mid(sSQL, iPos + Len("CREATE " & mTableComplemento & " TABLE"), iParenteses - iPos - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sTabela)
             End If
         End If
@@ -462,6 +464,7 @@ JUMP:
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
                 fSvcPack629 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -512,7 +515,7 @@ JUMP:
             iPos = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iPos Then
                 iParenteses = InStr(sSQL, "(")
-                sTabela = Trim(Mid(sSQL, 13, iParenteses - iPos))
+                sTabela = Trim(Mid(sSQL, iPos + Len("CREATE " & mTableComplemento & " TABLE"), iParenteses - iPos - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sTabela)
             End If
         End If
