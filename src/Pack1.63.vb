@@ -33,7 +33,7 @@ Partial Module Pack1
 			.CR_iTituloProcesso = "Atualizando tabelas..."
 		End With 
 		
-		dProgTotal = 100
+		dProgTotal = 100 / 3
 		iProgDesc = 0
 		CRRotinas.oProg.CR_SetProgresso("Verificação", dProgTotal * 1)
 		VB6Methods.DoEvents6()
@@ -44,7 +44,8 @@ Partial Module Pack1
 			sProcesso = "Solicitação Tablespaces"
 			My.Forms.SPTablespace.Show(1, Nothing)
 			If CRRotinas.gfTSStatus = False Then
-                Return "Tablespaces não informadas!"
+                fSvcPack634 = "Tablespaces não informadas!"
+                GoTo SaidaFunction
 			End If
 		End If
 		
@@ -115,7 +116,7 @@ ExecutaSql:
 			iInStr = InStr(sSql, "CREATE " & CRRotinas.mTableComplemento & " TABLE")
 			If iInStr <> 0 Then
 				iInStr2 = InStr(sSql, "(")
-				sTabela = Trim(Mid(sSql, 13, iInStr2 - iInStr))
+				sTabela = Trim(Mid(sSql, iInStr + Len("CREATE " & CRRotinas.mTableComplemento & " TABLE"), iInStr2 - iInStr - Len("CREATE " & CRRotinas.mTableComplemento & " TABLE")))
 				CRRotinas.sSetPermiteStrNula(sTabela)
 			End If
 		End If
