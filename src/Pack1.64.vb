@@ -38,7 +38,7 @@ Partial Module Pack1
 			.CR_iTituloProcesso = "Atualizando tabelas..."
 		End With
 
-		Dim pProcesso As Double = 100
+		Dim pProcesso As Double = 100 / 17
 		Dim pCont As Short = 0
 		oProg.CR_SetProgresso("Verificação", pProcesso * CDbl(1))
 		VBLibrary.VB6Methods.DoEvents6()
@@ -52,6 +52,7 @@ Partial Module Pack1
 
 			If gfTSStatus = False Then
 				fSvcPack635 = "Tablespaces não informadas!"
+				oProg.CR_Termina()
 				Exit Function
 			End If
 		End If
@@ -492,12 +493,12 @@ ExecutaSQL:
 			iPosAnt = InStr(vSql, "CREATE " & mTableComplemento & " TABLE")
 			If iPosAnt <> 0 Then
 				iPosAtu = InStr(vSql, "(")
-				mNomeTabela = Trim(Mid(vSql, 13, iPosAtu - iPosAnt))
+				mNomeTabela = Trim(Mid(vSql, iPosAnt + Len("CREATE " & mTableComplemento & " TABLE"), iPosAtu - iPosAnt - Len("CREATE " & mTableComplemento & " TABLE")))
 				sSetPermiteStrNula(mNomeTabela)
 			End If
 		End If
-		' Progress grows by pProcesso for each executed statement. For example, after the third
-		' statement 3 * 100 = 300 is passed.
+		' Progress grows by pProcesso (100 / 17) for each executed statement, so it stays within
+		' 100.
 		pCont = pCont + 1
 		iPosAnt = oProg.CR_SetProgresso(mHelp, pCont * pProcesso)
 		VBLibrary.VB6Methods.DoEvents6()
