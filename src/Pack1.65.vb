@@ -46,6 +46,7 @@ Partial Module Pack1
 
             If gfTSStatus = False Then
                 fSvcPack637 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -106,16 +107,15 @@ Terminar:
             iPos = InStr(mSQLAtualiza, "CREATE " & mTableComplemento & " TABLE")
             If iPos Then
                 i = InStr(mSQLAtualiza, "(")
-                ' The table name is cut from a fixed start of 13 up to the first "(". Any change
-                ' to the CREATE prefix must keep the name at that offset.
-                sVerErro = Trim(Mid(mSQLAtualiza, 13, i - iPos))
+                ' The table name is cut from the end of the CREATE prefix up to the first "(".
+                sVerErro = Trim(Mid(mSQLAtualiza, iPos + Len("CREATE " & mTableComplemento & " TABLE"), i - iPos - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(sVerErro)
             End If
         End If
 
         MenError = MenError + 1
-        ' Progress is step count times 100. One step gives 100; in fSvcPack639, five steps give up
-        ' to 500, which still fits in a Short.
+        ' Progress is step count times Percentual. One step gives 100; fSvcPack638 and fSvcPack639,
+        ' with five steps each, use 100 / 5 so they also end at 100.
         iPos = CShort(oProg.CR_SetProgresso(TableName, CShort(MenError * Percentual)))
         VB6Methods.DoEvents6()
 
@@ -186,6 +186,7 @@ TrataErro:
 
             If gfTSStatus = False Then
                 fSvcPack645 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -231,7 +232,7 @@ Terminar:
             iPos = InStr(mSQLAtualiza, "CREATE " & mTableComplemento & " TABLE")
             If iPos Then
                 i = InStr(mSQLAtualiza, "(")
-                sVerErro = Trim(Mid(mSQLAtualiza, 13, i - iPos))
+                sVerErro = Trim(Mid(mSQLAtualiza, iPos + Len("CREATE " & mTableComplemento & " TABLE"), i - iPos - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(sVerErro)
             End If
         End If
@@ -289,7 +290,7 @@ TrataErro:
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        Percentual = 100
+        Percentual = 100 / 5
         MenError = 0
         oProg.CR_SetProgresso("Verificação", CShort(Percentual * 1))
         VB6Methods.DoEvents6()
@@ -302,6 +303,7 @@ TrataErro:
 
             If gfTSStatus = False Then
                 fSvcPack638 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -342,10 +344,11 @@ Retorno1:
             mSQLAtualiza = mSQLAtualiza & sTBS1Param
             stPos.Push(2)
             GoTo Executa
+        End If
 Retorno2:
-            ' SAU_EXAME_INDIV is altered only inside the check on SAU_LOT_CARGO_EXAME. If that
-            ' table already has its column, this table is not altered and the service is not
-            ' recorded.
+        ' SAU_EXAME_INDIV has its own check, so it is altered and the service is recorded even
+        ' when SAU_LOT_CARGO_EXAME already has its column.
+        If fSeJaExisteColuna("SAU_EXAME_INDIV", "seiExmMedCplMenor18") = False Then
             TableName = "Alterando SAU_EXAME_INDIV"
             mSQLAtualiza = "ALTER TABLE SAU_EXAME_INDIV" & sTBS1 & sTBS1Acao
             mSQLAtualiza = mSQLAtualiza & "seiExmMedCplMenor18 " & fTpDado(3, 0, False, 3)
@@ -402,7 +405,7 @@ Executa:
             iPos = InStr(mSQLAtualiza, "CREATE " & mTableComplemento & " TABLE")
             If iPos Then
                 i = InStr(mSQLAtualiza, "(")
-                sVerErro = Trim(Mid(mSQLAtualiza, 13, i - iPos))
+                sVerErro = Trim(Mid(mSQLAtualiza, iPos + Len("CREATE " & mTableComplemento & " TABLE"), i - iPos - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(sVerErro)
             End If
         End If
@@ -461,7 +464,7 @@ Executa:
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        Percentual = 100
+        Percentual = 100 / 5
         MenError = 0
         oProg.CR_SetProgresso("Verificação", CShort(Percentual * 1))
         VB6Methods.DoEvents6()
@@ -474,6 +477,7 @@ Executa:
 
             If gfTSStatus = False Then
                 fSvcPack639 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -575,7 +579,7 @@ Executa:
             iPos = InStr(mSQLAtualiza, "CREATE " & mTableComplemento & " TABLE")
             If iPos Then
                 i = InStr(mSQLAtualiza, "(")
-                sVerErro = Trim(Mid(mSQLAtualiza, 13, i - iPos))
+                sVerErro = Trim(Mid(mSQLAtualiza, iPos + Len("CREATE " & mTableComplemento & " TABLE"), i - iPos - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(sVerErro)
             End If
         End If
