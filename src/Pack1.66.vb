@@ -31,7 +31,7 @@ Partial Module Pack1
             .CR_iTituloJanela = "Atualização 643"
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
-        dPctAnterior = 100
+        dPctAnterior = 100 / 15
         iReg = 0
         oProg.CR_SetProgresso("Verificação", CShort(dPctAnterior * 1))
         VB6Methods.DoEvents6()
@@ -43,6 +43,7 @@ Partial Module Pack1
             sVerificando = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -251,9 +252,9 @@ Proximo:
             iPosPrimeiro = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iPosPrimeiro Then
                 iPosSegundo = InStr(sSQL, "(")
-                ' The literal 13 ties the cut to the length of the "CREATE ... TABLE" opening. The
+                ' The cut starts after the "CREATE ... TABLE" opening. The
                 ' table name must be the last word before the first "(".
-                sTabela = Trim(Mid(sSQL, 13, iPosSegundo - iPosPrimeiro))
+                sTabela = Trim(Mid(sSQL, iPosPrimeiro + Len("CREATE " & mTableComplemento & " TABLE"), iPosSegundo - iPosPrimeiro - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sTabela)
             End If
         End If
@@ -261,8 +262,8 @@ Proximo:
         ' Counts only statements that reached Proximo. A step skipped by its existence check does
         ' not advance it.
         iReg = iReg + 1
-        ' With dPctAnterior = 100, each executed step adds 100, so the third executed step sends
-        ' 300. CShort overflows once iReg passes 327.
+        ' With dPctAnterior = 100 / 15, each executed step adds one fifteenth, so the value stays
+        ' within 100.
         iPosPrimeiro = oProg.CR_SetProgresso(sVerificando, CShort(iReg * dPctAnterior))
         VB6Methods.DoEvents6()
 
@@ -316,7 +317,7 @@ Proximo:
             .CR_iTituloJanela = "Atualização 646"
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
-        dPctAnterior = 100
+        dPctAnterior = 100 / 6
         iReg = 0
         oProg.CR_SetProgresso("Verificação", CShort(dPctAnterior * 1))
         VB6Methods.DoEvents6()
@@ -325,6 +326,7 @@ Proximo:
             sVerificando = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -406,7 +408,7 @@ Proximo:
             iPosPrimeiro = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iPosPrimeiro Then
                 iPosSegundo = InStr(sSQL, "(")
-                sTabela = Trim(Mid(sSQL, 13, iPosSegundo - iPosPrimeiro))
+                sTabela = Trim(Mid(sSQL, iPosPrimeiro + Len("CREATE " & mTableComplemento & " TABLE"), iPosSegundo - iPosPrimeiro - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sTabela)
             End If
         End If
@@ -463,6 +465,7 @@ Proximo:
             sVerificando = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -503,7 +506,7 @@ Proximo:
             iPosPrimeiro = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iPosPrimeiro Then
                 iPosSegundo = InStr(sSQL, "(")
-                sTabela = Trim(Mid(sSQL, 13, iPosSegundo - iPosPrimeiro))
+                sTabela = Trim(Mid(sSQL, iPosPrimeiro + Len("CREATE " & mTableComplemento & " TABLE"), iPosSegundo - iPosPrimeiro - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sTabela)
             End If
         End If
@@ -544,7 +547,7 @@ Proximo:
             .CR_iTituloJanela = "Atualização 648"
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
-        dPctAnterior = 100
+        dPctAnterior = 100 / 4
         iReg = 0
         oProg.CR_SetProgresso("Verificação", CShort(dPctAnterior * 1))
         VB6Methods.DoEvents6()
@@ -553,6 +556,7 @@ Proximo:
             sVerificando = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -631,7 +635,7 @@ Proximo:
             iPosPrimeiro = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iPosPrimeiro Then
                 iPosSegundo = InStr(sSQL, "(")
-                sTabela = Trim(Mid(sSQL, 13, iPosSegundo - iPosPrimeiro))
+                sTabela = Trim(Mid(sSQL, iPosPrimeiro + Len("CREATE " & mTableComplemento & " TABLE"), iPosSegundo - iPosPrimeiro - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sTabela)
             End If
         End If
