@@ -26,7 +26,7 @@ Partial Module Pack1
         oProg.CR_iTituloJanela = "Atualização 651"
         oProg.CR_iTituloProcesso = "Atualizando tabelas..."
 
-        MaxProc = 100
+        MaxProc = 100 / 17
         iContador = 0
 
         oProg.CR_SetProgresso("Verificação", MaxProc * 1)
@@ -40,6 +40,7 @@ Partial Module Pack1
             Call SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
                 fSvcPack651 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -286,9 +287,13 @@ Retorno_16:
         GoTo DefinirEstrutura
 Retorno_17:
 
-        ' This must run after the link tables above exist. Its Boolean result is not checked here;
-        ' its own failures are prompted inside it.
-        fAlimTabAdvDefRecl()
+        ' This must run after the link tables above exist. Its own failures are prompted inside it;
+        ' when the user stops there, its message in mMsgErro is returned here.
+        mMsgErro = ""
+        If Not fAlimTabAdvDefRecl() AndAlso mMsgErro <> "" Then
+            fSvcPack651 = mMsgErro
+            GoTo TerminoRotinaIDE
+        End If
 
         oProg.CR_SetProgresso("Setando Versão", 100)
         fSvcPack651 = ""
@@ -323,14 +328,14 @@ DefinirEstrutura:
             iPos = InStr(sSQLTabela, "CREATE " & mTableComplemento & " TABLE")
             If iPos Then
                 iPos1 = InStr(sSQLTabela, "(")
-                sNomeTabelaAlterada = Trim(Mid(sSQLTabela, 13, iPos1 - iPos))
+                sNomeTabelaAlterada = Trim(Mid(sSQLTabela, iPos + Len("CREATE " & mTableComplemento & " TABLE"), iPos1 - iPos - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(sNomeTabelaAlterada)
             End If
         End If
 
         iContador = iContador + 1
-        ' Progress grows by MaxProc for each statement run. For example, the fifth statement
-        ' reports 5 * 100 = 500.
+        ' Progress grows by MaxProc (100 / 17) for each statement run, so it reaches 100 only when
+        ' all 17 run.
         iPos = oProg.CR_SetProgresso(sNomeRotina, iContador * MaxProc)
         VB6Methods.DoEvents6()
 
@@ -384,6 +389,7 @@ DefinirEstrutura:
         End If
 
         sSql = "SELECT * FROM CPJ_PROCESSO_ADV_RECLAMANTE"
+        If Not mRs Is Nothing AndAlso mRs.State <> ObjectStateEnum.adStateClosed Then mRs.Close()
         mRs = mHdlADO.Execute(sSql, , 0)
 
         If Not mRs.EOF Then
@@ -391,6 +397,7 @@ DefinirEstrutura:
         End If
 
         sSql = "SELECT * FROM CPJ_PROCESSO"
+        If Not mRs Is Nothing AndAlso mRs.State <> ObjectStateEnum.adStateClosed Then mRs.Close()
         mRs = mHdlADO.Execute(sSql, , 0)
 
         While Not mRs.EOF
@@ -442,6 +449,7 @@ DefinirEstrutura:
 
 SaidaNormalFuncao:
         ' Reached both after a full copy and when either link table already had rows.
+        If Not mRs Is Nothing AndAlso mRs.State <> ObjectStateEnum.adStateClosed Then mRs.Close()
         mRs = Nothing
         Exit Function
 
@@ -496,6 +504,7 @@ TrataErro:
             Call SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
                 fSvcPack652 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -549,7 +558,7 @@ DefinirEstrutura:
             iPos = InStr(sSQLTabela, "CREATE " & mTableComplemento & " TABLE")
             If iPos Then
                 iPos1 = InStr(sSQLTabela, "(")
-                sNomeTabelaAlterada = Trim(Mid(sSQLTabela, 13, iPos1 - iPos))
+                sNomeTabelaAlterada = Trim(Mid(sSQLTabela, iPos + Len("CREATE " & mTableComplemento & " TABLE"), iPos1 - iPos - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(sNomeTabelaAlterada)
             End If
         End If
