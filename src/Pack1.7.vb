@@ -39,7 +39,7 @@ Public Function fSvcPack511() As String
         .CR_iTituloProcesso = "Atualizando tabelas..."
     End With
     
-    PercPassba = 50
+    PercPassba = 100 / 8
     Passba = 0
     oProg.CR_SetProgresso("Verificação", PercPassba * 1)
     DoEvents6()
@@ -53,6 +53,7 @@ Public Function fSvcPack511() As String
             SPTablespace.Show(1)
             If gfTSStatus = False Then
                 fSvcPack511 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -205,10 +206,9 @@ ExecutarInstrucao:
         Ini = InStr(Sql, "CREATE " & mTableComplemento & " TABLE")
         If Ini Then
             Fim = InStr(Sql, "(")
-            ' Only CREATE statements on CR_cPadraoDB get here; ALTER and DROP do not match. Sql
-            ' begins with the searched text, so Ini is 1 and the slice is Fim - 1 characters taken
-            ' from position 13, then trimmed. Changing the CREATE prefix shifts this slice.
-            Tabela = Trim(Mid(Sql, 13, Fim - Ini))
+            ' Only CREATE statements on CR_cPadraoDB get here; ALTER and DROP do not match. The
+            ' slice runs from the end of the searched text up to the first "(", then is trimmed.
+            Tabela = Trim(Mid(Sql, Ini + Len("CREATE " & mTableComplemento & " TABLE"), Fim - Ini - Len("CREATE " & mTableComplemento & " TABLE")))
             sSetPermiteStrNula(Tabela)
         End If
     End If
@@ -286,6 +286,7 @@ Public Function fSvcPack512() As String
             SPTablespace.Show(1)
             If gfTSStatus = False Then
                 fSvcPack512 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -341,7 +342,7 @@ ExecutarInstrucao:
         Ini = InStr(Sql, "CREATE " & mTableComplemento & " TABLE")
         If Ini Then
             Fim = InStr(Sql, "(")
-            Tabela = Trim(Mid(Sql, 13, Fim - Ini))
+            Tabela = Trim(Mid(Sql, Ini + Len("CREATE " & mTableComplemento & " TABLE"), Fim - Ini - Len("CREATE " & mTableComplemento & " TABLE")))
             sSetPermiteStrNula(Tabela)
         End If
     End If
@@ -387,7 +388,7 @@ Public Function fSvcPack513() As String
         .CR_iTituloProcesso = "Atualizando tabelas..."
     End With
     
-    PercPassba = 50
+    PercPassba = 100 / 6
     Passba = 0
     oProg.CR_SetProgresso("Verificação", PercPassba * 1)
     DoEvents6()
@@ -398,6 +399,7 @@ Public Function fSvcPack513() As String
             SPTablespace.Show(1)
             If gfTSStatus = False Then
                 fSvcPack513 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -410,7 +412,11 @@ Public Function fSvcPack513() As String
     '--alteração em lotação
     
     If fSeJaExisteTabela("T_LOTACAO_MDO") Then
-        ' A leftover T_LOTACAO_MDO is dropped first, so the copy of LOTACAO_MDO starts empty.
+        ' Without LOTACAO_MDO an earlier run stopped after dropping it, so T_LOTACAO_MDO holds the
+        ' only copy of its rows: the table is created again and refilled from it.
+        If Not fSeJaExisteTabela("LOTACAO_MDO") Then GoTo fazerfase2
+        ' Otherwise a leftover T_LOTACAO_MDO is dropped first, so the copy of LOTACAO_MDO starts empty.
+        Processo = "Removendo T_LOTACAO_MDO"
         Sql = "DROP TABLE T_LOTACAO_MDO"
         
         Pilha.Push(1)
@@ -448,7 +454,10 @@ tabtemp1:
 fazerfase1:
     ' The rows must be in T_LOTACAO_MDO before the drop below. After that drop, the temp table
     ' holds the only copy of the data until fazerconv copies it back.
-    fConverteFase1LotMDO
+    If Not fConverteFase1LotMDO() Then
+        fSvcPack513 = mMsgErro
+        GoTo Inclusao_msg
+    End If
     
     Sql = "DROP TABLE LOTACAO_MDO"
     Pilha.Push(3)
@@ -480,7 +489,10 @@ fazerfase2:
 fazerconv:
     ' This falls through into equalotac. T_LOTACAO_MDO is not dropped afterwards; a later run of
     ' this update drops it at the start.
-    fConverteFase2LotMDO
+    If Not fConverteFase2LotMDO() Then
+        fSvcPack513 = mMsgErro
+        GoTo Inclusao_msg
+    End If
     
 equalotac:
     If Not fSeJaExisteColuna("LOTACAO", "lotVincProjeto") Then
@@ -532,7 +544,7 @@ ExecutarInstrucao:
         Ini = InStr(Sql, "CREATE " & mTableComplemento & " TABLE")
         If Ini Then
             Fim = InStr(Sql, "(")
-            Tabela = Trim(Mid(Sql, 13, Fim - Ini))
+            Tabela = Trim(Mid(Sql, Ini + Len("CREATE " & mTableComplemento & " TABLE"), Fim - Ini - Len("CREATE " & mTableComplemento & " TABLE")))
             sSetPermiteStrNula(Tabela)
         End If
     End If
