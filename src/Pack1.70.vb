@@ -30,7 +30,7 @@ Partial Module Pack1
 			.CR_iTituloJanela = "Atualização 657" '(idem)
 			.CR_iTituloProcesso = "Atualizando tabelas..." '(idem)
 		End With '(oProg)
-		lNumRegsProc = 100
+		lNumRegsProc = 100 / 4
 		iProc = 0
 		oProg.CR_SetProgresso("Verificação", lNumRegsProc * 1)
 		DoEvents6()
@@ -41,7 +41,7 @@ Partial Module Pack1
 			SPTablespace.Show(1, Nothing)
 			If Not gfTSStatus Then
 				fSvcPack657 = "Tablespaces não informadas!"
-				Exit Function
+				GoTo Saida
 			End If
 		End If
 		Call InicializaVariaveis(sChaveA, sChaveB, sChaveC, sRef)
@@ -52,10 +52,10 @@ Partial Module Pack1
 			sComando = "CREATE " & mTableComplemento & " TABLE CES_LOTACAO_LOCAL_HIST ("
 			' Every primary key column here gets 1 as the third fTpDado argument and the other
 			' columns get 0. Keep that pattern when changing the key.
-			sComando = sComando & "cllCodEmpresa " & fTpDado(10, 3, 1)
-			sComando = sComando & "cllNroFilial " & fTpDado(3, 0, 1)
-			sComando = sComando & "cllCodLotacao " & fTpDado(10, 17, 1)
-			sComando = sComando & "cllCodCargo " & fTpDado(10, 8, 1)
+			sComando = sComando & "cllCodEmpresa " & fTpDado(10, 3, True)
+			sComando = sComando & "cllNroFilial " & fTpDado(3, 0, True)
+			sComando = sComando & "cllCodLotacao " & fTpDado(10, 17, True)
+			sComando = sComando & "cllCodCargo " & fTpDado(10, 8, True)
 			sComando = sComando & "cllDescricaoLocal1 " & fTpDado(10, 250, 0)
 			sComando = sComando & "cllDescricaoLocal2 " & fTpDado(10, 250, 0)
 			sComando = sComando & "cllDescricaoLocal3 " & fTpDado(10, 250, 0)
@@ -65,7 +65,7 @@ Partial Module Pack1
 			sComando = sComando & "cllDescricaoLocal7 " & fTpDado(10, 250, 0)
 			sComando = sComando & "cllDescricaoLocal8 " & fTpDado(10, 250, 0)
 			sComando = sComando & "cllDescricaoLocal9 " & fTpDado(10, 250, 0)
-			sComando = sComando & "cllDataDescricao " & fTpDado(8, 10, 1)
+			sComando = sComando & "cllDataDescricao " & fTpDado(8, 10, True)
 			sComando = sComando & "Constraint PK_CESLOTLOC_HI "
 			sComando = sComando & "Primary Key(cllCodEmpresa,cllNroFilial,cllCodLotacao,cllCodCargo,cllDataDescricao)"
 			' USING INDEX TABLESPACE and TABLESPACE are Oracle clauses. Other databases get the
@@ -85,9 +85,9 @@ TabelaExiste1:
 		If Not fSeJaExisteTabela("CES_CARGO_DESCRICAO_HIST") Then
 			sNomeObjeto = "Criando CES_CARGO_DESCRICAO_HIST"
 			sComando = "CREATE " & mTableComplemento & " TABLE CES_CARGO_DESCRICAO_HIST ("
-			sComando = sComando & "CodEmpresa " & fTpDado(10, 3, 1)
-			sComando = sComando & "CodCargo " & fTpDado(10, 8, 1)
-			sComando = sComando & "DataDescricao " & fTpDado(8, 10, 1)
+			sComando = sComando & "CodEmpresa " & fTpDado(10, 3, True)
+			sComando = sComando & "CodCargo " & fTpDado(10, 8, True)
+			sComando = sComando & "DataDescricao " & fTpDado(8, 10, True)
 			sComando = sComando & "DescrSumaria " & fTpDado(10, 250, 0)
 			sComando = sComando & "Pontuacao " & fTpDado(3, 0, 0)
 			sComando = sComando & "GrupoFatores " & fTpDado(10, 8, 0)
@@ -117,16 +117,16 @@ TabelaExiste2:
 		If Not fSeJaExisteTabela("CES_CARGO_ESPECIFICACAO_HIST") Then
 			sNomeObjeto = "Criando CES_CARGO_ESPECIFICACAO_HIST"
 			sComando = "CREATE " & mTableComplemento & " TABLE CES_CARGO_ESPECIFICACAO_HIST ("
-			sComando = sComando & "CodEmpresa " & fTpDado(10, 3, 1)
-			sComando = sComando & "CodCargo " & fTpDado(10, 8, 1)
-			sComando = sComando & "CodGrupoFator " & fTpDado(10, 8, 1)
-			sComando = sComando & "CodFator " & fTpDado(10, 8, 1)
+			sComando = sComando & "CodEmpresa " & fTpDado(10, 3, True)
+			sComando = sComando & "CodCargo " & fTpDado(10, 8, True)
+			sComando = sComando & "CodGrupoFator " & fTpDado(10, 8, True)
+			sComando = sComando & "CodFator " & fTpDado(10, 8, True)
 			sComando = sComando & "NroGrau " & fTpDado(3, 0, 0)
 			sComando = sComando & "PesoFator " & fTpDado(3, 0, 0)
 			sComando = sComando & "NroPontosGrau " & fTpDado(3, 0, 0)
 			sComando = sComando & "Exigivel " & fTpDado(3, 0, 0)
 			sComando = sComando & "GapAceito " & fTpDado(3, 0, 0)
-			sComando = sComando & "DataDescricao " & fTpDado(8, 10, 1)
+			sComando = sComando & "DataDescricao " & fTpDado(8, 10, True)
 			sComando = sComando & "Constraint PK_CRG_ESP_HIST "
 			sComando = sComando & "Primary Key(CodEmpresa,CodCargo,CodGrupoFator,CodFator,DataDescricao)"
 			If (mClasseBD = 1) Then
@@ -142,11 +142,11 @@ TabelaExiste3:
 		If Not fSeJaExisteTabela("CES_CARGO_DESCR_DET_HIST") Then
 			sNomeObjeto = "Criando CES_CARGO_DESCR_DET_HIST"
 			sComando = "CREATE " & mTableComplemento & " TABLE CES_CARGO_DESCR_DET_HIST ("
-			sComando = sComando & "CodEmpresa " & fTpDado(10, 3, 1)
-			sComando = sComando & "CodCargo " & fTpDado(10, 8, 1)
-			sComando = sComando & "NroSegmento " & fTpDado(3, 0, 1)
+			sComando = sComando & "CodEmpresa " & fTpDado(10, 3, True)
+			sComando = sComando & "CodCargo " & fTpDado(10, 8, True)
+			sComando = sComando & "NroSegmento " & fTpDado(3, 0, True)
 			sComando = sComando & "TextoSegmento " & fTpDado(10, 250, 0)
-			sComando = sComando & "DataDescricao " & fTpDado(8, 10, 1)
+			sComando = sComando & "DataDescricao " & fTpDado(8, 10, True)
 			sComando = sComando & "Constraint PK_CRG_D_DHIST "
 			sComando = sComando & "Primary Key(CodEmpresa,CodCargo,NroSegmento, DataDescricao)"
 			If (mClasseBD = 1) Then
@@ -191,13 +191,13 @@ Continua:
 			iPosTABELA = InStr(sComando, "CREATE " & mTableComplemento & " TABLE")
 			If iPosTABELA Then
 				iPosAPOS = InStr(sComando, "(")
-				sNomeTabela = Trim(Mid(sComando, 13, iPosAPOS - iPosTABELA))
+				sNomeTabela = Trim(Mid(sComando, iPosTABELA + Len("CREATE " & mTableComplemento & " TABLE"), iPosAPOS - iPosTABELA - Len("CREATE " & mTableComplemento & " TABLE")))
 				Call sSetPermiteStrNula(sNomeTabela)
 			End If
 		End If
 		iProc = iProc + 1
-		' Progress rises by 100 for each command run. For example, the third table created sets it
-		' to 300.
+		' Progress rises by a quarter for each command run. For example, the fourth table created
+		' sets it to 100.
 		iPosTABELA = oProg.CR_SetProgresso(sNomeObjeto, iProc * lNumRegsProc)
 		DoEvents6()
 		' Reaching Continua with nothing pushed raises error 3 (Return without GoSub), which is
@@ -243,7 +243,7 @@ Continua:
 			.CR_iTituloJanela = "Atualização 659" '(idem)
 			.CR_iTituloProcesso = "Atualizando tabelas..." '(idem)
 		End With '(oProg)
-		lNumRegsProc = 100
+		lNumRegsProc = 100 / 3
 		iProc = 0
 		oProg.CR_SetProgresso("Verificação", lNumRegsProc * 1)
 		DoEvents6()
@@ -252,6 +252,7 @@ Continua:
 			SPTablespace.Show(1, Nothing)
 			If Not gfTSStatus Then
 				fSvcPack659 = "Tablespaces não informadas!"
+				oProg.CR_Termina()
 				Exit Function
 			End If
 		End If
@@ -260,7 +261,7 @@ Continua:
 			sNomeObjeto = "Criando SAU_CIPA_GRUPO"
 			sComando = "CREATE " & mTableComplemento & " TABLE SAU_CIPA_GRUPO ("
 			' grpCodCNAE alone is the primary key, so the table holds one row per code.
-			sComando = sComando & "grpCodCNAE " & fTpDado(10, 10, 1)
+			sComando = sComando & "grpCodCNAE " & fTpDado(10, 10, True)
 			sComando = sComando & "grpDescricao " & fTpDado(10, 250, 0)
 			sComando = sComando & "grpCodGrupo " & fTpDado(10, 10, 0)
 			sComando = sComando & "Constraint PK_CIGRUPO "
@@ -278,8 +279,8 @@ TabelaExiste1:
 		If Not fSeJaExisteTabela("SAU_CIPA_DIMEN") Then
 			sNomeObjeto = "Criando SAU_CIPA_DIMEN"
 			sComando = "CREATE " & mTableComplemento & " TABLE SAU_CIPA_DIMEN ("
-			sComando = sComando & "dimCodGrupo " & fTpDado(10, 10, 1)
-			sComando = sComando & "dimNroFaixa " & fTpDado(4, 0, 1)
+			sComando = sComando & "dimCodGrupo " & fTpDado(10, 10, True)
+			sComando = sComando & "dimNroFaixa " & fTpDado(4, 0, True)
 			sComando = sComando & "dimFaixaIni " & fTpDado(4, 0, 0)
 			sComando = sComando & "dimFaixaFim " & fTpDado(4, 0, 0)
 			sComando = sComando & "dimNroEfetivo " & fTpDado(4, 0, 0)
@@ -300,9 +301,9 @@ TabelaExiste2:
 		If Not fSeJaExisteTabela("SAU_CIPA_COLABORADORES") Then
 			sNomeObjeto = "Criando SAU_CIPA_COLABORADORES"
 			sComando = "CREATE " & mTableComplemento & " TABLE SAU_CIPA_COLABORADORES ("
-			sComando = sComando & "cclCodEmpresa " & fTpDado(10, 3, 1)
-			sComando = sComando & "cclCodCIPA " & fTpDado(10, 10, 1)
-			sComando = sComando & "cclCodPessoa " & fTpDado(4, 0, 1)
+			sComando = sComando & "cclCodEmpresa " & fTpDado(10, 3, True)
+			sComando = sComando & "cclCodCIPA " & fTpDado(10, 10, True)
+			sComando = sComando & "cclCodPessoa " & fTpDado(4, 0, True)
 			sComando = sComando & "Constraint PK_CICOLAB "
 			sComando = sComando & "Primary Key(cclCodEmpresa, cclCodCIPA, cclCodPessoa )"
 			If (mClasseBD = 1) Then
@@ -339,7 +340,7 @@ Continua:
 			iPosTABELA = InStr(sComando, "CREATE " & mTableComplemento & " TABLE")
 			If iPosTABELA Then
 				iPosAPOS = InStr(sComando, "(")
-				sNomeTabela = Trim(Mid(sComando, 13, iPosAPOS - iPosTABELA))
+				sNomeTabela = Trim(Mid(sComando, iPosTABELA + Len("CREATE " & mTableComplemento & " TABLE"), iPosAPOS - iPosTABELA - Len("CREATE " & mTableComplemento & " TABLE")))
 				Call sSetPermiteStrNula(sNomeTabela)
 			End If
 		End If
@@ -398,6 +399,7 @@ Continua:
 			SPTablespace.Show(1, Nothing)
 			If Not gfTSStatus Then
 				fSvcPack658 = "Tablespaces não informadas!"
+				oProg.CR_Termina()
 				Exit Function
 			End If
 		End If
@@ -439,7 +441,7 @@ Continua:
 			iPosTABELA = InStr(sComando, "CREATE " & mTableComplemento & " TABLE")
 			If iPosTABELA Then
 				iPosAPOS = InStr(sComando, "(")
-				sNomeTabela = Trim(Mid(sComando, 13, iPosAPOS - iPosTABELA))
+				sNomeTabela = Trim(Mid(sComando, iPosTABELA + Len("CREATE " & mTableComplemento & " TABLE"), iPosAPOS - iPosTABELA - Len("CREATE " & mTableComplemento & " TABLE")))
 				Call sSetPermiteStrNula(sNomeTabela)
 			End If
 		End If
@@ -494,6 +496,7 @@ Continua:
 			SPTablespace.Show(1, Nothing)
 			If Not gfTSStatus Then
 				fSvcPack660 = "Tablespaces não informadas!"
+				oProg.CR_Termina()
 				Exit Function
 			End If
 		End If
@@ -531,7 +534,7 @@ Continua:
 			iPosTABELA = InStr(sComando, "CREATE " & mTableComplemento & " TABLE")
 			If iPosTABELA Then
 				iPosAPOS = InStr(sComando, "(")
-				sNomeTabela = Trim(Mid(sComando, 13, iPosAPOS - iPosTABELA))
+				sNomeTabela = Trim(Mid(sComando, iPosTABELA + Len("CREATE " & mTableComplemento & " TABLE"), iPosAPOS - iPosTABELA - Len("CREATE " & mTableComplemento & " TABLE")))
 				Call sSetPermiteStrNula(sNomeTabela)
 			End If
 		End If
