@@ -36,7 +36,7 @@ Partial Module Pack1
             .CR_iTituloJanela = "Atualização 661"
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
-        dPercent = 100
+        dPercent = 100 / 3
         iQtdeTotal = 0
         oProg.CR_SetProgresso("Verificação", CShort(dPercent * 1))
         ' DoEvents lets the progress window repaint before the database calls that follow.
@@ -49,7 +49,8 @@ Partial Module Pack1
             sRotina = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
-                Return "Tablespaces não informadas!"
+                fSvcPack661 = "Tablespaces não informadas!"
+                GoTo Sair_Funcao
             End If
         End If
 
@@ -161,13 +162,13 @@ Prox_Tabela:
             iPosic = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If iPosic Then
                 iOrdem2 = InStr(sSql, "(")
-                sNomeTabela = Trim(Mid(sSql, 13, iOrdem2 - iPosic))
+                sNomeTabela = Trim(Mid(sSql, iPosic + Len("CREATE " & mTableComplemento & " TABLE"), iOrdem2 - iPosic - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(sNomeTabela)
             End If
         End If
         iQtdeTotal = iQtdeTotal + 1
-        ' dPercent is fixed at 100, so the value sent is 100 per statement run: 100 after the
-        ' first and 300 after the third. CShort would overflow only past 327 statements.
+        ' dPercent is 100 / 3, so the value sent is a third per statement run: about 33 after the
+        ' first and 100 after the third.
         iPosic = oProg.CR_SetProgresso(sRotina, CShort(iQtdeTotal * dPercent))
         VB6Methods.DoEvents6()
         ' stkRetorno acts as GoSub/Return: each step pushes the number of the label to resume at
@@ -212,7 +213,7 @@ Prox_Tabela:
             .CR_iTituloJanela = "Atualização 662"
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
-        dPercent = 100
+        dPercent = 100 / 2
         iQtdeTotal = 0
         oProg.CR_SetProgresso("Verificação", CShort(dPercent * 1))
         VB6Methods.DoEvents6()
@@ -221,7 +222,8 @@ Prox_Tabela:
             sRotina = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
-                Return "Tablespaces não informadas!"
+                fSvcPack662 = "Tablespaces não informadas!"
+                GoTo Sair_Funcao
             End If
         End If
 
@@ -324,7 +326,7 @@ Prox_Tabela:
             iPosic = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If iPosic Then
                 iOrdem2 = InStr(sSql, "(")
-                sNomeTabela = Trim(Mid(sSql, 13, iOrdem2 - iPosic))
+                sNomeTabela = Trim(Mid(sSql, iPosic + Len("CREATE " & mTableComplemento & " TABLE"), iOrdem2 - iPosic - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(sNomeTabela)
             End If
         End If
@@ -375,7 +377,7 @@ Prox_Tabela:
             .CR_iTituloJanela = "Atualização 663"
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
-        dPercent = 100
+        dPercent = 100 / 6
         iQtdeTotal = 0
         oProg.CR_SetProgresso("Verificação", CShort(dPercent * 1))
         VB6Methods.DoEvents6()
@@ -384,7 +386,8 @@ Prox_Tabela:
             sRotina = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
-                Return "Tablespaces não informadas!"
+                fSvcPack663 = "Tablespaces não informadas!"
+                GoTo Sair_Funcao
             End If
         End If
 
@@ -394,9 +397,8 @@ Prox_Tabela:
         If Not fSeJaExisteColuna("CPA_ESCALA", "Descricao") Then
 
             ' This runs only when CPA_ESCALA lacks the Descricao column. If the column is present,
-            ' the whole rebuild is skipped. If the table does not exist, this DROP raises an
-            ' error, and a Yes at the prompt resumes with the CREATE below.
-            mHdlADO.Execute("DROP TABLE CPA_ESCALA")
+            ' the whole rebuild is skipped. A missing table is not dropped, only created below.
+            If fSeJaExisteTabela("CPA_ESCALA") Then mHdlADO.Execute("DROP TABLE CPA_ESCALA")
 
             sRotina = "Criando CPA_ESCALA"
             sSql = "CREATE " & mTableComplemento & " TABLE CPA_ESCALA ("
@@ -424,8 +426,8 @@ Prox_Tabela:
         '------------------------------------------
 Versao663_Tab1:
         ' This is reached only after CPA_ESCALA was rebuilt. This table and the two after it are
-        ' dropped and recreated without an existence check, so any rows they held are discarded.
-        mHdlADO.Execute("DROP TABLE CPA_ESCALA_TURMA")
+        ' dropped when present and recreated, so any rows they held are discarded.
+        If fSeJaExisteTabela("CPA_ESCALA_TURMA") Then mHdlADO.Execute("DROP TABLE CPA_ESCALA_TURMA")
 
         sRotina = "Criando CPA_ESCALA_TURMA"
         sSql = "CREATE " & mTableComplemento & " TABLE CPA_ESCALA_TURMA ("
@@ -446,7 +448,7 @@ Versao663_Tab1:
 
         '------------------------------------------
 Versao663_Tab2:
-        mHdlADO.Execute("DROP TABLE CPA_ESCALA_DETALHE")
+        If fSeJaExisteTabela("CPA_ESCALA_DETALHE") Then mHdlADO.Execute("DROP TABLE CPA_ESCALA_DETALHE")
 
         sRotina = "Criando CPA_ESCALA_DETALHE"
         sSql = "CREATE " & mTableComplemento & " TABLE CPA_ESCALA_DETALHE ("
@@ -470,7 +472,7 @@ Versao663_Tab2:
 
         '------------------------------------------
 Versao663_Tab3:
-        mHdlADO.Execute("DROP TABLE CPA_ESCALA_PADRAO")
+        If fSeJaExisteTabela("CPA_ESCALA_PADRAO") Then mHdlADO.Execute("DROP TABLE CPA_ESCALA_PADRAO")
 
         sRotina = "Criando CPA_ESCALA_PADRAO"
         sSql = "CREATE " & mTableComplemento & " TABLE CPA_ESCALA_PADRAO ("
@@ -558,7 +560,7 @@ Prox_Tabela:
             iPosic = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If iPosic Then
                 iOrdem2 = InStr(sSql, "(")
-                sNomeTabela = Trim(Mid(sSql, 13, iOrdem2 - iPosic))
+                sNomeTabela = Trim(Mid(sSql, iPosic + Len("CREATE " & mTableComplemento & " TABLE"), iOrdem2 - iPosic - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(sNomeTabela)
             End If
         End If
