@@ -54,6 +54,7 @@ Partial Module Pack1
 			' The prompt is shown modally, so gfTSStatus is read only after it closes.
 			SPTablespace.Show(1, Nothing)
 			If Not CRRotinas.gfTSStatus Then
+				CRRotinas.oProg.CR_Termina()
 				Return "Tablespaces não informadas!"
 			End If
 		End If
@@ -98,12 +99,12 @@ Proximo:
 		CRRotinas.AtualizaPostgres(sSQL)
 		CRRotinas.mHdlADO.Execute(sSQL)
 		If(CRRotinas.mClasseBD = 0) Then
-			' Only CREATE TABLE statements on class 0 get here. The table name is cut from a fixed
-			' start position up to the first "(", so the statement must keep that prefix layout.
+			' Only CREATE TABLE statements on class 0 get here. The table name is cut from the end
+			' of the CREATE prefix up to the first "(".
 			iPos = InStr(sSQL, "CREATE " & CRRotinas.mTableComplemento & " TABLE")
 			If(iPos) Then
 				iPosFim = InStr(sSQL, "(")
-				sTabela = Trim(Mid(sSQL, 13, iPosFim - iPos))
+				sTabela = Trim(Mid(sSQL, iPos + Len("CREATE " & CRRotinas.mTableComplemento & " TABLE"), iPosFim - iPos - Len("CREATE " & CRRotinas.mTableComplemento & " TABLE")))
 				CRRotinas.sSetPermiteStrNula(sTabela)
 			End If
 		End If
@@ -140,6 +141,7 @@ Relacoes:
 	''' </summary>
 	Function fSvcPack679() As String
 		Dim lStep As New Stack(Of Integer)
+		Dim rsGFGS As Recordset = Nothing
 		On Error GoTo Erro
 		Dim sSQL As String = ""
 		Dim iPos As Short
@@ -174,6 +176,7 @@ Relacoes:
 			sIdentProcesso = "Solicitação Tablespaces"
 			SPTablespace.Show(1, Nothing)
 			If Not CRRotinas.gfTSStatus Then
+				CRRotinas.oProg.CR_Termina()
 				Return "Tablespaces não informadas!"
 			End If
 		End If
@@ -351,7 +354,6 @@ Pular5:
 				sSQL = sSQL & " WHERE plpInicPerAquisitivo Is Null"
 				sSQL = sSQL & " order by hlgCodPessoa ASC, hlgInicPerAquisitivo ASC"
 				
-				Dim rsGFGS As Recordset
 				' The recordset stays open while each DELETE runs through Proximo. sSQL is
 				' overwritten, so an error message shows the DELETE, not this query.
 				rsGFGS = CRRotinas.mHdlADO.Execute(sSQL, , 0)
@@ -382,6 +384,10 @@ Pular6:
 		fSvcPack679 = ""
 		
 Sair: 
+		If Not rsGFGS Is Nothing Then
+			If rsGFGS.State <> ObjectStateEnum.adStateClosed Then rsGFGS.Close()
+			rsGFGS = Nothing
+		End If
 		CRRotinas.oProg.CR_Termina()
 		
 		Exit Function
@@ -401,7 +407,7 @@ Proximo:
 			iPos = InStr(sSQL, "CREATE " & CRRotinas.mTableComplemento & " TABLE")
 			If(iPos) Then
 				iPosFim = InStr(sSQL, "(")
-				sTabela = Trim(Mid(sSQL, 13, iPosFim - iPos))
+				sTabela = Trim(Mid(sSQL, iPos + Len("CREATE " & CRRotinas.mTableComplemento & " TABLE"), iPosFim - iPos - Len("CREATE " & CRRotinas.mTableComplemento & " TABLE")))
 				CRRotinas.sSetPermiteStrNula(sTabela)
 			End If
 		End If
@@ -482,6 +488,7 @@ Relacoes:
 			sIdentProcesso = "Solicitação Tablespaces"
 			SPTablespace.Show(1, Nothing)
 			If Not CRRotinas.gfTSStatus Then
+				CRRotinas.oProg.CR_Termina()
 				Return "Tablespaces não informadas!"
 			End If
 		End If
@@ -536,7 +543,7 @@ Proximo:
 			iPos = InStr(sSQL, "CREATE " & CRRotinas.mTableComplemento & " TABLE")
 			If(iPos) Then
 				iPosFim = InStr(sSQL, "(")
-				sTabela = Trim(Mid(sSQL, 13, iPosFim - iPos))
+				sTabela = Trim(Mid(sSQL, iPos + Len("CREATE " & CRRotinas.mTableComplemento & " TABLE"), iPosFim - iPos - Len("CREATE " & CRRotinas.mTableComplemento & " TABLE")))
 				CRRotinas.sSetPermiteStrNula(sTabela)
 			End If
 		End If
