@@ -37,9 +37,9 @@ Partial Module Pack1
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
         '
-        lgIntervalo = 100
-        ' lgCont starts at 0, so the first created table sets the bar to 100, the same value shown
-        ' for the "Verificação" step.
+        lgIntervalo = 100 / 10
+        ' lgCont starts at 0, so the first created table sets the bar to one tenth, the same value
+        ' shown for the "Verificação" step.
         lgCont = 0
         oProg.CR_SetProgresso("Verificação", CShort(lgIntervalo * 1))
         VB6Methods.DoEvents6()
@@ -49,7 +49,7 @@ Partial Module Pack1
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
                 fSvcPack681 = "Tablespaces não informadas!"
-                Exit Function
+                GoTo Finaliza
             End If
         End If
         '
@@ -503,15 +503,14 @@ ExecutaComando:
             lPos = InStr(sComando$, "CREATE " & mTableComplemento & " TABLE")
             If lPos <> 0 Then
                 i = InStr(sComando$, "(")
-                sBuffer$ = Trim(Mid(sComando$, 12 + 1, (i - lPos)))
+                sBuffer$ = Trim(Mid(sComando$, lPos + Len("CREATE " & mTableComplemento & " TABLE"), i - lPos - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sBuffer$)
             End If
         End If
         '
         lgCont = lgCont + 1
         ' Progress advances only when a table is created, because lgCont counts CREATE commands.
-        ' After the third one the bar is at 3 * 100 = 300, and after all ten it is at 10 * 100 =
-        ' 1000, well within Short.
+        ' Each adds lgIntervalo (100 / 10), so all ten reach 100.
         lPos = oProg.CR_SetProgresso(nProcesso$, CShort(lgCont * lgIntervalo))
         VB6Methods.DoEvents6()
         GoTo RetornoGoSub
@@ -528,17 +527,20 @@ RestauraDados:
         GoTo RetornoGoSub
         '
 SalvaTabela:
-        ' Any backup left by an earlier run is dropped first, because both CREATE TABLE AS SELECT
-        ' and SELECT INTO fail when the target table already exists.
-        If fSeJaExisteTabela("T_" & sTabela$) Then
-            mHdlADO.Execute("DROP TABLE T_" & sTabela$)
+        ' When the original table exists, any backup left by an earlier run is dropped first,
+        ' because both CREATE TABLE AS SELECT and SELECT INTO fail when the target table already
+        ' exists. Without the original, the backup is kept and used for the restore.
+        If fSeJaExisteTabela(sTabela$) Then
+            If fSeJaExisteTabela("T_" & sTabela$) Then
+                mHdlADO.Execute("DROP TABLE T_" & sTabela$)
+            End If
+            If mClasseBD = 1 Then
+                sComando$ = "CREATE " & mTableComplemento & " TABLE T_" & sTabela$ & " AS SELECT * FROM " & sTabela$
+            Else
+                sComando$ = "SELECT * INTO T_" & sTabela$ & " FROM " & sTabela$
+            End If
+            mHdlADO.Execute(sComando$)
         End If
-        If mClasseBD = 1 Then
-            sComando$ = "CREATE " & mTableComplemento & " TABLE T_" & sTabela$ & " AS SELECT * FROM " & sTabela$
-        Else
-            sComando$ = "SELECT * INTO T_" & sTabela$ & " FROM " & sTabela$
-        End If
-        mHdlADO.Execute(sComando$)
         ' The original is dropped only once its backup exists. If the copy failed and the operator
         ' chose to continue, the original stays, the fSeJaExisteTabela test after the return skips
         ' creation and restore, and that table is left as it was.
