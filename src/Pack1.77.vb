@@ -49,7 +49,7 @@ Partial Module Pack1
 			SPTablespace.Show(1, Nothing)
 			If Not gfTSStatus Then
 				fSvcPack688 = "Tablespaces não informadas!"
-				Exit Function
+				GoTo SAIDA
 			End If
 		End If
 		
@@ -108,7 +108,7 @@ SQL_Alter:
 			nPosI = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
 			If nPosI Then
 				nPosF = InStr(sSql, "(")
-				sNomeTab = Trim(Mid(sSql, 13, nPosF - nPosI))
+				sNomeTab = Trim(Mid(sSql, nPosI + Len("CREATE " & mTableComplemento & " TABLE"), nPosF - nPosI - Len("CREATE " & mTableComplemento & " TABLE")))
 				Call sSetPermiteStrNula(sNomeTab)
 			End If
 		End If
@@ -155,7 +155,7 @@ SQL_Alter:
 			.CR_iTituloProcesso = "Atualizando tabelas..."
 		End With 
 		
-		nPercent = 100
+		nPercent = 100 / 4
 		nNumRegs = 0
 		
 		oProg.CR_SetProgresso("Verificação", nPercent * 1)
@@ -166,7 +166,7 @@ SQL_Alter:
 			SPTablespace.Show(1, Nothing)
 			If Not gfTSStatus Then
 				fSvcPack689 = "Tablespaces não informadas!"
-				Exit Function
+				GoTo SAIDA
 			End If
 		End If
 		
@@ -287,7 +287,7 @@ SQL_Create:
 			nPosI = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
 			If nPosI Then
 				nPosF = InStr(sSql, "(")
-				sNomeTab = Trim(Mid(sSql, 13, nPosF - nPosI))
+				sNomeTab = Trim(Mid(sSql, nPosI + Len("CREATE " & mTableComplemento & " TABLE"), nPosF - nPosI - Len("CREATE " & mTableComplemento & " TABLE")))
 				Call sSetPermiteStrNula(sNomeTab)
 			End If
 		End If
