@@ -42,7 +42,7 @@ Partial Module Pack1
         CRRotinas.oProg.CR_iTituloProcesso = "Atualizando tabelas..."
 
         'Inicaliza variaveis de progressao
-        fPerc = 100
+        fPerc = 100 / 76
         ' Counts only the statements that actually ran.
         iID_Atual = 0
 
@@ -61,6 +61,7 @@ Partial Module Pack1
             ' any table is touched.
             If Not CRRotinas.gfTSStatus Then
                 fSvcPack690 = "Tablespaces não informadas!"
+                CRRotinas.oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -913,7 +914,7 @@ Prox_9000:
             iIniTable = InStr(sSQL, "CREATE " & CRRotinas.mTableComplemento & " TABLE")
             If iIniTable Then
                 iFimTable = InStr(sSQL, "(")
-                sDSC_TAB = VB.Trim(Mid(sSQL, 13, iFimTable - iIniTable))
+                sDSC_TAB = VB.Trim(Mid(sSQL, iIniTable + Len("CREATE " & CRRotinas.mTableComplemento & " TABLE"), iFimTable - iIniTable - Len("CREATE " & CRRotinas.mTableComplemento & " TABLE")))
                 Call CRRotinas.sSetPermiteStrNula(sDSC_TAB)
             End If
         End If
