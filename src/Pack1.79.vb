@@ -51,8 +51,8 @@ Partial Module Pack1
         End With
         
         ' lPercent is the multiplier for each step. FunctionA sets the bar to lTotal * lPercent,
-        ' for example 300 after the third statement.
-        lPercent = 100
+        ' so the bar stays within 100 for the at most 49 steps that can push.
+        lPercent = 100 / 49
         lTotal = 0
         oProg.CR_SetProgresso("Verificação", CShort(lPercent * 1))
         ' Lets the progress window repaint before the tablespace dialog and the first checks.
@@ -67,6 +67,7 @@ Partial Module Pack1
             ' update stops before anything has changed.
             If Not gfTSStatus Then
                 ' A non-empty return tells the caller the update failed.
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -96,11 +97,11 @@ Partial Module Pack1
             ' so it must carry its own separator. Key columns leave the third argument at its
             ' default and all other columns pass False. A new key column should follow the same
             ' pattern.
-            lSQL = lSQL & "DataGeracao " & fTpDado(TpDado.Data)
-            lSQL = lSQL & "HoraGeracao " & fTpDado(TpDado.Caracter, 8)
-            lSQL = lSQL & "CodEmpresa " & fTpDado(TpDado.Caracter, 3)
-            lSQL = lSQL & "Competencia " & fTpDado(TpDado.Numerico6)
-            lSQL = lSQL & "NroFilial " & fTpDado(TpDado.Numerico3)
+            lSQL = lSQL & "DataGeracao " & fTpDado(TpDado.Data, , True)
+            lSQL = lSQL & "HoraGeracao " & fTpDado(TpDado.Caracter, 8, True)
+            lSQL = lSQL & "CodEmpresa " & fTpDado(TpDado.Caracter, 3, True)
+            lSQL = lSQL & "Competencia " & fTpDado(TpDado.Numerico6, , True)
+            lSQL = lSQL & "NroFilial " & fTpDado(TpDado.Numerico3, , True)
             lSQL = lSQL & "IndExportacao " & fTpDado(TpDado.Caracter, 1, False)
             lSQL = lSQL & "Exportado " & fTpDado(TpDado.Caracter, 1, False)
             lSQL = lSQL & "Evento " & fTpDado(TpDado.Caracter, 6, False)
@@ -507,12 +508,12 @@ Partial Module Pack1
         lProcesso = "Criando ESO_EVENTO_CONTROLE"
         lSQL = "CREATE " & mTableComplemento & " TABLE ESO_EVENTO_CONTROLE ("
 
-        lSQL = lSQL & "IdEvento " & fTpDado(TpDado.Caracter, 2)
-        lSQL = lSQL & "TpInscr " & fTpDado(TpDado.Numerico3)
-        lSQL = lSQL & "NrInscr " & fTpDado(TpDado.Caracter, 14)
-        lSQL = lSQL & "DtEvento " & fTpDado(TpDado.Caracter, 8)
-        lSQL = lSQL & "HrEvento " & fTpDado(TpDado.Caracter, 6)
-        lSQL = lSQL & "NrSeql " & fTpDado(TpDado.Numerico6)
+        lSQL = lSQL & "IdEvento " & fTpDado(TpDado.Caracter, 2, True)
+        lSQL = lSQL & "TpInscr " & fTpDado(TpDado.Numerico3, , True)
+        lSQL = lSQL & "NrInscr " & fTpDado(TpDado.Caracter, 14, True)
+        lSQL = lSQL & "DtEvento " & fTpDado(TpDado.Caracter, 8, True)
+        lSQL = lSQL & "HrEvento " & fTpDado(TpDado.Caracter, 6, True)
+        lSQL = lSQL & "NrSeql " & fTpDado(TpDado.Numerico6, , True)
         lSQL = lSQL & "Evento " & fTpDado(TpDado.Caracter, 6, False)
 
         lSQL = lSQL & "GrupoEvento " & fTpDado(TpDado.Numerico3, , False)
@@ -562,7 +563,7 @@ Partial Module Pack1
             lProcesso = "Criando ESO_PROT_CONT"
             lSQL = "CREATE " & mTableComplemento & " TABLE ESO_PROT_CONT ("
 
-            lSQL = lSQL & "CodProtControle " & fTpDado(TpDado.Caracter, 50)
+            lSQL = lSQL & "CodProtControle " & fTpDado(TpDado.Caracter, 50, True)
             lSQL = lSQL & "CodRespostaEnvio " & fTpDado(TpDado.Numerico6,,False)
             lSQL = lSQL & "DescRespEnvioA " & fTpDado(TpDado.Caracter, 250, False)
             lSQL = lSQL & "DescRespEnvioB " & fTpDado(TpDado.Caracter, 250, False)
@@ -609,8 +610,8 @@ Partial Module Pack1
             lProcesso = "Criando ESO_PROT_CONT_OCR_ENVIO"
             lSQL = "CREATE " & mTableComplemento & " TABLE ESO_PROT_CONT_OCR_ENVIO ("
 
-            lSQL = lSQL & "CodProtControle " & fTpDado(TpDado.Caracter, 50)
-            lSQL = lSQL & "CodOcrEnvio " & fTpDado(TpDado.Numerico6)
+            lSQL = lSQL & "CodProtControle " & fTpDado(TpDado.Caracter, 50, True)
+            lSQL = lSQL & "CodOcrEnvio " & fTpDado(TpDado.Numerico6, , True)
             lSQL = lSQL & "DescOcrEnvioA " & fTpDado(TpDado.Caracter, 250, False)
             lSQL = lSQL & "DescOcrEnvioB " & fTpDado(TpDado.Caracter, 250, False)
             lSQL = lSQL & "DescOcrEnvioC " & fTpDado(TpDado.Caracter, 250, False)
@@ -646,8 +647,8 @@ Partial Module Pack1
             lProcesso = "Criando ESO_PROT_CONT_OCR_PROC"
             lSQL = "CREATE " & mTableComplemento & " TABLE ESO_PROT_CONT_OCR_PROC ("
 
-            lSQL = lSQL & "CodProtControle " & fTpDado(TpDado.Caracter, 50)
-            lSQL = lSQL & "CodOcrProc " & fTpDado(TpDado.Numerico6)
+            lSQL = lSQL & "CodProtControle " & fTpDado(TpDado.Caracter, 50, True)
+            lSQL = lSQL & "CodOcrProc " & fTpDado(TpDado.Numerico6, , True)
             lSQL = lSQL & "DescOcrProcA " & fTpDado(TpDado.Caracter, 250, False)
             lSQL = lSQL & "DescOcrProcB " & fTpDado(TpDado.Caracter, 250, False)
             lSQL = lSQL & "DescOcrProcC " & fTpDado(TpDado.Caracter, 250, False)
@@ -683,8 +684,8 @@ Partial Module Pack1
             lProcesso = "Criando ESO_PROT_CONT_EVT"
             lSQL = "CREATE " & mTableComplemento & " TABLE ESO_PROT_CONT_EVT ("
 
-            lSQL = lSQL & "CodProtControle " & fTpDado(TpDado.Caracter, 50)
-            lSQL = lSQL & "IdEvento " & fTpDado(TpDado.Caracter, 50)
+            lSQL = lSQL & "CodProtControle " & fTpDado(TpDado.Caracter, 50, True)
+            lSQL = lSQL & "IdEvento " & fTpDado(TpDado.Caracter, 50, True)
             lSQL = lSQL & "CodProtLote " & fTpDado(TpDado.Caracter, 50, False)
             lSQL = lSQL & "NrRecibo " & fTpDado(TpDado.Caracter, 50, False)
             lSQL = lSQL & "CodRespostaEvento " & fTpDado(TpDado.Numerico6,,False)
@@ -717,9 +718,9 @@ Partial Module Pack1
             lProcesso = "Criando ESO_PROT_CONT_OCR_EVT"
             lSQL = "CREATE " & mTableComplemento & " TABLE ESO_PROT_CONT_OCR_EVT ("
 
-            lSQL = lSQL & "CodProtControle " & fTpDado(TpDado.Caracter, 50)
-            lSQL = lSQL & "IdEvento " & fTpDado(TpDado.Caracter, 50)
-            lSQL = lSQL & "CodOcorrencia " & fTpDado(TpDado.Numerico6)
+            lSQL = lSQL & "CodProtControle " & fTpDado(TpDado.Caracter, 50, True)
+            lSQL = lSQL & "IdEvento " & fTpDado(TpDado.Caracter, 50, True)
+            lSQL = lSQL & "CodOcorrencia " & fTpDado(TpDado.Numerico6, , True)
             lSQL = lSQL & "DescOcrEvtA " & fTpDado(TpDado.Caracter, 250,False)
             lSQL = lSQL & "DescOcrEvtB " & fTpDado(TpDado.Caracter, 250,False)
             lSQL = lSQL & "DescOcrEvtC " & fTpDado(TpDado.Caracter, 250,False)
@@ -756,8 +757,8 @@ Partial Module Pack1
             lProcesso = "Criando ESO_S5001_BASETRAB"
             lSQL = "CREATE " & mTableComplemento & " TABLE ESO_S5001_BASETRAB ("
 
-            lSQL = lSQL & "ChaveSequencia " & fTpDado(TpDado.Numerico6)
-            lSQL = lSQL & "nrRecArqBase " & fTpDado(TpDado.Caracter, 50)
+            lSQL = lSQL & "ChaveSequencia " & fTpDado(TpDado.Numerico6, , True)
+            lSQL = lSQL & "nrRecArqBase " & fTpDado(TpDado.Caracter, 50, True)
             lSQL = lSQL & "IdEvento " & fTpDado(TpDado.Caracter, 50, False)
             lSQL = lSQL & "indApuracao " & fTpDado(TpDado.Numerico3, , False)
             lSQL = lSQL & "perApur " & fTpDado(TpDado.Caracter, 7, False)
@@ -800,8 +801,8 @@ Partial Module Pack1
             lProcesso = "Criando ESO_S5002_IRRF"
             lSQL = "CREATE " & mTableComplemento & " TABLE ESO_S5002_IRRF ("
 
-            lSQL = lSQL & "ChaveSequencia " & fTpDado(TpDado.Numerico6)
-            lSQL = lSQL & "nrRecArqBase " & fTpDado(TpDado.Caracter, 50)
+            lSQL = lSQL & "ChaveSequencia " & fTpDado(TpDado.Numerico6, , True)
+            lSQL = lSQL & "nrRecArqBase " & fTpDado(TpDado.Caracter, 50, True)
             lSQL = lSQL & "IdEvento " & fTpDado(TpDado.Caracter, 50, False)
             lSQL = lSQL & "perApur " & fTpDado(TpDado.Caracter, 7, False)
             lSQL = lSQL & "tpInsc " & fTpDado(TpDado.Numerico3, , False)
@@ -829,8 +830,8 @@ Partial Module Pack1
             lProcesso = "Criando ESO_S5012_IRRF_CC"
             lSQL = "CREATE " & mTableComplemento & " TABLE ESO_S5012_IRRF_CC ("
 
-            lSQL = lSQL & "ChaveSequencia " & fTpDado(TpDado.Numerico6)
-            lSQL = lSQL & "nrRecArqBase " & fTpDado(TpDado.Caracter, 50)
+            lSQL = lSQL & "ChaveSequencia " & fTpDado(TpDado.Numerico6, , True)
+            lSQL = lSQL & "nrRecArqBase " & fTpDado(TpDado.Caracter, 50, True)
             lSQL = lSQL & "IdEvento " & fTpDado(TpDado.Caracter, 50, False)
             lSQL = lSQL & "perApur " & fTpDado(TpDado.Caracter, 7, False)
             lSQL = lSQL & "tpInsc " & fTpDado(TpDado.Numerico3, , False)
@@ -857,8 +858,8 @@ Partial Module Pack1
             lProcesso = "Criando ESO_S5011_CSCC"
             lSQL = "CREATE " & mTableComplemento & " TABLE ESO_S5011_CSCC ("
 
-            lSQL = lSQL & "ChaveSequencia " & fTpDado(TpDado.Numerico6)
-            lSQL = lSQL & "nrRecArqBase " & fTpDado(TpDado.Caracter, 50)
+            lSQL = lSQL & "ChaveSequencia " & fTpDado(TpDado.Numerico6, , True)
+            lSQL = lSQL & "nrRecArqBase " & fTpDado(TpDado.Caracter, 50, True)
             lSQL = lSQL & "IdEvento " & fTpDado(TpDado.Caracter, 50, False)
             lSQL = lSQL & "indApuracao " & fTpDado(TpDado.Numerico3, , False)
             lSQL = lSQL & "perApur " & fTpDado(TpDado.Caracter, 7, False)
@@ -958,8 +959,8 @@ Partial Module Pack1
             lProcesso = "Criando ESO_CERTIFICADO_DIGITAL"
             lSQL = "CREATE " & mTableComplemento & " TABLE ESO_CERTIFICADO_DIGITAL ("
 
-            lSQL = lSQL & "CodEmpresa " & fTpDado(TpDado.Caracter, 3)
-            lSQL = lSQL & "NroFilial " & fTpDado(TpDado.Numerico3)
+            lSQL = lSQL & "CodEmpresa " & fTpDado(TpDado.Caracter, 3, True)
+            lSQL = lSQL & "NroFilial " & fTpDado(TpDado.Numerico3, , True)
             lSQL = lSQL & "Cnpj " & fTpDado(TpDado.Caracter, 20, False)
             lSQL = lSQL & "Razao " & fTpDado(TpDado.Caracter, 120, False)
             lSQL = lSQL & "Validade " & fTpDado(TpDado.Data,,False)
@@ -1021,13 +1022,13 @@ Partial Module Pack1
                 lPos2 = CShort(InStr(lSQL, "("))
                 ' In a CREATE TABLE statement the first "(" opens the column list, so the text
                 ' before it ends with the table name.
-                lNomeTabela = Trim(Mid$(lSQL, 13, lPos2 - lPos1))
+                lNomeTabela = Trim(Mid$(lSQL, lPos1 + Len("CREATE " & mTableComplemento & " TABLE"), lPos2 - lPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(lNomeTabela)
             End If
         End If
 
         ' Counts only statements that were run, and at most 49 steps can push. The largest value
-        ' is 49 * 100 = 4900, which fits the CShort conversion.
+        ' is 49 * lPercent = 100, which fits the CShort conversion.
         lTotal = lTotal + 1
         lPos1 = CShort(oProg.CR_SetProgresso(lProcesso, CShort(lTotal * lPercent)))
         VB6Methods.DoEvents6()
