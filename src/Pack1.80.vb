@@ -39,9 +39,9 @@ Partial Module Pack1
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        ' With 100 here, the step counter times this value gives 100 for the first step and 200
+        ' With 100 / 2 here, the step counter times this value gives 50 for the first step and 100
         ' for the second. That product is passed to CR_SetProgresso through CShort.
-        Dim vsPorcentagem As Double = 100 '//valor inversamente proporcional a quantidade de passos dentro de cada select
+        Dim vsPorcentagem As Double = 100 / 2 '//valor inversamente proporcional a quantidade de passos dentro de cada select
 
         Dim viContPasso As Short : viContPasso = 0 '//inicializando com zero para contabilizar o primeiro passo.
 
@@ -55,7 +55,7 @@ Partial Module Pack1
         If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             vsDescProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
-            If gfTSStatus = False Then Return "Tablespaces não informadas!"
+            If gfTSStatus = False Then fSvcPack691 = "Tablespaces não informadas!" : GoTo FimExec
         End If
 
 
@@ -138,13 +138,12 @@ monta_tabela:
 
         If mClasseBD = 0 Then
 
-            ' The name is cut from a fixed start of 13, while the prefix before the name grows
-            ' with mTableComplemento. Changing the CREATE prefix or mTableComplemento changes what
-            ' is passed to sSetPermiteStrNula. Here viPosIni serves only as the found check.
+            ' The name is cut from the end of the CREATE prefix, whose length follows
+            ' mTableComplemento, up to the first "(" and is passed to sSetPermiteStrNula.
             viPosIni = InStr(vsComandoSQL, "CREATE " & mTableComplemento & " TABLE")
             If viPosIni <> 0 Then
                 viPosFim = InStr(vsComandoSQL, "(")
-                vsNomeTabela = Trim(Mid(vsComandoSQL, 13, viPosFim - viPosIni))
+                vsNomeTabela = Trim(Mid(vsComandoSQL, viPosIni + Len("CREATE " & mTableComplemento & " TABLE"), viPosFim - viPosIni - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(vsNomeTabela)
             End If
         End If
@@ -197,7 +196,7 @@ Function fSvcPack694() As String
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        Dim vsPorcentagem As Double = 100 '//valor inversamente proporcional a quantidade de passos dentro de cada select
+        Dim vsPorcentagem As Double = 100 / 2 '//valor inversamente proporcional a quantidade de passos dentro de cada select
 
         Dim viContPasso As Short : viContPasso = 0 '//inicializando com zero para contabilizar o primeiro passo.
 
@@ -209,7 +208,7 @@ Function fSvcPack694() As String
         If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             vsDescProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
-            If gfTSStatus = False Then Return "Tablespaces não informadas!"
+            If gfTSStatus = False Then fSvcPack694 = "Tablespaces não informadas!" : GoTo FimExec
         End If
 
 
@@ -446,7 +445,7 @@ monta_tabela:
             viPosIni = InStr(vsComandoSQL, "CREATE " & mTableComplemento & " TABLE")
             If viPosIni <> 0 Then
                 viPosFim = InStr(vsComandoSQL, "(")
-                vsNomeTabela = Trim(Mid(vsComandoSQL, 13, viPosFim - viPosIni))
+                vsNomeTabela = Trim(Mid(vsComandoSQL, viPosIni + Len("CREATE " & mTableComplemento & " TABLE"), viPosFim - viPosIni - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(vsNomeTabela)
             End If
         End If
