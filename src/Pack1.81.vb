@@ -46,7 +46,7 @@ Partial Module Pack1
 				Call SPTablespace.Show(1, Nothing)
 				If Not gfTSStatus Then
 					fSvcPack695 = "Tablespaces não informadas!"
-					Exit Function
+					GoTo Function_Exit
 				End If
 			End If
 		Call InicializaVariaveis(sVlTerVig, sVlEmprVig, sVlEmprTempo, sVlTerTempo)
@@ -123,7 +123,7 @@ Sql_Grupo:
       nPosAux = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
       If nPosAux Then
         nPosAux1 = InStr(sSql, "(")
-        sTabela = Trim(Mid(sSql, 13, nPosAux1 - nPosAux))
+        sTabela = Trim(Mid(sSql, nPosAux + Len("CREATE " & mTableComplemento & " TABLE"), nPosAux1 - nPosAux - Len("CREATE " & mTableComplemento & " TABLE")))
         Call sSetPermiteStrNula(sTabela)
       End If
     End If
