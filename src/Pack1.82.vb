@@ -26,9 +26,9 @@ Partial Module Pack1
             .CR_iTituloJanela = "Atualização 692"
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
-        ' Progress advances by nPorc per executed command. The first command reports 100 and the
-        ' third reports 300.
-        nPorc = 100
+        ' Progress advances by nPorc (100 / 9) per executed command, so it reaches 100 only when all
+        ' nine run.
+        nPorc = 100 / 9
         iCont = 0
         oProg.CR_SetProgresso("Verificação", nPorc * 1)
         DoEvents6()
@@ -41,6 +41,7 @@ Partial Module Pack1
             My.Forms.SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 fSvcPack692 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -322,7 +323,7 @@ SEGUE:
             iPosCreate = InStr(sCmd, "CREATE " & mTableComplemento & " TABLE")
             If iPosCreate <> 0 Then
                 iPosPAR = InStr(sCmd, "(")
-                sTabela = Trim(Mid(sCmd, 13, iPosPAR - iPosCreate))
+                sTabela = Trim(Mid(sCmd, iPosCreate + Len("CREATE " & mTableComplemento & " TABLE"), iPosPAR - iPosCreate - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sTabela)
             End If
         End If
@@ -382,7 +383,7 @@ SEGUE:
             .CR_iTituloJanela = "Atualização 696"
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
-        nPorc = 100
+        nPorc = 100 / 5
         iCont = 0
         oProg.CR_SetProgresso("Verificação", nPorc * 1)
         DoEvents6()
@@ -393,6 +394,7 @@ SEGUE:
             My.Forms.SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 fSvcPack696 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -490,7 +492,7 @@ SEGUE:
             iPosCreate = InStr(sCmd, "CREATE " & mTableComplemento & " TABLE")
             If iPosCreate <> 0 Then
                 iPosPAR = InStr(sCmd, "(")
-                sTabela = Trim(Mid(sCmd, 13, iPosPAR - iPosCreate))
+                sTabela = Trim(Mid(sCmd, iPosCreate + Len("CREATE " & mTableComplemento & " TABLE"), iPosPAR - iPosCreate - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sTabela)
             End If
         End If
