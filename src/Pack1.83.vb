@@ -38,10 +38,10 @@ Partial Module Pack1
 			.CR_iTituloProcesso = "Atualizando tabelas..."
 		End With
 
-		vTotal = 100
+		vTotal = 100 / 12
 		vContador = 0
-		' The first progress value is vTotal * 1 = 100, shown before any check runs.
-		CRRotinas.oProg.CR_SetProgresso("Verificação", vTotal * 1)
+		' The first progress value is 0, shown before any check runs.
+		CRRotinas.oProg.CR_SetProgresso("Verificação", 0)
 		' Lets the form process pending messages so the progress window repaints before the
 		' blocking database calls.
 		VB6Methods.DoEvents6()
@@ -55,6 +55,7 @@ Partial Module Pack1
 			If CRRotinas.gfTSStatus = False Then
 				fSvcPack697 = "Tablespaces não informadas!"
 				' This return happens before any statement has run, so the database is unchanged.
+				CRRotinas.oProg.CR_Termina()
 				Exit Function
 			End If
 		End If
@@ -430,15 +431,15 @@ ExecutaSQL:
 			vResp = InStr(vSQL, "CREATE " & CRRotinas.mTableComplemento & " TABLE")
 			If vResp Then
 				nTableEnd = InStr(vSQL, "(")
-				sTableName = Trim(Mid(vSQL, 13, nTableEnd - vResp))
+				sTableName = Trim(Mid(vSQL, vResp + Len("CREATE " & CRRotinas.mTableComplemento & " TABLE"), nTableEnd - vResp - Len("CREATE " & CRRotinas.mTableComplemento & " TABLE")))
 				CRRotinas.sSetPermiteStrNula(sTableName)
 			End If
 		End If
 
 		vContador = vContador + 1
 
-		' Progress advances by vTotal per executed statement. For example, after three statements
-		' the value sent is 3 * 100 = 300. Skipped steps add nothing, so the final count depends
+		' Progress advances by vTotal per executed statement. vTotal splits 100 across the twelve
+		' possible statements, so the value stays within 100. Skipped steps add nothing, so the final count depends
 		' on which tables already existed.
 		vResp = CRRotinas.oProg.CR_SetProgresso(vMsgSQL, vContador * vTotal)
 		VB6Methods.DoEvents6()
