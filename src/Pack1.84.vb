@@ -30,9 +30,9 @@ Partial Module Pack1
             .CR_iTituloJanela = "Atualização 698" 'Título da janela
             .CR_iTituloProcesso = "Atualizando tabelas..." 'Titulo Processo
         End With
-        ' Progress is reported in steps of 100: the first call shows 100 - 100*0 = 100, then each
-        ' executed statement shows lCntTabelas*100 (100, 200, ...).
-        siNroTabelas = 100
+        ' Progress is reported in steps of siNroTabelas (100 / 2): the first call shows one step,
+        ' then each executed statement shows lCntTabelas * siNroTabelas (50, then 100).
+        siNroTabelas = 100 / 2
         lCntTabelas = 0
         oProg.CR_SetProgresso("Verificação", siNroTabelas - (siNroTabelas * 0))
         VB6Methods.DoEvents6()
@@ -43,7 +43,8 @@ Partial Module Pack1
             lProc = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
-                Return "Tablespaces não informadas!"
+                fSvcPack698 = "Tablespaces não informadas!"
+                GoTo Finaliza
             End If
         End If
         ' Fills the prefixes and closer used by the ALTER statements. Called once, before any of
@@ -145,7 +146,7 @@ Cria_Tabela:
             lTamRest = InStr(lSQL, "CREATE " & mTableComplemento & " TABLE")
             If lTamRest Then
                 lTamCamp = InStr(lSQL, "(")
-                lNomeTabela = Trim(Mid(lSQL, 13, lTamCamp - lTamRest))
+                lNomeTabela = Trim(Mid(lSQL, lTamRest + Len("CREATE " & mTableComplemento & " TABLE"), lTamCamp - lTamRest - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(lNomeTabela)
             End If
         End If
@@ -195,7 +196,7 @@ CriaMaisTabelas:
             .CR_iTituloJanela = "Atualização 699" 'Título da janela
             .CR_iTituloProcesso = "Atualizando tabelas..." 'Titulo Processo
         End With
-        siNroTabelas = 100
+        siNroTabelas = 100 / 4
         lCntTabelas = 0
         oProg.CR_SetProgresso("Verificação", siNroTabelas - (siNroTabelas * 0))
         VB6Methods.DoEvents6()
@@ -203,6 +204,7 @@ CriaMaisTabelas:
             lProc = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -290,7 +292,7 @@ Cria_Tabela:
             lTamRest = InStr(lSQL, "CREATE " & mTableComplemento & " TABLE")
             If lTamRest Then
                 lTamCamp = InStr(lSQL, "(")
-                lNomeTabela = Trim(Mid(lSQL, 13, lTamCamp - lTamRest))
+                lNomeTabela = Trim(Mid(lSQL, lTamRest + Len("CREATE " & mTableComplemento & " TABLE"), lTamCamp - lTamRest - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(lNomeTabela)
             End If
         End If
@@ -348,6 +350,7 @@ CriaMaisTabelas:
             lProc = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -387,7 +390,7 @@ Cria_Tabela:
             lTamRest = InStr(lSQL, "CREATE " & mTableComplemento & " TABLE")
             If lTamRest Then
                 lTamCamp = InStr(lSQL, "(")
-                lNomeTabela = Trim(Mid(lSQL, 13, lTamCamp - lTamRest))
+                lNomeTabela = Trim(Mid(lSQL, lTamRest + Len("CREATE " & mTableComplemento & " TABLE"), lTamCamp - lTamRest - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(lNomeTabela)
             End If
         End If
@@ -438,6 +441,7 @@ CriaMaisTabelas:
             lProc = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -472,7 +476,7 @@ Cria_Tabela:
             lTamRest = InStr(lSQL, "CREATE " & mTableComplemento & " TABLE")
             If lTamRest Then
                 lTamCamp = InStr(lSQL, "(")
-                lNomeTabela = Trim(Mid(lSQL, 13, lTamCamp - lTamRest))
+                lNomeTabela = Trim(Mid(lSQL, lTamRest + Len("CREATE " & mTableComplemento & " TABLE"), lTamCamp - lTamRest - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(lNomeTabela)
             End If
         End If
@@ -524,6 +528,7 @@ CriaMaisTabelas:
             lProc = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -558,7 +563,7 @@ Cria_Tabela:
             lTamRest = InStr(lSQL, "CREATE " & mTableComplemento & " TABLE")
             If lTamRest Then
                 lTamCamp = InStr(lSQL, "(")
-                lNomeTabela = Trim(Mid(lSQL, 13, lTamCamp - lTamRest))
+                lNomeTabela = Trim(Mid(lSQL, lTamRest + Len("CREATE " & mTableComplemento & " TABLE"), lTamCamp - lTamRest - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(lNomeTabela)
             End If
         End If
