@@ -53,6 +53,7 @@ Partial Module Pack1
             SPTablespace.Show(1)
             If Not gfTSStatus Then
                 ' Returns before any table is touched. Any non-empty return reports failure.
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -122,7 +123,7 @@ ProxComando:
             iPos1 = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iPos1 Then
                 iPos2 = InStr(sSQL, "(")
-                sTabela = Trim(Mid(sSQL, 13, iPos2 - iPos1))
+                sTabela = Trim(Mid(sSQL, iPos1 + Len("CREATE " & mTableComplemento & " TABLE"), iPos2 - iPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sTabela)
             End If
         End If
@@ -176,7 +177,7 @@ ProxComando:
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        lTstamp = 100 'Valor referente a 100%
+        lTstamp = 100 / 10 'Valor referente a 100%
         iQtdPrg = 0
         'Inicio do processamento
         oProg.CR_SetProgresso("Verificação", lTstamp * 1)
@@ -188,6 +189,7 @@ ProxComando:
             sComando = "Solicitação Tablespaces"
             SPTablespace.Show(1)
             If Not gfTSStatus Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -393,7 +395,7 @@ ProxComando:
             iPos1 = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iPos1 Then
                 iPos2 = InStr(sSQL, "(")
-                sTabela = Trim(Mid(sSQL, 13, iPos2 - iPos1))
+                sTabela = Trim(Mid(sSQL, iPos1 + Len("CREATE " & mTableComplemento & " TABLE"), iPos2 - iPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sTabela)
             End If
         End If
@@ -464,6 +466,7 @@ ProxComando:
             sComando = "Solicitação Tablespaces"
             SPTablespace.Show(1)
             If Not gfTSStatus Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -514,7 +517,7 @@ ProxComando:
             iPos1 = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iPos1 Then
                 iPos2 = InStr(sSQL, "(")
-                sTabela = Trim(Mid(sSQL, 13, iPos2 - iPos1))
+                sTabela = Trim(Mid(sSQL, iPos1 + Len("CREATE " & mTableComplemento & " TABLE"), iPos2 - iPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sTabela)
             End If
         End If
@@ -573,6 +576,7 @@ ProxComando:
             sComando = "Solicitação Tablespaces"
             SPTablespace.Show(1)
             If Not gfTSStatus Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -625,7 +629,7 @@ ProxComando:
             iPos1 = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iPos1 Then
                 iPos2 = InStr(sSQL, "(")
-                sTabela = Trim(Mid(sSQL, 13, iPos2 - iPos1))
+                sTabela = Trim(Mid(sSQL, iPos1 + Len("CREATE " & mTableComplemento & " TABLE"), iPos2 - iPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sTabela)
             End If
         End If
