@@ -40,7 +40,7 @@ Partial Module Pack1
             ' instead.
             If gfTSStatus = False Then
                 fSvcPack710 = "Tablespaces não informadas!"
-                Exit Function
+                GoTo Sair_
             End If
         End If
         ' sCamposTXT1, sPK and sCamposTXT2 are filled here and used by ALTER steps, so no step may
@@ -103,7 +103,7 @@ Executa_:
             iStart = CShort(InStr(mSQL, "CREATE " & mTableComplemento & " TABLE"))
             If iStart <> 0 Then
                 iEnd = CShort(InStr(mSQL, "("))
-                sProximaColuna = Trim(Mid(mSQL, 13, iEnd - iStart))
+                sProximaColuna = Trim(Mid(mSQL, iStart + Len("CREATE " & mTableComplemento & " TABLE"), iEnd - iStart - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(sProximaColuna)
             End If
         End If
@@ -158,7 +158,7 @@ Executa_:
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 fSvcPack709 = "Tablespaces não informadas!"
-                Exit Function
+                GoTo Sair_
             End If
         End If
         Call InicializaVariaveis(sTabelaPK, sCamposTXT1, sPK, sCamposTXT2)
@@ -208,7 +208,7 @@ Erro_:
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        nTotalAProcessar = 100
+        nTotalAProcessar = 100 / 2
 
         iRecFinal = 0
         oProg.CR_SetProgresso("Verificação", CShort(nTotalAProcessar * 1))
@@ -218,7 +218,7 @@ Erro_:
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 fSvcPack711 = "Tablespaces não informadas!"
-                Exit Function
+                GoTo Sair_
             End If
         End If
         Call InicializaVariaveis(sTabelaPK, sCamposTXT1, sPK, sCamposTXT2)
@@ -389,7 +389,7 @@ Executa_:
             iStart = CShort(InStr(mSQL, "CREATE " & mTableComplemento & " TABLE"))
             If iStart <> 0 Then
                 iEnd = CShort(InStr(mSQL, "("))
-                sProximaColuna = Trim(Mid(mSQL, 13, iEnd - iStart))
+                sProximaColuna = Trim(Mid(mSQL, iStart + Len("CREATE " & mTableComplemento & " TABLE"), iEnd - iStart - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(sProximaColuna)
             End If
         End If
@@ -440,7 +440,7 @@ Executa_:
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 fSvcPack714 = "Tablespaces não informadas!"
-                Exit Function
+                GoTo Sair_
             End If
         End If
         Call InicializaVariaveis(sTabelaPK, sCamposTXT1, sPK, sCamposTXT2)
@@ -481,7 +481,7 @@ Executa_:
             iStart = CShort(InStr(mSQL, "CREATE " & mTableComplemento & " TABLE"))
             If iStart <> 0 Then
                 iEnd = CShort(InStr(mSQL, "("))
-                sProximaColuna = Trim(Mid(mSQL, 13, iEnd - iStart))
+                sProximaColuna = Trim(Mid(mSQL, iStart + Len("CREATE " & mTableComplemento & " TABLE"), iEnd - iStart - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(sProximaColuna)
             End If
         End If
