@@ -57,6 +57,7 @@ Partial Module Pack1
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 fSvcPack715 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -129,11 +130,11 @@ comandosql:
 
         If mClasseBD = ClAccess Then
             ' On Access only a CREATE TABLE command reaches sSetPermiteStrNula, and ALTER commands
-            ' skip it. The table name is cut from position 13 up to the first "(" and trimmed.
+            ' skip it. The table name is cut from the end of the CREATE prefix up to the first "(" and trimmed.
             intPos1 = InStr(sComando, "CREATE " & mTableComplemento & " TABLE")
             If intPos1 <> 0 Then
                 intPos2 = InStr(sComando, "(")
-                sComTabela = Trim(Mid(sComando, 13, intPos2 - intPos1))
+                sComTabela = Trim(Mid(sComando, intPos1 + Len("CREATE " & mTableComplemento & " TABLE"), intPos2 - intPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sComTabela)
             End If
         End If
@@ -213,6 +214,7 @@ comandosql:
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 fSvcPack716 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -293,7 +295,7 @@ comandosql:
             intPos1 = InStr(sComando, "CREATE " & mTableComplemento & " TABLE")
             If intPos1 <> 0 Then
                 intPos2 = InStr(sComando, "(")
-                sComTabela = Trim(Mid(sComando, 13, intPos2 - intPos1))
+                sComTabela = Trim(Mid(sComando, intPos1 + Len("CREATE " & mTableComplemento & " TABLE"), intPos2 - intPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sComTabela)
             End If
         End If
@@ -362,6 +364,7 @@ comandosql:
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 fSvcPack717 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -372,10 +375,11 @@ comandosql:
 
         InicializaVariaveis(sTexto, sComplemento, siTipoEvento, siNomeEvento)
 
-        ' The strings these two calls return are not read, so this pack ends at Atualizadb with an
-        ' empty result whatever they report.
-        fSvcPack621()
-        fSvcPack697()
+        ' The string each call returns is kept; a non-empty one ends this pack with that message.
+        fSvcPack717 = fSvcPack621()
+        If fSvcPack717 <> "" Then GoTo Finaliza
+        fSvcPack717 = fSvcPack697()
+        If fSvcPack717 <> "" Then GoTo Finaliza
 
         ' FINALIZA A VERSÃO
 Atualizadb:
@@ -405,7 +409,7 @@ comandosql:
             intPos1 = InStr(sComando, "CREATE " & mTableComplemento & " TABLE")
             If intPos1 <> 0 Then
                 intPos2 = InStr(sComando, "(")
-                sComTabela = Trim(Mid(sComando, 13, intPos2 - intPos1))
+                sComTabela = Trim(Mid(sComando, intPos1 + Len("CREATE " & mTableComplemento & " TABLE"), intPos2 - intPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sComTabela)
             End If
         End If
@@ -470,6 +474,7 @@ comandosql:
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 fSvcPack718 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -532,7 +537,7 @@ comandosql:
             intPos1 = InStr(sComando, "CREATE " & mTableComplemento & " TABLE")
             If intPos1 <> 0 Then
                 intPos2 = InStr(sComando, "(")
-                sComTabela = Trim(Mid(sComando, 13, intPos2 - intPos1))
+                sComTabela = Trim(Mid(sComando, intPos1 + Len("CREATE " & mTableComplemento & " TABLE"), intPos2 - intPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sComTabela)
             End If
         End If
@@ -612,6 +617,7 @@ comandosql:
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 fSvcPack719 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -722,7 +728,7 @@ comandosql:
             intPos1 = InStr(sComando, "CREATE " & mTableComplemento & " TABLE")
             If intPos1 <> 0 Then
                 intPos2 = InStr(sComando, "(")
-                sComTabela = Trim(Mid(sComando, 13, intPos2 - intPos1))
+                sComTabela = Trim(Mid(sComando, intPos1 + Len("CREATE " & mTableComplemento & " TABLE"), intPos2 - intPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sComTabela)
             End If
         End If
