@@ -16,9 +16,9 @@ Partial Module Pack1
     Private Const vbModal As Short = 1
 
     ''' <summary>
-    ''' Version 720 update. Creates NORREGUL and adds tnrDenominacao to TREINAM_NR, each only if
-    ''' missing. Returns "" on success, the error text if the user stops after an error, or the
-    ''' tablespace message.
+    ''' Version 720 update. Creates NORREGUL when it is missing and widens tnrDenominacao of
+    ''' TREINAM_NR to 100 characters when the column exists (as step 24 does). Returns "" on
+    ''' success, the error text if the user stops after an error, or the tablespace message.
     ''' </summary>
     Public Function fSvcPack720() As String
         On Error GoTo Erro_Atualizar
@@ -55,6 +55,7 @@ Partial Module Pack1
             sTitulo = "Solicitação Tablespaces"
             SPTablespace.Show(vbModal)
             If gfTSStatus = False Then
+                oProg.CR_Termina()
                 fSvcPack720 = "Tablespaces não informadas!" : Exit Function
             End If
         End If
@@ -82,7 +83,7 @@ Partial Module Pack1
 ' Reached both when NORREGUL already exists and on the return from Exec_sql after creating it, so
 ' the TREINAM_NR column is checked either way.
 Trecho1:
-            If fSeJaExisteColuna("TREINAM_NR", "tnrDenominacao") = False Then
+            If fSeJaExisteColuna("TREINAM_NR", "tnrDenominacao") Then
                 sTitulo = "Alterando TREINAM_NR"
                 sSQL = "ALTER TABLE TREINAM_NR" & sAlter & sConstraint
                 sSQL = sSQL & "tnrDenominacao " & fTpDado(TpCampo.Caracter, 100, False, 2)
@@ -121,7 +122,7 @@ Exec_sql:
             iPos = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iPos <> 0 Then
                 iPos1 = InStr(sSQL, "(")
-                sTabela = Trim(Mid(sSQL, 13, iPos1 - iPos))
+                sTabela = Trim(Mid(sSQL, iPos + Len("CREATE " & mTableComplemento & " TABLE"), iPos1 - iPos - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(sTabela)
             End If
         End If
@@ -180,6 +181,7 @@ Exec_sql:
             sTitulo = "Solicitação Tablespaces"
             SPTablespace.Show(vbModal)
             If gfTSStatus = False Then
+                oProg.CR_Termina()
                 fSvcPack721 = "Tablespaces não informadas!" : Exit Function
             End If
         End If
@@ -223,7 +225,7 @@ Exec_sql:
             iPos = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iPos <> 0 Then
                 iPos1 = InStr(sSQL, "(")
-                sTabela = Trim(Mid(sSQL, 13, iPos1 - iPos))
+                sTabela = Trim(Mid(sSQL, iPos + Len("CREATE " & mTableComplemento & " TABLE"), iPos1 - iPos - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(sTabela)
             End If
         End If
@@ -275,6 +277,7 @@ Exec_sql:
             sTitulo = "Solicitação Tablespaces"
             SPTablespace.Show(vbModal)
             If gfTSStatus = False Then
+                oProg.CR_Termina()
                 fSvcPack722 = "Tablespaces não informadas!" : Exit Function
             End If
         End If
@@ -315,7 +318,7 @@ Exec_sql:
             iPos = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iPos <> 0 Then
                 iPos1 = InStr(sSQL, "(")
-                sTabela = Trim(Mid(sSQL, 13, iPos1 - iPos))
+                sTabela = Trim(Mid(sSQL, iPos + Len("CREATE " & mTableComplemento & " TABLE"), iPos1 - iPos - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(sTabela)
             End If
         End If
@@ -367,6 +370,7 @@ Exec_sql:
             sTitulo = "Solicitação Tablespaces"
             SPTablespace.Show(vbModal)
             If gfTSStatus = False Then
+                oProg.CR_Termina()
                 fSvcPack723 = "Tablespaces não informadas!" : Exit Function
             End If
         End If
@@ -435,7 +439,7 @@ Exec_sql:
             iPos = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iPos <> 0 Then
                 iPos1 = InStr(sSQL, "(")
-                sTabela = Trim(Mid(sSQL, 13, iPos1 - iPos))
+                sTabela = Trim(Mid(sSQL, iPos + Len("CREATE " & mTableComplemento & " TABLE"), iPos1 - iPos - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(sTabela)
             End If
         End If
@@ -481,7 +485,7 @@ Exec_sql:
             .CR_iTituloJanela = "Atualização 735"
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
-        dPecent = 100
+        dPecent = 100 / 2
         iCont = 0
         oProg.CR_SetProgresso("Verificação", (1 * dPecent))
         VB6Methods.DoEvents6()
@@ -489,6 +493,7 @@ Exec_sql:
             sTitulo = "Solicitação Tablespaces"
             SPTablespace.Show(vbModal)
             If gfTSStatus = False Then
+                oProg.CR_Termina()
                 fSvcPack735 = "Tablespaces não informadas!" : Exit Function
             End If
         End If
@@ -554,7 +559,7 @@ Exec_sql:
             iPos = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iPos <> 0 Then
                 iPos1 = InStr(sSQL, "(")
-                sTabela = Trim(Mid(sSQL, 13, iPos1 - iPos))
+                sTabela = Trim(Mid(sSQL, iPos + Len("CREATE " & mTableComplemento & " TABLE"), iPos1 - iPos - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(sTabela)
             End If
         End If
