@@ -30,6 +30,7 @@ Partial Module Pack1
             lProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing) 'REQUISITA OS NOMES DOS TABLESPACES
             If (gfTSStatus = False) Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -88,7 +89,7 @@ AtualizaBanco:
             lTPos0 = InStr(lSql, "CREATE " & mTableComplemento & " TABLE")
             If (lTPos0 <> 0) Then
                 lTPos1 = InStr(lSql, "(")
-                lNomeTabela = Trim(Mid(lSql, 13, CShort(lTPos1 - lTPos0)))
+                lNomeTabela = Trim(Mid(lSql, lTPos0 + Len("CREATE " & mTableComplemento & " TABLE"), CShort(lTPos1 - lTPos0 - Len("CREATE " & mTableComplemento & " TABLE"))))
                 sSetPermiteStrNula(lNomeTabela)
             End If
         End If
@@ -135,7 +136,7 @@ AtualizaBanco:
             .CR_iTituloJanela = "Atualização 501"
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
-        lVlrTotal = 100  'query de verificacao
+        lVlrTotal = 100 / 2  'query de verificacao
         lAtualizacaoConcluida = 0
         oProg.CR_SetProgresso("Verificação", CShort(lVlrTotal * 1))
         VB6Methods.DoEvents6()
@@ -145,6 +146,7 @@ AtualizaBanco:
             lProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing) 'REQUISITA OS NOMES DOS TABLESPACES
             If (gfTSStatus = False) Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -220,7 +222,7 @@ AtualizaBanco:
             lTPos0 = InStr(lSql, "CREATE " & mTableComplemento & " TABLE")
             If (lTPos0 <> 0) Then
                 lTPos1 = InStr(lSql, "(")
-                lNomeTabela = Trim(Mid(lSql, 13, CShort(lTPos1 - lTPos0)))
+                lNomeTabela = Trim(Mid(lSql, lTPos0 + Len("CREATE " & mTableComplemento & " TABLE"), CShort(lTPos1 - lTPos0 - Len("CREATE " & mTableComplemento & " TABLE"))))
                 sSetPermiteStrNula(lNomeTabela)
             End If
         End If
@@ -272,6 +274,7 @@ AtualizaBanco:
             lProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing) 'REQUISITA OS NOMES DOS TABLESPACES
             If (gfTSStatus = False) Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -317,7 +320,7 @@ AtualizaBanco:
             lTPos0 = InStr(lSql, "CREATE " & mTableComplemento & " TABLE")
             If (lTPos0 <> 0) Then
                 lTPos1 = InStr(lSql, "(")
-                lNomeTabela = Trim(Mid(lSql, 13, CShort(lTPos1 - lTPos0)))
+                lNomeTabela = Trim(Mid(lSql, lTPos0 + Len("CREATE " & mTableComplemento & " TABLE"), CShort(lTPos1 - lTPos0 - Len("CREATE " & mTableComplemento & " TABLE"))))
                 sSetPermiteStrNula(lNomeTabela)
             End If
         End If
@@ -355,7 +358,7 @@ AtualizaBanco:
             .CR_iTituloJanela = "Atualização 520"
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
-        lVlrTotal = 100  'query de verificacao
+        lVlrTotal = 100 / 2  'query de verificacao
         lAtualizacaoConcluida = 0
         oProg.CR_SetProgresso("Verificação", CShort(lVlrTotal * 1))
         VB6Methods.DoEvents6()
@@ -365,6 +368,7 @@ AtualizaBanco:
             lProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing) 'REQUISITA OS NOMES DOS TABLESPACES
             If (gfTSStatus = False) Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -415,7 +419,7 @@ AtualizaBanco:
             lTPos0 = InStr(lSql, "CREATE " & mTableComplemento & " TABLE")
             If (lTPos0 <> 0) Then
                 lTPos1 = InStr(lSql, "(")
-                lNomeTabela = Trim(Mid(lSql, 13, CShort(lTPos1 - lTPos0)))
+                lNomeTabela = Trim(Mid(lSql, lTPos0 + Len("CREATE " & mTableComplemento & " TABLE"), CShort(lTPos1 - lTPos0 - Len("CREATE " & mTableComplemento & " TABLE"))))
                 sSetPermiteStrNula(lNomeTabela)
             End If
         End If
@@ -455,9 +459,8 @@ AtualizaBanco:
             .CR_iTituloJanela = "Atualização 521"
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
-        ' Half the step size used by the other updates. The four statements report 50, 100, 150
-        ' and 200.
-        lVlrTotal = 50  'query de verificacao
+        ' A quarter per statement: the four statements report 25, 50, 75 and 100.
+        lVlrTotal = 100 / 4  'query de verificacao
         lAtualizacaoConcluida = 0
         oProg.CR_SetProgresso("Verificação", CShort(lVlrTotal * 1))
         VB6Methods.DoEvents6()
@@ -467,6 +470,7 @@ AtualizaBanco:
             lProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing) 'REQUISITA OS NOMES DOS TABLESPACES
             If (gfTSStatus = False) Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -563,7 +567,7 @@ AtualizaBanco:
             lTPos0 = InStr(lSql, "CREATE " & mTableComplemento & " TABLE")
             If (lTPos0 <> 0) Then
                 lTPos1 = InStr(lSql, "(")
-                lNomeTabela = Trim(Mid(lSql, 13, CShort(lTPos1 - lTPos0)))
+                lNomeTabela = Trim(Mid(lSql, lTPos0 + Len("CREATE " & mTableComplemento & " TABLE"), CShort(lTPos1 - lTPos0 - Len("CREATE " & mTableComplemento & " TABLE"))))
                 sSetPermiteStrNula(lNomeTabela)
             End If
         End If
