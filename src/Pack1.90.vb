@@ -38,12 +38,20 @@ Partial Module Pack1
             sSQL = sSQL & "','" & "000"
             sSQL = sSQL & "',0"
             sSQL = sSQL & ",'" & "XXXXXXXXXXXXXXXXX"
-            ' Period and number fields are added unquoted. A null in any of them leaves an empty
-            ' slot such as ",," and the insert fails.
+            ' Period and number fields are added unquoted. A null final period or preponderance is
+            ' written as NULL; the initial period is a key column and is never null.
             sSQL = sSQL & "'," & rc.Fields("pjpCompetInicial").Value
-            sSQL = sSQL & "," & rc.Fields("pjpCompetFinal").Value
+            If VB6VariantMethods.IsNull6(rc.Fields("pjpCompetFinal").Value) Then
+                sSQL = sSQL & ",NULL"
+            Else
+                sSQL = sSQL & "," & rc.Fields("pjpCompetFinal").Value
+            End If
             sSQL = sSQL & "," & CRRotinas.oLib.CR_fDesformatVlr(rc.Fields("pjpParticipacao").Value)
-            sSQL = sSQL & "," & rc.Fields("pjpPreponderante").Value
+            If VB6VariantMethods.IsNull6(rc.Fields("pjpPreponderante").Value) Then
+                sSQL = sSQL & ",NULL"
+            Else
+                sSQL = sSQL & "," & rc.Fields("pjpPreponderante").Value
+            End If
             
             If VB6VariantMethods.IsNull6(rc.Fields("pjpIdValido").Value) Then
                 sSQL = sSQL & ",NULL"
@@ -279,6 +287,7 @@ TrataErro:
                         CRRotinas.mHdlADO.Execute(sSql)
                     End If
                 End If
+                If Not rc0 Is Nothing AndAlso rc0.State <> ADODB.ObjectStateEnum.adStateClosed Then rc0.Close()
             End If
             
             rc.MoveNext()
@@ -290,6 +299,8 @@ TrataErro:
         
 TratarRetorno:
         
+        If Not rc Is Nothing AndAlso rc.State <> ADODB.ObjectStateEnum.adStateClosed Then rc.Close()
+        If Not rc0 Is Nothing AndAlso rc0.State <> ADODB.ObjectStateEnum.adStateClosed Then rc0.Close()
         rc = Nothing
         rc0 = Nothing
         
