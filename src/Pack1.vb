@@ -33,7 +33,7 @@ Partial Module Pack1
 
                 iPos2 = InStr(Sql, "(")
 
-                sTabAux = Trim(Mid(Sql, 13, iPos2 - iPos1))
+                sTabAux = Trim(Mid(Sql, iPos1 + Len("CREATE " & mTableComplemento & " TABLE"), iPos2 - iPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sTabAux)
             End If
         End If
@@ -49,7 +49,8 @@ Partial Module Pack1
             End If
         End If
 
-        ' Progress is Cont * Perc. With Perc = 100, the third executed statement reports 300.
+        ' Progress is Cont * Perc. Callers set Perc to 100 divided by the number of statements they
+        ' can run, so the value stays within 100.
         iPos1 = oProg.CR_SetProgresso(sProcesso, Cont * Perc)
         ' Lets the progress window process pending messages between statements.
         VB6Methods.DoEvents6()
@@ -80,7 +81,7 @@ Partial Module Pack1
         oProg.CR_iTituloJanela = "Atualização 546"
         oProg.CR_iTituloProcesso = "Atualizando tabelas..."
 
-        Perc = 100
+        Perc = 100 / 9
 
         Cont = 0
 
@@ -96,7 +97,7 @@ Partial Module Pack1
 
             If Not gfTSStatus Then
                 fSvcPack546 = "Tablespaces não informadas!"
-                Exit Function
+                GoTo TerminaOk
             End If
         End If
 
@@ -360,6 +361,7 @@ TrataErro:
 
             If Not gfTSStatus Then
                 fSvcPack547 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
