@@ -89,6 +89,7 @@ Erro_Converte:
 			
 			' Competence is the year followed by the two-digit month of the contract start, so 15
 			' Mar 2019 gives "2019" & "03" = 201903.
+			vCompet = 0
 			vCompet = CInt(CStr(Year(CDate(vRs.Fields("pfuDtInicioContrato").Value))) & VB6Methods.Format6(Month(CDate(vRs.Fields("pfuDtInicioContrato").Value)), "0#", 0, 0))
 			vSQL = vSQL & "'," & CStr(vCompet)
 			' CompetFinal 0, then Preponderante 1 and IdValido NULL, are fixed for every converted
@@ -98,9 +99,9 @@ Erro_Converte:
 			vSQL = vSQL & "," & oLib.CR_fDesformatVlr(vRs.Fields("pjpParticipacao").Value)
 			vSQL = vSQL & ",1"
 			vSQL = vSQL & ",NULL"
-			vSQL = vSQL & (",'" & vRs.Fields("pjpReserva").Value & "')")
+			vSQL = vSQL & (",'" & Replace(vRs.Fields("pjpReserva").Value & "", "'", "''") & "')")
 			
-			mHdlADO.Execute(vSQL)
+			If vCompet <> 0 Then mHdlADO.Execute(vSQL)
 			vRs.MoveNext()
 			VB6Methods.DoEvents6()
 		Loop 
@@ -211,7 +212,7 @@ Erro_Converte:
 				If Trim(CStr(vRs.Fields("pjpReserva").Value)) = "" Then
 					vSQL = vSQL & ",NULL)"
 				Else
-					vSQL = vSQL & (",'" & vRs.Fields("pjpReserva").Value & "')")
+					vSQL = vSQL & ("," & fChecaCampoInsert(CStr(vRs.Fields("pjpReserva").Value), 10) & ")")
 				End If
 			End If
 			
