@@ -52,6 +52,7 @@ Partial Module Pack2
 			SPTablespace.Show(1, Nothing)
 			If gfTSStatus = False Then
 				fSvcPack11 = "Tablespaces não informadas!"
+				oProg.CR_Termina()
 				Exit Function
 			End If
 		End If
@@ -998,10 +999,9 @@ Proximo:
 			
 			If (iPos) Then
 				iTemp = InStr(sSql, "(")
-				' The name is cut from a fixed position 13 up to the first "(" (length is the "("
-				' position minus iPos, and iPos is 1 because sSql begins with CREATE). Any change
-				' to the "CREATE " prefix or to mTableComplemento shifts what lands in sColuna.
-				sColuna = Trim(Mid(sSql, 13, iTemp - iPos))
+				' The name is cut from just after the "CREATE ... TABLE" prefix up to the first "(",
+				' so the prefix length follows the "CREATE " text and mTableComplemento.
+				sColuna = Trim(Mid(sSql, iPos + Len("CREATE " & mTableComplemento & " TABLE"), iTemp - iPos - Len("CREATE " & mTableComplemento & " TABLE")))
 				Call sSetPermiteStrNula(sColuna)
 			End If
 			
