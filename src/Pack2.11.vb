@@ -61,6 +61,7 @@ Partial Module Pack2
             vProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -553,7 +554,7 @@ ExecutaSQL:
             nPosIni = CShort(InStr(vSQL, "CREATE " & mTableComplemento & " TABLE"))
             If nPosIni <> 0 Then
                 nPosFim = CShort(InStr(vSQL, "("))
-                sTabela = Trim(Mid(vSQL, 13, nPosFim - nPosIni))
+                sTabela = Trim(Mid(vSQL, nPosIni + Len("CREATE " & mTableComplemento & " TABLE"), nPosFim - nPosIni - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(sTabela)
             End If
         End If
