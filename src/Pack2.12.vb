@@ -48,7 +48,7 @@ Partial Module Pack2
             ' Cancelling the prompt ends the update before any SQL has run.
             If gfTSStatus = False Then
                 fSvcPack13 = "Tablespaces não informadas!"
-                Exit Function
+                GoTo Saida
             End If
         End If
 
@@ -121,7 +121,7 @@ Instrucao_ok3:
 
 Instrucao_ok4:
         'dsaCartorio
-        If fSeJaExisteColuna("DEPENDENTE_SAL_FAMILIA_ADM", "dsaCartorio") = False Then
+        If fSeJaExisteColuna("DEPENDENTE_SAL_FAMILIA_ADM", "dsaCartorio") Then
             sProcesso = "Alterando DEPENDENTE_SAL_FAMILIA_ADM"
             sSQL = "ALTER TABLE DEPENDENTE_SAL_FAMILIA_ADM" & wLiteralNulo & wLiteralDefault
             sSQL = sSQL & "dsaCartorio " & fTpDado(10, 70, False, 2)
@@ -214,8 +214,9 @@ Instrucao_ok11:
         'RAIS
         'raiTpAdm - Tipo do trabalhador: Administradores 30 ou 31
         sProcesso = "Alterando RAIS"
-        sSQL = "ALTER TABLE RAIS" & wLiteralNulo
+        sSQL = "ALTER TABLE RAIS" & wLiteralNulo & wLiteralDefault
         sSQL = sSQL & "raiTpAdm " & fTpDado(10, 2, False, 2)
+        sSQL = sSQL & wLiteralRestriction
         mOrdemInstrucao.Push(13)
         GoTo Instrucao_Authorized
 
@@ -266,8 +267,9 @@ Instrucao_Authorized:
             iPosTexto = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iPosTexto Then
                 iTamTexto = InStr(sSQL, "(")
-                ' The text from position 13 up to the first "(" is passed on as the table name.
-                sTexto = Trim(Mid(sSQL, 13, iTamTexto - iPosTexto))
+                ' The text after the CREATE ... TABLE keywords up to the first "(" is passed on as the table name.
+                iPosTexto = iPosTexto + Len("CREATE " & mTableComplemento & " TABLE")
+                sTexto = Trim(Mid(sSQL, iPosTexto, iTamTexto - iPosTexto))
                 Call sSetPermiteStrNula(sTexto)
             End If
         End If
