@@ -39,7 +39,7 @@ Partial Module Pack2
             If Not gfTSStatus Then
                 fSvcPack14 = "Tablespaces não informadas!"
                 ' Nothing has been executed yet, so leaving here changes no table.
-                Exit Function
+                GoTo Sair
             End If
         End If
 
@@ -271,7 +271,7 @@ EnvioSQL:
             shPos = InStr(stSQL, "CREATE " & mTableComplemento & " TABLE")
             If shPos Then
                 shPos1 = InStr(stSQL, "(")
-                stCampo = Trim(Mid(stSQL, 13, shPos1 - shPos))
+                stCampo = Trim(Mid(stSQL, shPos + Len("CREATE " & mTableComplemento & " TABLE"), shPos1 - shPos - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(stCampo)
             End If
         End If
