@@ -55,7 +55,7 @@ Partial Module Pack2
 			SPTablespace.Show(1, Nothing)
 			If gfTSStatus = False Then
 				fSvcPack15 = "Tablespaces não informadas!"
-				Exit Function
+				GoTo L1Executar
 			End If
 		End If
 		
@@ -530,13 +530,13 @@ L0Executar:
 		Call AtualizaPostgres(lSQLExec)
 		mHdlADO.Execute(lSQLExec)
         ' Only for class 0: after a CREATE TABLE, the table name is cut out of the statement and
-        ' passed to sSetPermiteStrNula. The cut uses a fixed start position, so it depends on
-        ' CREATE statements being built with the same prefix as above.
+        ' passed to sSetPermiteStrNula. The cut starts right after the searched prefix, so it
+        ' depends on CREATE statements being built with the same prefix as above.
         If mClasseBD = 0 Then
             lInstr = InStr(lSQLExec, "CREATE " & mTableComplemento & " TABLE")
             If lInstr Then
                 lInstrf = InStr(lSQLExec, "(")
-                lStrTabela = Trim(Mid(lSQLExec, 13, (lInstrf - lInstr)))
+                lStrTabela = Trim(Mid(lSQLExec, lInstr + Len("CREATE " & mTableComplemento & " TABLE"), (lInstrf - lInstr - Len("CREATE " & mTableComplemento & " TABLE"))))
                 Call sSetPermiteStrNula(lStrTabela)
             End If
         End If
