@@ -42,9 +42,9 @@ Partial Module Pack2
             .CR_iTituloProcesso = "Atualizando tabelas fase 1..."
         End With
 
-        ' mPercent stays 100 throughout. The value sent to the progress window is therefore the
-        ' statement count times 100; after the third statement it is 3 * 100 = 300.
-        mPercent = 100
+        ' mPercent stays 100 / 40 throughout, one share per statement this update can run, so the
+        ' value sent to the progress window stays within 100.
+        mPercent = 100 / 40
         mContaChar = 0
         CRRotinas.oProg.CR_SetProgresso("Verificação", mPercent * 1)
         DoEvents6()
@@ -56,9 +56,10 @@ Partial Module Pack2
             nErr = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
-                ' This path returns directly, so CR_Termina in SaiDaFuncao is not reached from
-                ' here.
+                ' This path returns directly, so it closes the progress window itself before
+                ' leaving.
                 fSvcPack739 = "Tablespaces não informadas!"
+                CRRotinas.oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -72,8 +73,7 @@ Partial Module Pack2
         ' Rows it held are lost by the DROP.
         If fSeJaExisteTabela("RUBRICA_ESOCIAL_PROCESSOS") Then
             If Not fSeJaExisteColuna("RUBRICA_ESOCIAL_PROCESSOS", "rubESTipoProcesso1INSS") Then
-                ' nErr is not updated for this DROP and keeps its earlier text. The error message
-                ' still shows mSQL, which names the table.
+                nErr = "Removendo RUBRICA_ESOCIAL_PROCESSOS"
                 mSQL = "DROP TABLE RUBRICA_ESOCIAL_PROCESSOS"
                 ' Resuming at Processo1 is what recreates the table. By then the existence check
                 ' there sees it missing.
@@ -810,9 +810,13 @@ Processo32:
         ' This progress call reuses the current count without incrementing it. The routine below
         ' does not pass through SaidaErroExecuta, so it is not counted.
         mReturn = CRRotinas.oProg.CR_SetProgresso(nErr, mContaChar * mPercent)
-        ' This runs on every call of this function, whatever state the schema is in. Its return
-        ' value is not examined.
-        fAtualizaTipoDependESoclialV22()
+        ' This runs on every call of this function, whatever state the schema is in. A stop at its
+        ' prompt ends this step with its message.
+        mMsgErro = ""
+        If Not fAtualizaTipoDependESoclialV22() AndAlso mMsgErro <> "" Then
+            fSvcPack739 = mMsgErro
+            GoTo SaiDaFuncao
+        End If
 
         ' These columns are added only when ESO_PROCESSO_ESOCIAL already exists. This function
         ' never creates that table.
@@ -956,7 +960,8 @@ Processo39:
 Processo40:
         ' This runs after every step above. Anything it raises goes to TrataErro with nErr and
         ' mSQL still holding the last step's text.
-        fSvcPack739A()
+        fSvcPack739 = fSvcPack739A()
+        If fSvcPack739 <> "" Then GoTo SaiDaFuncao
 
         CRRotinas.oProg.CR_SetProgresso("Setando Versão", 100)
         ' An empty string is the success result. Every other return carries a message.
@@ -994,12 +999,11 @@ SaidaErroExecuta:
         ' statements fail the InStr test and skip this.
         If mClasseBD = 0 Then
             mIni = InStr(mSQL, "CREATE " & mTableComplemento & " TABLE")
-            ' For CREATE statements mIni is 1, because mSQL starts with the prefix, so the Mid
-            ' length is mFim - 1. The slice starts at the fixed position 13, so it depends on the
-            ' length of the prefix ahead of the table name.
+            ' For CREATE statements mIni is 1, because mSQL starts with the prefix. The slice
+            ' starts right after the prefix and ends before the opening parenthesis.
             If mIni Then
                 mFim = InStr(mSQL, "(")
-                mTabela = Trim(Mid(mSQL, 13, mFim - mIni))
+                mTabela = Trim(Mid(mSQL, mIni + Len("CREATE " & mTableComplemento & " TABLE"), mFim - mIni - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(mTabela)
             End If
         End If
