@@ -52,7 +52,7 @@ Partial Module Pack2
 			.CR_iTituloProcesso = "Atualizando tabelas fase 1..."
 		End With
 		
-		nPctStep = 100
+		nPctStep = 100 / 36
 		nStep = 0
 		
 		oProg.CR_SetProgresso("Verificação", nPctStep * 1)
@@ -67,6 +67,7 @@ Partial Module Pack2
 			SPTablespace.Show(1, Nothing)
 			If gfTSStatus = False Then
 				fSvcPack749 = "Tablespaces não informadas!"
+				oProg.CR_Termina()
 				Exit Function
 			End If
 		End If
@@ -80,6 +81,7 @@ Partial Module Pack2
 		' create runs straight after the drop.
 		If fSeJaExisteTabela("RUBRICA_ESOCIAL_PROCESSOS") Then
 			If Not fSeJaExisteColuna("RUBRICA_ESOCIAL_PROCESSOS", "rubESTipoProcesso1INSS") Then
+				mNomeTabela = "Removendo RUBRICA_ESOCIAL_PROCESSOS"
 				l_CRSql = "DROP TABLE RUBRICA_ESOCIAL_PROCESSOS"
 				IrParaErro.Push(1)
 				GoTo ExecutaSql
@@ -451,6 +453,7 @@ LerTabela_17:
 			l_CRSql = "ALTER TABLE PESSOA_FISICA" & l_Legenda_Atualizar & l_Nao_Auxiliar
 			l_CRSql = l_CRSql & "pfiNomeSocial " & fTpDado(DT_TEXTO, 70, False, 3)
 			l_CRSql = l_CRSql & "pfiCodSindCategProf " & fTpDado(DT_TEXTO, 3, False, 4)
+			l_CRSql = l_CRSql & l_FLcreateFim
 			
 			IrParaErro.Push(19)
 			GoTo ExecutaSql
@@ -721,7 +724,11 @@ LerTabela_29:
 		mNomeTabela = "Atualizando Tipo de Dependente eSocial"
 		
 		hdl = oProg.CR_SetProgresso(mNomeTabela, nStep * nPctStep)
-		Call fAtualizaTipoDependESoclialV22()
+		mMsgErro = ""
+		If Not fAtualizaTipoDependESoclialV22() AndAlso mMsgErro <> "" Then
+			fSvcPack749 = mMsgErro
+			GoTo ErrorExit
+		End If
 		
 		' Unlike the other ALTER steps, these two change ESO_PROCESSO_ESOCIAL only if the table
 		' exists. They never create it.
@@ -836,10 +843,11 @@ ExecutaSql:
 Pack2_759: 
 		' These run only after every phase-1 step has been reached, so they can rely on the tables
 		' and columns created above.
-		fSvcPack749A()
-		fSvcPack749B()
-		fSvcPack749C()
-		fSvcPack749D()
+		fSvcPack749 = fSvcPack749A()
+		If fSvcPack749 = "" Then fSvcPack749 = fSvcPack749B()
+		If fSvcPack749 = "" Then fSvcPack749 = fSvcPack749C()
+		If fSvcPack749 = "" Then fSvcPack749 = fSvcPack749D()
+		If fSvcPack749 <> "" Then GoTo ErrorExit
 		
 		oProg.CR_SetProgresso("Setando Versão", 100)
 		fSvcPack749 = ""
@@ -878,7 +886,7 @@ PosExecutaSql:
 			If hdl <> 0 Then
 				nPosParenteses = InStr(l_CRSql, "(")
 				
-				cRegTabela = Trim(Mid(l_CRSql, 13, nPosParenteses - hdl))
+				cRegTabela = Trim(Mid(l_CRSql, hdl + Len("CREATE " & mTableComplemento & " TABLE"), nPosParenteses - hdl - Len("CREATE " & mTableComplemento & " TABLE")))
 				Call sSetPermiteStrNula(cRegTabela)
 			End If
 		End If
