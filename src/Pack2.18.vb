@@ -37,8 +37,8 @@ Partial Module Pack2
         Dim sMens As String
         Dim sMsg As String
         Dim iNumAlterTab As Short
-        ' Progress step. Each executed statement adds 100, so a fresh database that needs all 15
-        ' creates and indexes ends at 15 * 100 = 1500.
+        ' Progress step. Each executed statement adds dProperc (100 / 24, one share per statement
+        ' this update can run), so the value stays within 100.
         Dim dProperc As Double
 
         Dim sEstrutOrigem As String = ""
@@ -59,7 +59,7 @@ Partial Module Pack2
             .CR_iTituloProcesso = "Atualizando tabelas fase 2..."
         End With
 
-        dProperc = 100
+        dProperc = 100 / 24
         iNumAlterTab = 0
         oProg.CR_SetProgresso("Verificação", dProperc * 1)
         VB6Methods.DoEvents6()
@@ -75,6 +75,7 @@ Partial Module Pack2
                     ' Returns before any table is touched. A non-empty result tells the caller the
                     ' upgrade did not run.
                     fSvcPack749A = "Tablespaces não informadas!"
+                    oProg.CR_Termina()
                     Exit Function
                 End If
             End If
@@ -88,6 +89,7 @@ Partial Module Pack2
         If fSeJaExisteTabela("ESO_S1000_TAB_EMPR_ALIQENT") Then
             ' DROP TABLE is issued without a check on each table. If one is already missing, the
             ' error prompt appears, and on Yes the next drop still runs.
+            sOper = "Removendo ESO_S1000_TAB_EMPREGADOR"
             sSQL = "DROP TABLE ESO_S1000_TAB_EMPREGADOR"
             ' The pushed number selects where TrataOperacao resumes. Value k resumes at LBL(k-1),
             ' so 1 resumes at LBL0.
@@ -485,10 +487,10 @@ LBL11:
             GoTo TrataOperacao
         End If
 LBL12:
-        ' Dropped when fSeJaExisteColuna does not report a codSusp column. The layout created
-        ' below carries codSusp0 through codSusp9.
+        ' Dropped when the table lacks codSusp0. The layout created below carries codSusp0
+        ' through codSusp9, so a table already in that layout keeps its rows.
         If fSeJaExisteTabela("ESO_S1020_TAB_LOTACAO") Then
-            If Not fSeJaExisteColuna("ESO_S1020_TAB_LOTACAO", "codSusp") Then
+            If Not fSeJaExisteColuna("ESO_S1020_TAB_LOTACAO", "codSusp0") Then
                 sSQL = "DROP TABLE ESO_S1020_TAB_LOTACAO"
                 scs.Push(14)
                 GoTo TrataOperacao
@@ -779,7 +781,7 @@ LBL24:
         Exit Function
 
 ' The message carries the error number, the description, the last operation label and the failing
-' SQL. sOper is not set by the DROP steps, so for a drop it still shows the previous label.
+' SQL. Only the first DROP step sets sOper, so for a later drop it still shows the previous label.
 TrataErro:
         sMens = "(" & Err.Number & ")-" & Err.Description & vbCrLf & _
                 "Processo: " & sOper & vbCrLf & _
@@ -808,10 +810,9 @@ TrataOperacao:
             iInsTab = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iInsTab Then
                 iInsTabPos = InStr(sSQL, "(")
-                ' The cut starts at the fixed character position 13 and ends by the first "(". The
-                ' name it yields therefore depends on the length of "CREATE " & mTableComplemento
-                ' & " TABLE".
-                sMsg = Trim(Mid(sSQL, 13, iInsTabPos - iInsTab))
+                ' The cut starts right after "CREATE " & mTableComplemento & " TABLE" and ends
+                ' before the first "(".
+                sMsg = Trim(Mid(sSQL, iInsTab + Len("CREATE " & mTableComplemento & " TABLE"), iInsTabPos - iInsTab - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(sMsg)
             End If
         End If
