@@ -41,11 +41,11 @@ Partial Module Pack2
             .CR_iTituloJanela = "Atualização 749B"
             .CR_iTituloProcesso = "Atualizando tabelas fase 2..."
         End With
-        ' Each executed statement adds 100 to the progress value. For example, after 3 statements
-        ' CR_SetProgresso receives 300.
-        vPercAtual = 100
+        ' Each executed statement adds vPercAtual (100 / 102, one share per step) to the progress
+        ' value, so it stays within 100.
+        vPercAtual = 100 / 102
         vQtdProc = 0
-        ' Starts the bar at 100 (100 * 1) before any statement runs.
+        ' Starts the bar at one share (vPercAtual * 1) before any statement runs.
         oProg.CR_SetProgresso("Verificação", CShort(vPercAtual * 1))
         ' Pumps pending window messages so the progress window repaints before the first catalog
         ' query, which can take a while.
@@ -64,6 +64,7 @@ Partial Module Pack2
             If Not gfTSStatus Then
                 ' Leaves before any statement has run, so the schema is untouched. The caller gets
                 ' this text instead of an empty string.
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -2312,19 +2313,16 @@ S749B_400:
             vPos = InStr(vSQLCmd, "CREATE " & mTableComplemento & " TABLE")
             If vPos Then
                 vPosTabCpo = InStr(vSQLCmd, "(")
-                ' The text handed on starts at the fixed position 13 and is vPosTabCpo - vPos
-                ' characters long, then trimmed of spaces. The start is tied to the length of the
-                ' CREATE prefix, so changing mTableComplemento or that prefix changes what
-                ' sSetPermiteStrNula receives.
-                vProg = Trim(Mid(vSQLCmd, 13, (vPosTabCpo - vPos)))
+                ' The text handed on starts right after the CREATE prefix and ends just before the
+                ' first '(', then trimmed of spaces.
+                vProg = Trim(Mid(vSQLCmd, vPos + Len("CREATE " & mTableComplemento & " TABLE"), (vPosTabCpo - vPos - Len("CREATE " & mTableComplemento & " TABLE"))))
                 sSetPermiteStrNula(vProg)
             End If
         End If
 
         ' Counted whether the statement succeeded or was skipped at the error prompt.
         vQtdProc = vQtdProc + 1
-        ' For example, after the 7th statement this passes 700. CShort would overflow only from
-        ' the 328th statement on, well above the 102 steps here.
+        ' For example, after the 51st statement this passes 50.
         vPos = oProg.CR_SetProgresso(vTabela, CShort(vQtdProc * vPercAtual))
         ' Lets the progress window repaint between statements.
         VB6Methods.DoEvents6()
