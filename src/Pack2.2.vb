@@ -38,6 +38,7 @@ Partial Module Pack2
         SPTablespace.Show(1, Nothing)
         If Not gfTSStatus Then
           fSvcPack729 = "Tablespaces não informadas!"
+          oProg.CR_Termina()
           Exit Function
         End If
       End If
@@ -122,7 +123,7 @@ Atualiza_Versao:
       vPosStart = InStr(mvarSQL, "CREATE " & mTableComplemento & " TABLE")
       If vPosStart <> 0 Then
         vPosEnd = InStr(mvarSQL, "(")
-        mvarTabelaAtu = Trim(Mid(mvarSQL, 13, vPosEnd - vPosStart))
+        mvarTabelaAtu = Trim(Mid(mvarSQL, vPosStart + Len("CREATE " & mTableComplemento & " TABLE"), vPosEnd - vPosStart - Len("CREATE " & mTableComplemento & " TABLE")))
         Call sSetPermiteStrNula(mvarTabelaAtu)
       End If
     End If
@@ -176,6 +177,7 @@ Atualiza_Versao:
         SPTablespace.Show(1, Nothing)
         If Not gfTSStatus Then
           fSvcPack737 = "Tablespaces não informadas!"
+          oProg.CR_Termina()
           Exit Function
         End If
       End If
@@ -234,7 +236,7 @@ Atualiza_Versao:
       vPosStart = InStr(mvarSQL, "CREATE " & mTableComplemento & " TABLE")
       If vPosStart <> 0 Then
         vPosEnd = InStr(mvarSQL, "(")
-        mvarTabelaAtu = Trim(Mid(mvarSQL, 13, vPosEnd - vPosStart))
+        mvarTabelaAtu = Trim(Mid(mvarSQL, vPosStart + Len("CREATE " & mTableComplemento & " TABLE"), vPosEnd - vPosStart - Len("CREATE " & mTableComplemento & " TABLE")))
         Call sSetPermiteStrNula(mvarTabelaAtu)
       End If
     End If
@@ -272,7 +274,7 @@ Atualiza_Versao:
       .CR_iTituloJanela = "Atualização 727"
       .CR_iTituloProcesso = "Atualizando tabelas..."
     End With
-    vPercent = 100
+    vPercent = 100 / 2
     i = 0
     oProg.CR_SetProgresso("Verificação", vPercent * 1)
     VB6Methods.DoEvents6()
@@ -283,6 +285,7 @@ Atualiza_Versao:
         SPTablespace.Show(1, Nothing)
         If Not gfTSStatus Then
           fSvcPack727 = "Tablespaces não informadas!"
+          oProg.CR_Termina()
           Exit Function
         End If
       End If
@@ -338,7 +341,7 @@ Atualiza_Versao:
       vPosStart = InStr(mvarSQL, "CREATE " & mTableComplemento & " TABLE")
       If vPosStart <> 0 Then
         vPosEnd = InStr(mvarSQL, "(")
-        mvarTabelaAtu = Trim(Mid(mvarSQL, 13, vPosEnd - vPosStart))
+        mvarTabelaAtu = Trim(Mid(mvarSQL, vPosStart + Len("CREATE " & mTableComplemento & " TABLE"), vPosEnd - vPosStart - Len("CREATE " & mTableComplemento & " TABLE")))
         Call sSetPermiteStrNula(mvarTabelaAtu)
       End If
     End If
@@ -379,7 +382,7 @@ Atualiza_Versao:
       .CR_iTituloJanela = "Atualização 730"
       .CR_iTituloProcesso = "Atualizando tabelas..."
     End With
-    vPercent = 100
+    vPercent = 100 / 2
     i = 0
     oProg.CR_SetProgresso("Verificação", vPercent * 1)
     VB6Methods.DoEvents6()
@@ -390,6 +393,7 @@ Atualiza_Versao:
         SPTablespace.Show(1, Nothing)
         If Not gfTSStatus Then
           fSvcPack730 = "Tablespaces não informadas!"
+          oProg.CR_Termina()
           Exit Function
         End If
       End If
@@ -443,7 +447,7 @@ Atualiza_Versao:
       vPosStart = InStr(mvarSQL, "CREATE " & mTableComplemento & " TABLE")
       If vPosStart <> 0 Then
         vPosEnd = InStr(mvarSQL, "(")
-        mvarTabelaAtu = Trim(Mid(mvarSQL, 13, vPosEnd - vPosStart))
+        mvarTabelaAtu = Trim(Mid(mvarSQL, vPosStart + Len("CREATE " & mTableComplemento & " TABLE"), vPosEnd - vPosStart - Len("CREATE " & mTableComplemento & " TABLE")))
         Call sSetPermiteStrNula(mvarTabelaAtu)
       End If
     End If
@@ -484,7 +488,7 @@ Atualiza_Versao:
       .CR_iTituloJanela = "Atualização 728"
       .CR_iTituloProcesso = "Atualizando tabelas..."
     End With
-    vPercent = 100
+    vPercent = 100 / 2
     i = 0
     oProg.CR_SetProgresso("Verificação", vPercent * 1)
     VB6Methods.DoEvents6()
@@ -495,6 +499,7 @@ Atualiza_Versao:
         SPTablespace.Show(1, Nothing)
         If Not gfTSStatus Then
           fSvcPack728 = "Tablespaces não informadas!"
+          oProg.CR_Termina()
           Exit Function
         End If
       End If
@@ -507,6 +512,7 @@ Atualiza_Versao:
         ' A table that still has the column paGloConteudoParam is dropped along with its rows,
         ' then recreated below with parGlo column names. The new table has no such column, so a
         ' rerun doesn't drop it again.
+        mvarProcAtu = "Excluindo PARAMETRO_ESOCIAL_GLOBAL"
         mvarSQL = "DROP TABLE PARAMETRO_ESOCIAL_GLOBAL"
         mSVPackExec_Proc.Push(1)
         GoTo Atualiza_Versao
@@ -559,7 +565,7 @@ Atualiza_Versao:
       vPosStart = InStr(mvarSQL, "CREATE " & mTableComplemento & " TABLE")
       If vPosStart <> 0 Then
         vPosEnd = InStr(mvarSQL, "(")
-        mvarTabelaAtu = Trim(Mid(mvarSQL, 13, vPosEnd - vPosStart))
+        mvarTabelaAtu = Trim(Mid(mvarSQL, vPosStart + Len("CREATE " & mTableComplemento & " TABLE"), vPosEnd - vPosStart - Len("CREATE " & mTableComplemento & " TABLE")))
         Call sSetPermiteStrNula(mvarTabelaAtu)
       End If
     End If
