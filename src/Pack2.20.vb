@@ -41,9 +41,9 @@ Partial Module Pack2
             .CR_iTituloProcesso = "Atualizando tabelas fase 3..."
         End With
 
-        ' Each executed statement is weighted by mProgDelta. The check step reports 1 × 100 before
-        ' any statement runs.
-        mProgDelta = 100
+        ' Each executed statement is weighted by mProgDelta (100 / 62). The check step reports one
+        ' share before any statement runs.
+        mProgDelta = 100 / 62
         mProgValor = 0
         '
         oProg.CR_SetProgresso("Verificação", mProgDelta * 1)
@@ -54,6 +54,7 @@ Partial Module Pack2
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 fSvcPack749C = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -71,6 +72,7 @@ Partial Module Pack2
             ' skip both the drop and the create, so the routine can be run again without harm to
             ' this table.
             If Not fSeJaExisteColuna("ESO_CAD_TRABALHADOR", "nomeSoc") Then
+                mProcesso = "Removendo ESO_CAD_TRABALHADOR"
                 mSQL = "DROP TABLE ESO_CAD_TRABALHADOR"
                 mNext.Push(1)
                 GoTo Atualizar
@@ -1218,22 +1220,23 @@ Atualizar:
 
         ' sSetPermiteStrNula runs only when mClasseBD is 0, and only for statements that contain
         ' the exact prefix "CREATE " & mTableComplemento & " TABLE". DROP and CREATE INDEX
-        ' statements never match. The text passed is cut from mSQL starting at a fixed position 13
-        ' for mPos2 - mPos1 characters. The CREATE prefixes built above and this offset therefore
+        ' statements never match. The text passed is cut from mSQL between the end of that prefix
+        ' and the first parenthesis. The CREATE prefixes built above and this prefix therefore
         ' have to change together.
         If mClasseBD = 0 Then
             mPos1 = InStr(mSQL, "CREATE " & mTableComplemento & " TABLE")
             If mPos1 <> 0 Then
                 mPos2 = InStr(mSQL, "(")
-                mNomeTab = Trim(Mid(mSQL, 13, (mPos2 - mPos1)))
+                mPos1 = mPos1 + Len("CREATE " & mTableComplemento & " TABLE")
+                mNomeTab = Trim(Mid(mSQL, mPos1, (mPos2 - mPos1)))
                 sSetPermiteStrNula(mNomeTab)
             End If
         End If
 
         ' The count goes up once for each statement that reached this point, whether it succeeded
-        ' or was skipped after an error. The value reported is the count times mProgDelta, so the
-        ' fifth statement reports 500. How many statements run depends on which tables need
-        ' dropping or creating.
+        ' or was skipped after an error. The value reported is the count times mProgDelta, so it
+        ' reaches 100 only when all 62 statements run. How many statements run depends on which
+        ' tables need dropping or creating.
         mProgValor = mProgValor + 1
         ' mPos1 only matters inside the block above, so it is reused here to take the return value
         ' of CR_SetProgresso.
