@@ -37,11 +37,11 @@ Partial Module Pack2
         Dim mCtlPart As Short
         Dim nPercent As Double
         '------Controle
-        nPercent = 100
-        ' mCtlPart counts executed steps, and each step is worth nPercent (100) in the value
+        nPercent = 100 / 43
+        ' mCtlPart counts executed steps, and each step is worth nPercent (100 / 43) in the value
         ' passed to the progress window.
         mCtlPart = 0
-        ' The verification stage passes 100, the same weight as one step.
+        ' The verification stage passes one share, the same weight as one step.
         oProg.CR_SetProgresso("Verificação", CShort(nPercent * 1))
         ' Lets the progress window repaint before the tablespace dialog and the first database
         ' checks.
@@ -58,6 +58,7 @@ Partial Module Pack2
             If Not gfTSStatus Then
                 ' Nothing has been changed in the database yet when this exit is taken.
                 fSvcPack749D = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -71,8 +72,9 @@ Partial Module Pack2
             ' with its rows and then rebuilt below. None of the CREATE statements here declares
             ' versao, so adding it back would make every run drop the table again.
             If (fSeJaExisteColuna("ESO_S1300_CONTR_SIND_PATRON", "versao")) Then
-                ' Drop steps do not set mNomeSolicitacao. If one fails, the error message shows
+                ' Later drop steps do not set mNomeSolicitacao. If one fails, the error message shows
                 ' the name of the last step that did set it.
+                mNomeSolicitacao = "Removendo ESO_S1300_CONTR_SIND_PATRON"
                 mStepSQL = "DROP TABLE ESO_S1300_CONTR_SIND_PATRON"
                 ' The push must come before the GoTo. ExecutaSQL pops this number to know where to
                 ' resume, and it still pops it after a failed Execute that the user chose to skip.
@@ -1304,16 +1306,14 @@ ExecutaSQL:
                 ' The first "(" must directly follow the table name, so nothing between CREATE and
                 ' the name may contain a parenthesis.
                 mP2 = InStr(mStepSQL, "(")
-                ' The start offset 13 is fixed. The cut therefore depends on the exact text of the
-                ' CREATE prefix; changing that wording or mTableComplemento moves where the name
-                ' is read from.
-                mTabela = Trim(Mid(mStepSQL, 13, mP2 - mP1))
+                ' The name is read from the end of the matched CREATE prefix up to the first
+                ' parenthesis.
+                mTabela = Trim(Mid(mStepSQL, mP1 + Len("CREATE " & mTableComplemento & " TABLE"), mP2 - mP1 - Len("CREATE " & mTableComplemento & " TABLE")))
                 ' Runs right after each Teradata CREATE TABLE, before that table's index step.
                 sSetPermiteStrNula(mTabela)
             End If
         End If
-        ' Failed steps that the user chose to skip are counted too. After the third executed step
-        ' the value passed is 3 × 100 = 300. All 43 steps give 4300, which fits in a Short.
+        ' Failed steps that the user chose to skip are counted too, so all 43 steps give 100.
         mCtlPart = mCtlPart + 1
         ' The value returned by the progress window is stored in mP1 and not read afterwards.
         mP1 = CShort(oProg.CR_SetProgresso(mNomeSolicitacao, CShort(mCtlPart * nPercent)))
