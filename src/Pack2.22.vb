@@ -25,7 +25,8 @@ Partial Module Pack2
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        Perc = 100
+        ' One step per listed table, so the 100 tables of the loop below fill the bar.
+        Perc = 100 / 100
         Cont = 0
 
         CRRotinas.oProg.CR_SetProgresso("Verificação", CShort(Perc * 1))
@@ -41,6 +42,7 @@ Partial Module Pack2
             ' If the tablespaces were not confirmed, the step stops before any table is touched.
             If (CRRotinas.gfTSStatus = False) Then
                 fSvcPack750 = "Tablespaces não informadas!"
+                CRRotinas.oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -317,7 +319,7 @@ Sair:
             Ind = InStr(Sql, "CREATE " & CRRotinas.mTableComplemento & " TABLE")
             If (Ind <> 0) Then
                 i = InStr(Sql, "(")
-                sTabAux = Trim(Mid(Sql, 13, i - Ind))
+                sTabAux = Trim(Mid(Sql, Ind + Len("CREATE " & CRRotinas.mTableComplemento & " TABLE"), i - Ind - Len("CREATE " & CRRotinas.mTableComplemento & " TABLE")))
                 Call CRRotinas.sSetPermiteStrNula(sTabAux)
             End If
         End If
@@ -330,8 +332,8 @@ Sair:
             End If
         End If
 
-        ' With Perc = 100, the third executed statement gives 3 * 100 = 300. CShort raises an
-        ' overflow error once the product exceeds 32767.
+        ' Cont * Perc is the value shown. Callers set Perc to 100 divided by the number of statements
+        ' they can run, or to 1 with a ContLimite of 100, so the value stays within 100.
         Ind = CRRotinas.oProg.CR_SetProgresso(sProcesso, CShort(Cont * Perc))
         ' Keeps the window responsive between statements.
         VB6Methods.DoEvents6()
