@@ -36,7 +36,7 @@ Partial Module Pack2
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        iPercent = 100
+        iPercent = 1
         i = 0
         CRRotinas.oProg.CR_SetProgresso("Verificação", iPercent * 1)
         VB6Methods.DoEvents6()
@@ -48,7 +48,10 @@ Partial Module Pack2
             SPTablespace.Show(1, Nothing)
 
             ' gfTSStatus is read once the dialog is done. False ends the update with this message.
-            If Not CRRotinas.gfTSStatus Then Return "Tablespaces não informadas!"
+            If Not CRRotinas.gfTSStatus Then
+                fSvcPack900 = "Tablespaces não informadas!"
+                GoTo SaidaDaFuncao
+            End If
         End If
 
         CRRotinas.InicializaVariaveis(sTabelasIntegracao, sDescricao, sComando, sWhere)
