@@ -26,9 +26,8 @@ Partial Module Pack2
         Dim sSql As String = ""
         Dim sProcesso As String = ""
         Dim sMensagem As String = ""
-        ' This counter is a Short, so a loop over more than 32767 rows overflows and the error
-        ' prompt appears.
-        Dim iNumReg As Short
+        ' This counter is an Integer, so it can count every row of a large loop.
+        Dim iNumReg As Integer
         Dim vPercent As Double
         Dim iPosIni, iPosFim As Short
         Dim sTableNome As String = ""
@@ -63,6 +62,7 @@ Partial Module Pack2
 
             If gfTSStatus = False Then
                 fSvcPack801 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
 
@@ -71,6 +71,7 @@ Partial Module Pack2
         sSql = "SELECT pesCodpessoa FROM PESSOA_PESS,TIPO_PESSOA "
         sSql = sSql & "WHERE tppCodTipoPessoa = pesTipoPessoa "
         sSql = sSql & "AND tppTipoFisJur = 2"
+        If Not oRs Is Nothing AndAlso oRs.State <> ADODB.ObjectStateEnum.adStateClosed Then oRs.Close()
         oRs = mHdlADO.Execute(sSql, , 0)
         Do While Not oRs.EOF
             sSql = "SELECT * FROM PESSOA_JURIDICA WHERE pjuCodPessoa = " & oRs.Fields("pesCodpessoa").Value
@@ -86,12 +87,14 @@ Partial Module Pack2
                 sSql = sSql & "(" & oRs.Fields("pesCodpessoa").Value & ")"
                 mHdlADO.Execute(sSql)
             End If
+            If Not oRs2 Is Nothing AndAlso oRs2.State <> ADODB.ObjectStateEnum.adStateClosed Then oRs2.Close()
 
             iNumReg = iNumReg + 1
             iPosIni = oProg.CR_SetProgresso(sProcesso, iNumReg * vPercent)
 
             oRs.MoveNext()
         Loop
+        If Not oRs Is Nothing AndAlso oRs.State <> ADODB.ObjectStateEnum.adStateClosed Then oRs.Close()
 
         ' The delete comes before the insert so that running the pack again leaves one control row
         ' for version 7770 and pack 801, not a duplicate.
@@ -148,7 +151,7 @@ Sql_Exec:
             iPosIni = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If iPosIni Then
                 iPosFim = InStr(sSql, "(")
-                sTableNome = Trim(Mid(sSql, 13, iPosFim - iPosIni))
+                sTableNome = Trim(Mid(sSql, iPosIni + Len("CREATE " & mTableComplemento & " TABLE"), iPosFim - iPosIni - Len("CREATE " & mTableComplemento & " TABLE")))
                 'Coloca aqui o método que deixa null para que não de problema nas tabelas padrões
                 sSetPermiteStrNula(sTableNome)
             End If
@@ -186,7 +189,7 @@ Sql_Exec:
         Dim sSql As String = ""
         Dim sProcesso As String = ""
         Dim sMensagem As String = ""
-        Dim iNumReg As Short
+        Dim iNumReg As Integer
         Dim vPercent As Double
         Dim iPosIni, iPosFim As Short
         Dim sTableNome As String = ""
@@ -199,9 +202,8 @@ Sql_Exec:
         sSql = "SELECT Count(depCodpessoa) as TotReg "
         sSql = sSql & "FROM DEPENDENTE WHERE  depESPlanPrivSaude = 1"
         oRs = mHdlADO.Execute(sSql, , 0)
-        ' With no flagged dependants, this jumps to Fim without recording the pack. The return
-        ' value is then left unassigned, not "".
-        If oRs.Fields("TotReg").Value = 0 Then GoTo Fim
+        ' With no flagged dependants, this jumps straight to recording the pack.
+        If oRs.Fields("TotReg").Value = 0 Then GoTo Gravar_Controle
 
         ' Dividing here is reached only with a non-zero count, thanks to the check above.
         vPercent = 100 / oRs.Fields("TotReg").Value
@@ -220,6 +222,7 @@ Sql_Exec:
 
             If gfTSStatus = False Then
                 fSvcPack802 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
 
@@ -241,6 +244,7 @@ Sql_Exec:
             oRs.MoveNext()
         Loop
 
+Gravar_Controle:
         sSql = "DELETE FROM SIS_CONTROLE_SERVICO WHERE Versao = '7770' AND NroServico = 802"
         oGoSub.Push(1)
         GoTo Sql_Exec
@@ -283,7 +287,7 @@ Sql_Exec:
             iPosIni = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If iPosIni Then
                 iPosFim = InStr(sSql, "(")
-                sTableNome = Trim(Mid(sSql, 13, iPosFim - iPosIni))
+                sTableNome = Trim(Mid(sSql, iPosIni + Len("CREATE " & mTableComplemento & " TABLE"), iPosFim - iPosIni - Len("CREATE " & mTableComplemento & " TABLE")))
                 'Coloca aqui o método que deixa null para que não de problema nas tabelas padrões
                 sSetPermiteStrNula(sTableNome)
             End If
@@ -334,6 +338,7 @@ Sql_Exec:
         oProg.CR_iTituloProcesso = "Atualizando tabelas..."
 
 
+        vPercent = 100 / 3
         oProg.CR_SetProgresso("Verificação", vPercent * 1)
         DoEvents6()
 
@@ -347,6 +352,7 @@ Sql_Exec:
 
             If gfTSStatus = False Then
                 fSvcPack804 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
 
@@ -406,7 +412,7 @@ Sql_Exec:
             iPosIni = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If iPosIni Then
                 iPosFim = InStr(sSql, "(")
-                sTableNome = Trim(Mid(sSql, 13, iPosFim - iPosIni))
+                sTableNome = Trim(Mid(sSql, iPosIni + Len("CREATE " & mTableComplemento & " TABLE"), iPosFim - iPosIni - Len("CREATE " & mTableComplemento & " TABLE")))
                 'Coloca aqui o método que deixa null para que não de problema nas tabelas padrões
                 sSetPermiteStrNula(sTableNome)
             End If
@@ -462,6 +468,7 @@ Sql_Exec:
 
 
         iNumReg = 0
+        vPercent = 100 / 6
         oProg.CR_SetProgresso("Verificação", vPercent * 1)
         DoEvents6()
 
@@ -475,6 +482,7 @@ Sql_Exec:
 
             If gfTSStatus = False Then
                 fSvcPack810 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
 
@@ -570,7 +578,7 @@ Sql_Exec:
             iPosIni = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If iPosIni Then
                 iPosFim = InStr(sSql, "(")
-                sTableNome = Trim(Mid(sSql, 13, iPosFim - iPosIni))
+                sTableNome = Trim(Mid(sSql, iPosIni + Len("CREATE " & mTableComplemento & " TABLE"), iPosFim - iPosIni - Len("CREATE " & mTableComplemento & " TABLE")))
                 'Coloca aqui o método que deixa null para que não de problema nas tabelas padrões
                 sSetPermiteStrNula(sTableNome)
             End If
