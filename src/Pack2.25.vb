@@ -32,6 +32,7 @@ Partial Module Pack2
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
+        r = 100 / 4
         iErr = 0 : oProg.CR_SetProgresso("Verificação", r * 1)
         DoEvents6()
 
@@ -44,6 +45,7 @@ Partial Module Pack2
             If Not gfTSStatus Then
                 ' This leaves before any ALTER runs.
                 fSvcPack811 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -276,7 +278,7 @@ ATUALIZATABELA:
             iPos1 = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iPos1 Then
                 iPos2 = InStr(sSQL, "(")
-                sTSName = Trim(Mid(sSQL, 13, iPos2 - iPos1))
+                sTSName = Trim(Mid(sSQL, iPos1 + Len("CREATE " & mTableComplemento & " TABLE"), iPos2 - iPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sTSName)
             End If
         End If
