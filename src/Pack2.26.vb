@@ -49,6 +49,7 @@ Partial Module Pack2
         liContador = 0
 
         'Setando Progresso
+        vPercentual = 100 / 7
         oProg.CR_SetProgresso("Verificação", vPercentual * 1)
         VB6Methods.DoEvents6()
 
@@ -59,6 +60,7 @@ Partial Module Pack2
             vPasso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -109,17 +111,21 @@ L_fSvcPack814_001:
 
         ' Executed directly, not through Exec_SQL. It gets no PostgreSQL rewrite and no
         ' progress step.
-        rsADODB = mHdlADO.Execute(lsSQL, , 0)
+        If fSeJaExisteTabela("SAU_LOT_CARGO_RISCO_EQUIP_PESS") Then
+            rsADODB = mHdlADO.Execute(lsSQL, , 0)
 
-        ' An empty table is dropped so step 002 recreates it with the current layout. A table
-        ' holding rows is kept and only receives the columns from steps 003 and 004.
-        If rsADODB.EOF Then
+            ' An empty table is dropped so step 002 recreates it with the current layout. A table
+            ' holding rows is kept and only receives the columns from steps 003 and 004.
+            If rsADODB.EOF Then
+                rsADODB.Close()
 
-            lsSQL = "DROP TABLE SAU_LOT_CARGO_RISCO_EQUIP_PESS"
+                lsSQL = "DROP TABLE SAU_LOT_CARGO_RISCO_EQUIP_PESS"
 
-            hStak.Push(2)
+                hStak.Push(2)
 
-            GoTo Fim_SWITCH_Passos_814
+                GoTo Fim_SWITCH_Passos_814
+            End If
+            rsADODB.Close()
         End If
 
 L_fSvcPack814_002:
@@ -252,7 +258,7 @@ Exec_SQL:
             liInStr = InStr(lsSQL, "CREATE " & mTableComplemento & " TABLE")
             If liInStr <> 0 Then
                 liInstr2 = InStr(lsSQL, "(")
-                lsTabela = Trim(Mid(lsSQL, 13, liInstr2 - liInStr))
+                lsTabela = Trim(Mid(lsSQL, liInStr + Len("CREATE " & mTableComplemento & " TABLE"), liInstr2 - liInStr - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(lsTabela)
             End If
         End If
@@ -320,6 +326,7 @@ L_SWITCH_Passos_814:
         liContador = 0
 
         'Setando Progresso
+        vPercentual = 100 / 5
         oProg.CR_SetProgresso("Verificação", vPercentual * 1)
         VB6Methods.DoEvents6()
 
@@ -327,6 +334,7 @@ L_SWITCH_Passos_814:
             vPasso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -486,7 +494,7 @@ Exec_SQL:
             liInStr = InStr(lsSQL, "CREATE " & mTableComplemento & " TABLE")
             If liInStr <> 0 Then
                 liInstr2 = InStr(lsSQL, "(")
-                lsTabela = Trim(Mid(lsSQL, 13, liInstr2 - liInStr))
+                lsTabela = Trim(Mid(lsSQL, liInStr + Len("CREATE " & mTableComplemento & " TABLE"), liInstr2 - liInStr - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(lsTabela)
             End If
         End If
@@ -557,6 +565,7 @@ L_SWITCH_Passos_815:
         liContador = 0
 
         'Setando Progresso
+        vPercentual = 100 / 3
         oProg.CR_SetProgresso("Verificação", vPercentual * 1)
         VB6Methods.DoEvents6()
 
@@ -564,6 +573,7 @@ L_SWITCH_Passos_815:
             vPasso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -643,7 +653,7 @@ Exec_SQL:
             liInStr = InStr(lsSQL, "CREATE " & mTableComplemento & " TABLE")
             If liInStr <> 0 Then
                 liInstr2 = InStr(lsSQL, "(")
-                lsTabela = Trim(Mid(lsSQL, 13, liInstr2 - liInStr))
+                lsTabela = Trim(Mid(lsSQL, liInStr + Len("CREATE " & mTableComplemento & " TABLE"), liInstr2 - liInStr - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(lsTabela)
             End If
         End If
