@@ -42,7 +42,7 @@ Partial Module Pack2
         End With
 
         'Montagem da Progressbar do andamento da atualização
-        vPrevisao = 0
+        vPrevisao = 100 / 15
 
         Dim iContProc As Int16 = 0
         oProg.CR_SetProgresso("Verificação", vPrevisao * 1)
@@ -55,6 +55,7 @@ Partial Module Pack2
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -475,7 +476,7 @@ TrataSSQL:
             iFimW = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If iFimW <> 0 Then
                 iIniW = InStr(sSql, "(")
-                sCodTable = Trim(Mid(sSql, 13, iIniW - iFimW))
+                sCodTable = Trim(Mid(sSql, iFimW + Len("CREATE " & mTableComplemento & " TABLE"), iIniW - iFimW - Len("CREATE " & mTableComplemento & " TABLE")))
                 CRRotinas.sSetPermiteStrNula(sCodTable)
             End If
         End If
@@ -483,8 +484,8 @@ TrataSSQL:
 
 ProximoSSQL:
         iContProc = iContProc + 1
-        ' vPrevisao stays 0, so this passes iContProc * 0 = 0 on every call. The bar moves only
-        ' when NextStep15 sets 100.
+        ' vPrevisao is 100 / 15, one share for each of the 15 statements this update can run, so
+        ' the bar moves with every statement and NextStep15 sets 100 at the end.
         iFimW = oProg.CR_SetProgresso(sProcesso, iContProc * vPrevisao)
         VB6Methods.DoEvents6()
 
