@@ -1,5 +1,6 @@
 Imports ADODB
 Imports VBLibrary
+Imports System.Globalization
 
 Imports CRProg80
 
@@ -39,6 +40,7 @@ Partial Module Pack2
 
         iRegLidos = 0
 
+        vPercInc = 100 / 7
         oProg.CR_SetProgresso("Verificação", vPercInc * 1)
         ' DoEvents lets the progress window repaint while the SQL runs synchronously.
         VB6Methods.DoEvents6()
@@ -49,7 +51,8 @@ Partial Module Pack2
             vProcessando = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
-                Return "Tablespaces não informadas!"
+                fSvcPack817 = "Tablespaces não informadas!"
+                GoTo Fim
             End If
         End If
 
@@ -166,7 +169,7 @@ TrataDet:
             vPos1 = InStr(vSQL, "CREATE " & mTableComplemento & " TABLE")
             If vPos1 <> 0 Then
                 vPos2 = InStr(vSQL, "(")
-                vDesTabela = Trim(Mid(vSQL, 13, vPos2 - vPos1))
+                vDesTabela = Trim(Mid(vSQL, vPos1 + Len("CREATE " & mTableComplemento & " TABLE"), vPos2 - vPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(vDesTabela)
             End If
         End If
@@ -230,6 +233,7 @@ TrataDet:
             vProcessando = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -259,7 +263,7 @@ Rot_Ajeita_Processo_818:
         oRS5 = mHdlADO.Execute(vSQL, , 0)
         If Not oRS5.EOF Then
             While Not oRS5.EOF
-                vSQL = "update CPJ_PROCESSO set ValorDepRecursais = " & oRS5.Fields("VALOR").Value
+                vSQL = "update CPJ_PROCESSO set ValorDepRecursais = " & Convert.ToString(oRS5.Fields("VALOR").Value, CultureInfo.InvariantCulture)
                 ' Single quotes in the process number are doubled so the SQL literal stays valid.
                 vSQL = vSQL & " Where Numero = '" & Replace(oRS5.Fields("processo").Value & "", "'", "''") & "'"
                 ' If an update fails and Yes is chosen, Resume Next continues with MoveNext, so
@@ -276,6 +280,9 @@ ContDet2:
         fSvcPack818 = ""
 
 Fim:
+        If Not oRS5 Is Nothing Then
+            If oRS5.State = ObjectStateEnum.adStateOpen Then oRS5.Close()
+        End If
         oProg.CR_Termina()
         Exit Function
 
@@ -295,7 +302,7 @@ TrataDet:
             vPos1 = InStr(vSQL, "CREATE " & mTableComplemento & " TABLE")
             If vPos1 <> 0 Then
                 vPos2 = InStr(vSQL, "(")
-                vDesTabela = Trim(Mid(vSQL, 13, vPos2 - vPos1))
+                vDesTabela = Trim(Mid(vSQL, vPos1 + Len("CREATE " & mTableComplemento & " TABLE"), vPos2 - vPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(vDesTabela)
             End If
         End If
@@ -341,6 +348,7 @@ TrataDet:
 
         iRegLidos = 0
 
+        vPercInc = 100 / 3
         oProg.CR_SetProgresso("Verificação", vPercInc * 1)
         VB6Methods.DoEvents6()
 
@@ -348,6 +356,7 @@ TrataDet:
             vProcessando = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -418,7 +427,7 @@ TrataDet:
             vPos1 = InStr(vSQL, "CREATE " & mTableComplemento & " TABLE")
             If vPos1 <> 0 Then
                 vPos2 = InStr(vSQL, "(")
-                vDesTabela = Trim(Mid(vSQL, 13, vPos2 - vPos1))
+                vDesTabela = Trim(Mid(vSQL, vPos1 + Len("CREATE " & mTableComplemento & " TABLE"), vPos2 - vPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(vDesTabela)
             End If
         End If
