@@ -19,6 +19,7 @@ Partial Module Pack2
         Dim sCampoNotNull As String = ""
         Dim sCampoDefault As String = ""
         Dim rsAux As ADODB.Recordset
+        Dim bFalhaCopia As Boolean = False
         
         On Error GoTo TrataErro
         
@@ -28,8 +29,9 @@ Partial Module Pack2
             .CR_iTituloJanela = "Atualização 820"
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
-        ' A single step, so the check is shown at 100 percent: 100 * 1.
-        dPercentual = 100
+        ' Executa caps the count at 100 (its last argument), so a step of 1 keeps the value within
+        ' 100 however many rows and companies are processed.
+        dPercentual = 1
         iErro = 0
         
         oProg.CR_SetProgresso("Verificação", dPercentual * 1)
@@ -43,6 +45,7 @@ Partial Module Pack2
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
                 fSvcPack820 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -53,9 +56,9 @@ Partial Module Pack2
         If Not fSeJaExisteTabela("ELEARNING_SESSAO") Then
             sProcesso = "Criando ELEARNING_SESSAO"
             sSQL = "CREATE " & mTableComplemento & " TABLE  ELEARNING_SESSAO ("
-            sSQL = sSQL & "CodEmpresa " & fTpDado(10, 3)
-            sSQL = sSQL & "CodSessao " & fTpDado(3)
-            sSQL = sSQL & "CodCurso " & fTpDado(10, 8)
+            sSQL = sSQL & "CodEmpresa " & fTpDado(10, 3, True)
+            sSQL = sSQL & "CodSessao " & fTpDado(3, , True)
+            sSQL = sSQL & "CodCurso " & fTpDado(10, 8, True)
             sSQL = sSQL & "Titulo " & fTpDado(10, 250)
             sSQL = sSQL & "ConteudoVideo " & fTpDado(10, 250, False)
             sSQL = sSQL & "Posicao " & fTpDado(3)
@@ -75,10 +78,10 @@ Partial Module Pack2
         If Not fSeJaExisteTabela("ELEARNING_SESSAO_CONT_TEXTO") Then
             sProcesso = "Criando ELEARNING_SESSAO_CONT_TEXTO"
             sSQL = "CREATE " & mTableComplemento & " TABLE  ELEARNING_SESSAO_CONT_TEXTO ("
-            sSQL = sSQL & "CodEmpresa " & fTpDado(10, 3)
-            sSQL = sSQL & "CodSessao " & fTpDado(3)
-            sSQL = sSQL & "CodCurso " & fTpDado(10, 8)
-            sSQL = sSQL & "NroSequencial " & fTpDado(3)
+            sSQL = sSQL & "CodEmpresa " & fTpDado(10, 3, True)
+            sSQL = sSQL & "CodSessao " & fTpDado(3, , True)
+            sSQL = sSQL & "CodCurso " & fTpDado(10, 8, True)
+            sSQL = sSQL & "NroSequencial " & fTpDado(3, , True)
             sSQL = sSQL & "Conteudo " & fTpDado(10, 250, False)
             sSQL = sSQL & "Constraint PK_ELRN_SESSAO_CONTEUDO_TEXTO "
             sSQL = sSQL & "Primary Key(CodEmpresa, CodSessao, CodCurso, NroSequencial)"
@@ -112,20 +115,23 @@ Partial Module Pack2
                 Call Executa(sSQL, sDescricao, iErro, sProcesso, dPercentual, 100)
                 rsAux.MoveNext()
             Loop
-            ' The drop runs only after every row has been sent to Executa. Any insert skipped
-            ' through the error prompt is lost with the old table.
-            sSQL = "DROP TABLE ELEARNING_SESSAO_CONTEUDO_TEXTO"
-            Call Executa(sSQL, sDescricao, iErro, sProcesso, dPercentual, 100)
+            rsAux.Close()
+            ' The drop runs only after every row has been sent to Executa. If any step of the
+            ' copy failed, the old table is kept.
+            If Not bFalhaCopia Then
+                sSQL = "DROP TABLE ELEARNING_SESSAO_CONTEUDO_TEXTO"
+                Call Executa(sSQL, sDescricao, iErro, sProcesso, dPercentual, 100)
+            End If
         End If
         
         ' ELEARNING_QUESTAO - Inicio
         If Not fSeJaExisteTabela("ELEARNING_QUESTAO") Then
             sProcesso = "Criando ELEARNING_QUESTAO"
             sSQL = "CREATE " & mTableComplemento & " TABLE  ELEARNING_QUESTAO ("
-            sSQL = sSQL & "CodEmpresa " & fTpDado(10, 3)
-            sSQL = sSQL & "CodQuestao " & fTpDado(3)
-            sSQL = sSQL & "CodCurso " & fTpDado(10, 8)
-            sSQL = sSQL & "CodSessao " & fTpDado(3)
+            sSQL = sSQL & "CodEmpresa " & fTpDado(10, 3, True)
+            sSQL = sSQL & "CodQuestao " & fTpDado(3, , True)
+            sSQL = sSQL & "CodCurso " & fTpDado(10, 8, True)
+            sSQL = sSQL & "CodSessao " & fTpDado(3, , True)
             sSQL = sSQL & "Titulo " & fTpDado(10, 250)
             sSQL = sSQL & "Conteudo " & fTpDado(10, 250)
             sSQL = sSQL & "Constraint PK_ELEARNING_QUESTAO "
@@ -144,11 +150,11 @@ Partial Module Pack2
         If Not fSeJaExisteTabela("ELEARNING_QUESTAO_RESP") Then
             sProcesso = "Criando ELEARNING_QUESTAO_RESP"
             sSQL = "CREATE " & mTableComplemento & " TABLE  ELEARNING_QUESTAO_RESP ("
-            sSQL = sSQL & "CodQuestaoResp " & fTpDado(3)
-            sSQL = sSQL & "CodEmpresa " & fTpDado(10, 3)
-            sSQL = sSQL & "CodCurso " & fTpDado(10, 8)
-            sSQL = sSQL & "CodSessao " & fTpDado(3)
-            sSQL = sSQL & "CodQuestao " & fTpDado(3)
+            sSQL = sSQL & "CodQuestaoResp " & fTpDado(3, , True)
+            sSQL = sSQL & "CodEmpresa " & fTpDado(10, 3, True)
+            sSQL = sSQL & "CodCurso " & fTpDado(10, 8, True)
+            sSQL = sSQL & "CodSessao " & fTpDado(3, , True)
+            sSQL = sSQL & "CodQuestao " & fTpDado(3, , True)
             sSQL = sSQL & "Conteudo " & fTpDado(10, 250)
             sSQL = sSQL & "Correta " & fTpDado(3)
             sSQL = sSQL & "Constraint PK_ELEARNING_QUESTAO_RESP "
@@ -167,12 +173,12 @@ Partial Module Pack2
         If Not fSeJaExisteTabela("ELEARNING_SESSAO_USUARIO") Then
             sProcesso = "Criando ELEARNING_SESSAO_USUARIO"
             sSQL = "CREATE " & mTableComplemento & " TABLE  ELEARNING_SESSAO_USUARIO ("
-            sSQL = sSQL & "CodSessaoUsuario " & fTpDado(3)
-            sSQL = sSQL & "CodEmpresa " & fTpDado(10, 3)
-            sSQL = sSQL & "CodCurso " & fTpDado(10, 8)
-            sSQL = sSQL & "CodEvento " & fTpDado(10, 8)
-            sSQL = sSQL & "CodSessao " & fTpDado(3)
-            sSQL = sSQL & "CodUsuario " & fTpDado(10, 10)
+            sSQL = sSQL & "CodSessaoUsuario " & fTpDado(3, , True)
+            sSQL = sSQL & "CodEmpresa " & fTpDado(10, 3, True)
+            sSQL = sSQL & "CodCurso " & fTpDado(10, 8, True)
+            sSQL = sSQL & "CodEvento " & fTpDado(10, 8, True)
+            sSQL = sSQL & "CodSessao " & fTpDado(3, , True)
+            sSQL = sSQL & "CodUsuario " & fTpDado(10, 10, True)
             sSQL = sSQL & "Finalizado " & fTpDado(3)
             sSQL = sSQL & "ProgressoVideo " & fTpDado(10, 10, False)
             sSQL = sSQL & "Constraint PK_ELEARNING_SESSAO_USUARIO "
@@ -191,13 +197,13 @@ Partial Module Pack2
         If Not fSeJaExisteTabela("ELEARNING_QUESTAO_RESP_USUARIO") Then
             sProcesso = "Criando ELEARNING_QUESTAO_RESP_USUARIO"
             sSQL = "CREATE " & mTableComplemento & " TABLE  ELEARNING_QUESTAO_RESP_USUARIO ("
-            sSQL = sSQL & "CodQuestaoUsuarioResp " & fTpDado(3)
-            sSQL = sSQL & "CodEmpresa " & fTpDado(10, 3)
-            sSQL = sSQL & "CodCurso " & fTpDado(10, 8)
-            sSQL = sSQL & "CodEvento " & fTpDado(10, 8)
-            sSQL = sSQL & "CodUsuario " & fTpDado(10, 10)
+            sSQL = sSQL & "CodQuestaoUsuarioResp " & fTpDado(3, , True)
+            sSQL = sSQL & "CodEmpresa " & fTpDado(10, 3, True)
+            sSQL = sSQL & "CodCurso " & fTpDado(10, 8, True)
+            sSQL = sSQL & "CodEvento " & fTpDado(10, 8, True)
+            sSQL = sSQL & "CodUsuario " & fTpDado(10, 10, True)
             sSQL = sSQL & "CodSessao " & fTpDado(3)
-            sSQL = sSQL & "CodQuestao " & fTpDado(3)
+            sSQL = sSQL & "CodQuestao " & fTpDado(3, , True)
             sSQL = sSQL & "CodQuestaoResp " & fTpDado(3)
             sSQL = sSQL & "Constraint PK_ELRN_QUESTAO_RESP_USUARIO "
             sSQL = sSQL & "Primary Key(CodQuestaoUsuarioResp, CodEmpresa, CodCurso, CodEvento, CodUsuario, CodQuestao)"
@@ -215,10 +221,10 @@ Partial Module Pack2
         If Not fSeJaExisteTabela("ELEARNING_PROVA_FINAL") Then
             sProcesso = "Criando ELEARNING_PROVA_FINAL"
             sSQL = "CREATE " & mTableComplemento & " TABLE  ELEARNING_PROVA_FINAL ("
-            sSQL = sSQL & "CodEmpresa " & fTpDado(10, 3)
-            sSQL = sSQL & "CodCurso " & fTpDado(10, 8)
-            sSQL = sSQL & "CodEvento " & fTpDado(10, 8)
-            sSQL = sSQL & "CodUsuario " & fTpDado(10, 10)
+            sSQL = sSQL & "CodEmpresa " & fTpDado(10, 3, True)
+            sSQL = sSQL & "CodCurso " & fTpDado(10, 8, True)
+            sSQL = sSQL & "CodEvento " & fTpDado(10, 8, True)
+            sSQL = sSQL & "CodUsuario " & fTpDado(10, 10, True)
             sSQL = sSQL & "Tentativa " & fTpDado(3)
             sSQL = sSQL & "Nota " & fTpDado(7)
             sSQL = sSQL & "DataInicio " & fTpDado(8, , False)
@@ -284,7 +290,7 @@ Partial Module Pack2
             ' Preserve grows the array by one element for each EMPRESA row, keeping the codes
             ' already stored.
             Dim flgcodigos As Short = 0
-            Dim Codigos() As String
+            Dim Codigos() As String = {}
             sSQL = "SELECT empCodEmpresa FROM EMPRESA"
             rsFx = mHdlADO.Execute(sSQL, , 0)
             Dim codigo
@@ -296,6 +302,7 @@ Partial Module Pack2
                 flgcodigos += 1   'Conta quantos códigos tem
                 rsFx.MoveNext()
             Loop
+            rsFx.Close()
             sSQL = ""
             ' Each company gets all six menus, 17000 to 17005, with wmcExibe set to 1.
             For Each codigo In Codigos
@@ -319,6 +326,7 @@ Partial Module Pack2
 
             Next
         End If
+        If Not rsAux Is Nothing AndAlso rsAux.State <> ADODB.ObjectStateEnum.adStateClosed Then rsAux.Close()
 
         fSvcPack820 = ""
 FimFuncao:
@@ -328,6 +336,7 @@ TrataErro:
         sErro = "(" & Err.Number & ")-" & Err.Description & vbNewLine & "Processo: " & sProcesso & vbNewLine & sSQL
         ' Yes skips only the failed statement and carries on. No returns the error text, and
         ' FimFuncao still closes the progress window.
+        If sProcesso = "Movendo dados para ELEARNING_SESSAO_CONT_TEXTO" Then bFalhaCopia = True
         If MsgBox6(sErro & "!Continua atualização?", vbYesNo, "Confirmação") = vbYes Then Resume Next
         fSvcPack820 = sErro
         Resume FimFuncao
@@ -357,6 +366,8 @@ TrataErro:
             .CR_iTituloJanela = "Atualização #822"
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
+        ' Four steps run through Proximo_Passo, each one a quarter of the total.
+        dPercentual = 100 / 4
         iErro = 0
 
         oProg.CR_SetProgresso("Verificação", dPercentual * 1)
@@ -367,6 +378,7 @@ TrataErro:
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
                 fSvcPack822 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -446,7 +458,7 @@ Proximo_Passo:
             iInicio = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iInicio Then
                 iFim = InStr(sSQL, "(")
-                sNomeTabela = Trim(Mid(sSQL, 13, iFim - iInicio))
+                sNomeTabela = Trim(Mid(sSQL, iInicio + Len("CREATE " & mTableComplemento & " TABLE"), iFim - iInicio - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(sNomeTabela)
             End If
         End If
