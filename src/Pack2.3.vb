@@ -32,9 +32,9 @@ Partial Module Pack2
         oProg.CR_iTituloJanela = "Atualização #1"
         oProg.CR_iTituloProcesso = "Atualizando tabelas..."
 
-        ' Progress per executed statement is 1.25, so 80 statements reach 100 and 10 statements
-        ' show 12.5. The call below shows 1.25 for the check, before anything has run.
-        dIncProg = 1.25 '100 / 80; -1
+        ' Progress per executed statement is 100 / 123, one share for each statement this update
+        ' can run, so the value stays within 100. The call below shows one share for the check.
+        dIncProg = 100 / 123
         iProgCont = 0
         oProg.CR_SetProgresso("Verificação", dIncProg * 1)
         VB6Methods.DoEvents6()
@@ -48,9 +48,10 @@ Partial Module Pack2
             SPTablespace.Show(1, Nothing)
 
             ' gfTSStatus is read after the dialog returns. A false value stops before any
-            ' statement runs and before LABEL_FIM closes the progress window.
+            ' statement runs, closing the progress window itself.
             If Not gfTSStatus Then
                 fSvcPack01 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -1064,7 +1065,7 @@ LABEL_ATUALIZA_CRLHSTPESSPRF:
 LABEL_ATUALIZA_CAD_FATOR:
         If Not fSeJaExisteColuna("CAD_FATOR", "Avaliador") Then
             sProcesso = "Alterando CAD_FATOR"
-            sSQL = "ALTER TABLE CAD_FATOR" & sAreaSQL
+            sSQL = "ALTER TABLE CAD_FATOR" & sAreaSQL & sAreaConstraint
             sSQL = sSQL & "Avaliador " & fTpDado(3, 0, False, 4)
             sSQL = sSQL & sAntSetProgresso
             oPilha.Push(71)
@@ -2033,7 +2034,10 @@ LABEL_CRIA_T_PROJETO_PESSOA:
 ' anywhere in this function.
 LABEL_POPULA_PROJETO_PESSOA:
         ' CONVERSOR PROJETO_PESSOA BLOCO 1
-        fConverteFase1ProjPessoa()
+        If Not fConverteFase1ProjPessoa() Then
+            fSvcPack01 = mMsgErro
+            GoTo LABEL_FIM
+        End If
         sSQL = "DROP TABLE PROJETO_PESSOA"
         oPilha.Push(117)
         GoTo LABEL_EXECUTA
@@ -2066,7 +2070,10 @@ LABEL_CRIA_PROJETO_PESSOA:
 ' label with the stack empty.
 LABEL_POPULA_PROJETO_PESSOA_FASE_2:
         ' CONVERSOR PROJETO_PESSOA BLOCO 2
-        fConverteFase2ProjPessoa()
+        If Not fConverteFase2ProjPessoa() Then
+            fSvcPack01 = mMsgErro
+            GoTo LABEL_FIM
+        End If
 
 ' ltrCodEmpresa in T_LOTACAO_RESPONSAVEL gates this conversion the same way pjpCompetInicial gates
 ' the PROJETO_PESSOA one. When it is found, flow jumps to SIS_PERFIL_FOLHA.
@@ -2098,7 +2105,10 @@ LABEL_CRIA_T_LOTACAO_RESPONSAVEL:
 ' like the PROJETO_PESSOA conversion.
 LABEL_POPULA_LOT_RESP:
         ' CONVERSOR LOTACAO_RESPONSAVEL BLOCO 1
-        fConverteFase1LotResp()
+        If Not fConverteFase1LotResp() Then
+            fSvcPack01 = mMsgErro
+            GoTo LABEL_FIM
+        End If
         sSQL = "DROP TABLE LOTACAO_RESPONSAVEL"
         oPilha.Push(120)
         GoTo LABEL_EXECUTA
@@ -2128,7 +2138,10 @@ LABEL_CRIA_LOTACAO_RESPONSAVEL:
 ' stack.
 LABEL_POPULA_LOT_RESP_FASE_2:
         ' CONVERSOR LOTACAO_RESPONSAVEL BLOCO 2
-        fConverteFase2LotResp()
+        If Not fConverteFase2LotResp() Then
+            fSvcPack01 = mMsgErro
+            GoTo LABEL_FIM
+        End If
 
 LABEL_CRIA_SIS_PERFIL_FOLHA:
         If Not fSeJaExisteColuna("SIS_PERFIL_FOLHA", "CodPerfil") Then
@@ -2580,19 +2593,19 @@ LABEL_EXECUTA:
         If mClasseBD = 0 Then
             ' Runs only when mClasseBD = 0, and only after a statement that begins with CREATE,
             ' mTableComplemento and TABLE. CREATE INDEX, ALTER, DROP and the copy statements never
-            ' match. The name passed to sSetPermiteStrNula is cut from a fixed start (13) and a
-            ' length based on the position of the first "(". It therefore depends on the exact
-            ' prefix the CREATE strings above begin with.
+            ' match. The name passed to sSetPermiteStrNula is cut from the end of that prefix up
+            ' to the first "(". It therefore depends on the exact prefix the CREATE strings above
+            ' begin with.
             iPos = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iPos <> 0 Then
                 iMax = InStr(sSQL, "(")
-                sAux = Trim(Mid(sSQL, 13, iMax - iPos))
+                iPos = iPos + Len("CREATE " & mTableComplemento & " TABLE")
+                sAux = Trim(Mid(sSQL, iPos, iMax - iPos))
                 sSetPermiteStrNula(sAux)
             End If
         End If
 
-        ' Only statements run through LABEL_EXECUTA are counted, and each adds 1.25. After 40
-        ' statements the bar shows 50.
+        ' Only statements run through LABEL_EXECUTA are counted, and each adds dIncProg.
         iProgCont = iProgCont + 1
         iPos = oProg.CR_SetProgresso(sProcesso, iProgCont * dIncProg)
         ' DoEvents lets the progress window repaint between statements. Without it, the form would
