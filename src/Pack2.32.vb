@@ -31,7 +31,7 @@ Partial Module Pack2
             .CR_iTituloJanela = "Atualização 808"
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
-        dCount = 100
+        dCount = 100 / 26
         iContProc = 0
 
         ' The first tick uses 100 and each executed statement adds another 100 (see Executar).
@@ -46,7 +46,7 @@ Partial Module Pack2
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 fSvcPack808 = "Tablespaces não informadas!"
-                Exit Function
+                GoTo Termina
             End If
         End If
 
@@ -408,9 +408,10 @@ VL22:
         End If
 VL23:
         ' Steps 809 to 811 run inside this step, before 808 is recorded as applied.
-        fSvcPack809()
-        fSvcPack810()
-        fSvcPack811()
+        fSvcPack808 = fSvcPack809()
+        If fSvcPack808 = "" Then fSvcPack808 = fSvcPack810()
+        If fSvcPack808 = "" Then fSvcPack808 = fSvcPack811()
+        If fSvcPack808 <> "" Then GoTo Termina
         ' Deleting first means a rerun leaves a single control row for version '7770', service
         ' 808.
         sSql = "DELETE FROM SIS_CONTROLE_SERVICO WHERE Versao = '7770' AND NroServico = 808"
@@ -455,13 +456,13 @@ Executar:
         Call AtualizaPostgres(sSql)
         mHdlADO.Execute(sSql)
         ' Only on mClasseBD 0 is each newly created table passed to sSetPermiteStrNula. The name
-        ' is cut from the text starting at position 13 up to the first "(" and trimmed, so it
+        ' is cut from the text starting after the CREATE prefix up to the first "(" and trimmed, so it
         ' depends on the CREATE prefix built above.
         If mClasseBD = 0 Then
             iIx = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If iIx <> 0 Then
                 iFim = InStr(sSql, "(")
-                sTabela = Trim(Mid(sSql, 13, CShort(iFim - iIx)))
+                sTabela = Trim(Mid(sSql, iIx + Len("CREATE " & mTableComplemento & " TABLE"), CShort(iFim - iIx - Len("CREATE " & mTableComplemento & " TABLE"))))
                 Call sSetPermiteStrNula(sTabela)
             End If
         End If
@@ -469,8 +470,7 @@ Executar:
 
         'Barra de Progresso'
         iContProc += 1
-        ' The position is the count times 100. With all 26 pushes run it reaches 2600, well inside
-        ' the Int16 range.
+        ' The position is the count times dCount (100 / 26), so it reaches 100 when all 26 pushes run.
         iIx = CShort(oProg.CR_SetProgresso(sMensagem, CShort(iContProc * dCount)))
 
         VB6Methods.DoEvents6()
