@@ -47,6 +47,7 @@ Partial Module Pack2
 
         Dim sParcial As Double
         Dim iComando As Short
+        sParcial = 100 / 31
 
         oProg.CR_SetProgresso("Verificação", sParcial * 1)
         DoEvents6()
@@ -59,6 +60,7 @@ Partial Module Pack2
             esComentario = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -69,8 +71,9 @@ Partial Module Pack2
 
         ' Dropped whenever present; no column layout is tested.
         If fSeJaExisteTabela("GPS_PROGPLNDOC") Then
-            ' Drops set no esComentario of their own, so the progress and error text still show
+            ' Later drops set no esComentario of their own, so their progress and error text show
             ' the previous step's label.
+            esComentario = "Removendo GPS_PROGPLNDOC"
             sSql = "DROP TABLE GPS_PROGPLNDOC"
             Comando.Push(1)
             GoTo TerminaTransacao
@@ -849,10 +852,10 @@ TerminaTransacao:
             iPos = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If iPos Then
                 iPos2 = InStr(sSql, "(")
-                ' iPos is 1 for a statement that starts with CREATE, so the length taken is the
-                ' position of the first "(" minus one, starting at character 13. Trim removes the
+                ' iPos is 1 for a statement that starts with CREATE. The name is taken from just
+                ' after the search text up to the first "(". Trim removes the
                 ' surrounding spaces.
-                sTabelaSIS = Trim(Mid(sSql, 13, iPos2 - iPos))
+                sTabelaSIS = Trim(Mid(sSql, iPos + Len("CREATE " & mTableComplemento & " TABLE"), iPos2 - iPos - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sTabelaSIS)
             End If
         End If
