@@ -14,7 +14,7 @@ Partial Module Pack2
         Dim lsConcat As String = ""
         Dim lExec As New Stack(Of Integer)
 
-        Dim ldPercGer As Double = 100
+        Dim ldPercGer As Double = 100 / 3
         Dim liPerc As Short = 0
 
         Dim lsUSUARIO As String = ""
@@ -40,6 +40,7 @@ Partial Module Pack2
             SPTablespace.Show(1)
             If Not gfTSStatus Then
                 fSvcPack805 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -142,7 +143,7 @@ ExecutaSql:
             lIneCR = InStr(lsSQL, "CREATE " & mTableComplemento & " TABLE")
             If lIneCR <> 0 Then
                 lIQtdCR = InStr(lsSQL, "(")
-                lsConcat = Trim(Mid(lsSQL, 13, lIQtdCR - lIneCR))
+                lsConcat = Trim(Mid(lsSQL, lIneCR + Len("CREATE " & mTableComplemento & " TABLE"), lIQtdCR - lIneCR - Len("CREATE " & mTableComplemento & " TABLE")))
                 ' ===> Adicionando a tabela a lista de permissões.
                 sSetPermiteStrNula(lsConcat)
             End If
