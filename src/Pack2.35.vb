@@ -56,7 +56,7 @@ Partial Module Pack2
             .CR_iTituloProcesso = "Atualizando tabelas fase 2..."
         End With
 
-        dProgIncremento = 100
+        dProgIncremento = 100 / 24
         iNroEtapa = 0
 
         ' DoEvents6 right after gives the progress window a chance to repaint before the first DDL
@@ -72,7 +72,10 @@ Partial Module Pack2
 
             ' Returns before anything has been dropped or created, so the database is left as it
             ' was.
-            If gfTSStatus = False Then Return "Tablespaces não informadas!"
+            If gfTSStatus = False Then
+                fSvcPack739A = "Tablespaces não informadas!"
+                GoTo Sair
+            End If
         End If
 
         InicializaVariaveis(vgsField1, vgsField2, vgsRecnoOperacao, vgsAuxiliar)
@@ -81,6 +84,7 @@ Partial Module Pack2
         ' below run in sequence without checking the other three tables. If any of them is
         ' missing, its DROP fails and goes to the error prompt.
         If fSeJaExisteTabela("ESO_S1000_TAB_EMPR_ALIQENT") Then
+            iEtapa = "Removendo ESO_S1000_TAB_EMPREGADOR"
             iTemp = "DROP TABLE ESO_S1000_TAB_EMPREGADOR"
             pilhaRepeticao.Push(1)
             GoTo Executa
@@ -510,8 +514,8 @@ Retorno12:
 Retorno13:
         If fSeJaExisteTabela("ESO_S1020_TAB_LOTACAO") Then
             ' An existing S1020 table is dropped whenever fSeJaExisteColuna reports no column
-            ' named codSusp.
-            If Not fSeJaExisteColuna("ESO_S1020_TAB_LOTACAO", "codSusp") Then
+            ' named codSusp0.
+            If Not fSeJaExisteColuna("ESO_S1020_TAB_LOTACAO", "codSusp0") Then
                 iTemp = "DROP TABLE ESO_S1020_TAB_LOTACAO"
                 pilhaRepeticao.Push(14)
                 GoTo Executa
@@ -842,8 +846,8 @@ Sair:
 TrataErro:
         ' The message carries the error number, the description, the last step label and the full
         ' SQL text. For example: "(3)-<description>", then "Processo: Criando ESO_S1035_CARR_PUB",
-        ' then the CREATE text. DROP statements never set iEtapa, so for them the label is the one
-        ' from the previous step.
+        ' then the CREATE text. Only the first DROP sets iEtapa; for the later ones the label is the
+        ' one from the previous step.
         iMsgErro = "(" & Err.Number & ")-" & Err.Description & vbCrLf & "Processo: " & iEtapa & vbCrLf & iTemp
 
         If VB6Methods.MsgBox6(iMsgErro & "!Continua atualização?", MsgBoxStyle.YesNo, "Confirmação") = MsgBoxResult.Yes Then
@@ -870,19 +874,17 @@ Executa:
             iAuxiliar = InStr(iTemp, "CREATE " & mTableComplemento & " TABLE")
             If iAuxiliar Then
                 iPosicaoInicial = InStr(iTemp, "(")
-                ' The name is taken from the fixed position 13 up to the first "(" and trimmed.
-                ' The result depends on the length of mTableComplemento and on the exact "CREATE
-                ' ... TABLE" wording. Changing either one shifts the extracted name.
-                iNomeTabela = Trim(Mid(iTemp, 13, iPosicaoInicial - iAuxiliar))
+                ' The name is taken from the end of the "CREATE ... TABLE" prefix up to the first "("
+                ' and trimmed.
+                iNomeTabela = Trim(Mid(iTemp, iAuxiliar + Len("CREATE " & mTableComplemento & " TABLE"), iPosicaoInicial - iAuxiliar - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(iNomeTabela)
             End If
         End If
 
         ' One count per executed statement, whichever branch it came from.
         iNroEtapa = iNroEtapa + 1
-        ' The value passed is the number of executed statements times dProgIncremento. For
-        ' example, after the third statement it is 3 * 100 = 300. iAuxiliar is reused here to hold
-        ' the return value.
+        ' The value passed is the number of executed statements times dProgIncremento (100 / 24),
+        ' so it stays within 100. iAuxiliar is reused here to hold the return value.
         iAuxiliar = oProg.CR_SetProgresso(iEtapa, iNroEtapa * dProgIncremento)
 
         VB6Methods.DoEvents6()
