@@ -74,10 +74,10 @@ Partial Module Pack2
 			.CR_iTituloJanela = "Atualização #17"
 			.CR_iTituloProcesso = "Atualizando tabelas..."
 		End With
-		' Each executed command advances progress by dMultiplicador. For example, "Verificação"
-		' shows at 2, and the fifth executed command brings it to 10. Skipped steps do not advance
-		' it. The final value of 100 is set explicitly at Pular88.
-		dMultiplicador = 2
+		' Each executed command advances progress by dMultiplicador, which spreads 100 over the 88
+		' steps, so progress stays within 100 even when every step executes. Skipped steps do not
+		' advance it. The final value of 100 is set explicitly at Pular88.
+		dMultiplicador = 100 / 88
 		iStep = 0
 		' "Verificação" is shown at 1 * dMultiplicador, before the first schema step, while iStep
 		' is still 0.
@@ -95,6 +95,7 @@ Partial Module Pack2
 			' executed.
 			If Not gfTSStatus Then
 				fSvcPack17 = "Tablespaces não informadas!"
+				oProg.CR_Termina()
 				Exit Function
 			End If
 		End If
@@ -2183,6 +2184,7 @@ Finaliza:
 		
 		' Both normal completion and a declined continuation after an error pass through here
 		' before leaving.
+		If Not rs Is Nothing AndAlso rs.State <> ObjectStateEnum.adStateClosed Then rs.Close()
 		rs = Nothing
 		oProg.CR_Termina()
 		Exit Function
@@ -2222,10 +2224,9 @@ ExecutaComando:
 				' The table name is expected before the first "(" in the command. All CREATE
 				' statements here put the name immediately before the column list.
 				iPatchFinal = InStr(sCmd, "(")
-				' The name is read from a fixed start of position 13, so the length of the CREATE
-				' prefix text and mTableComplemento decide where the name begins. Trim removes the
-				' spaces around it.
-				sNomeTabela = Trim(Mid(sCmd, 13, iPatchFinal - iPatchInicial))
+				' The name is read from just after the CREATE prefix, whose length follows
+				' mTableComplemento. Trim removes the spaces around it.
+				sNomeTabela = Trim(Mid(sCmd, iPatchInicial + Len("CREATE " & mTableComplemento & " TABLE"), iPatchFinal - iPatchInicial - Len("CREATE " & mTableComplemento & " TABLE")))
 				' sSetPermiteStrNula is called with the name of each table created in this run,
 				' right after its creation.
 				sSetPermiteStrNula(sNomeTabela)
