@@ -71,6 +71,7 @@ Partial Module Pack2
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 fSvcPack18 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
 
@@ -265,6 +266,7 @@ Case_08_antes:
         If rs.EOF = False Then
             GoTo Case_07
         End If
+        rs.Close()
 
 Case_08:
         If fSeJaExisteTabela("CPA_PARAMETRO") = False Then
@@ -492,6 +494,7 @@ Case_20_antes:
         If rs.EOF = False Then
             GoTo Case_19
         End If
+        If Not rs Is Nothing AndAlso rs.State <> ObjectStateEnum.adStateClosed Then rs.Close()
 
 Case_21:
         ' Deleting before inserting lets the pack run again without a duplicate key on
@@ -795,11 +798,12 @@ Case_36:
         exit_select.Push(35)
         GoTo Cmd_Executa
 
-' fSvcPack593 is called directly, not through Cmd_Executa, so it adds no progress step and its
-' result is not checked. Control falls into Case_38.
+' fSvcPack593 is called directly, not through Cmd_Executa, so it adds no progress step. A
+' message it returns ends this step; otherwise control falls into Case_38.
 Case_37:
         'Tabela Sistema
-        Call fSvcPack593()
+        fSvcPack18 = fSvcPack593()
+        If fSvcPack18 <> "" Then GoTo Cmd_Executa_Sai
 
 Case_38:
 
@@ -865,7 +869,7 @@ Cmd_Executa_Fim:
             nPosTMP = InStr(sExecuta, "CREATE " & mTableComplemento & " TABLE")
             If nPosTMP Then
                 nTamTMP = InStr(sExecuta, "(")
-                sTableName = Trim(Mid(sExecuta, 13, nTamTMP - nPosTMP))
+                sTableName = Trim(Mid(sExecuta, nPosTMP + Len("CREATE " & mTableComplemento & " TABLE"), nTamTMP - nPosTMP - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(sTableName)
             End If
         End If
