@@ -71,6 +71,7 @@ Partial Module Pack2
             If Not gfTSStatus Then
                 ' Returns before any statement has run.
                 fSvcPack19 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -1167,10 +1168,9 @@ ExecutaComando:
             iPos = InStr(DefTable, "CREATE " & mTableComplemento & " TABLE")
             If iPos Then
                 iPosP = InStr(DefTable, "(")
-                ' The name is cut from the fixed position 13 up to the first "(" and then trimmed.
-                ' This depends on the CREATE prefix keeping the length the steps above give it,
-                ' and on "(" coming right after the table name.
-                sTab = Trim(Mid(DefTable, 13, iPosP - iPos))
+                ' The name is cut from the end of the CREATE prefix up to the first "(" and then
+                ' trimmed. This depends on "(" coming right after the table name.
+                sTab = Trim(Mid(DefTable, iPos + Len("CREATE " & mTableComplemento & " TABLE"), iPosP - iPos - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sTab)
             End If
         End If
