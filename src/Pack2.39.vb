@@ -37,9 +37,9 @@ Module Pack2
 			.CR_iTituloJanela = "Atualização #20"
 			.CR_iTituloProcesso = "Atualizando tabelas..."
 		End With
-		' Each executed statement moves the bar by pPar points. The first call below already shows
-		' 2.
-		pPar = 2
+		' Each executed statement moves the bar by pPar points (100 / 78). The first call below
+		' already shows one share.
+		pPar = 100 / 78
 		iUltReg = 0
 		CRRotinas.oProg.CR_SetProgresso("Verificação", CShort(pPar * 1))
 		VB6Methods.DoEvents6()
@@ -52,7 +52,8 @@ Module Pack2
 			' unconfirmed prompt returns before any statement is executed.
 			My.Forms.SPTablespace.Show(1, Nothing)
 			If Not CRRotinas.gfTSStatus Then
-				Return "Tablespaces não informadas!"
+				fSvcPack20 = "Tablespaces não informadas!"
+				GoTo Fim
 			End If
 		End If
 		
@@ -921,11 +922,14 @@ Ret68:
 		sSQL = "INSERT INTO CARACTERISTICA_HEADER VALUES ('REGIAO','Região',1,NULL)"
 		mErrStack.Push(69) : GoTo GravaSQL
 Ret69:
-		' This call does not go through GravaSQL, so it does not advance the bar. Its return value
-		' is discarded. An error it raises reaches TrataErro with sAcao still set to the last
-		' header update. It runs after CPJ_PROCESSO_ADV_DEFESA and CPJ_PROCESSO_ADV_RECLAMANTE
-		' have been created.
-		Pack1.fAlimTabAdvDefRecl()
+		' This call does not go through GravaSQL, so it does not advance the bar. A stop at its
+		' prompt ends this step with its message. It runs after CPJ_PROCESSO_ADV_DEFESA and
+		' CPJ_PROCESSO_ADV_RECLAMANTE have been created.
+		CRRotinas.mMsgErro = ""
+		If Not Pack1.fAlimTabAdvDefRecl() AndAlso CRRotinas.mMsgErro <> "" Then
+			fSvcPack20 = CRRotinas.mMsgErro
+			GoTo Fim
+		End If
 		If Not CRRotinas.fSeJaExisteColuna("CES_CARGO", "IdJobId") Then
 			sAcao = "Alterando CES_CARGO"
 			sSQL = "ALTER TABLE CES_CARGO" & sTAB & sVAL
@@ -1097,14 +1101,14 @@ GravaSQL:
 				iPosFecha = CShort(InStr(sSQL, "("))
 				' The extracted text goes to sSetPermiteStrNula once for each table this pack
 				' creates.
-				sComplem = Trim(Mid(sSQL, 13, iPosFecha - iPos))
+				sComplem = Trim(Mid(sSQL, iPos + Len("CREATE " & CRRotinas.mTableComplemento & " TABLE"), iPosFecha - iPos - Len("CREATE " & CRRotinas.mTableComplemento & " TABLE")))
 				CRRotinas.sSetPermiteStrNula(sComplem)
 			End If
 		End If
 		' The counter advances only for statements that actually ran, not for steps skipped
-		' because the table or column already exists. With pPar 2, a database that already has
-		' every table and column runs just the 22 unconditional statements, so the bar stops at 44
-		' before the final call sets 100.
+		' because the table or column already exists. With pPar 100 / 78, a database that already has
+		' every table and column runs just the 22 unconditional statements, so the bar stops at about
+		' 28 before the final call sets 100.
 		iUltReg = iUltReg + 1
 		' iPos only holds the return value here. It is overwritten before it is read again.
 		iPos = CShort(CRRotinas.oProg.CR_SetProgresso(sAcao, CShort(iUltReg * pPar)))
