@@ -27,7 +27,7 @@ Partial Module Pack2
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        Dim fpProgresso As Double = 20
+        Dim fpProgresso As Double = 100 / 7
         iProgresso = 0
         oProg.CR_SetProgresso("Verificação", fpProgresso * 1)
         VB6Methods.DoEvents6()
@@ -39,6 +39,7 @@ Partial Module Pack2
             My.Forms.SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
                 fSvcPack02 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -167,11 +168,11 @@ LprocSmt:
             iTem = InStr(sStmt, "CREATE " & mTableComplemento & " TABLE")
             If iTem <> 0 Then
                 iIndexSemi = InStr(sStmt, "(")
-                sNomeTabelaDrop = Trim(Mid(sStmt, 13, iIndexSemi - iTem))
+                sNomeTabelaDrop = Trim(Mid(sStmt, iTem + Len("CREATE " & mTableComplemento & " TABLE"), iIndexSemi - iTem - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(sNomeTabelaDrop)
             End If
         End If
-        ' Only executed statements advance progress, 20 points each. Skipped steps leave the bar
+        ' Only executed statements advance progress, a seventh each. Skipped steps leave the bar
         ' where it is.
         iProgresso = iProgresso + 1
         iTem = oProg.CR_SetProgresso(sProcesso, iProgresso * fpProgresso)
