@@ -44,6 +44,7 @@ Partial Module Pack2
 			SPTablespace.Show(1, Nothing)
 			If gfTSStatus = False Then
 				fSvcPack21 = "Tablespaces não informadas!"
+				Call oProg.CR_Termina()
 				Exit Function
 			End If
 		End If
@@ -68,9 +69,9 @@ Partial Module Pack2
 ProxPasso_01: 
 		If fSeJaExisteColuna("PESSOA_PESS", "pesUserPwdTemp") = False Then
 			sProcesso = "Alterando PESSOA_PESS"
-			sSQL = "ALTER TABLE " & "PESSOA_PESS" & sCpoVirgula
+			sSQL = "ALTER TABLE " & "PESSOA_PESS" & sCpoVirgula & sCampos
 			sSQL = sSQL & "pesUserPwdTemp " & fTpDado(10, 25, False, 4)
-			sSQL = sSQL & ""
+			sSQL = sSQL & sCriterio
 			pilhaGoSub.Push(2)
 			GoTo Atualizacao
 		End If
@@ -276,7 +277,8 @@ ProxPasso_12:
 		
 ProxPasso_13: 
 		' fSvcPack669 runs before the version row is written.
-		Call fSvcPack669()
+		fSvcPack21 = fSvcPack669()
+		If fSvcPack21 <> "" Then GoTo TerminarIt
 		' ** Atualiza a versão...
 		sProcesso = "Alterando DB_VERSAO"
 		' The version row is deleted and then inserted, so running the update again leaves exactly
@@ -321,12 +323,13 @@ Atualizacao:
 		mHdlADO.Execute(sSQL)
 		
 		' When mClasseBD is 0, the name of a table just created is passed to sSetPermiteStrNula.
-		' Its start position 13 is fixed and does not depend on mTableComplemento.
+		' It is taken between the end of the CREATE ... TABLE prefix and the first parenthesis.
 		If mClasseBD = 0 Then
 			iPos = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
 			If iPos <> 0 Then
 				i = InStr(sSQL, "(")
-				sTablename = Trim(Mid(sSQL, 13, i - iPos))
+				iPos = iPos + Len("CREATE " & mTableComplemento & " TABLE")
+				sTablename = Trim(Mid(sSQL, iPos, i - iPos))
 				sSetPermiteStrNula(sTablename)
 			End If
 		End If
