@@ -53,7 +53,8 @@ Partial Module Pack2
             mProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not CRRotinas.gfTSStatus Then
-                Return "Tablespaces não informadas!"
+                fSvcPack22 = "Tablespaces não informadas!"
+                GoTo Sair
             End If
         End If
 
@@ -65,11 +66,16 @@ Partial Module Pack2
         ' Table and column existence is checked at run time, before each statement is built. The
         ' checks see the schema as left by the steps before them.
         If CRRotinas.fSeJaExisteTabela("ESO_AFAST_TEMPORARIO") Then
+            mProcesso = "Excluindo ESO_AFAST_TEMPORARIO"
             mCmdSQL = "DROP TABLE ESO_AFAST_TEMPORARIO"
+            PilhaRetorno.Push(27)
+            GoTo Executa
         End If
+Retorno27:
         ' These packs run inside this step, before any of its own tables or columns are handled.
-        fSvcPack669()
-        fSvcPack691()
+        fSvcPack22 = fSvcPack669()
+        If fSvcPack22 = "" Then fSvcPack22 = fSvcPack691()
+        If fSvcPack22 <> "" Then GoTo Sair
 
 
         If Not CRRotinas.fSeJaExisteColuna("PESSOA_FISICA", "pfiEscaninho") Then
@@ -194,8 +200,12 @@ Retorno5:
         End If
 Retorno6:
         If CRRotinas.fSeJaExisteTabela("HIST_LIC_PREMIO_GOZO_TEMP") Then
+            mProcesso = "Excluindo HIST_LIC_PREMIO_GOZO_TEMP"
             mCmdSQL = "DROP TABLE HIST_LIC_PREMIO_GOZO_TEMP"
+            PilhaRetorno.Push(28)
+            GoTo Executa
         End If
+Retorno28:
         ' NroEstacao is part of the key, so the same person and period can have rows under
         ' different NroEstacao values.
         If Not CRRotinas.fSeJaExisteTabela("HIST_LIC_PREMIO_GOZO_TEMP") Then
@@ -465,7 +475,8 @@ Retorno23:
 Retorno24:
         ' This pack runs after all schema changes of this step and before the version row is
         ' written.
-        fSvcPack597()
+        fSvcPack22 = fSvcPack597()
+        If fSvcPack22 <> "" Then GoTo Sair
         ' Deleting the version row before inserting it keeps one '7770SP22' row however many times
         ' this step runs.
         mProcesso = "Alterando DB_VERSAO"
@@ -523,10 +534,9 @@ Executa:
             Ini = InStr(mCmdSQL, "CREATE " & CRRotinas.mTableComplemento & " TABLE")
             If Ini <> 0 Then
                 Fim = InStr(mCmdSQL, "(")
-                ' The start position 13 and the length Fim - Ini are fixed offsets into the text
-                ' built by the CREATE branches above. Changing the CREATE prefix or
-                ' mTableComplemento changes what is extracted as the table name.
-                mTabela = Trim(Mid(mCmdSQL, 13, Fim - Ini))
+                ' The name is cut between the end of the CREATE prefix and the first "(", so it
+                ' follows the length of mTableComplemento.
+                mTabela = Trim(Mid(mCmdSQL, Ini + Len("CREATE " & CRRotinas.mTableComplemento & " TABLE"), Fim - Ini - Len("CREATE " & CRRotinas.mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(mTabela)
             End If
         End If
@@ -548,7 +558,7 @@ RetornaGoSub:
         If PilhaRetorno.Count = 0 Then
             Err.Raise(3)
         End If
-        ' Every value pushed above, 1 through 26, has a Case here. A value with no Case would fall
+        ' Every value pushed above, 1 through 28, has a Case here. A value with no Case would fall
         ' through to End Function.
         Select Case PilhaRetorno.Pop()
             Case 1 : GoTo Retorno1
@@ -577,6 +587,8 @@ RetornaGoSub:
             Case 24 : GoTo Retorno24
             Case 25 : GoTo Retorno25
             Case 26 : GoTo Retorno26
+            Case 27 : GoTo Retorno27
+            Case 28 : GoTo Retorno28
         End Select
 
     End Function
