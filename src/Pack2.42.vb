@@ -47,6 +47,7 @@ Partial Module Pack2
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -75,13 +76,14 @@ Partial Module Pack2
 
 Tabela1:
 
-        fSvcPack694()
+        fSvcPack23 = fSvcPack694()
 
-        fSvcPack696()
+        If fSvcPack23 = "" Then fSvcPack23 = fSvcPack696()
 
-        fSvcPack697()
-        fSvcPack698()
-        fSvcPack699()
+        If fSvcPack23 = "" Then fSvcPack23 = fSvcPack697()
+        If fSvcPack23 = "" Then fSvcPack23 = fSvcPack698()
+        If fSvcPack23 = "" Then fSvcPack23 = fSvcPack699()
+        If fSvcPack23 <> "" Then GoTo Fim
 
 
 Sequencia:
@@ -139,7 +141,7 @@ DeuCerto1:
             iPos = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If iPos Then
                 iPos2 = InStr(sSql, "(")
-                sTabela = Trim(Mid(sSql, 13, iPos2 - iPos))
+                sTabela = Trim(Mid(sSql, iPos + Len("CREATE " & mTableComplemento & " TABLE"), iPos2 - iPos - Len("CREATE " & mTableComplemento & " TABLE")))
 
                 Call sSetPermiteStrNula(sTabela)
             End If
@@ -215,6 +217,7 @@ Seguir:
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -236,18 +239,19 @@ Seguir:
 
 Tabela1:
 
-        fSvcPack739()
+        fSvcPack25 = fSvcPack739()
 
-        fSvcPack717()
-        fSvcPack583()
+        If fSvcPack25 = "" Then fSvcPack25 = fSvcPack717()
+        If fSvcPack25 = "" Then fSvcPack25 = fSvcPack583()
 
-        fSvcPack732()
-        fSvcPack733()
-        fSvcPack736()
-        fSvcPack738()
-        fSvcPack741()
+        If fSvcPack25 = "" Then fSvcPack25 = fSvcPack732()
+        If fSvcPack25 = "" Then fSvcPack25 = fSvcPack733()
+        If fSvcPack25 = "" Then fSvcPack25 = fSvcPack736()
+        If fSvcPack25 = "" Then fSvcPack25 = fSvcPack738()
+        If fSvcPack25 = "" Then fSvcPack25 = fSvcPack741()
 
-        fSvcPack742()
+        If fSvcPack25 = "" Then fSvcPack25 = fSvcPack742()
+        If fSvcPack25 <> "" Then GoTo Fim
 
 Sequencia:
 
@@ -297,7 +301,7 @@ DeuCerto1:
             iPos = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If iPos Then
                 iPos2 = InStr(sSql, "(")
-                sTabela = Trim(Mid(sSql, 13, iPos2 - iPos))
+                sTabela = Trim(Mid(sSql, iPos + Len("CREATE " & mTableComplemento & " TABLE"), iPos2 - iPos - Len("CREATE " & mTableComplemento & " TABLE")))
 
                 Call sSetPermiteStrNula(sTabela)
             End If
@@ -365,21 +369,24 @@ Seguir:
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
 
         InicializaVariaveis(sTxts, sTmp, sComma, sFLine)
 
-        fSvcPack742()
+        fSvcPack26 = fSvcPack742()
 
-        fSvcPack747()
-        fSvcPack749()
+        If fSvcPack26 = "" Then fSvcPack26 = fSvcPack747()
+        If fSvcPack26 = "" Then fSvcPack26 = fSvcPack749()
 
-        fSvcPack743()
+        If fSvcPack26 = "" Then fSvcPack26 = fSvcPack743()
 
-        fSvcPack746()
+        If fSvcPack26 = "" Then fSvcPack26 = fSvcPack746()
+        If fSvcPack26 <> "" Then GoTo Fim
 
+        ' Not checked: its only message says the menu tables are not there yet.
         fSvcPack761()
 
 
@@ -431,7 +438,7 @@ DeuCerto1:
             iPos = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If iPos Then
                 iPos2 = InStr(sSql, "(")
-                sTabela = Trim(Mid(sSql, 13, iPos2 - iPos))
+                sTabela = Trim(Mid(sSql, iPos + Len("CREATE " & mTableComplemento & " TABLE"), iPos2 - iPos - Len("CREATE " & mTableComplemento & " TABLE")))
 
                 Call sSetPermiteStrNula(sTabela)
             End If
