@@ -62,6 +62,7 @@ Partial Module Pack2
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
                 fSvcPack27 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -70,7 +71,8 @@ Partial Module Pack2
         ' column join mCamposDB2. Keep that pairing when adding a step.
         Call InicializaVariaveis(mCamposOracle, mCamposDB2, mCamposIDS, mCamposASCII)
 
-        Call fSvcPack744()
+        fSvcPack27 = fSvcPack744()
+        If fSvcPack27 <> "" Then GoTo ProximoFinal
 
         If Not fSeJaExisteTabela("BNF_IMP_ESTRUT") Then
 
@@ -293,15 +295,18 @@ ESPMEDIC:
         End If
 
 
-' These packs are called directly rather than through the stack, so their results are not checked
-' here. This point is reached from case 11 or by falling through when ESPMEDIC exists, and they
+' These packs are called directly rather than through the stack; a message one of them returns
+' ends this pack. This point is reached from case 11 or by falling through when ESPMEDIC exists, and they
 ' run before the version row is written.
 fSvcPack0754:
-        Call fSvcPack754()
+        fSvcPack27 = fSvcPack754()
+        If fSvcPack27 <> "" Then GoTo ProximoFinal
 fSvcPack0762:
-        Call fSvcPack762()
+        fSvcPack27 = fSvcPack762()
+        If fSvcPack27 <> "" Then GoTo ProximoFinal
 fSvcPack0745:
-        Call fSvcPack745()
+        fSvcPack27 = fSvcPack745()
+        If fSvcPack27 <> "" Then GoTo ProximoFinal
 
 DB_VERSAO:
 
@@ -373,7 +378,7 @@ Atualizacao:
             iPosTabela = InStr(mSql, "CREATE " & mTableComplemento & " TABLE")
             If iPosTabela Then
                 iPosAspas = CShort(InStr(mSql, "("))
-                mNomeTab = Trim(Mid(mSql, 13, CInt(iPosAspas - iPosTabela)))
+                mNomeTab = Trim(Mid(mSql, iPosTabela + Len("CREATE " & mTableComplemento & " TABLE"), CInt(iPosAspas - iPosTabela) - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(mNomeTab)
             End If
         End If
@@ -479,6 +484,7 @@ ProximoCmd:
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
                 fSvcPack28 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -588,9 +594,11 @@ ProximoCmdSql:
 ' This point is reached only from case 7. Unlike pack 27, these packs run after the version row
 ' has been written.
 fSvcPack0754:
-        Call fSvcPack754()
+        fSvcPack28 = fSvcPack754()
+        If fSvcPack28 <> "" Then GoTo ProximoFinal
 fSvcPack0764:
-        Call fSvcPack764()
+        fSvcPack28 = fSvcPack764()
+        If fSvcPack28 <> "" Then GoTo ProximoFinal
 
         oProg.CR_SetProgresso("Setando Versão", 100)
 
@@ -622,7 +630,7 @@ Atualizacao:
             iPosTabela = InStr(mSql, "CREATE " & mTableComplemento & " TABLE")
             If iPosTabela Then
                 iPosAspas = CShort(InStr(mSql, "("))
-                mNomeTab = Trim(Mid(mSql, 13, CInt(iPosAspas - iPosTabela)))
+                mNomeTab = Trim(Mid(mSql, iPosTabela + Len("CREATE " & mTableComplemento & " TABLE"), CInt(iPosAspas - iPosTabela) - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(mNomeTab)
             End If
         End If
