@@ -56,13 +56,18 @@ Partial Module Pack2
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 fSvcPack32 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
 
         Call InicializaVariaveis(sResposta, sVersao, sCampos, sVlrDat)
 
-        Call fSvcPack799()
+        sAux = fSvcPack799()
+        If sAux <> "" Then
+            fSvcPack32 = sAux
+            GoTo NoAction
+        End If
 
         sProcesso = "Alterando DB_VERSAO"
         ' Removing the row first lets the pack be rerun without leaving two rows for the same
@@ -123,7 +128,7 @@ InicializaVersao:
             nPos = InStr(sSql, "CREATE " + mTableComplemento + " TABLE")
             If nPos <> 0 Then
                 nPosPar = InStr(sSql, "(")
-                sNomeTable = Trim(Mid(sSql, 13, nPosPar - nPos))
+                sNomeTable = Trim(Mid(sSql, nPos + Len("CREATE " + mTableComplemento + " TABLE"), nPosPar - nPos - Len("CREATE " + mTableComplemento + " TABLE")))
                 Call sSetPermiteStrNula(sNomeTable)
             End If
         End If
@@ -193,13 +198,15 @@ RetornaGoSub:
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 fSvcPack33 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
 
         Call InicializaVariaveis(sResposta, sVersao, sCampos, sVlrDat)
 
-        Call fSvcPack798()
+        fSvcPack33 = fSvcPack798()
+        If fSvcPack33 <> "" Then GoTo NoAction
 
         sProcesso = "Alterando DB_VERSAO"
         ' Deleted first so a rerun keeps a single row for this version.
@@ -255,7 +262,7 @@ InicializaVersao:
             nPos = InStr(sSql, "CREATE " + mTableComplemento + " TABLE")
             If nPos <> 0 Then
                 nPosPar = InStr(sSql, "(")
-                sNomeTable = Trim(Mid(sSql, 13, nPosPar - nPos))
+                sNomeTable = Trim(Mid(sSql, nPos + Len("CREATE " + mTableComplemento + " TABLE"), nPosPar - nPos - Len("CREATE " + mTableComplemento + " TABLE")))
                 Call sSetPermiteStrNula(sNomeTable)
             End If
         End If
@@ -318,21 +325,26 @@ RetornaGoSub:
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 fSvcPack34 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
 
         Call InicializaVariaveis(sResposta, sVersao, sCampos, sVlrDat)
 
-        ' The packs run in the order listed. Their returned strings are not read, so the version
-        ' row below is written whatever they return.
-        Call fSvcPack795()
-        Call fSvcPack661()
-        Call fSvcPack803()
-        Call fSvcPack804()
-        Call fSvcPack806()
-        Call fSvcPack807()
-        Call fSvcPack789()
+        ' The packs run in the order listed. The first one that returns error text stops the
+        ' update, and that text is returned without writing the version row below.
+        sAux = fSvcPack795()
+        If sAux = "" Then sAux = fSvcPack661()
+        If sAux = "" Then sAux = fSvcPack803()
+        If sAux = "" Then sAux = fSvcPack804()
+        If sAux = "" Then sAux = fSvcPack806()
+        If sAux = "" Then sAux = fSvcPack807()
+        If sAux = "" Then sAux = fSvcPack789()
+        If sAux <> "" Then
+            fSvcPack34 = sAux
+            GoTo NoAction
+        End If
 
         sProcesso = "Alterando DB_VERSAO"
         ' Deleted first so a rerun keeps a single row for this version.
@@ -386,7 +398,7 @@ InicializaVersao:
             nPos = InStr(sSql, "CREATE " + mTableComplemento + " TABLE")
             If nPos <> 0 Then
                 nPosPar = InStr(sSql, "(")
-                sNomeTable = Trim(Mid(sSql, 13, nPosPar - nPos))
+                sNomeTable = Trim(Mid(sSql, nPos + Len("CREATE " + mTableComplemento + " TABLE"), nPosPar - nPos - Len("CREATE " + mTableComplemento + " TABLE")))
                 Call sSetPermiteStrNula(sNomeTable)
             End If
         End If
@@ -451,14 +463,16 @@ RetornaGoSub:
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 fSvcPack35 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
 
         Call InicializaVariaveis(sResposta, sVersao, sCampos, sVlrDat)
 
-        ' The returned string is not read; the version row is written after this call regardless.
-        Call fSvcPack808()
+        ' A message returned by pack 808 ends this update without writing the version row below.
+        fSvcPack35 = fSvcPack808()
+        If fSvcPack35 <> "" Then GoTo NoAction
 
         sProcesso = "Alterando DB_VERSAO"
         ' Deleted first so a rerun keeps a single row for this version.
@@ -514,7 +528,7 @@ InicializaVersao:
             nPos = InStr(sSql, "CREATE " + mTableComplemento + " TABLE")
             If nPos <> 0 Then
                 nPosPar = InStr(sSql, "(")
-                sNomeTable = Trim(Mid(sSql, 13, nPosPar - nPos))
+                sNomeTable = Trim(Mid(sSql, nPos + Len("CREATE " + mTableComplemento + " TABLE"), nPosPar - nPos - Len("CREATE " + mTableComplemento + " TABLE")))
                 Call sSetPermiteStrNula(sNomeTable)
             End If
         End If
