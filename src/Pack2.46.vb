@@ -49,6 +49,7 @@ Partial Module Pack2
       SPTablespace.Show(1, Nothing)
 
       If Not gfTSStatus Then
+        oProg.CR_Termina()
         Return "Tablespaces não informadas!"
       End If
 
@@ -58,10 +59,11 @@ Partial Module Pack2
 
     ' The sub-steps run in this order. After an error, choosing Yes moves on to the next call, so
     ' later sub-steps can run after an earlier one failed.
-    fSvcPack812()
-    fSvcPack814()
-    fSvcPack816()
-    fSvcPack817()
+    fSvcPack36 = fSvcPack812()
+    If fSvcPack36 = "" Then fSvcPack36 = fSvcPack814()
+    If fSvcPack36 = "" Then fSvcPack36 = fSvcPack816()
+    If fSvcPack36 = "" Then fSvcPack36 = fSvcPack817()
+    If fSvcPack36 <> "" Then GoTo Final
 
     stProcesso = "Alterando DB_VERSAO"
     ' Removing any earlier row first stops a rerun of this pack from leaving two version rows.
@@ -108,7 +110,7 @@ Executa1:
       PosI = InStr(stSql, "CREATE " & mTableComplemento & " TABLE")
       If PosI <> 0 Then
         PosF = InStr(stSql, "(")
-        stTabelaStringNula = Trim(Mid(stSql, 13, PosF - PosI))
+        stTabelaStringNula = Trim(Mid(stSql, PosI + Len("CREATE " & mTableComplemento & " TABLE"), PosF - PosI - Len("CREATE " & mTableComplemento & " TABLE")))
         sSetPermiteStrNula(stTabelaStringNula)
       End If
     End If
@@ -176,6 +178,7 @@ RetornaGoSub:
       SPTablespace.Show(1, Nothing)
 
       If Not gfTSStatus Then
+        oProg.CR_Termina()
         Return "Tablespaces não informadas!"
       End If
 
@@ -183,10 +186,11 @@ RetornaGoSub:
     'Pegando valores de tipos de dados, funções de conversão e concatenação
     InicializaVariaveis(stAspasSimples, stTrunc, stConcat, stDataType)
 
-    fSvcPack822()
-    fSvcPack823()
-    fSvcPack824()
-    fSvcPack825()
+    fSvcPack37 = fSvcPack822()
+    If fSvcPack37 = "" Then fSvcPack37 = fSvcPack823()
+    If fSvcPack37 = "" Then fSvcPack37 = fSvcPack824()
+    If fSvcPack37 = "" Then fSvcPack37 = fSvcPack825()
+    If fSvcPack37 <> "" Then GoTo Final
 
     stProcesso = "Alterando DB_VERSAO"
     stSql = "DELETE FROM DB_VERSAO WHERE dbvVersao = '7770SP37'"
@@ -223,7 +227,7 @@ Executa1:
       PosI = InStr(stSql, "CREATE " & mTableComplemento & " TABLE")
       If PosI <> 0 Then
         PosF = InStr(stSql, "(")
-        stTabelaStringNula = Trim(Mid(stSql, 13, PosF - PosI))
+        stTabelaStringNula = Trim(Mid(stSql, PosI + Len("CREATE " & mTableComplemento & " TABLE"), PosF - PosI - Len("CREATE " & mTableComplemento & " TABLE")))
         sSetPermiteStrNula(stTabelaStringNula)
       End If
     End If
@@ -286,6 +290,7 @@ RetornaGoSub:
       SPTablespace.Show(1, Nothing)
 
       If Not gfTSStatus Then
+        oProg.CR_Termina()
         Return "Tablespaces não informadas!"
       End If
 
@@ -294,12 +299,13 @@ RetornaGoSub:
     InicializaVariaveis(stAspasSimples, stTrunc, stConcat, stDataType)
 
     ' fSvcPack825 also runs in fSvcPack37, so it runs again here when both packs are applied.
-    fSvcPack825()
-    fSvcPack828()
-    fSvcPack830()
-    fSvcPack835()
-    fSvcPack838()
-    fSvcPack843()
+    fSvcPack38 = fSvcPack825()
+    If fSvcPack38 = "" Then fSvcPack38 = fSvcPack828()
+    If fSvcPack38 = "" Then fSvcPack38 = fSvcPack830()
+    If fSvcPack38 = "" Then fSvcPack38 = fSvcPack835()
+    If fSvcPack38 = "" Then fSvcPack38 = fSvcPack838()
+    If fSvcPack38 = "" Then fSvcPack38 = fSvcPack843()
+    If fSvcPack38 <> "" Then GoTo Final
 
     stProcesso = "Alterando DB_VERSAO"
     stSql = "DELETE FROM DB_VERSAO WHERE dbvVersao = '7770SP38'"
@@ -336,7 +342,7 @@ Executa1:
       PosI = InStr(stSql, "CREATE " & mTableComplemento & " TABLE")
       If PosI <> 0 Then
         PosF = InStr(stSql, "(")
-        stTabelaStringNula = Trim(Mid(stSql, 13, PosF - PosI))
+        stTabelaStringNula = Trim(Mid(stSql, PosI + Len("CREATE " & mTableComplemento & " TABLE"), PosF - PosI - Len("CREATE " & mTableComplemento & " TABLE")))
         sSetPermiteStrNula(stTabelaStringNula)
       End If
     End If
@@ -398,6 +404,7 @@ RetornaGoSub:
       SPTablespace.Show(1, Nothing)
 
       If Not gfTSStatus Then
+        oProg.CR_Termina()
         Return "Tablespaces não informadas!"
       End If
 
@@ -406,9 +413,10 @@ RetornaGoSub:
     InicializaVariaveis(stAspasSimples, stTrunc, stConcat, stDataType)
 
     ' The sub-steps run 871, then 872, then 851, not in numeric order.
-    fSvcPack871()
-    fSvcPack872()
-    fSvcPack851()
+    fSvcPack39 = fSvcPack871()
+    If fSvcPack39 = "" Then fSvcPack39 = fSvcPack872()
+    If fSvcPack39 = "" Then fSvcPack39 = fSvcPack851()
+    If fSvcPack39 <> "" Then GoTo Final
 
     stProcesso = "Alterando DB_VERSAO"
     stSql = "DELETE FROM DB_VERSAO WHERE dbvVersao = '7770SP39'"
@@ -445,7 +453,7 @@ Executa1:
       PosI = InStr(stSql, "CREATE " & mTableComplemento & " TABLE")
       If PosI <> 0 Then
         PosF = InStr(stSql, "(")
-        stTabelaStringNula = Trim(Mid(stSql, 13, PosF - PosI))
+        stTabelaStringNula = Trim(Mid(stSql, PosI + Len("CREATE " & mTableComplemento & " TABLE"), PosF - PosI - Len("CREATE " & mTableComplemento & " TABLE")))
         sSetPermiteStrNula(stTabelaStringNula)
       End If
     End If
