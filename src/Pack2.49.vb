@@ -25,7 +25,7 @@ Partial Module Pack2
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        dPercent = 100
+        dPercent = 100 / 3
         nSeq = 0
         oProg.CR_SetProgresso("Verificação", dPercent * 1) : DoEvents6()
 
@@ -35,7 +35,7 @@ Partial Module Pack2
         If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sSessao = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
-            If gfTSStatus = False Then : fSvcPack736 = "Tablespaces não informadas!" : Exit Function : End If
+            If gfTSStatus = False Then : fSvcPack736 = "Tablespaces não informadas!" : oProg.CR_Termina() : Exit Function : End If
         End If
         '--------------------------------------------------------
         If mClasseBD = 1 Then
@@ -70,19 +70,21 @@ Processo_001:
 Processo_002:
         ' The copy below reads WEB_ANOT, so fSvcPack583 runs first when that table is absent.
         If Not fSeJaExisteTabela("WEB_ANOT") Then
-            Call fSvcPack583()
+            fSvcPack736 = fSvcPack583()
+            If fSvcPack736 <> "" Then GoTo Rot_Final
         End If
         ' sTabela still names WEB_ANOT_SUBTIPO here, so this DELETE empties the new table before
         ' it is filled.
         sCmdSQL = "DELETE FROM " & sTabela & ";"
         GoSubStack.Push(2) : GoTo ROT_WHILE
 Processo_003:
-        ' Only mClasseBD 2 and 3 build the INSERT. For 0 and 1, sCmdSQL still holds the DELETE,
-        ' and that is what step 3 executes.
+        ' Every class builds the INSERT that step 3 executes. Access SQL has no CASE, so class 0
+        ' uses nested IIf with the same texts.
         Select Case mClasseBD
             Case 0
-            Case 1
-            Case 2, 3
+                sCmdSQL = "INSERT INTO " & sTabela & "(wasCodAnot, wasCodSubTipo, wasDescSubTipo) " &
+                "select TipoAnotacao, TipoSubItem, IIf(TipoSubItem = 0, 'Administrativo', IIf(TipoSubItem = 1, 'Concreto', IIf(TipoSubItem = 2, 'Industrial', Null))) from WEB_ANOT;"
+            Case 1, 2, 3, 4
                 ' The CASE has no ELSE, so a TipoSubItem outside 0 to 2 yields a NULL description.
                 sCmdSQL = "INSERT INTO " & sTabela & "(wasCodAnot, wasCodSubTipo, wasDescSubTipo) " &
                 "select TipoAnotacao, TipoSubItem, case when TipoSubItem = 0 then 'Administrativo' when TipoSubItem = 1 then 'Concreto' when TipoSubItem = 2 then 'Industrial' end from WEB_ANOT;"
@@ -122,17 +124,17 @@ Executa_Atualizacao:
 
             If i > 0 Then
                 j = InStr(sCmdSQL, "(")
-                ' The start position 13 is fixed, so the extracted name depends on the exact
-                ' length of the CREATE prefix. Trim strips the surrounding spaces.
-                sLinha = Trim(Mid$(sCmdSQL, 13, j - i))
+                ' The start follows the length of the CREATE prefix. Trim strips the surrounding
+                ' spaces.
+                sLinha = Trim(Mid$(sCmdSQL, i + Len("CREATE " & mTableComplemento & " TABLE"), j - i - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sLinha)
 
             End If
         End If
 
         nSeq = nSeq + 1
-        ' Progress is nSeq times 100. For example, it is 200 after the second executed statement.
-        ' The return value only overwrites i.
+        ' Progress is nSeq times dPercent (100 / 3). For example, it is about 67 after the second
+        ' executed statement. The return value only overwrites i.
         i = oProg.CR_SetProgresso(sSessao, nSeq * dPercent)
         DoEvents6()
         ' Err.Raise(3) is VB's "Return without GoSub". It fires if the executor is reached with
@@ -165,14 +167,14 @@ Executa_Atualizacao:
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        dPercent = 100
+        dPercent = 100 / 2
         nSeq = 0
         oProg.CR_SetProgresso("Verificação", dPercent * 1) : DoEvents6()
 
         If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sSessao = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
-            If gfTSStatus = False Then : fSvcPack738 = "Tablespaces não informadas!" : Exit Function : End If
+            If gfTSStatus = False Then : fSvcPack738 = "Tablespaces não informadas!" : oProg.CR_Termina() : Exit Function : End If
         End If
         '--------------------------------------------------------
 
@@ -235,7 +237,7 @@ Executa_Atualizacao:
 
             If i Then
                 j = InStr(sCmdSQL, "(")
-                sLinha = Trim(Mid$(sCmdSQL, 13, j - i))
+                sLinha = Trim(Mid$(sCmdSQL, i + Len("CREATE " & mTableComplemento & " TABLE"), j - i - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sLinha)
             End If
         End If
@@ -282,7 +284,7 @@ Executa_Atualizacao:
         If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sSessao = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
-            If gfTSStatus = False Then : fSvcPack740 = "Tablespaces não informadas!" : Exit Function : End If
+            If gfTSStatus = False Then : fSvcPack740 = "Tablespaces não informadas!" : oProg.CR_Termina() : Exit Function : End If
         End If
 
         Dim sNULO As String = ""
@@ -338,7 +340,7 @@ Executa_Atualizacao:
 
             If i Then
                 j = InStr(sCmdSQL, "(")
-                sLinha = Trim(Mid$(sCmdSQL, 13, j - i))
+                sLinha = Trim(Mid$(sCmdSQL, i + Len("CREATE " & mTableComplemento & " TABLE"), j - i - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sLinha)
             End If
         End If
@@ -380,7 +382,7 @@ Executa_Atualizacao:
         If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sSessao = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
-            If gfTSStatus = False Then : fSvcPack741 = "Tablespaces não informadas!" : Exit Function : End If
+            If gfTSStatus = False Then : fSvcPack741 = "Tablespaces não informadas!" : oProg.CR_Termina() : Exit Function : End If
         End If
         '--------------------------------------------------------
 
@@ -445,7 +447,7 @@ Executa_Atualizacao:
 
             If i Then
                 j = InStr(sCmdSQL, "(")
-                sLinha = Trim(Mid$(sCmdSQL, 13, j - i))
+                sLinha = Trim(Mid$(sCmdSQL, i + Len("CREATE " & mTableComplemento & " TABLE"), j - i - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sLinha)
             End If
         End If
@@ -488,7 +490,7 @@ Executa_Atualizacao:
         If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sSessao = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
-            If gfTSStatus = False Then : fSvcPack742 = "Tablespaces não informadas!" : Exit Function : End If
+            If gfTSStatus = False Then : fSvcPack742 = "Tablespaces não informadas!" : oProg.CR_Termina() : Exit Function : End If
         End If
         '--------------------------------------------------------
 
@@ -538,7 +540,7 @@ Executa_Atualizacao:
 
             If i Then
                 j = InStr(sCmdSQL, "(")
-                sLinha = Trim(Mid$(sCmdSQL, 13, j - i))
+                sLinha = Trim(Mid$(sCmdSQL, i + Len("CREATE " & mTableComplemento & " TABLE"), j - i - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sLinha)
             End If
         End If
