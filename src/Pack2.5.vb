@@ -24,9 +24,9 @@ Partial Module Pack2
         oProg.CR_iPermiteInterromper = False
         oProg.CR_iTituloJanela = "Atualização #3"
         oProg.CR_iTituloProcesso = "Atualizando tabelas..."
-        ' Progress advances 20 per executed statement; for example, the third statement reports
-        ' 60.
-        dPorcentagem = 20
+        ' Progress advances 100 / 9 per executed statement, one share for each of the nine
+        ' statements the longest path runs; for example, the third statement reports about 33.
+        dPorcentagem = 100 / 9
         iContador = 0
         oProg.CR_SetProgresso("Verificação", dPorcentagem * 1)
         VB6Methods.DoEvents6()
@@ -36,6 +36,7 @@ Partial Module Pack2
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -212,10 +213,10 @@ t8:
             sSql = sSql & "bpaCodPreCad " & fTpDado(4, 0, True, 0)
             sSql = sSql & "bpaNroDependente " & fTpDado(3, 0, True, 0)
             sSql = sSql & "bpaCodBeneficio " & fTpDado(10, 8, True, 0)
-            sSql = sSql & "bpaCodPlano " & fTpDado(10, 8, False, 0)
-            sSql = sSql & "bpaCodLote " & fTpDado(10, 10, False, 0)
+            sSql = sSql & "bpaCodPlano " & fTpDado(10, 8, True, 0)
+            sSql = sSql & "bpaCodLote " & fTpDado(10, 10, True, 0)
             sSql = sSql & "bpaNroFaixa " & fTpDado(3, 0, False, 0)
-            sSql = sSql & "bpaTipoBeneficiario " & fTpDado(10, 2, False, 0)
+            sSql = sSql & "bpaTipoBeneficiario " & fTpDado(10, 2, True, 0)
             sSql = sSql & "bpaLocalRepasse " & fTpDado(10, 10, False, 0)
             sSql = sSql & "bpaNegociacao " & fTpDado(10, 10, False, 0)
             sSql = sSql & "bpaEnquadramento " & fTpDado(3, 0, False, 0)
@@ -274,7 +275,7 @@ dSql:
             p1 = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If p1 <> 0 Then
                 p2 = InStr(sSql, "(")
-                Tabela = Trim(Mid(sSql, 13, p2 - p1))
+                Tabela = Trim(Mid(sSql, p1 + Len("CREATE " & mTableComplemento & " TABLE"), p2 - p1 - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(Tabela)
             End If
         End If
