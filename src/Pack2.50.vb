@@ -33,9 +33,9 @@ Partial Module Pack2
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        ' Each executed statement adds mPercPeso to the progress value. The initial check shows
-        ' 100 (100 * 1).
-        mPercPeso = 100
+        ' Each executed statement adds mPercPeso (100 / 19) to the progress value. The initial
+        ' check shows one share.
+        mPercPeso = 100 / 19
         mNroPeso = 0
         oProg.CR_SetProgresso("Verificação", CShort(mPercPeso * 1))
         DoEvents6()
@@ -45,7 +45,7 @@ Partial Module Pack2
         If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             mTitulo = "Solicitação Tablespaces"
             Call SPTablespace.Show(1, Nothing)
-            If gfTSStatus = False Then Return ("Tablespaces não informadas!")
+            If gfTSStatus = False Then fSvcPack743 = "Tablespaces não informadas!" : GoTo Fim
         End If
         ' The ALTER steps wrap their columns in mTextoCabec, mTextoCompl and mTextoRodp. These get
         ' their values only through this call, so it must run before the first ALTER.
@@ -544,17 +544,16 @@ Pulo:
             mPos = InStr(mSQL, "CREATE " & mTableComplemento & " TABLE")
             If mPos <> 0 Then
                 mTotChar = InStr(mSQL, "(")
-                ' The name is cut from fixed position 13 and then trimmed, so the text before the
-                ' table name must keep its length.
-                mTableName = Trim(Mid(mSQL, 13, mTotChar - mPos))
+                ' The name is cut between the end of the CREATE prefix and the first parenthesis,
+                ' then trimmed.
+                mTableName = Trim(Mid(mSQL, mPos + Len("CREATE " & mTableComplemento & " TABLE"), mTotChar - mPos - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(mTableName)
             End If
         End If
 
         mNroPeso = mNroPeso + 1
-        ' mNroPeso * mPercPeso grows by 100 for each executed statement, so the 5th statement
-        ' gives 500. At most 19 statements run here, so the value stays far below the 32767 limit
-        ' of CShort.
+        ' mNroPeso * mPercPeso grows by one share for each executed statement. At most 19
+        ' statements run here, so the value stays within 100.
         mPos = CShort(oProg.CR_SetProgresso(mTitulo, CShort(mNroPeso * mPercPeso)))
         DoEvents6()
 
