@@ -25,7 +25,7 @@ Partial Module Pack2
             .CR_iTituloJanela = "Atualização 751"
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
-        vCont = 100
+        vCont = 100 / 4
         vIndice = 0
 
         '   Inicializacao da Barra de Progresso
@@ -40,7 +40,7 @@ Partial Module Pack2
                 SPTablespace.Show(1, Nothing)
                 ' Without both tablespaces the TABLESPACE clauses built below would be incomplete.
                 ' The update stops here and returns this message.
-                If gfTSStatus = False Then fSvcPack751 = "Tablespaces não informadas!" : Exit Function
+                If gfTSStatus = False Then Call oProg.CR_Termina() : fSvcPack751 = "Tablespaces não informadas!" : Exit Function
             End If
         End If
 
@@ -142,13 +142,13 @@ ExecutaSQL:
             vPosIni = InStr(vSql, "CREATE " & mTableComplemento & " TABLE")
             If vPosIni Then
                 vPosFim = InStr(vSql, "(")
-                vTabela = Trim(Mid(vSql, 13, vPosFim - vPosIni))
+                vTabela = Trim(Mid(vSql, vPosIni + Len("CREATE " & mTableComplemento & " TABLE"), vPosFim - vPosIni - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(vTabela)
             End If
         End If
         vIndice = vIndice + 1
-        ' Progress grows by vCont per executed statement. For example, after the third statement
-        ' it is set to 300, following the initial 100 for "Verificação".
+        ' Progress grows by vCont (100 / 4) per executed statement. For example, after the third
+        ' statement it is set to 75, following the initial 25 for "Verificação".
         vPosIni = oProg.CR_SetProgresso(vCampo, vIndice * vCont)
         Call VBLibrary.VB6Methods.DoEvents6()
 
@@ -201,7 +201,7 @@ ExecutaSQL:
                 '       Pede para o usario escolher a Tablespace Default para tabelas e indices
                 vCampo = "Solicitação Tablespaces"
                 SPTablespace.Show(1, Nothing)
-                If gfTSStatus = False Then fSvcPack748 = "Tablespaces não informadas!" : Exit Function
+                If gfTSStatus = False Then Call oProg.CR_Termina() : fSvcPack748 = "Tablespaces não informadas!" : Exit Function
             End If
         End If
 
@@ -229,7 +229,7 @@ ExecutaSQL:
         If Not fSeJaExisteTabela(vTabelaName) Then
             fSvcPack748 = "Tabela " & vTabelaName & " não existe! " : Exit Function
         End If
-        Dim vEmpresas As String()
+        Dim vEmpresas As String() = {}
         Dim vEmpresa
         vEmpresa = Nothing
 
@@ -267,6 +267,7 @@ ExecutaSQL:
 
 
 Saida:
+        If Not vRs Is Nothing AndAlso vRs.State <> ADODB.ObjectStateEnum.adStateClosed Then vRs.Close()
         '******  Finaliza a Barra de Progresso
         Call oProg.CR_Termina()
 
@@ -315,7 +316,7 @@ TrataErro:
                 '       Pede para o usario escolher a Tablespace Default para tabelas e indices
                 vCampo = "Solicitação Tablespaces"
                 SPTablespace.Show(1, Nothing)
-                If gfTSStatus = False Then fSvcPack761 = "Tablespaces não informadas!" : Exit Function
+                If gfTSStatus = False Then Call oProg.CR_Termina() : fSvcPack761 = "Tablespaces não informadas!" : Exit Function
             End If
         End If
 
@@ -340,7 +341,7 @@ TrataErro:
         If Not fSeJaExisteTabela(vTabelaName) Then
             fSvcPack761 = "Tabela " & vTabelaName & " não existe! " : Exit Function
         End If
-        Dim vEmpresas As String()
+        Dim vEmpresas As String() = {}
         Dim vEmpresa
         vEmpresa = Nothing
 
@@ -372,6 +373,7 @@ TrataErro:
 
 
 Saida:
+        If Not vRs Is Nothing AndAlso vRs.State <> ADODB.ObjectStateEnum.adStateClosed Then vRs.Close()
         '******  Finaliza a Barra de Progresso
         Call oProg.CR_Termina()
 
@@ -409,7 +411,7 @@ TrataErro:
             .CR_iTituloJanela = "Atualização 752"
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
-        vCont = 100
+        vCont = 100 / 4
         vIndice = 0
 
         '   Inicializacao da Barra de Progresso
@@ -421,7 +423,7 @@ TrataErro:
                 '       Pede para o usario escolher a Tablespace Default para tabelas e indices
                 vCampo = "Solicitação Tablespaces"
                 SPTablespace.Show(1, Nothing)
-                If gfTSStatus = False Then fSvcPack752 = "Tablespaces não informadas!" : Exit Function
+                If gfTSStatus = False Then Call oProg.CR_Termina() : fSvcPack752 = "Tablespaces não informadas!" : Exit Function
             End If
         End If
 
@@ -517,7 +519,7 @@ ExecutaSQL:
             vPosIni = InStr(vSql, "CREATE " & mTableComplemento & " TABLE")
             If vPosIni Then
                 vPosFim = InStr(vSql, "(")
-                vTabela = Trim(Mid(vSql, 13, vPosFim - vPosIni))
+                vTabela = Trim(Mid(vSql, vPosIni + Len("CREATE " & mTableComplemento & " TABLE"), vPosFim - vPosIni - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(vTabela)
             End If
         End If
@@ -557,7 +559,7 @@ ExecutaSQL:
         With oProg
             .CR_iAtivaGlobal = False
             .CR_iPermiteInterromper = False
-            .CR_iTituloJanela = "Atualização 714"
+            .CR_iTituloJanela = "Atualização 753"
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
         vCont = 100
@@ -572,7 +574,7 @@ ExecutaSQL:
                 '       Pede para o usario escolher a Tablespace Default para tabelas e indices
                 vCampo = "Solicitação Tablespaces"
                 SPTablespace.Show(1, Nothing)
-                If gfTSStatus = False Then fSvcPack753 = "Tablespaces não informadas!" : Exit Function
+                If gfTSStatus = False Then Call oProg.CR_Termina() : fSvcPack753 = "Tablespaces não informadas!" : Exit Function
             End If
         End If
 
@@ -628,7 +630,7 @@ ExecutaSQL:
             vPosIni = InStr(vSql, "CREATE " & mTableComplemento & " TABLE")
             If vPosIni Then
                 vPosFim = InStr(vSql, "(")
-                vTabela = Trim(Mid(vSql, 13, vPosFim - vPosIni))
+                vTabela = Trim(Mid(vSql, vPosIni + Len("CREATE " & mTableComplemento & " TABLE"), vPosFim - vPosIni - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(vTabela)
             End If
         End If
