@@ -44,7 +44,7 @@ Partial Module Pack2
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        mPercProg = 100
+        mPercProg = 100 / 10
         mContador = 0
         oProg.CR_SetProgresso("Verificação", CShort(mPercProg * 1))
 
@@ -59,7 +59,7 @@ Partial Module Pack2
                 SPTablespace.Show(1)
                 If Not gfTSStatus Then
                     fSvcPack754 = "Tablespaces não informadas!"
-                    Exit Function
+                    GoTo Final
                 End If
             End If
         End If
@@ -392,15 +392,15 @@ ExecutaSQL:
             If mDummy Then
                 I = InStr(mUltimoSQL, "(")
                 ' pega só o nome da tabela
-                mPKConstraint = Trim(Mid(mUltimoSQL, 13, I - mDummy))
+                mPKConstraint = Trim(Mid(mUltimoSQL, mDummy + Len("CREATE " & mTableComplemento & " TABLE"), I - mDummy - Len("CREATE " & mTableComplemento & " TABLE")))
 
                 Call sSetPermiteStrNula(mPKConstraint)
             End If
         End If
 
         ' This counts executed statements, including failed ones the user continued past. With
-        ' mPercProg at 100, the value sent is 100 per statement: 300 after the third, and at most
-        ' 1000 when all ten steps run.
+        ' mPercProg at 100 / 10, the value sent is 10 per statement: 30 after the third, and 100
+        ' when all ten steps run.
         mContador = mContador + 1
         mDummy = oProg.CR_SetProgresso(mProcesso, CShort(mContador * mPercProg))
 
