@@ -28,11 +28,11 @@ Partial Module Pack2
     With oProg
       .CR_iAtivaGlobal = False
       .CR_iPermiteInterromper = False
-      .CR_iTituloJanela = "Atualização 754"
+      .CR_iTituloJanela = "Atualização 762"
       .CR_iTituloProcesso = "Atualizando tabelas..."
     End With
-    ' Each executed command adds mRegsProc to the progress, so the third command reports 300.
-    mRegsProc = 100 : mContProc = 0
+    ' Each executed command adds mRegsProc (100 / 7), so the seventh command reports 100.
+    mRegsProc = 100 / 7 : mContProc = 0
     oProg.CR_SetProgresso("Verificação", CShort(mRegsProc * 1))
     DoEvents6()
 
@@ -44,6 +44,7 @@ Partial Module Pack2
       SPTablespace.Show(1, Nothing)
       If Not gfTSStatus Then
         fSvcPack762 = "Tablespaces não informadas!"
+        oProg.CR_Termina()
         Exit Function
       End If
     End If
@@ -57,6 +58,7 @@ Partial Module Pack2
     If fSeJaExisteTabela("ESO_S1210_PAGTO_REND_TRAB") Then
       ' Code 1 chains through the four DELETE steps (codes 2 to 5) before creation starts. When
       ' the table is missing, the drop and the deletes are skipped.
+      mProcesso = "Removendo ESO_S1210_PAGTO_REND_TRAB"
       mCmd = "DROP TABLE ESO_S1210_PAGTO_REND_TRAB"
       mControleGoTo.Push(1)
       GoTo ExecutaCmd
@@ -184,12 +186,12 @@ ExecutaCmd:
     '    ----------------------------------
     If mClasseBD = 0 Then
       ' Only a CREATE TABLE command matches, since InStr gives 0 otherwise. The table name is cut
-      ' from a fixed start position up to the first "(", so it depends on the command keeping that
+      ' from the end of that prefix up to the first "(", so it depends on the command keeping that
       ' prefix layout.
       wPosVirgula = InStr(mCmd, "CREATE " + mTableComplemento + " TABLE")
       If wPosVirgula Then
         wCont = InStr(mCmd, "(")
-        mNomeTabela = Trim(Mid(mCmd, 13, wCont - wPosVirgula))
+        mNomeTabela = Trim(Mid(mCmd, wPosVirgula + Len("CREATE " + mTableComplemento + " TABLE"), wCont - wPosVirgula - Len("CREATE " + mTableComplemento + " TABLE")))
         sSetPermiteStrNula(mNomeTabela)
       End If
     End If
@@ -261,7 +263,7 @@ ExecutaCmd:
       .CR_iTituloJanela = "Atualização 755"
       .CR_iTituloProcesso = "Atualizando tabelas..."
     End With
-    mRegsProc = 100 : mContProc = 0
+    mRegsProc = 100 / 8 : mContProc = 0
     oProg.CR_SetProgresso("Verificação", CShort(mRegsProc * 1))
     DoEvents6()
 
@@ -271,6 +273,7 @@ ExecutaCmd:
       SPTablespace.Show(1, Nothing)
       If Not gfTSStatus Then
         fSvcPack755 = "Tablespaces não informadas!"
+        oProg.CR_Termina()
         Exit Function
       End If
     End If
@@ -382,7 +385,7 @@ ExecutaCmd:
       wPosVirgula = InStr(mCmd, "CREATE " + mTableComplemento + " TABLE")
       If wPosVirgula Then
         wCont = InStr(mCmd, "(")
-        mNomeTabela = Trim(Mid(mCmd, 13, wCont - wPosVirgula))
+        mNomeTabela = Trim(Mid(mCmd, wPosVirgula + Len("CREATE " + mTableComplemento + " TABLE"), wCont - wPosVirgula - Len("CREATE " + mTableComplemento + " TABLE")))
         sSetPermiteStrNula(mNomeTabela)
       End If
     End If
@@ -453,7 +456,7 @@ ExecutaCmd:
       .CR_iTituloJanela = "Atualização 756"
       .CR_iTituloProcesso = "Atualizando tabelas..."
     End With
-    mRegsProc = 100 : mContProc = 0
+    mRegsProc = 100 / 2 : mContProc = 0
     oProg.CR_SetProgresso("Verificação", CShort(mRegsProc * 1))
     DoEvents6()
 
@@ -463,6 +466,7 @@ ExecutaCmd:
       SPTablespace.Show(1, Nothing)
       If Not gfTSStatus Then
         fSvcPack756 = "Tablespaces não informadas!"
+        oProg.CR_Termina()
         Exit Function
       End If
     End If
@@ -555,7 +559,7 @@ ExecutaCmd:
       wPosVirgula = InStr(mCmd, "CREATE " + mTableComplemento + " TABLE")
       If wPosVirgula Then
         wCont = InStr(mCmd, "(")
-        mNomeTabela = Trim(Mid(mCmd, 13, wCont - wPosVirgula))
+        mNomeTabela = Trim(Mid(mCmd, wPosVirgula + Len("CREATE " + mTableComplemento + " TABLE"), wCont - wPosVirgula - Len("CREATE " + mTableComplemento + " TABLE")))
         sSetPermiteStrNula(mNomeTabela)
       End If
     End If
@@ -608,7 +612,7 @@ ExecutaCmd:
       .CR_iTituloJanela = "Atualização 757"
       .CR_iTituloProcesso = "Atualizando tabelas..."
     End With
-    mRegsProc = 100 : mContProc = 0
+    mRegsProc = 100 / 3 : mContProc = 0
     oProg.CR_SetProgresso("Verificação", CShort(mRegsProc * 1))
     DoEvents6()
 
@@ -618,6 +622,7 @@ ExecutaCmd:
       SPTablespace.Show(1, Nothing)
       If Not gfTSStatus Then
         fSvcPack757 = "Tablespaces não informadas!"
+        oProg.CR_Termina()
         Exit Function
       End If
     End If
@@ -711,7 +716,7 @@ ExecutaCmd:
       wPosVirgula = InStr(mCmd, "CREATE " + mTableComplemento + " TABLE")
       If wPosVirgula Then
         wCont = InStr(mCmd, "(")
-        mNomeTabela = Trim(Mid(mCmd, 13, wCont - wPosVirgula))
+        mNomeTabela = Trim(Mid(mCmd, wPosVirgula + Len("CREATE " + mTableComplemento + " TABLE"), wCont - wPosVirgula - Len("CREATE " + mTableComplemento + " TABLE")))
         sSetPermiteStrNula(mNomeTabela)
       End If
     End If
