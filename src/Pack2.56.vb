@@ -44,7 +44,7 @@ Partial Module Pack2
         End With
 
         'Numerador barra de progresso
-        k = 100
+        k = 100 / 17
         ' Stays 0 if every step is skipped, so the final update is then shown at 0.
         pp = 0
         oProg.CR_SetProgresso("Verificação", k * 1)
@@ -59,6 +59,7 @@ Partial Module Pack2
             SPTablespace.Show(1, Nothing)
             'Se abortou sem informar os Tablespaces...
             If Not gfTSStatus Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -388,7 +389,11 @@ Partial Module Pack2
         mProcesso = "Atualizando Tipo de Dependente eSocial"
         ' Runs whether or not any schema step executed, and always after all of them.
         NumErro = oProg.CR_SetProgresso(mProcesso, pp * k)
-        fAtualizaTipoDependESoclialV23()
+        mMsgErro = ""
+        If Not fAtualizaTipoDependESoclialV23() AndAlso mMsgErro <> "" Then
+            sReturn = mMsgErro
+            GoTo Erro
+        End If
 
         'Termina processamento da barra de progresso
 Erro:
@@ -424,12 +429,12 @@ Monta_SQL:
             ' NumErro is reused here as the position of the CREATE text; 0 means not found.
             If NumErro Then
                 Pos = InStr(mSQL, "(")
-                mTabela = Trim(Mid(mSQL, 13, Pos - NumErro))
+                mTabela = Trim(Mid(mSQL, NumErro + Len("CREATE " & mTableComplemento & " TABLE"), Pos - NumErro - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(mTabela)
             End If
         End If
-        ' pp counts executed statements. With k = 100, the third statement sets the progress value
-        ' to 300.
+        ' pp counts executed statements. With k = 100 / 17, the value reaches 100 only when all
+        ' 17 statements run.
         pp = pp + 1
         NumErro = oProg.CR_SetProgresso(mProcesso, pp * k)
         DoEvents6()
