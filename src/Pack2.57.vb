@@ -38,9 +38,9 @@ Partial Module Pack2
             .CR_iTituloJanela = "Atualização 775"
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
-        ' Each executed statement adds dPasso to the progress value. After 3 statements it is
-        ' CShort(3 * 100) = 300, and all 18 statements give 1800, well inside Short.
-        dPasso = 100
+        ' Each executed statement adds dPasso (100 / 18) to the progress value, so all 18
+        ' statements give 100.
+        dPasso = 100 / 18
         iPasso = 0
         oProg.CR_SetProgresso("Verificação", CShort(dPasso * 1))
         VB6Methods.DoEvents6()
@@ -53,13 +53,14 @@ Partial Module Pack2
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 fSvcPack775 = "Tablespaces não informadas!"
-                Exit Function
+                GoTo Finaliza
             End If
         End If
 
         InicializaVariaveis(sDefault, sNull, sPK, sVazio)
 
-        fSvcPack766()
+        fSvcPack775 = fSvcPack766()
+        If fSvcPack775 <> "" Then GoTo Finaliza
 
         ' Only the column is checked here, not the table; the blocks below also check that the
         ' table exists before altering it.
@@ -398,9 +399,10 @@ LabResume17:
         End If
 ' Reached from Case 18, or directly when RGL_HORARIO_DIA_VARIAVEL already exists.
 EcranLegenda:
-        fSvcPack743()
-        fSvcPack760()
-        fSvcPack773()
+        fSvcPack775 = fSvcPack743()
+        If fSvcPack775 = "" Then fSvcPack775 = fSvcPack760()
+        If fSvcPack775 = "" Then fSvcPack775 = fSvcPack773()
+        If fSvcPack775 <> "" Then GoTo Finaliza
 
         ' Set before the final update. An error there that the user declines to continue replaces
         ' it with the error message.
@@ -409,7 +411,11 @@ EcranLegenda:
         vProcesso = "Atualizando Tipo de Dependente eSocial"
         ' iPasso is not advanced here, so the bar stays at the last statement's value.
         iRet = oProg.CR_SetProgresso(vProcesso, CShort(iPasso * dPasso))
-        Call fAtualizaTipoDependESoclialV23()
+        mMsgErro = ""
+        If Not fAtualizaTipoDependESoclialV23() AndAlso mMsgErro <> "" Then
+            fSvcPack775 = mMsgErro
+            GoTo Finaliza
+        End If
 
 Finaliza:
         oProg.CR_Termina()
@@ -444,7 +450,7 @@ ExecutaSql:
             iRet = CInt(InStr(sSql, "CREATE " & mTableComplemento & " TABLE"))
             If iRet <> 0 Then
                 vPos = CInt(InStr(sSql, "("))
-                vObjeto = Trim(Mid(sSql, 13, (vPos - iRet)))
+                vObjeto = Trim(Mid(sSql, iRet + Len("CREATE " & mTableComplemento & " TABLE"), (vPos - iRet - Len("CREATE " & mTableComplemento & " TABLE"))))
                 sSetPermiteStrNula(vObjeto)
             End If
         End If
