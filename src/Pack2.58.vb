@@ -33,9 +33,9 @@ Partial Module Pack2
             .CR_iTituloJanela = "Atualização 774"
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
-        ' The first progress call sends 100. Each executed statement then sends Indice * Vl_Perc,
-        ' for example 300 after the third.
-        Vl_Perc = 100
+        ' The first progress call sends one share (100 / 14). Each executed statement then sends
+        ' Indice * Vl_Perc, for example about 21 after the third.
+        Vl_Perc = 100 / 14
         Indice = 0
         CRRotinas.oProg.CR_SetProgresso("Verificação", CShort(Vl_Perc * 1))
         ' Lets the progress window paint before the tablespace dialog or the first statement.
@@ -48,6 +48,7 @@ Partial Module Pack2
             SPTablespace.Show(1, Nothing)
             If gfTSStatus <> True Then
                 fSvcPack774 = "Tablespaces não informadas!"
+                CRRotinas.oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -424,7 +425,7 @@ EXECUTA:
             Cont = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If Cont Then
                 iResp = InStr(sSQL, "(")
-                sProeTipo = Trim(Mid(sSQL, 13, iResp - Cont))
+                sProeTipo = Trim(Mid(sSQL, Cont + Len("CREATE " & mTableComplemento & " TABLE"), iResp - Cont - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(sProeTipo)
             End If
         End If
