@@ -29,7 +29,7 @@ Partial Module Pack2
             .CR_iTituloJanela = "Atualização 764"
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
-        fAtu7 = 100
+        fAtu7 = 100 / 2
         iVersao = 0
         oProg.CR_SetProgresso("Verificação", fAtu7 * 1)
         DoEvents6()
@@ -39,6 +39,7 @@ Partial Module Pack2
             sCol = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
+                oProg.CR_Termina()
                 Return ("Tablespaces não informadas!")
             End If
         End If
@@ -124,14 +125,14 @@ ExecutaSql:
             lPos = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If lPos Then
                 lPosAux = InStr(sSql, "(")
-                sTblNova = Trim(Mid(sSql, 13, lPosAux - lPos))
+                sTblNova = Trim(Mid(sSql, lPos + Len("CREATE " & mTableComplemento & " TABLE"), lPosAux - lPos - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sTblNova)
             End If
         End If
 
         iVersao = iVersao + 1
-        ' Each executed statement adds fAtu7 to the progress value, so the second statement
-        ' reports 200.
+        ' Each executed statement adds fAtu7 (100 / 2) to the progress value, so the second
+        ' statement reports 100.
         lPos = oProg.CR_SetProgresso(sCol, iVersao * fAtu7)
         DoEvents6()
         ' Reaching this point with no pushed return number raises error 3, which goes to
@@ -189,6 +190,7 @@ ExecutaSql:
             sCol = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
+                oProg.CR_Termina()
                 Return ("Tablespaces não informadas!")
             End If
         End If
@@ -235,7 +237,7 @@ ExecutaSql:
             lPos = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If lPos Then
                 lPosAux = InStr(sSql, "(")
-                sTblNova = Trim(Mid(sSql, 13, lPosAux - lPos))
+                sTblNova = Trim(Mid(sSql, lPos + Len("CREATE " & mTableComplemento & " TABLE"), lPosAux - lPos - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sTblNova)
             End If
         End If
@@ -282,7 +284,7 @@ ExecutaSql:
             .CR_iTituloJanela = "Atualização 765"
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
-        fAtu7 = 100
+        fAtu7 = 100 / 3
         iVersao = 0
         lAtualizado = False
         oProg.CR_SetProgresso("Verificação", fAtu7 * 1)
@@ -293,6 +295,7 @@ ExecutaSql:
             sCol = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
+                oProg.CR_Termina()
                 Return ("Tablespaces não informadas!")
             End If
         End If
@@ -353,6 +356,7 @@ Retorno1:
                 End If
                 oRs.MoveNext()
             Loop
+            oRs.Close()
         End If
 
 
@@ -414,6 +418,7 @@ Retorno3:
                     oRs.MoveNext()
                 Loop
             End If
+            If Not oRs Is Nothing AndAlso oRs.State <> ADODB.ObjectStateEnum.adStateClosed Then oRs.Close()
             'CPa_ImagemPonto
             sCol = "Atualizando CPA_IMAGEM_PONTO"
             sSql = "select CodPessoa, pffCodSindicato, pesTipoPessoa  from CPA_PESSOA, MATRICULA_EXTERNA, PESSOA_FIS_FUNC, PESSOA_PESS "
@@ -434,6 +439,7 @@ Retorno3:
                     oRs.MoveNext()
                 Loop
             End If
+            If Not oRs Is Nothing AndAlso oRs.State <> ADODB.ObjectStateEnum.adStateClosed Then oRs.Close()
 
         End If
 
@@ -467,7 +473,7 @@ ExecutaSql:
             lPos = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If lPos Then
                 lPosAux = InStr(sSql, "(")
-                sTblNova = Trim(Mid(sSql, 13, lPosAux - lPos))
+                sTblNova = Trim(Mid(sSql, lPos + Len("CREATE " & mTableComplemento & " TABLE"), lPosAux - lPos - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sTblNova)
             End If
         End If
