@@ -40,7 +40,7 @@ Partial Module Pack2
 
         ' Each executed statement adds 20 to the bar, so the third statement run reports 60.
         ' Skipped steps add nothing.
-        ldPasso = 20
+        ldPasso = 100 / 19
         liStep = 0
         oProg.CR_SetProgresso("Verificação", CShort(ldPasso * 1))
         VB6Methods.DoEvents6()
@@ -51,6 +51,7 @@ Partial Module Pack2
             lsMens = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -306,7 +307,8 @@ Finaliza:
             liPos = InStr(lsSQL, "CREATE " & mTableComplemento & " TABLE")
             If liPos Then
                 liPI = InStr(lsSQL, "(")
-                lsTable = Trim(Mid(lsSQL, 13, liPI - liPos))
+                lsTable = Trim(Mid(lsSQL, liPos + Len("CREATE " & mTableComplemento & " TABLE"), _
+                    liPI - liPos - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(lsTable)
             End If
         End If
@@ -374,7 +376,7 @@ Finaliza:
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        ldPasso = 20
+        ldPasso = 100 / 8
         liStep = 0
         oProg.CR_SetProgresso("Verificação", CShort(ldPasso * 1))
         VB6Methods.DoEvents6()
@@ -383,6 +385,7 @@ Finaliza:
             lsMens = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -477,7 +480,7 @@ Finaliza:
             liPos = InStr(lsSQL, "CREATE " & mTableComplemento & " TABLE")
             If liPos Then
                 liPI = InStr(lsSQL, "(")
-                lsTable = Trim(Mid(lsSQL, 13, liPI - liPos))
+                lsTable = Trim(Mid(lsSQL, liPos + Len("CREATE " & mTableComplemento & " TABLE"), liPI - liPos - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(lsTable)
             End If
         End If
