@@ -51,6 +51,7 @@ Partial Module Pack2
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 fSvcPack772 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -96,6 +97,7 @@ Partial Module Pack2
                     rsTmp.MoveNext()
                 Loop
             End If
+            rsTmp.Close()
 
         End If
 
@@ -125,6 +127,7 @@ Partial Module Pack2
                     rsTmp.MoveNext()
                 Loop
             End If
+            rsTmp.Close()
 
         End If
 
@@ -179,7 +182,7 @@ TrataErro:
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        dProgFator = 100
+        dProgFator = 100 / 11
         iProcessoAtual = 0
 
         oProg.CR_SetProgresso("Verificação", dProgFator * (0 + 1))
@@ -190,6 +193,7 @@ TrataErro:
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 fSvcPack766 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -335,8 +339,9 @@ ESO_CERTIFICADO_DIGITAL:
 
 ' Reached once every table step has either run or been skipped.
 Finaliza:
-        fSvcPack767()
-        fSvcPack770()
+        fSvcPack766 = fSvcPack767()
+        If fSvcPack766 = "" Then fSvcPack766 = fSvcPack770()
+        If fSvcPack766 <> "" Then GoTo Done
 
         oProg.CR_SetProgresso("Setando Versão", 100)
 
@@ -363,13 +368,13 @@ Continua:
             iPosIni = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iPosIni Then
                 iPosFim = InStr(sSQL, "(")
-                sPKOld = Trim(Mid(sSQL, 13, iPosFim - iPosIni))
+                sPKOld = Trim(Mid(sSQL, iPosIni + Len("CREATE " & mTableComplemento & " TABLE"), iPosFim - iPosIni - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sPKOld)
             End If
         End If
 
-        ' The progress value grows by dProgFator per executed statement. After the third ALTER it
-        ' is 300.
+        ' The progress value grows by dProgFator (100 / 11) per executed statement, so it stays
+        ' within 100.
         iProcessoAtual = iProcessoAtual + 1
         iPosIni = oProg.CR_SetProgresso(sTabela, iProcessoAtual * dProgFator)
         VB6Methods.DoEvents6()
