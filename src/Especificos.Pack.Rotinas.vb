@@ -71,6 +71,7 @@ Partial Module Pack1
             ' SQL runs.
             If gfTSStatus = False Then
                 fSvcPack668 = "Tablespaces não informadas!"
+                Call oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -140,7 +141,7 @@ AtualizaBanco:
                 ' The table name ends at the first "(", which in a CREATE statement opens the
                 ' column list.
                 i2 = InStr(sSql, "(")
-                wNomeTabela = Trim(Mid(sSql, 13, i2 - i1))
+                wNomeTabela = Trim(Mid(sSql, i1 + Len("CREATE " & mTableComplemento & " TABLE"), i2 - i1 - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(wNomeTabela)
             End If
         End If
@@ -206,7 +207,7 @@ AtualizaBanco:
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        wTotal = 100
+        wTotal = 100 / 4
         wCodigo = 0
 
         ' Barra de progresso em 1%
@@ -220,6 +221,7 @@ AtualizaBanco:
 
             If gfTSStatus = False Then
                 fSvcPack670 = "Tablespaces não informadas!"
+                Call oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -329,7 +331,7 @@ AtualizaBanco:
             i1 = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If i1 <> 0 Then
                 i2 = InStr(sSql, "(")
-                wNomeTabela = Trim(Mid(sSql, 13, i2 - i1))
+                wNomeTabela = Trim(Mid(sSql, i1 + Len("CREATE " & mTableComplemento & " TABLE"), i2 - i1 - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(wNomeTabela)
             End If
         End If
@@ -413,6 +415,7 @@ AtualizaBanco:
 
             If gfTSStatus = False Then
                 fSvcPack671 = "Tablespaces não informadas!"
+                Call oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -468,7 +471,7 @@ AtualizaBanco:
             i1 = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If i1 <> 0 Then
                 i2 = InStr(sSql, "(")
-                wNomeTabela = Trim(Mid(sSql, 13, i2 - i1))
+                wNomeTabela = Trim(Mid(sSql, i1 + Len("CREATE " & mTableComplemento & " TABLE"), i2 - i1 - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(wNomeTabela)
             End If
         End If
@@ -543,6 +546,7 @@ AtualizaBanco:
 
             If gfTSStatus = False Then
                 fSvcPack672 = "Tablespaces não informadas!"
+                Call oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -598,7 +602,7 @@ AtualizaBanco:
             i1 = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If i1 <> 0 Then
                 i2 = InStr(sSql, "(")
-                wNomeTabela = Trim(Mid(sSql, 13, i2 - i1))
+                wNomeTabela = Trim(Mid(sSql, i1 + Len("CREATE " & mTableComplemento & " TABLE"), i2 - i1 - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(wNomeTabela)
             End If
         End If
@@ -673,6 +677,7 @@ AtualizaBanco:
 
             If gfTSStatus = False Then
                 fSvcPack683 = "Tablespaces não informadas!"
+                Call oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -728,7 +733,7 @@ AtualizaBanco:
             i1 = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If i1 <> 0 Then
                 i2 = InStr(sSql, "(")
-                wNomeTabela = Trim(Mid(sSql, 13, i2 - i1))
+                wNomeTabela = Trim(Mid(sSql, i1 + Len("CREATE " & mTableComplemento & " TABLE"), i2 - i1 - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(wNomeTabela)
             End If
         End If
@@ -803,6 +808,7 @@ AtualizaBanco:
 
             If gfTSStatus = False Then
                 fSvcPack684 = "Tablespaces não informadas!"
+                Call oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -857,7 +863,7 @@ AtualizaBanco:
             i1 = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If i1 <> 0 Then
                 i2 = InStr(sSql, "(")
-                wNomeTabela = Trim(Mid(sSql, 13, i2 - i1))
+                wNomeTabela = Trim(Mid(sSql, i1 + Len("CREATE " & mTableComplemento & " TABLE"), i2 - i1 - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(wNomeTabela)
             End If
         End If

@@ -33,9 +33,9 @@ Partial Module Pack1
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With ' oProg
 
-        ' Each finished step adds f to the progress value, giving 300 after the third table in
-        ' fSvcPack527. The first call shows one step's worth before any work is done.
-        f = 100
+        ' Each finished step adds f, one share for each statement the update can run, so the value
+        ' stays within 100. The first call shows one step's worth before any work is done.
+        f = 100 / 3
         iPosProc = 0
         oProg.CR_SetProgresso("Verificação", f * 1)
         VB6Methods.DoEvents6()
@@ -46,6 +46,7 @@ Partial Module Pack1
             vTabela = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -174,10 +175,10 @@ AtualizaValorPadrao:
             vAux = InStr(vSQL, "CREATE " & mTableComplemento & " TABLE")
             If vAux <> 0 Then
                 vAux1 = InStr(vSQL, "(")
-                ' Start 13 is fixed rather than derived from mTableComplemento, so the text taken
-                ' as the table name depends on that prefix keeping its length. The length counts
-                ' from the CREATE match to the first parenthesis.
-                vAux2 = Trim(Mid(vSQL, 13, vAux1 - vAux))
+                ' The name starts right after the matched "CREATE " & mTableComplemento & " TABLE"
+                ' text and ends before the first parenthesis, so it follows the length of that
+                ' prefix.
+                vAux2 = Trim(Mid(vSQL, vAux + Len("CREATE " & mTableComplemento & " TABLE"), vAux1 - vAux - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(vAux2)
             End If
         End If
@@ -230,7 +231,7 @@ AtualizaValorPadrao:
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With ' oProg
 
-        f = 100
+        f = 100 / 2
         iPosProc = 0
         oProg.CR_SetProgresso("Verificação", f * 1)
         VB6Methods.DoEvents6()
@@ -238,6 +239,7 @@ AtualizaValorPadrao:
             vTabela = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -280,7 +282,7 @@ AtualizaValorPadrao:
             vAux = InStr(vSQL, "CREATE " & mTableComplemento & " TABLE")
             If vAux <> 0 Then
                 vAux1 = InStr(vSQL, "(")
-                vAux2 = Trim(Mid(vSQL, 13, vAux1 - vAux))
+                vAux2 = Trim(Mid(vSQL, vAux + Len("CREATE " & mTableComplemento & " TABLE"), vAux1 - vAux - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(vAux2)
             End If
         End If
@@ -326,7 +328,7 @@ AtualizaValorPadrao:
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With ' oProg
 
-        f = 100
+        f = 100 / 3
         iPosProc = 0
         oProg.CR_SetProgresso("Verificação", f * 1)
         VB6Methods.DoEvents6()
@@ -334,6 +336,7 @@ AtualizaValorPadrao:
             vTabela = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -379,7 +382,7 @@ AtualizaValorPadrao:
             vAux = InStr(vSQL, "CREATE " & mTableComplemento & " TABLE")
             If vAux <> 0 Then
                 vAux1 = InStr(vSQL, "(")
-                vAux2 = Trim(Mid(vSQL, 13, vAux1 - vAux))
+                vAux2 = Trim(Mid(vSQL, vAux + Len("CREATE " & mTableComplemento & " TABLE"), vAux1 - vAux - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(vAux2)
             End If
         End If
@@ -435,6 +438,7 @@ AtualizaValorPadrao:
             vTabela = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -472,7 +476,10 @@ AtualizaValorPadrao:
 TransfereDados:
         ' Runs on every call, whether the table was just created or already existed. It also runs
         ' when creating the table failed and the user chose to continue.
-        fTranfDadosProjPesAtvLot()
+        If Not fTranfDadosProjPesAtvLot() Then
+            fSvcPack530 = mMsgErro
+            GoTo Terminar
+        End If
         oProg.CR_SetProgresso("Setando Versão", 100)
         fSvcPack530 = ""
 Terminar:
@@ -496,7 +503,7 @@ AtualizaValorPadrao:
             vAux = InStr(vSQL, "CREATE " & mTableComplemento & " TABLE")
             If vAux <> 0 Then
                 vAux1 = InStr(vSQL, "(")
-                vAux2 = Trim(Mid(vSQL, 13, vAux1 - vAux))
+                vAux2 = Trim(Mid(vSQL, vAux + Len("CREATE " & mTableComplemento & " TABLE"), vAux1 - vAux - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(vAux2)
             End If
         End If

@@ -62,6 +62,7 @@ On Error GoTo TrataErro
         If Not gfTSStatus Then
             ' This returns before any DDL runs, so nothing has been changed when the tablespaces
             ' are not given.
+            Call oProg.CR_Termina()
             Return "Tablespaces não informadas!"
         End If
     End If
@@ -136,13 +137,13 @@ Msg:
 
     mHdlADO.Execute(vSQL)
     ' This runs only for mClasseBD = 0 and only for CREATE TABLE statements; ALTER statements find
-    ' no match and skip it. The table name is cut from vSQL by fixed position up to the first
+    ' no match and skip it. The table name is cut from vSQL from the end of the prefix up to the first
     ' opening parenthesis, so the CREATE prefix must keep its current form.
     If mClasseBD = 0 Then
         piPosValor = InStr(vSQL, "CREATE " & mTableComplemento & " TABLE")
         If piPosValor Then
             piPosIni = InStr(vSQL, "(")
-            psNomeTabela = Trim(Mid(vSQL, 13, piPosIni - piPosValor))
+            psNomeTabela = Trim(Mid(vSQL, piPosValor + Len("CREATE " & mTableComplemento & " TABLE"), piPosIni - piPosValor - Len("CREATE " & mTableComplemento & " TABLE")))
             Call sSetPermiteStrNula(psNomeTabela)
         End If
     End If
@@ -195,6 +196,7 @@ On Error GoTo TrataErro
         psProcesso = "Solicitação Tablespaces"
         SPTablespace.Show(1, Nothing)
         If Not gfTSStatus Then
+            Call oProg.CR_Termina()
             Return "Tablespaces não informadas!"
         End If
     End If
@@ -234,7 +236,7 @@ Msg:
         piPosValor = InStr(vSQL, "CREATE " & mTableComplemento & " TABLE")
         If piPosValor Then
             piPosIni = InStr(vSQL, "(")
-            psNomeTabela = Trim(Mid(vSQL, 13, piPosIni - piPosValor))
+            psNomeTabela = Trim(Mid(vSQL, piPosValor + Len("CREATE " & mTableComplemento & " TABLE"), piPosIni - piPosValor - Len("CREATE " & mTableComplemento & " TABLE")))
             Call sSetPermiteStrNula(psNomeTabela)
         End If
     End If
@@ -272,7 +274,7 @@ On Error GoTo TrataErro
         .CR_iTituloJanela = "Atualização 533"
         .CR_iTituloProcesso = "Atualizando tabelas..."
     End With
-    pcPercProg = 100
+    pcPercProg = 100 / 10
     piContador = 0
     Call oProg.CR_SetProgresso("Verificação", pcPercProg * 1)
     VB6Methods.DoEvents6()
@@ -284,6 +286,7 @@ On Error GoTo TrataErro
         psProcesso = "Solicitação Tablespaces"
         SPTablespace.Show(1, Nothing)
         If Not gfTSStatus Then
+            Call oProg.CR_Termina()
             Return "Tablespaces não informadas!"
         End If
     End If
@@ -529,7 +532,7 @@ Msg:
         piPosValor = InStr(vSQL, "CREATE " & mTableComplemento & " TABLE")
         If piPosValor Then
             piPosIni = InStr(vSQL, "(")
-            psNomeTabela = Trim(Mid(vSQL, 13, piPosIni - piPosValor))
+            psNomeTabela = Trim(Mid(vSQL, piPosValor + Len("CREATE " & mTableComplemento & " TABLE"), piPosIni - piPosValor - Len("CREATE " & mTableComplemento & " TABLE")))
             Call sSetPermiteStrNula(psNomeTabela)
         End If
     End If

@@ -60,6 +60,7 @@ Partial Module Pack1
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 ' Leaves before any DDL has run.
+                Call oProg.CR_Termina()
                 fSvcPack541 = "Tablespaces não informadas!" : Exit Function
             End If
         End If
@@ -132,7 +133,7 @@ Continue_1:
                 iPosParentese = InStr(sSQLCmd, "(")
                 ' The length runs up to the first "(", which in these commands is the one that
                 ' opens the column list.
-                sTableName = Trim(Mid(sSQLCmd, 13, iPosParentese - iPos))
+                sTableName = Trim(Mid(sSQLCmd, iPos + Len("CREATE " & mTableComplemento & " TABLE"), iPosParentese - iPos - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(sTableName)
             End If
         End If
@@ -197,6 +198,7 @@ Continue_1:
             sTableNameAux = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
+                Call oProg.CR_Termina()
                 fSvcPack548 = "Tablespaces não informadas!" : Exit Function
             End If
         End If
@@ -249,7 +251,7 @@ Continue_1:
             iPos = InStr(sSQLCmd, "CREATE " & mTableComplemento & " TABLE")
             If iPos <> 0 Then
                 iPosParentese = InStr(sSQLCmd, "(")
-                sTableName = Trim(Mid(sSQLCmd, 13, iPosParentese - iPos))
+                sTableName = Trim(Mid(sSQLCmd, iPos + Len("CREATE " & mTableComplemento & " TABLE"), iPosParentese - iPos - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(sTableName)
             End If
         End If
@@ -314,6 +316,7 @@ Continue_1:
             sTableNameAux = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
+                Call oProg.CR_Termina()
                 fSvcPack549 = "Tablespaces não informadas!" : Exit Function
             End If
         End If
@@ -361,7 +364,7 @@ Continue_1:
             iPos = InStr(sSQLCmd, "CREATE " & mTableComplemento & " TABLE")
             If iPos <> 0 Then
                 iPosParentese = InStr(sSQLCmd, "(")
-                sTableName = Trim(Mid(sSQLCmd, 13, iPosParentese - iPos))
+                sTableName = Trim(Mid(sSQLCmd, iPos + Len("CREATE " & mTableComplemento & " TABLE"), iPosParentese - iPos - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(sTableName)
             End If
         End If
@@ -425,6 +428,7 @@ Continue_1:
             sTableNameAux = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
+                Call oProg.CR_Termina()
                 fSvcPack550 = "Tablespaces não informadas!" : Exit Function
             End If
         End If
@@ -464,7 +468,7 @@ Continue_1:
             iPos = InStr(sSQLCmd, "CREATE " & mTableComplemento & " TABLE")
             If iPos <> 0 Then
                 iPosParentese = InStr(sSQLCmd, "(")
-                sTableName = Trim(Mid(sSQLCmd, 13, iPosParentese - iPos))
+                sTableName = Trim(Mid(sSQLCmd, iPos + Len("CREATE " & mTableComplemento & " TABLE"), iPosParentese - iPos - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(sTableName)
             End If
         End If
@@ -527,6 +531,7 @@ Continue_1:
             sTableNameAux = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
+                Call oProg.CR_Termina()
                 fSvcPack551 = "Tablespaces não informadas!" : Exit Function
             End If
         End If
@@ -565,7 +570,7 @@ Continue_1:
             iPos = InStr(sSQLCmd, "CREATE " & mTableComplemento & " TABLE")
             If iPos <> 0 Then
                 iPosParentese = InStr(sSQLCmd, "(")
-                sTableName = Trim(Mid(sSQLCmd, 13, iPosParentese - iPos))
+                sTableName = Trim(Mid(sSQLCmd, iPos + Len("CREATE " & mTableComplemento & " TABLE"), iPosParentese - iPos - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(sTableName)
             End If
         End If
@@ -629,6 +634,7 @@ Continue_1:
             sTableNameAux = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
+                Call oProg.CR_Termina()
                 fSvcPack552 = "Tablespaces não informadas!" : Exit Function
             End If
         End If
@@ -667,7 +673,7 @@ Continue_1:
             iPos = InStr(sSQLCmd, "CREATE " & mTableComplemento & " TABLE")
             If iPos <> 0 Then
                 iPosParentese = InStr(sSQLCmd, "(")
-                sTableName = Trim(Mid(sSQLCmd, 13, iPosParentese - iPos))
+                sTableName = Trim(Mid(sSQLCmd, iPos + Len("CREATE " & mTableComplemento & " TABLE"), iPosParentese - iPos - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(sTableName)
             End If
         End If

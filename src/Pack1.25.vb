@@ -48,6 +48,7 @@ Partial Module Pack1
             sProgName = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -126,12 +127,12 @@ PulaPasso0:
         AtualizaPostgres(sSql)
         mHdlADO.Execute(sSql)
         ' Applies only for mClasseBD = 0 and only to a CREATE statement. The text passed to
-        ' sSetPermiteStrNula starts at character 13 and is bounded by the first "(".
+        ' sSetPermiteStrNula starts after the CREATE prefix and is bounded by the first "(".
         If mClasseBD = 0 Then
             iPos1 = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If iPos1 Then
                 iPos2 = InStr(sSql, "(")
-                sTmp = Trim(Mid(sSql, 13, iPos2 - iPos1))
+                sTmp = Trim(Mid(sSql, iPos1 + Len("CREATE " & mTableComplemento & " TABLE"), iPos2 - iPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sTmp)
             End If
         End If
@@ -217,6 +218,7 @@ Retorno:
             sProgName = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -310,7 +312,7 @@ PulaPasso0:
             iPos1 = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If iPos1 Then
                 iPos2 = InStr(sSql, "(")
-                sTmp = Trim(Mid(sSql, 13, iPos2 - iPos1))
+                sTmp = Trim(Mid(sSql, iPos1 + Len("CREATE " & mTableComplemento & " TABLE"), iPos2 - iPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sTmp)
             End If
         End If
@@ -390,6 +392,7 @@ Retorno:
             sProgName = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -454,7 +457,7 @@ PulaPasso0:
             iPos1 = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If iPos1 Then
                 iPos2 = InStr(sSql, "(")
-                sTmp = Trim(Mid(sSql, 13, iPos2 - iPos1))
+                sTmp = Trim(Mid(sSql, iPos1 + Len("CREATE " & mTableComplemento & " TABLE"), iPos2 - iPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sTmp)
             End If
         End If

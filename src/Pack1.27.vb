@@ -47,7 +47,7 @@ Partial Module Pack1
         oProg.CR_iPermiteInterromper = False
         oProg.CR_iTituloJanela = "Atualização 562"
         oProg.CR_iTituloProcesso = "Atualizando tabelas..."
-        vdProgTotal = 100
+        vdProgTotal = 100 / 8
         ' viItem starts at 0, so the first executed statement reports 1 * vdProgTotal.
         viItem = Nothing
         oProg.CR_SetProgresso("Verificação", vdProgTotal * 1) : DoEvents6()
@@ -58,6 +58,7 @@ Partial Module Pack1
             mTabelaAtt = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -283,14 +284,14 @@ GrvBaseCRCriaComentarioOracle:
             viPos1 = InStr(vInstrucao, "CREATE " & mTableComplemento & " TABLE")
             If viPos1 Then
                 viPos2 = InStr(vInstrucao, "(")
-                mComentario = Trim(Mid(vInstrucao, 13, viPos2 - viPos1))
+                mComentario = Trim(Mid(vInstrucao, viPos1 + Len("CREATE " & mTableComplemento & " TABLE"), viPos2 - viPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(mComentario)
             End If
         End If
 GrvBaseCRFim:
         viItem = viItem + 1
-        ' Progress grows by vdProgTotal per executed statement; after the third statement it is 3
-        ' * 100 = 300. The first statement reports 100, the same value the "Verificação" call set.
+        ' Progress grows by vdProgTotal (100 / 8) per executed statement, so it stays within 100. The
+        ' first statement reports one share, the same value the "Verificação" call set.
         viPos1 = oProg.CR_SetProgresso(mTabelaAtt, viItem * vdProgTotal) : DoEvents6()
         ' A statement that runs without a pushed code raises error 3 here, so it lands in
         ' Err_Executar instead of reaching the Select.
@@ -344,6 +345,7 @@ GrvBaseCRFim:
             mTabelaAtt = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -406,7 +408,7 @@ GrvBaseCRCriaComentarioOracle:
             viPos1 = InStr(vInstrucao, "CREATE " & mTableComplemento & " TABLE")
             If viPos1 Then
                 viPos2 = InStr(vInstrucao, "(")
-                mComentario = Trim(Mid(vInstrucao, 13, viPos2 - viPos1))
+                mComentario = Trim(Mid(vInstrucao, viPos1 + Len("CREATE " & mTableComplemento & " TABLE"), viPos2 - viPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(mComentario)
             End If
         End If
@@ -448,13 +450,14 @@ GrvBaseCRFim:
         oProg.CR_iPermiteInterromper = False
         oProg.CR_iTituloJanela = "Atualização 564"
         oProg.CR_iTituloProcesso = "Atualizando tabelas..."
-        vdProgTotal = 100
+        vdProgTotal = 100 / 2
         viItem = Nothing
         oProg.CR_SetProgresso("Verificação", vdProgTotal * 1) : DoEvents6()
         If mClasseBD = eBaseDados.Oracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             mTabelaAtt = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -515,7 +518,7 @@ GrvBaseCRCriaComentarioOracle:
             viPos1 = InStr(vInstrucao, "CREATE " & mTableComplemento & " TABLE")
             If viPos1 Then
                 viPos2 = InStr(vInstrucao, "(")
-                mComentario = Trim(Mid(vInstrucao, 13, viPos2 - viPos1))
+                mComentario = Trim(Mid(vInstrucao, viPos1 + Len("CREATE " & mTableComplemento & " TABLE"), viPos2 - viPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(mComentario)
             End If
         End If

@@ -36,7 +36,7 @@ Partial Module Pack1
 			.CR_iTituloJanela = "Atualização 570"
 			.CR_iTituloProcesso = "Atualizando tabelas..."
 		End With
-		mPercentual = 100
+		mPercentual = 100 / 4
 		mContador = 0
 		
 		'Inicializar processo
@@ -50,6 +50,7 @@ Partial Module Pack1
 			SPTablespace.Show(1, Nothing)
 			If Not gfTSStatus Then
 				fSvcPack570 = "Tablespaces não informadas!"
+				oProg.CR_Termina()
 				Exit Function
 			End If
 		End If
@@ -197,7 +198,7 @@ proximo_passo:
 			wInicio = InStr(wTabela, "CREATE " & mTableComplemento & " TABLE")
 			If wInicio Then
 				wFim = InStr(wTabela, "(")
-				wTabTemp = Trim(Mid(wTabela, 13, wFim - wInicio))
+				wTabTemp = Trim(Mid(wTabela, wInicio + Len("CREATE " & mTableComplemento & " TABLE"), wFim - wInicio - Len("CREATE " & mTableComplemento & " TABLE")))
 				sSetPermiteStrNula(wTabTemp)
 			End If
 		End If
@@ -271,6 +272,7 @@ proximo_passo:
 			SPTablespace.Show(1, Nothing)
 			If Not gfTSStatus Then
 				fSvcPack571 = "Tablespaces não informadas!"
+				oProg.CR_Termina()
 				Exit Function
 			End If
 		End If
@@ -319,7 +321,7 @@ proximo_passo:
 			wInicio = InStr(wTabela, "CREATE " & mTableComplemento & " TABLE")
 			If wInicio Then
 				wFim = InStr(wTabela, "(")
-				wTabTemp = Trim(Mid(wTabela, 13, wFim - wInicio))
+				wTabTemp = Trim(Mid(wTabela, wInicio + Len("CREATE " & mTableComplemento & " TABLE"), wFim - wInicio - Len("CREATE " & mTableComplemento & " TABLE")))
 				sSetPermiteStrNula(wTabTemp)
 			End If
 		End If
@@ -378,6 +380,7 @@ proximo_passo:
 			SPTablespace.Show(1, Nothing)
 			If Not gfTSStatus Then
 				fSvcPack572 = "Tablespaces não informadas!"
+				oProg.CR_Termina()
 				Exit Function
 			End If
 		End If
@@ -405,7 +408,7 @@ proximo_passo:
 			wInicio = InStr(wTabela, "CREATE " & mTableComplemento & " TABLE")
 			If wInicio Then
 				wFim = InStr(wTabela, "(")
-				wTabTemp = Trim(Mid(wTabela, 13, wFim - wInicio))
+				wTabTemp = Trim(Mid(wTabela, wInicio + Len("CREATE " & mTableComplemento & " TABLE"), wFim - wInicio - Len("CREATE " & mTableComplemento & " TABLE")))
 				sSetPermiteStrNula(wTabTemp)
 			End If
 		End If
@@ -452,6 +455,7 @@ proximo_passo:
 			SPTablespace.Show(1, Nothing)
 			If Not gfTSStatus Then
 				fSvcPack573 = "Tablespaces não informadas!"
+				oProg.CR_Termina()
 				Exit Function
 			End If
 		End If
@@ -504,6 +508,7 @@ Trata_Erro:
 			SPTablespace.Show(1, Nothing)
 			If Not gfTSStatus Then
 				fSvcPack574 = "Tablespaces não informadas!"
+				oProg.CR_Termina()
 				Exit Function
 			End If
 		End If
@@ -557,6 +562,7 @@ Trata_Erro:
 			SPTablespace.Show(1, Nothing)
 			If Not gfTSStatus Then
 				fSvcPack575 = "Tablespaces não informadas!"
+				oProg.CR_Termina()
 				Exit Function
 			End If
 		End If

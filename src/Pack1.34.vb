@@ -42,10 +42,10 @@ Partial Module Pack1
         'Obtém o quantitativo de SQL que será executado e isto é repassado
         'a classe de progresso, visualização
         'STR000086 - Atualização via Banco de Dados
-        nQtdPrg = 100
+        nQtdPrg = 100 / 6
         nPrg = 0
-        ' This opening call passes 100 * 1 = 100, the same value the first created table will
-        ' send. nPrg counts only tables actually created, so a run where every table already
+        ' This opening call passes nQtdPrg * 1, one sixth, the same value the first created table
+        ' will send. nPrg counts only tables actually created, so a run where every table already
         ' exists ends at this value.
         oProg.CR_SetProgresso("Verificação", nQtdPrg * 1)
         VB6Methods.DoEvents6()
@@ -63,6 +63,7 @@ Partial Module Pack1
             ' The TABLESPACE clauses below need both names, so the pack returns its message
             ' before checking or creating any table.
             If gfTSStatus = False Then
+                oProg.CR_Termina()
                 Return ("Tablespaces não informadas!")
             End If
         End If
@@ -460,10 +461,10 @@ Fim1:
             x = InStr(Sql, "CREATE " & mTableComplemento & " TABLE")
             If x Then
                 y = InStr(Sql, "(")
-                ' The start position 13 is fixed. Changing the "CREATE " & mTableComplemento &
-                ' " TABLE" text at the top of the blocks shifts what is passed to
+                ' The name starts right after the "CREATE " & mTableComplemento & " TABLE" text
+                ' and ends before the first "(", then is trimmed and passed to
                 ' sSetPermiteStrNula.
-                stbBase = Trim(Mid$(Sql, 13, y - x))
+                stbBase = Trim(Mid$(Sql, x + Len("CREATE " & mTableComplemento & " TABLE"), y - x - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(stbBase)
             End If
         End If
@@ -471,9 +472,8 @@ Fim1:
         'Método de progresso da atualização
         nPrg = nPrg + 1 'Adiciona mais um do progresso
         ' x is reused here for the return of CR_SetProgresso and is not read again. The value
-        ' passed is nPrg * 100: 100 after the first created table, 200 after the second, and
-        ' 600 if all six tables of this pack are created. Tables that already exist add
-        ' nothing.
+        ' passed is nPrg * nQtdPrg: one sixth per created table, and 100 if all six tables of this
+        ' pack are created. Tables that already exist add nothing.
         x = oProg.CR_SetProgresso(stbProcesso, nPrg * nQtdPrg)
         VB6Methods.DoEvents6()
 
@@ -507,7 +507,7 @@ Fim1:
 
     ''' <summary>
     ''' Same structure and error handling as fSvcPack582, for WEB_ANOT and then WEB_ANOT_ANEXOS.
-    ''' Progress reaches 200 if both tables are created.
+    ''' Progress reaches 100 if both tables are created.
     ''' </summary>
     Public Function fSvcPack583() As String
         'GPS
@@ -540,7 +540,7 @@ Fim1:
         'Obtém o quantitativo de SQL que será executado e isto é repassado
         'a classe de progresso, visualização
         'STR000086 - Atualização via Banco de Dados
-        nQtdPrg = 100
+        nQtdPrg = 100 / 2
         nPrg = 0
         oProg.CR_SetProgresso("Verificação", nQtdPrg * 1)
         VB6Methods.DoEvents6()
@@ -550,6 +550,7 @@ Fim1:
             stbProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
+                oProg.CR_Termina()
                 Return ("Tablespaces não informadas!")
             End If
         End If
@@ -694,7 +695,7 @@ Fim1:
             x = InStr(Sql, "CREATE " & mTableComplemento & " TABLE")
             If x Then
                 y = InStr(Sql, "(")
-                stbBase = Trim(Mid$(Sql, 13, y - x))
+                stbBase = Trim(Mid$(Sql, x + Len("CREATE " & mTableComplemento & " TABLE"), y - x - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(stbBase)
             End If
         End If
@@ -764,6 +765,7 @@ Fim1:
             stbProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
+                oProg.CR_Termina()
                 Return ("Tablespaces não informadas!")
             End If
         End If
@@ -866,7 +868,7 @@ Fim1:
             x = InStr(Sql, "CREATE " & mTableComplemento & " TABLE")
             If x Then
                 y = InStr(Sql, "(")
-                stbBase = Trim(Mid$(Sql, 13, y - x))
+                stbBase = Trim(Mid$(Sql, x + Len("CREATE " & mTableComplemento & " TABLE"), y - x - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(stbBase)
             End If
         End If
@@ -931,6 +933,7 @@ Fim1:
             stbProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
+                oProg.CR_Termina()
                 Return ("Tablespaces não informadas!")
             End If
         End If
@@ -1000,7 +1003,7 @@ Fim1:
             x = InStr(Sql, "CREATE " & mTableComplemento & " TABLE")
             If x Then
                 y = InStr(Sql, "(")
-                stbBase = Trim(Mid$(Sql, 13, y - x))
+                stbBase = Trim(Mid$(Sql, x + Len("CREATE " & mTableComplemento & " TABLE"), y - x - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(stbBase)
             End If
         End If

@@ -41,7 +41,7 @@ Partial Module Pack1
         End With
         ' Each executed statement adds iTotal to the progress value: 100 after the check, then
         ' 100, 200, 300 and so on as statements run.
-        iTotal = 100
+        iTotal = 100 / 2
         iItemCont = 0
         oProg.CR_SetProgresso("Verificação", iTotal * 1)
         DoEvents6()
@@ -54,6 +54,7 @@ Partial Module Pack1
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
                 ' A non-empty return stops the update. An empty return means success.
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -134,13 +135,13 @@ Proximo:
         mHdlADO.Execute(sSQL)
 
         If mClasseBD = 0 Then
-            ' Only CREATE statements reach sSetPermiteStrNula. The fixed start position 13 in Mid
-            ' depends on the exact "CREATE " & mTableComplemento & " TABLE" prefix, so changing
-            ' that prefix changes the text passed on.
+            ' Only CREATE statements reach sSetPermiteStrNula. The start in Mid is taken from the
+            ' length of the "CREATE " & mTableComplemento & " TABLE" prefix, so the name passed on
+            ' follows that prefix.
             iCont = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iCont Then
                 iCont2 = InStr(sSQL, "(")
-                sRespDet = Trim(Mid(sSQL, 13, iCont2 - iCont))
+                sRespDet = Trim(Mid(sSQL, iCont + Len("CREATE " & mTableComplemento & " TABLE"), iCont2 - iCont - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sRespDet)
             End If
         End If
@@ -193,7 +194,7 @@ Proximo:
             .CR_iTituloJanela = "Atualização 587"
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
-        iTotal = 100
+        iTotal = 100 / 2
         iItemCont = 0
         oProg.CR_SetProgresso("Verificação", iTotal * 1)
         DoEvents6()
@@ -203,6 +204,7 @@ Proximo:
             sMsg = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -264,7 +266,7 @@ Proximo:
             iCont = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iCont Then
                 iCont2 = InStr(sSQL, "(")
-                sRespDet = Trim(Mid(sSQL, 13, iCont2 - iCont))
+                sRespDet = Trim(Mid(sSQL, iCont + Len("CREATE " & mTableComplemento & " TABLE"), iCont2 - iCont - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sRespDet)
             End If
         End If
@@ -316,7 +318,7 @@ Proximo:
             .CR_iTituloJanela = "Atualização 588"
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
-        iTotal = 100
+        iTotal = 100 / 8
         iItemCont = 0
         oProg.CR_SetProgresso("Verificação", iTotal * 1)
         DoEvents6()
@@ -326,6 +328,7 @@ Proximo:
             sMsg = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -570,7 +573,7 @@ Proximo:
             iCont = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iCont Then
                 iCont2 = InStr(sSQL, "(")
-                sRespDet = Trim(Mid(sSQL, 13, iCont2 - iCont))
+                sRespDet = Trim(Mid(sSQL, iCont + Len("CREATE " & mTableComplemento & " TABLE"), iCont2 - iCont - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sRespDet)
             End If
         End If

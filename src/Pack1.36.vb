@@ -50,7 +50,7 @@ Partial Module Pack1
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        lAcerto = 100
+        lAcerto = 100 / 2
         iStep = 0
 
         oProg.CR_SetProgresso("Verificação", CShort(lAcerto * 1))
@@ -66,6 +66,7 @@ Partial Module Pack1
 
             If gfTSStatus = False Then
                 fSvcPack589 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -161,15 +162,15 @@ CriandoTabela:
             ' nothing.
             If iPos <> 0 Then
                 LFB = InStr(sSQL, "(")
-                sTableAnt = Trim(Mid(sSQL, 13, LFB - iPos))
+                sTableAnt = Trim(Mid(sSQL, iPos + Len("CREATE " & mTableComplemento & " TABLE"), LFB - iPos - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(sTableAnt)
             End If
         End If
 
 SvcPack:
         iStep = iStep + 1
-        ' With lAcerto = 100, the first executed step reports 100 and a second step in the same
-        ' function reports 200.
+        ' With lAcerto = 100 / 2, the first executed step reports 50 and a second step in the same
+        ' function reports 100.
         iPos = oProg.CR_SetProgresso(sEtapa, CShort(iStep * lAcerto))
         VB6Methods.DoEvents6()
 
@@ -246,6 +247,7 @@ PróximoPasso:
 
             If gfTSStatus = False Then
                 fSvcPack591 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -303,7 +305,7 @@ AlterandoTabela:
             ' sSetPermiteStrNula is not called.
             If iPos <> 0 Then
                 LFB = InStr(sSQL, "(")
-                sTableAnt = Trim(Mid(sSQL, 13, LFB - iPos))
+                sTableAnt = Trim(Mid(sSQL, iPos + Len("CREATE " & mTableComplemento & " TABLE"), LFB - iPos - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(sTableAnt)
             End If
         End If
@@ -379,6 +381,7 @@ PróximoPasso:
 
             If gfTSStatus = False Then
                 fSvcPack592 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -444,7 +447,7 @@ CriandoTabela:
             iPos = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iPos <> 0 Then
                 LFB = InStr(sSQL, "(")
-                sTableAnt = Trim(Mid(sSQL, 13, LFB - iPos))
+                sTableAnt = Trim(Mid(sSQL, iPos + Len("CREATE " & mTableComplemento & " TABLE"), LFB - iPos - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(sTableAnt)
             End If
         End If

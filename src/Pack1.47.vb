@@ -27,7 +27,7 @@ Partial Module Pack1
             .CR_iTituloJanela = "Atualização 594"
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
-        nProgresso = 100
+        nProgresso = 100 / 3
         iAtual = 0
         oProg.CR_SetProgresso("Verificação", nProgresso * 1)
         DoEvents6()
@@ -36,6 +36,7 @@ Partial Module Pack1
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -133,14 +134,14 @@ Trata:
             iPos = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If iPos Then
                 iFim = InStr(sSql, "(")
-                ' iPos is 1 here because every statement starts with CREATE. That makes the length
-                ' the position of "(" minus one.
-                sNmTabela = Trim(Mid(sSql, 13, iFim - iPos))
+                ' iPos is 1 here because every statement starts with CREATE. The name runs from the
+                ' end of that prefix up to the first "(".
+                sNmTabela = Trim(Mid(sSql, iPos + Len("CREATE " & mTableComplemento & " TABLE"), iFim - iPos - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(sNmTabela)
             End If
         End If
         iAtual = iAtual + 1
-        ' Each executed statement adds 100. For example, after two statements 200 is passed.
+        ' Each executed statement adds nProgresso (100 / 3), so the third statement passes 100.
         iPos = oProg.CR_SetProgresso(sProcesso, iAtual * nProgresso)
         DoEvents6()
         If st_giro_pilha.Count = 0 Then
@@ -179,7 +180,7 @@ Trata:
             .CR_iTituloJanela = "Atualização 595"
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
-        nProgresso = 100
+        nProgresso = 100 / 2
         iAtual = 0
         oProg.CR_SetProgresso("Verificação", nProgresso * 1)
         DoEvents6()
@@ -188,6 +189,7 @@ Trata:
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -269,7 +271,7 @@ Trata:
             iPos = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If iPos Then
                 iFim = InStr(sSql, "(")
-                sNmTabela = Trim(Mid(sSql, 13, iFim - iPos))
+                sNmTabela = Trim(Mid(sSql, iPos + Len("CREATE " & mTableComplemento & " TABLE"), iFim - iPos - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(sNmTabela)
             End If
         End If
@@ -317,6 +319,7 @@ Trata:
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -373,7 +376,7 @@ Trata:
             iPos = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If iPos Then
                 iFim = InStr(sSql, "(")
-                sNmTabela = Trim(Mid(sSql, 13, iFim - iPos))
+                sNmTabela = Trim(Mid(sSql, iPos + Len("CREATE " & mTableComplemento & " TABLE"), iFim - iPos - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(sNmTabela)
             End If
         End If

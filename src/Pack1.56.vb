@@ -41,7 +41,7 @@ Partial Module Pack1
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        vPerc = 100
+        vPerc = 100 / 3
 
         'devido a problema com ativagloba
         iFase = 0
@@ -55,6 +55,7 @@ Partial Module Pack1
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 fSvcPack616 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -140,13 +141,13 @@ executa:
             iNroPos = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iNroPos Then
                 ContaParenteses = InStr(sSQL, "(")
-                sNomeTabela = Trim(Mid(sSQL, 13, ContaParenteses - iNroPos))
+                sNomeTabela = Trim(Mid(sSQL, iNroPos + Len("CREATE " & mTableComplemento & " TABLE"), ContaParenteses - iNroPos - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(sNomeTabela)
             End If
         End If
 
         iFase = iFase + 1
-        ' With vPerc = 100, each command adds 100, so the second executed command reports 200.
+        ' With vPerc = 100 / 3, each command adds a third, so the third executed command reports 100.
         iNroPos = oProg.CR_SetProgresso(sNomeProcesso, iFase * vPerc)
         VB6Methods.DoEvents6()
 
@@ -200,7 +201,7 @@ executa:
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        vPerc = 100
+        vPerc = 100 / 4
 
         'devido a problema com ativagloba
         iFase = 0
@@ -213,6 +214,7 @@ executa:
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 fSvcPack617 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -310,7 +312,7 @@ executa:
             iNroPos = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iNroPos Then
                 ContaParenteses = InStr(sSQL, "(")
-                sNomeTabela = Trim(Mid(sSQL, 13, ContaParenteses - iNroPos))
+                sNomeTabela = Trim(Mid(sSQL, iNroPos + Len("CREATE " & mTableComplemento & " TABLE"), ContaParenteses - iNroPos - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(sNomeTabela)
             End If
         End If
@@ -382,6 +384,7 @@ executa:
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 fSvcPack618 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -437,7 +440,7 @@ executa:
             iNroPos = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iNroPos Then
                 ContaParenteses = InStr(sSQL, "(")
-                sNomeTabela = Trim(Mid(sSQL, 13, ContaParenteses - iNroPos))
+                sNomeTabela = Trim(Mid(sSQL, iNroPos + Len("CREATE " & mTableComplemento & " TABLE"), ContaParenteses - iNroPos - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(sNomeTabela)
             End If
         End If

@@ -43,6 +43,7 @@ Partial Module Pack1
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
                 fSvcPack630 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -149,7 +150,7 @@ proximocontrole:
             liPosIni = InStr(lsSql, "CREATE " & mTableComplemento & " TABLE")
             If liPosIni Then
                 liPosFim = InStr(lsSql, "(")
-                lsNomeTab = Trim(Mid(lsSql, 13, liPosFim - liPosIni))
+                lsNomeTab = Trim(Mid(lsSql, liPosIni + Len("CREATE " & mTableComplemento & " TABLE"), liPosFim - liPosIni - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(lsNomeTab)
             End If
         End If
@@ -206,8 +207,9 @@ proximocontrole:
 
         Dim liTam As Short, lrQde As Double
 
-        ' Only one statement counts toward progress, so a single step moves the bar by 100.
-        lrQde = 100 / 1
+        ' Three statements count toward progress (the ALTER and the two control-row statements), so
+        ' each moves the bar by a third.
+        lrQde = 100 / 3
         liTam = 0
         oProg.CR_SetProgresso("Verificação", 1 * lrQde)
         DoEvents6()
@@ -219,6 +221,7 @@ proximocontrole:
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
                 fSvcPack631 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -299,7 +302,7 @@ proximocontrole:
             liPosIni = InStr(lsSql, "CREATE " & mTableComplemento & " TABLE")
             If liPosIni Then
                 liPosFim = InStr(lsSql, "(")
-                lsNomeTab = Trim(Mid(lsSql, 13, liPosFim - liPosIni))
+                lsNomeTab = Trim(Mid(lsSql, liPosIni + Len("CREATE " & mTableComplemento & " TABLE"), liPosFim - liPosIni - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(lsNomeTab)
             End If
         End If
@@ -358,7 +361,7 @@ proximocontrole:
 
         Dim liTam As Short, lrQde As Double
 
-        lrQde = 100 / 1
+        lrQde = 100 / 3
         liTam = 0
         oProg.CR_SetProgresso("Verificação", 1 * lrQde)
         DoEvents6()
@@ -370,6 +373,7 @@ proximocontrole:
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
                 fSvcPack636 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -446,7 +450,7 @@ proximocontrole:
             liPosIni = InStr(lsSql, "CREATE " & mTableComplemento & " TABLE")
             If liPosIni Then
                 liPosFim = InStr(lsSql, "(")
-                lsNomeTab = Trim(Mid(lsSql, 13, liPosFim - liPosIni))
+                lsNomeTab = Trim(Mid(lsSql, liPosIni + Len("CREATE " & mTableComplemento & " TABLE"), liPosFim - liPosIni - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(lsNomeTab)
             End If
         End If

@@ -38,7 +38,7 @@ Partial Module Pack1
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
         '
-        Dim xQtdOperations As Double = 100 ' progresso
+        Dim xQtdOperations As Double = 100 / 11 ' progresso
         Dim xOpCount As Short = 0          ' progresso
         '
         xOk = oProg.CR_SetProgresso("Verificação", xQtdOperations * 1)
@@ -52,6 +52,7 @@ Partial Module Pack1
             ' any DDL runs.
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -360,14 +361,14 @@ Trata_Erro:
             xPos1 = InStr(xSQL, "CREATE " & mTableComplemento & " TABLE")
             If xPos1 Then
                 xPos2 = InStr(xSQL, "(")
-                xTabela = Trim(Mid(xSQL, 13, xPos2 - xPos1))
+                xTabela = Trim(Mid(xSQL, xPos1 + Len("CREATE " & mTableComplemento & " TABLE"), xPos2 - xPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(xTabela)
             End If
         End If
 
         xOpCount = xOpCount + 1
-        ' The progress value grows by 100 per executed statement: after the third statement it is
-        ' 300.
+        ' The progress value grows by xQtdOperations (100 / 11) per executed statement, so it stays
+        ' within 100.
         xPos1 = oProg.CR_SetProgresso(xProcesso, xOpCount * xQtdOperations)
         ' Lets the progress window repaint between statements.
         VB6Methods.DoEvents6()
@@ -435,7 +436,7 @@ Trata_Erro:
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
         '
-        Dim xQtdOperations As Double = 100 ' progresso
+        Dim xQtdOperations As Double = 100 / 2 ' progresso
         Dim xOpCount As Short = 0          ' progresso
         '
         oProg.CR_SetProgresso("Verificação", xQtdOperations * 1)
@@ -446,6 +447,7 @@ Trata_Erro:
             xProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -520,7 +522,7 @@ Trata_Erro:
             xPos1 = InStr(xSQL, "CREATE " & mTableComplemento & " TABLE")
             If xPos1 Then
                 xPos2 = InStr(xSQL, "(")
-                xTabela = Trim(Mid(xSQL, 13, xPos2 - xPos1))
+                xTabela = Trim(Mid(xSQL, xPos1 + Len("CREATE " & mTableComplemento & " TABLE"), xPos2 - xPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(xTabela)
             End If
         End If

@@ -39,7 +39,7 @@ Partial Module Pack1
             .CR_iTituloJanela = "Atualização 644"
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
-        dPercent = 100
+        dPercent = 100 / 6
         iTotal = 0
 
         oProg.CR_SetProgresso("Verificação", dPercent * 1)
@@ -51,7 +51,7 @@ Partial Module Pack1
             ' On Oracle every CREATE below puts data and index in tablespaces, so the update stops
             ' here unless gfTSStatus is true after the modal dialog.
             SPTablespace.Show(1, Nothing)
-            If Not gfTSStatus Then Return "Tablespaces não informadas!"
+            If Not gfTSStatus Then oProg.CR_Termina() : Return "Tablespaces não informadas!"
         End If
 
         ' This must run before any ALTER, because those statements are built from CONSTRAINT_ADD,
@@ -195,19 +195,17 @@ TrataErro:
             nPosNome = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If nPosNome <> 0 Then
                 nPosAux = InStr(sSQL, "(")
-                ' The fixed start 13 assumes that "CREATE " & mTableComplemento & " TABLE " ends
-                ' at position 12. Because sSQL begins with that prefix, nPosNome is 1 and the
-                ' length is the position of the first "(" minus 1, which Trim then cleans.
-                ' Changing mTableComplemento or the CREATE wording breaks this.
-                sNomeTabela = Trim(Mid(sSQL, 13, nPosAux - nPosNome))
+                ' The name starts right after "CREATE " & mTableComplemento & " TABLE", whose
+                ' length is taken with Len, and runs up to the first "("; Trim then cleans it.
+                sNomeTabela = Trim(Mid(sSQL, nPosNome + Len("CREATE " & mTableComplemento & " TABLE"), nPosAux - nPosNome - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sNomeTabela)
             End If
         End If
 
 Continua:
         iTotal += 1
-        ' The progress value grows by dPercent per executed step. For example, the third statement
-        ' reports 3 * 100 = 300. nPosNome is reused only to hold the return value.
+        ' The progress value grows by dPercent (100 / 6) per executed step, so the sixth statement
+        ' reports 100. nPosNome is reused only to hold the return value.
         nPosNome = oProg.CR_SetProgresso(cIdent, iTotal * dPercent)
         ' DoEvents lets the progress window repaint between statements.
         VB6Methods.DoEvents6()
@@ -262,7 +260,7 @@ Continua:
             .CR_iTituloJanela = "Atualização 649"
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
-        dPercent = 100
+        dPercent = 100 / 2
         iTotal = 0
 
         oProg.CR_SetProgresso("Verificação", dPercent * 1)
@@ -272,7 +270,7 @@ Continua:
         If mClasseBD = BDORACLE And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             cIdent = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
-            If Not gfTSStatus Then Return "Tablespaces não informadas!"
+            If Not gfTSStatus Then oProg.CR_Termina() : Return "Tablespaces não informadas!"
         End If
 
         InicializaVariaveis(lAtualiza, CONSTRAINT_ADD, CONSTRAINT_DROP, COMMAND_DROP)
@@ -336,7 +334,7 @@ TrataErro:
             nPosNome = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If nPosNome <> 0 Then
                 nPosAux = InStr(sSQL, "(")
-                sNomeTabela = Trim(Mid(sSQL, 13, nPosAux - nPosNome))
+                sNomeTabela = Trim(Mid(sSQL, nPosNome + Len("CREATE " & mTableComplemento & " TABLE"), nPosAux - nPosNome - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sNomeTabela)
             End If
         End If
@@ -385,7 +383,7 @@ Continua:
             .CR_iTituloJanela = "Atualização 650"
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
-        dPercent = 100
+        dPercent = 100 / 4
         iTotal = 0
 
         oProg.CR_SetProgresso("Verificação", dPercent * 1)
@@ -395,7 +393,7 @@ Continua:
         If mClasseBD = BDORACLE And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             cIdent = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
-            If Not gfTSStatus Then Return "Tablespaces não informadas!"
+            If Not gfTSStatus Then oProg.CR_Termina() : Return "Tablespaces não informadas!"
         End If
 
         InicializaVariaveis(lAtualiza, CONSTRAINT_ADD, CONSTRAINT_DROP, COMMAND_DROP)
@@ -516,7 +514,7 @@ TrataErro:
             nPosNome = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If nPosNome <> 0 Then
                 nPosAux = InStr(sSQL, "(")
-                sNomeTabela = Trim(Mid(sSQL, 13, nPosAux - nPosNome))
+                sNomeTabela = Trim(Mid(sSQL, nPosNome + Len("CREATE " & mTableComplemento & " TABLE"), nPosAux - nPosNome - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sNomeTabela)
             End If
         End If

@@ -37,7 +37,7 @@ Partial Module Pack1
             .CR_iTituloJanela = "Atualização 653"
             .CR_iTituloProcesso = "Atualizando tabelas..."
       End With
-      mTotalProgresso = 100
+      mTotalProgresso = 100 / 3
       mProgresso = 0
       oProg.CR_SetProgresso("Verificação", mTotalProgresso * 1)
       VB6Methods.DoEvents6()
@@ -50,6 +50,7 @@ Partial Module Pack1
 			SPTablespace.Show(1, Nothing)
 			If gfTSStatus = False Then
 				fSvcPack653 = "Tablespaces não informadas!"
+				oProg.CR_Termina()
 				Exit Function
 			End If
 		End If
@@ -150,18 +151,18 @@ Update:
           mAux = InStr(mSQL, "CREATE " & mTableComplemento & " TABLE")
           If (mAux <> 0) Then
               mInd = InStr(mSQL, "(")
-              ' The start position 13 is fixed, so the slice depends on the length of the text
-              ' before the table name. Changing mTableComplemento or the CREATE prefix moves it.
+              ' The start is taken from the length of the CREATE prefix, so the slice begins right
+              ' after it whatever mTableComplemento holds.
               ' mAux and mInd are Short, so a statement longer than 32767 characters would
               ' overflow them.
-              mProcesso = Trim(Mid(mSQL, 13, mInd - mAux))
+              mProcesso = Trim(Mid(mSQL, mAux + Len("CREATE " & mTableComplemento & " TABLE"), mInd - mAux - Len("CREATE " & mTableComplemento & " TABLE")))
               sSetPermiteStrNula(mProcesso)
           End If
       End If
 
       mProgresso = mProgresso + 1
-      ' The value grows by 100 per executed step: 100, 200 and 300 after three steps. Skipped
-      ' steps add nothing.
+      ' The value grows by a third per executed step: about 33, 67 and 100 after three steps.
+      ' Skipped steps add nothing.
       mAux = oProg.CR_SetProgresso(mFase, mProgresso * mTotalProgresso)
       VB6Methods.DoEvents6()
 
@@ -210,7 +211,7 @@ Update:
             .CR_iTituloJanela = "Atualização 654"
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
-        mTotalProgresso = 100
+        mTotalProgresso = 100 / 3
         mProgresso = 0
         oProg.CR_SetProgresso("Verificação", mTotalProgresso * 1)
         VB6Methods.DoEvents6()
@@ -220,6 +221,7 @@ Update:
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 fSvcPack654 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -311,7 +313,7 @@ Update:
             mAux = InStr(mSQL, "CREATE " & mTableComplemento & " TABLE")
             If (mAux <> 0) Then
                 mInd = InStr(mSQL, "(")
-                mProcesso = Trim(Mid(mSQL, 13, mInd - mAux))
+                mProcesso = Trim(Mid(mSQL, mAux + Len("CREATE " & mTableComplemento & " TABLE"), mInd - mAux - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(mProcesso)
             End If
         End If
@@ -373,6 +375,7 @@ Update:
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 fSvcPack655 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -428,7 +431,7 @@ Update:
             mAux = InStr(mSQL, "CREATE " & mTableComplemento & " TABLE")
             If (mAux <> 0) Then
                 mInd = InStr(mSQL, "(")
-                mProcesso = Trim(Mid(mSQL, 13, mInd - mAux))
+                mProcesso = Trim(Mid(mSQL, mAux + Len("CREATE " & mTableComplemento & " TABLE"), mInd - mAux - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(mProcesso)
             End If
         End If
@@ -476,7 +479,7 @@ Update:
             .CR_iTituloJanela = "Atualização 656"
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
-        mTotalProgresso = 100
+        mTotalProgresso = 100 / 3
         mProgresso = 0
         oProg.CR_SetProgresso("Verificação", mTotalProgresso * 1)
         VB6Methods.DoEvents6()
@@ -486,6 +489,7 @@ Update:
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 fSvcPack656 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -600,7 +604,7 @@ Update:
             mAux = InStr(mSQL, "CREATE " & mTableComplemento & " TABLE")
             If (mAux <> 0) Then
                 mInd = InStr(mSQL, "(")
-                mProcesso = Trim(Mid(mSQL, 13, mInd - mAux))
+                mProcesso = Trim(Mid(mSQL, mAux + Len("CREATE " & mTableComplemento & " TABLE"), mInd - mAux - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(mProcesso)
             End If
         End If

@@ -71,6 +71,7 @@ Function fSvcPack664() As String
       SPTablespace.Show(1)
       If Not (gfTSStatus) Then
         fSvcPack664 = "Tablespaces não informadas!"
+        oProg.CR_Termina()
         Exit Function
       End If
     End If
@@ -143,7 +144,7 @@ LabExecSQL:
         SPos = InStr(ssql, "CREATE " & mTableComplemento & " TABLE")
         If SPos Then
             SPos_parenteses = InStr(ssql, "(")
-            sTabela = Trim(Mid(ssql, 13, SPos_parenteses - SPos))
+            sTabela = Trim(Mid(ssql, SPos + Len("CREATE " & mTableComplemento & " TABLE"), SPos_parenteses - SPos - Len("CREATE " & mTableComplemento & " TABLE")))
             sSetPermiteStrNula(sTabela)
         End If
     End If
@@ -207,6 +208,7 @@ Function fSvcPack665() As String
       SPTablespace.Show(1)
       If Not (gfTSStatus) Then
         fSvcPack665 = "Tablespaces não informadas!"
+        oProg.CR_Termina()
         Exit Function
       End If
     End If
@@ -262,7 +264,7 @@ LabExecSQL:
         SPos = InStr(ssql, "CREATE " & mTableComplemento & " TABLE")
         If SPos Then
             SPos_parenteses = InStr(ssql, "(")
-            sTabela = Trim(Mid(ssql, 13, SPos_parenteses - SPos))
+            sTabela = Trim(Mid(ssql, SPos + Len("CREATE " & mTableComplemento & " TABLE"), SPos_parenteses - SPos - Len("CREATE " & mTableComplemento & " TABLE")))
             sSetPermiteStrNula(sTabela)
         End If
     End If
@@ -311,7 +313,7 @@ Function fSvcPack666() As String
       .CR_iTituloProcesso = "Atualizando tabelas..."
     End With
 
-    mProgStep = 100
+    mProgStep = 100 / 6
     mProg = 0
     oProg.CR_SetProgresso("Verificação", mProgStep * 1)
     DoEvents6()
@@ -324,6 +326,7 @@ Function fSvcPack666() As String
       SPTablespace.Show(1)
       If Not (gfTSStatus) Then
         fSvcPack666 = "Tablespaces não informadas!"
+        oProg.CR_Termina()
         Exit Function
       End If
     End If
@@ -335,6 +338,7 @@ Function fSvcPack666() As String
     'Excluindo tabela existente
     If fSeJaExisteTabela("CES_QL_EXISTENTE_DET_ENC") Then
 
+      sProcesso = "Removendo CES_QL_EXISTENTE_DET_ENC"
       ssql = "DROP TABLE CES_QL_EXISTENTE_DET_ENC"
                    
     ' PARA retornar em determinado ponto
@@ -535,7 +539,7 @@ LabExecSQL:
         SPos = InStr(ssql, "CREATE " & mTableComplemento & " TABLE")
         If SPos Then
             SPos_parenteses = InStr(ssql, "(")
-            sTabela = Trim(Mid(ssql, 13, SPos_parenteses - SPos))
+            sTabela = Trim(Mid(ssql, SPos + Len("CREATE " & mTableComplemento & " TABLE"), SPos_parenteses - SPos - Len("CREATE " & mTableComplemento & " TABLE")))
             sSetPermiteStrNula(sTabela)
         End If
     End If
@@ -594,7 +598,7 @@ Function fSvcPack667() As String
       .CR_iTituloProcesso = "Atualizando tabelas..."
     End With
 
-    mProgStep = 100
+    mProgStep = 100 / 2
     mProg = 0
     oProg.CR_SetProgresso("Verificação", mProgStep * 1)
     DoEvents6()
@@ -607,6 +611,7 @@ Function fSvcPack667() As String
       SPTablespace.Show(1)
       If Not (gfTSStatus) Then
         fSvcPack667 = "Tablespaces não informadas!"
+        oProg.CR_Termina()
         Exit Function
       End If
     End If
@@ -618,6 +623,7 @@ Function fSvcPack667() As String
     'Excluindo tabela existente
     If fSeJaExisteTabela("MOVTO_FOLHA_CAP") Then
 
+      sProcesso = "Removendo MOVTO_FOLHA_CAP"
       ssql = "DROP TABLE MOVTO_FOLHA_CAP"
                    
     ' PARA retornar em determinado ponto
@@ -721,7 +727,7 @@ LabExecSQL:
         SPos = InStr(ssql, "CREATE " & mTableComplemento & " TABLE")
         If SPos Then
             SPos_parenteses = InStr(ssql, "(")
-            sTabela = Trim(Mid(ssql, 13, SPos_parenteses - SPos))
+            sTabela = Trim(Mid(ssql, SPos + Len("CREATE " & mTableComplemento & " TABLE"), SPos_parenteses - SPos - Len("CREATE " & mTableComplemento & " TABLE")))
             sSetPermiteStrNula(sTabela)
         End If
     End If

@@ -83,6 +83,7 @@ Partial Module Pack1
             'se nao informado, retornar uma menssagem c/ erro e sair ..
             If gfTSStatus = False Then
                 fSvcPack673 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
 
@@ -154,7 +155,7 @@ ProximoBloco:
 
                 ' Only CREATE TABLE text gets here. ALTER and DROP statements do not match the
                 ' InStr, so sSetPermiteStrNula is called only for tables created in this pack.
-                sCodMsg = Trim$(Mid$(lngText, 13, i - IniTabelaPostgres))
+                sCodMsg = Trim$(Mid$(lngText, IniTabelaPostgres + Len("CREATE " & mTableComplemento & " TABLE"), i - IniTabelaPostgres - Len("CREATE " & mTableComplemento & " TABLE")))
                 'seta a execuçao de SPs
                 Call sSetPermiteStrNula(sCodMsg)
             End If
@@ -224,7 +225,7 @@ ProximoBloco:
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        xPercent = 100
+        xPercent = 100 / 2
 
         xinc = 0
 
@@ -239,6 +240,7 @@ ProximoBloco:
             'se nao informado, retornar uma menssagem c/ erro e sair ..
             If gfTSStatus = False Then
                 fSvcPack674 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
 
@@ -358,7 +360,7 @@ ProximoBloco:
 
                 i = InStr(lngText, "(")
 
-                sCodMsg = Trim$(Mid$(lngText, 13, i - IniTabelaPostgres))
+                sCodMsg = Trim$(Mid$(lngText, IniTabelaPostgres + Len("CREATE " & mTableComplemento & " TABLE"), i - IniTabelaPostgres - Len("CREATE " & mTableComplemento & " TABLE")))
                 'seta a execuçao de SPs
                 Call sSetPermiteStrNula(sCodMsg)
             End If
@@ -426,7 +428,7 @@ ProximoBloco:
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        xPercent = 100
+        xPercent = 100 / 4
 
         xinc = 0
 
@@ -441,6 +443,7 @@ ProximoBloco:
             'se nao informado, retornar uma menssagem c/ erro e sair ..
             If gfTSStatus = False Then
                 fSvcPack675 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
 
@@ -590,7 +593,7 @@ ProximoBloco:
 
                 i = InStr(lngText, "(")
 
-                sCodMsg = Trim$(Mid$(lngText, 13, i - IniTabelaPostgres))
+                sCodMsg = Trim$(Mid$(lngText, IniTabelaPostgres + Len("CREATE " & mTableComplemento & " TABLE"), i - IniTabelaPostgres - Len("CREATE " & mTableComplemento & " TABLE")))
                 'seta a execuçao de SPs
                 Call sSetPermiteStrNula(sCodMsg)
             End If
@@ -662,7 +665,7 @@ ProximoBloco:
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        xPercent = 100
+        xPercent = 100 / 4
 
         xinc = 0
 
@@ -677,6 +680,7 @@ ProximoBloco:
             'se nao informado, retornar uma menssagem c/ erro e sair ..
             If gfTSStatus = False Then
                 fSvcPack676 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
 
@@ -898,7 +902,7 @@ ProximoBloco:
 
                 i = InStr(lngText, "(")
 
-                sCodMsg = Trim$(Mid$(lngText, 13, i - IniTabelaPostgres))
+                sCodMsg = Trim$(Mid$(lngText, IniTabelaPostgres + Len("CREATE " & mTableComplemento & " TABLE"), i - IniTabelaPostgres - Len("CREATE " & mTableComplemento & " TABLE")))
                 'seta a execuçao de SPs
                 Call sSetPermiteStrNula(sCodMsg)
             End If

@@ -56,6 +56,7 @@ Partial Module Pack1
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
                 fSvcPack682 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -64,7 +65,7 @@ Partial Module Pack1
 
         If Not fSeJaExisteColuna("PESSOA_FUNC", "pfuCodPessoaSubstituto") Then
             lDIniciaFim = "Alterando PESSOA_FUNC"
-            lCREATE = "ALTER TABLE PESSOA_FUNC" & sDelimitadorOrigem & sDelimitadorDestino
+            lCREATE = "ALTER TABLE PESSOA_FUNC" & sDelimitadorDestino & sDelimitadorFimPlsql
             lCREATE = lCREATE & "pfuCodPessoaSubstituto " & fTpDado(enumTipoDado.tdNumericoLongInteger, 0, False, 4)
             lCREATE = lCREATE & sDelimitadorFimScrit
             ' The single step pushes 1, so the dispatch returns to Prox1, which finishes the
@@ -97,7 +98,7 @@ Voltar:
             lciOffset = InStr(lCREATE, "CREATE " & mTableComplemento & " TABLE")
             If lciOffset <> 0 Then
                 lciFim = InStr(lCREATE, "(")
-                lcTabela = Trim(Mid(lCREATE, 13, lciFim - lciOffset))
+                lcTabela = Trim(Mid(lCREATE, lciOffset + Len("CREATE " & mTableComplemento & " TABLE"), lciFim - lciOffset - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(lcTabela)
             End If
         End If
@@ -124,7 +125,7 @@ Voltar:
     Function fSvcPack685() As String
         Dim m_proxstep As New Stack(Of Integer)
         On Error GoTo TrataErro
-        Const NUMSTEPS = 1
+        Const NUMSTEPS = 4
 
         Dim lDIniciaFim As String = ""
 
@@ -146,8 +147,8 @@ Voltar:
         oProg.CR_iTituloJanela = "Atualização 685"
         oProg.CR_iTituloProcesso = "Atualizando tabelas..."
 
-        ' xStep is the progress share per executed statement, 100 / NUMSTEPS. With NUMSTEPS = 1 it
-        ' is 100, and lciCont * xStep is the value reported after each statement.
+        ' xStep is the progress share per executed statement, 100 / NUMSTEPS. NUMSTEPS is the number
+        ' of statements this update can run, and lciCont * xStep is the value reported after each one.
         xStep = 100 / NUMSTEPS
         lciCont = 0
 
@@ -160,6 +161,7 @@ Voltar:
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
                 fSvcPack685 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -264,13 +266,12 @@ Prox:
 
         mHdlADO.Execute(lCREATE)
         ' Only CREATE TABLE statements match here, because ALTER, DROP, DELETE and INSERT make
-        ' InStr return 0. The name is cut from a fixed position up to the first "(", so new CREATE
-        ' statements must keep the prefix layout used above.
+        ' InStr return 0. The name is cut from the end of the CREATE prefix up to the first "(".
         If mClasseBD = 0 Then
             lciOffset = InStr(lCREATE, "CREATE " & mTableComplemento & " TABLE")
             If lciOffset <> 0 Then
                 lciFim = InStr(lCREATE, "(")
-                lcTabela = Trim(Mid(lCREATE, 13, lciFim - lciOffset))
+                lcTabela = Trim(Mid(lCREATE, lciOffset + Len("CREATE " & mTableComplemento & " TABLE"), lciFim - lciOffset - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(lcTabela)
             End If
         End If
@@ -304,7 +305,7 @@ Prox:
     Function fSvcPack686() As String
         Dim m_proxstep As New Stack(Of Integer)
         On Error GoTo TrataErro
-        Const NUMSTEPS = 1
+        Const NUMSTEPS = 8
 
         Dim lDIniciaFim As String = ""
 
@@ -336,6 +337,7 @@ Prox:
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
                 fSvcPack686 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -375,7 +377,7 @@ Prox2:
 Prox3:
         If Not fSeJaExisteColuna("HIST_LOTACAO", "hltNroDocumento") Then
             lDIniciaFim = "Alterando HIST_LOTACAO"
-            lCREATE = "ALTER TABLE HIST_LOTACAO" & sDelimitadorOrigem & sDelimitadorDestino
+            lCREATE = "ALTER TABLE HIST_LOTACAO" & sDelimitadorDestino & sDelimitadorFimPlsql
             lCREATE = lCREATE & "hltNroDocumento " & fTpDado(enumTipoDado.tdCaracterQtd, 40, False, 3)
             lCREATE = lCREATE & "hltTipoDocumento " & fTpDado(enumTipoDado.tdCaracterQtd, 3, False, 3)
             lCREATE = lCREATE & "hltDataDocumento " & fTpDado(enumTipoDado.tdDatahora, 0, False, 3)
@@ -387,7 +389,7 @@ Prox3:
 Prox4:
         If Not fSeJaExisteColuna("HIST_MOVIMENTACAO", "hmvNroDocumento") Then
             lDIniciaFim = "Alterando HIST_MOVIMENTACAO"
-            lCREATE = "ALTER TABLE HIST_MOVIMENTACAO" & sDelimitadorOrigem & sDelimitadorDestino
+            lCREATE = "ALTER TABLE HIST_MOVIMENTACAO" & sDelimitadorDestino & sDelimitadorFimPlsql
             lCREATE = lCREATE & "hmvNroDocumento " & fTpDado(enumTipoDado.tdCaracterQtd, 40, False, 3)
             lCREATE = lCREATE & "hmvTipoDocumento " & fTpDado(enumTipoDado.tdCaracterQtd, 3, False, 3)
             lCREATE = lCREATE & "hmvDataDocumento " & fTpDado(enumTipoDado.tdDatahora, 0, False, 3)
@@ -399,7 +401,7 @@ Prox4:
 Prox5:
         If Not fSeJaExisteColuna("RGL_HISTORICO_SALARIAL", "NroDocumento") Then
             lDIniciaFim = "Alterando RGL_HISTORICO_SALARIAL"
-            lCREATE = "ALTER TABLE RGL_HISTORICO_SALARIAL" & sDelimitadorOrigem & sDelimitadorDestino
+            lCREATE = "ALTER TABLE RGL_HISTORICO_SALARIAL" & sDelimitadorDestino & sDelimitadorFimPlsql
             lCREATE = lCREATE & "NroDocumento " & fTpDado(enumTipoDado.tdCaracterQtd, 40, False, 3)
             lCREATE = lCREATE & "TipoDocumento " & fTpDado(enumTipoDado.tdCaracterQtd, 3, False, 3)
             lCREATE = lCREATE & "DataDocumento " & fTpDado(enumTipoDado.tdDatahora, 0, False, 3)
@@ -414,7 +416,7 @@ Prox6:
         If fSeJaExisteTabela("RGL_HISTORICO_HORARIO") Then
             If Not fSeJaExisteColuna("RGL_HISTORICO_HORARIO", "NroDocumento") Then
                 lDIniciaFim = "Alterando RGL_HISTORICO_HORARIO"
-                lCREATE = "ALTER TABLE RGL_HISTORICO_HORARIO" & sDelimitadorOrigem & sDelimitadorDestino
+                lCREATE = "ALTER TABLE RGL_HISTORICO_HORARIO" & sDelimitadorDestino & sDelimitadorFimPlsql
                 lCREATE = lCREATE & "NroDocumento " & fTpDado(enumTipoDado.tdCaracterQtd, 40, False, 3)
                 lCREATE = lCREATE & "TipoDocumento " & fTpDado(enumTipoDado.tdCaracterQtd, 3, False, 3)
                 lCREATE = lCREATE & "DataDocumento " & fTpDado(enumTipoDado.tdDatahora, 0, False, 3)
@@ -427,7 +429,7 @@ Prox6:
 Prox7:
         If Not fSeJaExisteColuna("TIPO_PESSOA", "tppDVAtivo") Then
             lDIniciaFim = "Alterando TIPO_PESSOA"
-            lCREATE = "ALTER TABLE TIPO_PESSOA" & sDelimitadorOrigem & sDelimitadorDestino
+            lCREATE = "ALTER TABLE TIPO_PESSOA" & sDelimitadorDestino & sDelimitadorFimPlsql
             lCREATE = lCREATE & "tppDVAtivo " & fTpDado(enumTipoDado.tdNumericoSmallInt, 0, False, 4)
             lCREATE = lCREATE & sDelimitadorFimScrit
             m_proxstep.Push(8)
@@ -462,7 +464,7 @@ Prox:
             lciOffset = InStr(lCREATE, "CREATE " & mTableComplemento & " TABLE")
             If lciOffset <> 0 Then
                 lciFim = InStr(lCREATE, "(")
-                lcTabela = Trim(Mid(lCREATE, 13, lciFim - lciOffset))
+                lcTabela = Trim(Mid(lCREATE, lciOffset + Len("CREATE " & mTableComplemento & " TABLE"), lciFim - lciOffset - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(lcTabela)
             End If
         End If
@@ -496,7 +498,7 @@ Prox:
     Function fSvcPack687() As String
         Dim m_proxstep As New Stack(Of Integer)
         On Error GoTo TrataErro
-        Const NUMSTEPS = 1
+        Const NUMSTEPS = 2
 
         Dim lDIniciaFim As String = ""
 
@@ -528,6 +530,7 @@ Prox:
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
                 fSvcPack687 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -611,7 +614,7 @@ Prox:
             lciOffset = InStr(lCREATE, "CREATE " & mTableComplemento & " TABLE")
             If lciOffset <> 0 Then
                 lciFim = InStr(lCREATE, "(")
-                lcTabela = Trim(Mid(lCREATE, 13, lciFim - lciOffset))
+                lcTabela = Trim(Mid(lCREATE, lciOffset + Len("CREATE " & mTableComplemento & " TABLE"), lciFim - lciOffset - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(lcTabela)
             End If
         End If

@@ -40,11 +40,12 @@ Partial Module Pack1
         'solicita tablespace se nao informado
         If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             ' The tablespaces are asked for only when mClasseBD = 1. The form is modal and sets
-            ' gfTSStatus; if it is still False, the update stops before any DDL and before
-            ' CR_Termina.
+            ' gfTSStatus; if it is still False, the update closes the progress window and stops
+            ' before any DDL.
             sTitulo = "Solicitação Tablespaces"
             My.Forms.SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -105,13 +106,13 @@ Atualiza:
         mHdlADO.Execute(lsSql)
 
         If mClasseBD = 0 Then
-            ' Only CREATE TABLE statements match. For them the table name, cut from a fixed offset
+            ' Only CREATE TABLE statements match. For them the table name, cut from the prefix end
             ' up to the first "(", goes to sSetPermiteStrNula. ALTER and DROP statements skip
             ' this.
             lPosA = InStr(lsSql, "CREATE " + mTableComplemento + " TABLE")
             If lPosA Then
                 lPosB = InStr(lsSql, "(")
-                sNomeTabela = Trim(Mid$(lsSql, 13, lPosB - lPosA))
+                sNomeTabela = Trim(Mid$(lsSql, lPosA + Len("CREATE " + mTableComplemento + " TABLE"), lPosB - lPosA - Len("CREATE " + mTableComplemento + " TABLE")))
                 sSetPermiteStrNula(sNomeTabela)
             End If
         End If
@@ -160,7 +161,7 @@ Atualiza:
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        lProgresso = 100
+        lProgresso = 100 / 2
         lColunas = 0
 
         'FAZ CRITICAS INICIAIS DA ATUALIZACAO
@@ -173,6 +174,7 @@ Atualiza:
             sTitulo = "Solicitação Tablespaces"
             My.Forms.SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -260,7 +262,7 @@ Atualiza:
                 ' This branch is reached only for the CREATE above, because the DROP text does not
                 ' match.
                 lPosB = InStr(lsSql, "(")
-                sNomeTabela = Trim(Mid$(lsSql, 13, lPosB - lPosA))
+                sNomeTabela = Trim(Mid$(lsSql, lPosA + Len("CREATE " + mTableComplemento + " TABLE"), lPosB - lPosA - Len("CREATE " + mTableComplemento + " TABLE")))
                 sSetPermiteStrNula(sNomeTabela)
             End If
         End If
@@ -316,6 +318,7 @@ Atualiza:
             sTitulo = "Solicitação Tablespaces"
             My.Forms.SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -364,7 +367,7 @@ Atualiza:
             lPosA = InStr(lsSql, "CREATE " + mTableComplemento + " TABLE")
             If lPosA Then
                 lPosB = InStr(lsSql, "(")
-                sNomeTabela = Trim(Mid$(lsSql, 13, lPosB - lPosA))
+                sNomeTabela = Trim(Mid$(lsSql, lPosA + Len("CREATE " + mTableComplemento + " TABLE"), lPosB - lPosA - Len("CREATE " + mTableComplemento + " TABLE")))
                 sSetPermiteStrNula(sNomeTabela)
             End If
         End If
@@ -408,7 +411,7 @@ Atualiza:
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        lProgresso = 100
+        lProgresso = 100 / 8
         lColunas = 0
 
         'FAZ CRITICAS INICIAIS DA ATUALIZACAO
@@ -421,6 +424,7 @@ Atualiza:
             sTitulo = "Solicitação Tablespaces"
             My.Forms.SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -563,7 +567,7 @@ Atualiza:
             lPosA = InStr(lsSql, "CREATE " + mTableComplemento + " TABLE")
             If lPosA Then
                 lPosB = InStr(lsSql, "(")
-                sNomeTabela = Trim(Mid$(lsSql, 13, lPosB - lPosA))
+                sNomeTabela = Trim(Mid$(lsSql, lPosA + Len("CREATE " + mTableComplemento + " TABLE"), lPosB - lPosA - Len("CREATE " + mTableComplemento + " TABLE")))
                 sSetPermiteStrNula(sNomeTabela)
             End If
         End If

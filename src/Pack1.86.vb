@@ -40,7 +40,7 @@ Partial Module Pack1
         Dim lsAux2 As String = ""
         Dim lsTableSpaces As String = ""
 
-        laProcesso = 100
+        laProcesso = 100 / 4
         lnCont = 0
 
         oProg.CR_SetProgresso("Verificação", laProcesso * 1)
@@ -53,6 +53,7 @@ Partial Module Pack1
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
                 fSvcPack705 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -189,19 +190,19 @@ PROX_OBJETIVO:
         mHdlADO.Execute(lsSql)
 
         ' Only for mClasseBD = 0, and only for CREATE statements. ALTERs skip this. The trimmed
-        ' text from position 13 up to the first "(" is passed to sSetPermiteStrNula.
+        ' text from the end of the CREATE prefix up to the first "(" is passed to sSetPermiteStrNula.
         If mClasseBD = 0 Then
             lnPosicao = InStr(lsSql, "CREATE " + mTableComplemento + " TABLE")
             If lnPosicao <> 0 Then
                 lnTotal = InStr(lsSql, "(")
-                lsTmp = Trim(Mid(lsSql, 13, lnTotal - lnPosicao))
+                lsTmp = Trim(Mid(lsSql, lnPosicao + Len("CREATE " + mTableComplemento + " TABLE"), lnTotal - lnPosicao - Len("CREATE " + mTableComplemento + " TABLE")))
 
                 sSetPermiteStrNula(lsTmp)
             End If
         End If
         lnCont = lnCont + 1
-        ' Progress advances by laProcesso per statement. "Verificação" was set at 100, and two
-        ' executed statements give 200. lnPosicao is reused here only to receive the return value.
+        ' Progress advances by laProcesso (100 / 4) per statement, so four executed statements give
+        ' 100. lnPosicao is reused here only to receive the return value.
         lnPosicao = oProg.CR_SetProgresso(lsProcesso, lnCont * laProcesso)
 
         ' Lets the progress window repaint between statements.
@@ -258,7 +259,7 @@ PROX_OBJETIVO:
         Dim lsAux2 As String = ""
         Dim lsTableSpaces As String = ""
 
-        laProcesso = 100
+        laProcesso = 100 / 2
         lnCont = 0
 
         oProg.CR_SetProgresso("Verificação", laProcesso * 1)
@@ -269,6 +270,7 @@ PROX_OBJETIVO:
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
                 fSvcPack706 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -324,7 +326,7 @@ PROX_OBJETIVO:
             lnPosicao = InStr(lsSql, "CREATE " + mTableComplemento + " TABLE")
             If lnPosicao <> 0 Then
                 lnTotal = InStr(lsSql, "(")
-                lsTmp = Trim(Mid(lsSql, 13, lnTotal - lnPosicao))
+                lsTmp = Trim(Mid(lsSql, lnPosicao + Len("CREATE " + mTableComplemento + " TABLE"), lnTotal - lnPosicao - Len("CREATE " + mTableComplemento + " TABLE")))
 
                 sSetPermiteStrNula(lsTmp)
             End If
@@ -388,6 +390,7 @@ PROX_OBJETIVO:
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
                 fSvcPack707 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -430,7 +433,7 @@ PROX_OBJETIVO:
             lnPosicao = InStr(lsSql, "CREATE " + mTableComplemento + " TABLE")
             If lnPosicao <> 0 Then
                 lnTotal = InStr(lsSql, "(")
-                lsTmp = Trim(Mid(lsSql, 13, lnTotal - lnPosicao))
+                lsTmp = Trim(Mid(lsSql, lnPosicao + Len("CREATE " + mTableComplemento + " TABLE"), lnTotal - lnPosicao - Len("CREATE " + mTableComplemento + " TABLE")))
 
                 sSetPermiteStrNula(lsTmp)
             End If
@@ -480,7 +483,7 @@ PROX_OBJETIVO:
         Dim lsAux2 As String = ""
         Dim lsTableSpaces As String = ""
 
-        laProcesso = 100
+        laProcesso = 100 / 3
         lnCont = 0
 
         oProg.CR_SetProgresso("Verificação", laProcesso * 1)
@@ -491,6 +494,7 @@ PROX_OBJETIVO:
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
                 fSvcPack708 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -562,7 +566,7 @@ PROX_OBJETIVO:
             lnPosicao = InStr(lsSql, "CREATE " + mTableComplemento + " TABLE")
             If lnPosicao <> 0 Then
                 lnTotal = InStr(lsSql, "(")
-                lsTmp = Trim(Mid(lsSql, 13, lnTotal - lnPosicao))
+                lsTmp = Trim(Mid(lsSql, lnPosicao + Len("CREATE " + mTableComplemento + " TABLE"), lnTotal - lnPosicao - Len("CREATE " + mTableComplemento + " TABLE")))
 
                 sSetPermiteStrNula(lsTmp)
             End If

@@ -34,7 +34,7 @@ Partial Module Pack2
             .CR_iTituloProcesso = "Atualizando tabelas..."
 
         End With
-        nPercent = 100.0#
+        nPercent = 100 / 4
 
         iProx = 0
         oProg.CR_SetProgresso("Verificação", 1 * nPercent)
@@ -45,6 +45,7 @@ Partial Module Pack2
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1)
             If gfTSStatus = False Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -123,13 +124,13 @@ ExecutaSQL:
             ' block is skipped.
             If (spos) Then
                 tpos = InStr(ssql, "(")
-                sTableName = Trim(Mid(ssql, 13, tpos - spos))
+                sTableName = Trim(Mid(ssql, spos + Len("CREATE " & mTableComplemento & " TABLE"), tpos - spos - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sTableName)
             End If
         End If
 
         iProx = iProx + 1
-        ' The progress value grows by 100 per statement, so after the third INSERT it is 300. spos
+        ' The progress value grows by nPercent (100 / 4) per statement, so it stays within 100. spos
         ' only receives the return value here.
         spos = (oProg.CR_SetProgresso(sProcesso, iProx * nPercent))
         DoEvents6()
@@ -186,7 +187,7 @@ ExecutaSQL:
             .CR_iTituloProcesso = "Atualizando tabelas..."
 
         End With
-        nPercent = 100.0#
+        nPercent = 100 / 2
 
         iProx = 0
         oProg.CR_SetProgresso("Verificação", 1 * nPercent)
@@ -195,6 +196,7 @@ ExecutaSQL:
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1)
             If gfTSStatus = False Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -243,7 +245,7 @@ ExecutaSQL:
             spos = InStr(ssql, "CREATE " & mTableComplemento & " TABLE")
             If (spos) Then
                 tpos = InStr(ssql, "(")
-                sTableName = Trim(Mid(ssql, 13, tpos - spos))
+                sTableName = Trim(Mid(ssql, spos + Len("CREATE " & mTableComplemento & " TABLE"), tpos - spos - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sTableName)
             End If
         End If

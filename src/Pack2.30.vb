@@ -42,9 +42,9 @@ Partial Module Pack2
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        ' mIncr is 100 and f counts the statements executed, so the value passed at PROX_PASSO is
-        ' f × 100: 100 after the first statement, 200 after the second, 300 after the third.
-        mIncr = 100 / 1 : f = 0
+        ' mIncr is 100 / 4 and f counts the statements executed, so the value passed at PROX_PASSO
+        ' is a quarter per statement, 100 after the fourth.
+        mIncr = 100 / 4 : f = 0
         'Inicializacao o Progresso
         oProg.CR_SetProgresso("Verificação", CShort((mIncr * 1)))
         ' Lets the progress window repaint before the first statement runs.
@@ -57,6 +57,7 @@ Partial Module Pack2
             Call My.Forms.SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
                 fSvcPack823 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -157,7 +158,7 @@ PROXIMO_CMD:
             mInicio = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If mInicio Then
                 mFim = InStr(sSQL, "(")
-                sTabela = Trim(Mid(sSQL, 13, mFim - mInicio))
+                sTabela = Trim(Mid(sSQL, mInicio + Len("CREATE " & mTableComplemento & " TABLE"), mFim - mInicio - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sTabela)
             End If
         End If
@@ -222,7 +223,7 @@ PROX_PASSO:
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        mIncr = 100 / 1 : f = 0
+        mIncr = 100 / 3 : f = 0
         'Inicializacao o Progresso
         oProg.CR_SetProgresso("Verificação", CShort((mIncr * 1)))
         DoEvents6()
@@ -233,6 +234,7 @@ PROX_PASSO:
             Call My.Forms.SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
                 fSvcPack824 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -315,7 +317,7 @@ PROXIMO_CMD:
             mInicio = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If mInicio Then
                 mFim = InStr(sSQL, "(")
-                sTabela = Trim(Mid(sSQL, 13, mFim - mInicio))
+                sTabela = Trim(Mid(sSQL, mInicio + Len("CREATE " & mTableComplemento & " TABLE"), mFim - mInicio - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sTabela)
             End If
         End If
@@ -380,7 +382,7 @@ PROX_PASSO:
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        mIncr = 100 / 1 : f = 0
+        mIncr = 100 / 3 : f = 0
         'Inicializacao o Progresso
         oProg.CR_SetProgresso("Verificação", CShort((mIncr * 1)))
         DoEvents6()
@@ -391,6 +393,7 @@ PROX_PASSO:
             Call My.Forms.SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
                 fSvcPack833 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -474,7 +477,7 @@ PROXIMO_CMD:
             mInicio = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If mInicio Then
                 mFim = InStr(sSQL, "(")
-                sTabela = Trim(Mid(sSQL, 13, mFim - mInicio))
+                sTabela = Trim(Mid(sSQL, mInicio + Len("CREATE " & mTableComplemento & " TABLE"), mFim - mInicio - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sTabela)
             End If
         End If
@@ -536,7 +539,7 @@ PROX_PASSO:
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        mIncr = 100 / 1 : f = 0
+        mIncr = 100 / 3 : f = 0
         'Inicializacao o Progresso
         oProg.CR_SetProgresso("Verificação", CShort((mIncr * 1)))
         DoEvents6()
@@ -547,6 +550,7 @@ PROX_PASSO:
             Call My.Forms.SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
                 fSvcPack834 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -628,7 +632,7 @@ PROXIMO_CMD:
             mInicio = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If mInicio Then
                 mFim = InStr(sSQL, "(")
-                sTabela = Trim(Mid(sSQL, 13, mFim - mInicio))
+                sTabela = Trim(Mid(sSQL, mInicio + Len("CREATE " & mTableComplemento & " TABLE"), mFim - mInicio - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sTabela)
             End If
         End If
@@ -692,7 +696,7 @@ PROX_PASSO:
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        mIncr = 100 / 1 : f = 0
+        mIncr = 100 / 4 : f = 0
         'Inicializacao o Progresso
         oProg.CR_SetProgresso("Verificação", CShort((mIncr * 1)))
         DoEvents6()
@@ -703,6 +707,7 @@ PROX_PASSO:
             Call My.Forms.SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
                 fSvcPack835 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -801,7 +806,7 @@ PROXIMO_CMD:
             mInicio = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If mInicio Then
                 mFim = InStr(sSQL, "(")
-                sTabela = Trim(Mid(sSQL, 13, mFim - mInicio))
+                sTabela = Trim(Mid(sSQL, mInicio + Len("CREATE " & mTableComplemento & " TABLE"), mFim - mInicio - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sTabela)
             End If
         End If

@@ -33,6 +33,7 @@ Partial Module Pack2
         End With
 
         iLinha = 0
+        jobNum = 100 / 3
         CRRotinas.oProg.CR_SetProgresso("Verificação", jobNum * 1)
         VB6Methods.DoEvents6()
 
@@ -44,6 +45,7 @@ Partial Module Pack2
             SPTablespace.Show(1, Nothing)
             If CRRotinas.gfTSStatus = False Then
                 fSvcPack837 = "Tablespaces não informadas!"
+                CRRotinas.oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -128,7 +130,7 @@ ATUALIZA_DEPOIS:
             iPosTab = InStr(sSQL, "CREATE " & CRRotinas.mTableComplemento & " TABLE")
             If iPosTab <> 0 Then
                 iPosPar = InStr(sSQL, "(")
-                sTabela = Trim(Mid(sSQL, 13, iPosPar - iPosTab))
+                sTabela = Trim(Mid(sSQL, iPosTab + Len("CREATE " & CRRotinas.mTableComplemento & " TABLE"), iPosPar - iPosTab - Len("CREATE " & CRRotinas.mTableComplemento & " TABLE")))
                 CRRotinas.sSetPermiteStrNula(sTabela)
             End If
         End If
@@ -187,6 +189,7 @@ ATUALIZA_DEPOIS:
         End With
 
         iLinha = 0
+        jobNum = 100 / 3
         CRRotinas.oProg.CR_SetProgresso("Verificação", jobNum * 1)
         VB6Methods.DoEvents6()
 
@@ -195,6 +198,7 @@ ATUALIZA_DEPOIS:
             SPTablespace.Show(1, Nothing)
             If CRRotinas.gfTSStatus = False Then
                 fSvcPack838 = "Tablespaces não informadas!"
+                CRRotinas.oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -266,7 +270,7 @@ ATUALIZA_DEPOIS:
             iPosTab = InStr(sSQL, "CREATE " & CRRotinas.mTableComplemento & " TABLE")
             If iPosTab <> 0 Then
                 iPosPar = InStr(sSQL, "(")
-                sTabela = Trim(Mid(sSQL, 13, iPosPar - iPosTab))
+                sTabela = Trim(Mid(sSQL, iPosTab + Len("CREATE " & CRRotinas.mTableComplemento & " TABLE"), iPosPar - iPosTab - Len("CREATE " & CRRotinas.mTableComplemento & " TABLE")))
                 CRRotinas.sSetPermiteStrNula(sTabela)
             End If
         End If
@@ -319,6 +323,7 @@ ATUALIZA_DEPOIS:
         End With
 
         iLinha = 0
+        jobNum = 100 / 3
         CRRotinas.oProg.CR_SetProgresso("Verificação", jobNum * 1)
         VB6Methods.DoEvents6()
 
@@ -327,6 +332,7 @@ ATUALIZA_DEPOIS:
             SPTablespace.Show(1, Nothing)
             If CRRotinas.gfTSStatus = False Then
                 fSvcPack825 = "Tablespaces não informadas!"
+                CRRotinas.oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -393,7 +399,7 @@ ATUALIZA_DEPOIS:
             iPosTab = InStr(sSQL, "CREATE " & CRRotinas.mTableComplemento & " TABLE")
             If iPosTab <> 0 Then
                 iPosPar = InStr(sSQL, "(")
-                sTabela = Trim(Mid(sSQL, 13, iPosPar - iPosTab))
+                sTabela = Trim(Mid(sSQL, iPosTab + Len("CREATE " & CRRotinas.mTableComplemento & " TABLE"), iPosPar - iPosTab - Len("CREATE " & CRRotinas.mTableComplemento & " TABLE")))
                 CRRotinas.sSetPermiteStrNula(sTabela)
             End If
         End If
@@ -418,7 +424,7 @@ ATUALIZA_DEPOIS:
 
     ''' <summary>
     ''' Same sequence as fSvcPack837, for update 807. It adds empChave to EMPRESA. Unlike the
-    ''' others, it sets jobNum to 100 and does not post the final "Setando Versão" progress step.
+    ''' others, it does not post the final "Setando Versão" progress step.
     ''' </summary>
     Public Function fSvcPack807() As String
         Dim Retorno As New Stack(Of Integer)
@@ -447,10 +453,10 @@ ATUALIZA_DEPOIS:
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        ' With jobNum at 100, the progress calls receive 100 for Verificação, then 100, 200 and
-        ' 300 after the three statements. They receive only 100 and 200 when empChave already
-        ' exists.
-        jobNum = 100
+        ' With jobNum at 100 / 3, the progress calls receive one third for Verificação, then about
+        ' 33, 67 and 100 after the three statements. They receive only 33 and 67 when empChave
+        ' already exists.
+        jobNum = 100 / 3
         iLinha = 0
         CRRotinas.oProg.CR_SetProgresso("Verificação", jobNum * 1)
         VB6Methods.DoEvents6()
@@ -460,6 +466,7 @@ ATUALIZA_DEPOIS:
             SPTablespace.Show(1, Nothing)
             If CRRotinas.gfTSStatus = False Then
                 fSvcPack807 = "Tablespaces não informadas!"
+                CRRotinas.oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -524,7 +531,7 @@ ATUALIZA_DEPOIS:
             iPosTab = InStr(sSQL, "CREATE " & CRRotinas.mTableComplemento & " TABLE")
             If iPosTab <> 0 Then
                 iPosPar = InStr(sSQL, "(")
-                sTabela = Trim(Mid(sSQL, 13, iPosPar - iPosTab))
+                sTabela = Trim(Mid(sSQL, iPosTab + Len("CREATE " & CRRotinas.mTableComplemento & " TABLE"), iPosPar - iPosTab - Len("CREATE " & CRRotinas.mTableComplemento & " TABLE")))
                 CRRotinas.sSetPermiteStrNula(sTabela)
             End If
         End If

@@ -56,17 +56,19 @@ Partial Module Pack2
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
                 fSvcPack29 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
 
         InicializaVariaveis(wTSDADOS, wComplemento, wComplementNULL, wPKConstraint)
 
-        fSvcPack637()
+        fSvcPack29 = fSvcPack637()
 
-        fSvcPack778()
+        If fSvcPack29 = "" Then fSvcPack29 = fSvcPack778()
 
-        fSvcPack780()
+        If fSvcPack29 = "" Then fSvcPack29 = fSvcPack780()
+        If fSvcPack29 <> "" Then GoTo FimDeTudo
 
         ' This column check lets the step run again safely. When the column exists, both the ALTER
         ' and the initial UPDATE are skipped, so stored flag values are left untouched.
@@ -94,13 +96,14 @@ Retorno1:
         End If
 Retorno2:
 
-        fSvcPack783()
+        fSvcPack29 = fSvcPack783()
 
-        fSvcPack784()
+        If fSvcPack29 = "" Then fSvcPack29 = fSvcPack784()
 
-        fSvcPack787()
+        If fSvcPack29 = "" Then fSvcPack29 = fSvcPack787()
 
-        fSvcPack791()
+        If fSvcPack29 = "" Then fSvcPack29 = fSvcPack791()
+        If fSvcPack29 <> "" Then GoTo FimDeTudo
 
         Resp = "Alterando DB_VERSAO"
         ' The version row is deleted first so a rerun can insert it again without a duplicate. It
@@ -145,13 +148,13 @@ UpdatePostgres:
         'Alterando o campo para coringa
         If mClasseBD = 0 Then
             ' This runs only for database class 0 and only for statements that create a table. The
-            ' name is cut from position 13 up to the first parenthesis, trimmed, and passed to
+            ' name is cut from the end of the prefix up to the first parenthesis, trimmed, and passed to
             ' sSetPermiteStrNula.
             nPosCREATE = InStr(xSQL, "CREATE " & mTableComplemento & " TABLE")
 
             If nPosCREATE <> 0 Then
                 nPosPARENTESE = InStr(xSQL, "(")
-                strTABELA = Trim(Mid(xSQL, 13, nPosPARENTESE - nPosCREATE))
+                strTABELA = Trim(Mid(xSQL, nPosCREATE + Len("CREATE " & mTableComplemento & " TABLE"), nPosPARENTESE - nPosCREATE - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(strTABELA)
             End If
         End If
@@ -229,13 +232,15 @@ UpdatePostgres:
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
                 fSvcPack30 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
 
         InicializaVariaveis(wTSDADOS, wComplemento, wComplementNULL, wPKConstraint)
 
-        fSvcPack793()
+        fSvcPack30 = fSvcPack793()
+        If fSvcPack30 <> "" Then GoTo FimDeTudo
 
         Resp = "Alterando DB_VERSAO"
         xSQL = "DELETE FROM DB_VERSAO WHERE dbvVersao = '" & "7770SP30" & "'"
@@ -278,7 +283,7 @@ UpdatePostgres:
 
             If nPosCREATE <> 0 Then
                 nPosPARENTESE = InStr(xSQL, "(")
-                strTABELA = Trim(Mid(xSQL, 13, nPosPARENTESE - nPosCREATE))
+                strTABELA = Trim(Mid(xSQL, nPosCREATE + Len("CREATE " & mTableComplemento & " TABLE"), nPosPARENTESE - nPosCREATE - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(strTABELA)
             End If
         End If
@@ -348,13 +353,15 @@ UpdatePostgres:
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
                 fSvcPack31 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
 
         InicializaVariaveis(wTSDADOS, wComplemento, wComplementNULL, wPKConstraint)
 
-        fSvcPack754()
+        fSvcPack31 = fSvcPack754()
+        If fSvcPack31 <> "" Then GoTo FimDeTudo
 
         Resp = "Alterando DB_VERSAO"
         xSQL = "DELETE FROM DB_VERSAO WHERE dbvVersao = '" & "7770SP31" & "'"
@@ -397,7 +404,7 @@ UpdatePostgres:
 
             If nPosCREATE <> 0 Then
                 nPosPARENTESE = InStr(xSQL, "(")
-                strTABELA = Trim(Mid(xSQL, 13, nPosPARENTESE - nPosCREATE))
+                strTABELA = Trim(Mid(xSQL, nPosCREATE + Len("CREATE " & mTableComplemento & " TABLE"), nPosPARENTESE - nPosCREATE - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(strTABELA)
             End If
         End If

@@ -55,6 +55,7 @@ Partial Module Pack2
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 fSvcPack24 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -262,8 +263,9 @@ PASSO19:
 PASSO20:
         If Not (fSeJaExisteColuna("SAU_CONSULTA", "cslAtestado")) Then
             lsProcesso = "Alterando SAU_CONSULTA"
-            lsSQL = "ALTER TABLE SAU_CONSULTA" & lsSQLTodosCampos2
+            lsSQL = "ALTER TABLE SAU_CONSULTA" & lsSQLTodosCampos2 & lsSQLTodosCampos4
             lsSQL = lsSQL & "cslAtestado " & fTpDado(3, 0, False, 4)
+            lsSQL = lsSQL & lsSQLTodosCampos5
             mlGo.Push(20)
             GoTo GRAVA
         End If
@@ -334,16 +336,20 @@ PASSO26:
         liPos = oProg.CR_SetProgresso(lsProcesso, CType(If(liUltimaLeitura * liInc > 100, 100, liUltimaLeitura * liInc), Short))
         ' These calls run on every execution, whether or not any earlier step changed the schema.
         ' They are not part of the stack chain.
-        fAlimentaTipoDependESoclial()
-        fSvcPack693()
-        fSvcPack690()
-        fSvcPack716()
-        fSvcPack717()
-        fSvcPack718()
-        fSvcPack722()
-        fSvcPack724()
-        fSvcPack725()
-        fSvcPack539()
+        If Not fAlimentaTipoDependESoclial() Then
+            fSvcPack24 = mMsgErro
+            GoTo SAIDA
+        End If
+        fSvcPack24 = fSvcPack693()
+        If fSvcPack24 = "" Then fSvcPack24 = fSvcPack690()
+        If fSvcPack24 = "" Then fSvcPack24 = fSvcPack716()
+        If fSvcPack24 = "" Then fSvcPack24 = fSvcPack717()
+        If fSvcPack24 = "" Then fSvcPack24 = fSvcPack718()
+        If fSvcPack24 = "" Then fSvcPack24 = fSvcPack722()
+        If fSvcPack24 = "" Then fSvcPack24 = fSvcPack724()
+        If fSvcPack24 = "" Then fSvcPack24 = fSvcPack725()
+        If fSvcPack24 = "" Then fSvcPack24 = fSvcPack539()
+        If fSvcPack24 <> "" Then GoTo SAIDA
         lsProcesso = "Alterando DB_VERSAO"
         ' Deleting first keeps a rerun from leaving two rows for this version. Step 27 inserts the
         ' row again.
@@ -386,14 +392,14 @@ GRAVA:
         ' Receives the SQL before it is executed, with the same text that Execute gets.
         Call AtualizaPostgres(lsSQL)
         Call mHdlADO.Execute(lsSQL)
-        ' Only for class 0, and only after a CREATE. The text from position 13 up to the first "("
+        ' Only for class 0, and only after a CREATE. The text from the prefix end up to the first "("
         ' is taken as the table name and passed to sSetPermiteStrNula.
         If mClasseBD = 0 Then
             liPos = InStr(lsSQL, "CREATE " & mTableComplemento & " TABLE")
             If liPos <> 0 Then
                 Dim liPor1 As Short
                 liPor1 = InStr(lsSQL, "(")
-                lsTabela = Trim(Mid(lsSQL, 13, liPor1 - liPos))
+                lsTabela = Trim(Mid(lsSQL, liPos + Len("CREATE " & mTableComplemento & " TABLE"), liPor1 - liPos - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(lsTabela)
             End If
         End If
@@ -514,6 +520,7 @@ PROXIMO:
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 fSvcPack732 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -599,7 +606,7 @@ GRAVA:
             If liPos > 0 Then
                 Dim liPor1 As Short
                 liPor1 = InStr(lsSQL, "(")
-                lsTabela = Trim(Mid(lsSQL, 13, liPor1 - liPos))
+                lsTabela = Trim(Mid(lsSQL, liPos + Len("CREATE " & mTableComplemento & " TABLE"), liPor1 - liPos - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(lsTabela)
             End If
         End If

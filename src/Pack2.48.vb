@@ -34,8 +34,8 @@ Partial Module Pack2
         dVlrItem = 100
         iItem = 0
 
-        ' The first progress value is 100 (dVlrItem * 1). In fSvcPack734 the statements go past
-        ' 8000 before "Setando Versão" sets 100.
+        ' The first progress value is 100 (dVlrItem * 1). fSvcPack734 uses 100 / 86, so its
+        ' statements stay within 100 before "Setando Versão" sets 100.
         oProg.CR_SetProgresso("Verificação", dVlrItem * 1)
         DoEvents6()
 
@@ -43,10 +43,11 @@ Partial Module Pack2
         If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sTableName = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
-            ' Without tablespaces the function returns before any DDL runs and before CR_Termina
-            ' is called.
+            ' Without tablespaces the function closes the progress window and returns before any
+            ' DDL runs.
             If gfTSStatus = False Then
                 fSvcPack733 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -132,10 +133,9 @@ ExecutaSQL:
             iPos1 = InStr(ssql, "CREATE " & mTableComplemento & " TABLE")
             If iPos1 > 0 Then 'Seta SET NOT NULL
                 iPos2 = InStr(ssql, "(")
-                ' The fixed start of 13 and the length taken from the first "(" assume the command
-                ' begins exactly as built above. A longer mTableComplemento or a different prefix
-                ' shifts the text passed to sSetPermiteStrNula.
-                sComando = Trim(Mid(ssql, 13, iPos2 - iPos1))
+                ' The name runs from the end of the CREATE prefix up to the first "(", so it follows
+                ' the length of mTableComplemento.
+                sComando = Trim(Mid(ssql, iPos1 + Len("CREATE " & mTableComplemento & " TABLE"), iPos2 - iPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sComando)
             End If
         End If
@@ -183,7 +183,7 @@ ExecutaSQL:
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        dVlrItem = 100
+        dVlrItem = 100 / 86
         iItem = 0
 
         oProg.CR_SetProgresso("Verificação", dVlrItem * 1)
@@ -195,6 +195,7 @@ ExecutaSQL:
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 fSvcPack734 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -593,7 +594,8 @@ ExecutaSQL:
 AtualizarVersao:
         ' fSvcPack740 runs whenever this step is reached, including the path that skipped the
         ' inserts. Its returned string is not kept.
-        Call fSvcPack740()
+        fSvcPack734 = fSvcPack740()
+        If fSvcPack734 <> "" Then GoTo Final1
         oProg.CR_SetProgresso("Setando Versão", 100)
         fSvcPack734 = ""
 
@@ -627,7 +629,7 @@ ExecutaSQL:
             iPos1 = InStr(ssql, "CREATE " & mTableComplemento & " TABLE")
             If iPos1 > 0 Then 'Seta SET NOT NULL
                 iPos2 = InStr(ssql, "(")
-                sComando = Trim(Mid(ssql, 13, iPos2 - iPos1))
+                sComando = Trim(Mid(ssql, iPos1 + Len("CREATE " & mTableComplemento & " TABLE"), iPos2 - iPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sComando)
             End If
         End If

@@ -42,7 +42,7 @@ Partial Module Pack2
             .CR_iTituloJanela = "Atualização 744"
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
-		mPercAtualiza = 100
+		mPercAtualiza = 100 / 5
 		mAtualiza = 0
 		oProg.CR_SetProgresso("Verificação", CShort(mPercAtualiza * 1))
 		DoEvents6()
@@ -56,6 +56,7 @@ Partial Module Pack2
 			
 			If Not gfTSStatus Then
 				fSvcPack744 = "Tablespaces não informadas!"
+				oProg.CR_Termina()
 				Exit Function
 			End If
 		End If
@@ -186,20 +187,20 @@ ExecutaComandosSQL:
 		'COLOCA EM STRING NULA
 		If mClasseBD = 0 Then
 			' Only CREATE statements match, so new tables reach sSetPermiteStrNula and ALTER steps
-			' never do. The text passed starts at fixed character 13, which ties it to the length
-			' of the CREATE prefix.
+			' never do. The text passed starts right after the CREATE prefix, whatever its
+			' length.
 			n = InStr(mTabela, "CREATE " & mTableComplemento & " TABLE")
 			If n Then
 				mPosTabela = InStr(mTabela, "(")
-				S = Trim(Mid(mTabela, 13, mPosTabela - n))
+				S = Trim(Mid(mTabela, n + Len("CREATE " & mTableComplemento & " TABLE"), mPosTabela - n - Len("CREATE " & mTableComplemento & " TABLE")))
 				Call sSetPermiteStrNula(S)
 			End If
 		End If
 		
 		mAtualiza = mAtualiza + 1
 		
-		' Progress is mAtualiza * 100. For example, it is 100 after the first statement and 300
-		' after the third.
+		' Progress is mAtualiza * mPercAtualiza (100 / 5). For example, it is 20 after the first
+		' statement and 60 after the third.
 		n = oProg.CR_SetProgresso(mTitulo, CShort(mAtualiza * mPercAtualiza))
 		DoEvents6()
 		
@@ -280,6 +281,7 @@ Termina:
 			
 			If Not gfTSStatus Then
 				fSvcPack745 = "Tablespaces não informadas!"
+				oProg.CR_Termina()
 				Exit Function
 			End If
 		End If
@@ -319,7 +321,7 @@ ExecutaComandosSQL:
             n = InStr(mTabela, "CREATE " & mTableComplemento & " TABLE")
             If n Then
                 mPosTabela = InStr(mTabela, "(")
-                S = Trim(Mid(mTabela, 13, mPosTabela - n))
+                S = Trim(Mid(mTabela, n + Len("CREATE " & mTableComplemento & " TABLE"), mPosTabela - n - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(S)
             End If
         End If
@@ -376,7 +378,7 @@ Termina:
             .CR_iTituloJanela = "Atualização 746"
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
-        mPercAtualiza = 100
+        mPercAtualiza = 100 / 4
         mAtualiza = 0
         oProg.CR_SetProgresso("Verificação", CShort(mPercAtualiza * 1))
         DoEvents6()
@@ -387,6 +389,7 @@ Termina:
 
             If Not gfTSStatus Then
                 fSvcPack746 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -441,7 +444,7 @@ ExecutaComandosSQL:
             n = InStr(mTabela, "CREATE " & mTableComplemento & " TABLE")
             If n Then
                 mPosTabela = InStr(mTabela, "(")
-                S = Trim(Mid(mTabela, 13, mPosTabela - n))
+                S = Trim(Mid(mTabela, n + Len("CREATE " & mTableComplemento & " TABLE"), mPosTabela - n - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(S)
             End If
         End If
@@ -514,6 +517,7 @@ Termina:
 			
 			If Not gfTSStatus Then
 				fSvcPack747 = "Tablespaces não informadas!"
+				oProg.CR_Termina()
 				Exit Function
 			End If
 		End If
@@ -545,7 +549,7 @@ ExecutaComandosSQL:
             n = InStr(mTabela, "CREATE " & mTableComplemento & " TABLE")
             If n Then
                 mPosTabela = InStr(mTabela, "(")
-                S = Trim(Mid(mTabela, 13, mPosTabela - n))
+                S = Trim(Mid(mTabela, n + Len("CREATE " & mTableComplemento & " TABLE"), mPosTabela - n - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(S)
             End If
         End If

@@ -33,7 +33,7 @@ Partial Module Pack2
             .CR_iTituloJanela = "Atualização 758"
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
-        fator = 100
+        fator = 100 / 4
         contProc = 0
         oProg.CR_SetProgresso("Verificação", 1 * fator)
         DoEvents6()
@@ -45,8 +45,9 @@ Partial Module Pack2
             ' Shown modally, so gfTSStatus is read only after the dialog closes.
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
-                ' Returns before TERMINAR, so CR_Termina is not called on this path.
+                ' Returns before TERMINAR, so the progress window is closed here.
                 fSvcPack758 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -65,10 +66,10 @@ Partial Module Pack2
             ' its own separator before the next name or the Constraint clause. Columns given
             ' without a third argument, or with True, are exactly the primary key columns; those
             ' with False are not.
-            sSQL = sSQL & "CodEmpresa " & fTpDado(10, 3)
-            sSQL = sSQL & "Ano " & fTpDado(4, 0)
-            sSQL = sSQL & "NroFilial " & fTpDado(3, 0)
-            sSQL = sSQL & "CodLotacao " & fTpDado(10, 17)
+            sSQL = sSQL & "CodEmpresa " & fTpDado(10, 3, True)
+            sSQL = sSQL & "Ano " & fTpDado(4, 0, True)
+            sSQL = sSQL & "NroFilial " & fTpDado(3, 0, True)
+            sSQL = sSQL & "CodLotacao " & fTpDado(10, 17, True)
 
             sSQL = sSQL & "Responsavel " & fTpDado(10, 40, False)
             sSQL = sSQL & "NumAbsol " & fTpDado(4, 0, False)
@@ -104,10 +105,10 @@ PROXIMO_PASSO_1:
         If Not (fSeJaExisteTabela("SAU_SESMT_QIV")) Then
             sTab = "Criando SAU_SESMT_QIV"
             sSQL = "CREATE " & mTableComplemento & " TABLE SAU_SESMT_QIV ("
-            sSQL = sSQL & "CodEmpresa " & fTpDado(10, 3)
-            sSQL = sSQL & "Ano " & fTpDado(4, 0)
-            sSQL = sSQL & "NroFilial " & fTpDado(3, 0)
-            sSQL = sSQL & "CodLotacao " & fTpDado(10, 17)
+            sSQL = sSQL & "CodEmpresa " & fTpDado(10, 3, True)
+            sSQL = sSQL & "Ano " & fTpDado(4, 0, True)
+            sSQL = sSQL & "NroFilial " & fTpDado(3, 0, True)
+            sSQL = sSQL & "CodLotacao " & fTpDado(10, 17, True)
 
             sSQL = sSQL & "TipoDoenca " & fTpDado(10, 20, True)
             sSQL = sSQL & "CodPessoa " & fTpDado(4, 0, True)
@@ -135,10 +136,10 @@ PROXIMO_PASSO_2:
         If Not (fSeJaExisteTabela("SAU_SESMT_QV")) Then
             sTab = "Criando SAU_SESMT_QV"
             sSQL = "CREATE " & mTableComplemento & " TABLE SAU_SESMT_QV ("
-            sSQL = sSQL & "CodEmpresa " & fTpDado(10, 3)
-            sSQL = sSQL & "Ano " & fTpDado(4, 0)
-            sSQL = sSQL & "NroFilial " & fTpDado(3, 0)
-            sSQL = sSQL & "CodLotacao " & fTpDado(10, 17)
+            sSQL = sSQL & "CodEmpresa " & fTpDado(10, 3, True)
+            sSQL = sSQL & "Ano " & fTpDado(4, 0, True)
+            sSQL = sSQL & "NroFilial " & fTpDado(3, 0, True)
+            sSQL = sSQL & "CodLotacao " & fTpDado(10, 17, True)
 
             sSQL = sSQL & "TipoDoenca " & fTpDado(10, 20, True)
             sSQL = sSQL & "AgentesIdentif " & fTpDado(10, 20, False)
@@ -162,10 +163,10 @@ PROXIMO_PASSO_3:
         If Not (fSeJaExisteTabela("SAU_SESMT_QVI")) Then
             sTab = "Criando SAU_SESMT_QVI"
             sSQL = "CREATE " & mTableComplemento & " TABLE SAU_SESMT_QVI ("
-            sSQL = sSQL & "CodEmpresa " & fTpDado(10, 3)
-            sSQL = sSQL & "Ano " & fTpDado(4, 0)
-            sSQL = sSQL & "NroFilial " & fTpDado(3, 0)
-            sSQL = sSQL & "CodLotacao " & fTpDado(10, 17)
+            sSQL = sSQL & "CodEmpresa " & fTpDado(10, 3, True)
+            sSQL = sSQL & "Ano " & fTpDado(4, 0, True)
+            sSQL = sSQL & "NroFilial " & fTpDado(3, 0, True)
+            sSQL = sSQL & "CodLotacao " & fTpDado(10, 17, True)
 
             sSQL = sSQL & "TipoDoenca " & fTpDado(10, 20, True)
             sSQL = sSQL & "NumAcidentes " & fTpDado(4, 0, False)
@@ -218,14 +219,14 @@ PROXIMO_PASSO:
             iniTabela = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iniTabela <> 0 Then
                 fimTabela = InStr(sSQL, "(")
-                sConfTab = Trim(Mid(sSQL, 13, fimTabela - iniTabela))
+                sConfTab = Trim(Mid(sSQL, iniTabela + Len("CREATE " & mTableComplemento & " TABLE"), fimTabela - iniTabela - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(sConfTab)
             End If
         End If
 
         contProc = contProc + 1
         ' The first executed step sets the same value as the initial check: with all four tables
-        ' missing, progress goes 100, 100, 200, 300, 400.
+        ' missing, progress goes 25, 25, 50, 75, 100.
         iniTabela = oProg.CR_SetProgresso(sTab, contProc * fator)
         DoEvents6()
 
@@ -276,7 +277,7 @@ PROXIMO_PASSO:
             .CR_iTituloJanela = "Atualização 759"
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
-        fator = 100
+        fator = 100 / 2
         contProc = 0
         oProg.CR_SetProgresso("Verificação", 1 * fator)
         DoEvents6()
@@ -286,6 +287,7 @@ PROXIMO_PASSO:
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 fSvcPack759 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -300,12 +302,12 @@ PROXIMO_PASSO:
         If Not (fSeJaExisteTabela("CST_SAU_HIST_REL")) Then
             sTab = "Criando CST_SAU_HIST_REL"
             sSQL = "CREATE " & mTableComplemento & " TABLE CST_SAU_HIST_REL ("
-            sSQL = sSQL & "NroEstacao " & fTpDado(3, 0)
-            sSQL = sSQL & "Empresa " & fTpDado(10, 3)
-            sSQL = sSQL & "Filial " & fTpDado(3, 0)
-            sSQL = sSQL & "TipoAfastamento " & fTpDado(10, 5)
-            sSQL = sSQL & "DataAfastamento " & fTpDado(8, 0)
-            sSQL = sSQL & "CodPessoa " & fTpDado(4, 0)
+            sSQL = sSQL & "NroEstacao " & fTpDado(3, 0, True)
+            sSQL = sSQL & "Empresa " & fTpDado(10, 3, True)
+            sSQL = sSQL & "Filial " & fTpDado(3, 0, True)
+            sSQL = sSQL & "TipoAfastamento " & fTpDado(10, 5, True)
+            sSQL = sSQL & "DataAfastamento " & fTpDado(8, 0, True)
+            sSQL = sSQL & "CodPessoa " & fTpDado(4, 0, True)
 
             sSQL = sSQL & "CNPJ " & fTpDado(10, 20, False)
             sSQL = sSQL & "NomeColaborador " & fTpDado(10, 60, False)
@@ -341,7 +343,7 @@ PROXIMO_PASSO_1:
         If Not fSeJaExisteTabela("ESPMEDIC") Then
             sTab = "Criando ESPMEDIC"
             sSQL = "CREATE " & mTableComplemento & " TABLE ESPMEDIC ("
-            sSQL = sSQL & "cadCodDetAssunto " & fTpDado(10, 10)
+            sSQL = sSQL & "cadCodDetAssunto " & fTpDado(10, 10, True)
             sSQL = sSQL & "cadDenominacao " & fTpDado(10, 100, False)
             sSQL = sSQL & "cadReserva " & fTpDado(10, 20, False)
             sSQL = sSQL & "Constraint PK_ESPMEDIC "
@@ -382,7 +384,7 @@ PROXIMO_PASSO:
             iniTabela = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iniTabela <> 0 Then
                 fimTabela = InStr(sSQL, "(")
-                sConfTab = Trim(Mid(sSQL, 13, fimTabela - iniTabela))
+                sConfTab = Trim(Mid(sSQL, iniTabela + Len("CREATE " & mTableComplemento & " TABLE"), fimTabela - iniTabela - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(sConfTab)
             End If
         End If
@@ -431,7 +433,7 @@ PROXIMO_PASSO:
             .CR_iTituloJanela = "Atualização 760"
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
-        fator = 100
+        fator = 100 / 4
         contProc = 0
         oProg.CR_SetProgresso("Verificação", 1 * fator)
         DoEvents6()
@@ -441,6 +443,7 @@ PROXIMO_PASSO:
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 fSvcPack760 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -454,6 +457,7 @@ PROXIMO_PASSO:
         If fSeJaExisteTabela("SAU_CONSIST_MAPA_RISCO") Then
             ' The drop is a step of its own, so the existence check at PROXIMO_PASSO_1 sees its
             ' result.
+            sTab = "Removendo SAU_CONSIST_MAPA_RISCO"
             sSQL = "DROP TABLE SAU_CONSIST_MAPA_RISCO"
             Pilha.Push(1)
             GoTo PROXIMO_PASSO
@@ -558,7 +562,7 @@ PROXIMO_PASSO:
             ' sSetPermiteStrNula.
             If iniTabela <> 0 Then
                 fimTabela = InStr(sSQL, "(")
-                sConfTab = Trim(Mid(sSQL, 13, fimTabela - iniTabela))
+                sConfTab = Trim(Mid(sSQL, iniTabela + Len("CREATE " & mTableComplemento & " TABLE"), fimTabela - iniTabela - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(sConfTab)
             End If
         End If

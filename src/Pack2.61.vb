@@ -42,6 +42,7 @@ Partial Module Pack2
 
             If Not gfTSStatus Then
                 fSvcPack767 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
 
@@ -319,7 +320,7 @@ TrataErro:
             iPos1 = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iPos1 <> 0 Then
                 iPos2 = InStr(sSQL, "(")
-                sBackupNomeTab = Trim(Mid(sSQL, 13, iPos2 - iPos1))
+                sBackupNomeTab = Trim(Mid(sSQL, iPos1 + Len("CREATE " & mTableComplemento & " TABLE"), iPos2 - iPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sBackupNomeTab)
             End If
         End If
@@ -368,6 +369,7 @@ TrataErro:
 
             If Not gfTSStatus Then
                 fSvcPack768 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
 
@@ -433,7 +435,7 @@ sb_Executa:
             iPos1 = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iPos1 <> 0 Then
                 iPos2 = InStr(sSQL, "(")
-                sBackupNomeTab = Trim(Mid(sSQL, 13, iPos2 - iPos1))
+                sBackupNomeTab = Trim(Mid(sSQL, iPos1 + Len("CREATE " & mTableComplemento & " TABLE"), iPos2 - iPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sBackupNomeTab)
             End If
         End If

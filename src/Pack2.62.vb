@@ -62,6 +62,7 @@ Partial Module Pack2
             ' message before any DDL has run.
             If gfTSStatus = False Then
                 fSvcPack769 = "Tablespaces não informadas!"
+                Call oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -213,10 +214,10 @@ CopiaCurso:
                 sSQL = sSQL & "'" & Replace(hRSPessoas.Fields("Cidade").Value & "", "'", "''") & "',"
                 sSQL = sSQL & "'" & Replace(hRSPessoas.Fields("Estado").Value & "", "'", "''") & "',"
                 sSQL = sSQL & "'" & Replace(hRSPessoas.Fields("Pais").Value & "", "'", "''") & "',"
-                ' CargaHoraria, Situacao and Status are placed without quotes. Their text has to
-                ' be a valid numeric literal for the INSERT to parse.
-                sSQL = sSQL & hRSPessoas.Fields("CargaHoraria").Value & ","
-                sSQL = sSQL & hRSPessoas.Fields("Situacao").Value & ","
+                ' CargaHoraria and Situacao go through CR_fDesformatVlr, so a Null gives NULL.
+                ' Status is never Null here, because only rows with Status <> 1 were read.
+                sSQL = sSQL & oLib.CR_fDesformatVlr(hRSPessoas.Fields("CargaHoraria").Value) & ","
+                sSQL = sSQL & oLib.CR_fDesformatVlr(hRSPessoas.Fields("Situacao").Value) & ","
                 sSQL = sSQL & hRSPessoas.Fields("Status").Value & ","
                 sSQL = sSQL & "'" & Replace(hRSPessoas.Fields("Observacao").Value & "", "'", "''") & "',"
                 sSQL = sSQL & "'" & Replace(hRSPessoas.Fields("curDocAnexo").Value & "", "'", "''") & "'"
@@ -250,9 +251,9 @@ AprovaCurso:
         ' to CR_fFormatDataEdit. The result is placed in the statement without quotes, so whatever
         ' that call returns has to be a complete literal.
         sSQL = sSQL & oLib.CR_fFormatDataEdit(VBLibrary.VB6Methods.Format6(hRSPessoas1.Fields("DataEnvio").Value, "dd/mm/yyyy", 0, 0), mClasseBD, "") & ","
-        sSQL = sSQL & hRSPessoas1.Fields("CodPessoaAprov").Value & ","
+        sSQL = sSQL & oLib.CR_fDesformatVlr(hRSPessoas1.Fields("CodPessoaAprov").Value) & ","
         sSQL = sSQL & oLib.CR_fFormatDataEdit(VBLibrary.VB6Methods.Format6(hRSPessoas1.Fields("DataAprov").Value, "dd/mm/yyyy", 0, 0), mClasseBD, "") & ","
-        sSQL = sSQL & hRSPessoas1.Fields("Notificacao").Value & ", "
+        sSQL = sSQL & oLib.CR_fDesformatVlr(hRSPessoas1.Fields("Notificacao").Value) & ", "
         ' NroReq takes the copied row's NroSequencial, so one old approval row turns into one
         ' approval row per pending course. Example: a person with pending courses 1, 2 and 3 and
         ' approval rows at levels 1 and 2 ends with three rows in WEB_CRL_CURSO and six new
@@ -431,7 +432,7 @@ CopiaFormacao:
                 sSQL = sSQL & "','" & Replace(hRSPessoas.Fields("DataInicio").Value & "", "'", "''")
                 sSQL = sSQL & "','" & Replace(hRSPessoas.Fields("DataTermino").Value & "", "'", "''")
                 sSQL = sSQL & "','" & Replace(hRSPessoas.Fields("Observacao").Value & "", "'", "''")
-                sSQL = sSQL & "'," & hRSPessoas.Fields("Situacao").Value
+                sSQL = sSQL & "'," & oLib.CR_fDesformatVlr(hRSPessoas.Fields("Situacao").Value)
                 sSQL = sSQL & ",'" & Replace(hRSPessoas.Fields("GrauInstrucao").Value & "", "'", "''")
                 sSQL = sSQL & "','" & Replace(hRSPessoas.Fields("Enfase").Value & "", "'", "''")
                 sSQL = sSQL & "'," & hRSPessoas.Fields("Status").Value
@@ -460,9 +461,9 @@ AprovaFormacao:
         sSQL = sSQL & hRSPessoas1.Fields("CodPessoaRequisitado").Value & ","
         sSQL = sSQL & hRSPessoas1.Fields("CodPessoaRequisitado").Value & ","
         sSQL = sSQL & oLib.CR_fFormatDataEdit(VBLibrary.VB6Methods.Format6(hRSPessoas1.Fields("DataEnvio").Value, "dd/mm/yyyy", 0, 0), mClasseBD, "") & ","
-        sSQL = sSQL & hRSPessoas1.Fields("CodPessoaAprov").Value & ","
+        sSQL = sSQL & oLib.CR_fDesformatVlr(hRSPessoas1.Fields("CodPessoaAprov").Value) & ","
         sSQL = sSQL & oLib.CR_fFormatDataEdit(VBLibrary.VB6Methods.Format6(hRSPessoas1.Fields("DataAprov").Value, "dd/mm/yyyy", 0, 0), mClasseBD, "") & ","
-        sSQL = sSQL & hRSPessoas1.Fields("Notificacao").Value & ", "
+        sSQL = sSQL & oLib.CR_fDesformatVlr(hRSPessoas1.Fields("Notificacao").Value) & ", "
         sSQL = sSQL & hRSPessoas.Fields("NroSequencial").Value
         sSQL = sSQL & ")"
         Pilha.Push(14)
@@ -637,9 +638,9 @@ AprovaIdiomas:
         sSQL = sSQL & hRSPessoas1.Fields("CodPessoaRequisitado").Value & ","
         sSQL = sSQL & hRSPessoas1.Fields("CodPessoaRequisitado").Value & ","
         sSQL = sSQL & oLib.CR_fFormatDataEdit(VBLibrary.VB6Methods.Format6(hRSPessoas1.Fields("DataEnvio").Value, "dd/mm/yyyy", 0, 0), mClasseBD, "") & ","
-        sSQL = sSQL & hRSPessoas1.Fields("CodPessoaAprov").Value & ","
+        sSQL = sSQL & oLib.CR_fDesformatVlr(hRSPessoas1.Fields("CodPessoaAprov").Value) & ","
         sSQL = sSQL & oLib.CR_fFormatDataEdit(VBLibrary.VB6Methods.Format6(hRSPessoas1.Fields("DataAprov").Value, "dd/mm/yyyy", 0, 0), mClasseBD, "") & ","
-        sSQL = sSQL & hRSPessoas1.Fields("Notificacao").Value & ", "
+        sSQL = sSQL & oLib.CR_fDesformatVlr(hRSPessoas1.Fields("Notificacao").Value) & ", "
         sSQL = sSQL & hRSPessoas.Fields("NroSequencial").Value
         sSQL = sSQL & ")"
         Pilha.Push(22)
@@ -774,9 +775,9 @@ AprovaExperiencia:
         sSQL = sSQL & hRSPessoas1.Fields("CodPessoaRequisitado").Value & ","
         sSQL = sSQL & hRSPessoas1.Fields("CodPessoaRequisitado").Value & ","
         sSQL = sSQL & oLib.CR_fFormatDataEdit(VBLibrary.VB6Methods.Format6(hRSPessoas1.Fields("DataEnvio").Value, "dd/mm/yyyy", 0, 0), mClasseBD, "") & ","
-        sSQL = sSQL & hRSPessoas1.Fields("CodPessoaAprov").Value & ","
+        sSQL = sSQL & oLib.CR_fDesformatVlr(hRSPessoas1.Fields("CodPessoaAprov").Value) & ","
         sSQL = sSQL & oLib.CR_fFormatDataEdit(VBLibrary.VB6Methods.Format6(hRSPessoas1.Fields("DataAprov").Value, "dd/mm/yyyy", 0, 0), mClasseBD, "") & ","
-        sSQL = sSQL & hRSPessoas1.Fields("Notificacao").Value & ", "
+        sSQL = sSQL & oLib.CR_fDesformatVlr(hRSPessoas1.Fields("Notificacao").Value) & ", "
         sSQL = sSQL & hRSPessoas.Fields("NroSequencial").Value
         sSQL = sSQL & ")"
         Pilha.Push(27)
@@ -901,9 +902,9 @@ AprovaOutraExp:
         sSQL = sSQL & hRSPessoas1.Fields("CodPessoaRequisitado").Value & ","
         sSQL = sSQL & hRSPessoas1.Fields("CodPessoaRequisitado").Value & ","
         sSQL = sSQL & oLib.CR_fFormatDataEdit(VBLibrary.VB6Methods.Format6(hRSPessoas1.Fields("DataEnvio").Value, "dd/mm/yyyy", 0, 0), mClasseBD, "") & ","
-        sSQL = sSQL & hRSPessoas1.Fields("CodPessoaAprov").Value & ","
+        sSQL = sSQL & oLib.CR_fDesformatVlr(hRSPessoas1.Fields("CodPessoaAprov").Value) & ","
         sSQL = sSQL & oLib.CR_fFormatDataEdit(VBLibrary.VB6Methods.Format6(hRSPessoas1.Fields("DataAprov").Value, "dd/mm/yyyy", 0, 0), mClasseBD, "") & ","
-        sSQL = sSQL & hRSPessoas1.Fields("Notificacao").Value & ", "
+        sSQL = sSQL & oLib.CR_fDesformatVlr(hRSPessoas1.Fields("Notificacao").Value) & ", "
         sSQL = sSQL & hRSPessoas.Fields("NroSequencial").Value
         sSQL = sSQL & ")"
         Pilha.Push(32)
@@ -1045,9 +1046,9 @@ AprovaHistProf:
         sSQL = sSQL & hRSPessoas1.Fields("CodPessoaRequisitado").Value & ","
         sSQL = sSQL & hRSPessoas1.Fields("CodPessoaRequisitado").Value & ","
         sSQL = sSQL & oLib.CR_fFormatDataEdit(VBLibrary.VB6Methods.Format6(hRSPessoas1.Fields("DataEnvio").Value, "dd/mm/yyyy", 0, 0), mClasseBD, "") & ","
-        sSQL = sSQL & hRSPessoas1.Fields("CodPessoaAprov").Value & ","
+        sSQL = sSQL & oLib.CR_fDesformatVlr(hRSPessoas1.Fields("CodPessoaAprov").Value) & ","
         sSQL = sSQL & oLib.CR_fFormatDataEdit(VBLibrary.VB6Methods.Format6(hRSPessoas1.Fields("DataAprov").Value, "dd/mm/yyyy", 0, 0), mClasseBD, "") & ","
-        sSQL = sSQL & hRSPessoas1.Fields("Notificacao").Value & ", "
+        sSQL = sSQL & oLib.CR_fDesformatVlr(hRSPessoas1.Fields("Notificacao").Value) & ", "
         sSQL = sSQL & hRSPessoas.Fields("NroSequencial").Value
         sSQL = sSQL & ")"
         Pilha.Push(37)
@@ -1165,9 +1166,9 @@ AprovaDivulgacoes:
         sSQL = sSQL & hRSPessoas1.Fields("CodPessoaRequisitado").Value & ","
         sSQL = sSQL & hRSPessoas1.Fields("CodPessoaRequisitado").Value & ","
         sSQL = sSQL & oLib.CR_fFormatDataEdit(VBLibrary.VB6Methods.Format6(hRSPessoas1.Fields("DataEnvio").Value, "dd/mm/yyyy", 0, 0), mClasseBD, "") & ","
-        sSQL = sSQL & hRSPessoas1.Fields("CodPessoaAprov").Value & ","
+        sSQL = sSQL & oLib.CR_fDesformatVlr(hRSPessoas1.Fields("CodPessoaAprov").Value) & ","
         sSQL = sSQL & oLib.CR_fFormatDataEdit(VBLibrary.VB6Methods.Format6(hRSPessoas1.Fields("DataAprov").Value, "dd/mm/yyyy", 0, 0), mClasseBD, "") & ","
-        sSQL = sSQL & hRSPessoas1.Fields("Notificacao").Value & ", "
+        sSQL = sSQL & oLib.CR_fDesformatVlr(hRSPessoas1.Fields("Notificacao").Value) & ", "
         sSQL = sSQL & hRSPessoas.Fields("NroSequencial").Value
         sSQL = sSQL & ")"
         Pilha.Push(42)
@@ -1245,9 +1246,9 @@ AprovaFerias:
         sSQL = sSQL & hRSPessoas1.Fields("CodPessoaRequis").Value & ","
         sSQL = sSQL & hRSPessoas1.Fields("CodPessoaRequisitado").Value & ","
         sSQL = sSQL & oLib.CR_fFormatDataEdit(VBLibrary.VB6Methods.Format6(hRSPessoas1.Fields("DataEnvio").Value, "dd/mm/yyyy", 0, 0), mClasseBD, "") & ","
-        sSQL = sSQL & hRSPessoas1.Fields("CodPessoaAprov").Value & ","
+        sSQL = sSQL & oLib.CR_fDesformatVlr(hRSPessoas1.Fields("CodPessoaAprov").Value) & ","
         sSQL = sSQL & oLib.CR_fFormatDataEdit(VBLibrary.VB6Methods.Format6(hRSPessoas1.Fields("DataAprov").Value, "dd/mm/yyyy", 0, 0), mClasseBD, "") & ","
-        sSQL = sSQL & hRSPessoas1.Fields("Notificacao").Value & ", "
+        sSQL = sSQL & oLib.CR_fDesformatVlr(hRSPessoas1.Fields("Notificacao").Value) & ", "
         ' Every migrated vacation approval gets NroReq 1, the same value the new prfNroSequencial
         ' column defaults to. The new row differs from the old NroReq 0 row in that column alone,
         ' so the insert can happen before the old row is deleted.
@@ -1991,7 +1992,7 @@ ExcluiRegistros:
             If PosIni Then
                 '       Verifica nome tabela
                 PosFim = InStr(sSQL, "(")
-                Topico = Trim(Mid(sSQL, 13, PosFim - PosIni))
+                Topico = Trim(Mid(sSQL, PosIni + Len("CREATE " & mTableComplemento & " TABLE"), PosFim - PosIni - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(Topico)
             End If
         End If

@@ -47,6 +47,7 @@ Partial Module Pack2
 			SPTablespace.Show(1, Nothing)
 			If gfTSStatus = False Then
 				fSvcPack770 = "Tablespaces não informadas!"
+				oProg.CR_Termina()
 				Exit Function
 			End If
 		End If
@@ -109,7 +110,7 @@ Chama_SQL:
 			lInStr = InStr(lSQL, "CREATE " & mTableComplemento & " TABLE")
 			If lInStr <> 0 Then
 				lInStrPK = InStr(lSQL, "(")
-				xNomeTabela = Trim(Mid(lSQL, 13, lInStrPK - lInStr))
+				xNomeTabela = Trim(Mid(lSQL, lInStr + Len("CREATE " & mTableComplemento & " TABLE"), lInStrPK - lInStr - Len("CREATE " & mTableComplemento & " TABLE")))
 				sSetPermiteStrNula(xNomeTabela)
 			End If
 		End If
@@ -157,7 +158,7 @@ Chama_SQL:
 			.CR_iTituloJanela = "Atualização 771"
 			.CR_iTituloProcesso = "Atualizando tabelas..."
 		End With
-		vPerc = 100
+		vPerc = 100 / 2
 		iCont = 0
 		InicializaVariaveis(xNomeTabelaNova, lAuxSQL, xDROPAddKey, xFlagAllocate)
 		
@@ -172,6 +173,7 @@ Chama_SQL:
 			SPTablespace.Show(1, Nothing)
 			If gfTSStatus = False Then
 				fSvcPack771 = "Tablespaces não informadas!"
+				oProg.CR_Termina()
 				Exit Function
 			End If
 		End If
@@ -179,6 +181,7 @@ Chama_SQL:
 		' An existing table is always dropped and rebuilt, so its rows are lost every time this
 		' pack runs.
 		If fSeJaExisteTabela("RGL_HORARIO_DIA_VARIAVEL") Then
+			lTitulo = "Removendo RGL_HORARIO_DIA_VARIAVEL"
 			lSQL = "DROP TABLE RGL_HORARIO_DIA_VARIAVEL"
 			vErro.Push(1)
 			GoTo Chama_SQL
@@ -282,7 +285,7 @@ Chama_SQL:
 			lInStr = InStr(lSQL, "CREATE " & mTableComplemento & " TABLE")
 			If lInStr <> 0 Then
 				lInStrPK = InStr(lSQL, "(")
-				xNomeTabela = Trim(Mid(lSQL, 13, lInStrPK - lInStr))
+				xNomeTabela = Trim(Mid(lSQL, lInStr + Len("CREATE " & mTableComplemento & " TABLE"), lInStrPK - lInStr - Len("CREATE " & mTableComplemento & " TABLE")))
 				sSetPermiteStrNula(xNomeTabela)
 			End If
 		End If

@@ -49,7 +49,7 @@ Partial Module Pack2
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        Dim mPercent As Double = 100
+        Dim mPercent As Double = 100 / 7
         Dim mCont As Short = 0
 
         oProg.CR_SetProgresso("Verificação", mPercent * 1)
@@ -63,6 +63,7 @@ Partial Module Pack2
             SPTablespace.Show(1)
             If Not gfTSStatus Then
                 fSvcPack776 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -447,15 +448,15 @@ ExecutaComando:
             lNdxABC = InStr(lsSQL, "CREATE " & mTableComplemento & " TABLE")
             If lNdxABC Then
                 lNdxEDB = InStr(lsSQL, "(")
-                lsTable = Trim$(Mid$(lsSQL, 13, lNdxEDB - lNdxABC))
+                lsTable = Trim$(Mid$(lsSQL, lNdxABC + Len("CREATE " & mTableComplemento & " TABLE"), lNdxEDB - lNdxABC - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(lsTable)
             End If
         End If
 
         'Incremento do progresso
         mCont = mCont + 1
-        ' Each executed statement adds 100 to the value sent. For example, the third statement
-        ' sends 300.
+        ' Each executed statement adds mPercent (100 / 7) to the value sent, so the value stays
+        ' within 100.
         lNdxABC = oProg.CR_SetProgresso(lsProcesso, CShort(mCont * mPercent))
 
         DoEvents6()
@@ -537,7 +538,7 @@ verifica_Erro:
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        Dim mPercent As Double = 100
+        Dim mPercent As Double = 100 / 2
         Dim mCont As Short = 0
 
         oProg.CR_SetProgresso("Verificação", mPercent * 1)
@@ -548,15 +549,17 @@ verifica_Erro:
             SPTablespace.Show(1)
             If Not gfTSStatus Then
                 fSvcPack777 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
 
         InicializaVariaveis(lsTable, lsInitBra, lsDefaultValue, lsEndBra)
 
-        ' These run before this pack's own steps. Their returned text is not checked here.
-        fSvcPack775()
-        fSvcPack774()
+        ' These run before this pack's own steps. A message one of them returns ends this pack.
+        fSvcPack777 = fSvcPack775()
+        If fSvcPack777 = "" Then fSvcPack777 = fSvcPack774()
+        If fSvcPack777 <> "" Then GoTo fim
         '-----------------------------------------------------------------------------------------
         If fSeJaExisteTabela("RAIS") Then
             ' Only raiVincAprGrav is tested, but all four columns are added in one ALTER. A table
@@ -609,7 +612,7 @@ fSvcPack777F:
             lNdxABC = InStr(lsSQL, "CREATE " & mTableComplemento & " TABLE")
             If lNdxABC Then
                 lNdxEDB = InStr(lsSQL, "(")
-                lsTable = Trim$(Mid$(lsSQL, 13, lNdxEDB - lNdxABC))
+                lsTable = Trim$(Mid$(lsSQL, lNdxABC + Len("CREATE " & mTableComplemento & " TABLE"), lNdxEDB - lNdxABC - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(lsTable)
             End If
         End If
@@ -678,7 +681,7 @@ verifica_Erro:
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        Dim mPercent As Double = 100
+        Dim mPercent As Double = 100 / 2
         Dim mCont As Short = 0
 
         oProg.CR_SetProgresso("Verificação", mPercent * 1)
@@ -689,6 +692,7 @@ verifica_Erro:
             SPTablespace.Show(1)
             If Not gfTSStatus Then
                 fSvcPack778 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -743,7 +747,7 @@ fSvcPack778F:
             lNdxABC = InStr(lsSQL, "CREATE " & mTableComplemento & " TABLE")
             If lNdxABC Then
                 lNdxEDB = InStr(lsSQL, "(")
-                lsTable = Trim$(Mid$(lsSQL, 13, lNdxEDB - lNdxABC))
+                lsTable = Trim$(Mid$(lsSQL, lNdxABC + Len("CREATE " & mTableComplemento & " TABLE"), lNdxEDB - lNdxABC - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(lsTable)
             End If
         End If

@@ -47,6 +47,7 @@ Partial Module Pack2
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
                 fSvcPack779 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -95,7 +96,7 @@ Proximo:
             mInTable = InStr(mComando, "CREATE " & mTableComplemento & " TABLE")
             If mInTable Then
                 mIdx = InStr(mComando, "(")
-                mTable = Trim(Mid(mComando, 13, mIdx - mInTable))
+                mTable = Trim(Mid(mComando, mInTable + Len("CREATE " & mTableComplemento & " TABLE"), mIdx - mInTable - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(mTable)
             End If
         End If
@@ -155,6 +156,7 @@ Proximo:
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
                 fSvcPack780 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -200,7 +202,7 @@ Proximo:
             mInTable = InStr(mComando, "CREATE " & mTableComplemento & " TABLE")
             If mInTable Then
                 mIdx = InStr(mComando, "(")
-                mTable = Trim(Mid(mComando, 13, mIdx - mInTable))
+                mTable = Trim(Mid(mComando, mInTable + Len("CREATE " & mTableComplemento & " TABLE"), mIdx - mInTable - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(mTable)
             End If
         End If

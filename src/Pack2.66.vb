@@ -50,6 +50,7 @@ Partial Module Pack2
 			SPTablespace.Show(1, Nothing)
 			If Not gfTSStatus Then
 				fSvcPack781 = "Tablespaces não informadas!"
+				oProg.CR_Termina()
 				Exit Function
 			End If
 		End If
@@ -61,7 +62,8 @@ Partial Module Pack2
 
 		'#####################################################################################################################################################
 
-		fSvcPack791()
+		fSvcPack781 = fSvcPack791()
+		If fSvcPack781 <> "" Then GoTo Fim
 
 		'#####################################################################################################################################################
 
@@ -192,10 +194,10 @@ Partial Module Pack2
 							sSql = sSql & iNroUsa + 1 & ", "
 							sSql = sSql & iNroUsa + 1 & ", "
 							sSql = sSql & "'" & Replace(oRs.Fields("NomeAvaliacao").Value & "", "'", "''") & "',"
-							sSql = sSql & oRs.Fields("PermiteIndividual").Value & ", "
-							sSql = sSql & oRs.Fields("UsaConsensual").Value & ", "
-							sSql = sSql & fChecaCampoInsert(oRs.Fields("PesoTotal").Value, 6) & ", "
-							sSql = sSql & oRs.Fields("TipoPeso").Value & ", "
+							sSql = sSql & oLib.CR_fDesformatVlr(oRs.Fields("PermiteIndividual").Value) & ", "
+							sSql = sSql & oLib.CR_fDesformatVlr(oRs.Fields("UsaConsensual").Value) & ", "
+							sSql = sSql & oLib.CR_fDesformatVlr(oRs.Fields("PesoTotal").Value) & ", "
+							sSql = sSql & oLib.CR_fDesformatVlr(oRs.Fields("TipoPeso").Value) & ", "
 							' Dates are written as dd/mm/yyyy and then converted by
 							' CR_fFormatDataEdit into the literal for the current database class.
 							sSql = sSql & oLib.CR_fFormatDataEdit(Format6(oRs.Fields("DataIniInclusao").Value, "dd/mm/yyyy"), mClasseBD, "") & ", "
@@ -204,21 +206,21 @@ Partial Module Pack2
 							sSql = sSql & oLib.CR_fFormatDataEdit(Format6(oRs.Fields("DataFimRevisao").Value, "dd/mm/yyyy"), mClasseBD, "") & ", "
 							sSql = sSql & oLib.CR_fFormatDataEdit(Format6(oRs.Fields("DataIniTabulacao").Value, "dd/mm/yyyy"), mClasseBD, "") & ", "
 							sSql = sSql & oLib.CR_fFormatDataEdit(Format6(oRs.Fields("DataFimTabulacao").Value, "dd/mm/yyyy"), mClasseBD, "") & ", "
-							sSql = sSql & oRs.Fields("PermiteAlterarResposta").Value & ", "
-							sSql = sSql & oRs.Fields("PermiteAvaliacaoExtra").Value & ", "
+							sSql = sSql & oLib.CR_fDesformatVlr(oRs.Fields("PermiteAlterarResposta").Value) & ", "
+							sSql = sSql & oLib.CR_fDesformatVlr(oRs.Fields("PermiteAvaliacaoExtra").Value) & ", "
 							sSql = sSql & "'" & Replace(oRs.Fields("TextoAbertura01").Value & "", "'", "''") & "',"
 							sSql = sSql & "'" & Replace(oRs.Fields("TextoAbertura02").Value & "", "'", "''") & "',"
 							sSql = sSql & "'" & Replace(oRs.Fields("TextoFim01").Value & "", "'", "''") & "',"
 							sSql = sSql & "'" & Replace(oRs.Fields("TextoFim02").Value & "", "'", "''") & "',"
-							sSql = sSql & oRs.Fields("Q1").Value & ", "
-							sSql = sSql & oRs.Fields("Q2").Value & ", "
-							sSql = sSql & oRs.Fields("Q3").Value & ", "
-							sSql = sSql & oRs.Fields("Q4").Value & ", "
-							sSql = sSql & oRs.Fields("Finalizada").Value & ", "
-							sSql = sSql & oRs.Fields("QtdMinMetas").Value & ", "
-							sSql = sSql & oRs.Fields("QtdMaxMetas").Value & ", "
-							sSql = sSql & oRs.Fields("CodGrupoTendencias").Value & ", "
-							sSql = sSql & oRs.Fields("TempoMinAdmissao").Value & ","
+							sSql = sSql & oLib.CR_fDesformatVlr(oRs.Fields("Q1").Value) & ", "
+							sSql = sSql & oLib.CR_fDesformatVlr(oRs.Fields("Q2").Value) & ", "
+							sSql = sSql & oLib.CR_fDesformatVlr(oRs.Fields("Q3").Value) & ", "
+							sSql = sSql & oLib.CR_fDesformatVlr(oRs.Fields("Q4").Value) & ", "
+							sSql = sSql & oLib.CR_fDesformatVlr(oRs.Fields("Finalizada").Value) & ", "
+							sSql = sSql & oLib.CR_fDesformatVlr(oRs.Fields("QtdMinMetas").Value) & ", "
+							sSql = sSql & oLib.CR_fDesformatVlr(oRs.Fields("QtdMaxMetas").Value) & ", "
+							sSql = sSql & oLib.CR_fDesformatVlr(oRs.Fields("CodGrupoTendencias").Value) & ", "
+							sSql = sSql & oLib.CR_fDesformatVlr(oRs.Fields("TempoMinAdmissao").Value) & ","
 
 							' UsaGrupoConceitos: when fRetornaCst() returns CST0004, only form 1
 							' gets 1 and form 2 gets 0. Otherwise both forms get 1. The
@@ -504,7 +506,8 @@ Partial Module Pack2
 
 		' The related steps run only when their own tables, rows or columns are missing.
 		If Not fSeJaExisteTabela("WEB_MENU_PORTAL") Then
-			fSvcPack734()
+			fSvcPack781 = fSvcPack734()
+			If fSvcPack781 <> "" Then GoTo Fim
 		End If
 
 		sSql = "select * from WEB_MENU_PORTAL where wmpcodmenu = 10002;"
@@ -521,7 +524,8 @@ Partial Module Pack2
 
 			If Not fSeJaExisteColuna("WEB_APROVACAO_STATUS", "NroReq") Then
 
-				fSvcPack769()
+				fSvcPack781 = fSvcPack769()
+				If fSvcPack781 <> "" Then GoTo Fim
 			End If
 		End If
 
@@ -586,9 +590,9 @@ Partial Module Pack2
 					sSql = sSql & oRs.Fields("CodPessoaRequis").Value & ","
 					sSql = sSql & oRs.Fields("CodPessoaRequisitado").Value & ","
 					sSql = sSql & oLib.CR_fFormatDataEdit(Format6(oRs.Fields("DataEnvio").Value, "dd/mm/yyyy"), mClasseBD, "") & ","
-					sSql = sSql & oRs.Fields("CodPessoaAprov").Value & ","
+					sSql = sSql & oLib.CR_fDesformatVlr(oRs.Fields("CodPessoaAprov").Value) & ","
 					sSql = sSql & oLib.CR_fFormatDataEdit(Format6(oRs.Fields("DataAprov").Value, "dd/mm/yyyy"), mClasseBD, "") & ","
-					sSql = sSql & oRs.Fields("Notificacao").Value & ", "
+					sSql = sSql & oLib.CR_fDesformatVlr(oRs.Fields("Notificacao").Value) & ", "
 					sSql = sSql & 1
 
 					sSql = sSql & ")"
@@ -611,10 +615,12 @@ Partial Module Pack2
 			End If
 		End If
 
-		fSvcPack841()
+		fSvcPack781 = fSvcPack841()
+		If fSvcPack781 <> "" Then GoTo Fim
 
 		''notas 818
-		fSvcPack842()
+		fSvcPack781 = fSvcPack842()
+		If fSvcPack781 <> "" Then GoTo Fim
 
 		' The old record is deleted first, so a rerun leaves a single row for version 7770,
 		' service 781.

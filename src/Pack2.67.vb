@@ -48,6 +48,7 @@ Partial Module Pack2
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 fSvcPack783 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -97,7 +98,7 @@ Trata_Erro:
             viPos = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If viPos <> 0 Then
                 viPos2 = InStr(sSQL, "(")
-                vsTable = Trim(Mid(sSQL, 13, viPos2 - viPos))
+                vsTable = Trim(Mid(sSQL, viPos + Len("CREATE " & mTableComplemento & " TABLE"), viPos2 - viPos - Len("CREATE " & mTableComplemento & " TABLE")))
                 CRRotinas.sSetPermiteStrNula(vsTable)
             End If
         End If
@@ -150,7 +151,7 @@ Trata_Erro:
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        viAuxNum = 100
+        viAuxNum = 100 / 8
         viRecord = 0
         oProg.CR_SetProgresso("Verificação", viAuxNum * 1)
         DoEvents6()
@@ -159,6 +160,7 @@ Trata_Erro:
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 fSvcPack793 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -223,9 +225,9 @@ Trata_Erro:
         GoTo 10
 
 8:
-        ' The result of fSvcPack792 is discarded. This function still returns an empty string
-        ' whatever fSvcPack792 reports.
-        fSvcPack792()
+        ' A message returned by fSvcPack792 becomes this function's result.
+        fSvcPack793 = fSvcPack792()
+        If fSvcPack793 <> "" Then GoTo 9
         fSvcPack793 = ""
 9:
 
@@ -245,7 +247,7 @@ Trata_Erro:
             viPos = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If viPos <> 0 Then
                 viPos2 = InStr(sSQL, "(")
-                vsTable = Trim(Mid(sSQL, 13, viPos2 - viPos))
+                vsTable = Trim(Mid(sSQL, viPos + Len("CREATE " & mTableComplemento & " TABLE"), viPos2 - viPos - Len("CREATE " & mTableComplemento & " TABLE")))
                 CRRotinas.sSetPermiteStrNula(vsTable)
             End If
         End If
@@ -316,6 +318,7 @@ Trata_Erro:
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 fSvcPack794 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -344,7 +347,7 @@ Trata_Erro:
             viPos = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If viPos <> 0 Then
                 viPos2 = InStr(sSQL, "(")
-                vsTable = Trim(Mid(sSQL, 13, viPos2 - viPos))
+                vsTable = Trim(Mid(sSQL, viPos + Len("CREATE " & mTableComplemento & " TABLE"), viPos2 - viPos - Len("CREATE " & mTableComplemento & " TABLE")))
                 CRRotinas.sSetPermiteStrNula(vsTable)
             End If
         End If
@@ -401,6 +404,7 @@ Trata_Erro:
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 fSvcPack795 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -448,7 +452,7 @@ Trata_Erro:
             viPos = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If viPos <> 0 Then
                 viPos2 = InStr(sSQL, "(")
-                vsTable = Trim(Mid(sSQL, 13, viPos2 - viPos))
+                vsTable = Trim(Mid(sSQL, viPos + Len("CREATE " & mTableComplemento & " TABLE"), viPos2 - viPos - Len("CREATE " & mTableComplemento & " TABLE")))
                 CRRotinas.sSetPermiteStrNula(vsTable)
             End If
         End If
@@ -497,7 +501,7 @@ Trata_Erro:
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        viAuxNum = 100
+        viAuxNum = 100 / 4
         viRecord = 0
         oProg.CR_SetProgresso("Verificação", viAuxNum * 1)
         DoEvents6()
@@ -506,6 +510,7 @@ Trata_Erro:
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 fSvcPack797 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -553,7 +558,7 @@ Trata_Erro:
             viPos = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If viPos <> 0 Then
                 viPos2 = InStr(sSQL, "(")
-                vsTable = Trim(Mid(sSQL, 13, viPos2 - viPos))
+                vsTable = Trim(Mid(sSQL, viPos + Len("CREATE " & mTableComplemento & " TABLE"), viPos2 - viPos - Len("CREATE " & mTableComplemento & " TABLE")))
                 CRRotinas.sSetPermiteStrNula(vsTable)
             End If
         End If

@@ -58,11 +58,10 @@ Partial Module Pack2
 		'Inicializar a barra de progresso
 		Dim mProgressoMax As Double
 		Dim mProgressoPos As Short
-		' The first call passes 100 (mProgressoMax * 1). After that, each executed statement
-		' passes 100 times its running count, so the 5th passes 500. The 68 numbered steps run at
-		' most once each, so the value peaks at 6800, well under the Short limit of 32767 that
-		' CShort enforces.
-		mProgressoMax = 100
+		' The first call passes one share (mProgressoMax * 1). After that, each executed statement
+		' passes mProgressoMax (100 / 68) times its running count. The 68 numbered steps run at most
+		' once each, so the value peaks at 100.
+		mProgressoMax = 100 / 68
 		mProgressoPos = 0
 
 		oProg.CR_SetProgresso("Verificação", CShort(mProgressoMax * 1))
@@ -81,6 +80,7 @@ Partial Module Pack2
 			' marks failure, the same as the other error returns here.
 			If gfTSStatus = False Then
 				fSvcPack798 = "Tablespaces não informadas!"
+				oProg.CR_Termina()
 				Exit Function
 			End If
 		End If
@@ -1723,9 +1723,9 @@ ExecutarSQL:
 			mPos1 = InStr(mSQL, "CREATE " & mTableComplemento & " TABLE")
 			If mPos1 Then
 				mPos2 = InStr(mSQL, "(")
-				' The name is cut from character 13 up to the first "(", which in these statements
-				' opens the column list. Any change to the CREATE prefix changes what is cut.
-				mNomeTabela = Trim(Mid(mSQL, 13, mPos2 - mPos1))
+				' The name is cut from the end of the prefix up to the first "(", which in these
+				' statements opens the column list.
+				mNomeTabela = Trim(Mid(mSQL, mPos1 + Len("CREATE " & mTableComplemento & " TABLE"), mPos2 - mPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
 				Call sSetPermiteStrNula(mNomeTabela)
 			End If
 		End If

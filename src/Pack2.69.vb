@@ -35,9 +35,9 @@ Partial Module Pack2
             .CR_iTituloJanela = "Atualização 799"
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
-        ' Each executed command advances the progress by iValor. For example, after the 13th
-        ' command the value is 13 * 100 = 1300.
-        iValor = 100
+        ' Each executed command advances the progress by iValor (100 / 13), so after the 13th
+        ' command the value is 100.
+        iValor = 100 / 13
         iPercent = 0
         oProg.CR_SetProgresso("Verificação", iValor * 1)
         VB6Methods.DoEvents6()
@@ -48,6 +48,7 @@ Partial Module Pack2
             sStr = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
+                Call oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -217,7 +218,7 @@ NoResume:
             iInicio = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iInicio Then
                 iFim = InStr(sSQL, "(")
-                sStr2 = Trim(Mid(sSQL, 13, iFim - iInicio))
+                sStr2 = Trim(Mid(sSQL, iInicio + Len("CREATE " & mTableComplemento & " TABLE"), iFim - iInicio - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sStr2)
             End If
         End If

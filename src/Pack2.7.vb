@@ -49,11 +49,11 @@ Partial Module Pack2
 
         ' Depending on your disk speed, adjust the
         ' multiplier to optimize the progress bar
-        Dim Multiplier As Double = 20
+        Dim Multiplier As Double = 100 / 22
         ' Counts executed statements only and drives the progress value.
         Dim ProgCounterCtl As Short = 0
 
-        ' The bar starts at one Multiplier, 20, before any statement runs.
+        ' The bar starts at one Multiplier (100 / 22) before any statement runs.
         oProg.CR_SetProgresso("Verificação", CShort(Multiplier * 1))
         VB6Methods.DoEvents6()
 
@@ -67,6 +67,7 @@ Partial Module Pack2
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 fSvcPack07 = "Tablespaces não informadas!"
+                CRRotinas.oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -545,20 +546,20 @@ SvcPack_SQL:
         mHdlADO.Execute(sComando)
 
         ' sSetPermiteStrNula is called only on mClasseBD = 0 and only for CREATE statements. The
-        ' name is cut from a fixed start position, with a length based on the first "(", so this
+        ' name is cut from the end of the prefix, with a length based on the first "(", so this
         ' depends on every CREATE starting with the same prefix.
         If mClasseBD = 0 Then
             iPos_Create = InStr(sComando, "CREATE " & mTableComplemento & " TABLE")
             If iPos_Create <> 0 Then
                 iPos_Parent = InStr(sComando, "(")
-                sNomeTabela = Trim(Mid(sComando, 13, iPos_Parent - iPos_Create))
+                sNomeTabela = Trim(Mid(sComando, iPos_Create + Len("CREATE " & mTableComplemento & " TABLE"), iPos_Parent - iPos_Create - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula((sNomeTabela))
             End If
         End If
 
         ProgCounterCtl = ProgCounterCtl + 1
         ' Each executed statement moves the bar by Multiplier, and skipped steps do not move it.
-        ' With Multiplier 20, the third executed statement passes 60.
+        ' With Multiplier 100 / 22, the 22nd executed statement passes 100.
         iElemento = CShort(oProg.CR_SetProgresso(sDenominacao, CShort(ProgCounterCtl * Multiplier)))
         ' Lets the progress window repaint between statements.
         VB6Methods.DoEvents6()

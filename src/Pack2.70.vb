@@ -46,9 +46,9 @@ Partial Module Pack2
 		Dim iTam As Short
         Dim iCont As Short
 
-        ' This is the progress step size. After the nth executed statement the position is 100 *
-        ' n, for example 500 after the fifth. Steps skipped by a schema check do not count, so the
-        ' final position depends on how much of the schema already existed.
+        ' This is the progress step size, 100 / 84. After the nth executed statement the position
+        ' is n times that, so it reaches 100 only when all 84 run. Steps skipped by a schema check
+        ' do not count, so the final position depends on how much of the schema already existed.
         Dim dProgresso As Double
 		
 		' Every runtime failure goes to TrataErro, where the user chooses between continuing and
@@ -73,11 +73,11 @@ Partial Module Pack2
 			.CR_iTituloProcesso = "Atualizando tabelas..."
 		End With
 		
-		dProgresso = 100
+		dProgresso = 100 / 84
 		iCont = 0
 		
-        ' The first position, 100, is the same one shown after the first executed statement. iCont
-        ' starts at 0 and is incremented before each update.
+        ' The first position, one step, is the same one shown after the first executed statement.
+        ' iCont starts at 0 and is incremented before each update.
         CRRotinas.oProg.CR_SetProgresso("Verificação", dProgresso * 1)
 		DoEvents6()
 		
@@ -91,8 +91,9 @@ Partial Module Pack2
 			' closed.
 			SPTablespace.Show(1, Nothing)
 			If Not gfTSStatus Then
-                ' This leaves before any statement runs and without passing through Saida, so
-                ' oProg.CR_Termina is not called on this path.
+                ' This leaves before any statement runs and without passing through Saida, so it
+                ' calls oProg.CR_Termina itself.
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
 			End If
         End If
@@ -1465,13 +1466,13 @@ TrataExecSQL:
 
         ' This runs only when mClasseBD is 0 and the statement is a CREATE TABLE built in this
         ' function. Those statements begin with the searched text, so iTam is 1 on a match. The
-        ' text from position 13, iPos - iTam characters long, is trimmed and passed to
+        ' text between the end of that prefix and the first "(" is trimmed and passed to
         ' sSetPermiteStrNula. ALTER, DROP, DELETE and INSERT statements never reach that call.
         If mClasseBD = 0 Then
             iTam = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iTam <> 0 Then
                 iPos = InStr(sSQL, "(")
-                sSQLOracle = Trim(Mid(sSQL, 13, iPos - iTam))
+                sSQLOracle = Trim(Mid(sSQL, iTam + Len("CREATE " & mTableComplemento & " TABLE"), iPos - iTam - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sSQLOracle)
             End If
         End If

@@ -32,9 +32,9 @@ Partial Module Pack2
             .CR_iTituloJanela = "Atualização 796"
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
-        ' Each executed step sets the bar to miProg * mr1, so it reads 300 after three steps. The
-        ' check below also shows 100.
-        mr1 = 100
+        ' Each executed step sets the bar to miProg * mr1 (100 / 3), so it reads 100 after three
+        ' steps. The check below also shows one step.
+        mr1 = 100 / 3
         miProg = 0
         oProg.CR_SetProgresso("Verificação", mr1 * 1)
         VB6Methods.DoEvents6()
@@ -50,6 +50,7 @@ Partial Module Pack2
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 fSvcPack796 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -163,7 +164,7 @@ ExecutaSQL:
             mi1 = InStr(mSQL, ("CREATE " & mTableComplemento & " TABLE"))
             If mi1 Then
                 mi2 = InStr(mSQL, "(")
-                mCampo = Trim(Mid(mSQL, 13, mi2 - mi1))
+                mCampo = Trim(Mid(mSQL, mi1 + Len("CREATE " & mTableComplemento & " TABLE"), mi2 - mi1 - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(mCampo)
             End If
         End If
@@ -228,6 +229,7 @@ ExecutaSQL:
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 fSvcPack785 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -275,7 +277,7 @@ ExecutaSQL:
             mi1 = InStr(mSQL, ("CREATE " & mTableComplemento & " TABLE"))
             If mi1 Then
                 mi2 = InStr(mSQL, "(")
-                mCampo = Trim(Mid(mSQL, 13, mi2 - mi1))
+                mCampo = Trim(Mid(mSQL, mi1 + Len("CREATE " & mTableComplemento & " TABLE"), mi2 - mi1 - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(mCampo)
             End If
         End If
@@ -321,7 +323,7 @@ ExecutaSQL:
             .CR_iTituloJanela = "Atualização 786"
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
-        mr1 = 100
+        mr1 = 100 / 8
         miProg = 0
         oProg.CR_SetProgresso("Verificação", mr1 * 1)
         VB6Methods.DoEvents6()
@@ -334,6 +336,7 @@ ExecutaSQL:
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 fSvcPack786 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -462,7 +465,7 @@ ExecutaSQL:
             mi1 = InStr(mSQL, ("CREATE " & mTableComplemento & " TABLE"))
             If mi1 Then
                 mi2 = InStr(mSQL, "(")
-                mCampo = Trim(Mid(mSQL, 13, mi2 - mi1))
+                mCampo = Trim(Mid(mSQL, mi1 + Len("CREATE " & mTableComplemento & " TABLE"), mi2 - mi1 - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(mCampo)
             End If
         End If

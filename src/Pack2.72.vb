@@ -32,9 +32,9 @@ Partial Module Pack2
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        ' Progress is reported as a step count times percAtu. The check reports 100, and after the
-        ' third statement the value is 300.
-        Dim percAtu As Double = 100
+        ' Progress is reported as a step count times percAtu (100 / 15). The check reports one
+        ' step, and after the 15th statement the value is 100.
+        Dim percAtu As Double = 100 / 15
         Dim nCont As Short = 0
         '................................................
         oProg.CR_SetProgresso("Verificação", percAtu * 1)
@@ -292,10 +292,11 @@ proximaAlteracao787:   '@A01
         '.............................................................
 
 L_787:
-        ' The return values of the neighbouring steps are not checked. This step reports success
-        ' once both have returned.
-        fSvcPack786()
-        fSvcPack788()
+        ' A message returned by either neighbouring step ends this step with it. This step reports
+        ' success once both have returned "".
+        fSvcPack787 = fSvcPack786()
+        If fSvcPack787 = "" Then fSvcPack787 = fSvcPack788()
+        If fSvcPack787 <> "" Then GoTo sair_fSvcPack787
 
         fSvcPack787 = ""
 sair_fSvcPack787:
@@ -329,7 +330,7 @@ Pos_Proxima_Alteracao787:   '@A01
             nPos = InStr(Sql, "CREATE " & mTableComplemento & " TABLE")
             If nPos Then
                 nPosicao2 = InStr(Sql, "(")
-                NomeTabela = Trim(Mid(Sql, 13, nPosicao2 - nPos))
+                NomeTabela = Trim(Mid(Sql, nPos + Len("CREATE " & mTableComplemento & " TABLE"), nPosicao2 - nPos - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(NomeTabela)
             End If
         End If
@@ -362,8 +363,10 @@ Pos_Proxima_Alteracao787:   '@A01
             Case 14 : GoTo Prox787_14
             Case 15 : GoTo L_787
         End Select
-' This is reached only from the tablespace refusal, and it returns the text set there.
+' This is reached only from the tablespace refusal; it closes the progress window and returns
+' the text set there.
 Sair_Atualiza_SvcPack787:
+        oProg.CR_Termina()
         Exit Function
     End Function
 End Module

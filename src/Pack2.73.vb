@@ -32,9 +32,9 @@ Partial Module Pack2
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        ' Each executed statement adds dPasso to the progress value. After two statements the bar
-        ' is given 200.
-        dPasso = 100
+        ' Each executed statement adds dPasso (100 / 2) to the progress value. After two
+        ' statements the bar is given 100.
+        dPasso = 100 / 2
         iPasso = 0
         oProg.CR_SetProgresso("Verificação", dPasso * 1)
         VB6Methods.DoEvents6()
@@ -46,6 +46,7 @@ Partial Module Pack2
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
                 fSvcPack792 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -195,7 +196,7 @@ Continua_3:
             iPos1 = InStr(sSqlTmp, "CREATE " & mTableComplemento & " TABLE")
             If iPos1 Then
                 iPos2 = InStr(sSqlTmp, "(")
-                sTableName = Trim(Mid(sSqlTmp, 13, iPos2 - iPos1))
+                sTableName = Trim(Mid(sSqlTmp, iPos1 + Len("CREATE " & mTableComplemento & " TABLE"), iPos2 - iPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
                 'Para alter creat pode incluir restricao de campo com valor NULO?
                 'Caso Sim, verificar se a tabela esta sendo criada ou Alterada
                 'O valor da variavel e usada para alter table, somente no PostgreSQL
@@ -267,6 +268,7 @@ Continua_3:
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
                 fSvcPack782 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -330,7 +332,7 @@ Continua_2:
             iPos1 = InStr(sSqlTmp, "CREATE " & mTableComplemento & " TABLE")
             If iPos1 Then
                 iPos2 = InStr(sSqlTmp, "(")
-                sTableName = Trim(Mid(sSqlTmp, 13, iPos2 - iPos1))
+                sTableName = Trim(Mid(sSqlTmp, iPos1 + Len("CREATE " & mTableComplemento & " TABLE"), iPos2 - iPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
                 'Para alter creat pode incluir restricao de campo com valor NULO?
                 'Caso Sim, verificar se a tabela esta sendo criada ou Alterada
                 'O valor da variavel e usada para alter table, somente no PostgreSQL
@@ -382,7 +384,7 @@ Continua_2:
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        dPasso = 100
+        dPasso = 100 / 2
         iPasso = 0
         oProg.CR_SetProgresso("Verificação", dPasso * 1)
         VB6Methods.DoEvents6()
@@ -394,6 +396,7 @@ Continua_2:
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
                 fSvcPack784 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -470,7 +473,7 @@ Continua_3:
             iPos1 = InStr(sSqlTmp, "CREATE " & mTableComplemento & " TABLE")
             If iPos1 Then
                 iPos2 = InStr(sSqlTmp, "(")
-                sTableName = Trim(Mid(sSqlTmp, 13, iPos2 - iPos1))
+                sTableName = Trim(Mid(sSqlTmp, iPos1 + Len("CREATE " & mTableComplemento & " TABLE"), iPos2 - iPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
                 'Para alter creat pode incluir restricao de campo com valor NULO?
                 'Caso Sim, verificar se a tabela esta sendo criada ou Alterada
                 'O valor da variavel e usada para alter table, somente no PostgreSQL
@@ -539,6 +542,7 @@ Continua_3:
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
                 fSvcPack788 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -610,7 +614,7 @@ Continua_2:
             iPos1 = InStr(sSqlTmp, "CREATE " & mTableComplemento & " TABLE")
             If iPos1 Then
                 iPos2 = InStr(sSqlTmp, "(")
-                sTableName = Trim(Mid(sSqlTmp, 13, iPos2 - iPos1))
+                sTableName = Trim(Mid(sSqlTmp, iPos1 + Len("CREATE " & mTableComplemento & " TABLE"), iPos2 - iPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
                 'Para alter creat pode incluir restricao de campo com valor NULO?
                 'Caso Sim, verificar se a tabela esta sendo criada ou Alterada
                 'O valor da variavel e usada para alter table, somente no PostgreSQL

@@ -42,7 +42,7 @@ Partial Module Pack2
 
         ' Each created table advances progress by this amount, and vPasso counts the tables
         ' created.
-        vProgresso = 100
+        vProgresso = 100 / 9
         vPasso = 0
         oProg.CR_SetProgresso("Verificação", CShort(vProgresso * 1))
         DoEvents6()
@@ -53,7 +53,9 @@ Partial Module Pack2
             vProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
-                ' This return comes before any table is created and bypasses Final.
+                ' This return comes before any table is created and bypasses Final, so it closes the
+                ' progress window itself.
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -375,9 +377,10 @@ vTRY7:
 vTRY8:
         ' These packs run after the tables here exist. While this handler is active, an error
         ' raised out of them also reaches vErro and the continue prompt.
-        Call fSvcPack790()
+        fSvcPack789 = fSvcPack790()
 
-        Call fSvcPack809()
+        If fSvcPack789 = "" Then fSvcPack789 = fSvcPack809()
+        If fSvcPack789 <> "" Then GoTo Final
 
         oProg.CR_SetProgresso("Setando Versão", 100)
         ' An empty string is the success result. Callers get the error text instead when the user
@@ -412,17 +415,16 @@ vExecuta:
             vPosIni = InStr(vSQL, "CREATE " & mTableComplemento & " TABLE")
             If vPosIni > 0 Then
                 vPosFim = InStr(vSQL, "(")
-                ' The table name is cut out of the statement text at a fixed start position. Any
-                ' change to the CREATE prefix built in the blocks above moves the name this
-                ' expects.
-                vTabAncora = Trim(Mid(vSQL, 13, (vPosFim - vPosIni)))
+                ' The table name is cut out of the statement text from the end of the CREATE
+                ' prefix up to the first "(".
+                vTabAncora = Trim(Mid(vSQL, vPosIni + Len("CREATE " & mTableComplemento & " TABLE"), (vPosFim - vPosIni - Len("CREATE " & mTableComplemento & " TABLE"))))
                 Call sSetPermiteStrNula(vTabAncora)
             End If
         End If
         vPasso = vPasso + 1
-        ' Progress grows by vProgresso for each table actually created. For example, the third
-        ' creation reports 3 * 100 = 300. Tables that already exist add nothing, so the final
-        ' figure depends on how many were missing.
+        ' Progress grows by vProgresso (100 / 9) for each table actually created, so it stays
+        ' within 100. Tables that already exist add nothing, so the final figure depends on how
+        ' many were missing.
         vPosIni = CShort(oProg.CR_SetProgresso(vProcesso, CShort(vPasso * vProgresso)))
         DoEvents6()
 

@@ -52,6 +52,7 @@ Partial Module Pack2
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 fSvcPack790 = "Tablespaces não informadas!"
+                Call oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -69,7 +70,7 @@ Partial Module Pack2
         End If
 
 
-        Dim sCodEmp2() As String
+        Dim sCodEmp2() As String = {}
         Dim sEmp As Object = Nothing
         Dim iPos As Int16
 
@@ -122,6 +123,7 @@ Partial Module Pack2
         fSvcPack790 = ""
 
 LABEL_RETORNO:
+        If Not rsFil Is Nothing AndAlso rsFil.State <> ObjectStateEnum.adStateClosed Then rsFil.Close()
         Call oProg.CR_Termina()
         Exit Function
 
@@ -179,7 +181,7 @@ Trata_Erro:
             .CR_iTituloJanela = "Atualização 791"
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
-        Progresso = 100
+        Progresso = 100 / 2
         pos = 0
         Call oProg.CR_SetProgresso("Verificação", Progresso * 1)
         DoEvents6()
@@ -188,6 +190,7 @@ Trata_Erro:
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 fSvcPack791 = "Tablespaces não informadas!"
+                Call oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -244,13 +247,13 @@ LABEL_ERRO_SQWL:
             iPos = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iPos > 0 Then
                 iPos_Aux = InStr(sSQL, "(")
-                sNomeTabela = Trim(Mid(sSQL, 13, iPos_Aux - iPos))
+                sNomeTabela = Trim(Mid(sSQL, iPos + Len("CREATE " & mTableComplemento & " TABLE"), iPos_Aux - iPos - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sNomeTabela)
             End If
         End If
         pos = pos + 1
         ' The value passed grows by Progresso for each executed statement. After the ALTER pos is
-        ' 1 and 100 is shown, after the UPDATE pos is 2 and 200 is shown.
+        ' 1 and 50 is shown, after the UPDATE pos is 2 and 100 is shown.
         iPos = oProg.CR_SetProgresso(sProcessoAux, Progresso * pos) : DoEvents6()
         ' An empty stack means the executor was reached with no next step pushed. Raising error 3
         ' sends control to Trata_Erro instead of running off the end of the function.
@@ -309,7 +312,7 @@ LABEL_ERRO_SQWL:
             .CR_iTituloJanela = "Atualização 809"
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
-        Progresso = 100
+        Progresso = 100 / 3
         pos = 0
         Call oProg.CR_SetProgresso("Verificação", Progresso * 1)
         DoEvents6()
@@ -318,6 +321,7 @@ LABEL_ERRO_SQWL:
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 fSvcPack809 = "Tablespaces não informadas!"
+                Call oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -391,7 +395,7 @@ LABEL_ERRO_SQWL:
             iPos = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iPos > 0 Then
                 iPos_Aux = InStr(sSQL, "(")
-                sNomeTabela = Trim(Mid(sSQL, 13, iPos_Aux - iPos))
+                sNomeTabela = Trim(Mid(sSQL, iPos + Len("CREATE " & mTableComplemento & " TABLE"), iPos_Aux - iPos - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sNomeTabela)
             End If
         End If

@@ -36,6 +36,7 @@ Dim OracleDefaultNewValue As String = ""
     
     nroProgresso = 0
         
+    TotalProgresso = 100 / 6
     CRRotinas.oProg.CR_SetProgresso("Verificação", CShort(1 * TotalProgresso))
     
     ' DoEvents lets the progress window repaint before the database work starts.
@@ -50,6 +51,7 @@ Dim OracleDefaultNewValue As String = ""
         ' nothing.
         If Not CRRotinas.gfTSStatus Then
             fSvcPack813 = "Tablespaces não informadas!"
+            CRRotinas.oProg.CR_Termina()
             Exit Function
         End If
     End If
@@ -286,7 +288,7 @@ fimCase:
         If j <> 0 Then
             n = InStr(TabelaCriar, "(")
             ' The table name is cut from before the first "(" and trimmed of its spaces.
-            vTabelaAtuando = Trim(VB.Mid(TabelaCriar, 13, n - j))
+            vTabelaAtuando = Trim(VB.Mid(TabelaCriar, j + Len("CREATE " & CRRotinas.mTableComplemento & " TABLE"), n - j - Len("CREATE " & CRRotinas.mTableComplemento & " TABLE")))
             CRRotinas.sSetPermiteStrNula(vTabelaAtuando)
         End If
         

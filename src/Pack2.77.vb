@@ -24,7 +24,7 @@ Partial Module Pack2
         Dim sNomeTable As String = ""
         Dim sProcesso As String = ""
         Dim sMsgErro As String = ""
-        Dim nCtdLoopQueue As Short
+        Dim nCtdLoopQueue As Integer
         Dim nPercent As Double
         Dim sChvGeracao As String = ""
         Dim sChvIdent As String = ""
@@ -61,6 +61,7 @@ Partial Module Pack2
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -70,10 +71,11 @@ Partial Module Pack2
         '============================================================================
         ' Correção pacotes anteriores
         '============================================================================
-        fSvcPack743()
-        ' The earlier packs run first and their return values are ignored, so a failure they
-        ' report does not stop this step.
-        fSvcPack781()
+        fSvcPack821 = fSvcPack743()
+        If fSvcPack821 <> "" Then GoTo EndFunctionFim
+        ' The earlier packs run first; a message one of them returns ends this step.
+        fSvcPack821 = fSvcPack781()
+        If fSvcPack821 <> "" Then GoTo EndFunctionFim
 
         ' Garantir as propriedades 
         oProg.CR_iTituloJanela = "Atualização 821"
@@ -449,16 +451,16 @@ Etapa7:
                             sSQL = sSQL & " CodConceitoSelConsensual = " & xRsBd.Fields("CodConceitoSelConsensual").Value & ","
                         End If
                         If xRsBd.Fields("Nota").Value > -1 And xRsBd2.Fields("Nota").Value = -1 Then
-                            sSQL = sSQL & " Nota = " & xRsBd.Fields("Nota").Value & ","
+                            sSQL = sSQL & " Nota = " & oLib.CR_fDesformatVlr(xRsBd.Fields("Nota").Value) & ","
                         End If
                         If xRsBd.Fields("NotaConsensual").Value > -1 And xRsBd2.Fields("NotaConsensual").Value = -1 Then
-                            sSQL = sSQL & " NotaConsensual = " & xRsBd.Fields("NotaConsensual").Value & ","
+                            sSQL = sSQL & " NotaConsensual = " & oLib.CR_fDesformatVlr(xRsBd.Fields("NotaConsensual").Value) & ","
                         End If
                         If xRsBd.Fields("PercentAting").Value > 0 And xRsBd2.Fields("PercentAting").Value = 0 Then
-                            sSQL = sSQL & " PercentAting = " & xRsBd.Fields("PercentAting").Value & ","
+                            sSQL = sSQL & " PercentAting = " & oLib.CR_fDesformatVlr(xRsBd.Fields("PercentAting").Value) & ","
                         End If
                         If xRsBd.Fields("PercentAtingConsensual").Value > 0 And xRsBd2.Fields("PercentAtingConsensual").Value = 0 Then
-                            sSQL = sSQL & " PercentAtingConsensual = " & xRsBd.Fields("PercentAtingConsensual").Value & ","
+                            sSQL = sSQL & " PercentAtingConsensual = " & oLib.CR_fDesformatVlr(xRsBd.Fields("PercentAtingConsensual").Value) & ","
                         End If
 
 
@@ -554,14 +556,14 @@ Etapa7:
                         sSQL = sSQL & xRsBd.Fields("CodAvaliado").Value & ","
                         sSQL = sSQL & xRsBd.Fields("CodAvaliador").Value & ","
                         sSQL = sSQL & xRsBd.Fields("TipoAvaliador").Value & ","
-                        sSQL = sSQL & xRsBd.Fields("CodConceitoSel").Value & ","
-                        sSQL = sSQL & xRsBd.Fields("Nota").Value & ","
-                        sSQL = sSQL & xRsBd.Fields("CodConceitoSelConsensual").Value & ","
-                        sSQL = sSQL & xRsBd.Fields("NotaConsensual").Value & ","
+                        sSQL = sSQL & oLib.CR_fDesformatVlr(xRsBd.Fields("CodConceitoSel").Value) & ","
+                        sSQL = sSQL & oLib.CR_fDesformatVlr(xRsBd.Fields("Nota").Value) & ","
+                        sSQL = sSQL & oLib.CR_fDesformatVlr(xRsBd.Fields("CodConceitoSelConsensual").Value) & ","
+                        sSQL = sSQL & oLib.CR_fDesformatVlr(xRsBd.Fields("NotaConsensual").Value) & ","
                         sSQL = sSQL & "'" & xRsBd.Fields("CodGPConceitoSel").Value & "',"
                         sSQL = sSQL & "'" & xRsBd.Fields("CodGPConceitoSelConsensual").Value & "',"
-                        sSQL = sSQL & xRsBd.Fields("PercentAting").Value & ","
-                        sSQL = sSQL & xRsBd.Fields("PercentAtingConsensual").Value & ","
+                        sSQL = sSQL & oLib.CR_fDesformatVlr(xRsBd.Fields("PercentAting").Value) & ","
+                        sSQL = sSQL & oLib.CR_fDesformatVlr(xRsBd.Fields("PercentAtingConsensual").Value) & ","
                         ' Appending "" turns a Null justification into an empty string. Single
                         ' quotes are doubled so the text stays inside the literal.
                         sSQL = sSQL & "'" & Replace(xRsBd.Fields("Justificativa").Value & "", "'", "''") & "'"
@@ -635,15 +637,15 @@ Etapa7:
                         sSQL = sSQL & "'" & xRsBd.Fields("CodCompetencia").Value & "',"
                         sSQL = sSQL & "'" & xRsBd.Fields("CodItemCompet").Value & "',"
                         sSQL = sSQL & xRsBd.Fields("TipoAvaliacao").Value & ","
-                        sSQL = sSQL & xRsBd.Fields("NroFilial").Value & ","
+                        sSQL = sSQL & oLib.CR_fDesformatVlr(xRsBd.Fields("NroFilial").Value) & ","
                         sSQL = sSQL & "'" & xRsBd.Fields("CodLotacao").Value & "',"
                         sSQL = sSQL & "'" & xRsBd.Fields("CodGrupoCargos").Value & "',"
                         sSQL = sSQL & "'" & xRsBd.Fields("CodCargo").Value & "',"
-                        sSQL = sSQL & xRsBd.Fields("CodPessoaAvaliado").Value & ","
-                        sSQL = sSQL & xRsBd.Fields("CodPessoaRespons").Value & ","
-                        sSQL = sSQL & xRsBd.Fields("NroItem").Value & ","
-                        sSQL = sSQL & xRsBd.Fields("PesoItem").Value & ","
-                        sSQL = sSQL & xRsBd.Fields("Finalizada").Value
+                        sSQL = sSQL & oLib.CR_fDesformatVlr(xRsBd.Fields("CodPessoaAvaliado").Value) & ","
+                        sSQL = sSQL & oLib.CR_fDesformatVlr(xRsBd.Fields("CodPessoaRespons").Value) & ","
+                        sSQL = sSQL & oLib.CR_fDesformatVlr(xRsBd.Fields("NroItem").Value) & ","
+                        sSQL = sSQL & oLib.CR_fDesformatVlr(xRsBd.Fields("PesoItem").Value) & ","
+                        sSQL = sSQL & oLib.CR_fDesformatVlr(xRsBd.Fields("Finalizada").Value)
                         sSQL = sSQL & ")"
 
                         mHdlADO.Execute(sSQL, , -1)
@@ -755,12 +757,14 @@ Etapa8:
         '============================================================================
         ' 6343 - atualiza ED1_Cadastro para ter o mesmo CI na chave primária do passo
         '============================================================================
-        fSvcPack867()
+        fSvcPack821 = fSvcPack867()
+        If fSvcPack821 <> "" Then GoTo EndFunctionFim
 
         '============================================================================
         ' 6538 - muda nome questionário
         '============================================================================
-        fSvcPack873()
+        fSvcPack821 = fSvcPack873()
+        If fSvcPack821 <> "" Then GoTo EndFunctionFim
 
 FimPatch:
         ' The control row is deleted first, so the insert in Patch leaves a single row even when
@@ -815,13 +819,13 @@ Vai:
         mHdlADO.Execute(sSQL, , -1)
 
         ' When mClasseBD is 0, each table created here is passed to sSetPermiteStrNula. The name
-        ' is cut from sSQL at a fixed start position, so the CREATE prefix must keep the layout
+        ' is cut from sSQL right after the CREATE prefix, so that prefix must keep the layout
         ' built in the steps above.
         If mClasseBD = 0 Then
             nPosic = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If nPosic <> 0 Then
                 nPosicFim = InStr(sSQL, "(")
-                sNomeTable = Trim(Mid(sSQL, 13, nPosicFim - nPosic))
+                sNomeTable = Trim(Mid(sSQL, nPosic + Len("CREATE " & mTableComplemento & " TABLE"), nPosicFim - nPosic - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sNomeTable)
             End If
         End If

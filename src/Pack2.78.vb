@@ -39,6 +39,7 @@ Partial Module Pack2
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
+        rTamSelect = 100 / 5
         iTamAtual = 0 : CRRotinas.oProg.CR_SetProgresso("Verificação", CShort(rTamSelect * 1))
         VB6Methods.DoEvents6()
 
@@ -47,7 +48,7 @@ Partial Module Pack2
         If mClasseBD = 1 And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
             sOperacao = "Solicitação Tablespaces"
             Call SPTablespace.Show(1, Nothing)
-            If Not gfTSStatus Then Return "Tablespaces não informadas!"
+            If Not gfTSStatus Then CRRotinas.oProg.CR_Termina() : Return "Tablespaces não informadas!"
         End If
 
         Call InicializaVariaveis(sCriar, sInserir, sAlterar, sExcluir)
@@ -171,9 +172,9 @@ ExecutaSQL:
             iPosIni = InStr(sSQL, "CREATE " & CRRotinas.mTableComplemento & " TABLE")
             If iPosIni <> 0 Then
                 iPosFin = InStr(sSQL, "(")
-                ' The table name is cut from fixed position 13 up to the first "(", so the "CREATE
-                ' ... TABLE" prefix built above must keep its length.
-                sStatus = Trim(Mid(sSQL, 13, iPosFin - iPosIni))
+                ' The table name is cut from the end of the "CREATE ... TABLE" prefix up to the
+                ' first "(".
+                sStatus = Trim(Mid(sSQL, iPosIni + Len("CREATE " & CRRotinas.mTableComplemento & " TABLE"), iPosFin - iPosIni - Len("CREATE " & CRRotinas.mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(sStatus)
             End If
         End If
@@ -245,13 +246,14 @@ AlteraTabela:
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
+        rTamSelect = 100 / 10
         iTamAtual = 0 : CRRotinas.oProg.CR_SetProgresso("Verificação", CShort(rTamSelect * 1))
         VB6Methods.DoEvents6()
 
         If mClasseBD = 1 And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
             sOperacao = "Solicitação Tablespaces"
             Call SPTablespace.Show(1, Nothing)
-            If Not gfTSStatus Then Return "Tablespaces não informadas!"
+            If Not gfTSStatus Then CRRotinas.oProg.CR_Termina() : Return "Tablespaces não informadas!"
         End If
 
         Call InicializaVariaveis(sAlterar, sCriar, sInserir, sExcluir)
@@ -513,7 +515,7 @@ ExecutaSQL:
             iPosIni = InStr(sSQL, "CREATE " & CRRotinas.mTableComplemento & " TABLE")
             If iPosIni <> 0 Then
                 iPosFin = InStr(sSQL, "(")
-                sStatus = Trim(Mid(sSQL, 13, iPosFin - iPosIni))
+                sStatus = Trim(Mid(sSQL, iPosIni + Len("CREATE " & CRRotinas.mTableComplemento & " TABLE"), iPosFin - iPosIni - Len("CREATE " & CRRotinas.mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(sStatus)
             End If
         End If
@@ -560,13 +562,13 @@ ExecutaSQL:
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        iTamAtual = 0 : CRRotinas.oProg.CR_SetProgresso("Verificação", 100)
+        iTamAtual = 0 : CRRotinas.oProg.CR_SetProgresso("Verificação", 100 / 2)
         VB6Methods.DoEvents6()
 
         If mClasseBD = 1 And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
             sOperacao = "Solicitação Tablespaces"
             Call SPTablespace.Show(1, Nothing)
-            If Not gfTSStatus Then Return "Tablespaces não informadas!"
+            If Not gfTSStatus Then CRRotinas.oProg.CR_Termina() : Return "Tablespaces não informadas!"
         End If
 
         Call InicializaVariaveis(sAlterar, sCriar, sInserir, sExcluir)
@@ -603,7 +605,7 @@ Curto:
 ExecutaSQL:
         Call AtualizaPostgres(sSQL)
         mHdlADO.Execute(sSQL)
-        iTamAtual += 1 : CRRotinas.oProg.CR_SetProgresso(sOperacao, CShort(iTamAtual * 100))
+        iTamAtual += 1 : CRRotinas.oProg.CR_SetProgresso(sOperacao, CShort(iTamAtual * 100 / 2))
         VB6Methods.DoEvents6()
         If cmpReaderSQL.Count = 0 Then Err.Raise(3)
         Select Case cmpReaderSQL.Pop
@@ -636,13 +638,13 @@ ExecutaSQL:
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        iTamAtual = 0 : CRRotinas.oProg.CR_SetProgresso("Verificação", 100)
+        iTamAtual = 0 : CRRotinas.oProg.CR_SetProgresso("Verificação", 100 / 2)
         VB6Methods.DoEvents6()
 
         If mClasseBD = 1 And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
             sOperacao = "Solicitação Tablespaces"
             Call SPTablespace.Show(1, Nothing)
-            If Not gfTSStatus Then Return "Tablespaces não informadas!"
+            If Not gfTSStatus Then CRRotinas.oProg.CR_Termina() : Return "Tablespaces não informadas!"
         End If
 
         Call InicializaVariaveis(sAlterar, sCriar, sInserir, sExcluir)
@@ -679,7 +681,7 @@ Curto:
 ExecutaSQL:
         Call AtualizaPostgres(sSQL)
         mHdlADO.Execute(sSQL)
-        iTamAtual += 1 : CRRotinas.oProg.CR_SetProgresso(sOperacao, CShort(iTamAtual * 100))
+        iTamAtual += 1 : CRRotinas.oProg.CR_SetProgresso(sOperacao, CShort(iTamAtual * 100 / 2))
         VB6Methods.DoEvents6()
         If cmpReaderSQL.Count = 0 Then Err.Raise(3)
         Select Case cmpReaderSQL.Pop
@@ -712,13 +714,13 @@ ExecutaSQL:
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        iTamAtual = 0 : CRRotinas.oProg.CR_SetProgresso("Verificação", 100)
+        iTamAtual = 0 : CRRotinas.oProg.CR_SetProgresso("Verificação", 100 / 2)
         VB6Methods.DoEvents6()
 
         If mClasseBD = 1 And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
             sOperacao = "Solicitação Tablespaces"
             Call SPTablespace.Show(1, Nothing)
-            If Not gfTSStatus Then Return "Tablespaces não informadas!"
+            If Not gfTSStatus Then CRRotinas.oProg.CR_Termina() : Return "Tablespaces não informadas!"
         End If
 
         Call InicializaVariaveis(sAlterar, sCriar, sInserir, sExcluir)
@@ -755,7 +757,7 @@ Curto:
 ExecutaSQL:
         Call AtualizaPostgres(sSQL)
         mHdlADO.Execute(sSQL)
-        iTamAtual += 1 : CRRotinas.oProg.CR_SetProgresso(sOperacao, CShort(iTamAtual * 100))
+        iTamAtual += 1 : CRRotinas.oProg.CR_SetProgresso(sOperacao, CShort(iTamAtual * 100 / 2))
         VB6Methods.DoEvents6()
         If cmpReaderSQL.Count = 0 Then Err.Raise(3)
         Select Case cmpReaderSQL.Pop

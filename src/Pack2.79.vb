@@ -30,7 +30,7 @@ Partial Module Pack2
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        dTotal = 100
+        dTotal = 100 / 5
         i = 0
 
         CRRotinas.oProg.CR_SetProgresso("Verificação", dTotal * 1)
@@ -48,6 +48,7 @@ Partial Module Pack2
 
             If Not gfTSStatus Then
                 fSvcPack831 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
 
@@ -338,14 +339,14 @@ Comum_Prox_Servico:
         mHdlADO.Execute(sSql)
 
         ' Only for mClasseBD = 0 and only after a CREATE TABLE, sSetPermiteStrNula receives a
-        ' trimmed slice of the statement. The slice starts at character 13, with length (position
-        ' of "(") minus (position of CREATE).
+        ' trimmed slice of the statement. The slice starts right after the CREATE prefix and ends
+        ' before the first "(".
         If mClasseBD = 0 Then
 
             iPosFormula = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If iPosFormula > 0 Then
                 iLenFormula = InStr(sSql, "(")
-                sItens = Trim(Mid(sSql, 13, iLenFormula - iPosFormula))
+                sItens = Trim(Mid(sSql, iPosFormula + Len("CREATE " & mTableComplemento & " TABLE"), iLenFormula - iPosFormula - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sItens)
             End If
         End If
@@ -396,7 +397,7 @@ Comum_Prox_Servico:
         Dim dTotal As Double
         Dim sTabela As String = ""
         Dim oRs As ADODB.Recordset
-        Dim tabelas As String()
+        Dim tabelas As String() = {}
         Dim totTab As Short
 
         '....................................................................................................
@@ -408,7 +409,7 @@ Comum_Prox_Servico:
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        dTotal = 100
+        dTotal = 1
         i = 0
 
         CRRotinas.oProg.CR_SetProgresso("Verificação", dTotal * 1)
@@ -422,6 +423,7 @@ Comum_Prox_Servico:
 
             If Not gfTSStatus Then
                 fSvcPack832 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
 
@@ -439,7 +441,8 @@ Comum_Prox_Servico:
             GoTo Fim_Fim
         End If
 
-        fSvcPack831()
+        fSvcPack832 = fSvcPack831()
+        If fSvcPack832 <> "" Then GoTo Fim_Fim
 
         sSql = "Select * FROM SIS_CONTROLE_SERVICO WHERE Versao = '7770' AND NroServico = 832"
         oRs = mHdlADO.Execute(sSql, , 0)
@@ -500,6 +503,7 @@ Comum_Prox_Servico:
         fSvcPack832 = ""
 
 Fim_Fim:
+        If Not oRs Is Nothing AndAlso oRs.State <> ADODB.ObjectStateEnum.adStateClosed Then oRs.Close()
 
         oProg.CR_Termina()
 

@@ -30,7 +30,7 @@ Partial Module Pack2
       .CR_iTituloProcesso = "Atualizando tabelas..."
     End With
 
-    dPercent = 20
+    dPercent = 100 / 11
     iProg = 0
 
     oProg.CR_SetProgresso("Verificação", dPercent * 1)
@@ -44,6 +44,7 @@ Partial Module Pack2
         SPTablespace.Show(1, Nothing)
         If Not gfTSStatus Then
           fSvcPack08 = "Tablespaces não informadas!"
+          oProg.CR_Termina()
           Exit Function
         End If
       End If
@@ -78,6 +79,9 @@ Partial Module Pack2
 
     If fSeJaExisteTabela("T_LOTACAO_MDO") Then
 
+      ' Without LOTACAO_MDO an earlier run stopped after dropping it, so T_LOTACAO_MDO holds the
+      ' only copy of its rows: the table is created again and refilled from it.
+      If Not fSeJaExisteTabela("LOTACAO_MDO") Then GoTo Label4
       ' A T_LOTACAO_MDO left by an earlier run is dropped so the CREATE below does not fail.
       sSql = "DROP TABLE T_LOTACAO_MDO"
       tSTC.Push(3)
@@ -120,7 +124,10 @@ Partial Module Pack2
 
     Label3:
 
-    Call fConverteFase1LotMDO()
+    If Not fConverteFase1LotMDO() Then
+      fSvcPack08 = mMsgErro
+      GoTo Label13
+    End If
 
     ' LOTACAO_MDO is dropped only after fConverteFase1LotMDO has run against the temporary table
     ' created above. Keep that order.
@@ -153,7 +160,10 @@ Partial Module Pack2
     Label5:
 
     ' Runs only after the new LOTACAO_MDO has been created.
-    Call fConverteFase2LotMDO()
+    If Not fConverteFase2LotMDO() Then
+      fSvcPack08 = mMsgErro
+      GoTo Label13
+    End If
 
     Label6:
 
@@ -305,7 +315,7 @@ Partial Module Pack2
         iPosFim = InStr(sSql, "(")
         'Armazena os nomes de campos que NAO PODEM SER NULO.
         '! diz ao SQLServer que pode ser nulo !
-        sTabela = Trim(Mid(sSql, 13, iPosFim - iPosIni))
+        sTabela = Trim(Mid(sSql, iPosIni + Len("CREATE " & mTableComplemento & " TABLE"), iPosFim - iPosIni - Len("CREATE " & mTableComplemento & " TABLE")))
         Call sSetPermiteStrNula(sTabela)
       End If
     End If
@@ -384,7 +394,7 @@ Partial Module Pack2
       .CR_iTituloProcesso = "Atualizando tabelas..."
     End With
 
-    dPercent = 20
+    dPercent = 100 / 10
     iProg = 0
 
     oProg.CR_SetProgresso("Verificação", dPercent * 1)
@@ -396,6 +406,7 @@ Partial Module Pack2
         SPTablespace.Show(1, Nothing)
         If Not gfTSStatus Then
           fSvcPack09 = "Tablespaces não informadas!"
+          oProg.CR_Termina()
           Exit Function
         End If
       End If
@@ -595,7 +606,7 @@ Partial Module Pack2
         iPosFim = InStr(sSql, "(")
         'Armazena os nomes de campos que NAO PODEM SER NULO.
         '! diz ao SQLServer que pode ser nulo !
-        sTabela = Trim(Mid(sSql, 13, iPosFim - iPosIni))
+        sTabela = Trim(Mid(sSql, iPosIni + Len("CREATE " & mTableComplemento & " TABLE"), iPosFim - iPosIni - Len("CREATE " & mTableComplemento & " TABLE")))
         Call sSetPermiteStrNula(sTabela)
       End If
     End If

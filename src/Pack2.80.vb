@@ -55,10 +55,11 @@ Partial Module Pack2
 		If mClasseBD = eClasseBD.eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
 			sProcesso = "Solicitação Tablespaces"
 			' Oracle DDL appends both tablespaces, so they must be known before any table is
-			' created. On refusal the step returns the message without calling CR_Termina.
+			' created. On refusal the step closes the progress window and returns the message.
 			SPTablespace.Show(1, Nothing)
 			If gfTSStatus = False Then
 				fSvcPack836 = "Tablespaces não informadas!"
+				oProg.CR_Termina()
 				Exit Function
 			End If
 		End If
@@ -71,7 +72,8 @@ Partial Module Pack2
 			' The table already has the new layout, so only step 875 runs, and only when the
 			' signature column is missing.
 			If Not fSeJaExisteColuna("EML_EMAIL_ENVIO", "eeeCodAssinatura") Then
-				fSvcPack875()
+				fSvcPack836 = fSvcPack875()
+				If fSvcPack836 <> "" Then GoTo ROTINA_SAIDA
 			End If
 			' Leaves without writing the control row for 836 and leaves the return value unset.
 			GoTo ROTINA_SAIDA
@@ -316,6 +318,7 @@ ErrorHandler:
 			.CR_iTituloProcesso = "Atualizando tabelas..."
 		End With
 		iRetorno = 0
+		iNroReg = 100 / 11
 		oProg.CR_SetProgresso("Verificação", iNroReg)
 		VB6Methods.DoEvents6()
 		If mClasseBD = eClasseBD.eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
@@ -323,6 +326,7 @@ ErrorHandler:
 			SPTablespace.Show(1, Nothing)
 			If gfTSStatus = False Then
 				fSvcPack839 = "Tablespaces não informadas!"
+				oProg.CR_Termina()
 				Exit Function
 			End If
 		End If
@@ -572,7 +576,7 @@ ValidaSQL:
 			iTamString = InStr(sCmd, "CREATE " & mTableComplemento & " TABLE")
 			If iTamString Then
 				iPos = InStr(sCmd, "(")
-				sTabela = Trim(Mid(sCmd, 13, iPos - iTamString))
+				sTabela = Trim(Mid(sCmd, iTamString + Len("CREATE " & mTableComplemento & " TABLE"), iPos - iTamString - Len("CREATE " & mTableComplemento & " TABLE")))
 				sSetPermiteStrNula(sTabela)
 			End If
 		End If

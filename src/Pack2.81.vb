@@ -50,6 +50,7 @@ Partial Module Pack2
 
         '### Zerando o Progresso ###
         nProg = 0
+        iVezes = 100 / 3
         oProg.CR_SetProgresso("Verificação", iVezes * 1)
         DoEvents6()
 
@@ -60,6 +61,7 @@ Partial Module Pack2
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -133,14 +135,14 @@ ExecutaSql:     '###############################################################
         mHdlADO.Execute(sSql)
 
         If mClasseBD = eClasseBD.PostgreSql Then
-            ' Only CREATE TABLE statements reach this branch. The slice starts at character 13 and
-            ' ends near the first parenthesis. It only lines up when the statement begins with
-            ' this CREATE prefix and the first "(" comes right after the table name.
+            ' Only CREATE TABLE statements reach this branch. The slice starts right after the
+            ' CREATE prefix and ends before the first parenthesis, which must come right after the
+            ' table name.
             nSeqErrNe = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If nSeqErrNe <> 0 Then
                 Dim nPosPar As Short
                 nPosPar = InStr(sSql, "(")
-                sTpTabela = Trim(Mid(sSql, 13, nPosPar - nSeqErrNe))
+                sTpTabela = Trim(Mid(sSql, nSeqErrNe + Len("CREATE " & mTableComplemento & " TABLE"), nPosPar - nSeqErrNe - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sTpTabela)
             End If
         End If
@@ -201,6 +203,7 @@ ExecutaSql:     '###############################################################
 
         '### Zerando o Progresso ###
         nProg = 0
+        iVezes = 100 / 6
         oProg.CR_SetProgresso("Verificação", iVezes * 1)
         DoEvents6()
 
@@ -209,6 +212,7 @@ ExecutaSql:     '###############################################################
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -284,7 +288,7 @@ ExecutaSql:     '###############################################################
             If nSeqErrNe <> 0 Then
                 Dim nPosPar As Short
                 nPosPar = InStr(sSql, "(")
-                sTpTabela = Trim(Mid(sSql, 13, nPosPar - nSeqErrNe))
+                sTpTabela = Trim(Mid(sSql, nSeqErrNe + Len("CREATE " & mTableComplemento & " TABLE"), nPosPar - nSeqErrNe - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sTpTabela)
             End If
         End If
@@ -347,6 +351,7 @@ ExecutaSql:     '###############################################################
 
         '### Zerando o Progresso ###
         nProg = 0
+        iVezes = 100 / 5
         oProg.CR_SetProgresso("Verificação", iVezes * 1)
         DoEvents6()
 
@@ -355,6 +360,7 @@ ExecutaSql:     '###############################################################
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -449,7 +455,7 @@ ExecutaSql:     '###############################################################
             If nSeqErrNe <> 0 Then
                 Dim nPosPar As Short
                 nPosPar = InStr(sSql, "(")
-                sTpTabela = Trim(Mid(sSql, 13, nPosPar - nSeqErrNe))
+                sTpTabela = Trim(Mid(sSql, nSeqErrNe + Len("CREATE " & mTableComplemento & " TABLE"), nPosPar - nSeqErrNe - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sTpTabela)
             End If
         End If
@@ -512,6 +518,7 @@ ExecutaSql:     '###############################################################
 
         '### Zerando o Progresso ###
         nProg = 0
+        iVezes = 100 / 3
         oProg.CR_SetProgresso("Verificação", iVezes * 1)
         DoEvents6()
 
@@ -520,6 +527,7 @@ ExecutaSql:     '###############################################################
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -601,7 +609,7 @@ ExecutaSql:     '###############################################################
             If nSeqErrNe <> 0 Then
                 Dim nPosPar As Short
                 nPosPar = InStr(sSql, "(")
-                sTpTabela = Trim(Mid(sSql, 13, nPosPar - nSeqErrNe))
+                sTpTabela = Trim(Mid(sSql, nSeqErrNe + Len("CREATE " & mTableComplemento & " TABLE"), nPosPar - nSeqErrNe - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sTpTabela)
             End If
         End If

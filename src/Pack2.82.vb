@@ -29,6 +29,7 @@ Partial Module Pack2
         End With
 
         iRet = 0
+        vNroVersao = 100 / 3
         oProg.CR_SetProgresso("Verificação", vNroVersao * 1)
         VB6Methods.DoEvents6()
 
@@ -39,6 +40,7 @@ Partial Module Pack2
             sBanco = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
+                Call oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -117,7 +119,7 @@ Executa_SQL:
             iPos1 = InStr(vSQL, "CREATE " & mTableComplemento & " TABLE")
             If iPos1 Then
                 iPos2 = InStr(vSQL, "(")
-                sTabela = Trim(Mid(vSQL, 13, iPos2 - iPos1))
+                sTabela = Trim(Mid(vSQL, iPos1 + Len("CREATE " & mTableComplemento & " TABLE"), iPos2 - iPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sTabela)
             End If
         End If
@@ -158,6 +160,7 @@ Executa_SQL:
         End With
 
         iRet = 0
+        vNroVersao = 100 / 4
         oProg.CR_SetProgresso("Verificação", vNroVersao * 1)
         VB6Methods.DoEvents6()
 
@@ -165,6 +168,7 @@ Executa_SQL:
             sBanco = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
+                Call oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -276,6 +280,7 @@ Trata_Erro:
         End With
 
         iRet = 0
+        vNroVersao = 100 / 2
         oProg.CR_SetProgresso("Verificação", vNroVersao * 1)
         VB6Methods.DoEvents6()
 
@@ -283,6 +288,7 @@ Trata_Erro:
             sBanco = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
+                Call oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -296,24 +302,25 @@ Trata_Erro:
 
 
         ' Runs the earlier steps in this order. Each one shows its own progress, asks on its own
-        ' errors and records its own number. Their return values are not checked, so the sequence
-        ' goes on after a step that returned an error text.
-        fSvcPack819()
-        fSvcPack820()
-        fSvcPack821()
-        fSvcPack825()
-        fSvcPack827()
-        fSvcPack828()
-        fSvcPack830()
-        fSvcPack835()
-        fSvcPack836()
-        fSvcPack838()
-        fSvcPack839()
-        fSvcPack840()
-        fSvcPack843()
-        fSvcPack845()
-        fSvcPack846()
-' The row for 847 is written whatever the steps above returned.
+        ' errors and records its own number. The first one that returns a message ends this step
+        ' with it.
+        fSvcPack847 = fSvcPack819()
+        If fSvcPack847 = "" Then fSvcPack847 = fSvcPack820()
+        If fSvcPack847 = "" Then fSvcPack847 = fSvcPack821()
+        If fSvcPack847 = "" Then fSvcPack847 = fSvcPack825()
+        If fSvcPack847 = "" Then fSvcPack847 = fSvcPack827()
+        If fSvcPack847 = "" Then fSvcPack847 = fSvcPack828()
+        If fSvcPack847 = "" Then fSvcPack847 = fSvcPack830()
+        If fSvcPack847 = "" Then fSvcPack847 = fSvcPack835()
+        If fSvcPack847 = "" Then fSvcPack847 = fSvcPack836()
+        If fSvcPack847 = "" Then fSvcPack847 = fSvcPack838()
+        If fSvcPack847 = "" Then fSvcPack847 = fSvcPack839()
+        If fSvcPack847 = "" Then fSvcPack847 = fSvcPack840()
+        If fSvcPack847 = "" Then fSvcPack847 = fSvcPack843()
+        If fSvcPack847 = "" Then fSvcPack847 = fSvcPack845()
+        If fSvcPack847 = "" Then fSvcPack847 = fSvcPack846()
+        If fSvcPack847 <> "" Then GoTo FIM
+' The row for 847 is written only after every step above returned "".
 Atualiza_Servico:
         vSQL = "DELETE FROM SIS_CONTROLE_SERVICO WHERE Versao = '7770' AND NroServico = 847"
         Executa(vSQL, sErro, iRet, sBanco, vNroVersao, 0)
@@ -369,6 +376,7 @@ Trata_Erro:
         End With
 
         iRet = 0
+        vNroVersao = 100 / 3
         oProg.CR_SetProgresso("Verificação", vNroVersao * 1)
         VB6Methods.DoEvents6()
 
@@ -376,6 +384,7 @@ Trata_Erro:
             sBanco = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
+                Call oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -454,6 +463,7 @@ Trata_Erro:
         End With
 
         iRet = 0
+        vNroVersao = 100 / 3
         oProg.CR_SetProgresso("Verificação", vNroVersao * 1)
         VB6Methods.DoEvents6()
 
@@ -461,6 +471,7 @@ Trata_Erro:
             sBanco = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
+                Call oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -528,7 +539,7 @@ Executa_SQL:
             iPos1 = InStr(vSQL, "CREATE " & mTableComplemento & " TABLE")
             If iPos1 Then
                 iPos2 = InStr(vSQL, "(")
-                sTabela = Trim(Mid(vSQL, 13, iPos2 - iPos1))
+                sTabela = Trim(Mid(vSQL, iPos1 + Len("CREATE " & mTableComplemento & " TABLE"), iPos2 - iPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sTabela)
             End If
         End If
@@ -562,6 +573,7 @@ Executa_SQL:
         End With
 
         iRet = 0
+        vNroVersao = 100 / 4
         oProg.CR_SetProgresso("Verificação", vNroVersao * 1)
         VB6Methods.DoEvents6()
 
@@ -569,6 +581,7 @@ Executa_SQL:
             sBanco = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
+                Call oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If

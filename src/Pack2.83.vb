@@ -63,6 +63,7 @@ Partial Module Pack2
 
         bCancel = 0
 
+        dProgress = 100 / 63
         CRRotinas.oProg.CR_SetProgresso("Verificação", dProgress * 1)
 
         VB6Methods.DoEvents6()
@@ -79,6 +80,7 @@ Partial Module Pack2
                 ' Stops before any statement has run, so the database is left unchanged.
                 If gfTSStatus = False Then
                     fSvcPack851 = "Tablespaces não informadas!"
+                    CRRotinas.oProg.CR_Termina()
                     Exit Function
                 End If
             End If

@@ -38,6 +38,7 @@ Partial Module Pack2
 		nConta = 0
 		
 		'Definindo percentual de progresso
+		nProgress = 100 / 2
 		oProg.CR_SetProgresso("Verificação", nProgress * 1)
 		
 		'Apresenta Mensagem na Barra de Status
@@ -53,6 +54,7 @@ Partial Module Pack2
 			If Not gfTSStatus Then
 				' Returns before any statement runs, so the database is untouched and the step is
 				' not recorded.
+				oProg.CR_Termina()
 				Return "Tablespaces não informadas!"
 			End If
 		End If
@@ -61,15 +63,18 @@ Partial Module Pack2
 		' run before any ALTER statement is built.
 		Call InicializaVariaveis(sComplemento, sComplStr1, sComplStr2, sComplStr3)
 		
-		' The strings these steps return are discarded, so 852 is recorded whatever text they
-		' report. Their order here is the order they run in.
-		fSvcPack836()
-		fSvcPack642()
+		' A message returned by one of these steps ends this step, and 852 is not recorded; only
+		' fSvcPack761 is not checked, as its message says the menu tables are not there yet. Their
+		' order here is the order they run in.
+		fSvcPack852 = fSvcPack836()
+		If fSvcPack852 = "" Then fSvcPack852 = fSvcPack642()
+		If fSvcPack852 <> "" Then GoTo Rotina_Erro
 		fSvcPack761()
-		fSvcPack789()
-		fSvcPack790()
-		fSvcPack848()
-		fSvcPack850()
+		fSvcPack852 = fSvcPack789()
+		If fSvcPack852 = "" Then fSvcPack852 = fSvcPack790()
+		If fSvcPack852 = "" Then fSvcPack852 = fSvcPack848()
+		If fSvcPack852 = "" Then fSvcPack852 = fSvcPack850()
+		If fSvcPack852 <> "" Then GoTo Rotina_Erro
 		
 		' Values are given by position with no column list, so they must follow the column order
 		' of SIS_CONTROLE_SERVICO: version, step number, date.
@@ -143,6 +148,7 @@ TrataErro:
 		nConta = 0
 		
 		'Definindo percentual de progresso
+		nProgress = 100 / 6
 		oProg.CR_SetProgresso("Verificação", nProgress * 1)
 		
 		'Apresenta Mensagem na Barra de Status
@@ -153,6 +159,7 @@ TrataErro:
 			SPTablespace.Show(1, Nothing)
 			
 			If Not gfTSStatus Then
+				oProg.CR_Termina()
 				Return "Tablespaces não informadas!"
 			End If
 		End If
@@ -309,6 +316,7 @@ TrataErro:
 		nConta = 0
 		
 		'Definindo percentual de progresso
+		nProgress = 100 / 6
 		oProg.CR_SetProgresso("Verificação", nProgress * 1)
 		
 		'Apresenta Mensagem na Barra de Status
@@ -319,6 +327,7 @@ TrataErro:
 			SPTablespace.Show(1, Nothing)
 			
 			If Not gfTSStatus Then
+				oProg.CR_Termina()
 				Return "Tablespaces não informadas!"
 			End If
 		End If
@@ -432,6 +441,7 @@ TrataErro:
 		nConta = 0
 		
 		'Definindo percentual de progresso
+		nProgress = 100 / 5
 		oProg.CR_SetProgresso("Verificação", nProgress * 1)
 		
 		'Apresenta Mensagem na Barra de Status
@@ -442,6 +452,7 @@ TrataErro:
 			SPTablespace.Show(1, Nothing)
 			
 			If Not gfTSStatus Then
+				oProg.CR_Termina()
 				Return "Tablespaces não informadas!"
 			End If
 		End If
@@ -580,6 +591,7 @@ TrataErro:
 		nConta = 0
 		
 		'Definindo percentual de progresso
+		nProgress = 100 / 3
 		oProg.CR_SetProgresso("Verificação", nProgress * 1)
 		
 		'Apresenta Mensagem na Barra de Status
@@ -590,6 +602,7 @@ TrataErro:
 			SPTablespace.Show(1, Nothing)
 			
 			If Not gfTSStatus Then
+				oProg.CR_Termina()
 				Return "Tablespaces não informadas!"
 			End If
 		End If

@@ -37,7 +37,8 @@ Partial Module Pack2
 
         vErro = 0
 
-        ' vProgresso is still 0 at this point, so the bar starts empty.
+        ' One share per statement this update can run; the check shows the first share.
+        vProgresso = 100 / 18
         oProg.CR_SetProgresso("Verificação", vProgresso * 1)
         VB6Methods.DoEvents6()
 
@@ -48,6 +49,7 @@ Partial Module Pack2
             SPTablespace.Show(1, Nothing)
 
             If gfTSStatus = False Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
 
@@ -74,13 +76,13 @@ Partial Module Pack2
             Call Executa(vCmd, vTeste, vErro, vFase, vProgresso, 0)
         End If
 
-        ' These steps run here in this order, and their return values are ignored. A message
-        ' returned by one of them does not stop this step.
-        Call fSvcPack602()
+        ' These steps run here in this order. A message returned by one of them ends this step.
+        fSvcPack857 = fSvcPack602()
 
-        Call fSvcPack769()
+        If fSvcPack857 = "" Then fSvcPack857 = fSvcPack769()
 
-        Call fSvcPack865()
+        If fSvcPack857 = "" Then fSvcPack857 = fSvcPack865()
+        If fSvcPack857 <> "" Then GoTo Trata_Saida
 
         '********************************************************************************************
         '************************ NOVAS COLUNAS DE TABELAS EXISTENTES *******************************
@@ -386,6 +388,7 @@ Trata_Erro:
 
         vErro = 0
 
+        vProgresso = 100 / 2
         oProg.CR_SetProgresso("Verificação", vProgresso * 1)
         VB6Methods.DoEvents6()
 
@@ -397,6 +400,7 @@ Trata_Erro:
             SPTablespace.Show(1, Nothing)
 
             If gfTSStatus = False Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
 
@@ -408,16 +412,18 @@ Trata_Erro:
         '************************ NOVAS TABELAS **********************
         '********************************************************************************************
 
-        Call fSvcPack855()
+        fSvcPack858 = fSvcPack855()
+        If fSvcPack858 <> "" Then GoTo Trata_Saida
         ' With fSvcPack855 just above, these steps run in the listed order, and fSvcPack857 in
-        ' turn runs 602, 769 and 865. Their results are ignored, so 858 records itself as applied
-        ' even if one of them returned a message.
-        Call fSvcPack857()
-        Call fSvcPack853()
-        Call fSvcPack854()
-        Call fSvcPack604()
-        Call fSvcPack860()
-        Call fSvcPack821()
+        ' turn runs 602, 769 and 865. A message returned by one of them ends 858 before it records
+        ' itself.
+        fSvcPack858 = fSvcPack857()
+        If fSvcPack858 = "" Then fSvcPack858 = fSvcPack853()
+        If fSvcPack858 = "" Then fSvcPack858 = fSvcPack854()
+        If fSvcPack858 = "" Then fSvcPack858 = fSvcPack604()
+        If fSvcPack858 = "" Then fSvcPack858 = fSvcPack860()
+        If fSvcPack858 = "" Then fSvcPack858 = fSvcPack821()
+        If fSvcPack858 <> "" Then GoTo Trata_Saida
 
 
         '********************************************************************************************

@@ -35,6 +35,7 @@ Partial Module Pack2
         Dim vPessoa As Long
         InxPrc = 0
 
+        vProgTotal = 100 / 9
         oProg.CR_SetProgresso("Verificação", vProgTotal * 1)
         DoEvents6()
 
@@ -46,6 +47,7 @@ Partial Module Pack2
             vProcess = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -336,6 +338,7 @@ TrataErro:
             vProcess = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -353,7 +356,8 @@ TrataErro:
         ' The copies below use select * by position, so the old table must already have the
         ' eeeConteudo columns. Step 836 is run first when it lacks eeeConteudo1.
         If fSeJaExisteColuna("EML_EMAIL_ENVIO", "eeeConteudo1") = False Then
-            fSvcPack836()
+            fSvcPack860 = fSvcPack836()
+            If fSvcPack860 <> "" Then GoTo SaidaFunction
         End If
 
         ' A varchar eeeOrigem means the new layout is already in place. This exits without writing
@@ -528,7 +532,8 @@ PreparaUpdate:
 
         End If
 
-        fSvcPack875()
+        fSvcPack860 = fSvcPack875()
+        If fSvcPack860 <> "" Then GoTo SaidaFunction
 
         ' Deleting first keeps a single row per version and step when the step is run again.
         vSQL = "DELETE FROM SIS_CONTROLE_SERVICO WHERE Versao = '7770' AND NroServico = 860"

@@ -28,6 +28,7 @@ Partial Module Pack2
 
         mCompl = 0
 
+        lAD = 100 / 6
         oProg.CR_SetProgresso("Verificação", lAD * 1)
 
         VBLibrary.VB6Methods.DoEvents6()
@@ -40,6 +41,7 @@ Partial Module Pack2
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 fSvcPack861 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -73,7 +75,7 @@ Partial Module Pack2
             Exit Function
         End If
 
-        Dim eRs() As String
+        Dim eRs() As String = {}
         Dim i As Short
         Dim v As Object = Nothing
 
@@ -130,6 +132,7 @@ Partial Module Pack2
         fSvcPack861 = ""
 
 Finaliza:
+        If Not mRsTmp Is Nothing AndAlso mRsTmp.State <> ADODB.ObjectStateEnum.adStateClosed Then mRsTmp.Close()
         oProg.CR_Termina()
         Exit Function
 

@@ -31,7 +31,8 @@ Partial Module Pack2
 
         mIntContSeq = 0
 
-        ' mPercentual is still 0 here, so the bar starts at 0.
+        ' One share per statement this update can run; the check shows the first share.
+        mPercentual = 100 / 17
         oProg.CR_SetProgresso("Verificação", mPercentual * 1)
         ' Lets the progress window paint before the first blocking database call.
         DoEvents6()
@@ -44,6 +45,7 @@ Partial Module Pack2
             SPTablespace.Show(1, Nothing)
 
             If gfTSStatus = False Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If

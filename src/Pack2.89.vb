@@ -36,6 +36,7 @@ Partial Module Pack2
 
         iStack = 0
 
+        xPercent = 100 / 5
         oProg.CR_SetProgresso("Verificação", 1 * xPercent)
         VB6Methods.DoEvents6()
 
@@ -45,6 +46,7 @@ Partial Module Pack2
             mvarTitulo = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -151,6 +153,7 @@ TrataErro:
 
         iStack = 0
 
+        xPercent = 100 / 8
         oProg.CR_SetProgresso("Verificação", 1 * xPercent)
         VB6Methods.DoEvents6()
 
@@ -158,15 +161,16 @@ TrataErro:
             mvarTitulo = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
 
         Call InicializaVariaveis(aConstr, aConstrName, aConstrOpen, aConstrClose)
 
-        ' Runs before the tables are created. Its returned text is not checked, so this step
-        ' carries on whatever it reports.
-        fSvcPack870()
+        ' Runs before the tables are created. A message it returns ends this step.
+        fSvcPack864 = fSvcPack870()
+        If fSvcPack864 <> "" Then GoTo TrataFim
 
         '========================
         If Not fSeJaExisteTabela("CONSIGALINX_DEPARA_COLABORADOR") Then
@@ -299,6 +303,7 @@ TrataErro:
 
         fSvcPack864 = ""
 TrataFim:
+        If Not rs Is Nothing AndAlso rs.State <> ADODB.ObjectStateEnum.adStateClosed Then rs.Close()
         oProg.CR_Termina()
 
         Exit Function
@@ -353,6 +358,7 @@ TrataErro:
 
         iStack = 0
 
+        xPercent = 100 / 3
         oProg.CR_SetProgresso("Verificação", 1 * xPercent)
         VB6Methods.DoEvents6()
 
@@ -360,6 +366,7 @@ TrataErro:
             mvarTitulo = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -434,7 +441,7 @@ ExecutaSql:
             iOracle = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If iOracle <> 0 Then
                 iPerc = InStr(sSql, "(")
-                sAux = Trim(Mid(sSql, 13, iPerc - iOracle))
+                sAux = Trim(Mid(sSql, iOracle + Len("CREATE " & mTableComplemento & " TABLE"), iPerc - iOracle - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sAux)
             End If
         End If

@@ -46,9 +46,9 @@ Partial Module Pack2
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        ' Progress advances 20 per executed statement. For example, after the second statement the
-        ' bar is set to 2 * 20 = 40.
-        dPercentual = 20
+        ' Progress advances 100 / 14 per executed statement. For example, after the seventh
+        ' statement the bar is set to 50.
+        dPercentual = 100 / 14
         iStep = 0
 
         oProg.CR_SetProgresso("Verificação", dPercentual * 1)
@@ -62,6 +62,7 @@ Partial Module Pack2
             Call SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 fSvcPack10 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -513,11 +514,11 @@ ExecutaComando:
             iPosicaoTable = InStr(stm, "CREATE " + mTableComplemento + " TABLE")
             If iPosicaoTable Then
                 iPosicaoAbre = InStr(stm, "(")
-                ' The text from position 13 up to the first "(" is trimmed and passed to
+                ' The text from the end of the prefix up to the first "(" is trimmed and passed to
                 ' sSetPermiteStrNula. This depends on each CREATE statement starting with "CREATE
                 ' " + mTableComplemento + " TABLE " and on the table name being followed by the
                 ' column list's "(".
-                sAtualTab = Trim(Mid(stm, 13, iPosicaoAbre - iPosicaoTable))
+                sAtualTab = Trim(Mid(stm, iPosicaoTable + Len("CREATE " + mTableComplemento + " TABLE"), iPosicaoAbre - iPosicaoTable - Len("CREATE " + mTableComplemento + " TABLE")))
                 sSetPermiteStrNula(sAtualTab)
             End If
         End If

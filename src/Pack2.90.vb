@@ -28,6 +28,7 @@ Partial Module Pack2
         End With
 
         mErro = 0
+        mPercentual = 100 / 17
         oProg.CR_SetProgresso("Verificação", mPercentual)
         ' From here on, runtime errors continue at the next statement, so TrataErro only receives
         ' errors raised before this line. A failing Executa or existence check does not stop the
@@ -45,6 +46,7 @@ Partial Module Pack2
                 ' Returning a non-empty text here means nothing was changed and no version row was
                 ' written for this pack.
                 fSvcPack866 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -345,6 +347,7 @@ ProcedimentoSaida:
         End With
 
         mErro = 0
+        mPercentual = 100 / 3
         oProg.CR_SetProgresso("Verificação", mPercentual)
         On Error Resume Next
         DoEvents6()
@@ -353,6 +356,7 @@ ProcedimentoSaida:
             My.Forms.SPTablespace.Show(1)
             If gfTSStatus = False Then
                 fSvcPack867 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -429,6 +433,7 @@ ProcedimentoSaida:
         End With
 
         mErro = 0
+        mPercentual = 100 / 3
         oProg.CR_SetProgresso("Verificação", mPercentual)
         On Error Resume Next
         DoEvents6()
@@ -437,6 +442,7 @@ ProcedimentoSaida:
             My.Forms.SPTablespace.Show(1)
             If gfTSStatus = False Then
                 fSvcPack868 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -462,15 +468,19 @@ ProcedimentoSaida:
         End If
 
         ' Each of these packs sets its own progress titles and calls CR_Termina, so the progress
-        ' state afterwards is the last one's. Their return texts are not read here, so 868 is
-        ' recorded whatever they return. Each one guards its own changes, so running them after
+        ' state afterwards is the last one's. A message returned by one of them ends this step, and
+        ' 868 is not recorded. Each one guards its own changes, so running them after
         ' they were already applied only rewrites their version rows.
-        fSvcPack821()
-        fSvcPack859()
-        fSvcPack863()
-        fSvcPack864()
-        fSvcPack865()
-        fSvcPack866()
+        fSvcPack868 = fSvcPack821()
+        If fSvcPack868 = "" Then fSvcPack868 = fSvcPack859()
+        If fSvcPack868 = "" Then fSvcPack868 = fSvcPack863()
+        If fSvcPack868 = "" Then fSvcPack868 = fSvcPack864()
+        If fSvcPack868 = "" Then fSvcPack868 = fSvcPack865()
+        If fSvcPack868 = "" Then fSvcPack868 = fSvcPack866()
+        If fSvcPack868 <> "" Then
+            oProg.CR_Termina()
+            Exit Function
+        End If
 
         mTextoSQL = "DELETE FROM SIS_CONTROLE_SERVICO WHERE Versao = '7770' AND NroServico = 868"
         Executa(mTextoSQL, mMsgErro, mErro, mProcesso, mPercentual)
@@ -531,6 +541,7 @@ ProcedimentoSaida:
         End With
 
         mErro = 0
+        mPercentual = 100 / 3
         oProg.CR_SetProgresso("Verificação", mPercentual)
         On Error Resume Next
         DoEvents6()
@@ -539,6 +550,7 @@ ProcedimentoSaida:
             My.Forms.SPTablespace.Show(1)
             If gfTSStatus = False Then
                 fSvcPack869 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If

@@ -41,6 +41,7 @@ Partial Module Pack2
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
         nStatus = 0
+        nFase = 100 / 4
         oProg.CR_SetProgresso("Verificação", nFase * 1)
         ' Lets the progress window repaint before the first statement runs.
         VB6Methods.DoEvents6()
@@ -55,6 +56,7 @@ Partial Module Pack2
             ' applied.
             If gfTSStatus = False Then
                 fSvcPack870 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -66,6 +68,7 @@ Partial Module Pack2
         ' Each change is guarded by an existence check, so running the step again only repeats the
         ' control-row refresh.
         If fSeJaExisteColuna("PESSOA_PESS", "pesEmailCorporativo") = True Then
+            sProcesso = "Alterando PESSOA_PESS"
             Select Case mClasseBD
                 ' Classes 1 and 4 use the parenthesized DROP (column) form. Every other class uses
                 ' DROP COLUMN.
@@ -164,6 +167,7 @@ Upgrade_Error:
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
         nStatus = 0
+        nFase = 100 / 3
         oProg.CR_SetProgresso("Verificação", nFase * 1)
         VB6Methods.DoEvents6()
         'Seleciona Tablespaces
@@ -172,6 +176,7 @@ Upgrade_Error:
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 fSvcPack871 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -250,6 +255,7 @@ Upgrade_Error:
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
         nStatus = 0
+        nFase = 100 / 3
         oProg.CR_SetProgresso("Verificação", nFase * 1)
         VB6Methods.DoEvents6()
         'Seleciona Tablespaces
@@ -258,6 +264,7 @@ Upgrade_Error:
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 fSvcPack872 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -337,6 +344,7 @@ Upgrade_Error:
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
         nStatus = 0
+        nFase = 100 / 3
         oProg.CR_SetProgresso("Verificação", nFase * 1)
         VB6Methods.DoEvents6()
         'Seleciona Tablespaces
@@ -345,6 +353,7 @@ Upgrade_Error:
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 fSvcPack873 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -426,6 +435,7 @@ Upgrade_Error:
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
         nStatus = 0
+        nFase = 100 / 5
         oProg.CR_SetProgresso("Verificação", nFase * 1)
         VB6Methods.DoEvents6()
         'Seleciona Tablespaces
@@ -434,6 +444,7 @@ Upgrade_Error:
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 fSvcPack874 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -545,6 +556,7 @@ Upgrade_Error:
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
         nStatus = 0
+        nFase = 100 / 6
         oProg.CR_SetProgresso("Verificação", nFase * 1)
         VB6Methods.DoEvents6()
         'Seleciona Tablespaces
@@ -553,6 +565,7 @@ Upgrade_Error:
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 fSvcPack875 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -669,6 +682,7 @@ Upgrade_Error:
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
         nStatus = 0
+        nFase = 100 / 3
         oProg.CR_SetProgresso("Verificação", nFase * 1)
         VB6Methods.DoEvents6()
         'Seleciona Tablespaces
@@ -677,6 +691,7 @@ Upgrade_Error:
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 fSvcPack876 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If

@@ -28,6 +28,7 @@ Partial Module Pack2
         mRet = 0
 
         'Verificação-------------------------------------------------------------------------------
+        mPercent = 100 / 4
         oProg.CR_SetProgresso("Verificação", mPercent * 1)
         DoEvents6()
         ' With mClasseBD = 1 the DDL needs both tablespace names. If either is blank the user is
@@ -37,6 +38,7 @@ Partial Module Pack2
             mAux = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -147,12 +149,14 @@ TrataErro:
         mRet = 0
 
         'Verificação-------------------------------------------------------------------------------
+        mPercent = 100 / 3
         oProg.CR_SetProgresso("Verificação", mPercent * 1)
         DoEvents6()
         If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             mAux = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -230,12 +234,14 @@ TrataErro:
         mRet = 0
 
         'Verificação-------------------------------------------------------------------------------
+        mPercent = 100 / 6
         oProg.CR_SetProgresso("Verificação", mPercent * 1)
         DoEvents6()
         If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             mAux = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -246,13 +252,14 @@ TrataErro:
         ' error dialog and records its own number, so this pack goes on however they end. Because
         ' fSvcPack888 in turn runs fSvcPack877 and others, one pack can execute several times in a
         ' session, so every step here checks for existing objects or deletes before inserting.
-        fSvcPack821()
-        fSvcPack847()
-        fSvcPack852()
-        fSvcPack858()
-        fSvcPack868()
-        fSvcPack39()
-        fSvcPack888()
+        fSvcPack880 = fSvcPack821()
+        If fSvcPack880 = "" Then fSvcPack880 = fSvcPack847()
+        If fSvcPack880 = "" Then fSvcPack880 = fSvcPack852()
+        If fSvcPack880 = "" Then fSvcPack880 = fSvcPack858()
+        If fSvcPack880 = "" Then fSvcPack880 = fSvcPack868()
+        If fSvcPack880 = "" Then fSvcPack880 = fSvcPack39()
+        If fSvcPack880 = "" Then fSvcPack880 = fSvcPack888()
+        If fSvcPack880 <> "" Then GoTo Sair
 
         msCST = fRetornaCst()
 
@@ -331,6 +338,7 @@ TrataErro:
         fSvcPack880 = ""
 
 Sair:
+        If Not mHdlRecEMP Is Nothing AndAlso mHdlRecEMP.State <> ADODB.ObjectStateEnum.adStateClosed Then mHdlRecEMP.Close()
         oProg.CR_Termina()
         Exit Function
 
@@ -373,12 +381,14 @@ TrataErro:
         mRet = 0
 
         'Verificação-------------------------------------------------------------------------------
+        mPercent = 100 / 6
         oProg.CR_SetProgresso("Verificação", mPercent * 1)
         DoEvents6()
         If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             mAux = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
+                oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -468,6 +478,7 @@ TrataErro:
         fSvcPack888 = ""
 
 Sair:
+        If Not mHdlRecEMP Is Nothing AndAlso mHdlRecEMP.State <> ADODB.ObjectStateEnum.adStateClosed Then mHdlRecEMP.Close()
         oProg.CR_Termina()
         Exit Function
 

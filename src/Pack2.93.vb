@@ -47,7 +47,7 @@ Partial Module Pack2
 		End With
 
 		''Calcula o PACE
-		gTxProg = 100
+		gTxProg = 1
 		gIXProg = 0
 		oProg.CR_SetProgresso("Verificação", gTxProg * 1)
 		VB6Methods.DoEvents6()
@@ -65,6 +65,7 @@ Partial Module Pack2
 			SPTablespace.Show(1, Nothing)
 
 			If gfTSStatus = False Then
+				oProg.CR_Termina()
 				Return "Tablespaces não informadas!"
 			End If
 

@@ -42,7 +42,7 @@ Partial Module Pack2
         Dim mpIncremento As Double
         Dim mpVlrCorrente As Short
             
-        mpIncremento = 100
+        mpIncremento = 100 / 10
         mpVlrCorrente = 0
         
         oProg.CR_SetProgresso("Verificação", mpIncremento * 1)
@@ -57,6 +57,7 @@ Partial Module Pack2
             
             If Not gfTSStatus Then
                 fSvcPack724 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -243,7 +244,7 @@ ExecSQL:
                 mCont2 = InStr(mSP, "(")
                 ' On Access, after a CREATE TABLE, the table name is cut from the text before the
                 ' first "(" and passed to sSetPermiteStrNula.
-                mS = Trim(Mid(mSP, 13, mCont2 - mCont))
+                mS = Trim(Mid(mSP, mCont + Len("CREATE " & mTableComplemento & " TABLE"), mCont2 - mCont - Len("CREATE " & mTableComplemento & " TABLE")))
                 
                 sSetPermiteStrNula(mS)
                 
@@ -315,7 +316,7 @@ ExecSQL:
         Dim mpIncremento As Double
         Dim mpVlrCorrente As Short
             
-        mpIncremento = 100
+        mpIncremento = 100 / 9
         mpVlrCorrente = 0
         
         oProg.CR_SetProgresso("Verificação", mpIncremento * 1)
@@ -328,6 +329,7 @@ ExecSQL:
             
             If Not gfTSStatus Then
                 fSvcPack842 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -700,6 +702,7 @@ RetornaGoSub:
             
             If Not gfTSStatus Then
                 fSvcPack725 = "Tablespaces não informadas!"
+                oProg.CR_Termina()
                 Exit Function
             End If
         End If
@@ -783,7 +786,7 @@ ExecSQL:
             mCont = InStr(mSP, "CREATE " & mTableComplemento & " TABLE")
             If mCont Then
                 mCont2 = InStr(mSP, "(")
-                mS = Trim(Mid(mSP, 13, mCont2 - mCont))
+                mS = Trim(Mid(mSP, mCont + Len("CREATE " & mTableComplemento & " TABLE"), mCont2 - mCont - Len("CREATE " & mTableComplemento & " TABLE")))
                 
                 sSetPermiteStrNula(mS)
                 

@@ -50,6 +50,7 @@ Partial Module Pack2
             ' The form is shown modally, so gfTSStatus is read only after it closes.
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
+                Call oProg.CR_Termina()
                 Return "Tablespaces não informadas!"
             End If
         End If
@@ -346,9 +347,9 @@ Forward1_1:
             iAux1 = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iAux1 Then
                 iAux2 = InStr(sSQL, "(")
-                ' The text taken runs from a fixed start to the first opening parenthesis, and
+                ' The text taken runs from the end of the CREATE prefix to the first opening parenthesis, and
                 ' Trim removes the surrounding spaces before the name is passed on.
-                sAltQtdeTables = Trim(Mid(sSQL, 13, iAux2 - iAux1))
+                sAltQtdeTables = Trim(Mid(sSQL, iAux1 + Len("CREATE " & mTableComplemento & " TABLE"), iAux2 - iAux1 - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sAltQtdeTables)
             End If
         End If

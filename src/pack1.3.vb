@@ -30,11 +30,11 @@ Partial Module Pack1
 		
 		CRRotinas.oProg.CR_iAtivaGlobal = False 
 		CRRotinas.oProg.CR_iPermiteInterromper = False
-		CRRotinas.oProg.CR_iTituloJanela = "Atualização #7"
+		CRRotinas.oProg.CR_iTituloJanela = "Atualização #507"
 		CRRotinas.oProg.CR_iTituloProcesso = "Atualizando tabelas..."
 		
 		'INICIALIZA ALGUMAS VARIAVEIS
-		Const cStepsDif As Double = 20
+		Const cStepsDif As Double = 100 / 8
 		lQtdeSteps = cStepsDif
 		
 		lContador = 0
@@ -51,6 +51,7 @@ Partial Module Pack1
 			
 			If gfTSStatus = False Then
 				fSvcPack507 = "Tablespaces não informadas!"
+				CRRotinas.oProg.CR_Termina()
 				Exit Function
 			End If
 		End If
@@ -58,7 +59,7 @@ Partial Module Pack1
 		Call InicializaVariaveis(lBlocoInicio, lBlocoAdiciona, lAtributos, lBlocoFim)
 		
 		'REM_CONTROLE_CALCULO
-		If Not fSeJaExisteColuna("REM_CONTROLE_CALCULO", "SelCodLotacao") Then
+		If fSeJaExisteColuna("REM_CONTROLE_CALCULO", "SelCodLotacao") Then
 			lNomeProcesso = "Alterando REM_CONTROLE_CALCULO"
 			lProcesso = "ALTER TABLE REM_CONTROLE_CALCULO" & lBlocoInicio & lAtributos
 			lProcesso = lProcesso & "SelCodLotacao " & fTpDado(10, 50, False, 2)
@@ -217,14 +218,14 @@ ExecutaProcesso:
 			p = InStr(lProcesso, "CREATE " & mTableComplemento & " TABLE")
 			If p <> 0 Then
 				q = InStr(lProcesso, "(")
-				lNomeFisico = Trim(Mid(lProcesso, 13, q - p))
+				lNomeFisico = Trim(Mid(lProcesso, p + Len("CREATE " & mTableComplemento & " TABLE"), q - p - Len("CREATE " & mTableComplemento & " TABLE")))
 				Call sSetPermiteStrNula(lNomeFisico)
 			End If
 		End If
 		
 		lContador = lContador + 1
-		' The bar grows by cStepsDif for each executed step. For example, the third executed step
-		' reports 3 * 20 = 60.
+		' The bar grows by cStepsDif (100 / 8) for each executed step, so all eight steps reach
+		' 100.
 		p = CRRotinas.oProg.CR_SetProgresso((lNomeProcesso), lContador * lQtdeSteps)
 		VBLibrary.VB6Methods.DoEvents6()
 		
