@@ -5,8 +5,9 @@ Public Class Janelas
     Const Linha = "INSERT INTO DB_VERSAO VALUES ('7770', NULL)"
 
     ' The dialog of step 546 on class 1 (which blank tablespace names call up), answered by pDialogo;
-    ' message boxes get pBotao. Returns the message-box texts. The dialog is answered after the
-    ' timer's tick returns, so that the boxes its buttons open get answered by the next ticks.
+    ' message boxes get pBotao; the step's progress window must be closed when it returns. Returns
+    ' the message-box texts. The dialog is answered after the timer's tick returns, so that the
+    ' boxes its buttons open get answered by the next ticks.
     Private Function Dialogo(oSP As ValnoVia.CRServicePack, pBotao As DialogResult, pDialogo As Action(Of ValnoVia.SPTablespace)) As List(Of String)
         Return Respondendo(
             Sub(f)
@@ -16,7 +17,10 @@ Public Class Janelas
                     f.DialogResult = pBotao
                 End If
             End Sub,
-            Sub() Assert.False(oSP.CR_ExecSrvPack(546)))
+            Sub()
+                Assert.False(oSP.CR_ExecSrvPack(546))
+                Assert.Equal(0, Application.OpenForms.Count)
+            End Sub)
     End Function
 
     ' Continua keeps the names trimmed and the statements splice them in; the CREATE fails on
@@ -74,6 +78,44 @@ Public Class Janelas
         Assert.Equal(oSP.CR_MsgErro & "!Continua atualização?", oTextos.Single())
         Assert.Contains("ALTER TABLE SIS_USUARIO", oSP.CR_MsgErro)
         Assert.Equal(0, CInt(Valor(oConn, "SELECT COUNT(*) FROM DB_VERSAO WHERE dbvVersao = '7700SP2'")))
+    End Sub
+
+    ' Answers No to the boxes whose text has pTrecho, Yes to the others.
+    Private Function NaoEm(pTrecho As String) As Action(Of Form)
+        Return Sub(f) f.DialogResult = If(If(TextoDe(f), "").Contains(pTrecho), DialogResult.No, DialogResult.Yes)
+    End Function
+
+    ' No in a step that another one runs first (799 in 32) stops it, and it is not recorded.
+    <Fact>
+    Public Sub NaoNoPassoAnteriorParaOPasso()
+        Dim oConn = NovoBanco("vt_jan_pre32", Versao, Linha)
+        Dim oSP = Componente(oConn)
+        Respondendo(Responde(DialogResult.No), Sub() Assert.False(oSP.CR_ExecSrvPack(32)))
+        Assert.Contains("FICHAFINANC_HEADER", oSP.CR_MsgErro)
+        Assert.Equal(0, CInt(Valor(oConn, "SELECT COUNT(*) FROM DB_VERSAO WHERE dbvVersao = '7770SP32'")))
+    End Sub
+
+    ' Step 513: No at a row that cannot be copied to T_LOTACAO_MDO keeps LOTACAO_MDO whole. Step 681:
+    ' No at the CREATE of SIS_USUARIO_PERFIL (a relation already has its key's name) leaves the rows
+    ' only in T_SIS_USUARIO_PERFIL, and the next run brings them back.
+    <Fact>
+    Public Sub NaoNaCopiaGuardaAsLinhas()
+        Dim oConn = BancoBase("vt_jan_513")
+        oConn.Execute("INSERT INTO LOTACAO_MDO VALUES ('001','L1','01'), ('001','L1','02')")
+        Dim oSP = Componente(oConn)
+        Respondendo(NaoEm("T_LOTACAO_MDO"), Sub() Assert.False(oSP.CR_ExecSrvPack(513)))
+        Assert.Contains("INSERT INTO T_LOTACAO_MDO", oSP.CR_MsgErro)
+        Assert.Equal(2L, CLng(Valor(oConn, "SELECT COUNT(*) FROM LOTACAO_MDO")))
+
+        oConn = BancoBase("vt_jan_681")
+        oConn.Execute("INSERT INTO SIS_USUARIO_PERFIL VALUES ('U1','P1')")
+        oConn.Execute("CREATE TABLE PK_SIS_USUARIO_PERFIL (x INTEGER)")
+        oSP = Componente(oConn)
+        Respondendo(NaoEm("TABLE SIS_USUARIO_PERFIL"), Sub() Assert.False(oSP.CR_ExecSrvPack(681)))
+        Assert.False(CRRotinas.fSeJaExisteTabela("SIS_USUARIO_PERFIL"))
+        oConn.Execute("DROP TABLE PK_SIS_USUARIO_PERFIL")
+        Respondendo(Responde(DialogResult.Yes), Sub() Assert.True(oSP.CR_ExecSrvPack(681), oSP.CR_MsgErro))
+        Assert.Equal(1L, CLng(Valor(oConn, "SELECT COUNT(*) FROM SIS_USUARIO_PERFIL")))
     End Sub
 
     ' The step's progress window is open while it runs and closed after it; fConverte reports
