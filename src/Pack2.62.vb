@@ -27,7 +27,7 @@ Partial Module Pack2
         Dim sManutencao As String
         Dim sCampo As String
         Dim StatusProgresso As Double
-        Dim StatusIncremento As Short
+        Dim StatusIncremento As Integer
         Dim InicioTransacao As String
         Dim TerminoTransacao As String
         ' Pilha works as a return address for the shared ExcluiRegistros block. Every Push is
@@ -176,6 +176,7 @@ LeCurso:
         ' uses later, so the rows copied here are the ones removed from CRL_CURSO afterwards.
         sSQL = sSQL & " AND Status <> 1"
         sSQL = sSQL & " ORDER BY NroSequencial ASC"
+        Call sFechaRecordset769(hRSPessoas)
         hRSPessoas = mHdlADO.Execute(sSQL, , 0)
         ' This jump likewise skips the inner MoveNext the first time, so the first course row for
         ' the person is tested before the cursor moves.
@@ -193,6 +194,7 @@ CopiaCurso:
             ' second pass over the same person does not insert a duplicate key.
             sSQL = sSQL & " AND CodPessoaRequis = " & hRSPessoas.Fields("CodPessoa").Value
             sSQL = sSQL & " AND NroSequencial = " & hRSPessoas.Fields("NroSequencial").Value
+            Call sFechaRecordset769(hRSData)
             hRSData = mHdlADO.Execute(sSQL, , 0)
             ' When the row is already in WEB_CRL_CURSO, the insert is skipped and control falls
             ' through to AprovaCurso. The approval row is still written.
@@ -391,6 +393,7 @@ LeFormacao:
         sSQL = sSQL & " WHERE CodPessoa = " & hRSPessoas1.Fields("CodPessoaRequisitado").Value
         sSQL = sSQL & " AND Status <> 1"
         sSQL = sSQL & " ORDER BY NroSequencial ASC"
+        Call sFechaRecordset769(hRSPessoas)
         hRSPessoas = mHdlADO.Execute(sSQL, , 0)
         GoTo TestaFormacao
 CopiaFormacao:
@@ -399,6 +402,7 @@ CopiaFormacao:
             sSQL = sSQL & " WHERE CodPessoa = " & hRSPessoas.Fields("CodPessoa").Value
             sSQL = sSQL & " AND CodPessoaRequis = " & hRSPessoas.Fields("CodPessoa").Value
             sSQL = sSQL & " AND NroSequencial = " & hRSPessoas.Fields("NroSequencial").Value
+            Call sFechaRecordset769(hRSData)
             hRSData = mHdlADO.Execute(sSQL, , 0)
             If hRSData.EOF Then
                 sSQL = "INSERT INTO WEB_CRL_FORMACAO_ESCOLAR ("
@@ -506,7 +510,7 @@ RequisFormacao:
         ' The column is added with DEFAULT(0), which the per-database replaces below rewrite as in
         ' the other ADD COLUMN steps. Existing rows get CodPessoaRequis 0 before the new key that
         ' includes it is built.
-        sSQL = sSQL & " CodPessoaRequis " & fTpDado(3, 0, True, 0) & " DEFAULT(0)"
+        sSQL = sSQL & " CodPessoaRequis " & fTpDado(4, 0, True, 0) & " DEFAULT(0)"
         sSQL = Replace(sSQL, ",", "")
         sSQL = sSQL & TerminoTransacao
         Select Case mClasseBD
@@ -573,6 +577,7 @@ LeIdiomas:
         sSQL = sSQL & " WHERE CodPessoa = " & hRSPessoas1.Fields("CodPessoaRequisitado").Value
         sSQL = sSQL & " AND Status <> 1"
         sSQL = sSQL & " ORDER BY NroSequencial ASC"
+        Call sFechaRecordset769(hRSPessoas)
         hRSPessoas = mHdlADO.Execute(sSQL, , 0)
         GoTo TestaIdiomas
 CopiaIdiomas:
@@ -582,6 +587,7 @@ CopiaIdiomas:
             sSQL = sSQL & " AND CodPessoaRequis = " & hRSPessoas.Fields("CodPessoa").Value
             sSQL = sSQL & " AND NroSequencial = " & hRSPessoas.Fields("NroSequencial").Value
 
+            Call sFechaRecordset769(hRSData)
             hRSData = mHdlADO.Execute(sSQL, , 0)
 
             If hRSData.EOF Then
@@ -711,6 +717,7 @@ LeExperiencia:
         sSQL = sSQL & " WHERE CodPessoa = " & hRSPessoas1.Fields("CodPessoaRequisitado").Value
         sSQL = sSQL & " AND Status <> 1"
         sSQL = sSQL & " ORDER BY NroSequencial ASC"
+        Call sFechaRecordset769(hRSPessoas)
         hRSPessoas = mHdlADO.Execute(sSQL, , 0)
         GoTo TestaExperiencia
 CopiaExperiencia:
@@ -719,6 +726,7 @@ CopiaExperiencia:
             sSQL = sSQL & " WHERE CodPessoa = " & hRSPessoas.Fields("CodPessoa").Value
             sSQL = sSQL & " AND CodPessoaRequis = " & hRSPessoas.Fields("CodPessoa").Value
             sSQL = sSQL & " AND NroSequencial = " & hRSPessoas.Fields("NroSequencial").Value
+            Call sFechaRecordset769(hRSData)
             hRSData = mHdlADO.Execute(sSQL, , 0)
             If hRSData.EOF Then
                 sSQL = "INSERT INTO WEB_CRL_EXPERIENCIA("
@@ -842,6 +850,7 @@ LeOutraExp:
         sSQL = sSQL & " WHERE CodPessoa = " & hRSPessoas1.Fields("CodPessoaRequisitado").Value
         sSQL = sSQL & " AND Status <> 1"
         sSQL = sSQL & " ORDER BY NroSequencial ASC"
+        Call sFechaRecordset769(hRSPessoas)
         hRSPessoas = mHdlADO.Execute(sSQL, , 0)
         GoTo TestaOutraExp
 CopiaOutraExp:
@@ -850,6 +859,7 @@ CopiaOutraExp:
             sSQL = sSQL & " WHERE CodPessoa = " & hRSPessoas.Fields("CodPessoa").Value
             sSQL = sSQL & " AND CodPessoaRequis = " & hRSPessoas.Fields("CodPessoa").Value
             sSQL = sSQL & " AND NroSequencial = " & hRSPessoas.Fields("NroSequencial").Value
+            Call sFechaRecordset769(hRSData)
             hRSData = mHdlADO.Execute(sSQL, , 0)
             If hRSData.EOF Then
                 sSQL = "INSERT INTO WEB_CRL_OUTRA_EXPERIENCIA ("
@@ -980,6 +990,7 @@ LeHistProf:
         sSQL = sSQL & " WHERE CodPessoa = " & hRSPessoas1.Fields("CodPessoaRequisitado").Value
         sSQL = sSQL & " AND Status <> 1"
         sSQL = sSQL & " ORDER BY NroSequencial ASC"
+        Call sFechaRecordset769(hRSPessoas)
         hRSPessoas = mHdlADO.Execute(sSQL, , 0)
         GoTo TestaHistProf
 CopiaHistProf:
@@ -988,6 +999,7 @@ CopiaHistProf:
             sSQL = sSQL & " WHERE CodPessoa = " & hRSPessoas.Fields("CodPessoa").Value
             sSQL = sSQL & " AND CodPessoaRequis = " & hRSPessoas.Fields("CodPessoa").Value
             sSQL = sSQL & " AND NroSequencial = " & hRSPessoas.Fields("NroSequencial").Value
+            Call sFechaRecordset769(hRSData)
             hRSData = mHdlADO.Execute(sSQL, , 0)
             If hRSData.EOF Then
                 sSQL = "INSERT INTO WEB_CST_CRL_HIST_PROFISSIONAL("
@@ -1115,6 +1127,7 @@ LeDivulgacoes:
         sSQL = sSQL & " WHERE CodPessoa = " & hRSPessoas1.Fields("CodPessoaRequisitado").Value
         sSQL = sSQL & " AND Status <> 1"
         sSQL = sSQL & " ORDER BY NroSequencial ASC"
+        Call sFechaRecordset769(hRSPessoas)
         hRSPessoas = mHdlADO.Execute(sSQL, , 0)
         GoTo TestaDivulgacoes
 CopiaDivulgacoes:
@@ -1123,6 +1136,7 @@ CopiaDivulgacoes:
             sSQL = sSQL & " WHERE CodPessoa = " & hRSPessoas.Fields("CodPessoa").Value
             sSQL = sSQL & " AND CodPessoaRequis = " & hRSPessoas.Fields("CodPessoa").Value
             sSQL = sSQL & " AND NroSequencial = " & hRSPessoas.Fields("NroSequencial").Value
+            Call sFechaRecordset769(hRSData)
             hRSData = mHdlADO.Execute(sSQL, , 0)
             If hRSData.EOF Then
                 sSQL = "INSERT INTO WEB_CST_DIVULGACOES_TEC ("
@@ -1996,9 +2010,9 @@ ExcluiRegistros:
                 Call sSetPermiteStrNula(Topico)
             End If
         End If
-        ' StatusIncremento is a Short. Once it passes 32,767 executed statements, the addition
-        ' raises an overflow, which goes to TrataErro. Large migrations count one statement per
-        ' copied row and one per approval row.
+        ' StatusIncremento is an Integer, so it keeps counting well past 32,767 executed
+        ' statements. Large migrations count one statement per copied row and one per approval
+        ' row.
         StatusIncremento = StatusIncremento + 1
         PosIni = oProg.CR_SetProgresso(NomeTabela, StatusIncremento * StatusProgresso)
         ' DoEvents after each statement keeps the progress window responsive through long
@@ -2153,5 +2167,11 @@ ExcluiRegistros:
                 GoTo SetaVersao
         End Select
     End Function
+
+    Private Sub sFechaRecordset769(ByRef hRS As ADODB.Recordset)
+        If Not hRS Is Nothing AndAlso hRS.State = ADODB.ObjectStateEnum.adStateOpen Then
+            hRS.Close()
+        End If
+    End Sub
 
 End Module
