@@ -238,6 +238,7 @@ Partial Module Pack2
 					Next
 					oRs.MoveNext()
 				Loop
+				sFechaRecordset769(oRs)
 			End If
 
 			' Under CST0004, ADC_FICHA_TAB is emptied, and only while ADC_PARAM still has
@@ -510,13 +511,14 @@ Partial Module Pack2
 			If fSvcPack781 <> "" Then GoTo Fim
 		End If
 
-		sSql = "select * from WEB_MENU_PORTAL where wmpcodmenu = 10002;"
+		sSql = "select * from WEB_MENU_PORTAL where wmpcodmenu = 10002"
 		oRs = mHdlADO.Execute(sSql, , 0)
 
 		' fSvcPack748 runs only when menu 10002 is missing from WEB_MENU_PORTAL.
 		If oRs.EOF Then
 			fSvcPack748()
 		End If
+		sFechaRecordset769(oRs)
 
 
 		' fSvcPack769 runs only when WEB_APROVACAO_STATUS exists but still lacks NroReq.
@@ -600,6 +602,7 @@ Partial Module Pack2
 					Executa(sSql, sErro, iCancelado, sTabela, dPercent, 0)
 					oRs.MoveNext()
 				Loop
+				sFechaRecordset769(oRs)
 
 				sSql = "delete from web_aprovacao_status where Rotina = 11 and NroReq = 0"
 
