@@ -124,6 +124,7 @@ Partial Module Pack2
 
 LABEL_RETORNO:
         If Not rsFil Is Nothing AndAlso rsFil.State <> ObjectStateEnum.adStateClosed Then rsFil.Close()
+        If Not rsWMC Is Nothing AndAlso rsWMC.State <> ObjectStateEnum.adStateClosed Then rsWMC.Close()
         Call oProg.CR_Termina()
         Exit Function
 
@@ -199,7 +200,7 @@ Trata_Erro:
         '09/05/2019
         '/*  PESSOA_FUNC-campo novo */
         sSP = "PESSOA_FUNC"
-        If fSeJaExisteTabela(sSP) = False Then Resume LABEL_RETORNO
+        If fSeJaExisteTabela(sSP) = False Then GoTo LABEL_RETORNO
         ' If the column already exists, both the ALTER and the copy are skipped.
         If fSeJaExisteColuna("PESSOA_FUNC", "pfuCodPessoaSupervAux") = False Then
             sProcessoAux = "Alterando PESSOA_FUNC"
