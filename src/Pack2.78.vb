@@ -165,7 +165,7 @@ ExecutaSQL:
         ' Atualiza modelos do postgres..
         Call AtualizaPostgres(sSQL)
 
-        ' AtualizaPostgres receives every statement run through ExecutaSQL. The copy and delete
+        ' AtualizaPostgres receives every statement run through ExecutaSQL. The copy and drop
         ' statements in AlteraTabela do not pass through here.
         mHdlADO.Execute(sSQL)
         If mClasseBD = 0 Then
@@ -198,8 +198,8 @@ Retorno:
         End Select
         Exit Function
 
-' The current rows are copied into T_<table> before the table is rebuilt. When mClasseBD is 1 the
-' rows are deleted; otherwise the table is dropped.
+' The current rows are copied into T_<table> before the table is rebuilt. The table is then
+' dropped for every mClasseBD.
 AlteraTabela:
 
         ' Criando uma tabela temporária e alterando as tabelas para esta.
@@ -208,7 +208,7 @@ AlteraTabela:
             sSQL = "CREATE " & CRRotinas.mTableComplemento & " TABLE T_" & sNomeTabela & _
                    " AS SELECT * FROM " & sNomeTabela
             CRRotinas.mHdlADO.Execute(sSQL)
-            CRRotinas.mHdlADO.Execute("DELETE FROM " & sNomeTabela)
+            CRRotinas.mHdlADO.Execute("DROP TABLE " & sNomeTabela)
         Else
             sSQL = "SELECT * INTO T_" & sNomeTabela & " FROM " & sNomeTabela
             CRRotinas.mHdlADO.Execute(sSQL)
