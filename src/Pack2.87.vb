@@ -53,7 +53,7 @@ Partial Module Pack2
         mTabela = "WEB_MENU_PORTAL"
         If Not fSeJaExisteTabela(mTabela) Then
             fSvcPack861 = "Tabela " + mTabela + " não existe! "
-            Exit Function
+            GoTo Finaliza
         End If
 
         '' Deleta o menu antigo
@@ -72,7 +72,7 @@ Partial Module Pack2
         mTabela = "WEB_MENU_PORTAL_CONFIG"
         If Not fSeJaExisteTabela(mTabela) Then
             fSvcPack861 = "Tabela " + mTabela + " não existe! "
-            Exit Function
+            GoTo Finaliza
         End If
 
         Dim eRs() As String = {}
