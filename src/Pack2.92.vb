@@ -301,6 +301,8 @@ TrataErro:
 
                 Loop
 
+                If Not mHdlRecEMP Is Nothing AndAlso mHdlRecEMP.State <> ADODB.ObjectStateEnum.adStateClosed Then mHdlRecEMP.Close()
+
                 ' This re-runs the company query still held in mSQL. The delete loop builds its
                 ' text in mSQLAux so that mSQL is not overwritten before this line.
                 mHdlRecEMP = mHdlADO.Execute(mSQL, , 0)
@@ -315,6 +317,8 @@ TrataErro:
                 Loop
 
             End If
+
+            If Not mHdlTMP Is Nothing AndAlso mHdlTMP.State <> ADODB.ObjectStateEnum.adStateClosed Then mHdlTMP.Close()
 
         End If
 
@@ -440,6 +444,8 @@ TrataErro:
 
                 Loop
 
+                If Not mHdlRecEMP Is Nothing AndAlso mHdlRecEMP.State <> ADODB.ObjectStateEnum.adStateClosed Then mHdlRecEMP.Close()
+
                 ' This re-runs the company query still held in mSQL2. The delete loop uses mSQLAux
                 ' so that mSQL2 keeps the SELECT until here.
                 mHdlRecEMP = mHdlADO.Execute(mSQL2, , 0)
@@ -454,6 +460,8 @@ TrataErro:
                 Loop
 
             End If
+
+            If Not mHdlTMP Is Nothing AndAlso mHdlTMP.State <> ADODB.ObjectStateEnum.adStateClosed Then mHdlTMP.Close()
 
         End If
 
