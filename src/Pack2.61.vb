@@ -303,7 +303,7 @@ L990:
 TrataErro:
         ' Yes resumes after the failing statement and goes on with the next steps and rows. No
         ' returns the log text and leaves through L990 so the progress window is closed.
-        sLogErro = "(" & Err.Number & ")-" & Err.Description & vbNewLine & "Matrícula: " & rs.Fields("mteNroMatrExterno").Value & vbNewLine & sSQL
+        sLogErro = "(" & Err.Number & ")-" & Err.Description & vbNewLine & "Matrícula: " & fMatrExternoLog(rs) & vbNewLine & sSQL
         If MsgBox6(sLogErro & "!Continua atualização?", vbYesNo, "Confirmação") = vbYes Then
             Resume Next
         Else
@@ -333,6 +333,14 @@ TrataErro:
 
     End Function
     'fim Projeto SAAS -  Tarefa nr.:212724 emp,pess,matr
+
+    Private Function fMatrExternoLog(ByVal rs As ADODB.Recordset) As String
+        Try
+            Return "" & rs.Fields("mteNroMatrExterno").Value
+        Catch
+            Return ""
+        End Try
+    End Function
 
     Function fSvcPack768() As String
         ' Creates CST_TITULO_FORNECEDOR if it does not exist. Returns "" on success, or the

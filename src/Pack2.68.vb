@@ -1158,6 +1158,7 @@ ID_Carga_TREINAM_NR:
 			mHdlADO.Execute(mSQL)
 			mCarga.MoveNext()
 		End While
+		sFechaRecordset769(mCarga)
 ID_INDEX_44:
 
 		'-----------------------------------------------------------------------
@@ -1684,6 +1685,7 @@ SaidaPack:
 		fSvcPack798 = ""
 SaidaPack2:
 		'Rotinas a serem executadas ao termino
+		sFechaRecordset769(mCarga)
 		oProg.CR_Termina()
 		Exit Function
 

@@ -65,7 +65,7 @@ Partial Module Pack2
 		sProcesso = ""
 		
 		' The window is set up before any statement runs. Saida closes it with CR_Termina on every
-		' exit except the tablespace return below.
+		' exit except the tablespace return below, which closes it itself.
 		With oProg
 			.CR_iAtivaGlobal = False
 			.CR_iPermiteInterromper = False

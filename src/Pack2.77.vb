@@ -383,6 +383,7 @@ Etapa7:
                         sSQL = sSQL & " AND CodAvaliador = " & xRsBd.Fields("CodAvaliador").Value
                         mHdlADO.Execute(sSQL, , -1)
                     End If
+                    sFechaRecordset769(xRsBd2)
                 End If
 
                 nCtdLoopQueue = nCtdLoopQueue + 1
@@ -433,9 +434,10 @@ Etapa7:
                     sChvID = sChvID & Mid(xRsBd.Fields("ChvIdentificacao").Value, Len6(Left(xRsBd.Fields("ChvIdentificacao").Value, Len6(xRsBd.Fields("Edicao").Value) + 7)), nLenEdic)
 
                     sSQL = "SELECT * FROM ADC_FICHA_TAB AFT WHERE ChvIdentificacao = '" & sChvID & "'"
-                    sSQL = sSQL & " AND AFT.CodConceitoSel > -1 OR AFT.CodConceitoSelConsensual > -1"
-                    sSQL = sSQL & " OR AFT.Nota > -1 OR AFT.NotaConsensual > -1"
-                    sSQL = sSQL & " OR AFT.PercentAting > 0 OR AFT.PercentAtingConsensual > 0"
+                    sSQL = sSQL & " AND CodCompetencia = '" & xRsBd.Fields("CodCompetencia").Value & "'"
+                    sSQL = sSQL & " AND CodItemCompet = '" & xRsBd.Fields("CodItemCompet").Value & "'"
+                    sSQL = sSQL & " AND CodAvaliado = " & xRsBd.Fields("CodAvaliado").Value
+                    sSQL = sSQL & " AND CodAvaliador = " & xRsBd.Fields("CodAvaliador").Value
                     xRsBd2 = mHdlADO.Execute(sSQL, , 0)
 
                     If Not xRsBd2.EOF Then
@@ -487,6 +489,7 @@ Etapa7:
 
                         mHdlADO.Execute(sSQL, , -1)
                     End If
+                    sFechaRecordset769(xRsBd2)
 
                 End If
 
@@ -579,6 +582,7 @@ Etapa7:
 
                         mHdlADO.Execute(sSQL, , -1)
                     End If
+                    sFechaRecordset769(xRsBd2)
                 End If
 
                 nCtdLoopQueue = nCtdLoopQueue + 1
@@ -651,6 +655,7 @@ Etapa7:
                         mHdlADO.Execute(sSQL, , -1)
 
                     End If
+                    sFechaRecordset769(xRsBd2)
 
                     ' Unlike the ADC_FICHA_TAB steps, the duplicate is deleted whether or not the
                     ' target row already existed.

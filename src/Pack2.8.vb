@@ -321,7 +321,7 @@ Partial Module Pack2
     End If
 
     iProg = iProg + 1
-    ' Each executed statement adds 20. For example, the third statement reports 60.
+    ' Each executed statement adds 100 / 11, one share of the 11 statements this update can run.
     iRetorno = oProg.CR_SetProgresso(sFase, iProg * dPercent)
     ' Lets the progress window repaint between statements.
     VBLibrary.VB6Methods.DoEvents6()

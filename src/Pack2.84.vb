@@ -23,8 +23,7 @@ Partial Module Pack2
 		Dim sComplStr1 As String = ""
 		Dim sComplStr2 As String = ""
 		Dim sComplStr3 As String = ""
-		' Nothing here assigns this before the first progress call, so "Verificação" shows 0 (0 *
-		' 1).
+		' One share per statement this step runs itself: the delete and the insert of its control row.
 		Dim nProgress As Double
 		
 		With oProg

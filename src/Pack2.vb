@@ -509,6 +509,7 @@ AltTabCodCompetencia:
                             ' runs only when a constraint of type P is found.
                             mSP = "SELECT * FROM USER_CONSTRAINTS WHERE TABLE_NAME = '" & mNomeTabela & "'"
                             mSP = mSP & "And constraint_type = 'P'"
+                            If Not mRS Is Nothing AndAlso mRS.State <> ADODB.ObjectStateEnum.adStateClosed Then mRS.Close()
                             mRS = mHdlADO.Execute(mSP, , 0)
                             
                             If Not mRS.EOF Then
@@ -526,6 +527,7 @@ AltTabCodCompetencia:
                             
                         End If
                     End If
+                    If Not mRS Is Nothing AndAlso mRS.State <> ADODB.ObjectStateEnum.adStateClosed Then mRS.Close()
                     
                 Case cSybase
                     
@@ -564,6 +566,7 @@ AltTabCodCompetencia:
                             
                         End If
                     End If
+                    If Not mRS Is Nothing AndAlso mRS.State <> ADODB.ObjectStateEnum.adStateClosed Then mRS.Close()
                     
                 ' Postgres always runs the full batch. On a second run the drop or re-add fails
                 ' and shows the prompt.
