@@ -45,7 +45,7 @@ Partial Module Pack1
             .CR_iTituloJanela = "Atualização 720"
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
-        dPecent = 100
+        dPecent = 100 / 2
         iCont = 0
         oProg.CR_SetProgresso("Verificação", (1 * dPecent))
         VB6Methods.DoEvents6()
@@ -362,7 +362,7 @@ Exec_sql:
             .CR_iTituloJanela = "Atualização 723"
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
-        dPecent = 100
+        dPecent = 100 / 2
         iCont = 0
         oProg.CR_SetProgresso("Verificação", (1 * dPecent))
         VB6Methods.DoEvents6()

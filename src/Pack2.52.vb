@@ -213,7 +213,7 @@ ExecutaSQL:
         ' Both menu tables must already exist. This update only fills them and exits with a
         ' message otherwise.
         If Not fSeJaExisteTabela(vTabelaName) Then
-            fSvcPack748 = "Tabela " & vTabelaName & " não existe! " : Exit Function
+            fSvcPack748 = "Tabela " & vTabelaName & " não existe! " : GoTo Saida
         End If
 
         ' Deleting first means a rerun replaces the menu row instead of inserting a second one
@@ -227,7 +227,7 @@ ExecutaSQL:
         '*** Empresas 
         vTabelaName = "WEB_MENU_PORTAL_CONFIG"
         If Not fSeJaExisteTabela(vTabelaName) Then
-            fSvcPack748 = "Tabela " & vTabelaName & " não existe! " : Exit Function
+            fSvcPack748 = "Tabela " & vTabelaName & " não existe! " : GoTo Saida
         End If
         Dim vEmpresas As String() = {}
         Dim vEmpresa
@@ -326,7 +326,7 @@ TrataErro:
         '*** Inicializar Tabelas Web
         vTabelaName = "WEB_MENU_PORTAL"
         If Not fSeJaExisteTabela(vTabelaName) Then
-            fSvcPack761 = "Tabela " & vTabelaName & " não existe! " : Exit Function
+            fSvcPack761 = "Tabela " & vTabelaName & " não existe! " : GoTo Saida
         End If
 
         ' Delete before insert keeps the update repeatable without duplicating menu 10003.
@@ -339,7 +339,7 @@ TrataErro:
         '*** Empresas 
         vTabelaName = "WEB_MENU_PORTAL_CONFIG"
         If Not fSeJaExisteTabela(vTabelaName) Then
-            fSvcPack761 = "Tabela " & vTabelaName & " não existe! " : Exit Function
+            fSvcPack761 = "Tabela " & vTabelaName & " não existe! " : GoTo Saida
         End If
         Dim vEmpresas As String() = {}
         Dim vEmpresa

@@ -46,10 +46,10 @@ Partial Module Pack2
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        ' Vai reports nCtdLoopQueue * nPercent. Before the migration nPercent is 100, so each DDL
-        ' step reports a further multiple of 100. After the loops, both variables keep the values
-        ' the last loop left.
-        nPercent = 100
+        ' Vai reports nCtdLoopQueue * nPercent. Before the migration nPercent is 100 / 10, one
+        ' share for each of the ten statements Vai can run. After the loops, both variables keep
+        ' the values the last loop left.
+        nPercent = 100 / 10
         nCtdLoopQueue = 0
         oProg.CR_SetProgresso("Verificação", nPercent * 1)
         DoEvents6()

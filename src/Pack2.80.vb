@@ -48,7 +48,7 @@ Partial Module Pack2
 			.CR_iTituloJanela = "Atualização 836"
 			.CR_iTituloProcesso = "Atualizando tabelas..."
 		End With
-		iNroReg = 100
+		iNroReg = 100 / 14
 		iRetorno = 0
 		oProg.CR_SetProgresso("Verificação", iNroReg)
 		VB6Methods.DoEvents6()
