@@ -78,6 +78,19 @@ Public Class Janelas
         Assert.Equal(oSP.CR_MsgErro & "!Continua atualização?", oTextos.Single())
         Assert.Contains("ALTER TABLE SIS_USUARIO", oSP.CR_MsgErro)
         Assert.Equal(0, CInt(Valor(oConn, "SELECT COUNT(*) FROM DB_VERSAO WHERE dbvVersao = '7700SP2'")))
+
+        ' 767: a statement that fails after the rows were read still asks, and No returns it. 791
+        ' on a database without PESSOA_FUNC asks nothing.
+        oConn = BancoBase("vt_jan_767")
+        oConn.Execute("ALTER TABLE PESSOA_PESS ADD pesESEndTpLogradouro VARCHAR(20), ADD pesESEndCodMunicipio VARCHAR(20)")
+        oSP = Componente(oConn)
+        oTextos = Respondendo(Responde(DialogResult.No), Sub() Assert.False(oSP.CR_ExecSrvPack(767)))
+        Assert.Equal(oSP.CR_MsgErro & "!Continua atualização?", oTextos.Single())
+        Assert.Contains("pfiESNascCodMunicipio", oSP.CR_MsgErro)
+        oConn = BancoBase("vt_jan_791")
+        oConn.Execute("DROP TABLE PESSOA_FUNC")
+        oSP = Componente(oConn)
+        Assert.Empty(Respondendo(Responde(DialogResult.Yes), Sub() Assert.True(oSP.CR_ExecSrvPack(791), oSP.CR_MsgErro)))
     End Sub
 
     ' Answers No to the boxes whose text has pTrecho, Yes to the others.
@@ -142,5 +155,16 @@ Public Class Janelas
         Assert.Equal({"Atualização #2"}, oAbertas.Distinct())
         Assert.Equal(0, iDepois)
         Assert.Equal({"Convertendo Dados iniciais 20", "Convertendo Tab. Referência 30"}, oPontos.Distinct().Where(Function(s) s.StartsWith("Conv")))
+
+        ' Steps that stop at a missing menu table (748, 861) close their window as well.
+        For Each iPasso As Short In {748, 861}
+            oSP = Componente(BancoBase("vt_jan_" & iPasso))
+            Respondendo(Responde(DialogResult.Yes),
+                Sub()
+                    Assert.False(oSP.CR_ExecSrvPack(iPasso))
+                    Assert.Equal(0, Application.OpenForms.Count)
+                End Sub)
+            Assert.Equal("Tabela WEB_MENU_PORTAL não existe! ", oSP.CR_MsgErro)
+        Next
     End Sub
 End Class

@@ -57,6 +57,22 @@ Public Class Passos
         Assert.Equal(0L, CLng(Valor(oConn, "SELECT COUNT(*) FROM PROJETO_PESSOA WHERE pjpCodPessoa = 2")))
     End Sub
 
+    ' Step 821 moves an evaluation row that holds a result and whose key has a "0" after the
+    ' edition to the key without it; with no row at that key yet, the result is kept.
+    <Fact>
+    Public Sub FichaDuplicadaGuardaOResultado()
+        Dim oConn = BancoBase("vt_passo_821")
+        oConn.Execute("CREATE TABLE ADC_FICHA_TAB (Edicao VARCHAR(10), ChvIdentificacao VARCHAR(30), CodCompetencia VARCHAR(8), CodItemCompet VARCHAR(8), CodAvaliado INTEGER, CodAvaliador INTEGER, TipoAvaliador SMALLINT, CodConceitoSel INTEGER, Nota NUMERIC(18,6), CodConceitoSelConsensual INTEGER, NotaConsensual NUMERIC(18,6), CodGPConceitoSel VARCHAR(8), CodGPConceitoSelConsensual VARCHAR(8), PercentAting NUMERIC(18,6), PercentAtingConsensual NUMERIC(18,6), Justificativa VARCHAR(250))")
+        oConn.Execute("CREATE TABLE ADC_PARAM_DET (ChvIdentificacao VARCHAR(30), CodCompetencia VARCHAR(8), CodItemCompet VARCHAR(8), CodPessoaAvaliado INTEGER, TipoAvaliacao SMALLINT)")
+        oConn.Execute("INSERT INTO ADC_FICHA_TAB VALUES ('2020', '1234567890ABCD', 'C1', 'I1', 7, 9, 1, -1, 8, -1, -1, '', '', 0, 0, NULL)")
+        oConn.Execute("INSERT INTO ADC_PARAM_DET VALUES ('1234567890ABCD', 'C1', 'I1', 7, 2)")
+        oConn.Execute("CREATE TABLE ADC_COMPETENCIA_ITEM (CodCompetencia VARCHAR(30), CodItem VARCHAR(8))")
+        oConn.Execute("INSERT INTO ADC_COMPETENCIA_ITEM VALUES ('C1', 'I1')")
+        oConn.Execute("CREATE TABLE SIS_CONTROLE_SERVICO (Versao VARCHAR(4) NOT NULL, NroServico SMALLINT NOT NULL, DataExecucao DATE, PRIMARY KEY (Versao, NroServico))")
+        Roda(oConn, 821)
+        Assert.Equal("123456789ABCD", CStr(Valor(oConn, "SELECT ChvIdentificacao FROM ADC_FICHA_TAB WHERE Nota = 8")))
+    End Sub
+
     ' Step 820 keeps the old table when a row could not be copied (two rows with one key).
     <Fact>
     Public Sub CopiaQueFalhaGuardaATabela()
