@@ -71,7 +71,7 @@ Partial Module Pack2
         sSql = "SELECT pesCodpessoa FROM PESSOA_PESS,TIPO_PESSOA "
         sSql = sSql & "WHERE tppCodTipoPessoa = pesTipoPessoa "
         sSql = sSql & "AND tppTipoFisJur = 2"
-        If Not oRs Is Nothing AndAlso oRs.State <> ADODB.ObjectStateEnum.adStateClosed Then oRs.Close()
+        sFechaRecordset769(oRs)
         oRs = mHdlADO.Execute(sSql, , 0)
         Do While Not oRs.EOF
             sSql = "SELECT * FROM PESSOA_JURIDICA WHERE pjuCodPessoa = " & oRs.Fields("pesCodpessoa").Value
@@ -87,14 +87,14 @@ Partial Module Pack2
                 sSql = sSql & "(" & oRs.Fields("pesCodpessoa").Value & ")"
                 mHdlADO.Execute(sSql)
             End If
-            If Not oRs2 Is Nothing AndAlso oRs2.State <> ADODB.ObjectStateEnum.adStateClosed Then oRs2.Close()
+            sFechaRecordset769(oRs2)
 
             iNumReg = iNumReg + 1
             iPosIni = oProg.CR_SetProgresso(sProcesso, iNumReg * vPercent)
 
             oRs.MoveNext()
         Loop
-        If Not oRs Is Nothing AndAlso oRs.State <> ADODB.ObjectStateEnum.adStateClosed Then oRs.Close()
+        sFechaRecordset769(oRs)
 
         ' The delete comes before the insert so that running the pack again leaves one control row
         ' for version 7770 and pack 801, not a duplicate.

@@ -326,7 +326,7 @@ Partial Module Pack2
 
             Next
         End If
-        If Not rsAux Is Nothing AndAlso rsAux.State <> ADODB.ObjectStateEnum.adStateClosed Then rsAux.Close()
+        sFechaRecordset769(rsAux)
 
         fSvcPack820 = ""
 FimFuncao:

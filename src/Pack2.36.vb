@@ -2184,7 +2184,7 @@ Finaliza:
 		
 		' Both normal completion and a declined continuation after an error pass through here
 		' before leaving.
-		If Not rs Is Nothing AndAlso rs.State <> ObjectStateEnum.adStateClosed Then rs.Close()
+		sFechaRecordset769(rs)
 		rs = Nothing
 		oProg.CR_Termina()
 		Exit Function

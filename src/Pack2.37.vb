@@ -494,7 +494,7 @@ Case_20_antes:
         If rs.EOF = False Then
             GoTo Case_19
         End If
-        If Not rs Is Nothing AndAlso rs.State <> ObjectStateEnum.adStateClosed Then rs.Close()
+        sFechaRecordset769(rs)
 
 Case_21:
         ' Deleting before inserting lets the pack run again without a duplicate key on

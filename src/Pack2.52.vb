@@ -267,7 +267,7 @@ ExecutaSQL:
 
 
 Saida:
-        If Not vRs Is Nothing AndAlso vRs.State <> ADODB.ObjectStateEnum.adStateClosed Then vRs.Close()
+        sFechaRecordset769(vRs)
         '******  Finaliza a Barra de Progresso
         Call oProg.CR_Termina()
 
@@ -373,7 +373,7 @@ TrataErro:
 
 
 Saida:
-        If Not vRs Is Nothing AndAlso vRs.State <> ADODB.ObjectStateEnum.adStateClosed Then vRs.Close()
+        sFechaRecordset769(vRs)
         '******  Finaliza a Barra de Progresso
         Call oProg.CR_Termina()
 

@@ -418,7 +418,7 @@ Retorno3:
                     oRs.MoveNext()
                 Loop
             End If
-            If Not oRs Is Nothing AndAlso oRs.State <> ADODB.ObjectStateEnum.adStateClosed Then oRs.Close()
+            sFechaRecordset769(oRs)
             'CPa_ImagemPonto
             sCol = "Atualizando CPA_IMAGEM_PONTO"
             sSql = "select CodPessoa, pffCodSindicato, pesTipoPessoa  from CPA_PESSOA, MATRICULA_EXTERNA, PESSOA_FIS_FUNC, PESSOA_PESS "
@@ -439,7 +439,7 @@ Retorno3:
                     oRs.MoveNext()
                 Loop
             End If
-            If Not oRs Is Nothing AndAlso oRs.State <> ADODB.ObjectStateEnum.adStateClosed Then oRs.Close()
+            sFechaRecordset769(oRs)
 
         End If
 

@@ -123,8 +123,8 @@ Partial Module Pack2
         fSvcPack790 = ""
 
 LABEL_RETORNO:
-        If Not rsFil Is Nothing AndAlso rsFil.State <> ObjectStateEnum.adStateClosed Then rsFil.Close()
-        If Not rsWMC Is Nothing AndAlso rsWMC.State <> ObjectStateEnum.adStateClosed Then rsWMC.Close()
+        sFechaRecordset769(rsFil)
+        sFechaRecordset769(rsWMC)
         Call oProg.CR_Termina()
         Exit Function
 

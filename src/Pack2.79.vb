@@ -503,7 +503,7 @@ Comum_Prox_Servico:
         fSvcPack832 = ""
 
 Fim_Fim:
-        If Not oRs Is Nothing AndAlso oRs.State <> ADODB.ObjectStateEnum.adStateClosed Then oRs.Close()
+        sFechaRecordset769(oRs)
 
         oProg.CR_Termina()
 

@@ -1041,7 +1041,7 @@ Partial Module Pack2
             End If
 
         End If
-        If Not rsAux Is Nothing AndAlso rsAux.State = ADODB.ObjectStateEnum.adStateOpen Then rsAux.Close()
+        sFechaRecordset769(rsAux)
 
         '----------------------------------------------------------------------------------------------------------
         '----------------------------------------------------------------------------------------------------------

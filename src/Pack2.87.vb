@@ -132,7 +132,7 @@ Partial Module Pack2
         fSvcPack861 = ""
 
 Finaliza:
-        If Not mRsTmp Is Nothing AndAlso mRsTmp.State <> ADODB.ObjectStateEnum.adStateClosed Then mRsTmp.Close()
+        sFechaRecordset769(mRsTmp)
         oProg.CR_Termina()
         Exit Function
 

@@ -271,7 +271,7 @@ TrataErro:
         ' added after this run get no config row from here, and an empty EMPRESA table leaves the
         ' menu with none.
         If rs.EOF Then
-            If Not rs Is Nothing AndAlso rs.State <> ADODB.ObjectStateEnum.adStateClosed Then rs.Close()
+            sFechaRecordset769(rs)
             sSql = String.Format("INSERT INTO WEB_MENU_PORTAL(wmpcodmenu, wmpNome) VALUES({0}, 'Consiga Linx')", 4002)
             Executa(sSql, gErro, iStack, mvarTitulo, xPercent, 100)
 
@@ -304,7 +304,7 @@ TrataErro:
 
         fSvcPack864 = ""
 TrataFim:
-        If Not rs Is Nothing AndAlso rs.State <> ADODB.ObjectStateEnum.adStateClosed Then rs.Close()
+        sFechaRecordset769(rs)
         oProg.CR_Termina()
 
         Exit Function

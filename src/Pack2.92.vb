@@ -301,7 +301,7 @@ TrataErro:
 
                 Loop
 
-                If Not mHdlRecEMP Is Nothing AndAlso mHdlRecEMP.State <> ADODB.ObjectStateEnum.adStateClosed Then mHdlRecEMP.Close()
+                sFechaRecordset769(mHdlRecEMP)
 
                 ' This re-runs the company query still held in mSQL. The delete loop builds its
                 ' text in mSQLAux so that mSQL is not overwritten before this line.
@@ -318,7 +318,7 @@ TrataErro:
 
             End If
 
-            If Not mHdlTMP Is Nothing AndAlso mHdlTMP.State <> ADODB.ObjectStateEnum.adStateClosed Then mHdlTMP.Close()
+            sFechaRecordset769(mHdlTMP)
 
         End If
 
@@ -342,7 +342,7 @@ TrataErro:
         fSvcPack880 = ""
 
 Sair:
-        If Not mHdlRecEMP Is Nothing AndAlso mHdlRecEMP.State <> ADODB.ObjectStateEnum.adStateClosed Then mHdlRecEMP.Close()
+        sFechaRecordset769(mHdlRecEMP)
         oProg.CR_Termina()
         Exit Function
 
@@ -444,7 +444,7 @@ TrataErro:
 
                 Loop
 
-                If Not mHdlRecEMP Is Nothing AndAlso mHdlRecEMP.State <> ADODB.ObjectStateEnum.adStateClosed Then mHdlRecEMP.Close()
+                sFechaRecordset769(mHdlRecEMP)
 
                 ' This re-runs the company query still held in mSQL2. The delete loop uses mSQLAux
                 ' so that mSQL2 keeps the SELECT until here.
@@ -461,7 +461,7 @@ TrataErro:
 
             End If
 
-            If Not mHdlTMP Is Nothing AndAlso mHdlTMP.State <> ADODB.ObjectStateEnum.adStateClosed Then mHdlTMP.Close()
+            sFechaRecordset769(mHdlTMP)
 
         End If
 
@@ -486,7 +486,7 @@ TrataErro:
         fSvcPack888 = ""
 
 Sair:
-        If Not mHdlRecEMP Is Nothing AndAlso mHdlRecEMP.State <> ADODB.ObjectStateEnum.adStateClosed Then mHdlRecEMP.Close()
+        sFechaRecordset769(mHdlRecEMP)
         oProg.CR_Termina()
         Exit Function
 

@@ -509,7 +509,7 @@ AltTabCodCompetencia:
                             ' runs only when a constraint of type P is found.
                             mSP = "SELECT * FROM USER_CONSTRAINTS WHERE TABLE_NAME = '" & mNomeTabela & "'"
                             mSP = mSP & "And constraint_type = 'P'"
-                            If Not mRS Is Nothing AndAlso mRS.State <> ADODB.ObjectStateEnum.adStateClosed Then mRS.Close()
+                            sFechaRecordset769(mRS)
                             mRS = mHdlADO.Execute(mSP, , 0)
                             
                             If Not mRS.EOF Then
@@ -527,7 +527,7 @@ AltTabCodCompetencia:
                             
                         End If
                     End If
-                    If Not mRS Is Nothing AndAlso mRS.State <> ADODB.ObjectStateEnum.adStateClosed Then mRS.Close()
+                    sFechaRecordset769(mRS)
                     
                 Case cSybase
                     
@@ -566,7 +566,7 @@ AltTabCodCompetencia:
                             
                         End If
                     End If
-                    If Not mRS Is Nothing AndAlso mRS.State <> ADODB.ObjectStateEnum.adStateClosed Then mRS.Close()
+                    sFechaRecordset769(mRS)
                     
                 ' Postgres always runs the full batch. On a second run the drop or re-add fails
                 ' and shows the prompt.
