@@ -1,10 +1,9 @@
 Imports VBLibrary
 
 Partial Module Pack2
-	' Database classes: BD_ORACLE (also used in Pack2.86) guards the tablespace clauses, so it is
-	' Oracle (1); BD_POSTGRES guards the Access-only sSetPermiteStrNula, so it is Access (0).
+	' Database classes (mClasseBD). BD_ORACLE is also used in Pack2.86.
 	Private Const BD_ORACLE As Short = 1
-	Private Const BD_POSTGRES As Short = 0
+	Private Const BD_ACCESS As Short = 0
 	' fTpDado type codes.
 	Private Const DT_DATA_HORA As Short = 8
 	Private Const DT_DECIMAL As Short = 7
@@ -92,7 +91,7 @@ LerTabela_1:
 		' created only when it is absent.
 		If Not fSeJaExisteTabela("RUBRICA_ESOCIAL_PROCESSOS") Then
 			mNomeTabela = "Criando RUBRICA_ESOCIAL_PROCESSOS"
-			' mTableComplemento sits between CREATE and TABLE. The PostgreSQL branch in the
+			' mTableComplemento sits between CREATE and TABLE. The Access branch in the
 			' executor searches for exactly this prefix, so both places must build it the same
 			' way.
 			l_CRSql = "CREATE " & mTableComplemento & " TABLE RUBRICA_ESOCIAL_PROCESSOS ("
@@ -877,10 +876,10 @@ PosExecutaSql:
 		Call AtualizaPostgres(l_CRSql)
 		mHdlADO.Execute(l_CRSql)
 		
-		' On PostgreSQL, the table name of a newly created table is passed to sSetPermiteStrNula.
+		' On Access, the table name of a newly created table is passed to sSetPermiteStrNula.
 		' ALTER and DROP statements skip this. Here hdl is reused as a string position, not a
 		' progress handle.
-		If mClasseBD = BD_POSTGRES Then
+		If mClasseBD = BD_ACCESS Then
 			hdl = InStr(l_CRSql, "CREATE " & mTableComplemento & " TABLE")
 			
 			If hdl <> 0 Then

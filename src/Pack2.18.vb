@@ -4,10 +4,9 @@ Option Explicit On
 Imports VBLibrary
 
 Partial Module Pack2
-    ' Database classes: PG_ADO guards the tablespace prompt and clauses, so it is Oracle (1);
-    ' PG_DIRETO guards the Access-only sSetPermiteStrNula, so it is Access (0).
-    Private Const PG_ADO As Short = 1
-    Private Const PG_DIRETO As Short = 0
+    ' Database classes (mClasseBD).
+    Private Const CLASSE_ORACLE As Short = 1
+    Private Const CLASSE_ACCESS As Short = 0
     ' fTpDado type codes.
     Private Const ESQL_CHAR As Short = 10
     Private Const ESQL_DATETIME As Short = 8
@@ -64,9 +63,9 @@ Partial Module Pack2
         oProg.CR_SetProgresso("Verificação", dProperc * 1)
         VB6Methods.DoEvents6()
 
-        ' On PostgreSQL through ADO, every CREATE below names gsTSDADOS and gsTSINDEX. If either
+        ' On Oracle, every CREATE below names gsTSDADOS and gsTSINDEX. If either
         ' is empty, the user is asked for them before any DDL runs.
-        If (mClasseBD = PG_ADO) Then
+        If (mClasseBD = CLASSE_ORACLE) Then
             If (gsTSDADOS = "" Or gsTSINDEX = "") Then
                 sOper = "Solicitação Tablespaces"
                 ' Shown modally, so gfTSStatus is read only after the dialog has closed.
@@ -179,10 +178,10 @@ LBL3:
             sSQL = sSQL & "ChaveAlteracao " & fTpDado(ESQL_CHAR, 250, False, 0)
             sSQL = sSQL & "Constraint PK_ESO_S1000 "
             sSQL = sSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, Operacao)"
-            ' In PostgreSQL, USING INDEX TABLESPACE belongs inside the parentheses right after the
+            ' In Oracle, USING INDEX TABLESPACE belongs inside the parentheses right after the
             ' key definition, and TABLESPACE follows the closing parenthesis. Other engines just
             ' close the column list.
-            If (mClasseBD = PG_ADO) Then
+            If (mClasseBD = CLASSE_ORACLE) Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -197,7 +196,7 @@ LBL4:
             ' IdEvento is unquoted. PostgreSQL folds unquoted names to lower case, so it matches
             ' the idEvento column.
             sSQL = "CREATE INDEX IDX_S1000 ON ESO_S1000_TAB_EMPREGADOR(IdEvento)"
-            If (mClasseBD = PG_ADO) Then
+            If (mClasseBD = CLASSE_ORACLE) Then
                 ' Secondary indexes go to the index tablespace, the same as the primary key.
                 sSQL = sSQL & " TABLESPACE " & gsTSINDEX
             End If
@@ -224,7 +223,7 @@ LBL5:
             ' NroOcorrencia in the key allows several software house rows for one DataGeracao,
             ' HoraGeracao, CodEmpresa and NroFilial.
             sSQL = sSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, NroOcorrencia)"
-            If (mClasseBD = PG_ADO) Then
+            If (mClasseBD = CLASSE_ORACLE) Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -307,7 +306,7 @@ LBL7:
             ' Operacao is part of the key, so the same establishment at the same generation time
             ' can hold one row per Operacao value.
             sSQL = sSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, IdentEstabelecimento, idChvEstabelecimento, Operacao)"
-            If (mClasseBD = PG_ADO) Then
+            If (mClasseBD = CLASSE_ORACLE) Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -318,7 +317,7 @@ LBL7:
 LBL8:
             sOper = "Criando Indice ID de ESO_S1005_TAB_ESTABELECIMENTO"
             sSQL = "CREATE INDEX IDX_S1005 ON ESO_S1005_TAB_ESTABELECIMENTO(IdEvento)"
-            If (mClasseBD = PG_ADO) Then
+            If (mClasseBD = CLASSE_ORACLE) Then
                 sSQL = sSQL & " TABLESPACE " & gsTSINDEX
             End If
             scs.Push(10)
@@ -469,7 +468,7 @@ LBL10:
             sSQL = sSQL & "ChaveAlteracao " & fTpDado(ESQL_CHAR, 250, False, 0)
             sSQL = sSQL & "Constraint PK_ESO_S1010 "
             sSQL = sSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, CodRubrica, Operacao)"
-            If (mClasseBD = PG_ADO) Then
+            If (mClasseBD = CLASSE_ORACLE) Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -480,7 +479,7 @@ LBL10:
 LBL11:
             sOper = "Criando Indice ID de ESO_S1010_TAB_RUBRICA"
             sSQL = "CREATE INDEX IDX_S1010 ON ESO_S1010_TAB_RUBRICA(IdEvento)"
-            If (mClasseBD = PG_ADO) Then
+            If (mClasseBD = CLASSE_ORACLE) Then
                 sSQL = sSQL & " TABLESPACE " & gsTSINDEX
             End If
             scs.Push(13)
@@ -565,7 +564,7 @@ LBL13:
             sSQL = sSQL & "ChaveAlteracao " & fTpDado(ESQL_CHAR, 150, False, 0)
             sSQL = sSQL & "Constraint PK_ESO_S1020 "
             sSQL = sSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, codLotacao, idChvLotacao, Operacao)"
-            If (mClasseBD = PG_ADO) Then
+            If (mClasseBD = CLASSE_ORACLE) Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -576,7 +575,7 @@ LBL13:
 LBL14:
             sOper = "Criando Indice ID de ESO_S1020_TAB_LOTACAO"
             sSQL = "CREATE INDEX IDX_S1020 ON ESO_S1020_TAB_LOTACAO(IdEvento)"
-            If (mClasseBD = PG_ADO) Then
+            If (mClasseBD = CLASSE_ORACLE) Then
                 sSQL = sSQL & " TABLESPACE " & gsTSINDEX
             End If
             scs.Push(16)
@@ -616,7 +615,7 @@ LBL15:
 
             sSQL = sSQL & "Constraint PK_ESO_S1035 "
             sSQL = sSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, codCarreira, Operacao)"
-            If (mClasseBD = PG_ADO) Then
+            If (mClasseBD = CLASSE_ORACLE) Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -627,7 +626,7 @@ LBL15:
 LBL16:
             sOper = "Criando Indice ID de ESO_S1035_CARR_PUB"
             sSQL = "CREATE INDEX IDX_S1035 ON ESO_S1035_CARR_PUB(IdEvento)"
-            If (mClasseBD = PG_ADO) Then
+            If (mClasseBD = CLASSE_ORACLE) Then
                 sSQL = sSQL & " TABLESPACE " & gsTSINDEX
             End If
             scs.Push(18)
@@ -685,7 +684,7 @@ LBL18:
             sSQL = sSQL & "ChaveAlteracao " & fTpDado(ESQL_CHAR, 100, False, 0)
             sSQL = sSQL & "Constraint PK_ESO_S1060 "
             sSQL = sSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, CodAmbiente, IdentAmbiente,Operacao,codFatorRisco)"
-            If (mClasseBD = PG_ADO) Then
+            If (mClasseBD = CLASSE_ORACLE) Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -696,7 +695,7 @@ LBL18:
 LBL19:
             sOper = "Criando Indice ID de ESO_S1060_TAB_AMB_TRABALHO"
             sSQL = "CREATE INDEX IDX_S1060 ON ESO_S1060_TAB_AMB_TRABALHO(IdEvento)"
-            If (mClasseBD = PG_ADO) Then
+            If (mClasseBD = CLASSE_ORACLE) Then
                 sSQL = sSQL & " TABLESPACE " & gsTSINDEX
             End If
             scs.Push(21)
@@ -753,7 +752,7 @@ LBL21:
             sSQL = sSQL & "ChaveAlteracao " & fTpDado(ESQL_CHAR, 100, False, 0)
             sSQL = sSQL & "Constraint PK_ESO_S1070 "
             sSQL = sSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, IdentProcesso, idChvProcesso, Operacao)"
-            If (mClasseBD = PG_ADO) Then
+            If (mClasseBD = CLASSE_ORACLE) Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -764,7 +763,7 @@ LBL21:
 LBL22:
             sOper = "Criando Indice ID de ESO_S1070_TAB_PROCESSO"
             sSQL = "CREATE INDEX IDX_S1070 ON ESO_S1070_TAB_PROCESSO(IdEvento)"
-            If (mClasseBD = PG_ADO) Then
+            If (mClasseBD = CLASSE_ORACLE) Then
                 sSQL = sSQL & " TABLESPACE " & gsTSINDEX
             End If
             scs.Push(24)
@@ -806,7 +805,7 @@ TrataOperacao:
         mHdlADO.Execute(sSQL)
         ' Only CREATE TABLE statements contain this text. Indexes and drops skip the block, so
         ' sSetPermiteStrNula is called once per new table.
-        If (mClasseBD = PG_DIRETO) Then
+        If (mClasseBD = CLASSE_ACCESS) Then
             iInsTab = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iInsTab Then
                 iInsTabPos = InStr(sSQL, "(")

@@ -186,7 +186,7 @@ Partial Module Pack2
                     sSQL = sSQL & "AND TabFilho.HoraGeracao = TabPai.HoraGeracao "
                     sSQL = sSQL & "AND TabFilho.CodEmpresa = TabPai.CodEmpresa) "
 
-                    ' DELETE alias FROM is the T-SQL form. For Oracle, PostgreSQL and MariaDB only
+                    ' DELETE alias FROM is the T-SQL form. For Oracle, PostgreSQL and Sybase only
                     ' that prefix is rewritten, and the alias still follows the table name, so
                     ' TabFilho stays bound inside the EXISTS subquery. Example: "DELETE FROM
                     ' ESO_ACID_TRAB_PART_ATINGIDA TabFilho WHERE exists ( ...". Any other database

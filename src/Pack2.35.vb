@@ -8,10 +8,10 @@ Imports CRLibFAD80
 Imports VBLibrary
 
 Partial Module Pack2
-    ' Database classes: Postgres guards the tablespace clauses, so it is Oracle (1).
+    ' Database classes (mClasseBD).
     Private Enum eBDClasse
         Access = 0
-        Postgres = 1
+        Oracle = 1
     End Enum
 
     ''' <summary>
@@ -64,9 +64,9 @@ Partial Module Pack2
         oProg.CR_SetProgresso("Verificação", dProgIncremento * 1)
         VB6Methods.DoEvents6()
 
-        ' On Postgres both tablespace names are appended to every CREATE. If either one is empty,
+        ' On Oracle both tablespace names are appended to every CREATE. If either one is empty,
         ' the user is asked for them before any DDL runs.
-        If mClasseBD = eBDClasse.Postgres And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = eBDClasse.Oracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             iEtapa = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
 
@@ -182,7 +182,7 @@ Retorno4:
             ' USING INDEX TABLESPACE belongs to the PRIMARY KEY clause, so it must come before the
             ' closing parenthesis. The table's own TABLESPACE follows it. Other databases just
             ' close the column list.
-            If mClasseBD = eBDClasse.Postgres Then
+            If mClasseBD = eBDClasse.Oracle Then
                 iTemp = iTemp & " USING INDEX TABLESPACE " & gsTSINDEX
                 iTemp = iTemp & ") TABLESPACE " & gsTSDADOS
             Else
@@ -204,7 +204,7 @@ Retorno5:
 
         iTemp = "CREATE INDEX IDX_S1000 ON ESO_S1000_TAB_EMPREGADOR(IdEvento)"
 
-        If mClasseBD = eBDClasse.Postgres Then
+        If mClasseBD = eBDClasse.Oracle Then
             iTemp = iTemp & " TABLESPACE " & gsTSINDEX
         End If
         pilhaRepeticao.Push(6)
@@ -230,7 +230,7 @@ Retorno6:
             iTemp = iTemp & "Constraint PK_ESO_S1000_SH "
             iTemp = iTemp & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, NroOcorrencia)"
 
-            If mClasseBD = eBDClasse.Postgres Then
+            If mClasseBD = eBDClasse.Oracle Then
                 iTemp = iTemp & " USING INDEX TABLESPACE " & gsTSINDEX
                 iTemp = iTemp & ") TABLESPACE " & gsTSDADOS
             Else
@@ -317,7 +317,7 @@ Retorno8:
             ' and declared mandatory.
             iTemp = iTemp & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, IdentEstabelecimento, idChvEstabelecimento, Operacao)"
 
-            If mClasseBD = eBDClasse.Postgres Then
+            If mClasseBD = eBDClasse.Oracle Then
                 iTemp = iTemp & " USING INDEX TABLESPACE " & gsTSINDEX
                 iTemp = iTemp & ") TABLESPACE " & gsTSDADOS
             Else
@@ -334,7 +334,7 @@ Retorno9:
 
         iTemp = "CREATE INDEX IDX_S1005 ON ESO_S1005_TAB_ESTABELECIMENTO(IdEvento)"
 
-        If mClasseBD = eBDClasse.Postgres Then
+        If mClasseBD = eBDClasse.Oracle Then
             iTemp = iTemp & " TABLESPACE " & gsTSINDEX
         End If
         pilhaRepeticao.Push(10)
@@ -488,7 +488,7 @@ Retorno11:
             iTemp = iTemp & "Constraint PK_ESO_S1010 "
             iTemp = iTemp & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, CodRubrica, Operacao)"
 
-            If mClasseBD = eBDClasse.Postgres Then
+            If mClasseBD = eBDClasse.Oracle Then
                 iTemp = iTemp & " USING INDEX TABLESPACE " & gsTSINDEX
                 iTemp = iTemp & ") TABLESPACE " & gsTSDADOS
             Else
@@ -505,7 +505,7 @@ Retorno12:
 
         iTemp = "CREATE INDEX IDX_S1010 ON ESO_S1010_TAB_RUBRICA(IdEvento)"
 
-        If mClasseBD = eBDClasse.Postgres Then
+        If mClasseBD = eBDClasse.Oracle Then
             iTemp = iTemp & " TABLESPACE " & gsTSINDEX
         End If
         pilhaRepeticao.Push(13)
@@ -596,7 +596,7 @@ Retorno14:
             iTemp = iTemp & "Constraint PK_ESO_S1020 "
             iTemp = iTemp & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, codLotacao, idChvLotacao, Operacao)"
 
-            If mClasseBD = eBDClasse.Postgres Then
+            If mClasseBD = eBDClasse.Oracle Then
                 iTemp = iTemp & " USING INDEX TABLESPACE " & gsTSINDEX
                 iTemp = iTemp & ") TABLESPACE " & gsTSDADOS
             Else
@@ -613,7 +613,7 @@ Retorno15:
 
         iTemp = "CREATE INDEX IDX_S1020 ON ESO_S1020_TAB_LOTACAO(IdEvento)"
 
-        If mClasseBD = eBDClasse.Postgres Then
+        If mClasseBD = eBDClasse.Oracle Then
             iTemp = iTemp & " TABLESPACE " & gsTSINDEX
         End If
         pilhaRepeticao.Push(16)
@@ -653,7 +653,7 @@ Retorno16:
             iTemp = iTemp & "Constraint PK_ESO_S1035 "
             iTemp = iTemp & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, codCarreira, Operacao)"
 
-            If mClasseBD = eBDClasse.Postgres Then
+            If mClasseBD = eBDClasse.Oracle Then
                 iTemp = iTemp & " USING INDEX TABLESPACE " & gsTSINDEX
                 iTemp = iTemp & ") TABLESPACE " & gsTSDADOS
             Else
@@ -670,7 +670,7 @@ Retorno17:
 
         iTemp = "CREATE INDEX IDX_S1035 ON ESO_S1035_CARR_PUB(IdEvento)"
 
-        If mClasseBD = eBDClasse.Postgres Then
+        If mClasseBD = eBDClasse.Oracle Then
             iTemp = iTemp & " TABLESPACE " & gsTSINDEX
         End If
         pilhaRepeticao.Push(18)
@@ -732,7 +732,7 @@ Retorno19:
             ' which end with Operacao.
             iTemp = iTemp & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, CodAmbiente, IdentAmbiente,Operacao,codFatorRisco)"
 
-            If mClasseBD = eBDClasse.Postgres Then
+            If mClasseBD = eBDClasse.Oracle Then
                 iTemp = iTemp & " USING INDEX TABLESPACE " & gsTSINDEX
                 iTemp = iTemp & ") TABLESPACE " & gsTSDADOS
             Else
@@ -748,7 +748,7 @@ Retorno20:
         iEtapa = "Criando Indice ID de ESO_S1060_TAB_AMB_TRABALHO"
         iTemp = "CREATE INDEX IDX_S1060 ON ESO_S1060_TAB_AMB_TRABALHO(IdEvento)"
 
-        If mClasseBD = eBDClasse.Postgres Then
+        If mClasseBD = eBDClasse.Oracle Then
             iTemp = iTemp & " TABLESPACE " & gsTSINDEX
         End If
         pilhaRepeticao.Push(21)
@@ -806,7 +806,7 @@ Retorno22:
             iTemp = iTemp & "Constraint PK_ESO_S1070 "
             iTemp = iTemp & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, IdentProcesso, idChvProcesso, Operacao)"
 
-            If mClasseBD = eBDClasse.Postgres Then
+            If mClasseBD = eBDClasse.Oracle Then
                 iTemp = iTemp & " USING INDEX TABLESPACE " & gsTSINDEX
                 iTemp = iTemp & ") TABLESPACE " & gsTSDADOS
             Else
@@ -824,7 +824,7 @@ Retorno23:
 
         iTemp = "CREATE INDEX IDX_S1070 ON ESO_S1070_TAB_PROCESSO(IdEvento)"
 
-        If mClasseBD = eBDClasse.Postgres Then
+        If mClasseBD = eBDClasse.Oracle Then
             iTemp = iTemp & " TABLESPACE " & gsTSINDEX
         End If
         pilhaRepeticao.Push(24)

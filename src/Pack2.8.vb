@@ -314,7 +314,7 @@ Partial Module Pack2
       If iPosIni Then
         iPosFim = InStr(sSql, "(")
         'Armazena os nomes de campos que NAO PODEM SER NULO.
-        '! diz ao SQLServer que pode ser nulo !
+        '! diz ao Access que pode ser nulo !
         sTabela = Trim(Mid(sSql, iPosIni + Len("CREATE " & mTableComplemento & " TABLE"), iPosFim - iPosIni - Len("CREATE " & mTableComplemento & " TABLE")))
         Call sSetPermiteStrNula(sTabela)
       End If
@@ -605,7 +605,7 @@ Partial Module Pack2
       If iPosIni Then
         iPosFim = InStr(sSql, "(")
         'Armazena os nomes de campos que NAO PODEM SER NULO.
-        '! diz ao SQLServer que pode ser nulo !
+        '! diz ao Access que pode ser nulo !
         sTabela = Trim(Mid(sSql, iPosIni + Len("CREATE " & mTableComplemento & " TABLE"), iPosFim - iPosIni - Len("CREATE " & mTableComplemento & " TABLE")))
         Call sSetPermiteStrNula(sTabela)
       End If
