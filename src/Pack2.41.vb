@@ -3,10 +3,10 @@ Imports VBLibrary.VB6Methods
 Partial Module Pack2
     ' fTpDado type codes.
     Private Const mTpString As Short = 10
-    Private Const mTpDouble As Short = 8
+    Private Const mTpDate As Short = 8
     Private Const mTpInteger As Short = 4
-    Private Const mTpNumeric As Short = 3
-    Private Const mTpSingle As Short = 7
+    Private Const mTpSmallInt As Short = 3
+    Private Const mTpDecimal As Short = 7
     ' fTpDado pVirg: 0 CREATE column, 3 middle ADD column, 4 last ADD column.
     Private Const CR_nNullNao As Short = 0
     Private Const CR_nNullSim As Short = 3
@@ -114,7 +114,7 @@ Retorno2:
         If Not CRRotinas.fSeJaExisteColuna("PESSOA_FIS_FUNC", "pffPerAquisitivoLP") Then
             mProcesso = "Alterando PESSOA_FIS_FUNC"
             mCmdSQL = "ALTER TABLE PESSOA_FIS_FUNC" & mCmdIniInsert & mVirgula
-            mCmdSQL = mCmdSQL & "pffPerAquisitivoLP " & CRRotinas.fTpDado(mTpDouble, 0, False, 4)
+            mCmdSQL = mCmdSQL & "pffPerAquisitivoLP " & CRRotinas.fTpDado(mTpDate, 0, False, 4)
             mCmdSQL = mCmdSQL & mCmdFimCreate
             PilhaRetorno.Push(3)
             GoTo Executa
@@ -126,8 +126,8 @@ Retorno3:
         If Not CRRotinas.fSeJaExisteColuna("PROGRAMACAO_FERIAS", "prfAdtoCompetIniDesc") Then
             mProcesso = "Alterando PROGRAMACAO_FERIAS"
             mCmdSQL = "ALTER TABLE PROGRAMACAO_FERIAS" & mCmdIniInsert & mVirgula
-            mCmdSQL = mCmdSQL & "prfAdtoSalario " & CRRotinas.fTpDado(mTpNumeric, 0, False, CR_nNullSim)
-            mCmdSQL = mCmdSQL & "prfAdtoNroParcelasDesc " & CRRotinas.fTpDado(mTpNumeric, 0, False, CR_nNullSim)
+            mCmdSQL = mCmdSQL & "prfAdtoSalario " & CRRotinas.fTpDado(mTpSmallInt, 0, False, CR_nNullSim)
+            mCmdSQL = mCmdSQL & "prfAdtoNroParcelasDesc " & CRRotinas.fTpDado(mTpSmallInt, 0, False, CR_nNullSim)
             mCmdSQL = mCmdSQL & "prfAdtoCompetIniDesc " & CRRotinas.fTpDado(mTpInteger, 0, False, 4)
             mCmdSQL = mCmdSQL & mCmdFimCreate
             PilhaRetorno.Push(4)
@@ -141,22 +141,22 @@ Retorno4:
             mProcesso = "Criando PROGRAMACAO_LIC_PREMIO"
             mCmdSQL = "CREATE " & CRRotinas.mTableComplemento & " TABLE PROGRAMACAO_LIC_PREMIO ("
             mCmdSQL = mCmdSQL & "plpCodPessoa " & CRRotinas.fTpDado(mTpInteger, 0, True, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "plpInicPerAquisitivo " & CRRotinas.fTpDado(mTpDouble, 0, True, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "plpFimPerAquisitivo " & CRRotinas.fTpDado(mTpDouble, 0, False, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "plpInicUsofruicao " & CRRotinas.fTpDado(mTpDouble, 0, False, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "plpFimUsofruicao " & CRRotinas.fTpDado(mTpDouble, 0, False, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "plpAbonoPecuniario " & CRRotinas.fTpDado(mTpNumeric, 0, False, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "plpTipoLicenca " & CRRotinas.fTpDado(mTpNumeric, 0, False, CR_nNullNao)
+            mCmdSQL = mCmdSQL & "plpInicPerAquisitivo " & CRRotinas.fTpDado(mTpDate, 0, True, CR_nNullNao)
+            mCmdSQL = mCmdSQL & "plpFimPerAquisitivo " & CRRotinas.fTpDado(mTpDate, 0, False, CR_nNullNao)
+            mCmdSQL = mCmdSQL & "plpInicUsofruicao " & CRRotinas.fTpDado(mTpDate, 0, False, CR_nNullNao)
+            mCmdSQL = mCmdSQL & "plpFimUsofruicao " & CRRotinas.fTpDado(mTpDate, 0, False, CR_nNullNao)
+            mCmdSQL = mCmdSQL & "plpAbonoPecuniario " & CRRotinas.fTpDado(mTpSmallInt, 0, False, CR_nNullNao)
+            mCmdSQL = mCmdSQL & "plpTipoLicenca " & CRRotinas.fTpDado(mTpSmallInt, 0, False, CR_nNullNao)
             mCmdSQL = mCmdSQL & "plpCompetPagamento " & CRRotinas.fTpDado(mTpInteger, 0, False, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "plpNroDias " & CRRotinas.fTpDado(mTpNumeric, 0, False, CR_nNullNao)
+            mCmdSQL = mCmdSQL & "plpNroDias " & CRRotinas.fTpDado(mTpSmallInt, 0, False, CR_nNullNao)
             mCmdSQL = mCmdSQL & "plpCodEmpresa " & CRRotinas.fTpDado(mTpString, 3, False, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "plpNroFilial " & CRRotinas.fTpDado(mTpNumeric, 0, False, CR_nNullNao)
+            mCmdSQL = mCmdSQL & "plpNroFilial " & CRRotinas.fTpDado(mTpSmallInt, 0, False, CR_nNullNao)
             mCmdSQL = mCmdSQL & "plpNroMatrExterno " & CRRotinas.fTpDado(mTpInteger, 0, False, CR_nNullNao)
             mCmdSQL = mCmdSQL & "plpCompetLP " & CRRotinas.fTpDado(mTpInteger, 0, True, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "plpStatus " & CRRotinas.fTpDado(mTpNumeric, 0, False, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "plpSituacao " & CRRotinas.fTpDado(mTpNumeric, 0, False, CR_nNullNao)
+            mCmdSQL = mCmdSQL & "plpStatus " & CRRotinas.fTpDado(mTpSmallInt, 0, False, CR_nNullNao)
+            mCmdSQL = mCmdSQL & "plpSituacao " & CRRotinas.fTpDado(mTpSmallInt, 0, False, CR_nNullNao)
             mCmdSQL = mCmdSQL & "plpObservacao " & CRRotinas.fTpDado(mTpString, 255, False, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "plpInicPerAqsFerias " & CRRotinas.fTpDado(mTpDouble, 0, False, CR_nNullNao)
+            mCmdSQL = mCmdSQL & "plpInicPerAqsFerias " & CRRotinas.fTpDado(mTpDate, 0, False, CR_nNullNao)
             mCmdSQL = mCmdSQL & "Constraint PK_LICP "
             mCmdSQL = mCmdSQL & "Primary Key(plpCodPessoa,plpInicPerAquisitivo)"
             If mClasseBD = CRRotinas.enumClasseBD.mBDOracle Then
@@ -175,17 +175,17 @@ Retorno5:
             mProcesso = "Criando HIST_LIC_PREMIO_GOZO"
             mCmdSQL = "CREATE " & CRRotinas.mTableComplemento & " TABLE HIST_LIC_PREMIO_GOZO ("
             mCmdSQL = mCmdSQL & "hlgCodPessoa " & CRRotinas.fTpDado(mTpInteger, 0, True, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "hlgInicPerAquisitivo " & CRRotinas.fTpDado(mTpDouble, 0, True, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "hlgFimPerAquisitivo " & CRRotinas.fTpDado(mTpDouble, 0, False, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "hlgInicUsofruicao " & CRRotinas.fTpDado(mTpDouble, 0, False, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "hlgFimUsofruicao " & CRRotinas.fTpDado(mTpDouble, 0, False, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "hlgAbonoPecuniario " & CRRotinas.fTpDado(mTpNumeric, 0, False, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "hlgTipoLicenca " & CRRotinas.fTpDado(mTpNumeric, 0, False, CR_nNullNao)
+            mCmdSQL = mCmdSQL & "hlgInicPerAquisitivo " & CRRotinas.fTpDado(mTpDate, 0, True, CR_nNullNao)
+            mCmdSQL = mCmdSQL & "hlgFimPerAquisitivo " & CRRotinas.fTpDado(mTpDate, 0, False, CR_nNullNao)
+            mCmdSQL = mCmdSQL & "hlgInicUsofruicao " & CRRotinas.fTpDado(mTpDate, 0, False, CR_nNullNao)
+            mCmdSQL = mCmdSQL & "hlgFimUsofruicao " & CRRotinas.fTpDado(mTpDate, 0, False, CR_nNullNao)
+            mCmdSQL = mCmdSQL & "hlgAbonoPecuniario " & CRRotinas.fTpDado(mTpSmallInt, 0, False, CR_nNullNao)
+            mCmdSQL = mCmdSQL & "hlgTipoLicenca " & CRRotinas.fTpDado(mTpSmallInt, 0, False, CR_nNullNao)
             mCmdSQL = mCmdSQL & "hlgCompetPagamento " & CRRotinas.fTpDado(mTpInteger, 0, False, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "hlgAlteracaoManual " & CRRotinas.fTpDado(mTpNumeric, 0, False, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "hlgNroDias " & CRRotinas.fTpDado(mTpNumeric, 0, False, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "hlgStatus " & CRRotinas.fTpDado(mTpNumeric, 0, False, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "hlgSituacao " & CRRotinas.fTpDado(mTpNumeric, 0, False, CR_nNullNao)
+            mCmdSQL = mCmdSQL & "hlgAlteracaoManual " & CRRotinas.fTpDado(mTpSmallInt, 0, False, CR_nNullNao)
+            mCmdSQL = mCmdSQL & "hlgNroDias " & CRRotinas.fTpDado(mTpSmallInt, 0, False, CR_nNullNao)
+            mCmdSQL = mCmdSQL & "hlgStatus " & CRRotinas.fTpDado(mTpSmallInt, 0, False, CR_nNullNao)
+            mCmdSQL = mCmdSQL & "hlgSituacao " & CRRotinas.fTpDado(mTpSmallInt, 0, False, CR_nNullNao)
             mCmdSQL = mCmdSQL & "hlgObservacao " & CRRotinas.fTpDado(mTpString, 255, False, CR_nNullNao)
             mCmdSQL = mCmdSQL & "Constraint PK_LICPGZ "
             mCmdSQL = mCmdSQL & "Primary Key(hlgCodPessoa,hlgInicPerAquisitivo)"
@@ -213,17 +213,17 @@ Retorno28:
             mCmdSQL = "CREATE " & CRRotinas.mTableComplemento & " TABLE HIST_LIC_PREMIO_GOZO_TEMP ("
             mCmdSQL = mCmdSQL & "NroEstacao " & CRRotinas.fTpDado(mTpInteger, 0, True, CR_nNullNao)
             mCmdSQL = mCmdSQL & "CodPessoa " & CRRotinas.fTpDado(mTpInteger, 0, True, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "InicPerAquisitivo " & CRRotinas.fTpDado(mTpDouble, 0, True, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "FimPerAquisitivo " & CRRotinas.fTpDado(mTpDouble, 0, False, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "InicUsofruicao " & CRRotinas.fTpDado(mTpDouble, 0, False, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "FimUsofruicao " & CRRotinas.fTpDado(mTpDouble, 0, False, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "AbonoPecuniario " & CRRotinas.fTpDado(mTpNumeric, 0, False, CR_nNullNao)
+            mCmdSQL = mCmdSQL & "InicPerAquisitivo " & CRRotinas.fTpDado(mTpDate, 0, True, CR_nNullNao)
+            mCmdSQL = mCmdSQL & "FimPerAquisitivo " & CRRotinas.fTpDado(mTpDate, 0, False, CR_nNullNao)
+            mCmdSQL = mCmdSQL & "InicUsofruicao " & CRRotinas.fTpDado(mTpDate, 0, False, CR_nNullNao)
+            mCmdSQL = mCmdSQL & "FimUsofruicao " & CRRotinas.fTpDado(mTpDate, 0, False, CR_nNullNao)
+            mCmdSQL = mCmdSQL & "AbonoPecuniario " & CRRotinas.fTpDado(mTpSmallInt, 0, False, CR_nNullNao)
             mCmdSQL = mCmdSQL & "TipoLicenca " & CRRotinas.fTpDado(mTpString, 255, False, CR_nNullNao)
             mCmdSQL = mCmdSQL & "CompetPagamento " & CRRotinas.fTpDado(mTpInteger, 0, False, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "AlteracaoManual " & CRRotinas.fTpDado(mTpNumeric, 0, False, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "NroDias " & CRRotinas.fTpDado(mTpNumeric, 0, False, CR_nNullNao)
+            mCmdSQL = mCmdSQL & "AlteracaoManual " & CRRotinas.fTpDado(mTpSmallInt, 0, False, CR_nNullNao)
+            mCmdSQL = mCmdSQL & "NroDias " & CRRotinas.fTpDado(mTpSmallInt, 0, False, CR_nNullNao)
             mCmdSQL = mCmdSQL & "Status " & CRRotinas.fTpDado(mTpString, 255, False, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "Situacao " & CRRotinas.fTpDado(mTpNumeric, 0, False, CR_nNullNao)
+            mCmdSQL = mCmdSQL & "Situacao " & CRRotinas.fTpDado(mTpSmallInt, 0, False, CR_nNullNao)
             mCmdSQL = mCmdSQL & "Observacao " & CRRotinas.fTpDado(mTpString, 255, False, CR_nNullNao)
             mCmdSQL = mCmdSQL & "Constraint PK_LICPGZTMP "
             mCmdSQL = mCmdSQL & "Primary Key(NroEstacao, CodPessoa,InicPerAquisitivo)"
@@ -255,9 +255,9 @@ Retorno8:
             mCmdSQL = "CREATE " & CRRotinas.mTableComplemento & " TABLE FILIAL_CALENDARIO "
             mCmdSQL = mCmdSQL & "("
             mCmdSQL = mCmdSQL & "CodEmpresa " & CRRotinas.fTpDado(mTpString, 3, True, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "NroFilial " & CRRotinas.fTpDado(mTpNumeric, 0, True, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "Dia " & CRRotinas.fTpDado(mTpDouble, 0, True, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "TipoOcorrencia " & CRRotinas.fTpDado(mTpNumeric, 0, True, CR_nNullNao)
+            mCmdSQL = mCmdSQL & "NroFilial " & CRRotinas.fTpDado(mTpSmallInt, 0, True, CR_nNullNao)
+            mCmdSQL = mCmdSQL & "Dia " & CRRotinas.fTpDado(mTpDate, 0, True, CR_nNullNao)
+            mCmdSQL = mCmdSQL & "TipoOcorrencia " & CRRotinas.fTpDado(mTpSmallInt, 0, True, CR_nNullNao)
             mCmdSQL = mCmdSQL & "CONSTRAINT PK_FILIAL_CAL "
             mCmdSQL = mCmdSQL & "PRIMARY KEY(CodEmpresa, NroFilial, Dia) "
             If CRRotinas.mClasseBD = CRRotinas.enumClasseBD.mBDOracle Then
@@ -280,24 +280,24 @@ Retorno9:
             mCmdSQL = mCmdSQL & "CodEmpresaTit " & CRRotinas.fTpDado(mTpString, 3, True, CR_nNullNao)
             mCmdSQL = mCmdSQL & "FilialTit " & CRRotinas.fTpDado(mTpInteger, 0, True, CR_nNullNao)
             mCmdSQL = mCmdSQL & "CodTabelaTit " & CRRotinas.fTpDado(mTpString, 8, True, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "DataVigenciaTit " & CRRotinas.fTpDado(mTpDouble, 0, True, CR_nNullNao)
+            mCmdSQL = mCmdSQL & "DataVigenciaTit " & CRRotinas.fTpDado(mTpDate, 0, True, CR_nNullNao)
             mCmdSQL = mCmdSQL & "CodGratificacaoTit " & CRRotinas.fTpDado(mTpString, 8, True, CR_nNullNao)
             mCmdSQL = mCmdSQL & "CodPessoaSubstituto " & CRRotinas.fTpDado(mTpInteger, 0, True, CR_nNullNao)
             mCmdSQL = mCmdSQL & "CodEmpresaSub " & CRRotinas.fTpDado(mTpString, 3, True, CR_nNullNao)
             mCmdSQL = mCmdSQL & "FilialSub " & CRRotinas.fTpDado(mTpInteger, 0, True, CR_nNullNao)
             mCmdSQL = mCmdSQL & "CodTabelaSub " & CRRotinas.fTpDado(mTpString, 8, True, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "DataVigenciaSub " & CRRotinas.fTpDado(mTpDouble, 0, True, CR_nNullNao)
+            mCmdSQL = mCmdSQL & "DataVigenciaSub " & CRRotinas.fTpDado(mTpDate, 0, True, CR_nNullNao)
             mCmdSQL = mCmdSQL & "CodGratificacaoSub " & CRRotinas.fTpDado(mTpString, 8, True, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "DataDesignacao " & CRRotinas.fTpDado(mTpDouble, 0, True, CR_nNullNao)
+            mCmdSQL = mCmdSQL & "DataDesignacao " & CRRotinas.fTpDado(mTpDate, 0, True, CR_nNullNao)
             mCmdSQL = mCmdSQL & "CodAtoDesignacao " & CRRotinas.fTpDado(mTpString, 50, False, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "DataDispensa " & CRRotinas.fTpDado(mTpDouble, 0, False, CR_nNullNao)
+            mCmdSQL = mCmdSQL & "DataDispensa " & CRRotinas.fTpDado(mTpDate, 0, False, CR_nNullNao)
             mCmdSQL = mCmdSQL & "CodAtoDispensa " & CRRotinas.fTpDado(mTpString, 50, False, CR_nNullNao)
             mCmdSQL = mCmdSQL & "TipoAtrib " & CRRotinas.fTpDado(mTpInteger, 0, True, CR_nNullNao)
             mCmdSQL = mCmdSQL & "TipoSubs " & CRRotinas.fTpDado(mTpInteger, 0, True, CR_nNullNao)
             mCmdSQL = mCmdSQL & "OBS " & CRRotinas.fTpDado(mTpString, 200, False, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "Valor " & CRRotinas.fTpDado(mTpSingle, 0, False, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "DataVigenciaInicioSub " & CRRotinas.fTpDado(mTpDouble, 0, True, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "DataVigenciaFimSub " & CRRotinas.fTpDado(mTpDouble, 0, False, CR_nNullNao)
+            mCmdSQL = mCmdSQL & "Valor " & CRRotinas.fTpDado(mTpDecimal, 0, False, CR_nNullNao)
+            mCmdSQL = mCmdSQL & "DataVigenciaInicioSub " & CRRotinas.fTpDado(mTpDate, 0, True, CR_nNullNao)
+            mCmdSQL = mCmdSQL & "DataVigenciaFimSub " & CRRotinas.fTpDado(mTpDate, 0, False, CR_nNullNao)
             mCmdSQL = mCmdSQL & "Constraint PK_SUBST "
             mCmdSQL = mCmdSQL & "Primary Key(CodPessoaTitular,DataVigenciaTit,CodPessoaSubstituto,DataDesignacao)"
             If CRRotinas.mClasseBD = CRRotinas.enumClasseBD.mBDOracle Then
@@ -315,7 +315,7 @@ Retorno10:
         If Not CRRotinas.fSeJaExisteColuna("CES_CARGO", "ElegivelFuncConf") Then
             mProcesso = "Alterando CES_CARGO"
             mCmdSQL = "ALTER TABLE CES_CARGO" & mCmdIniInsert & mVirgula
-            mCmdSQL = mCmdSQL & "ElegivelFuncConf " & CRRotinas.fTpDado(mTpNumeric, 0, False, CR_nNullCom0)
+            mCmdSQL = mCmdSQL & "ElegivelFuncConf " & CRRotinas.fTpDado(mTpSmallInt, 0, False, CR_nNullCom0)
             mCmdSQL = mCmdSQL & mCmdFimCreate
             PilhaRetorno.Push(11)
             GoTo Executa
@@ -329,11 +329,11 @@ Retorno11:
             mCmdSQL = mCmdSQL & "gpsAtoDesignacao " & CRRotinas.fTpDado(mTpString, 50, False, CR_nNullSim)
             mCmdSQL = mCmdSQL & "gpsAtoDispensa " & CRRotinas.fTpDado(mTpString, 50, False, CR_nNullSim)
             mCmdSQL = mCmdSQL & "gpsAtoIncorporacao " & CRRotinas.fTpDado(mTpString, 50, False, CR_nNullSim)
-            mCmdSQL = mCmdSQL & "gpsIncorporaFuncao " & CRRotinas.fTpDado(mTpNumeric, 0, False, CR_nNullSim)
-            mCmdSQL = mCmdSQL & "gpsDataIniFuncConf " & CRRotinas.fTpDado(mTpDouble, 0, False, CR_nNullSim)
-            mCmdSQL = mCmdSQL & "gpsDataFimFuncConf " & CRRotinas.fTpDado(mTpDouble, 0, False, CR_nNullSim)
-            mCmdSQL = mCmdSQL & "gpsDataIncorporacao " & CRRotinas.fTpDado(mTpDouble, 0, False, CR_nNullSim)
-            mCmdSQL = mCmdSQL & "gpsValorIncorporacao " & CRRotinas.fTpDado(mTpSingle, 0, False, CR_nNullCom0)
+            mCmdSQL = mCmdSQL & "gpsIncorporaFuncao " & CRRotinas.fTpDado(mTpSmallInt, 0, False, CR_nNullSim)
+            mCmdSQL = mCmdSQL & "gpsDataIniFuncConf " & CRRotinas.fTpDado(mTpDate, 0, False, CR_nNullSim)
+            mCmdSQL = mCmdSQL & "gpsDataFimFuncConf " & CRRotinas.fTpDado(mTpDate, 0, False, CR_nNullSim)
+            mCmdSQL = mCmdSQL & "gpsDataIncorporacao " & CRRotinas.fTpDado(mTpDate, 0, False, CR_nNullSim)
+            mCmdSQL = mCmdSQL & "gpsValorIncorporacao " & CRRotinas.fTpDado(mTpDecimal, 0, False, CR_nNullCom0)
             mCmdSQL = mCmdSQL & mCmdFimCreate
             PilhaRetorno.Push(12)
             GoTo Executa
@@ -415,7 +415,7 @@ Retorno19:
             mCmdSQL = "ALTER TABLE HIST_LOTACAO" & mCmdIniInsert & mVirgula
             mCmdSQL = mCmdSQL & "hltNroDocumento " & CRRotinas.fTpDado(mTpString, 40, False, CR_nNullSim)
             mCmdSQL = mCmdSQL & "hltTipoDocumento " & CRRotinas.fTpDado(mTpString, 3, False, CR_nNullSim)
-            mCmdSQL = mCmdSQL & "hltDataDocumento " & CRRotinas.fTpDado(mTpDouble, 0, False, CR_nNullSim)
+            mCmdSQL = mCmdSQL & "hltDataDocumento " & CRRotinas.fTpDado(mTpDate, 0, False, CR_nNullSim)
             mCmdSQL = mCmdSQL & "hltObservacaoDocumento " & CRRotinas.fTpDado(mTpString, 250, False, 4)
             mCmdSQL = mCmdSQL & mCmdFimCreate
             PilhaRetorno.Push(20)
@@ -428,7 +428,7 @@ Retorno20:
             mCmdSQL = "ALTER TABLE HIST_MOVIMENTACAO" & mCmdIniInsert & mVirgula
             mCmdSQL = mCmdSQL & "hmvNroDocumento " & CRRotinas.fTpDado(mTpString, 40, False, CR_nNullSim)
             mCmdSQL = mCmdSQL & "hmvTipoDocumento " & CRRotinas.fTpDado(mTpString, 3, False, CR_nNullSim)
-            mCmdSQL = mCmdSQL & "hmvDataDocumento " & CRRotinas.fTpDado(mTpDouble, 0, False, CR_nNullSim)
+            mCmdSQL = mCmdSQL & "hmvDataDocumento " & CRRotinas.fTpDado(mTpDate, 0, False, CR_nNullSim)
             mCmdSQL = mCmdSQL & "hmvObservacaoDocumento " & CRRotinas.fTpDado(mTpString, 250, False, 4)
             mCmdSQL = mCmdSQL & mCmdFimCreate
             PilhaRetorno.Push(21)
@@ -442,7 +442,7 @@ Retorno21:
             mCmdSQL = "ALTER TABLE RGL_HISTORICO_SALARIAL" & mCmdIniInsert & mVirgula
             mCmdSQL = mCmdSQL & "NroDocumento " & CRRotinas.fTpDado(mTpString, 40, False, CR_nNullSim)
             mCmdSQL = mCmdSQL & "TipoDocumento " & CRRotinas.fTpDado(mTpString, 3, False, CR_nNullSim)
-            mCmdSQL = mCmdSQL & "DataDocumento " & CRRotinas.fTpDado(mTpDouble, 0, False, CR_nNullSim)
+            mCmdSQL = mCmdSQL & "DataDocumento " & CRRotinas.fTpDado(mTpDate, 0, False, CR_nNullSim)
             mCmdSQL = mCmdSQL & "ObservacaoDocumento " & CRRotinas.fTpDado(mTpString, 250, False, 4)
             mCmdSQL = mCmdSQL & mCmdFimCreate
             PilhaRetorno.Push(22)
@@ -454,7 +454,7 @@ Retorno22:
             mCmdSQL = "ALTER TABLE RGL_HISTORICO_HORARIO" & mCmdIniInsert & mVirgula
             mCmdSQL = mCmdSQL & "NroDocumento " & CRRotinas.fTpDado(mTpString, 40, False, CR_nNullSim)
             mCmdSQL = mCmdSQL & "TipoDocumento " & CRRotinas.fTpDado(mTpString, 3, False, CR_nNullSim)
-            mCmdSQL = mCmdSQL & "DataDocumento " & CRRotinas.fTpDado(mTpDouble, 0, False, CR_nNullSim)
+            mCmdSQL = mCmdSQL & "DataDocumento " & CRRotinas.fTpDado(mTpDate, 0, False, CR_nNullSim)
             mCmdSQL = mCmdSQL & "ObservacaoDocumento " & CRRotinas.fTpDado(mTpString, 250, False, 4)
             mCmdSQL = mCmdSQL & mCmdFimCreate
             PilhaRetorno.Push(23)
@@ -466,7 +466,7 @@ Retorno23:
         If Not CRRotinas.fSeJaExisteColuna("TRN_CURSO", "crsHabilitado") Then
             mProcesso = "Alterando TRN_CURSO"
             mCmdSQL = "ALTER TABLE TRN_CURSO" & mCmdIniInsert & mVirgula
-            mCmdSQL = mCmdSQL & "crsHabilitado " & CRRotinas.fTpDado(mTpNumeric, 0, False, 4)
+            mCmdSQL = mCmdSQL & "crsHabilitado " & CRRotinas.fTpDado(mTpSmallInt, 0, False, 4)
             mCmdSQL = mCmdSQL & mCmdFimCreate
 
             PilhaRetorno.Push(24)
