@@ -8,9 +8,9 @@ Partial Module Pack2
     Private Const mTpSmallInt As Short = 3
     Private Const mTpDecimal As Short = 7
     ' fTpDado pVirg: 0 CREATE column, 3 middle ADD column, 4 last ADD column.
-    Private Const CR_nNullNao As Short = 0
-    Private Const CR_nNullSim As Short = 3
-    Private Const CR_nNullCom0 As Short = 4
+    Private Const CR_nColunaCreate As Short = 0
+    Private Const CR_nColunaAdd As Short = 3
+    Private Const CR_nUltimaColunaAdd As Short = 4
 
     ''' <summary>
     ''' Upgrade step #22. Each table or column is created only when missing, so the step can run
@@ -93,9 +93,9 @@ Retorno1:
         If Not CRRotinas.fSeJaExisteTabela("SAU_CIPA_COLABORADORES") Then
             mProcesso = "Criando SAU_CIPA_COLABORADORES"
             mCmdSQL = "CREATE " & CRRotinas.mTableComplemento & " TABLE SAU_CIPA_COLABORADORES ("
-            mCmdSQL = mCmdSQL & "cclCodEmpresa " & CRRotinas.fTpDado(mTpString, 3, True, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "cclCodCIPA " & CRRotinas.fTpDado(mTpString, 10, True, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "cclCodPessoa " & CRRotinas.fTpDado(mTpInteger, 0, True, CR_nNullNao)
+            mCmdSQL = mCmdSQL & "cclCodEmpresa " & CRRotinas.fTpDado(mTpString, 3, True, CR_nColunaCreate)
+            mCmdSQL = mCmdSQL & "cclCodCIPA " & CRRotinas.fTpDado(mTpString, 10, True, CR_nColunaCreate)
+            mCmdSQL = mCmdSQL & "cclCodPessoa " & CRRotinas.fTpDado(mTpInteger, 0, True, CR_nColunaCreate)
             mCmdSQL = mCmdSQL & "Constraint PK_CICOLAB "
             mCmdSQL = mCmdSQL & "Primary Key(cclCodEmpresa, cclCodCIPA, cclCodPessoa )"
             ' For Oracle, the primary key index and the table data go to the tablespaces obtained
@@ -126,8 +126,8 @@ Retorno3:
         If Not CRRotinas.fSeJaExisteColuna("PROGRAMACAO_FERIAS", "prfAdtoCompetIniDesc") Then
             mProcesso = "Alterando PROGRAMACAO_FERIAS"
             mCmdSQL = "ALTER TABLE PROGRAMACAO_FERIAS" & mCmdIniInsert & mVirgula
-            mCmdSQL = mCmdSQL & "prfAdtoSalario " & CRRotinas.fTpDado(mTpSmallInt, 0, False, CR_nNullSim)
-            mCmdSQL = mCmdSQL & "prfAdtoNroParcelasDesc " & CRRotinas.fTpDado(mTpSmallInt, 0, False, CR_nNullSim)
+            mCmdSQL = mCmdSQL & "prfAdtoSalario " & CRRotinas.fTpDado(mTpSmallInt, 0, False, CR_nColunaAdd)
+            mCmdSQL = mCmdSQL & "prfAdtoNroParcelasDesc " & CRRotinas.fTpDado(mTpSmallInt, 0, False, CR_nColunaAdd)
             mCmdSQL = mCmdSQL & "prfAdtoCompetIniDesc " & CRRotinas.fTpDado(mTpInteger, 0, False, 4)
             mCmdSQL = mCmdSQL & mCmdFimCreate
             PilhaRetorno.Push(4)
@@ -140,23 +140,23 @@ Retorno4:
         If Not CRRotinas.fSeJaExisteTabela("PROGRAMACAO_LIC_PREMIO") Then
             mProcesso = "Criando PROGRAMACAO_LIC_PREMIO"
             mCmdSQL = "CREATE " & CRRotinas.mTableComplemento & " TABLE PROGRAMACAO_LIC_PREMIO ("
-            mCmdSQL = mCmdSQL & "plpCodPessoa " & CRRotinas.fTpDado(mTpInteger, 0, True, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "plpInicPerAquisitivo " & CRRotinas.fTpDado(mTpDate, 0, True, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "plpFimPerAquisitivo " & CRRotinas.fTpDado(mTpDate, 0, False, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "plpInicUsofruicao " & CRRotinas.fTpDado(mTpDate, 0, False, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "plpFimUsofruicao " & CRRotinas.fTpDado(mTpDate, 0, False, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "plpAbonoPecuniario " & CRRotinas.fTpDado(mTpSmallInt, 0, False, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "plpTipoLicenca " & CRRotinas.fTpDado(mTpSmallInt, 0, False, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "plpCompetPagamento " & CRRotinas.fTpDado(mTpInteger, 0, False, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "plpNroDias " & CRRotinas.fTpDado(mTpSmallInt, 0, False, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "plpCodEmpresa " & CRRotinas.fTpDado(mTpString, 3, False, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "plpNroFilial " & CRRotinas.fTpDado(mTpSmallInt, 0, False, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "plpNroMatrExterno " & CRRotinas.fTpDado(mTpInteger, 0, False, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "plpCompetLP " & CRRotinas.fTpDado(mTpInteger, 0, True, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "plpStatus " & CRRotinas.fTpDado(mTpSmallInt, 0, False, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "plpSituacao " & CRRotinas.fTpDado(mTpSmallInt, 0, False, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "plpObservacao " & CRRotinas.fTpDado(mTpString, 255, False, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "plpInicPerAqsFerias " & CRRotinas.fTpDado(mTpDate, 0, False, CR_nNullNao)
+            mCmdSQL = mCmdSQL & "plpCodPessoa " & CRRotinas.fTpDado(mTpInteger, 0, True, CR_nColunaCreate)
+            mCmdSQL = mCmdSQL & "plpInicPerAquisitivo " & CRRotinas.fTpDado(mTpDate, 0, True, CR_nColunaCreate)
+            mCmdSQL = mCmdSQL & "plpFimPerAquisitivo " & CRRotinas.fTpDado(mTpDate, 0, False, CR_nColunaCreate)
+            mCmdSQL = mCmdSQL & "plpInicUsofruicao " & CRRotinas.fTpDado(mTpDate, 0, False, CR_nColunaCreate)
+            mCmdSQL = mCmdSQL & "plpFimUsofruicao " & CRRotinas.fTpDado(mTpDate, 0, False, CR_nColunaCreate)
+            mCmdSQL = mCmdSQL & "plpAbonoPecuniario " & CRRotinas.fTpDado(mTpSmallInt, 0, False, CR_nColunaCreate)
+            mCmdSQL = mCmdSQL & "plpTipoLicenca " & CRRotinas.fTpDado(mTpSmallInt, 0, False, CR_nColunaCreate)
+            mCmdSQL = mCmdSQL & "plpCompetPagamento " & CRRotinas.fTpDado(mTpInteger, 0, False, CR_nColunaCreate)
+            mCmdSQL = mCmdSQL & "plpNroDias " & CRRotinas.fTpDado(mTpSmallInt, 0, False, CR_nColunaCreate)
+            mCmdSQL = mCmdSQL & "plpCodEmpresa " & CRRotinas.fTpDado(mTpString, 3, False, CR_nColunaCreate)
+            mCmdSQL = mCmdSQL & "plpNroFilial " & CRRotinas.fTpDado(mTpSmallInt, 0, False, CR_nColunaCreate)
+            mCmdSQL = mCmdSQL & "plpNroMatrExterno " & CRRotinas.fTpDado(mTpInteger, 0, False, CR_nColunaCreate)
+            mCmdSQL = mCmdSQL & "plpCompetLP " & CRRotinas.fTpDado(mTpInteger, 0, True, CR_nColunaCreate)
+            mCmdSQL = mCmdSQL & "plpStatus " & CRRotinas.fTpDado(mTpSmallInt, 0, False, CR_nColunaCreate)
+            mCmdSQL = mCmdSQL & "plpSituacao " & CRRotinas.fTpDado(mTpSmallInt, 0, False, CR_nColunaCreate)
+            mCmdSQL = mCmdSQL & "plpObservacao " & CRRotinas.fTpDado(mTpString, 255, False, CR_nColunaCreate)
+            mCmdSQL = mCmdSQL & "plpInicPerAqsFerias " & CRRotinas.fTpDado(mTpDate, 0, False, CR_nColunaCreate)
             mCmdSQL = mCmdSQL & "Constraint PK_LICP "
             mCmdSQL = mCmdSQL & "Primary Key(plpCodPessoa,plpInicPerAquisitivo)"
             If mClasseBD = CRRotinas.enumClasseBD.mBDOracle Then
@@ -174,19 +174,19 @@ Retorno5:
         If Not CRRotinas.fSeJaExisteTabela("HIST_LIC_PREMIO_GOZO") Then
             mProcesso = "Criando HIST_LIC_PREMIO_GOZO"
             mCmdSQL = "CREATE " & CRRotinas.mTableComplemento & " TABLE HIST_LIC_PREMIO_GOZO ("
-            mCmdSQL = mCmdSQL & "hlgCodPessoa " & CRRotinas.fTpDado(mTpInteger, 0, True, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "hlgInicPerAquisitivo " & CRRotinas.fTpDado(mTpDate, 0, True, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "hlgFimPerAquisitivo " & CRRotinas.fTpDado(mTpDate, 0, False, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "hlgInicUsofruicao " & CRRotinas.fTpDado(mTpDate, 0, False, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "hlgFimUsofruicao " & CRRotinas.fTpDado(mTpDate, 0, False, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "hlgAbonoPecuniario " & CRRotinas.fTpDado(mTpSmallInt, 0, False, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "hlgTipoLicenca " & CRRotinas.fTpDado(mTpSmallInt, 0, False, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "hlgCompetPagamento " & CRRotinas.fTpDado(mTpInteger, 0, False, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "hlgAlteracaoManual " & CRRotinas.fTpDado(mTpSmallInt, 0, False, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "hlgNroDias " & CRRotinas.fTpDado(mTpSmallInt, 0, False, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "hlgStatus " & CRRotinas.fTpDado(mTpSmallInt, 0, False, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "hlgSituacao " & CRRotinas.fTpDado(mTpSmallInt, 0, False, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "hlgObservacao " & CRRotinas.fTpDado(mTpString, 255, False, CR_nNullNao)
+            mCmdSQL = mCmdSQL & "hlgCodPessoa " & CRRotinas.fTpDado(mTpInteger, 0, True, CR_nColunaCreate)
+            mCmdSQL = mCmdSQL & "hlgInicPerAquisitivo " & CRRotinas.fTpDado(mTpDate, 0, True, CR_nColunaCreate)
+            mCmdSQL = mCmdSQL & "hlgFimPerAquisitivo " & CRRotinas.fTpDado(mTpDate, 0, False, CR_nColunaCreate)
+            mCmdSQL = mCmdSQL & "hlgInicUsofruicao " & CRRotinas.fTpDado(mTpDate, 0, False, CR_nColunaCreate)
+            mCmdSQL = mCmdSQL & "hlgFimUsofruicao " & CRRotinas.fTpDado(mTpDate, 0, False, CR_nColunaCreate)
+            mCmdSQL = mCmdSQL & "hlgAbonoPecuniario " & CRRotinas.fTpDado(mTpSmallInt, 0, False, CR_nColunaCreate)
+            mCmdSQL = mCmdSQL & "hlgTipoLicenca " & CRRotinas.fTpDado(mTpSmallInt, 0, False, CR_nColunaCreate)
+            mCmdSQL = mCmdSQL & "hlgCompetPagamento " & CRRotinas.fTpDado(mTpInteger, 0, False, CR_nColunaCreate)
+            mCmdSQL = mCmdSQL & "hlgAlteracaoManual " & CRRotinas.fTpDado(mTpSmallInt, 0, False, CR_nColunaCreate)
+            mCmdSQL = mCmdSQL & "hlgNroDias " & CRRotinas.fTpDado(mTpSmallInt, 0, False, CR_nColunaCreate)
+            mCmdSQL = mCmdSQL & "hlgStatus " & CRRotinas.fTpDado(mTpSmallInt, 0, False, CR_nColunaCreate)
+            mCmdSQL = mCmdSQL & "hlgSituacao " & CRRotinas.fTpDado(mTpSmallInt, 0, False, CR_nColunaCreate)
+            mCmdSQL = mCmdSQL & "hlgObservacao " & CRRotinas.fTpDado(mTpString, 255, False, CR_nColunaCreate)
             mCmdSQL = mCmdSQL & "Constraint PK_LICPGZ "
             mCmdSQL = mCmdSQL & "Primary Key(hlgCodPessoa,hlgInicPerAquisitivo)"
             If mClasseBD = CRRotinas.enumClasseBD.mBDOracle Then
@@ -211,20 +211,20 @@ Retorno28:
         If Not CRRotinas.fSeJaExisteTabela("HIST_LIC_PREMIO_GOZO_TEMP") Then
             mProcesso = "Criando HIST_LIC_PREMIO_GOZO_TEMP"
             mCmdSQL = "CREATE " & CRRotinas.mTableComplemento & " TABLE HIST_LIC_PREMIO_GOZO_TEMP ("
-            mCmdSQL = mCmdSQL & "NroEstacao " & CRRotinas.fTpDado(mTpInteger, 0, True, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "CodPessoa " & CRRotinas.fTpDado(mTpInteger, 0, True, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "InicPerAquisitivo " & CRRotinas.fTpDado(mTpDate, 0, True, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "FimPerAquisitivo " & CRRotinas.fTpDado(mTpDate, 0, False, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "InicUsofruicao " & CRRotinas.fTpDado(mTpDate, 0, False, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "FimUsofruicao " & CRRotinas.fTpDado(mTpDate, 0, False, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "AbonoPecuniario " & CRRotinas.fTpDado(mTpSmallInt, 0, False, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "TipoLicenca " & CRRotinas.fTpDado(mTpString, 255, False, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "CompetPagamento " & CRRotinas.fTpDado(mTpInteger, 0, False, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "AlteracaoManual " & CRRotinas.fTpDado(mTpSmallInt, 0, False, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "NroDias " & CRRotinas.fTpDado(mTpSmallInt, 0, False, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "Status " & CRRotinas.fTpDado(mTpString, 255, False, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "Situacao " & CRRotinas.fTpDado(mTpSmallInt, 0, False, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "Observacao " & CRRotinas.fTpDado(mTpString, 255, False, CR_nNullNao)
+            mCmdSQL = mCmdSQL & "NroEstacao " & CRRotinas.fTpDado(mTpInteger, 0, True, CR_nColunaCreate)
+            mCmdSQL = mCmdSQL & "CodPessoa " & CRRotinas.fTpDado(mTpInteger, 0, True, CR_nColunaCreate)
+            mCmdSQL = mCmdSQL & "InicPerAquisitivo " & CRRotinas.fTpDado(mTpDate, 0, True, CR_nColunaCreate)
+            mCmdSQL = mCmdSQL & "FimPerAquisitivo " & CRRotinas.fTpDado(mTpDate, 0, False, CR_nColunaCreate)
+            mCmdSQL = mCmdSQL & "InicUsofruicao " & CRRotinas.fTpDado(mTpDate, 0, False, CR_nColunaCreate)
+            mCmdSQL = mCmdSQL & "FimUsofruicao " & CRRotinas.fTpDado(mTpDate, 0, False, CR_nColunaCreate)
+            mCmdSQL = mCmdSQL & "AbonoPecuniario " & CRRotinas.fTpDado(mTpSmallInt, 0, False, CR_nColunaCreate)
+            mCmdSQL = mCmdSQL & "TipoLicenca " & CRRotinas.fTpDado(mTpString, 255, False, CR_nColunaCreate)
+            mCmdSQL = mCmdSQL & "CompetPagamento " & CRRotinas.fTpDado(mTpInteger, 0, False, CR_nColunaCreate)
+            mCmdSQL = mCmdSQL & "AlteracaoManual " & CRRotinas.fTpDado(mTpSmallInt, 0, False, CR_nColunaCreate)
+            mCmdSQL = mCmdSQL & "NroDias " & CRRotinas.fTpDado(mTpSmallInt, 0, False, CR_nColunaCreate)
+            mCmdSQL = mCmdSQL & "Status " & CRRotinas.fTpDado(mTpString, 255, False, CR_nColunaCreate)
+            mCmdSQL = mCmdSQL & "Situacao " & CRRotinas.fTpDado(mTpSmallInt, 0, False, CR_nColunaCreate)
+            mCmdSQL = mCmdSQL & "Observacao " & CRRotinas.fTpDado(mTpString, 255, False, CR_nColunaCreate)
             mCmdSQL = mCmdSQL & "Constraint PK_LICPGZTMP "
             mCmdSQL = mCmdSQL & "Primary Key(NroEstacao, CodPessoa,InicPerAquisitivo)"
             If mClasseBD = CRRotinas.enumClasseBD.mBDOracle Then
@@ -254,10 +254,10 @@ Retorno8:
             mProcesso = "Criando FILIAL_CALENDARIO"
             mCmdSQL = "CREATE " & CRRotinas.mTableComplemento & " TABLE FILIAL_CALENDARIO "
             mCmdSQL = mCmdSQL & "("
-            mCmdSQL = mCmdSQL & "CodEmpresa " & CRRotinas.fTpDado(mTpString, 3, True, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "NroFilial " & CRRotinas.fTpDado(mTpSmallInt, 0, True, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "Dia " & CRRotinas.fTpDado(mTpDate, 0, True, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "TipoOcorrencia " & CRRotinas.fTpDado(mTpSmallInt, 0, True, CR_nNullNao)
+            mCmdSQL = mCmdSQL & "CodEmpresa " & CRRotinas.fTpDado(mTpString, 3, True, CR_nColunaCreate)
+            mCmdSQL = mCmdSQL & "NroFilial " & CRRotinas.fTpDado(mTpSmallInt, 0, True, CR_nColunaCreate)
+            mCmdSQL = mCmdSQL & "Dia " & CRRotinas.fTpDado(mTpDate, 0, True, CR_nColunaCreate)
+            mCmdSQL = mCmdSQL & "TipoOcorrencia " & CRRotinas.fTpDado(mTpSmallInt, 0, True, CR_nColunaCreate)
             mCmdSQL = mCmdSQL & "CONSTRAINT PK_FILIAL_CAL "
             mCmdSQL = mCmdSQL & "PRIMARY KEY(CodEmpresa, NroFilial, Dia) "
             If CRRotinas.mClasseBD = CRRotinas.enumClasseBD.mBDOracle Then
@@ -276,28 +276,28 @@ Retorno9:
         If Not CRRotinas.fSeJaExisteTabela("HIST_FUNCAO_CONFIANCA") Then
             mProcesso = "Criando HIST_FUNCAO_CONFIANCA"
             mCmdSQL = "CREATE " & CRRotinas.mTableComplemento & " TABLE HIST_FUNCAO_CONFIANCA ("
-            mCmdSQL = mCmdSQL & "CodPessoaTitular " & CRRotinas.fTpDado(mTpInteger, 0, True, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "CodEmpresaTit " & CRRotinas.fTpDado(mTpString, 3, True, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "FilialTit " & CRRotinas.fTpDado(mTpInteger, 0, True, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "CodTabelaTit " & CRRotinas.fTpDado(mTpString, 8, True, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "DataVigenciaTit " & CRRotinas.fTpDado(mTpDate, 0, True, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "CodGratificacaoTit " & CRRotinas.fTpDado(mTpString, 8, True, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "CodPessoaSubstituto " & CRRotinas.fTpDado(mTpInteger, 0, True, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "CodEmpresaSub " & CRRotinas.fTpDado(mTpString, 3, True, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "FilialSub " & CRRotinas.fTpDado(mTpInteger, 0, True, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "CodTabelaSub " & CRRotinas.fTpDado(mTpString, 8, True, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "DataVigenciaSub " & CRRotinas.fTpDado(mTpDate, 0, True, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "CodGratificacaoSub " & CRRotinas.fTpDado(mTpString, 8, True, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "DataDesignacao " & CRRotinas.fTpDado(mTpDate, 0, True, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "CodAtoDesignacao " & CRRotinas.fTpDado(mTpString, 50, False, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "DataDispensa " & CRRotinas.fTpDado(mTpDate, 0, False, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "CodAtoDispensa " & CRRotinas.fTpDado(mTpString, 50, False, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "TipoAtrib " & CRRotinas.fTpDado(mTpInteger, 0, True, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "TipoSubs " & CRRotinas.fTpDado(mTpInteger, 0, True, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "OBS " & CRRotinas.fTpDado(mTpString, 200, False, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "Valor " & CRRotinas.fTpDado(mTpDecimal, 0, False, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "DataVigenciaInicioSub " & CRRotinas.fTpDado(mTpDate, 0, True, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "DataVigenciaFimSub " & CRRotinas.fTpDado(mTpDate, 0, False, CR_nNullNao)
+            mCmdSQL = mCmdSQL & "CodPessoaTitular " & CRRotinas.fTpDado(mTpInteger, 0, True, CR_nColunaCreate)
+            mCmdSQL = mCmdSQL & "CodEmpresaTit " & CRRotinas.fTpDado(mTpString, 3, True, CR_nColunaCreate)
+            mCmdSQL = mCmdSQL & "FilialTit " & CRRotinas.fTpDado(mTpInteger, 0, True, CR_nColunaCreate)
+            mCmdSQL = mCmdSQL & "CodTabelaTit " & CRRotinas.fTpDado(mTpString, 8, True, CR_nColunaCreate)
+            mCmdSQL = mCmdSQL & "DataVigenciaTit " & CRRotinas.fTpDado(mTpDate, 0, True, CR_nColunaCreate)
+            mCmdSQL = mCmdSQL & "CodGratificacaoTit " & CRRotinas.fTpDado(mTpString, 8, True, CR_nColunaCreate)
+            mCmdSQL = mCmdSQL & "CodPessoaSubstituto " & CRRotinas.fTpDado(mTpInteger, 0, True, CR_nColunaCreate)
+            mCmdSQL = mCmdSQL & "CodEmpresaSub " & CRRotinas.fTpDado(mTpString, 3, True, CR_nColunaCreate)
+            mCmdSQL = mCmdSQL & "FilialSub " & CRRotinas.fTpDado(mTpInteger, 0, True, CR_nColunaCreate)
+            mCmdSQL = mCmdSQL & "CodTabelaSub " & CRRotinas.fTpDado(mTpString, 8, True, CR_nColunaCreate)
+            mCmdSQL = mCmdSQL & "DataVigenciaSub " & CRRotinas.fTpDado(mTpDate, 0, True, CR_nColunaCreate)
+            mCmdSQL = mCmdSQL & "CodGratificacaoSub " & CRRotinas.fTpDado(mTpString, 8, True, CR_nColunaCreate)
+            mCmdSQL = mCmdSQL & "DataDesignacao " & CRRotinas.fTpDado(mTpDate, 0, True, CR_nColunaCreate)
+            mCmdSQL = mCmdSQL & "CodAtoDesignacao " & CRRotinas.fTpDado(mTpString, 50, False, CR_nColunaCreate)
+            mCmdSQL = mCmdSQL & "DataDispensa " & CRRotinas.fTpDado(mTpDate, 0, False, CR_nColunaCreate)
+            mCmdSQL = mCmdSQL & "CodAtoDispensa " & CRRotinas.fTpDado(mTpString, 50, False, CR_nColunaCreate)
+            mCmdSQL = mCmdSQL & "TipoAtrib " & CRRotinas.fTpDado(mTpInteger, 0, True, CR_nColunaCreate)
+            mCmdSQL = mCmdSQL & "TipoSubs " & CRRotinas.fTpDado(mTpInteger, 0, True, CR_nColunaCreate)
+            mCmdSQL = mCmdSQL & "OBS " & CRRotinas.fTpDado(mTpString, 200, False, CR_nColunaCreate)
+            mCmdSQL = mCmdSQL & "Valor " & CRRotinas.fTpDado(mTpDecimal, 0, False, CR_nColunaCreate)
+            mCmdSQL = mCmdSQL & "DataVigenciaInicioSub " & CRRotinas.fTpDado(mTpDate, 0, True, CR_nColunaCreate)
+            mCmdSQL = mCmdSQL & "DataVigenciaFimSub " & CRRotinas.fTpDado(mTpDate, 0, False, CR_nColunaCreate)
             mCmdSQL = mCmdSQL & "Constraint PK_SUBST "
             mCmdSQL = mCmdSQL & "Primary Key(CodPessoaTitular,DataVigenciaTit,CodPessoaSubstituto,DataDesignacao)"
             If CRRotinas.mClasseBD = CRRotinas.enumClasseBD.mBDOracle Then
@@ -311,11 +311,11 @@ Retorno9:
             GoTo Executa
         End If
 Retorno10:
-        ' CR_nNullCom0 is used here, unlike the CR_nNullSim columns elsewhere.
+        ' ElegivelFuncConf is the only column added, so it is also the last one.
         If Not CRRotinas.fSeJaExisteColuna("CES_CARGO", "ElegivelFuncConf") Then
             mProcesso = "Alterando CES_CARGO"
             mCmdSQL = "ALTER TABLE CES_CARGO" & mCmdIniInsert & mVirgula
-            mCmdSQL = mCmdSQL & "ElegivelFuncConf " & CRRotinas.fTpDado(mTpSmallInt, 0, False, CR_nNullCom0)
+            mCmdSQL = mCmdSQL & "ElegivelFuncConf " & CRRotinas.fTpDado(mTpSmallInt, 0, False, CR_nUltimaColunaAdd)
             mCmdSQL = mCmdSQL & mCmdFimCreate
             PilhaRetorno.Push(11)
             GoTo Executa
@@ -326,14 +326,14 @@ Retorno11:
         If Not CRRotinas.fSeJaExisteColuna("GRATIF_PESSOA", "gpsAtoDesignacao") Then
             mProcesso = "Alterando GRATIF_PESSOA"
             mCmdSQL = "ALTER TABLE GRATIF_PESSOA" & mCmdIniInsert & mVirgula
-            mCmdSQL = mCmdSQL & "gpsAtoDesignacao " & CRRotinas.fTpDado(mTpString, 50, False, CR_nNullSim)
-            mCmdSQL = mCmdSQL & "gpsAtoDispensa " & CRRotinas.fTpDado(mTpString, 50, False, CR_nNullSim)
-            mCmdSQL = mCmdSQL & "gpsAtoIncorporacao " & CRRotinas.fTpDado(mTpString, 50, False, CR_nNullSim)
-            mCmdSQL = mCmdSQL & "gpsIncorporaFuncao " & CRRotinas.fTpDado(mTpSmallInt, 0, False, CR_nNullSim)
-            mCmdSQL = mCmdSQL & "gpsDataIniFuncConf " & CRRotinas.fTpDado(mTpDate, 0, False, CR_nNullSim)
-            mCmdSQL = mCmdSQL & "gpsDataFimFuncConf " & CRRotinas.fTpDado(mTpDate, 0, False, CR_nNullSim)
-            mCmdSQL = mCmdSQL & "gpsDataIncorporacao " & CRRotinas.fTpDado(mTpDate, 0, False, CR_nNullSim)
-            mCmdSQL = mCmdSQL & "gpsValorIncorporacao " & CRRotinas.fTpDado(mTpDecimal, 0, False, CR_nNullCom0)
+            mCmdSQL = mCmdSQL & "gpsAtoDesignacao " & CRRotinas.fTpDado(mTpString, 50, False, CR_nColunaAdd)
+            mCmdSQL = mCmdSQL & "gpsAtoDispensa " & CRRotinas.fTpDado(mTpString, 50, False, CR_nColunaAdd)
+            mCmdSQL = mCmdSQL & "gpsAtoIncorporacao " & CRRotinas.fTpDado(mTpString, 50, False, CR_nColunaAdd)
+            mCmdSQL = mCmdSQL & "gpsIncorporaFuncao " & CRRotinas.fTpDado(mTpSmallInt, 0, False, CR_nColunaAdd)
+            mCmdSQL = mCmdSQL & "gpsDataIniFuncConf " & CRRotinas.fTpDado(mTpDate, 0, False, CR_nColunaAdd)
+            mCmdSQL = mCmdSQL & "gpsDataFimFuncConf " & CRRotinas.fTpDado(mTpDate, 0, False, CR_nColunaAdd)
+            mCmdSQL = mCmdSQL & "gpsDataIncorporacao " & CRRotinas.fTpDado(mTpDate, 0, False, CR_nColunaAdd)
+            mCmdSQL = mCmdSQL & "gpsValorIncorporacao " & CRRotinas.fTpDado(mTpDecimal, 0, False, CR_nUltimaColunaAdd)
             mCmdSQL = mCmdSQL & mCmdFimCreate
             PilhaRetorno.Push(12)
             GoTo Executa
@@ -375,9 +375,9 @@ Retorno15:
         If Not CRRotinas.fSeJaExisteTabela("TPDOCUM") Then
             mProcesso = "Criando TPDOCUM"
             mCmdSQL = "CREATE " & CRRotinas.mTableComplemento & " TABLE TPDOCUM ("
-            mCmdSQL = mCmdSQL & "cadCodDetAssunto " & CRRotinas.fTpDado(mTpString, 10, True, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "cadDenominacao " & CRRotinas.fTpDado(mTpString, 70, False, CR_nNullNao)
-            mCmdSQL = mCmdSQL & "cadReserva " & CRRotinas.fTpDado(mTpString, 20, False, CR_nNullNao)
+            mCmdSQL = mCmdSQL & "cadCodDetAssunto " & CRRotinas.fTpDado(mTpString, 10, True, CR_nColunaCreate)
+            mCmdSQL = mCmdSQL & "cadDenominacao " & CRRotinas.fTpDado(mTpString, 70, False, CR_nColunaCreate)
+            mCmdSQL = mCmdSQL & "cadReserva " & CRRotinas.fTpDado(mTpString, 20, False, CR_nColunaCreate)
             mCmdSQL = mCmdSQL & "Constraint PK_TPDOCUM "
             mCmdSQL = mCmdSQL & "Primary Key(cadCodDetAssunto)"
             If mClasseBD = CRRotinas.enumClasseBD.mBDOracle Then
@@ -413,9 +413,9 @@ Retorno19:
         If Not CRRotinas.fSeJaExisteColuna("HIST_LOTACAO", "hltNroDocumento") Then
             mProcesso = "Alterando HIST_LOTACAO"
             mCmdSQL = "ALTER TABLE HIST_LOTACAO" & mCmdIniInsert & mVirgula
-            mCmdSQL = mCmdSQL & "hltNroDocumento " & CRRotinas.fTpDado(mTpString, 40, False, CR_nNullSim)
-            mCmdSQL = mCmdSQL & "hltTipoDocumento " & CRRotinas.fTpDado(mTpString, 3, False, CR_nNullSim)
-            mCmdSQL = mCmdSQL & "hltDataDocumento " & CRRotinas.fTpDado(mTpDate, 0, False, CR_nNullSim)
+            mCmdSQL = mCmdSQL & "hltNroDocumento " & CRRotinas.fTpDado(mTpString, 40, False, CR_nColunaAdd)
+            mCmdSQL = mCmdSQL & "hltTipoDocumento " & CRRotinas.fTpDado(mTpString, 3, False, CR_nColunaAdd)
+            mCmdSQL = mCmdSQL & "hltDataDocumento " & CRRotinas.fTpDado(mTpDate, 0, False, CR_nColunaAdd)
             mCmdSQL = mCmdSQL & "hltObservacaoDocumento " & CRRotinas.fTpDado(mTpString, 250, False, 4)
             mCmdSQL = mCmdSQL & mCmdFimCreate
             PilhaRetorno.Push(20)
@@ -426,9 +426,9 @@ Retorno20:
         If Not CRRotinas.fSeJaExisteColuna("HIST_MOVIMENTACAO", "hmvNroDocumento") Then
             mProcesso = "Alterando HIST_MOVIMENTACAO"
             mCmdSQL = "ALTER TABLE HIST_MOVIMENTACAO" & mCmdIniInsert & mVirgula
-            mCmdSQL = mCmdSQL & "hmvNroDocumento " & CRRotinas.fTpDado(mTpString, 40, False, CR_nNullSim)
-            mCmdSQL = mCmdSQL & "hmvTipoDocumento " & CRRotinas.fTpDado(mTpString, 3, False, CR_nNullSim)
-            mCmdSQL = mCmdSQL & "hmvDataDocumento " & CRRotinas.fTpDado(mTpDate, 0, False, CR_nNullSim)
+            mCmdSQL = mCmdSQL & "hmvNroDocumento " & CRRotinas.fTpDado(mTpString, 40, False, CR_nColunaAdd)
+            mCmdSQL = mCmdSQL & "hmvTipoDocumento " & CRRotinas.fTpDado(mTpString, 3, False, CR_nColunaAdd)
+            mCmdSQL = mCmdSQL & "hmvDataDocumento " & CRRotinas.fTpDado(mTpDate, 0, False, CR_nColunaAdd)
             mCmdSQL = mCmdSQL & "hmvObservacaoDocumento " & CRRotinas.fTpDado(mTpString, 250, False, 4)
             mCmdSQL = mCmdSQL & mCmdFimCreate
             PilhaRetorno.Push(21)
@@ -440,9 +440,9 @@ Retorno21:
         If Not CRRotinas.fSeJaExisteColuna("RGL_HISTORICO_SALARIAL", "NroDocumento") Then
             mProcesso = "Alterando RGL_HISTORICO_SALARIAL"
             mCmdSQL = "ALTER TABLE RGL_HISTORICO_SALARIAL" & mCmdIniInsert & mVirgula
-            mCmdSQL = mCmdSQL & "NroDocumento " & CRRotinas.fTpDado(mTpString, 40, False, CR_nNullSim)
-            mCmdSQL = mCmdSQL & "TipoDocumento " & CRRotinas.fTpDado(mTpString, 3, False, CR_nNullSim)
-            mCmdSQL = mCmdSQL & "DataDocumento " & CRRotinas.fTpDado(mTpDate, 0, False, CR_nNullSim)
+            mCmdSQL = mCmdSQL & "NroDocumento " & CRRotinas.fTpDado(mTpString, 40, False, CR_nColunaAdd)
+            mCmdSQL = mCmdSQL & "TipoDocumento " & CRRotinas.fTpDado(mTpString, 3, False, CR_nColunaAdd)
+            mCmdSQL = mCmdSQL & "DataDocumento " & CRRotinas.fTpDado(mTpDate, 0, False, CR_nColunaAdd)
             mCmdSQL = mCmdSQL & "ObservacaoDocumento " & CRRotinas.fTpDado(mTpString, 250, False, 4)
             mCmdSQL = mCmdSQL & mCmdFimCreate
             PilhaRetorno.Push(22)
@@ -452,9 +452,9 @@ Retorno22:
         If Not CRRotinas.fSeJaExisteColuna("RGL_HISTORICO_HORARIO", "NroDocumento") Then
             mProcesso = "Alterando RGL_HISTORICO_HORARIO"
             mCmdSQL = "ALTER TABLE RGL_HISTORICO_HORARIO" & mCmdIniInsert & mVirgula
-            mCmdSQL = mCmdSQL & "NroDocumento " & CRRotinas.fTpDado(mTpString, 40, False, CR_nNullSim)
-            mCmdSQL = mCmdSQL & "TipoDocumento " & CRRotinas.fTpDado(mTpString, 3, False, CR_nNullSim)
-            mCmdSQL = mCmdSQL & "DataDocumento " & CRRotinas.fTpDado(mTpDate, 0, False, CR_nNullSim)
+            mCmdSQL = mCmdSQL & "NroDocumento " & CRRotinas.fTpDado(mTpString, 40, False, CR_nColunaAdd)
+            mCmdSQL = mCmdSQL & "TipoDocumento " & CRRotinas.fTpDado(mTpString, 3, False, CR_nColunaAdd)
+            mCmdSQL = mCmdSQL & "DataDocumento " & CRRotinas.fTpDado(mTpDate, 0, False, CR_nColunaAdd)
             mCmdSQL = mCmdSQL & "ObservacaoDocumento " & CRRotinas.fTpDado(mTpString, 250, False, 4)
             mCmdSQL = mCmdSQL & mCmdFimCreate
             PilhaRetorno.Push(23)
