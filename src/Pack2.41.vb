@@ -81,7 +81,7 @@ Retorno27:
         If Not CRRotinas.fSeJaExisteColuna("PESSOA_FISICA", "pfiEscaninho") Then
             mProcesso = "Alterando PESSOA_FISICA"
             mCmdSQL = "ALTER TABLE PESSOA_FISICA" & mCmdIniInsert & mVirgula
-            mCmdSQL = mCmdSQL & "pfiEscaninho " & CRRotinas.fTpDado(mTpString, 20, False, 4)
+            mCmdSQL = mCmdSQL & "pfiEscaninho " & CRRotinas.fTpDado(mTpString, 20, False, CR_nUltimaColunaAdd)
             mCmdSQL = mCmdSQL & mCmdFimCreate
             PilhaRetorno.Push(1)
             GoTo Executa
@@ -114,7 +114,7 @@ Retorno2:
         If Not CRRotinas.fSeJaExisteColuna("PESSOA_FIS_FUNC", "pffPerAquisitivoLP") Then
             mProcesso = "Alterando PESSOA_FIS_FUNC"
             mCmdSQL = "ALTER TABLE PESSOA_FIS_FUNC" & mCmdIniInsert & mVirgula
-            mCmdSQL = mCmdSQL & "pffPerAquisitivoLP " & CRRotinas.fTpDado(mTpDate, 0, False, 4)
+            mCmdSQL = mCmdSQL & "pffPerAquisitivoLP " & CRRotinas.fTpDado(mTpDate, 0, False, CR_nUltimaColunaAdd)
             mCmdSQL = mCmdSQL & mCmdFimCreate
             PilhaRetorno.Push(3)
             GoTo Executa
@@ -128,7 +128,7 @@ Retorno3:
             mCmdSQL = "ALTER TABLE PROGRAMACAO_FERIAS" & mCmdIniInsert & mVirgula
             mCmdSQL = mCmdSQL & "prfAdtoSalario " & CRRotinas.fTpDado(mTpSmallInt, 0, False, CR_nColunaAdd)
             mCmdSQL = mCmdSQL & "prfAdtoNroParcelasDesc " & CRRotinas.fTpDado(mTpSmallInt, 0, False, CR_nColunaAdd)
-            mCmdSQL = mCmdSQL & "prfAdtoCompetIniDesc " & CRRotinas.fTpDado(mTpInteger, 0, False, 4)
+            mCmdSQL = mCmdSQL & "prfAdtoCompetIniDesc " & CRRotinas.fTpDado(mTpInteger, 0, False, CR_nUltimaColunaAdd)
             mCmdSQL = mCmdSQL & mCmdFimCreate
             PilhaRetorno.Push(4)
             GoTo Executa
@@ -241,7 +241,7 @@ Retorno7:
         If Not CRRotinas.fSeJaExisteColuna("PESSOA_FISICA", "pfiRacaCor") Then
             mProcesso = "Alterando PESSOA_FISICA"
             mCmdSQL = "ALTER TABLE PESSOA_FISICA" & mCmdIniInsert & mVirgula
-            mCmdSQL = mCmdSQL & "pfiRacaCor " & CRRotinas.fTpDado(mTpString, 20, False, 4)
+            mCmdSQL = mCmdSQL & "pfiRacaCor " & CRRotinas.fTpDado(mTpString, 20, False, CR_nUltimaColunaAdd)
             mCmdSQL = mCmdSQL & mCmdFimCreate
             PilhaRetorno.Push(8)
             GoTo Executa
@@ -342,7 +342,7 @@ Retorno12:
         If Not CRRotinas.fSeJaExisteColuna("PESSOA_FUNC", "pfuCodPessoaSubstituto") Then
             mProcesso = "Alterando PESSOA_FUNC"
             mCmdSQL = "ALTER TABLE PESSOA_FUNC" & mCmdIniInsert & mVirgula
-            mCmdSQL = mCmdSQL & "pfuCodPessoaSubstituto " & CRRotinas.fTpDado(mTpInteger, 0, False, 4)
+            mCmdSQL = mCmdSQL & "pfuCodPessoaSubstituto " & CRRotinas.fTpDado(mTpInteger, 0, False, CR_nUltimaColunaAdd)
             mCmdSQL = mCmdSQL & mCmdFimCreate
             PilhaRetorno.Push(13)
             GoTo Executa
@@ -354,7 +354,7 @@ Retorno13:
             If Not CRRotinas.fSeJaExisteColuna("FIN_FORNECFIN", "CodAlternativo") Then
                 mProcesso = "Alterando FIN_FORNECFIN"
                 mCmdSQL = "ALTER TABLE FIN_FORNECFIN" & mCmdIniInsert & mVirgula
-                mCmdSQL = mCmdSQL & "CodAlternativo " & CRRotinas.fTpDado(mTpString, 50, False, 4)
+                mCmdSQL = mCmdSQL & "CodAlternativo " & CRRotinas.fTpDado(mTpString, 50, False, CR_nUltimaColunaAdd)
                 mCmdSQL = mCmdSQL & mCmdFimCreate
                 PilhaRetorno.Push(14)
                 GoTo Executa
@@ -365,7 +365,7 @@ Retorno14:
         If Not CRRotinas.fSeJaExisteColuna("SAU_CIPA_ATIVIDADES", "csaCodPessoa") Then
             mProcesso = "Alterando SAU_CIPA_ATIVIDADES"
             mCmdSQL = "ALTER TABLE SAU_CIPA_ATIVIDADES" & mCmdIniInsert & mVirgula
-            mCmdSQL = mCmdSQL & "csaCodPessoa " & CRRotinas.fTpDado(mTpInteger, 0, False, 4)
+            mCmdSQL = mCmdSQL & "csaCodPessoa " & CRRotinas.fTpDado(mTpInteger, 0, False, CR_nUltimaColunaAdd)
             mCmdSQL = mCmdSQL & mCmdFimCreate
             PilhaRetorno.Push(15)
             GoTo Executa
@@ -393,7 +393,7 @@ Retorno16:
         If Not CRRotinas.fSeJaExisteColuna("FOLHA_RESUMO", "CodLotacaoRel") Then
             mProcesso = "Alterando FOLHA_RESUMO"
             mCmdSQL = "ALTER TABLE FOLHA_RESUMO" & mCmdIniInsert & mVirgula
-            mCmdSQL = mCmdSQL & "CodLotacaoRel " & CRRotinas.fTpDado(mTpString, 17, False, 4)
+            mCmdSQL = mCmdSQL & "CodLotacaoRel " & CRRotinas.fTpDado(mTpString, 17, False, CR_nUltimaColunaAdd)
             mCmdSQL = mCmdSQL & mCmdFimCreate
             PilhaRetorno.Push(17)
             GoTo Executa
@@ -416,7 +416,7 @@ Retorno19:
             mCmdSQL = mCmdSQL & "hltNroDocumento " & CRRotinas.fTpDado(mTpString, 40, False, CR_nColunaAdd)
             mCmdSQL = mCmdSQL & "hltTipoDocumento " & CRRotinas.fTpDado(mTpString, 3, False, CR_nColunaAdd)
             mCmdSQL = mCmdSQL & "hltDataDocumento " & CRRotinas.fTpDado(mTpDate, 0, False, CR_nColunaAdd)
-            mCmdSQL = mCmdSQL & "hltObservacaoDocumento " & CRRotinas.fTpDado(mTpString, 250, False, 4)
+            mCmdSQL = mCmdSQL & "hltObservacaoDocumento " & CRRotinas.fTpDado(mTpString, 250, False, CR_nUltimaColunaAdd)
             mCmdSQL = mCmdSQL & mCmdFimCreate
             PilhaRetorno.Push(20)
             GoTo Executa
@@ -429,7 +429,7 @@ Retorno20:
             mCmdSQL = mCmdSQL & "hmvNroDocumento " & CRRotinas.fTpDado(mTpString, 40, False, CR_nColunaAdd)
             mCmdSQL = mCmdSQL & "hmvTipoDocumento " & CRRotinas.fTpDado(mTpString, 3, False, CR_nColunaAdd)
             mCmdSQL = mCmdSQL & "hmvDataDocumento " & CRRotinas.fTpDado(mTpDate, 0, False, CR_nColunaAdd)
-            mCmdSQL = mCmdSQL & "hmvObservacaoDocumento " & CRRotinas.fTpDado(mTpString, 250, False, 4)
+            mCmdSQL = mCmdSQL & "hmvObservacaoDocumento " & CRRotinas.fTpDado(mTpString, 250, False, CR_nUltimaColunaAdd)
             mCmdSQL = mCmdSQL & mCmdFimCreate
             PilhaRetorno.Push(21)
             GoTo Executa
@@ -443,7 +443,7 @@ Retorno21:
             mCmdSQL = mCmdSQL & "NroDocumento " & CRRotinas.fTpDado(mTpString, 40, False, CR_nColunaAdd)
             mCmdSQL = mCmdSQL & "TipoDocumento " & CRRotinas.fTpDado(mTpString, 3, False, CR_nColunaAdd)
             mCmdSQL = mCmdSQL & "DataDocumento " & CRRotinas.fTpDado(mTpDate, 0, False, CR_nColunaAdd)
-            mCmdSQL = mCmdSQL & "ObservacaoDocumento " & CRRotinas.fTpDado(mTpString, 250, False, 4)
+            mCmdSQL = mCmdSQL & "ObservacaoDocumento " & CRRotinas.fTpDado(mTpString, 250, False, CR_nUltimaColunaAdd)
             mCmdSQL = mCmdSQL & mCmdFimCreate
             PilhaRetorno.Push(22)
             GoTo Executa
@@ -455,7 +455,7 @@ Retorno22:
             mCmdSQL = mCmdSQL & "NroDocumento " & CRRotinas.fTpDado(mTpString, 40, False, CR_nColunaAdd)
             mCmdSQL = mCmdSQL & "TipoDocumento " & CRRotinas.fTpDado(mTpString, 3, False, CR_nColunaAdd)
             mCmdSQL = mCmdSQL & "DataDocumento " & CRRotinas.fTpDado(mTpDate, 0, False, CR_nColunaAdd)
-            mCmdSQL = mCmdSQL & "ObservacaoDocumento " & CRRotinas.fTpDado(mTpString, 250, False, 4)
+            mCmdSQL = mCmdSQL & "ObservacaoDocumento " & CRRotinas.fTpDado(mTpString, 250, False, CR_nUltimaColunaAdd)
             mCmdSQL = mCmdSQL & mCmdFimCreate
             PilhaRetorno.Push(23)
             GoTo Executa
@@ -466,7 +466,7 @@ Retorno23:
         If Not CRRotinas.fSeJaExisteColuna("TRN_CURSO", "crsHabilitado") Then
             mProcesso = "Alterando TRN_CURSO"
             mCmdSQL = "ALTER TABLE TRN_CURSO" & mCmdIniInsert & mVirgula
-            mCmdSQL = mCmdSQL & "crsHabilitado " & CRRotinas.fTpDado(mTpSmallInt, 0, False, 4)
+            mCmdSQL = mCmdSQL & "crsHabilitado " & CRRotinas.fTpDado(mTpSmallInt, 0, False, CR_nUltimaColunaAdd)
             mCmdSQL = mCmdSQL & mCmdFimCreate
 
             PilhaRetorno.Push(24)
