@@ -1,5 +1,4 @@
 Imports VBLibrary
-Imports FenviFen = ValnoVia.CRRotinas
 
 Partial Module Pack2
     Function fSvcPack02() As String
@@ -44,15 +43,15 @@ Partial Module Pack2
             End If
         End If
 
-        FenviFen.InicializaVariaveis(sSepara1, sSepara, sSepaExp, sPrimary)
+        InicializaVariaveis(sSepara1, sSepara, sSepaExp, sPrimary)
         ' Every step first checks for a column it adds. A rerun after a partial update skips what
         ' already exists.
-        If Not FenviFen.fSeJaExisteColuna("SIS_USUARIO_ESTACAO", "Codigo") Then
+        If Not fSeJaExisteColuna("SIS_USUARIO_ESTACAO", "Codigo") Then
             sProcesso = "Criando SIS_USUARIO_ESTACAO"
             sStmt = "CREATE " & mTableComplemento & " TABLE SIS_USUARIO_ESTACAO ("
-            sStmt = sStmt & "Codigo " & FenviFen.fTpDado(10, 15, True, 0)
-            sStmt = sStmt & "Estacao " & FenviFen.fTpDado(10, 60, True, 0)
-            sStmt = sStmt & "Modulo " & FenviFen.fTpDado(3, 0, True, 0)
+            sStmt = sStmt & "Codigo " & fTpDado(10, 15, True, 0)
+            sStmt = sStmt & "Estacao " & fTpDado(10, 60, True, 0)
+            sStmt = sStmt & "Modulo " & fTpDado(3, 0, True, 0)
             sStmt = sStmt & "Constraint PK_USR_ESTACAO "
             sStmt = sStmt & "Primary Key(Codigo,Estacao,Modulo)"
             If mClasseBD = 1 Then
@@ -65,13 +64,13 @@ Partial Module Pack2
             GoTo LtemComando
         End If
 LBL1:
-        If Not FenviFen.fSeJaExisteColuna("SIS_PERFIL_RESTRICAO", "CodPerfil") Then
+        If Not fSeJaExisteColuna("SIS_PERFIL_RESTRICAO", "CodPerfil") Then
             sProcesso = "Criando SIS_PERFIL_RESTRICAO"
             sStmt = "CREATE " & mTableComplemento & " TABLE SIS_PERFIL_RESTRICAO ("
-            sStmt = sStmt & "CodPerfil " & FenviFen.fTpDado(10, 8, True, 0)
-            sStmt = sStmt & "DiaSemana " & FenviFen.fTpDado(3, 0, True, 0)
-            sStmt = sStmt & "InicioRestricao " & FenviFen.fTpDado(10, 4, True, 0)
-            sStmt = sStmt & "FimRestricao " & FenviFen.fTpDado(10, 4, False, 0)
+            sStmt = sStmt & "CodPerfil " & fTpDado(10, 8, True, 0)
+            sStmt = sStmt & "DiaSemana " & fTpDado(3, 0, True, 0)
+            sStmt = sStmt & "InicioRestricao " & fTpDado(10, 4, True, 0)
+            sStmt = sStmt & "FimRestricao " & fTpDado(10, 4, False, 0)
             sStmt = sStmt & "Constraint PK_PERFIL_RESTR "
             sStmt = sStmt & "Primary Key(CodPerfil,DiaSemana,InicioRestricao)"
             If mClasseBD = 1 Then
@@ -84,46 +83,46 @@ LBL1:
             GoTo LtemComando
         End If
 LBL2:
-        If Not FenviFen.fSeJaExisteColuna("SIS_USUARIO", "SenhaValidadeMinima") Then
+        If Not fSeJaExisteColuna("SIS_USUARIO", "SenhaValidadeMinima") Then
             sProcesso = "Alterando SIS_USUARIO"
             sStmt = "ALTER TABLE SIS_USUARIO" & sSepara & sSepaExp
-            sStmt = sStmt & "SenhaValidadeMinima " & FenviFen.fTpDado(3, 0, False, 3)
-            sStmt = sStmt & "TipoUsuario " & FenviFen.fTpDado(3, 0, False, 3)
-            sStmt = sStmt & "DataAcessoAnt " & FenviFen.fTpDado(8, 0, False, 3)
-            sStmt = sStmt & "HoraAcessoAnt " & FenviFen.fTpDado(10, 8, False, 3)
-            sStmt = sStmt & "EstacaoAcessoAnt " & FenviFen.fTpDado(10, 60, False, 3)
-            sStmt = sStmt & "TentativasSemSucessoAnt " & FenviFen.fTpDado(3, 0, False, 3)
-            sStmt = sStmt & "DataAcessoAtu " & FenviFen.fTpDado(8, 0, False, 3)
-            sStmt = sStmt & "HoraAcessoAtu " & FenviFen.fTpDado(10, 8, False, 3)
-            sStmt = sStmt & "EstacaoAcessoAtu " & FenviFen.fTpDado(10, 60, False, 3)
+            sStmt = sStmt & "SenhaValidadeMinima " & fTpDado(3, 0, False, 3)
+            sStmt = sStmt & "TipoUsuario " & fTpDado(3, 0, False, 3)
+            sStmt = sStmt & "DataAcessoAnt " & fTpDado(8, 0, False, 3)
+            sStmt = sStmt & "HoraAcessoAnt " & fTpDado(10, 8, False, 3)
+            sStmt = sStmt & "EstacaoAcessoAnt " & fTpDado(10, 60, False, 3)
+            sStmt = sStmt & "TentativasSemSucessoAnt " & fTpDado(3, 0, False, 3)
+            sStmt = sStmt & "DataAcessoAtu " & fTpDado(8, 0, False, 3)
+            sStmt = sStmt & "HoraAcessoAtu " & fTpDado(10, 8, False, 3)
+            sStmt = sStmt & "EstacaoAcessoAtu " & fTpDado(10, 60, False, 3)
             ' The last column of each ALTER list passes 4 where the others pass 3. A new column
             ' added at the end must take over the 4.
-            sStmt = sStmt & "TentativasSemSucessoAtu " & FenviFen.fTpDado(3, 0, False, 4)
+            sStmt = sStmt & "TentativasSemSucessoAtu " & fTpDado(3, 0, False, 4)
             sStmt = sStmt & sPrimary
             lessBytes.Push(3)
             GoTo LtemComando
         End If
 LBL3:
-        If Not FenviFen.fSeJaExisteColuna("SIS_PERFIL", "TipoPerfil") Then
+        If Not fSeJaExisteColuna("SIS_PERFIL", "TipoPerfil") Then
             sProcesso = "Alterando SIS_PERFIL"
             sStmt = "ALTER TABLE SIS_PERFIL" & sSepara & sSepaExp
-            sStmt = sStmt & "TipoPerfil " & FenviFen.fTpDado(3, 0, False, 4)
+            sStmt = sStmt & "TipoPerfil " & fTpDado(3, 0, False, 4)
             sStmt = sStmt & sPrimary
             lessBytes.Push(4)
             GoTo LtemComando
         End If
 LBL4:
-        If Not FenviFen.fSeJaExisteColuna("SIS_ADMIN", "DataAcessoAnt") Then
+        If Not fSeJaExisteColuna("SIS_ADMIN", "DataAcessoAnt") Then
             sProcesso = "Alterando SIS_ADMIN"
             sStmt = "ALTER TABLE SIS_ADMIN" & sSepara & sSepaExp
-            sStmt = sStmt & "DataAcessoAnt " & FenviFen.fTpDado(8, 0, False, 3)
-            sStmt = sStmt & "HoraAcessoAnt " & FenviFen.fTpDado(10, 8, False, 3)
-            sStmt = sStmt & "EstacaoAcessoAnt " & FenviFen.fTpDado(10, 60, False, 3)
-            sStmt = sStmt & "TentativasSemSucessoAnt " & FenviFen.fTpDado(3, 0, False, 3)
-            sStmt = sStmt & "DataAcessoAtu " & FenviFen.fTpDado(8, 0, False, 3)
-            sStmt = sStmt & "HoraAcessoAtu " & FenviFen.fTpDado(10, 8, False, 3)
-            sStmt = sStmt & "EstacaoAcessoAtu " & FenviFen.fTpDado(10, 60, False, 3)
-            sStmt = sStmt & "TentativasSemSucessoAtu " & FenviFen.fTpDado(3, 0, False, 4)
+            sStmt = sStmt & "DataAcessoAnt " & fTpDado(8, 0, False, 3)
+            sStmt = sStmt & "HoraAcessoAnt " & fTpDado(10, 8, False, 3)
+            sStmt = sStmt & "EstacaoAcessoAnt " & fTpDado(10, 60, False, 3)
+            sStmt = sStmt & "TentativasSemSucessoAnt " & fTpDado(3, 0, False, 3)
+            sStmt = sStmt & "DataAcessoAtu " & fTpDado(8, 0, False, 3)
+            sStmt = sStmt & "HoraAcessoAtu " & fTpDado(10, 8, False, 3)
+            sStmt = sStmt & "EstacaoAcessoAtu " & fTpDado(10, 60, False, 3)
+            sStmt = sStmt & "TentativasSemSucessoAtu " & fTpDado(3, 0, False, 4)
             sStmt = sStmt & sPrimary
             lessBytes.Push(5)
             GoTo LtemComando
