@@ -29,10 +29,10 @@ Partial Module Pack2
         Dim mMsgErro As String = ""
         Dim mProgValor As Int16
         Dim mProgDelta As Double
-        Dim mCampoComp As String = ""
-        Dim mCampoTrab As String = ""
-        Dim mCampoFil As String = ""
-        Dim mCampoIndivid As String = ""
+        Dim mAdiciona As String = ""
+        Dim mModifica As String = ""
+        Dim mAbre As String = ""
+        Dim mFecha As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -59,7 +59,7 @@ Partial Module Pack2
             End If
         End If
 
-        InicializaVariaveis(mCampoTrab, mCampoComp, mCampoFil, mCampoIndivid)
+        InicializaVariaveis(mModifica, mAdiciona, mAbre, mFecha)
 
         '******************
         'eSocial

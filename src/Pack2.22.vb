@@ -11,7 +11,7 @@ Partial Module Pack2
         Dim SqlRetorno As New Stack(Of Integer)
         Dim Sql As String = "", sProcesso As String = ""
         Dim ScriptUp As String = "", Cont As Short, Perc As Double
-        Dim sTBTemp As String = "", sTBTempInc As String = "", sTBTMP_Grupo1 As String = "", sTBtmpfp As String = ""
+        Dim sModifica As String = "", sAdiciona As String = "", sAbre As String = "", sFecha As String = ""
         Dim i As Integer, sTabela As String = ""
 
         ' Any run-time error from here on, including one raised inside Executa, jumps to
@@ -47,7 +47,7 @@ Partial Module Pack2
             End If
         End If
 
-        CRRotinas.InicializaVariaveis(sTBTemp, sTBTempInc, sTBTMP_Grupo1, sTBtmpfp)
+        CRRotinas.InicializaVariaveis(sModifica, sAdiciona, sAbre, sFecha)
 
         ' The upper bound must equal the number of branches below. An index without a branch would
         ' keep the previous sTabela and delete from it again. To add a table, add an ElseIf and

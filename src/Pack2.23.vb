@@ -16,17 +16,17 @@ Partial Module Pack2
         On Error GoTo vbErro
 
         Dim sSQL As String = ""
-        Dim sWhere As String = ""
+        Dim sFecha As String = ""
 
         Dim sNomeProcesso As String = ""
         Dim sMensagem As String = ""
 
         Dim i As Int32
         Dim iPercent As Double
-        Dim sComando As String = ""
+        Dim sAbre As String = ""
         Dim sMensErro As String = ""
-        Dim sDescricao As String = ""
-        Dim sTabelasIntegracao As String = ""
+        Dim sAdiciona As String = ""
+        Dim sModifica As String = ""
         Dim sTabelaPai As String = ""
 
         With CRRotinas.oProg
@@ -54,7 +54,7 @@ Partial Module Pack2
             End If
         End If
 
-        CRRotinas.InicializaVariaveis(sTabelasIntegracao, sDescricao, sComando, sWhere)
+        CRRotinas.InicializaVariaveis(sModifica, sAdiciona, sAbre, sFecha)
 
         Dim iTabela As Integer = 1
 

@@ -28,11 +28,11 @@ Partial Module Pack2
         Dim sCodTable As String = ""
         Dim iFimW As Int16
         Dim iIniW As Int16
-        Dim sMsgErro As String = ""
+        Dim sAdiciona As String = ""
         Dim sAviso As String = ""
-        Dim sChaves As String = ""
-        Dim sChavesEstrang As String = ""
-        Dim sChavesUnicas As String = ""
+        Dim sFecha As String = ""
+        Dim sAbre As String = ""
+        Dim sModifica As String = ""
 
         With oProg
             .CR_iAtivaGlobal = 0
@@ -60,7 +60,7 @@ Partial Module Pack2
             End If
         End If
 
-        CRRotinas.InicializaVariaveis(sChavesUnicas, sMsgErro, sChavesEstrang, sChaves)
+        CRRotinas.InicializaVariaveis(sModifica, sAdiciona, sAbre, sFecha)
 
         ' Each table is created only when it is missing, so a rerun after a partial failure
         ' creates only what is still absent. An existing table is left as it is, even if its

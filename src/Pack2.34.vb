@@ -17,10 +17,10 @@ Partial Module Pack2
         Dim ldPercGer As Double = 100 / 3
         Dim liPerc As Short = 0
 
-        Dim lsUSUARIO As String = ""
-        Dim lsUsuLote As String = ""
-        Dim lsUsuLoteGr As String = ""
-        Dim lsUsuAudit As String = ""
+        Dim lsAdiciona As String = ""
+        Dim lsModifica As String = ""
+        Dim lsAbre As String = ""
+        Dim lsFecha As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -45,7 +45,7 @@ Partial Module Pack2
             End If
         End If
 
-        InicializaVariaveis(lsUsuLote, lsUSUARIO, lsUsuLoteGr, lsUsuAudit)
+        InicializaVariaveis(lsModifica, lsAdiciona, lsAbre, lsFecha)
 
         'PESSOAS
         If Not fSeJaExisteTabela("WEB_CPA_GPS") Then

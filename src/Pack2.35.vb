@@ -44,10 +44,10 @@ Partial Module Pack2
         ' resulting values.
         Dim dProgIncremento As Double
 
-        Dim vgsField1 As String = "" '-- Campo auxiliar
-        Dim vgsField2 As String = "" '-- Campo auxiliar
-        Dim vgsRecnoOperacao As String = ""
-        Dim vgsAuxiliar As String = ""
+        Dim vgsModifica As String = ""
+        Dim vgsAdiciona As String = ""
+        Dim vgsAbre As String = ""
+        Dim vgsFecha As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -78,7 +78,7 @@ Partial Module Pack2
             End If
         End If
 
-        InicializaVariaveis(vgsField1, vgsField2, vgsRecnoOperacao, vgsAuxiliar)
+        InicializaVariaveis(vgsModifica, vgsAdiciona, vgsAbre, vgsFecha)
 
         ' The S1000 tables are dropped only when ESO_S1000_TAB_EMPR_ALIQENT exists. The four DROPs
         ' below run in sequence without checking the other three tables. If any of them is

@@ -24,9 +24,9 @@ Module Pack2
 		Dim iPos As Short
 		Dim iPosFecha As Short
 		Dim sMsgErro As String = ""
-		Dim sTAB As String = ""
-		Dim sFLD As String = ""
-		Dim sVAL As String = ""
+		Dim sAdiciona As String = ""
+		Dim sModifica As String = ""
+		Dim sAbre As String = ""
 		Dim sFecha As String = ""
 		
 		' The progress window is set up without global activation or interruption before any
@@ -57,13 +57,13 @@ Module Pack2
 			End If
 		End If
 		
-		' sTAB, sVAL and sFecha are filled here and reused by every ALTER below. An ALTER is the
-		' table name, then sTAB & sVAL, then the column list, then sFecha.
-		CRRotinas.InicializaVariaveis(sFLD, sTAB, sVAL, sFecha)
+		' sAdiciona, sAbre and sFecha are filled here and reused by every ALTER below. An ALTER is the
+		' table name, then sAdiciona & sAbre, then the column list, then sFecha.
+		CRRotinas.InicializaVariaveis(sModifica, sAdiciona, sAbre, sFecha)
 		
 		If Not CRRotinas.fSeJaExisteColuna("CRL_FORMACAO_ESCOLAR", "SitValidade") Then
 			sAcao = "Alterando CRL_FORMACAO_ESCOLAR"
-			sSQL = "ALTER TABLE CRL_FORMACAO_ESCOLAR" & sTAB & sVAL
+			sSQL = "ALTER TABLE CRL_FORMACAO_ESCOLAR" & sAdiciona & sAbre
 			' In ALTER column lists the last fTpDado argument is 3 on every column except the
 			' final one, which takes 4. A column appended after the current last one must switch
 			' that 4 to 3.
@@ -74,7 +74,7 @@ Module Pack2
 Ret1:
 		If Not CRRotinas.fSeJaExisteColuna("PESSOA_FUNC", "pfuActingManager") Then
 			sAcao = "Alterando PESSOA_FUNC"
-			sSQL = "ALTER TABLE PESSOA_FUNC" & sTAB & sVAL
+			sSQL = "ALTER TABLE PESSOA_FUNC" & sAdiciona & sAbre
 			sSQL = sSQL & "pfuActingManager " & CRRotinas.fTpDado(3, 0, False, 4)
 			sSQL = sSQL & sFecha
 			mErrStack.Push(2) : GoTo GravaSQL
@@ -170,7 +170,7 @@ Ret6:
 		' that row names CRL_CONHEC_ESPECIF and CodTPConhen.
 		If Not CRRotinas.fSeJaExisteColuna("CRL_CONHEC_ESPECIF", "CodTPConhen") Then
 			sAcao = "Alterando CRL_CONHEC_ESPECIF"
-			sSQL = "ALTER TABLE CRL_CONHEC_ESPECIF" & sTAB & sVAL
+			sSQL = "ALTER TABLE CRL_CONHEC_ESPECIF" & sAdiciona & sAbre
 			sSQL = sSQL & "CodTPConhen " & CRRotinas.fTpDado(10, 10, False, 4)
 			sSQL = sSQL & sFecha
 			mErrStack.Push(7) : GoTo GravaSQL
@@ -269,7 +269,7 @@ Ret19:
 		' table holding only some of them is not completed here.
 		If Not CRRotinas.fSeJaExisteColuna("PESSOA_FISICA", "pfiMobilityJob") Then
 			sAcao = "Alterando PESSOA_FISICA"
-			sSQL = "ALTER TABLE PESSOA_FISICA" & sTAB & sVAL
+			sSQL = "ALTER TABLE PESSOA_FISICA" & sAdiciona & sAbre
 			sSQL = sSQL & "pfiMobilityJob " & CRRotinas.fTpDado(10, 100, False, 3)
 			sSQL = sSQL & "pfiMobilityPrograma " & CRRotinas.fTpDado(10, 100, False, 3)
 			sSQL = sSQL & "pfiMobilityHome " & CRRotinas.fTpDado(10, 100, False, 3)
@@ -283,7 +283,7 @@ Ret20:
 		' columns above were already present.
 		If Not CRRotinas.fSeJaExisteColuna("PESSOA_FISICA", "pfiMobilityEmailHome") Then
 			sAcao = "Alterando PESSOA_FISICA"
-			sSQL = "ALTER TABLE PESSOA_FISICA" & sTAB & sVAL
+			sSQL = "ALTER TABLE PESSOA_FISICA" & sAdiciona & sAbre
 			sSQL = sSQL & "pfiMobilityEmailHome " & CRRotinas.fTpDado(10, 100, False, 4)
 			sSQL = sSQL & sFecha
 			mErrStack.Push(21) : GoTo GravaSQL
@@ -316,7 +316,7 @@ Ret22:
 		' nothing. If step 7 failed and the user continued, it tries the ALTER again.
 		If Not CRRotinas.fSeJaExisteColuna("CRL_CONHEC_ESPECIF", "CodTPConhen") Then
 			sAcao = "Alterando CRL_CONHEC_ESPECIF"
-			sSQL = "ALTER TABLE CRL_CONHEC_ESPECIF" & sTAB & sVAL
+			sSQL = "ALTER TABLE CRL_CONHEC_ESPECIF" & sAdiciona & sAbre
 			sSQL = sSQL & "CodTPConhen " & CRRotinas.fTpDado(10, 10, False, 4)
 			sSQL = sSQL & sFecha
 			mErrStack.Push(23) : GoTo GravaSQL
@@ -358,7 +358,7 @@ Ret27:
 Ret28:
 		If Not CRRotinas.fSeJaExisteColuna("CES_CARGO", "CES_CARGO") Then
 			sAcao = "Alterando CES_CARGO"
-			sSQL = "ALTER TABLE CES_CARGO" & sTAB & sVAL
+			sSQL = "ALTER TABLE CES_CARGO" & sAdiciona & sAbre
 			sSQL = sSQL & "CES_CARGO " & CRRotinas.fTpDado(3, 0, False, 4)
 			sSQL = sSQL & sFecha
 			mErrStack.Push(29) : GoTo GravaSQL
@@ -366,7 +366,7 @@ Ret28:
 Ret29:
 		If Not CRRotinas.fSeJaExisteColuna("CES_CARGO", "IdSecretaria") Then
 			sAcao = "Alterando CES_CARGO"
-			sSQL = "ALTER TABLE CES_CARGO" & sTAB & sVAL
+			sSQL = "ALTER TABLE CES_CARGO" & sAdiciona & sAbre
 			sSQL = sSQL & "IdSecretaria " & CRRotinas.fTpDado(3, 0, False, 4)
 			sSQL = sSQL & sFecha
 			mErrStack.Push(30) : GoTo GravaSQL
@@ -374,7 +374,7 @@ Ret29:
 Ret30:
 		If Not CRRotinas.fSeJaExisteColuna("PESSOA_FUNC", "pfuCodSecretaria1") Then
 			sAcao = "Alterando PESSOA_FUNC"
-			sSQL = "ALTER TABLE PESSOA_FUNC" & sTAB & sVAL
+			sSQL = "ALTER TABLE PESSOA_FUNC" & sAdiciona & sAbre
 			sSQL = sSQL & "pfuCodSecretaria1 " & CRRotinas.fTpDado(4, 0, False, 4)
 			sSQL = sSQL & sFecha
 			mErrStack.Push(31) : GoTo GravaSQL
@@ -382,7 +382,7 @@ Ret30:
 Ret31:
 		If Not CRRotinas.fSeJaExisteColuna("PESSOA_FUNC", "pfuCodSecretaria2") Then
 			sAcao = "Alterando PESSOA_FUNC"
-			sSQL = "ALTER TABLE PESSOA_FUNC" & sTAB & sVAL
+			sSQL = "ALTER TABLE PESSOA_FUNC" & sAdiciona & sAbre
 			sSQL = sSQL & "pfuCodSecretaria2 " & CRRotinas.fTpDado(4, 0, False, 4)
 			sSQL = sSQL & sFecha
 			mErrStack.Push(32) : GoTo GravaSQL
@@ -390,7 +390,7 @@ Ret31:
 Ret32:
 		If Not CRRotinas.fSeJaExisteColuna("PESSOA_FUNC", "pfuCodContratoGPS") Then
 			sAcao = "Alterando PESSOA_FUNC"
-			sSQL = "ALTER TABLE PESSOA_FUNC" & sTAB & sVAL
+			sSQL = "ALTER TABLE PESSOA_FUNC" & sAdiciona & sAbre
 			sSQL = sSQL & "pfuCodContratoGPS " & CRRotinas.fTpDado(10, 17, False, 4)
 			sSQL = sSQL & sFecha
 			mErrStack.Push(33) : GoTo GravaSQL
@@ -418,7 +418,7 @@ Ret33:
 Ret34:
 		If Not CRRotinas.fSeJaExisteColuna("WEB_PESSOA_ENDERECO", "ESEndTpLogradouro") Then
 			sAcao = "Alterando WEB_PESSOA_ENDERECO"
-			sSQL = "ALTER TABLE WEB_PESSOA_ENDERECO" & sTAB & sVAL
+			sSQL = "ALTER TABLE WEB_PESSOA_ENDERECO" & sAdiciona & sAbre
 			sSQL = sSQL & "ESEndTpLogradouro " & CRRotinas.fTpDado(10, 2, False, 3)
 			' Only ESEndTpLogradouro is tested. All ten address columns are added together or not
 			' at all.
@@ -492,7 +492,7 @@ Ret38:
 		' cipCodAnteriorCIPA alone decides whether all three SAU_CIPA columns are added.
 		If Not CRRotinas.fSeJaExisteColuna("SAU_CIPA", "cipCodAnteriorCIPA") Then
 			sAcao = "Alterando SAU_CIPA"
-			sSQL = "ALTER TABLE SAU_CIPA" & sTAB & sVAL
+			sSQL = "ALTER TABLE SAU_CIPA" & sAdiciona & sAbre
 			sSQL = sSQL & "cipCodAnteriorCIPA " & CRRotinas.fTpDado(10, 8, False, 3)
 			sSQL = sSQL & "cipVotosBrancos " & CRRotinas.fTpDado(4, 0, False, 3)
 			sSQL = sSQL & "cipVotosNulos " & CRRotinas.fTpDado(4, 0, False, 4)
@@ -503,7 +503,7 @@ Ret39:
 		' cipVotos alone decides whether both SAU_CIPA_MEMBRO columns are added.
 		If Not CRRotinas.fSeJaExisteColuna("SAU_CIPA_MEMBRO", "cipVotos") Then
 			sAcao = "Alterando SAU_CIPA_MEMBRO"
-			sSQL = "ALTER TABLE SAU_CIPA_MEMBRO" & sTAB & sVAL
+			sSQL = "ALTER TABLE SAU_CIPA_MEMBRO" & sAdiciona & sAbre
 			sSQL = sSQL & "cipVotos " & CRRotinas.fTpDado(4, 0, False, 3)
 			sSQL = sSQL & "cipSituacao " & CRRotinas.fTpDado(3, 0, False, 4)
 			sSQL = sSQL & sFecha
@@ -720,7 +720,7 @@ Ret48:
 Ret49:
 		If Not CRRotinas.fSeJaExisteColuna("SAU_CIPA", "cipDataVotacao") Then
 			sAcao = "Alterando SAU_CIPA"
-			sSQL = "ALTER TABLE SAU_CIPA" & sTAB & sVAL
+			sSQL = "ALTER TABLE SAU_CIPA" & sAdiciona & sAbre
 			sSQL = sSQL & "cipDataVotacao " & CRRotinas.fTpDado(8, 0, False, 4)
 			sSQL = sSQL & sFecha
 			mErrStack.Push(50) : GoTo GravaSQL
@@ -728,7 +728,7 @@ Ret49:
 Ret50:
 		If Not CRRotinas.fSeJaExisteColuna("SAU_CIPA_MEMBRO", "cipNroSeq") Then
 			sAcao = "Alterando SAU_CIPA_MEMBRO"
-			sSQL = "ALTER TABLE SAU_CIPA_MEMBRO" & sTAB & sVAL
+			sSQL = "ALTER TABLE SAU_CIPA_MEMBRO" & sAdiciona & sAbre
 			sSQL = sSQL & "cipNroSeq " & CRRotinas.fTpDado(4, 0, False, 4)
 			sSQL = sSQL & sFecha
 			mErrStack.Push(51) : GoTo GravaSQL
@@ -736,7 +736,7 @@ Ret50:
 Ret51:
 		If Not CRRotinas.fSeJaExisteColuna("CARGOCIP", "cadCodRAIS") Then
 			sAcao = "Alterando CARGOCIP"
-			sSQL = "ALTER TABLE CARGOCIP " & sTAB & sVAL
+			sSQL = "ALTER TABLE CARGOCIP " & sAdiciona & sAbre
 			sSQL = sSQL & "cadCodRAIS " & CRRotinas.fTpDado(10, 2, False, 4)
 			sSQL = sSQL & sFecha
 			mErrStack.Push(52) : GoTo GravaSQL
@@ -744,7 +744,7 @@ Ret51:
 Ret52:
 		If Not CRRotinas.fSeJaExisteColuna("CPJ_ADVOGADO", "Telefone") Then
 			sAcao = "Alterando CPJ_ADVOGADO"
-			sSQL = "ALTER TABLE CPJ_ADVOGADO" & sTAB & sVAL
+			sSQL = "ALTER TABLE CPJ_ADVOGADO" & sAdiciona & sAbre
 			sSQL = sSQL & "Telefone " & CRRotinas.fTpDado(10, 15, False, 4)
 			sSQL = sSQL & sFecha
 			mErrStack.Push(53) : GoTo GravaSQL
@@ -754,7 +754,7 @@ Ret53:
 		' CodRegiao and GrauRisco are not added either.
 		If Not CRRotinas.fSeJaExisteColuna("CPJ_PROCESSO", "Provisao") Then
 			sAcao = "Alterando CPJ_PROCESSO"
-			sSQL = "ALTER TABLE CPJ_PROCESSO" & sTAB & sVAL
+			sSQL = "ALTER TABLE CPJ_PROCESSO" & sAdiciona & sAbre
 			sSQL = sSQL & "CodComarca " & CRRotinas.fTpDado(3, 0, False, 3)
 			sSQL = sSQL & "CodRegiao " & CRRotinas.fTpDado(3, 0, False, 3)
 			sSQL = sSQL & "Provisao " & CRRotinas.fTpDado(7, 0, False, 3)
@@ -765,7 +765,7 @@ Ret53:
 Ret54:
 		If Not CRRotinas.fSeJaExisteColuna("CPJ_PROCESSO", "TipoCnjTst") Then
 			sAcao = "Alterando CPJ_PROCESSO"
-			sSQL = "ALTER TABLE CPJ_PROCESSO" & sTAB & sVAL
+			sSQL = "ALTER TABLE CPJ_PROCESSO" & sAdiciona & sAbre
 			sSQL = sSQL & "TipoCnjTst " & CRRotinas.fTpDado(3, 0, False, 4)
 			sSQL = sSQL & sFecha
 			mErrStack.Push(55) : GoTo GravaSQL
@@ -774,7 +774,7 @@ Ret55:
 		' Email1 alone decides whether all five e-mail columns are added.
 		If Not CRRotinas.fSeJaExisteColuna("CPJ_PROCESSO", "Email1") Then
 			sAcao = "Alterando CPJ_PROCESSO"
-			sSQL = "ALTER TABLE CPJ_PROCESSO" & sTAB & sVAL
+			sSQL = "ALTER TABLE CPJ_PROCESSO" & sAdiciona & sAbre
 			sSQL = sSQL & "Email1 " & CRRotinas.fTpDado(10, 100, False, 3)
 			sSQL = sSQL & "Email2 " & CRRotinas.fTpDado(10, 100, False, 3)
 			sSQL = sSQL & "Email3 " & CRRotinas.fTpDado(10, 100, False, 3)
@@ -890,7 +890,7 @@ Ret62:
 		' Observacao1 alone decides whether all six observation columns are added.
 		If Not CRRotinas.fSeJaExisteColuna("CPJ_FASE_AUDIENCIA", "Observacao1") Then
 			sAcao = "Alterando CPJ_FASE_AUDIENCIA"
-			sSQL = "ALTER TABLE CPJ_FASE_AUDIENCIA" & sTAB & sVAL
+			sSQL = "ALTER TABLE CPJ_FASE_AUDIENCIA" & sAdiciona & sAbre
 			sSQL = sSQL & "Observacao1 " & CRRotinas.fTpDado(10, 250, False, 3)
 			sSQL = sSQL & "Observacao2 " & CRRotinas.fTpDado(10, 250, False, 3)
 			sSQL = sSQL & "Observacao3 " & CRRotinas.fTpDado(10, 250, False, 3)
@@ -932,7 +932,7 @@ Ret69:
 		End If
 		If Not CRRotinas.fSeJaExisteColuna("CES_CARGO", "IdJobId") Then
 			sAcao = "Alterando CES_CARGO"
-			sSQL = "ALTER TABLE CES_CARGO" & sTAB & sVAL
+			sSQL = "ALTER TABLE CES_CARGO" & sAdiciona & sAbre
 			sSQL = sSQL & "IdJobId " & CRRotinas.fTpDado(3, 0, False, 4)
 			sSQL = sSQL & sFecha
 			mErrStack.Push(70) : GoTo GravaSQL
@@ -941,7 +941,7 @@ Ret70:
 		' pesGpid alone decides whether pesSapid is added too.
 		If Not CRRotinas.fSeJaExisteColuna("PESSOA_PESS", "pesGpid") Then
 			sAcao = "Alterando PESSOA_PESS"
-			sSQL = "ALTER TABLE PESSOA_PESS" & sTAB & sVAL
+			sSQL = "ALTER TABLE PESSOA_PESS" & sAdiciona & sAbre
 			sSQL = sSQL & "pesGpid " & CRRotinas.fTpDado(10, 50, False, 3)
 			sSQL = sSQL & "pesSapid " & CRRotinas.fTpDado(10, 50, False, 4)
 			sSQL = sSQL & sFecha
@@ -967,7 +967,7 @@ Ret72:
 		' This repeats step 35. It only does work if that ALTER failed and the run was continued.
 		If Not CRRotinas.fSeJaExisteColuna("WEB_PESSOA_ENDERECO", "ESEndTpLogradouro") Then
 			sAcao = "Alterando WEB_PESSOA_ENDERECO"
-			sSQL = "ALTER TABLE WEB_PESSOA_ENDERECO" & sTAB & sVAL
+			sSQL = "ALTER TABLE WEB_PESSOA_ENDERECO" & sAdiciona & sAbre
 			sSQL = sSQL & "ESEndTpLogradouro " & CRRotinas.fTpDado(10, 2, False, 3)
 			sSQL = sSQL & "ESEndCodMunicipio " & CRRotinas.fTpDado(10, 20, False, 3)
 			sSQL = sSQL & "ESExtPaisResidencia " & CRRotinas.fTpDado(10, 10, False, 3)
