@@ -7,7 +7,7 @@ Partial Module Pack2
     ''' empty string on success, otherwise the error text or the tablespace message.
     ''' </summary>
     Public Function fSvcPack837() As String
-        Dim jobNum As Double
+        Dim dPercentual As Double
         Dim Retorno As New Stack(Of Integer)
         On Error GoTo Trata_Erro
         Dim Resp As String
@@ -33,8 +33,8 @@ Partial Module Pack2
         End With
 
         iLinha = 0
-        jobNum = 100 / 3
-        CRRotinas.oProg.CR_SetProgresso("Verificação", jobNum * 1)
+        dPercentual = 100 / 3
+        CRRotinas.oProg.CR_SetProgresso("Verificação", dPercentual * 1)
         VB6Methods.DoEvents6()
 
         ' Both tablespace names are needed when mClasseBD is 1. The modal form is shown only if
@@ -136,7 +136,7 @@ ATUALIZA_DEPOIS:
         End If
 
         iLinha = iLinha + 1
-        iPosTab = CRRotinas.oProg.CR_SetProgresso(sProcesso, iLinha * jobNum)
+        iPosTab = CRRotinas.oProg.CR_SetProgresso(sProcesso, iLinha * dPercentual)
         ' Lets the progress window repaint between statements.
         VB6Methods.DoEvents6()
 
@@ -163,7 +163,7 @@ ATUALIZA_DEPOIS:
     ''' Same sequence as fSvcPack837, for update 838. It adds four columns to ESO_S5001_BASETRAB.
     ''' </summary>
     Public Function fSvcPack838() As String
-        Dim jobNum As Double
+        Dim dPercentual As Double
         Dim Retorno As New Stack(Of Integer)
         On Error GoTo Trata_Erro
         Dim Resp As String
@@ -189,8 +189,8 @@ ATUALIZA_DEPOIS:
         End With
 
         iLinha = 0
-        jobNum = 100 / 3
-        CRRotinas.oProg.CR_SetProgresso("Verificação", jobNum * 1)
+        dPercentual = 100 / 3
+        CRRotinas.oProg.CR_SetProgresso("Verificação", dPercentual * 1)
         VB6Methods.DoEvents6()
 
         If CRRotinas.mClasseBD = 1 And (CRRotinas.gsTSDADOS = "" Or CRRotinas.gsTSINDEX = "") Then
@@ -276,7 +276,7 @@ ATUALIZA_DEPOIS:
         End If
 
         iLinha = iLinha + 1
-        iPosTab = CRRotinas.oProg.CR_SetProgresso(sProcesso, iLinha * jobNum)
+        iPosTab = CRRotinas.oProg.CR_SetProgresso(sProcesso, iLinha * dPercentual)
         VB6Methods.DoEvents6()
 
         If Retorno.Count = 0 Then
@@ -297,7 +297,7 @@ ATUALIZA_DEPOIS:
     ''' Same sequence as fSvcPack837, for update 825. It adds eprIndMatProc to ESO_PROCESSO_ESOCIAL.
     ''' </summary>
     Public Function fSvcPack825() As String
-        Dim jobNum As Double
+        Dim dPercentual As Double
         Dim Retorno As New Stack(Of Integer)
         On Error GoTo Trata_Erro
         Dim Resp As String
@@ -323,8 +323,8 @@ ATUALIZA_DEPOIS:
         End With
 
         iLinha = 0
-        jobNum = 100 / 3
-        CRRotinas.oProg.CR_SetProgresso("Verificação", jobNum * 1)
+        dPercentual = 100 / 3
+        CRRotinas.oProg.CR_SetProgresso("Verificação", dPercentual * 1)
         VB6Methods.DoEvents6()
 
         If CRRotinas.mClasseBD = 1 And (CRRotinas.gsTSDADOS = "" Or CRRotinas.gsTSINDEX = "") Then
@@ -405,7 +405,7 @@ ATUALIZA_DEPOIS:
         End If
 
         iLinha = iLinha + 1
-        iPosTab = CRRotinas.oProg.CR_SetProgresso(sProcesso, iLinha * jobNum)
+        iPosTab = CRRotinas.oProg.CR_SetProgresso(sProcesso, iLinha * dPercentual)
         VB6Methods.DoEvents6()
 
         If Retorno.Count = 0 Then
@@ -431,7 +431,7 @@ ATUALIZA_DEPOIS:
         On Error GoTo Trata_Erro
 
         Dim Resp As String
-        Dim jobNum As Double
+        Dim dPercentual As Double
         Dim sSQL As String
         Dim sProcesso As String
         Dim iLinha As Short
@@ -453,12 +453,12 @@ ATUALIZA_DEPOIS:
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        ' With jobNum at 100 / 3, the progress calls receive one third for Verificação, then about
+        ' With dPercentual at 100 / 3, the progress calls receive one third for Verificação, then about
         ' 33, 67 and 100 after the three statements. They receive only 33 and 67 when empChave
         ' already exists.
-        jobNum = 100 / 3
+        dPercentual = 100 / 3
         iLinha = 0
-        CRRotinas.oProg.CR_SetProgresso("Verificação", jobNum * 1)
+        CRRotinas.oProg.CR_SetProgresso("Verificação", dPercentual * 1)
         VB6Methods.DoEvents6()
 
         If CRRotinas.mClasseBD = 1 And (CRRotinas.gsTSDADOS = "" Or CRRotinas.gsTSINDEX = "") Then
@@ -537,7 +537,7 @@ ATUALIZA_DEPOIS:
         End If
 
         iLinha = iLinha + 1
-        iPosTab = CRRotinas.oProg.CR_SetProgresso(sProcesso, iLinha * jobNum)
+        iPosTab = CRRotinas.oProg.CR_SetProgresso(sProcesso, iLinha * dPercentual)
         VB6Methods.DoEvents6()
 
         If Retorno.Count = 0 Then

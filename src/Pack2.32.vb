@@ -13,7 +13,7 @@ Partial Module Pack2
         ' Holds the step to resume after Executar. Each step pushes one value before jumping
         ' there, so the stack never holds more than one entry.
         Dim stlSql As New Stack(Of Int32)
-        Dim masTmp As String = ""
+        Dim sMsgErro As String = ""
 
         On Error GoTo TrataErro
 
@@ -441,13 +441,13 @@ Termina:
 ' line: when Execute fails, the step still counts, pops and moves on, skipping that statement. On
 ' No, the message is returned and the progress window is closed through Termina.
 TrataErro:
-        masTmp = "(" & Err.Number & ")-" & Err.Description & vbCrLf & _
+        sMsgErro = "(" & Err.Number & ")-" & Err.Description & vbCrLf & _
             "Processo: " & sMensagem & vbCrLf & _
             sSql
-        If VB6Methods.MsgBox6(masTmp & "!Continua atualização?", MsgBoxStyle.YesNo, "Confirmação") = MsgBoxResult.Yes Then
+        If VB6Methods.MsgBox6(sMsgErro & "!Continua atualização?", MsgBoxStyle.YesNo, "Confirmação") = MsgBoxResult.Yes Then
             Resume Next
         Else
-            fSvcPack808 = masTmp
+            fSvcPack808 = sMsgErro
             Resume Termina
         End If
         '-*- Termina tratamento para todos bancos

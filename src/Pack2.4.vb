@@ -5,14 +5,14 @@ Partial Module Pack2
         ' Each step pushes the number of the label to resume at, then jumps to the shared
         ' executor. LRetorno pops that number to return. A number pushed here must have a matching
         ' Case in LRetorno.
-        Dim lessBytes As New Stack(Of Integer)
+        Dim pilhaRetorno As New Stack(Of Integer)
         On Error GoTo LgoErro
         Dim sStmt As String = ""
         Dim sProcesso As String = ""
         Dim iProgresso As Short
-        Dim sNomeTabelaDrop As String = ""
+        Dim sNomeTabela As String = ""
         Dim iTem As Short
-        Dim iIndexSemi As Short
+        Dim iPosParentese As Short
         Dim sMensagem As String = ""
         Dim sAdiciona As String = ""
         Dim sModifica As String = ""
@@ -60,7 +60,7 @@ Partial Module Pack2
             Else
                 sStmt = sStmt & ")"
             End If
-            lessBytes.Push(1)
+            pilhaRetorno.Push(1)
             GoTo LtemComando
         End If
 LBL1:
@@ -79,7 +79,7 @@ LBL1:
             Else
                 sStmt = sStmt & ")"
             End If
-            lessBytes.Push(2)
+            pilhaRetorno.Push(2)
             GoTo LtemComando
         End If
 LBL2:
@@ -99,7 +99,7 @@ LBL2:
             ' added at the end must take over the 4.
             sStmt = sStmt & "TentativasSemSucessoAtu " & fTpDado(3, 0, False, 4)
             sStmt = sStmt & sFecha
-            lessBytes.Push(3)
+            pilhaRetorno.Push(3)
             GoTo LtemComando
         End If
 LBL3:
@@ -108,7 +108,7 @@ LBL3:
             sStmt = "ALTER TABLE SIS_PERFIL" & sAdiciona & sAbre
             sStmt = sStmt & "TipoPerfil " & fTpDado(3, 0, False, 4)
             sStmt = sStmt & sFecha
-            lessBytes.Push(4)
+            pilhaRetorno.Push(4)
             GoTo LtemComando
         End If
 LBL4:
@@ -124,20 +124,20 @@ LBL4:
             sStmt = sStmt & "EstacaoAcessoAtu " & fTpDado(10, 60, False, 3)
             sStmt = sStmt & "TentativasSemSucessoAtu " & fTpDado(3, 0, False, 4)
             sStmt = sStmt & sFecha
-            lessBytes.Push(5)
+            pilhaRetorno.Push(5)
             GoTo LtemComando
         End If
 LBL5:
         sProcesso = "Alterando DB_VERSAO"
         ' The version row is deleted before it is inserted, so a rerun leaves a single row.
         sStmt = "DELETE FROM DB_VERSAO WHERE dbvVersao = '7700SP2'"
-        lessBytes.Push(6)
+        pilhaRetorno.Push(6)
         GoTo LtemComando
 LBL6:
         sStmt = "INSERT INTO DB_VERSAO VALUES("
         sStmt = sStmt & "'7700SP2'," & oLib.CR_fFormatDataEdit(VB6Methods.Format6(Today, "dd/mm/yyyy", 0, 0), mClasseBD, "") & ")"
         ' This is the last step, so it falls through into the executor with no jump.
-        lessBytes.Push(7)
+        pilhaRetorno.Push(7)
 LtemComando:
         GoTo LprocSmt
 LBL7:
@@ -166,9 +166,9 @@ LprocSmt:
         If mClasseBD = 0 Then
             iTem = InStr(sStmt, "CREATE " & mTableComplemento & " TABLE")
             If iTem <> 0 Then
-                iIndexSemi = InStr(sStmt, "(")
-                sNomeTabelaDrop = Trim(Mid(sStmt, iTem + Len("CREATE " & mTableComplemento & " TABLE"), iIndexSemi - iTem - Len("CREATE " & mTableComplemento & " TABLE")))
-                Call sSetPermiteStrNula(sNomeTabelaDrop)
+                iPosParentese = InStr(sStmt, "(")
+                sNomeTabela = Trim(Mid(sStmt, iTem + Len("CREATE " & mTableComplemento & " TABLE"), iPosParentese - iTem - Len("CREATE " & mTableComplemento & " TABLE")))
+                Call sSetPermiteStrNula(sNomeTabela)
             End If
         End If
         ' Only executed statements advance progress, a seventh each. Skipped steps leave the bar
@@ -181,10 +181,10 @@ LprocSmt:
 LRetorno:
         ' An empty stack means the executor was reached without a pushed step. Error 3 then goes
         ' to the error handler.
-        If lessBytes.Count = 0 Then
+        If pilhaRetorno.Count = 0 Then
             Err.Raise(3)
         End If
-        Select Case lessBytes.Pop()
+        Select Case pilhaRetorno.Pop()
             Case 1 : GoTo LBL1
             Case 2 : GoTo LBL2
             Case 3 : GoTo LBL3
