@@ -551,16 +551,16 @@ ExecutaSQL:
             ' Only CREATE TABLE statements match here. ALTER, DELETE and INSERT leave nPosIni at 0
             ' and skip the call. The table name is cut from the text before the first "(" and
             ' trimmed.
-            nPosIni = CShort(InStr(vSQL, "CREATE " & mTableComplemento & " TABLE"))
+            nPosIni = InStr(vSQL, "CREATE " & mTableComplemento & " TABLE")
             If nPosIni <> 0 Then
-                nPosFim = CShort(InStr(vSQL, "("))
+                nPosFim = InStr(vSQL, "(")
                 sTabela = Trim(Mid(vSQL, nPosIni + Len("CREATE " & mTableComplemento & " TABLE"), nPosFim - nPosIni - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(sTabela)
             End If
         End If
         ' This counts executed statements, not steps. A skipped step leaves the bar where it was.
         nQtde += 1
-        nPosIni = CShort(oProg.CR_SetProgresso(vProcesso, CShort(nQtde * nQtdeProcessos)))
+        nPosIni = oProg.CR_SetProgresso(vProcesso, CShort(nQtde * nQtdeProcessos))
         ' This lets the form repaint between long DDL statements.
         VB6Methods.DoEvents6()
 

@@ -2281,7 +2281,7 @@ TrataErro:
         ' vTabela holds the text of the last step that set it. DROP statements and the
         ' (CodEmpresa, dtPgto) index steps don't set it, so an error there shows the text of the
         ' step before.
-        vError = "(" & CStr(Err.Number) & ")-" & Err.Description & vbNewLine & _
+        vError = "(" & Err.Number & ")-" & Err.Description & vbNewLine & _
                  "Processo: " & vTabela & vbNewLine & vSQLCmd
         ' Yes resumes at the statement after the one that failed. When that was the Execute in
         ' S749B_400, the rest of S749B_400 still runs: the step is counted in the progress and the

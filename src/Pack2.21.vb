@@ -1316,7 +1316,7 @@ ExecutaSQL:
         ' Failed steps that the user chose to skip are counted too, so all 43 steps give 100.
         mCtlPart = mCtlPart + 1
         ' The value returned by the progress window is stored in mP1 and not read afterwards.
-        mP1 = CShort(oProg.CR_SetProgresso(mNomeSolicitacao, CShort(mCtlPart * nPercent)))
+        mP1 = oProg.CR_SetProgresso(mNomeSolicitacao, CShort(mCtlPart * nPercent))
         ' Lets the window repaint between statements, since the DDL runs on the UI thread.
         VB6Methods.DoEvents6()
         ' An empty stack means ExecutaSQL was reached with no step waiting to resume. Error 3

@@ -133,8 +133,8 @@ ContDet6:
         vSQL = "INSERT INTO SIS_CONTROLE_SERVICO"
         vSQL = vSQL & " VALUES "
         vSQL = vSQL & "("
-        vSQL = vSQL & "'" & CStr("7770") & "'"
-        vSQL = vSQL & "," & CStr(817)
+        vSQL = vSQL & "'" & "7770" & "'"
+        vSQL = vSQL & "," & 817
         vSQL = vSQL & "," & oLib.CR_fFormatDataEdit(VB6Methods.Format6(Today, "dd/mm/yyyy", 0, 0), mClasseBD, "")
         vSQL = vSQL & ")"
         vStackDet.Push(7)
@@ -150,7 +150,7 @@ Fim:
         Exit Function
 
 Trata_Erro:
-        vTemp = "(" & CStr(Err.Number) & ")-" & Err.Description & vbNewLine _
+        vTemp = "(" & Err.Number & ")-" & Err.Description & vbNewLine _
                 & "Processo: " & vProcessando & vbNewLine _
                 & vSQL
         If VB6Methods.MsgBox6(vTemp & "!Continua atualização?", MsgBoxStyle.YesNo, "Confirmação") = MsgBoxResult.Yes Then
@@ -287,7 +287,7 @@ Fim:
         Exit Function
 
 Trata_Erro:
-        vTemp = "(" & CStr(Err.Number) & ")-" & Err.Description & vbNewLine _
+        vTemp = "(" & Err.Number & ")-" & Err.Description & vbNewLine _
                 & "Processo: " & vProcessando & vbNewLine _
                 & vSQL
         If VB6Methods.MsgBox6(vTemp & "!Continua atualização?", MsgBoxStyle.YesNo, "Confirmação") = MsgBoxResult.Yes Then
@@ -393,8 +393,8 @@ ContDet2:
         vSQL = "INSERT INTO SIS_CONTROLE_SERVICO"
         vSQL = vSQL & " VALUES "
         vSQL = vSQL & "("
-        vSQL = vSQL & "'" & CStr("7770") & "'"
-        vSQL = vSQL & "," & CStr(812)
+        vSQL = vSQL & "'" & "7770" & "'"
+        vSQL = vSQL & "," & 812
         vSQL = vSQL & "," & oLib.CR_fFormatDataEdit(VB6Methods.Format6(Today, "dd/mm/yyyy", 0, 0), mClasseBD, "")
         vSQL = vSQL & ")"
         vStackDet.Push(3)
@@ -410,7 +410,7 @@ Fim:
         Exit Function
 
 Trata_Erro:
-        vTemp = "(" & CStr(Err.Number) & ")-" & Err.Description & vbNewLine _
+        vTemp = "(" & Err.Number & ")-" & Err.Description & vbNewLine _
                 & "Processo: " & vProcessando & vbNewLine _
                 & vSQL
         If VB6Methods.MsgBox6(vTemp & "!Continua atualização?", MsgBoxStyle.YesNo, "Confirmação") = MsgBoxResult.Yes Then

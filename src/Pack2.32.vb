@@ -471,7 +471,7 @@ Executar:
         'Barra de Progresso'
         iContProc += 1
         ' The position is the count times dCount (100 / 26), so it reaches 100 when all 26 pushes run.
-        iIx = CShort(oProg.CR_SetProgresso(sMensagem, CShort(iContProc * dCount)))
+        iIx = oProg.CR_SetProgresso(sMensagem, CShort(iContProc * dCount))
 
         VB6Methods.DoEvents6()
         ' Reaching here with no pending step raises error 3, which goes to TrataErro.

@@ -1096,9 +1096,9 @@ GravaSQL:
 		' INSERT statements never contain "CREATE ", so iPos is 0 for them and sSetPermiteStrNula
 		' is not called.
 		If CRRotinas.mClasseBD = 0 Then
-			iPos = CShort(InStr(sSQL, "CREATE " & CRRotinas.mTableComplemento & " TABLE"))
+			iPos = InStr(sSQL, "CREATE " & CRRotinas.mTableComplemento & " TABLE")
 			If iPos <> 0 Then
-				iPosFecha = CShort(InStr(sSQL, "("))
+				iPosFecha = InStr(sSQL, "(")
 				' The extracted text goes to sSetPermiteStrNula once for each table this pack
 				' creates.
 				sComplem = Trim(Mid(sSQL, iPos + Len("CREATE " & CRRotinas.mTableComplemento & " TABLE"), iPosFecha - iPos - Len("CREATE " & CRRotinas.mTableComplemento & " TABLE")))
@@ -1111,7 +1111,7 @@ GravaSQL:
 		' 28 before the final call sets 100.
 		iUltReg = iUltReg + 1
 		' iPos only holds the return value here. It is overwritten before it is read again.
-		iPos = CShort(CRRotinas.oProg.CR_SetProgresso(sAcao, CShort(iUltReg * pPar)))
+		iPos = CRRotinas.oProg.CR_SetProgresso(sAcao, CShort(iUltReg * pPar))
 		' This lets the progress window repaint between statements.
 		VB6Methods.DoEvents6()
 		

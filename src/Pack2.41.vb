@@ -497,7 +497,7 @@ Retorno25:
 Retorno26:
         ' This is reached only after every statement has either succeeded or been continued past
         ' by the user.
-        CRRotinas.oProg.CR_SetProgresso("Setando Versão", CShort(100))
+        CRRotinas.oProg.CR_SetProgresso("Setando Versão", 100)
         ' An empty string means success; any other value is the error message shown to the user.
         fSvcPack22 = ""
 

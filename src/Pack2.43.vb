@@ -353,7 +353,7 @@ ProximoFinal:
 
 TrataErro:
 
-        sTexto = "(" & CStr(Err.Number) & ")-" & Err.Description & vbCrLf
+        sTexto = "(" & Err.Number & ")-" & Err.Description & vbCrLf
         sTexto = sTexto & "Processo: " & mCmdAtualizacao & vbCrLf
         sTexto = sTexto & mSql
         ' Resume Next continues after the failing line. For a failed Execute, that means progress
@@ -377,8 +377,8 @@ Atualizacao:
         If mClasseBD = 0 Then
             iPosTabela = InStr(mSql, "CREATE " & mTableComplemento & " TABLE")
             If iPosTabela Then
-                iPosAspas = CShort(InStr(mSql, "("))
-                mNomeTab = Trim(Mid(mSql, iPosTabela + Len("CREATE " & mTableComplemento & " TABLE"), CInt(iPosAspas - iPosTabela) - Len("CREATE " & mTableComplemento & " TABLE")))
+                iPosAspas = InStr(mSql, "(")
+                mNomeTab = Trim(Mid(mSql, iPosTabela + Len("CREATE " & mTableComplemento & " TABLE"), iPosAspas - iPosTabela - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(mNomeTab)
             End If
         End If
@@ -611,7 +611,7 @@ ProximoFinal:
 
 TrataErro:
 
-        sTexto = "(" & CStr(Err.Number) & ")-" & Err.Description & vbCrLf
+        sTexto = "(" & Err.Number & ")-" & Err.Description & vbCrLf
         sTexto = sTexto & "Processo: " & mCmdAtualizacao & vbCrLf
         sTexto = sTexto & mSql
         If VB6Methods.MsgBox6(sTexto & "!Continua atualização?", vbYesNo, "Confirmação") = vbYes Then
@@ -629,8 +629,8 @@ Atualizacao:
         If mClasseBD = 0 Then
             iPosTabela = InStr(mSql, "CREATE " & mTableComplemento & " TABLE")
             If iPosTabela Then
-                iPosAspas = CShort(InStr(mSql, "("))
-                mNomeTab = Trim(Mid(mSql, iPosTabela + Len("CREATE " & mTableComplemento & " TABLE"), CInt(iPosAspas - iPosTabela) - Len("CREATE " & mTableComplemento & " TABLE")))
+                iPosAspas = InStr(mSql, "(")
+                mNomeTab = Trim(Mid(mSql, iPosTabela + Len("CREATE " & mTableComplemento & " TABLE"), iPosAspas - iPosTabela - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(mNomeTab)
             End If
         End If

@@ -560,7 +560,7 @@ SvcPack_SQL:
         ProgCounterCtl = ProgCounterCtl + 1
         ' Each executed statement moves the bar by Multiplier, and skipped steps do not move it.
         ' With Multiplier 100 / 22, the 22nd executed statement passes 100.
-        iElemento = CShort(oProg.CR_SetProgresso(sDenominacao, CShort(ProgCounterCtl * Multiplier)))
+        iElemento = oProg.CR_SetProgresso(sDenominacao, CShort(ProgCounterCtl * Multiplier))
         ' Lets the progress window repaint between statements.
         VB6Methods.DoEvents6()
 
