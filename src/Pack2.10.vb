@@ -20,7 +20,7 @@ Partial Module Pack2
 		Dim sEtapa As String = ""
 		Dim iSequencia As Short
 		Dim fFim As Double
-		Dim sColuna As String = ""
+		Dim sNomeTabela As String = ""
 		Dim iPos As Short
 		Dim iTemp As Short
 		Dim sMsgErro As String = ""
@@ -1001,8 +1001,8 @@ Proximo:
 				iTemp = InStr(sSql, "(")
 				' The name is cut from just after the "CREATE ... TABLE" prefix up to the first "(",
 				' so the prefix length follows the "CREATE " text and mTableComplemento.
-				sColuna = Trim(Mid(sSql, iPos + Len("CREATE " & mTableComplemento & " TABLE"), iTemp - iPos - Len("CREATE " & mTableComplemento & " TABLE")))
-				Call sSetPermiteStrNula(sColuna)
+				sNomeTabela = Trim(Mid(sSql, iPos + Len("CREATE " & mTableComplemento & " TABLE"), iTemp - iPos - Len("CREATE " & mTableComplemento & " TABLE")))
+				Call sSetPermiteStrNula(sNomeTabela)
 			End If
 			
 		End If

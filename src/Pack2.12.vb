@@ -22,8 +22,8 @@ Partial Module Pack2
         Dim sMens As String = ""
         Dim sProcesso As String = ""
         Dim mTotTabelas As Double
-        Dim sTexto As String = ""
-        Dim iTamTexto As Short, iPosTexto As Short
+        Dim sNomeTabela As String = ""
+        Dim iPosParentese As Short, iPosTexto As Short
         Dim wModifica As String = ""
         Dim wAdiciona As String = ""
         Dim wAbre As String = ""
@@ -266,11 +266,11 @@ Instrucao_Authorized:
             ' Only CREATE TABLE statements match here; ALTER, DELETE and INSERT skip this block.
             iPosTexto = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iPosTexto Then
-                iTamTexto = InStr(sSQL, "(")
+                iPosParentese = InStr(sSQL, "(")
                 ' The text after the CREATE ... TABLE keywords up to the first "(" is passed on as the table name.
                 iPosTexto = iPosTexto + Len("CREATE " & mTableComplemento & " TABLE")
-                sTexto = Trim(Mid(sSQL, iPosTexto, iTamTexto - iPosTexto))
-                Call sSetPermiteStrNula(sTexto)
+                sNomeTabela = Trim(Mid(sSQL, iPosTexto, iPosParentese - iPosTexto))
+                Call sSetPermiteStrNula(sNomeTabela)
             End If
         End If
 

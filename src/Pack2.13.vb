@@ -15,7 +15,7 @@ Partial Module Pack2
         On Error GoTo TrataErro
         Dim stSQL As String = "", stProc As String = ""
         Dim shVar As Short, dbPercent As Double
-        Dim stCampo As String = ""
+        Dim stTabela As String = ""
         Dim shPos As Short, shPos1 As Short
         Dim stErro As String = "", stAdiciona As String = "", stModifica As String = "", stAbre As String = "", stFecha As String = ""
 
@@ -271,8 +271,8 @@ EnvioSQL:
             shPos = InStr(stSQL, "CREATE " & mTableComplemento & " TABLE")
             If shPos Then
                 shPos1 = InStr(stSQL, "(")
-                stCampo = Trim(Mid(stSQL, shPos + Len("CREATE " & mTableComplemento & " TABLE"), shPos1 - shPos - Len("CREATE " & mTableComplemento & " TABLE")))
-                sSetPermiteStrNula(stCampo)
+                stTabela = Trim(Mid(stSQL, shPos + Len("CREATE " & mTableComplemento & " TABLE"), shPos1 - shPos - Len("CREATE " & mTableComplemento & " TABLE")))
+                sSetPermiteStrNula(stTabela)
             End If
         End If
         shVar = shVar + 1

@@ -21,7 +21,7 @@ Partial Module Pack2
         ' CR_SetProgresso; the next pass recomputes it before reading it.
         Dim vPos As Int16
         Dim vTabela As String = ""
-        Dim vProg As String = ""
+        Dim vNomeTabela As String = ""
         Dim vPosTabCpo As Int16
         ' vPercAtual is the progress added per executed statement, and vQtdProc counts the
         ' statements run so far.
@@ -2315,8 +2315,8 @@ S749B_400:
                 vPosTabCpo = InStr(vSQLCmd, "(")
                 ' The text handed on starts right after the CREATE prefix and ends just before the
                 ' first '(', then trimmed of spaces.
-                vProg = Trim(Mid(vSQLCmd, vPos + Len("CREATE " & mTableComplemento & " TABLE"), (vPosTabCpo - vPos - Len("CREATE " & mTableComplemento & " TABLE"))))
-                sSetPermiteStrNula(vProg)
+                vNomeTabela = Trim(Mid(vSQLCmd, vPos + Len("CREATE " & mTableComplemento & " TABLE"), (vPosTabCpo - vPos - Len("CREATE " & mTableComplemento & " TABLE"))))
+                sSetPermiteStrNula(vNomeTabela)
             End If
         End If
 

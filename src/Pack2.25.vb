@@ -20,7 +20,7 @@ Partial Module Pack2
         Dim sProcesso As String = ""
         Dim iErr As Short
         Dim r As Double
-        Dim sTSName As String = ""
+        Dim sNomeTabela As String = ""
         Dim iPos1 As Short, iPos2 As Short
         Dim sMsg As String = ""
         Dim sAdiciona As String = "", sModifica As String = "", sAbre As String = "", sFecha As String = ""
@@ -278,8 +278,8 @@ ATUALIZATABELA:
             iPos1 = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iPos1 Then
                 iPos2 = InStr(sSQL, "(")
-                sTSName = Trim(Mid(sSQL, iPos1 + Len("CREATE " & mTableComplemento & " TABLE"), iPos2 - iPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
-                sSetPermiteStrNula(sTSName)
+                sNomeTabela = Trim(Mid(sSQL, iPos1 + Len("CREATE " & mTableComplemento & " TABLE"), iPos2 - iPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
+                sSetPermiteStrNula(sNomeTabela)
             End If
         End If
 

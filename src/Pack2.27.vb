@@ -25,9 +25,9 @@ Partial Module Pack2
 
         Dim sSql As String = ""
         Dim sProcesso As String = ""
-        Dim sCodTable As String = ""
+        Dim sNomeTabela As String = ""
         Dim iFimW As Int16
-        Dim iIniW As Int16
+        Dim iPosParentese As Int16
         Dim sAdiciona As String = ""
         Dim sAviso As String = ""
         Dim sFecha As String = ""
@@ -475,9 +475,9 @@ TrataSSQL:
         If mClasseBD = 0 Then
             iFimW = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If iFimW <> 0 Then
-                iIniW = InStr(sSql, "(")
-                sCodTable = Trim(Mid(sSql, iFimW + Len("CREATE " & mTableComplemento & " TABLE"), iIniW - iFimW - Len("CREATE " & mTableComplemento & " TABLE")))
-                CRRotinas.sSetPermiteStrNula(sCodTable)
+                iPosParentese = InStr(sSql, "(")
+                sNomeTabela = Trim(Mid(sSql, iFimW + Len("CREATE " & mTableComplemento & " TABLE"), iPosParentese - iFimW - Len("CREATE " & mTableComplemento & " TABLE")))
+                CRRotinas.sSetPermiteStrNula(sNomeTabela)
             End If
         End If
 

@@ -8,10 +8,10 @@ Partial Module Pack2
 
         Dim lsSQL As String = ""
 
-        Dim lIQtdCR As Short, lIneCR As Short
+        Dim liPosParentese As Short, lIneCR As Short
         Dim lsTabela As String = ""
         Dim lsErro As String = ""
-        Dim lsConcat As String = ""
+        Dim lsNomeTabela As String = ""
         Dim lExec As New Stack(Of Integer)
 
         Dim ldPercGer As Double = 100 / 3
@@ -142,10 +142,10 @@ ExecutaSql:
         If mClasseBD = 0 Then
             lIneCR = InStr(lsSQL, "CREATE " & mTableComplemento & " TABLE")
             If lIneCR <> 0 Then
-                lIQtdCR = InStr(lsSQL, "(")
-                lsConcat = Trim(Mid(lsSQL, lIneCR + Len("CREATE " & mTableComplemento & " TABLE"), lIQtdCR - lIneCR - Len("CREATE " & mTableComplemento & " TABLE")))
+                liPosParentese = InStr(lsSQL, "(")
+                lsNomeTabela = Trim(Mid(lsSQL, lIneCR + Len("CREATE " & mTableComplemento & " TABLE"), liPosParentese - lIneCR - Len("CREATE " & mTableComplemento & " TABLE")))
                 ' ===> Adicionando a tabela a lista de permissões.
-                sSetPermiteStrNula(lsConcat)
+                sSetPermiteStrNula(lsNomeTabela)
             End If
         End If
 

@@ -20,7 +20,7 @@ Module Pack2
 		Dim sAcao As String = ""
 		Dim iUltReg As Short
 		Dim pPar As Double
-		Dim sComplem As String = ""
+		Dim sNomeTabela As String = ""
 		Dim iPos As Short
 		Dim iPosFecha As Short
 		Dim sMsgErro As String = ""
@@ -1101,8 +1101,8 @@ GravaSQL:
 				iPosFecha = InStr(sSQL, "(")
 				' The extracted text goes to sSetPermiteStrNula once for each table this pack
 				' creates.
-				sComplem = Trim(Mid(sSQL, iPos + Len("CREATE " & CRRotinas.mTableComplemento & " TABLE"), iPosFecha - iPos - Len("CREATE " & CRRotinas.mTableComplemento & " TABLE")))
-				CRRotinas.sSetPermiteStrNula(sComplem)
+				sNomeTabela = Trim(Mid(sSQL, iPos + Len("CREATE " & CRRotinas.mTableComplemento & " TABLE"), iPosFecha - iPos - Len("CREATE " & CRRotinas.mTableComplemento & " TABLE")))
+				CRRotinas.sSetPermiteStrNula(sNomeTabela)
 			End If
 		End If
 		' The counter advances only for statements that actually ran, not for steps skipped

@@ -19,7 +19,7 @@ Partial Module Pack2
         Dim iForca As Short
         Dim iStep As Double
         Dim mNomeTab As String = ""
-        Dim iPosTabela, iPosAspas As Short
+        Dim iPosTabela, iPosParentese As Short
         Dim mCmdAtualizacao As String
         Dim sTexto As String = ""
         Dim mModifica As String = ""
@@ -377,8 +377,8 @@ Atualizacao:
         If mClasseBD = 0 Then
             iPosTabela = InStr(mSql, "CREATE " & mTableComplemento & " TABLE")
             If iPosTabela Then
-                iPosAspas = InStr(mSql, "(")
-                mNomeTab = Trim(Mid(mSql, iPosTabela + Len("CREATE " & mTableComplemento & " TABLE"), iPosAspas - iPosTabela - Len("CREATE " & mTableComplemento & " TABLE")))
+                iPosParentese = InStr(mSql, "(")
+                mNomeTab = Trim(Mid(mSql, iPosTabela + Len("CREATE " & mTableComplemento & " TABLE"), iPosParentese - iPosTabela - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(mNomeTab)
             End If
         End If
@@ -449,7 +449,7 @@ ProximoCmd:
         Dim iForca As Short
         Dim iStep As Double
         Dim mNomeTab As String = ""
-        Dim iPosTabela, iPosAspas As Short
+        Dim iPosTabela, iPosParentese As Short
         Dim mCmdAtualizacao As String
         Dim sTexto As String = ""
         Dim mModifica As String = ""
@@ -629,8 +629,8 @@ Atualizacao:
         If mClasseBD = 0 Then
             iPosTabela = InStr(mSql, "CREATE " & mTableComplemento & " TABLE")
             If iPosTabela Then
-                iPosAspas = InStr(mSql, "(")
-                mNomeTab = Trim(Mid(mSql, iPosTabela + Len("CREATE " & mTableComplemento & " TABLE"), iPosAspas - iPosTabela - Len("CREATE " & mTableComplemento & " TABLE")))
+                iPosParentese = InStr(mSql, "(")
+                mNomeTab = Trim(Mid(mSql, iPosTabela + Len("CREATE " & mTableComplemento & " TABLE"), iPosParentese - iPosTabela - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(mNomeTab)
             End If
         End If
