@@ -9,8 +9,8 @@ Partial Module Pack1
 	' Database class (mClasseBD) 1: Oracle.
 	Private Const BASE_ORACLE As Short = 1
 	' fTpDado's last argument (pVirg): 3 nullability and separator, 4 nullability only (last column).
-	Private Const NIVELERRO As Short = 3
-	Private Const NIVELINFO As Short = 4
+	Private Const NULO_COM_VIRGULA As Short = 3
+	Private Const NULO_SEM_VIRGULA As Short = 4
 	' fTpDado type codes: 3 small integer, 8 date, 10 VARCHAR(pTam).
 	Private Const mdInt As Short = 3
 	Private Const mdDta As Short = 8
@@ -87,7 +87,7 @@ Partial Module Pack1
 		If fSeJaExisteColuna("GRAUINST", "cadGrauInstESocial") = False Then
 			sMsgAux1 = ("Alterando GRAUINST")
 			sSQL = "ALTER TABLE GRAUINST" & sCampoAux1 & sCampoAux3
-			sSQL = sSQL & "cadGrauInstESocial " & fTpDado(mdChar, 2, False, NIVELINFO)
+			sSQL = sSQL & "cadGrauInstESocial " & fTpDado(mdChar, 2, False, NULO_SEM_VIRGULA)
 			sSQL = sSQL & sCampoAux4
 			
 			Stack_Push.Push(2)
@@ -97,7 +97,7 @@ Partial Module Pack1
 		If fSeJaExisteColuna("RACACOR", "cadCodRAIS") = False Then
 			sMsgAux1 = ("Alterando RACACOR")
 			sSQL = "ALTER TABLE RACACOR" & sCampoAux1 & sCampoAux3
-			sSQL = sSQL & "cadCodRAIS " & fTpDado(mdChar, 2, False, NIVELINFO)
+			sSQL = sSQL & "cadCodRAIS " & fTpDado(mdChar, 2, False, NULO_SEM_VIRGULA)
 			sSQL = sSQL & sCampoAux4
 			Stack_Push.Push(3)
 			GoTo CONTINUA
@@ -145,7 +145,7 @@ Partial Module Pack1
 		If fSeJaExisteColuna("EXAME_MEDICO_PESSOA", "expESCodCNES") = False Then
 			sMsgAux1 = ("Alterando EXAME_MEDICO_PESSOA")
 			sSQL = "ALTER TABLE EXAME_MEDICO_PESSOA" & sCampoAux1 & sCampoAux3
-			sSQL = sSQL & "expESCodCNES " & fTpDado(mdChar, 20, False, NIVELINFO)
+			sSQL = sSQL & "expESCodCNES " & fTpDado(mdChar, 20, False, NULO_SEM_VIRGULA)
 			sSQL = sSQL & sCampoAux4
 			Stack_Push.Push(5)
 			GoTo CONTINUA
@@ -154,7 +154,7 @@ Partial Module Pack1
 		If fSeJaExisteColuna("SAU_ASO", "asoESprocRealizado") = False Then
 			sMsgAux1 = ("Alterando SAU_ASO")
 			sSQL = "ALTER TABLE SAU_ASO" & sCampoAux1 & sCampoAux3
-			sSQL = sSQL & "asoESprocRealizado " & fTpDado(mdChar, 20, False, NIVELINFO)
+			sSQL = sSQL & "asoESprocRealizado " & fTpDado(mdChar, 20, False, NULO_SEM_VIRGULA)
 			sSQL = sSQL & sCampoAux4
 			Stack_Push.Push(6)
 			GoTo CONTINUA
@@ -163,7 +163,7 @@ Partial Module Pack1
 		If fSeJaExisteColuna("EQUIPAMENTO", "eqiESeficaciaEpi") = False Then
 			sMsgAux1 = ("Alterando EQUIPAMENTO")
 			sSQL = "ALTER TABLE EQUIPAMENTO" & sCampoAux1 & sCampoAux3
-			sSQL = sSQL & "eqiESeficaciaEpi " & fTpDado(mdChar, 1, False, NIVELINFO)
+			sSQL = sSQL & "eqiESeficaciaEpi " & fTpDado(mdChar, 1, False, NULO_SEM_VIRGULA)
 			sSQL = sSQL & sCampoAux4
 			Stack_Push.Push(7)
 			GoTo CONTINUA
@@ -172,10 +172,10 @@ Partial Module Pack1
 		If fSeJaExisteColuna("ESO_GPS_COM_PRODUCAO", "tpProc") = False Then
 			sMsgAux1 = ("Alterando ESO_GPS_COM_PRODUCAO")
 			sSQL = "ALTER TABLE ESO_GPS_COM_PRODUCAO" & sCampoAux1 & sCampoAux3
-			sSQL = sSQL & " tpProc " & fTpDado(mdInt, 0, False, NIVELERRO)
-			sSQL = sSQL & " vrCPSusp " & fTpDado(7, 0, False, NIVELERRO)
-			sSQL = sSQL & " vrRatSusp " & fTpDado(7, 0, False, NIVELERRO)
-			sSQL = sSQL & " vrSenarSusp " & fTpDado(7, 0, False, NIVELINFO)
+			sSQL = sSQL & " tpProc " & fTpDado(mdInt, 0, False, NULO_COM_VIRGULA)
+			sSQL = sSQL & " vrCPSusp " & fTpDado(7, 0, False, NULO_COM_VIRGULA)
+			sSQL = sSQL & " vrRatSusp " & fTpDado(7, 0, False, NULO_COM_VIRGULA)
+			sSQL = sSQL & " vrSenarSusp " & fTpDado(7, 0, False, NULO_SEM_VIRGULA)
 			sSQL = sSQL & sCampoAux4
 			Stack_Push.Push(8)
 			GoTo CONTINUA
@@ -218,9 +218,9 @@ Partial Module Pack1
 		If fSeJaExisteColuna("FICHAFINANC_HEADER", "fihESTpAcordo") = False Then
 			sMsgAux1 = ("Alterando FICHAFINANC_HEADER")
 			sSQL = "ALTER TABLE FICHAFINANC_HEADER" & sCampoAux1 & sCampoAux3
-			sSQL = sSQL & "fihESTpAcordo " & fTpDado(mdInt, 0, False, NIVELERRO)
-			sSQL = sSQL & "fihESDtAcordo " & fTpDado(mdDta, 0, False, NIVELERRO)
-			sSQL = sSQL & "fihDiaInicVigenciaOrig " & fTpDado(mdInt, 0, False, NIVELINFO)
+			sSQL = sSQL & "fihESTpAcordo " & fTpDado(mdInt, 0, False, NULO_COM_VIRGULA)
+			sSQL = sSQL & "fihESDtAcordo " & fTpDado(mdDta, 0, False, NULO_COM_VIRGULA)
+			sSQL = sSQL & "fihDiaInicVigenciaOrig " & fTpDado(mdInt, 0, False, NULO_SEM_VIRGULA)
 			sSQL = sSQL & sCampoAux4
 			Stack_Push.Push(10)
 			GoTo CONTINUA
@@ -229,8 +229,8 @@ Partial Module Pack1
 		If fSeJaExisteColuna("FICHAFINANC_HEADER", "fihESMatrESocial") = False Then
 			sMsgAux1 = ("Alterando FICHAFINANC_HEADER")
 			sSQL = "ALTER TABLE FICHAFINANC_HEADER" & sCampoAux1 & sCampoAux3
-			sSQL = sSQL & "fihESMatrESocial " & fTpDado(4, 0, False, NIVELERRO)
-			sSQL = sSQL & "fihESMatrESocialAnt " & fTpDado(4, 0, False, NIVELINFO)
+			sSQL = sSQL & "fihESMatrESocial " & fTpDado(4, 0, False, NULO_COM_VIRGULA)
+			sSQL = sSQL & "fihESMatrESocialAnt " & fTpDado(4, 0, False, NULO_SEM_VIRGULA)
 			sSQL = sSQL & sCampoAux4
 			Stack_Push.Push(11)
 			GoTo CONTINUA
@@ -242,7 +242,7 @@ Partial Module Pack1
 		If fSeJaExisteColuna("FICHAFINANC_HEADER", "fihDiaInicVigenciaOrig") = False Then
 			sMsgAux1 = ("Alterando FICHAFINANC_HEADER")
 			sSQL = "ALTER TABLE FICHAFINANC_HEADER" & sCampoAux1 & sCampoAux3
-			sSQL = sSQL & "fihDiaInicVigenciaOrig " & fTpDado(mdInt, 0, False, NIVELINFO)
+			sSQL = sSQL & "fihDiaInicVigenciaOrig " & fTpDado(mdInt, 0, False, NULO_SEM_VIRGULA)
 			sSQL = sSQL & sCampoAux4
 			Stack_Push.Push(12)
 			GoTo CONTINUA
@@ -251,7 +251,7 @@ Partial Module Pack1
 		If fSeJaExisteColuna("PESSOA_FIS_FUNC", "pffESMatrESocial") = False Then
 			sMsgAux1 = ("Alterando PESSOA_FIS_FUNC")
 			sSQL = "ALTER TABLE PESSOA_FIS_FUNC" & sCampoAux1 & sCampoAux3
-			sSQL = sSQL & "pffESMatrESocial " & fTpDado(4, 0, False, NIVELINFO)
+			sSQL = sSQL & "pffESMatrESocial " & fTpDado(4, 0, False, NULO_SEM_VIRGULA)
 			sSQL = sSQL & sCampoAux4
 			Stack_Push.Push(13)
 			GoTo CONTINUA
@@ -262,7 +262,7 @@ Partial Module Pack1
 		If fSeJaExisteColuna("HIST_MOVIMENTACAO", "hmvESMatrESocial") = False Then
 			sMsgAux1 = ("Alterando HIST_MOVIMENTACAO")
 			sSQL = "ALTER TABLE HIST_MOVIMENTACAO" & sCampoAux1 & sCampoAux3
-			sSQL = sSQL & "hmvESMatrESocial " & fTpDado(4, 0, False, NIVELINFO)
+			sSQL = sSQL & "hmvESMatrESocial " & fTpDado(4, 0, False, NULO_SEM_VIRGULA)
 			sSQL = sSQL & sCampoAux4
 			Stack_Push.Push(14)
 		Else

@@ -3,12 +3,12 @@ Imports VBLibrary
 Partial Module Pack1
     ' Database classes (mClasseBD): 0 Access, 1 Oracle.
     Private Enum TP_BD
-        eBD_FIREBIRD = 0
+        eBD_ACCESS = 0
         eBD_ORACLE = 1
     End Enum
     ' fTpDado's last argument (pVirg): 2 neither nullability nor separator (a column change),
     ' 4 nullability only (the single column of an ALTER ... ADD).
-    Private Const cALTERMODO_AddColumn As Short = 2
+    Private Const cALTERMODO_AlterColumn As Short = 2
     Private Const cALTERMODO_OpcionalNull As Short = 4
     ' fTpDado type codes: 3 small integer, 7 NUMERIC(18,6), 8 date, 10 VARCHAR(pTam).
     Private Const eTPDADO_Inteiro As Short = 3
@@ -644,7 +644,7 @@ Volta98:
         ' one failed and the user chose to continue.
         sSQL = "ALTER TABLE HIST_ACIDTRAB_DOENCA_OCUP" & sBegin & sCommit
         'OSP 65.122
-        sSQL = sSQL & "hacNroCAT " & fTpDado(eTPDADO_Caracter, 50, False, cALTERMODO_AddColumn)
+        sSQL = sSQL & "hacNroCAT " & fTpDado(eTPDADO_Caracter, 50, False, cALTERMODO_AlterColumn)
         sSQL = sSQL & sRollback
         vSqlExc.Push(7)
         GoTo Proximo
@@ -652,7 +652,7 @@ Volta7:
         sTbl = "Alterando HIST_ACIDTRAB_DOENCA_OCUP"
         sSQL = "ALTER TABLE HIST_ACIDTRAB_DOENCA_OCUP" & sBegin & sCommit
         'OSP 65.122
-        sSQL = sSQL & "hacESNrCATOrigem " & fTpDado(eTPDADO_Caracter, 50, False, cALTERMODO_AddColumn)
+        sSQL = sSQL & "hacESNrCATOrigem " & fTpDado(eTPDADO_Caracter, 50, False, cALTERMODO_AlterColumn)
         sSQL = sSQL & sRollback
         vSqlExc.Push(8)
         GoTo Proximo
@@ -1856,8 +1856,8 @@ Passar:
         ' AtualizaPostgres receives each statement before it is executed.
         AtualizaPostgres(sSQL)
         mHdlADO.Execute(sSQL)
-        If mClasseBD = TP_BD.eBD_FIREBIRD Then
-            ' This applies only to Firebird and only to CREATE TABLE statements. ALTER and DROP
+        If mClasseBD = TP_BD.eBD_ACCESS Then
+            ' This applies only to Access and only to CREATE TABLE statements. ALTER and DROP
             ' statements skip it.
             I = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If I <> 0 Then

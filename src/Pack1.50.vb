@@ -6,7 +6,7 @@ Partial Module Pack1
 	Private Const TpTiny_ As Short = 3
 	Private Const TpLong_ As Short = 4
 	Private Const TpData_ As Short = 8
-	Private Const eTpCadastro_ As Short = 10
+	Private Const TpTexto_ As Short = 10
 
 	''' <summary>
 	''' Runs upgrade step 602 and returns an empty string on success, or the error or refusal text
@@ -68,22 +68,22 @@ Partial Module Pack1
 			sSql = "CREATE " & mTableComplemento & " TABLE CST_CRL_HIST_PROFISSIONAL ("
 			sSql = sSql & "CodPessoa " & fTpDado(TpLong_, 0, True) 'NÃO NULO
 			sSql = sSql & "NroSequencial " & fTpDado(TpTiny_, 0, True) 'NÃO NULO
-			sSql = sSql & "CodArea " & fTpDado(eTpCadastro_, 3)
-			sSql = sSql & "NomeEmpresa " & fTpDado(eTpCadastro_, 70)
-			sSql = sSql & "NomeCargo " & fTpDado(eTpCadastro_, 70)
-			sSql = sSql & "Cidade " & fTpDado(eTpCadastro_, 30)
-			sSql = sSql & "Estado " & fTpDado(eTpCadastro_, 2)
-			sSql = sSql & "Pais " & fTpDado(eTpCadastro_, 20)
+			sSql = sSql & "CodArea " & fTpDado(TpTexto_, 3)
+			sSql = sSql & "NomeEmpresa " & fTpDado(TpTexto_, 70)
+			sSql = sSql & "NomeCargo " & fTpDado(TpTexto_, 70)
+			sSql = sSql & "Cidade " & fTpDado(TpTexto_, 30)
+			sSql = sSql & "Estado " & fTpDado(TpTexto_, 2)
+			sSql = sSql & "Pais " & fTpDado(TpTexto_, 20)
 			sSql = sSql & "DataAdmissao " & fTpDado(TpData_, 0)
 			sSql = sSql & "DataSaida " & fTpDado(TpData_, 0)
-			sSql = sSql & "CodMotivoSaida " & fTpDado(eTpCadastro_, 3)
-			sSql = sSql & "Observacao " & fTpDado(eTpCadastro_, 255)
+			sSql = sSql & "CodMotivoSaida " & fTpDado(TpTexto_, 3)
+			sSql = sSql & "Observacao " & fTpDado(TpTexto_, 255)
 			sSql = sSql & "Status " & fTpDado(TpTiny_, 0)
-			sSql = sSql & "Observacao1 " & fTpDado(eTpCadastro_, 250)
-			sSql = sSql & "Observacao2 " & fTpDado(eTpCadastro_, 250)
-			sSql = sSql & "Observacao3 " & fTpDado(eTpCadastro_, 250)
-			sSql = sSql & "Observacao4 " & fTpDado(eTpCadastro_, 250)
-			sSql = sSql & "Observacao5 " & fTpDado(eTpCadastro_, 250)
+			sSql = sSql & "Observacao1 " & fTpDado(TpTexto_, 250)
+			sSql = sSql & "Observacao2 " & fTpDado(TpTexto_, 250)
+			sSql = sSql & "Observacao3 " & fTpDado(TpTexto_, 250)
+			sSql = sSql & "Observacao4 " & fTpDado(TpTexto_, 250)
+			sSql = sSql & "Observacao5 " & fTpDado(TpTexto_, 250)
 			sSql = sSql & "Constraint PK_CSTHPROF "
 			sSql = sSql & "Primary Key(CodPessoa, NroSequencial)"
 			' On Oracle the primary key index goes to the index tablespace and the table to the
@@ -104,14 +104,14 @@ NEXTSTEP1:
 			sSql = "CREATE " & mTableComplemento & " TABLE CST_DIVULGACOES_TEC ("
 			sSql = sSql & "CodPessoa " & fTpDado(TpLong_, 0, True) 'NÃO NULO
 			sSql = sSql & "NroSequencial " & fTpDado(TpTiny_, 0, True) 'NÃO NULO
-			sSql = sSql & "Titulo " & fTpDado(eTpCadastro_, 70)
+			sSql = sSql & "Titulo " & fTpDado(TpTexto_, 70)
 			sSql = sSql & "Status " & fTpDado(TpTiny_, 0)
-			sSql = sSql & "Descricao " & fTpDado(eTpCadastro_, 250)
-			sSql = sSql & "Descricao1 " & fTpDado(eTpCadastro_, 250)
-			sSql = sSql & "Descricao2 " & fTpDado(eTpCadastro_, 250)
-			sSql = sSql & "Descricao3 " & fTpDado(eTpCadastro_, 250)
-			sSql = sSql & "Descricao4 " & fTpDado(eTpCadastro_, 250)
-			sSql = sSql & "Descricao5 " & fTpDado(eTpCadastro_, 250)
+			sSql = sSql & "Descricao " & fTpDado(TpTexto_, 250)
+			sSql = sSql & "Descricao1 " & fTpDado(TpTexto_, 250)
+			sSql = sSql & "Descricao2 " & fTpDado(TpTexto_, 250)
+			sSql = sSql & "Descricao3 " & fTpDado(TpTexto_, 250)
+			sSql = sSql & "Descricao4 " & fTpDado(TpTexto_, 250)
+			sSql = sSql & "Descricao5 " & fTpDado(TpTexto_, 250)
 			sSql = sSql & "Constraint PK_CSTDIVULGTEC "
 			sSql = sSql & "Primary Key(CodPessoa, NroSequencial)"
 			If mClasseBD = ORACLE_ Then
@@ -130,12 +130,12 @@ NEXTSTEP2:
 			sSql = "CREATE " & mTableComplemento & " TABLE CST_IDIOMAS ("
 			sSql = sSql & "CodPessoa " & fTpDado(TpLong_, 0, True) 'NÃO NULO
 			sSql = sSql & "NroSequencial " & fTpDado(TpTiny_, 0, True) 'NÃO NULO
-			sSql = sSql & "Idioma " & fTpDado(eTpCadastro_, 70)
-			sSql = sSql & "Nivel " & fTpDado(eTpCadastro_, 8)
-			sSql = sSql & "NivelEntende " & fTpDado(eTpCadastro_, 8)
-			sSql = sSql & "NivelLe " & fTpDado(eTpCadastro_, 8)
-			sSql = sSql & "NivelEscreve " & fTpDado(eTpCadastro_, 8)
-			sSql = sSql & "NivelFala " & fTpDado(eTpCadastro_, 8)
+			sSql = sSql & "Idioma " & fTpDado(TpTexto_, 70)
+			sSql = sSql & "Nivel " & fTpDado(TpTexto_, 8)
+			sSql = sSql & "NivelEntende " & fTpDado(TpTexto_, 8)
+			sSql = sSql & "NivelLe " & fTpDado(TpTexto_, 8)
+			sSql = sSql & "NivelEscreve " & fTpDado(TpTexto_, 8)
+			sSql = sSql & "NivelFala " & fTpDado(TpTexto_, 8)
 			sSql = sSql & "Status " & fTpDado(TpTiny_, 0)
 			sSql = sSql & "Constraint PK_CSTIDIOMAS "
 			sSql = sSql & "Primary Key(CodPessoa, NroSequencial)"
@@ -153,9 +153,9 @@ NEXTSTEP3:
         If Not fSeJaExisteTabela("NVLIDIOM") Then
 			sCmd = "Criando NVLIDIOM"
 			sSql = "CREATE " & mTableComplemento & " TABLE NVLIDIOM ("
-			sSql = sSql & "cadCodDetAssunto " & fTpDado(eTpCadastro_, 10, True) 'NÃO NULO
-			sSql = sSql & "cadDenominacao " & fTpDado(eTpCadastro_, 50)
-			sSql = sSql & "cadReserva " & fTpDado(eTpCadastro_, 20)
+			sSql = sSql & "cadCodDetAssunto " & fTpDado(TpTexto_, 10, True) 'NÃO NULO
+			sSql = sSql & "cadDenominacao " & fTpDado(TpTexto_, 50)
+			sSql = sSql & "cadReserva " & fTpDado(TpTexto_, 20)
 			sSql = sSql & "Constraint PK_NVLIDIOM "
 			sSql = sSql & "Primary Key(cadCodDetAssunto)"
 			If mClasseBD = ORACLE_ Then

@@ -11,7 +11,7 @@ Partial Module Pack1
         Enum enumTipoParm
             tMonetario = 7
             tData = 8
-            tCodDenominacao = 10
+            tTexto = 10
         End Enum
     End Class
 
@@ -78,8 +78,8 @@ Inicio:
             vSql &= "("
             ' Every column named in the PRIMARY KEY is declared with the third fTpDado argument
             ' True, and no other column is. A new key column needs the same.
-            vSql &= "CodBanco " & fTpDado(Conexao.enumTipoParm.tCodDenominacao, 6, True)
-            vSql &= "Denominacao " & fTpDado(Conexao.enumTipoParm.tCodDenominacao, 70)
+            vSql &= "CodBanco " & fTpDado(Conexao.enumTipoParm.tTexto, 6, True)
+            vSql &= "Denominacao " & fTpDado(Conexao.enumTipoParm.tTexto, 70)
             vSql &= "CONSTRAINT PK_BANCO "
             vSql &= "PRIMARY KEY(CodBanco)"
             ' On Oracle the primary key index goes to the index tablespace inside the parentheses,
@@ -103,18 +103,18 @@ SegTabela:
             vSql = "CREATE " & mTableComplemento & " TABLE BANCO_AGRUPAMENTO "
             vSql &= "("
             vSql &= "bcaCodAgrup " & fTpDado(3, , True)
-            vSql &= "bcaDenominacao " & fTpDado(Conexao.enumTipoParm.tCodDenominacao, 50)
-            vSql &= "bcaIdentEmp " & fTpDado(Conexao.enumTipoParm.tCodDenominacao, 20)
-            vSql &= "bcaAgenciaEmp " & fTpDado(Conexao.enumTipoParm.tCodDenominacao, 10)
-            vSql &= "bcaDigAgenEmp " & fTpDado(Conexao.enumTipoParm.tCodDenominacao, 2)
-            vSql &= "bcaNroRazaoContaEmp " & fTpDado(Conexao.enumTipoParm.tCodDenominacao, 20)
-            vSql &= "bcaContaEmp " & fTpDado(Conexao.enumTipoParm.tCodDenominacao, 20)
-            vSql &= "bcaDigContaEmp " & fTpDado(Conexao.enumTipoParm.tCodDenominacao, 2)
-            vSql &= "bcaNroContrato " & fTpDado(Conexao.enumTipoParm.tCodDenominacao, 20)
+            vSql &= "bcaDenominacao " & fTpDado(Conexao.enumTipoParm.tTexto, 50)
+            vSql &= "bcaIdentEmp " & fTpDado(Conexao.enumTipoParm.tTexto, 20)
+            vSql &= "bcaAgenciaEmp " & fTpDado(Conexao.enumTipoParm.tTexto, 10)
+            vSql &= "bcaDigAgenEmp " & fTpDado(Conexao.enumTipoParm.tTexto, 2)
+            vSql &= "bcaNroRazaoContaEmp " & fTpDado(Conexao.enumTipoParm.tTexto, 20)
+            vSql &= "bcaContaEmp " & fTpDado(Conexao.enumTipoParm.tTexto, 20)
+            vSql &= "bcaDigContaEmp " & fTpDado(Conexao.enumTipoParm.tTexto, 2)
+            vSql &= "bcaNroContrato " & fTpDado(Conexao.enumTipoParm.tTexto, 20)
             vSql &= "bcaFilialCentralizada " & fTpDado(3)
 
-            vSql &= "bcaSequencial " & fTpDado(Conexao.enumTipoParm.tCodDenominacao, 10)
-            vSql &= "bcaReserva " & fTpDado(Conexao.enumTipoParm.tCodDenominacao, 30)
+            vSql &= "bcaSequencial " & fTpDado(Conexao.enumTipoParm.tTexto, 10)
+            vSql &= "bcaReserva " & fTpDado(Conexao.enumTipoParm.tTexto, 30)
             vSql &= "CONSTRAINT PK_BANCO_AGRUP "
             vSql &= "PRIMARY KEY(bcaCodAgrup)"
             If mClasseBD = Conexao.enumTipo.ORACL Then
@@ -134,14 +134,14 @@ TerTabela:
 
             vSql = "CREATE " & mTableComplemento & " TABLE BANCO_CONTA_DEBITO "
             vSql &= "("
-            vSql &= "CodBancoAgencia " & fTpDado(Conexao.enumTipoParm.tCodDenominacao, 8, True)
-            vSql &= "NroDigCCorrente " & fTpDado(Conexao.enumTipoParm.tCodDenominacao, 20, True)
-            vSql &= "Denominacao " & fTpDado(Conexao.enumTipoParm.tCodDenominacao, 250)
+            vSql &= "CodBancoAgencia " & fTpDado(Conexao.enumTipoParm.tTexto, 8, True)
+            vSql &= "NroDigCCorrente " & fTpDado(Conexao.enumTipoParm.tTexto, 20, True)
+            vSql &= "Denominacao " & fTpDado(Conexao.enumTipoParm.tTexto, 250)
             vSql &= "CodAbrangencia " & fTpDado(3)
-            vSql &= "CodEmpresa " & fTpDado(Conexao.enumTipoParm.tCodDenominacao, 3)
+            vSql &= "CodEmpresa " & fTpDado(Conexao.enumTipoParm.tTexto, 3)
             vSql &= "NroFilial " & fTpDado(3)
-            vSql &= "NroConvenio " & fTpDado(Conexao.enumTipoParm.tCodDenominacao, 20)
-            vSql &= "NroRazao " & fTpDado(Conexao.enumTipoParm.tCodDenominacao, 20)
+            vSql &= "NroConvenio " & fTpDado(Conexao.enumTipoParm.tTexto, 20)
+            vSql &= "NroRazao " & fTpDado(Conexao.enumTipoParm.tTexto, 20)
             vSql &= "NroSequencial " & fTpDado(4)
             vSql &= "CONSTRAINT PK_CONTA_DEBITO "
             vSql &= "PRIMARY KEY(CodBancoAgencia, NroDigCCorrente)"
@@ -162,13 +162,13 @@ QuaTabela:
 
             vSql = "CREATE " & mTableComplemento & " TABLE BANCO_CONTA_DEBITO_EFL "
             vSql &= "("
-            vSql &= "CodEmpresaLocal " & fTpDado(Conexao.enumTipoParm.tCodDenominacao, 3, True)
+            vSql &= "CodEmpresaLocal " & fTpDado(Conexao.enumTipoParm.tTexto, 3, True)
             vSql &= "NroEstacaoLocal " & fTpDado(4, , True)
-            vSql &= "CodEmpresa " & fTpDado(Conexao.enumTipoParm.tCodDenominacao, 3, True)
+            vSql &= "CodEmpresa " & fTpDado(Conexao.enumTipoParm.tTexto, 3, True)
             vSql &= "NroFilial " & fTpDado(3, , True)
-            vSql &= "CodLotacao " & fTpDado(Conexao.enumTipoParm.tCodDenominacao, 17, True)
-            vSql &= "CodBancoAgencia " & fTpDado(Conexao.enumTipoParm.tCodDenominacao, 8)
-            vSql &= "NroDigCCorrente " & fTpDado(Conexao.enumTipoParm.tCodDenominacao, 20)
+            vSql &= "CodLotacao " & fTpDado(Conexao.enumTipoParm.tTexto, 17, True)
+            vSql &= "CodBancoAgencia " & fTpDado(Conexao.enumTipoParm.tTexto, 8)
+            vSql &= "NroDigCCorrente " & fTpDado(Conexao.enumTipoParm.tTexto, 20)
             vSql &= "CONSTRAINT PK_CNT_DEB_EFL "
             vSql &= "PRIMARY KEY(CodEmpresaLocal, NroEstacaoLocal, CodEmpresa, NroFilial, CodLotacao)"
             If mClasseBD = Conexao.enumTipo.ORACL Then
@@ -188,11 +188,11 @@ CincoTabela:
 
             vSql = "CREATE " & mTableComplemento & " TABLE BANCO_CONTA_DEBITO_VNC_CAD_EFL "
             vSql &= "("
-            vSql &= "CodBancoAgencia " & fTpDado(Conexao.enumTipoParm.tCodDenominacao, 8, True)
-            vSql &= "NroDigCCorrente " & fTpDado(Conexao.enumTipoParm.tCodDenominacao, 20, True)
-            vSql &= "CodEmpresa " & fTpDado(Conexao.enumTipoParm.tCodDenominacao, 3, True)
+            vSql &= "CodBancoAgencia " & fTpDado(Conexao.enumTipoParm.tTexto, 8, True)
+            vSql &= "NroDigCCorrente " & fTpDado(Conexao.enumTipoParm.tTexto, 20, True)
+            vSql &= "CodEmpresa " & fTpDado(Conexao.enumTipoParm.tTexto, 3, True)
             vSql &= "NroFilial " & fTpDado(3, , True)
-            vSql &= "CodLotacao " & fTpDado(Conexao.enumTipoParm.tCodDenominacao, 17, True)
+            vSql &= "CodLotacao " & fTpDado(Conexao.enumTipoParm.tTexto, 17, True)
             vSql &= "CONSTRAINT PK_CAD_CNT_EFL "
             vSql &= "PRIMARY KEY(CodBancoAgencia, NroDigCCorrente, CodEmpresa, NroFilial, CodLotacao)"
             If mClasseBD = Conexao.enumTipo.ORACL Then
@@ -212,8 +212,8 @@ SeisTabela:
 
             vSql = "CREATE " & mTableComplemento & " TABLE BANCO_EMPRESA_ABRANGENCIA "
             vSql &= "("
-            vSql &= "CodBanco " & fTpDado(Conexao.enumTipoParm.tCodDenominacao, 6, True)
-            vSql &= "CodEmpresa " & fTpDado(Conexao.enumTipoParm.tCodDenominacao, 3, True)
+            vSql &= "CodBanco " & fTpDado(Conexao.enumTipoParm.tTexto, 6, True)
+            vSql &= "CodEmpresa " & fTpDado(Conexao.enumTipoParm.tTexto, 3, True)
             vSql &= "CodAbrangencia " & fTpDado(3)
             vSql &= "CONSTRAINT PK_BCO_EMP_ABR "
             vSql &= "PRIMARY KEY(CodBanco, CodEmpresa)"
@@ -237,7 +237,7 @@ SeteTabela:
             vSql = "CREATE " & mTableComplemento & " TABLE BANCO_GRUPO "
             vSql &= "("
             vSql &= "bcgCodAgrup " & fTpDado(3, , True)
-            vSql &= "bcgCodBancoAgencia " & fTpDado(Conexao.enumTipoParm.tCodDenominacao, 8, True)
+            vSql &= "bcgCodBancoAgencia " & fTpDado(Conexao.enumTipoParm.tTexto, 8, True)
             vSql &= "Constraint PK_BANCO_GRUPO "
             vSql &= "Primary Key(bcgCodAgrup, bcgCodBancoAgencia)"
             If mClasseBD = Conexao.enumTipo.ORACL Then
@@ -257,11 +257,11 @@ OitoTabela:
 
             vSql = "CREATE " & mTableComplemento & " TABLE SIS_RESTRICAO_EFL_USR "
             vSql &= "("
-            vSql &= "CodEmpresaLocal " & fTpDado(Conexao.enumTipoParm.tCodDenominacao, 3, True)
+            vSql &= "CodEmpresaLocal " & fTpDado(Conexao.enumTipoParm.tTexto, 3, True)
             vSql &= "NroEstacaoLocal " & fTpDado(4, , True)
-            vSql &= "CodEmpresa " & fTpDado(Conexao.enumTipoParm.tCodDenominacao, 3, True)
+            vSql &= "CodEmpresa " & fTpDado(Conexao.enumTipoParm.tTexto, 3, True)
             vSql &= "NroFilial " & fTpDado(3, , True)
-            vSql &= "CodLotacao " & fTpDado(Conexao.enumTipoParm.tCodDenominacao, 17, True)
+            vSql &= "CodLotacao " & fTpDado(Conexao.enumTipoParm.tTexto, 17, True)
             vSql &= "Constraint PK_REST_EFL_USR "
             vSql &= "Primary Key(CodEmpresaLocal, NroEstacaoLocal, CodEmpresa, NroFilial, CodLotacao)"
             If mClasseBD = Conexao.enumTipo.ORACL Then
@@ -281,15 +281,15 @@ NoveTabela:
 
             vSql = "CREATE " & mTableComplemento & " TABLE C_GRA002 "
             vSql &= "("
-            vSql &= "graCodEmpresa " & fTpDado(Conexao.enumTipoParm.tCodDenominacao, 3, True)
+            vSql &= "graCodEmpresa " & fTpDado(Conexao.enumTipoParm.tTexto, 3, True)
             vSql &= "graNroFilial " & fTpDado(3, , True)
-            vSql &= "graCodTipoPessoa " & fTpDado(Conexao.enumTipoParm.tCodDenominacao, 2, True)
+            vSql &= "graCodTipoPessoa " & fTpDado(Conexao.enumTipoParm.tTexto, 2, True)
             vSql &= "graNroMatrExterno " & fTpDado(4, , True)
             vSql &= "graCodPessoa " & fTpDado(4)
-            vSql &= "graContaCorrente " & fTpDado(Conexao.enumTipoParm.tCodDenominacao, 50)
-            vSql &= "graDigContaCorrente " & fTpDado(Conexao.enumTipoParm.tCodDenominacao, 50)
+            vSql &= "graContaCorrente " & fTpDado(Conexao.enumTipoParm.tTexto, 50)
+            vSql &= "graDigContaCorrente " & fTpDado(Conexao.enumTipoParm.tTexto, 50)
             vSql &= "graValor " & fTpDado(Conexao.enumTipoParm.tMonetario)
-            vSql &= "graOcorrencia " & fTpDado(Conexao.enumTipoParm.tCodDenominacao, 50)
+            vSql &= "graOcorrencia " & fTpDado(Conexao.enumTipoParm.tTexto, 50)
             vSql &= "Constraint PK_C_GRA002 "
             vSql &= "Primary Key(graCodEmpresa, graNroFilial, graCodTipoPessoa, graNroMatrExterno)"
             If mClasseBD = Conexao.enumTipo.ORACL Then
@@ -309,12 +309,12 @@ DezTabela:
 
             vSql = "CREATE " & mTableComplemento & " TABLE BANCO_AGENCIA_EMPRESA "
             vSql &= "("
-            vSql &= "CodEmpresa " & fTpDado(Conexao.enumTipoParm.tCodDenominacao, 3, True)
+            vSql &= "CodEmpresa " & fTpDado(Conexao.enumTipoParm.tTexto, 3, True)
             vSql &= "NroFilial " & fTpDado(3, , True)
-            vSql &= "CodBacen " & fTpDado(Conexao.enumTipoParm.tCodDenominacao, 6, True)
-            vSql &= "CodBancoAgencia " & fTpDado(Conexao.enumTipoParm.tCodDenominacao, 8)
-            vSql &= "NroDigCCorrente " & fTpDado(Conexao.enumTipoParm.tCodDenominacao, 20)
-            vSql &= "NroConvenio " & fTpDado(Conexao.enumTipoParm.tCodDenominacao, 20)
+            vSql &= "CodBacen " & fTpDado(Conexao.enumTipoParm.tTexto, 6, True)
+            vSql &= "CodBancoAgencia " & fTpDado(Conexao.enumTipoParm.tTexto, 8)
+            vSql &= "NroDigCCorrente " & fTpDado(Conexao.enumTipoParm.tTexto, 20)
+            vSql &= "NroConvenio " & fTpDado(Conexao.enumTipoParm.tTexto, 20)
 
             vSql &= "Constraint PK_BCO_AGC_EMP "
             vSql &= "Primary Key(CodEmpresa, NroFilial, CodBacen)"
@@ -335,11 +335,11 @@ OnzeTabela:
 
             vSql = "CREATE " & mTableComplemento & " TABLE CST_DEPARA "
             vSql &= "("
-            vSql &= "TipoDePara " & fTpDado(Conexao.enumTipoParm.tCodDenominacao, 50, True)
-            vSql &= "CodHumanus " & fTpDado(Conexao.enumTipoParm.tCodDenominacao, 50, True)
-            vSql &= "DenHumanus " & fTpDado(Conexao.enumTipoParm.tCodDenominacao, 70)
-            vSql &= "CodDestino " & fTpDado(Conexao.enumTipoParm.tCodDenominacao, 50)
-            vSql &= "DenDestino " & fTpDado(Conexao.enumTipoParm.tCodDenominacao, 70)
+            vSql &= "TipoDePara " & fTpDado(Conexao.enumTipoParm.tTexto, 50, True)
+            vSql &= "CodHumanus " & fTpDado(Conexao.enumTipoParm.tTexto, 50, True)
+            vSql &= "DenHumanus " & fTpDado(Conexao.enumTipoParm.tTexto, 70)
+            vSql &= "CodDestino " & fTpDado(Conexao.enumTipoParm.tTexto, 50)
+            vSql &= "DenDestino " & fTpDado(Conexao.enumTipoParm.tTexto, 70)
             vSql &= "Constraint PK_CSTDEPARA "
             vSql &= "Primary Key(TipoDePara, CodHumanus)"
             If mClasseBD = Conexao.enumTipo.ORACL Then
@@ -507,12 +507,12 @@ Inicio:
 
             vSql = "CREATE " & mTableComplemento & " TABLE WEB_CES_FAIXAS_RTG "
             vSql &= "("
-            vSql &= "CodEmpresa " & fTpDado(Conexao.enumTipoParm.tCodDenominacao, 3, True)
+            vSql &= "CodEmpresa " & fTpDado(Conexao.enumTipoParm.tTexto, 3, True)
             vSql &= "NroEstacao " & fTpDado(4, , True)
             vSql &= "CodPessoa " & fTpDado(4, , True)
-            vSql &= "CodClasse " & fTpDado(Conexao.enumTipoParm.tCodDenominacao, 6)
+            vSql &= "CodClasse " & fTpDado(Conexao.enumTipoParm.tTexto, 6)
             vSql &= "NroNivel " & fTpDado(3)
-            vSql &= "CodTabela " & fTpDado(Conexao.enumTipoParm.tCodDenominacao, 8)
+            vSql &= "CodTabela " & fTpDado(Conexao.enumTipoParm.tTexto, 8)
             vSql &= "ValorSalario " & fTpDado(Conexao.enumTipoParm.tMonetario)
             vSql &= "RTG " & fTpDado(Conexao.enumTipoParm.tMonetario)
             vSql &= "PercMinimo " & fTpDado(Conexao.enumTipoParm.tMonetario)
@@ -520,12 +520,12 @@ Inicio:
             vSql &= "ValorMinimo " & fTpDado(Conexao.enumTipoParm.tMonetario)
             vSql &= "ValorMaximo " & fTpDado(Conexao.enumTipoParm.tMonetario)
             vSql &= "DataUltReajuste " & fTpDado(Conexao.enumTipoParm.tData, 6)
-            vSql &= "EnqFaixa " & fTpDado(Conexao.enumTipoParm.tCodDenominacao, 40)
+            vSql &= "EnqFaixa " & fTpDado(Conexao.enumTipoParm.tTexto, 40)
             vSql &= "Adc1Ref " & fTpDado(Conexao.enumTipoParm.tMonetario)
             vSql &= "Adc1Valor " & fTpDado(Conexao.enumTipoParm.tMonetario)
             vSql &= "Adc2Ref " & fTpDado(Conexao.enumTipoParm.tMonetario)
             vSql &= "Adc2Valor " & fTpDado(Conexao.enumTipoParm.tMonetario)
-            vSql &= "CodGrupo " & fTpDado(Conexao.enumTipoParm.tCodDenominacao, 8)
+            vSql &= "CodGrupo " & fTpDado(Conexao.enumTipoParm.tTexto, 8)
             vSql &= "ValorMedio " & fTpDado(Conexao.enumTipoParm.tMonetario)
             vSql &= "CONSTRAINT PK_WEB_CES_FAIXAS_R "
             ' Key columns CodEmpresa, NroEstacao and CodPessoa are the ones declared with the

@@ -3,7 +3,7 @@ Imports VBLibrary
 Partial Module Pack1
 
     ' Database classes (mClasseBD): 0 Access, 1 Oracle.
-    Private Const BDINFORMIX As Short = 0
+    Private Const BDACCESS As Short = 0
     Private Const BDORACLE As Short = 1
 
     Function fSvcPack644() As String
@@ -189,7 +189,7 @@ TrataErro:
         AtualizaPostgres(sSQL)
         Call mHdlADO.Execute(sSQL)
 
-        If mClasseBD = BDINFORMIX Then
+        If mClasseBD = BDACCESS Then
             ' Only CREATE statements match this prefix. ALTER and DML steps never reach
             ' sSetPermiteStrNula.
             nPosNome = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
@@ -330,7 +330,7 @@ TrataErro:
         AtualizaPostgres(sSQL)
         Call mHdlADO.Execute(sSQL)
 
-        If mClasseBD = BDINFORMIX Then
+        If mClasseBD = BDACCESS Then
             nPosNome = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If nPosNome <> 0 Then
                 nPosAux = InStr(sSQL, "(")
@@ -510,7 +510,7 @@ TrataErro:
         AtualizaPostgres(sSQL)
         Call mHdlADO.Execute(sSQL)
 
-        If mClasseBD = BDINFORMIX Then
+        If mClasseBD = BDACCESS Then
             nPosNome = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If nPosNome <> 0 Then
                 nPosAux = InStr(sSQL, "(")

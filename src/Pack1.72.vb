@@ -10,7 +10,7 @@ Partial Module Pack1
 
 ' Database classes (mClasseBD): 0 Access, 1 Oracle.
 Private Enum tBD
-    prAnywhere = 0
+    prAccess = 0
     prOracle = 1
 End Enum
 
@@ -20,7 +20,7 @@ Private Enum tDados
     Inteiro = 4
     [Decimal] = 7
     Data = 8
-    Sequencial = 10
+    Texto = 10
 End Enum
 
 ''' <summary>
@@ -126,7 +126,7 @@ TrataErro:
       Resume LabSaida
     End If
 
-' Shared by every step, and reached only by GoTo: log the statement, run it, set Anywhere
+' Shared by every step, and reached only by GoTo: log the statement, run it, set Access
 ' permissions, advance progress, then return through the pushed code. The statement is logged
 ' before it runs, so it is recorded even when Execute fails.
 LabExecSQL:
@@ -139,8 +139,8 @@ LabExecSQL:
     
     ' Only a CREATE statement contains the searched text, so DROP and ALTER steps skip the
     ' permission call.
-    If mClasseBD = tBD.prAnywhere Then
-  'Caso Anywhere - setando as permissões
+    If mClasseBD = tBD.prAccess Then
+  'Caso Access - setando as permissões
         SPos = InStr(ssql, "CREATE " & mTableComplemento & " TABLE")
         If SPos Then
             SPos_parenteses = InStr(ssql, "(")
@@ -259,8 +259,8 @@ LabExecSQL:
     'Executando comando SQL
     mHdlADO.Execute(sSQL)
     
-    If mClasseBD = tBD.prAnywhere Then
-  'Caso Anywhere - setando as permissões
+    If mClasseBD = tBD.prAccess Then
+  'Caso Access - setando as permissões
         SPos = InStr(ssql, "CREATE " & mTableComplemento & " TABLE")
         If SPos Then
             SPos_parenteses = InStr(ssql, "(")
@@ -362,15 +362,15 @@ LabDrop1:
         ' Every primary-key column passes True as the third fTpDado argument and ValorEncargo does
         ' not. Keep that pairing when the key changes.
         ssql = ssql & "Competencia " & fTpDado(tDados.Inteiro, 0, True)
-        ssql = ssql & "CodEmpresa " & fTpDado(tDados.Sequencial, 3, True)
+        ssql = ssql & "CodEmpresa " & fTpDado(tDados.Texto, 3, True)
         ssql = ssql & "NroFilial " & fTpDado(tDados.Inteiro, 0, True)
-        ssql = ssql & "CodEmpresaLotacao " & fTpDado(tDados.Sequencial, 3, True)
-        ssql = ssql & "CodLotacao " & fTpDado(tDados.Sequencial, 17, True)
-        ssql = ssql & "TipoPessoa " & fTpDado(tDados.Sequencial, 2, True)
-        ssql = ssql & "CodEmpresacargo " & fTpDado(tDados.Sequencial, 3, True)
-        ssql = ssql & "CodCargo " & fTpDado(tDados.Sequencial, 8, True)
+        ssql = ssql & "CodEmpresaLotacao " & fTpDado(tDados.Texto, 3, True)
+        ssql = ssql & "CodLotacao " & fTpDado(tDados.Texto, 17, True)
+        ssql = ssql & "TipoPessoa " & fTpDado(tDados.Texto, 2, True)
+        ssql = ssql & "CodEmpresacargo " & fTpDado(tDados.Texto, 3, True)
+        ssql = ssql & "CodCargo " & fTpDado(tDados.Texto, 8, True)
         ssql = ssql & "Origem " & fTpDado(tDados.Inteiro, 0, True)
-        ssql = ssql & "CodEncargo " & fTpDado(tDados.Sequencial, 10, True)
+        ssql = ssql & "CodEncargo " & fTpDado(tDados.Texto, 10, True)
         ssql = ssql & "ValorEncargo " & fTpDado(tDados.Decimal, 0)
 
 
@@ -420,15 +420,15 @@ LabDrop2:
         ssql = "CREATE " & mTableComplemento & " TABLE CES_QL_PLANEJADO_DET_ENC ("
 
         ssql = ssql & "Competencia " & fTpDado(tDados.Inteiro, 0, True)
-        ssql = ssql & "CodEmpresa " & fTpDado(tDados.Sequencial, 3, True)
+        ssql = ssql & "CodEmpresa " & fTpDado(tDados.Texto, 3, True)
         ssql = ssql & "NroFilial " & fTpDado(tDados.Inteiro, 0, True)
-        ssql = ssql & "CodEmpresaLotacao " & fTpDado(tDados.Sequencial, 3, True)
-        ssql = ssql & "CodLotacao " & fTpDado(tDados.Sequencial, 17, True)
-        ssql = ssql & "TipoPessoa " & fTpDado(tDados.Sequencial, 2, True)
-        ssql = ssql & "CodEmpresacargo " & fTpDado(tDados.Sequencial, 3, True)
-        ssql = ssql & "CodCargo " & fTpDado(tDados.Sequencial, 8, True)
+        ssql = ssql & "CodEmpresaLotacao " & fTpDado(tDados.Texto, 3, True)
+        ssql = ssql & "CodLotacao " & fTpDado(tDados.Texto, 17, True)
+        ssql = ssql & "TipoPessoa " & fTpDado(tDados.Texto, 2, True)
+        ssql = ssql & "CodEmpresacargo " & fTpDado(tDados.Texto, 3, True)
+        ssql = ssql & "CodCargo " & fTpDado(tDados.Texto, 8, True)
         ssql = ssql & "Origem " & fTpDado(tDados.Inteiro, 0, True)
-        ssql = ssql & "CodEncargo " & fTpDado(tDados.Sequencial, 10, True)
+        ssql = ssql & "CodEncargo " & fTpDado(tDados.Texto, 10, True)
         ssql = ssql & "ValorEncargo " & fTpDado(tDados.Decimal, 0)
 
 
@@ -473,15 +473,15 @@ LabDrop3:
         ssql = "CREATE " & mTableComplemento & " TABLE CES_QL_TEMPORARIO_DET_ENC ("
 
         ssql = ssql & "Competencia " & fTpDado(tDados.Inteiro, 0, True)
-        ssql = ssql & "CodEmpresa " & fTpDado(tDados.Sequencial, 3, True)
+        ssql = ssql & "CodEmpresa " & fTpDado(tDados.Texto, 3, True)
         ssql = ssql & "NroFilial " & fTpDado(tDados.Inteiro, 0, True)
-        ssql = ssql & "CodEmpresaLotacao " & fTpDado(tDados.Sequencial, 3, True)
-        ssql = ssql & "CodLotacao " & fTpDado(tDados.Sequencial, 17, True)
-        ssql = ssql & "TipoPessoa " & fTpDado(tDados.Sequencial, 2, True)
-        ssql = ssql & "CodEmpresacargo " & fTpDado(tDados.Sequencial, 3, True)
-        ssql = ssql & "CodCargo " & fTpDado(tDados.Sequencial, 8, True)
+        ssql = ssql & "CodEmpresaLotacao " & fTpDado(tDados.Texto, 3, True)
+        ssql = ssql & "CodLotacao " & fTpDado(tDados.Texto, 17, True)
+        ssql = ssql & "TipoPessoa " & fTpDado(tDados.Texto, 2, True)
+        ssql = ssql & "CodEmpresacargo " & fTpDado(tDados.Texto, 3, True)
+        ssql = ssql & "CodCargo " & fTpDado(tDados.Texto, 8, True)
         ssql = ssql & "Origem " & fTpDado(tDados.Inteiro, 0, True)
-        ssql = ssql & "CodEncargo " & fTpDado(tDados.Sequencial, 10, True)
+        ssql = ssql & "CodEncargo " & fTpDado(tDados.Texto, 10, True)
         ssql = ssql & "ValorEncargo " & fTpDado(tDados.Decimal, 0)
         ssql = ssql & "ValorEncargoPlanejados " & fTpDado(tDados.Decimal, 0)
 
@@ -534,8 +534,8 @@ LabExecSQL:
     'Executando comando SQL
     mHdlADO.Execute(sSQL)
     
-    If mClasseBD = tBD.prAnywhere Then
-  'Caso Anywhere - setando as permissões
+    If mClasseBD = tBD.prAccess Then
+  'Caso Access - setando as permissões
         SPos = InStr(ssql, "CREATE " & mTableComplemento & " TABLE")
         If SPos Then
             SPos_parenteses = InStr(ssql, "(")
@@ -644,31 +644,31 @@ LabDrop1:
 
             ssql = "CREATE " & mTableComplemento & " TABLE MOVTO_FOLHA_CAP ("
 
-            ssql = ssql & "Cod_Empresa " & fTpDado(tDados.Sequencial, 2, True)
+            ssql = ssql & "Cod_Empresa " & fTpDado(tDados.Texto, 2, True)
             ssql = ssql & "Num_Matricula " & fTpDado(tDados.Inteiro, 0)
             ssql = ssql & "Dat_Referencia " & fTpDado(tDados.Data, 0, True)
             ssql = ssql & "Cod_Tip_Proc " & fTpDado(tDados.Inteiro, 0)
             ssql = ssql & "Cod_Evento " & fTpDado(tDados.Inteiro, 10, True)
-            ssql = ssql & "Tip_Benef_Evento " & fTpDado(tDados.Sequencial, 1)
-            ssql = ssql & "Identif_Benef " & fTpDado(tDados.Sequencial, 15)
+            ssql = ssql & "Tip_Benef_Evento " & fTpDado(tDados.Texto, 1)
+            ssql = ssql & "Identif_Benef " & fTpDado(tDados.Texto, 15)
             ssql = ssql & "Num_Sequencia " & fTpDado(tDados.Inteiro, 0)
             ssql = ssql & "Dat_Pagto " & fTpDado(tDados.Data, 0)
-            ssql = ssql & "Ies_Origem " & fTpDado(tDados.Sequencial, 1)
-            ssql = ssql & "Ies_Forma_Pagto " & fTpDado(tDados.Sequencial, 1)
+            ssql = ssql & "Ies_Origem " & fTpDado(tDados.Texto, 1)
+            ssql = ssql & "Ies_Forma_Pagto " & fTpDado(tDados.Texto, 1)
             ssql = ssql & "Cod_Banco_Cor " & fTpDado(tDados.Inteiro, 0)
-            ssql = ssql & "Num_Agencia_Cor " & fTpDado(tDados.Sequencial, 5)
+            ssql = ssql & "Num_Agencia_Cor " & fTpDado(tDados.Texto, 5)
             ssql = ssql & "Num_Conta_Cor " & fTpDado(tDados.Inteiro, 0)
-            ssql = ssql & "Dig_Conta_Cor " & fTpDado(tDados.Sequencial, 2)
+            ssql = ssql & "Dig_Conta_Cor " & fTpDado(tDados.Texto, 2)
             ssql = ssql & "Val_Evento " & fTpDado(tDados.Decimal, 0)
             ssql = ssql & "Dat_Recolhim " & fTpDado(tDados.Data, 0)
             ssql = ssql & "Num_Ad " & fTpDado(tDados.Inteiro, 0)
             ssql = ssql & "Dat_Integr_Cap " & fTpDado(tDados.Data, 0)
-            ssql = ssql & "Cod_Fornecedor " & fTpDado(tDados.Sequencial, 15, True)
+            ssql = ssql & "Cod_Fornecedor " & fTpDado(tDados.Texto, 15, True)
             ssql = ssql & "Tip_Despesa_Cap " & fTpDado(tDados.Inteiro, 0)
-            ssql = ssql & "Cod_Uni_Funcio " & fTpDado(tDados.Sequencial, 10)
+            ssql = ssql & "Cod_Uni_Funcio " & fTpDado(tDados.Texto, 10)
             ssql = ssql & "Dat_Processamento " & fTpDado(tDados.Data, 0)
-            ssql = ssql & "Cod_Funcao  " & fTpDado(tDados.Sequencial, 8)
-            ssql = ssql & "Nom_Usuario " & fTpDado(tDados.Sequencial, 8)
+            ssql = ssql & "Cod_Funcao  " & fTpDado(tDados.Texto, 8)
+            ssql = ssql & "Nom_Usuario " & fTpDado(tDados.Texto, 8)
 
 
             ssql = ssql & "Constraint PK_FOLHA_CAP "
@@ -722,8 +722,8 @@ LabExecSQL:
     'Executando comando SQL
     mHdlADO.Execute(sSQL)
     
-    If mClasseBD = tBD.prAnywhere Then
-  'Caso Anywhere - setando as permissões
+    If mClasseBD = tBD.prAccess Then
+  'Caso Access - setando as permissões
         SPos = InStr(ssql, "CREATE " & mTableComplemento & " TABLE")
         If SPos Then
             SPos_parenteses = InStr(ssql, "(")

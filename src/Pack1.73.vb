@@ -15,7 +15,7 @@ Partial Module Pack1
 
     ' Database classes (mClasseBD): 0 Access, 1 Oracle.
     Private Enum eBancoDeDados
-        ePostgres = 0
+        eAccess = 0
         eOracle = 1
     End Enum
 
@@ -118,7 +118,7 @@ Finaliza:
         Exit Function
 
 ' Resume Next continues with the statement after the failing one. When Execute failed, that is the
-' Postgres check, so progress still advances and the pushed number still brings control back to
+' Access check, so progress still advances and the pushed number still brings control back to
 ' the next step.
 TrataErro:
 
@@ -142,14 +142,13 @@ ProximoBloco:
         'executa o comando sql
         mHdlADO.Execute(lngText)
 
-        'se for postgres
-        If mClasseBD = eBancoDeDados.ePostgres Then
-            'montagem de prefixo p/ sp e funcao postgres
+        'se for Access
+        If mClasseBD = eBancoDeDados.eAccess Then
             IniTabelaPostgres = InStr(lngText, "CREATE " & mTableComplemento & " TABLE")
 
             'obtem o nome da tabela
             If IniTabelaPostgres <> 0 Then
-                'detecta final do nome da SP
+                'detecta final do nome da tabela
 
                 i = InStr(lngText, "(")
 
@@ -349,14 +348,13 @@ ProximoBloco:
         'executa o comando sql
         mHdlADO.Execute(lngText)
 
-        'se for postgres
-        If mClasseBD = eBancoDeDados.ePostgres Then
-            'montagem de prefixo p/ sp e funcao postgres
+        'se for Access
+        If mClasseBD = eBancoDeDados.eAccess Then
             IniTabelaPostgres = InStr(lngText, "CREATE " & mTableComplemento & " TABLE")
 
             'obtem o nome da tabela
             If IniTabelaPostgres <> 0 Then
-                'detecta final do nome da SP
+                'detecta final do nome da tabela
 
                 i = InStr(lngText, "(")
 
@@ -582,14 +580,13 @@ ProximoBloco:
         'executa o comando sql
         mHdlADO.Execute(lngText)
 
-        'se for postgres
-        If mClasseBD = eBancoDeDados.ePostgres Then
-            'montagem de prefixo p/ sp e funcao postgres
+        'se for Access
+        If mClasseBD = eBancoDeDados.eAccess Then
             IniTabelaPostgres = InStr(lngText, "CREATE " & mTableComplemento & " TABLE")
 
             'obtem o nome da tabela
             If IniTabelaPostgres <> 0 Then
-                'detecta final do nome da SP
+                'detecta final do nome da tabela
 
                 i = InStr(lngText, "(")
 
@@ -891,14 +888,13 @@ ProximoBloco:
         'executa o comando sql
         mHdlADO.Execute(lngText)
 
-        'se for postgres
-        If mClasseBD = eBancoDeDados.ePostgres Then
-            'montagem de prefixo p/ sp e funcao postgres
+        'se for Access
+        If mClasseBD = eBancoDeDados.eAccess Then
             IniTabelaPostgres = InStr(lngText, "CREATE " & mTableComplemento & " TABLE")
 
             'obtem o nome da tabela
             If IniTabelaPostgres <> 0 Then
-                'detecta final do nome da SP
+                'detecta final do nome da tabela
 
                 i = InStr(lngText, "(")
 

@@ -8,7 +8,7 @@ Partial Module Pack1
 
     ' Database classes (mClasseBD): 0 Access, 1 Oracle.
     Private Enum TBanco
-        EPostgreSQL = 0
+        EAccess = 0
         EOracle = 1
     End Enum
 
@@ -118,7 +118,7 @@ Exec_sql:
         mHdlADO.Execute(sSQL)
         ' Only CREATE statements contain this prefix, so ALTER steps never reach
         ' sSetPermiteStrNula.
-        If mClasseBD = TBanco.EPostgreSQL Then
+        If mClasseBD = TBanco.EAccess Then
             iPos = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iPos <> 0 Then
                 iPos1 = InStr(sSQL, "(")
@@ -221,7 +221,7 @@ Erro_Atualizar:
 Exec_sql:
         AtualizaPostgres(sSQL)
         mHdlADO.Execute(sSQL)
-        If mClasseBD = TBanco.EPostgreSQL Then
+        If mClasseBD = TBanco.EAccess Then
             iPos = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iPos <> 0 Then
                 iPos1 = InStr(sSQL, "(")
@@ -314,7 +314,7 @@ Erro_Atualizar:
 Exec_sql:
         AtualizaPostgres(sSQL)
         mHdlADO.Execute(sSQL)
-        If mClasseBD = TBanco.EPostgreSQL Then
+        If mClasseBD = TBanco.EAccess Then
             iPos = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iPos <> 0 Then
                 iPos1 = InStr(sSQL, "(")
@@ -435,7 +435,7 @@ Erro_Atualizar:
 Exec_sql:
         AtualizaPostgres(sSQL)
         mHdlADO.Execute(sSQL)
-        If mClasseBD = TBanco.EPostgreSQL Then
+        If mClasseBD = TBanco.EAccess Then
             iPos = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iPos <> 0 Then
                 iPos1 = InStr(sSQL, "(")
@@ -555,7 +555,7 @@ Erro_Atualizar:
 Exec_sql:
         AtualizaPostgres(sSQL)
         mHdlADO.Execute(sSQL)
-        If mClasseBD = TBanco.EPostgreSQL Then
+        If mClasseBD = TBanco.EAccess Then
             iPos = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iPos <> 0 Then
                 iPos1 = InStr(sSQL, "(")
