@@ -474,7 +474,7 @@ PROCESSA_SQL:
         ' first raises and the operator answers Yes, Execute still runs.
         mHdlADO.Execute(vSql)
 
-        'Atualizando Permite String Nula (somente SQL Server)
+        'Atualizando Permite String Nula (somente Access)
         '---------------------------------------------------
         If mClasseBD = 0 Then
             ' The table name is cut from the end of the prefix up to the first parenthesis. It depends on
@@ -636,7 +636,7 @@ PROCESSA_SQL:
         AtualizaPostgres(vSql)
         mHdlADO.Execute(vSql)
 
-        'Atualizando Permite String Nula (somente SQL Server)
+        'Atualizando Permite String Nula (somente Access)
         '---------------------------------------------------
         If mClasseBD = 0 Then
             ' Same name extraction as in 607. It relies on the "CREATE ... TABLE name (" layout

@@ -181,7 +181,7 @@ begin:
 
         mHdlADO.Execute(sTabela)
 
-        If mClasseBD = 0 Then 'SQL Server
+        If mClasseBD = 0 Then 'Access
             ' Only CREATE statements match here. DELETE, INSERT and DROP skip the null-string
             ' setting.
             iInStr1 = InStr(sTabela, "CREATE " & mTableComplemento & " TABLE")
@@ -304,7 +304,7 @@ begin:
 
         mHdlADO.Execute(sTabela)
 
-        If mClasseBD = 0 Then 'SQL Server
+        If mClasseBD = 0 Then 'Access
             iInStr1 = InStr(sTabela, "CREATE " & mTableComplemento & " TABLE")
             If iInStr1 <> 0 Then
                 iInStr2 = InStr(sTabela, "(")
@@ -444,7 +444,7 @@ begin:
 
         mHdlADO.Execute(sTabela)
 
-        If mClasseBD = 0 Then 'SQL Server
+        If mClasseBD = 0 Then 'Access
             iInStr1 = InStr(sTabela, "CREATE " & mTableComplemento & " TABLE")
             If iInStr1 <> 0 Then
                 iInStr2 = InStr(sTabela, "(")
@@ -596,7 +596,7 @@ begin:
 
         mHdlADO.Execute(sTabela)
 
-        If mClasseBD = 0 Then 'SQL Server
+        If mClasseBD = 0 Then 'Access
             iInStr1 = InStr(sTabela, "CREATE " & mTableComplemento & " TABLE")
             If iInStr1 <> 0 Then
                 iInStr2 = InStr(sTabela, "(")

@@ -887,7 +887,7 @@ err_handler:
         ' the statement.
         If MsgBox6(sErro & "!Continua atualização?", MsgBoxStyle.YesNo, "Confirmação") = MsgBoxResult.Yes Then
             ' Resume Next continues at the statement after the one that failed. For a failed
-            ' Execute that is the Firebird check, so progress still advances, the pushed number is
+            ' Execute that is the Access check, so progress still advances, the pushed number is
             ' still popped and the run moves on to the next table.
             Resume Next
         End If
@@ -907,7 +907,7 @@ Prox_9000:
         'Padroniza script
         Call AtualizaPostgres(sSQL)
         CRRotinas.mHdlADO.Execute(sSQL)
-        If CRRotinas.mClasseBD = 0 Then 'Só para FireBird - Colocação da permissao no TableEstruturaControle
+        If CRRotinas.mClasseBD = 0 Then 'Só para Access - Colocação da permissao no TableEstruturaControle
             ' InStr gives 0 unless the statement creates a table with mTableComplemento in its
             ' header. The DELETE statements in this function never contain that text, so the
             ' permission step is skipped for all of them.

@@ -423,7 +423,7 @@ ExecutaSQL:
 		CRRotinas.AtualizaPostgres(vSQL)
 		CRRotinas.mHdlADO.Execute(vSQL)
 
-		' Only ODBC connections post-process a CREATE TABLE. The table name is cut from the text
+		' Only Access databases post-process a CREATE TABLE. The table name is cut from the text
 		' before the first parenthesis and passed to sSetPermiteStrNula.
 		If CRRotinas.mClasseBD = CRRotinas.eClasseBD.ODBC Then
 			' InStr returns the match position or 0, so any nonzero value means this statement was

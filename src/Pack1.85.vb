@@ -116,7 +116,7 @@ ProxComando:
         'Executar o comando
         mHdlADO.Execute(sSQL)
 
-        'Se no Postgres - DAR PERMISSÃO PARA NULA
+        'Se no Access - DAR PERMISSÃO PARA NULA
         If mClasseBD = 0 Then
             ' ALTER, DELETE and INSERT texts never match, so only a table just created gets
             ' sSetPermiteStrNula.
@@ -390,7 +390,7 @@ ProxComando:
         'Executar o comando
         mHdlADO.Execute(sSQL)
 
-        'Se no Postgres - DAR PERMISSÃO PARA NULA
+        'Se no Access - DAR PERMISSÃO PARA NULA
         If mClasseBD = 0 Then
             iPos1 = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iPos1 Then
@@ -512,7 +512,7 @@ ProxComando:
         'Executar o comando
         mHdlADO.Execute(sSQL)
 
-        'Se no Postgres - DAR PERMISSÃO PARA NULA
+        'Se no Access - DAR PERMISSÃO PARA NULA
         If mClasseBD = 0 Then
             iPos1 = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iPos1 Then
@@ -624,7 +624,7 @@ ProxComando:
         'Executar o comando
         mHdlADO.Execute(sSQL)
 
-        'Se no Postgres - DAR PERMISSÃO PARA NULA
+        'Se no Access - DAR PERMISSÃO PARA NULA
         If mClasseBD = 0 Then
             iPos1 = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iPos1 Then
