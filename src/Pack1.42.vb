@@ -25,10 +25,10 @@ Partial Module Pack1
 		Dim iAux1 As Short
 		Dim dIncremento As Double
 		
-		Dim sCampoAux1 As String
-		Dim sCampoAux2 As String
-		Dim sCampoAux3 As String
-		Dim sCampoAux4 As String
+		Dim sInc As String
+		Dim sAlt As String
+		Dim sAP As String
+		Dim sFP As String
 		Dim sMsg As String
 		
 		' Holds at most one value at a time: the number pushed by the step whose SQL is about to
@@ -45,14 +45,14 @@ Partial Module Pack1
 		' Spreads the progress evenly over the 14 steps of this pack.
 		dIncremento = 100 / 14
 		
-		sCampoAux1 = ""
-		sCampoAux2 = ""
-		sCampoAux3 = ""
-		sCampoAux4 = ""
+		sInc = ""
+		sAlt = ""
+		sAP = ""
+		sFP = ""
 		
-		' Fills the ALTER TABLE fragments that each step places before (sCampoAux1, sCampoAux3)
-		' and after (sCampoAux4) its column list.
-		Call InicializaVariaveis(sCampoAux2, sCampoAux1, sCampoAux3, sCampoAux4)
+		' Fills the ALTER TABLE fragments that each step places before (sInc, sAP)
+		' and after (sFP) its column list.
+		Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 		
 		' Every step runs only when its table or column is missing, so running the pack again
 		' skips changes already applied.
@@ -86,9 +86,9 @@ Partial Module Pack1
 0:
 		If fSeJaExisteColuna("GRAUINST", "cadGrauInstESocial") = False Then
 			sMsgAux1 = ("Alterando GRAUINST")
-			sSQL = "ALTER TABLE GRAUINST" & sCampoAux1 & sCampoAux3
+			sSQL = "ALTER TABLE GRAUINST" & sInc & sAP
 			sSQL = sSQL & "cadGrauInstESocial " & fTpDado(mdChar, 2, False, NULO_SEM_VIRGULA)
-			sSQL = sSQL & sCampoAux4
+			sSQL = sSQL & sFP
 			
 			Stack_Push.Push(2)
 			GoTo CONTINUA
@@ -96,9 +96,9 @@ Partial Module Pack1
 1:
 		If fSeJaExisteColuna("RACACOR", "cadCodRAIS") = False Then
 			sMsgAux1 = ("Alterando RACACOR")
-			sSQL = "ALTER TABLE RACACOR" & sCampoAux1 & sCampoAux3
+			sSQL = "ALTER TABLE RACACOR" & sInc & sAP
 			sSQL = sSQL & "cadCodRAIS " & fTpDado(mdChar, 2, False, NULO_SEM_VIRGULA)
-			sSQL = sSQL & sCampoAux4
+			sSQL = sSQL & sFP
 			Stack_Push.Push(3)
 			GoTo CONTINUA
 		End If
@@ -144,39 +144,39 @@ Partial Module Pack1
 3:
 		If fSeJaExisteColuna("EXAME_MEDICO_PESSOA", "expESCodCNES") = False Then
 			sMsgAux1 = ("Alterando EXAME_MEDICO_PESSOA")
-			sSQL = "ALTER TABLE EXAME_MEDICO_PESSOA" & sCampoAux1 & sCampoAux3
+			sSQL = "ALTER TABLE EXAME_MEDICO_PESSOA" & sInc & sAP
 			sSQL = sSQL & "expESCodCNES " & fTpDado(mdChar, 20, False, NULO_SEM_VIRGULA)
-			sSQL = sSQL & sCampoAux4
+			sSQL = sSQL & sFP
 			Stack_Push.Push(5)
 			GoTo CONTINUA
 		End If
 4:
 		If fSeJaExisteColuna("SAU_ASO", "asoESprocRealizado") = False Then
 			sMsgAux1 = ("Alterando SAU_ASO")
-			sSQL = "ALTER TABLE SAU_ASO" & sCampoAux1 & sCampoAux3
+			sSQL = "ALTER TABLE SAU_ASO" & sInc & sAP
 			sSQL = sSQL & "asoESprocRealizado " & fTpDado(mdChar, 20, False, NULO_SEM_VIRGULA)
-			sSQL = sSQL & sCampoAux4
+			sSQL = sSQL & sFP
 			Stack_Push.Push(6)
 			GoTo CONTINUA
 		End If
 5:
 		If fSeJaExisteColuna("EQUIPAMENTO", "eqiESeficaciaEpi") = False Then
 			sMsgAux1 = ("Alterando EQUIPAMENTO")
-			sSQL = "ALTER TABLE EQUIPAMENTO" & sCampoAux1 & sCampoAux3
+			sSQL = "ALTER TABLE EQUIPAMENTO" & sInc & sAP
 			sSQL = sSQL & "eqiESeficaciaEpi " & fTpDado(mdChar, 1, False, NULO_SEM_VIRGULA)
-			sSQL = sSQL & sCampoAux4
+			sSQL = sSQL & sFP
 			Stack_Push.Push(7)
 			GoTo CONTINUA
 		End If
 6:
 		If fSeJaExisteColuna("ESO_GPS_COM_PRODUCAO", "tpProc") = False Then
 			sMsgAux1 = ("Alterando ESO_GPS_COM_PRODUCAO")
-			sSQL = "ALTER TABLE ESO_GPS_COM_PRODUCAO" & sCampoAux1 & sCampoAux3
+			sSQL = "ALTER TABLE ESO_GPS_COM_PRODUCAO" & sInc & sAP
 			sSQL = sSQL & " tpProc " & fTpDado(mdInt, 0, False, NULO_COM_VIRGULA)
 			sSQL = sSQL & " vrCPSusp " & fTpDado(7, 0, False, NULO_COM_VIRGULA)
 			sSQL = sSQL & " vrRatSusp " & fTpDado(7, 0, False, NULO_COM_VIRGULA)
 			sSQL = sSQL & " vrSenarSusp " & fTpDado(7, 0, False, NULO_SEM_VIRGULA)
-			sSQL = sSQL & sCampoAux4
+			sSQL = sSQL & sFP
 			Stack_Push.Push(8)
 			GoTo CONTINUA
 		End If
@@ -217,21 +217,21 @@ Partial Module Pack1
 8:
 		If fSeJaExisteColuna("FICHAFINANC_HEADER", "fihESTpAcordo") = False Then
 			sMsgAux1 = ("Alterando FICHAFINANC_HEADER")
-			sSQL = "ALTER TABLE FICHAFINANC_HEADER" & sCampoAux1 & sCampoAux3
+			sSQL = "ALTER TABLE FICHAFINANC_HEADER" & sInc & sAP
 			sSQL = sSQL & "fihESTpAcordo " & fTpDado(mdInt, 0, False, NULO_COM_VIRGULA)
 			sSQL = sSQL & "fihESDtAcordo " & fTpDado(mdDta, 0, False, NULO_COM_VIRGULA)
 			sSQL = sSQL & "fihDiaInicVigenciaOrig " & fTpDado(mdInt, 0, False, NULO_SEM_VIRGULA)
-			sSQL = sSQL & sCampoAux4
+			sSQL = sSQL & sFP
 			Stack_Push.Push(10)
 			GoTo CONTINUA
 		End If
 9:
 		If fSeJaExisteColuna("FICHAFINANC_HEADER", "fihESMatrESocial") = False Then
 			sMsgAux1 = ("Alterando FICHAFINANC_HEADER")
-			sSQL = "ALTER TABLE FICHAFINANC_HEADER" & sCampoAux1 & sCampoAux3
+			sSQL = "ALTER TABLE FICHAFINANC_HEADER" & sInc & sAP
 			sSQL = sSQL & "fihESMatrESocial " & fTpDado(4, 0, False, NULO_COM_VIRGULA)
 			sSQL = sSQL & "fihESMatrESocialAnt " & fTpDado(4, 0, False, NULO_SEM_VIRGULA)
-			sSQL = sSQL & sCampoAux4
+			sSQL = sSQL & sFP
 			Stack_Push.Push(11)
 			GoTo CONTINUA
 		End If
@@ -241,18 +241,18 @@ Partial Module Pack1
 		' finds the column and skips.
 		If fSeJaExisteColuna("FICHAFINANC_HEADER", "fihDiaInicVigenciaOrig") = False Then
 			sMsgAux1 = ("Alterando FICHAFINANC_HEADER")
-			sSQL = "ALTER TABLE FICHAFINANC_HEADER" & sCampoAux1 & sCampoAux3
+			sSQL = "ALTER TABLE FICHAFINANC_HEADER" & sInc & sAP
 			sSQL = sSQL & "fihDiaInicVigenciaOrig " & fTpDado(mdInt, 0, False, NULO_SEM_VIRGULA)
-			sSQL = sSQL & sCampoAux4
+			sSQL = sSQL & sFP
 			Stack_Push.Push(12)
 			GoTo CONTINUA
 		End If
 11:
 		If fSeJaExisteColuna("PESSOA_FIS_FUNC", "pffESMatrESocial") = False Then
 			sMsgAux1 = ("Alterando PESSOA_FIS_FUNC")
-			sSQL = "ALTER TABLE PESSOA_FIS_FUNC" & sCampoAux1 & sCampoAux3
+			sSQL = "ALTER TABLE PESSOA_FIS_FUNC" & sInc & sAP
 			sSQL = sSQL & "pffESMatrESocial " & fTpDado(4, 0, False, NULO_SEM_VIRGULA)
-			sSQL = sSQL & sCampoAux4
+			sSQL = sSQL & sFP
 			Stack_Push.Push(13)
 			GoTo CONTINUA
 		End If
@@ -261,9 +261,9 @@ Partial Module Pack1
 		' instead of going through CONTINUA.
 		If fSeJaExisteColuna("HIST_MOVIMENTACAO", "hmvESMatrESocial") = False Then
 			sMsgAux1 = ("Alterando HIST_MOVIMENTACAO")
-			sSQL = "ALTER TABLE HIST_MOVIMENTACAO" & sCampoAux1 & sCampoAux3
+			sSQL = "ALTER TABLE HIST_MOVIMENTACAO" & sInc & sAP
 			sSQL = sSQL & "hmvESMatrESocial " & fTpDado(4, 0, False, NULO_SEM_VIRGULA)
-			sSQL = sSQL & sCampoAux4
+			sSQL = sSQL & sFP
 			Stack_Push.Push(14)
 		Else
 			GoTo SetandoVersao

@@ -34,15 +34,15 @@ Partial Module Pack1
         Dim nMult As Double
         nMult = 100 / 100
 
-        Dim sBegin As String
-        Dim sEnd As String
-        Dim sCommit As String
-        Dim sRollback As String
+        Dim sAlt As String
+        Dim sInc As String
+        Dim sAP As String
+        Dim sFP As String
 
         ' Return-point stack. Every Push is followed at once by a jump that ends in exactly one
         ' Pop, so it holds at most one entry. The number pushed must equal the label that follows
         ' its step. A wrong number makes Despacha re-run or skip steps.
-        Dim vSqlExc As New Stack(Of Integer)
+        Dim vPilhaRetorno As New Stack(Of Integer)
 
         ' Any runtime error from here on goes to Trata_Erro, including errors raised by the
         ' database while it executes a statement in Passar.
@@ -50,14 +50,14 @@ Partial Module Pack1
 
         sSQL = ""
 
-        sBegin = ""
-        sEnd = ""
-        sCommit = ""
-        sRollback = ""
+        sAlt = ""
+        sInc = ""
+        sAP = ""
+        sFP = ""
 
         ' These four fragments are filled here and later placed around the column clause of the
         ' ALTER TABLE statements.
-        InicializaVariaveis(sBegin, sEnd, sCommit, sRollback)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         ' The create below has no indSegmento column. A table that still has one does not match
         ' that layout, so it is dropped first and then recreated at Volta1. Rows in a dropped
@@ -66,7 +66,7 @@ Partial Module Pack1
             If fSeJaExisteColuna("ESO_ACID_TRABALHO", "indSegmento") Then
                 sTbl = "Removendo ESO_ACID_TRABALHO"
                 sSQL = "DROP TABLE ESO_ACID_TRABALHO"
-                vSqlExc.Push(1)
+                vPilhaRetorno.Push(1)
                 GoTo Proximo
             End If
         End If
@@ -177,7 +177,7 @@ Volta1:
                 sSQL = sSQL & ")"
             End If
 
-            vSqlExc.Push(2)
+            vPilhaRetorno.Push(2)
             GoTo Proximo
         End If
 Volta2:
@@ -186,13 +186,13 @@ Volta2:
         If fSeJaExisteTabela("ESO_ACID_TRAB_PART_ATINGIDA") Then
             If Not fSeJaExisteColuna("ESO_ACID_TRAB_PART_ATINGIDA", "lateralidade") Then
                 sSQL = "DROP TABLE ESO_ACID_TRAB_PART_ATINGIDA"
-                vSqlExc.Push(3)
+                vPilhaRetorno.Push(3)
                 GoTo Proximo
 ' Return point 3 lands here, inside the If. The agent table is dropped as well, so both child
 ' tables are rebuilt together at Volta4 and Volta5.
 Volta3:
                 sSQL = "DROP TABLE ESO_ACID_TRAB_AG_CAUSADOR"
-                vSqlExc.Push(4)
+                vPilhaRetorno.Push(4)
                 GoTo Proximo
             End If
         End If
@@ -229,7 +229,7 @@ Volta4:
                 sSQL = sSQL & ")"
             End If
 
-            vSqlExc.Push(5)
+            vPilhaRetorno.Push(5)
             GoTo Proximo
         End If
 Volta5:
@@ -263,377 +263,377 @@ Volta5:
                 sSQL = sSQL & ")"
             End If
 
-            vSqlExc.Push(6)
+            vPilhaRetorno.Push(6)
             GoTo Proximo
         End If
 Volta6:
         If fSeJaExisteTabela("ESO_ACID_TRAB_TESTEMUNHA") Then
             sSQL = "DROP TABLE ESO_ACID_TRAB_TESTEMUNHA"
-            vSqlExc.Push(46)
+            vPilhaRetorno.Push(46)
             GoTo Proximo
         End If
 Volta46:
 
         If fSeJaExisteTabela("ESO_ADESAO_ANTECIPADA") Then
             sSQL = "DROP TABLE ESO_ADESAO_ANTECIPADA"
-            vSqlExc.Push(47)
+            vPilhaRetorno.Push(47)
             GoTo Proximo
         End If
 Volta47:
 
         If fSeJaExisteTabela("ESO_ASO_RISCOS") Then
             sSQL = "DROP TABLE ESO_ASO_RISCOS"
-            vSqlExc.Push(48)
+            vPilhaRetorno.Push(48)
             GoTo Proximo
         End If
 Volta48:
 
         If fSeJaExisteTabela("ESO_ATIV_DESEMP") Then
             sSQL = "DROP TABLE ESO_ATIV_DESEMP"
-            vSqlExc.Push(49)
+            vPilhaRetorno.Push(49)
             GoTo Proximo
         End If
 Volta49:
 
         If fSeJaExisteTabela("ESO_ATIV_DESEMP_SEQL") Then
             sSQL = "DROP TABLE ESO_ATIV_DESEMP_SEQL"
-            vSqlExc.Push(50)
+            vPilhaRetorno.Push(50)
             GoTo Proximo
         End If
 Volta50:
 
         If fSeJaExisteTabela("ESO_COND_DIF_INICIO") Then
             sSQL = "DROP TABLE ESO_COND_DIF_INICIO"
-            vSqlExc.Push(51)
+            vPilhaRetorno.Push(51)
             GoTo Proximo
         End If
 Volta51:
 
         If fSeJaExisteTabela("ESO_COND_DIF_INICIO_EPI") Then
             sSQL = "DROP TABLE ESO_COND_DIF_INICIO_EPI"
-            vSqlExc.Push(52)
+            vPilhaRetorno.Push(52)
             GoTo Proximo
         End If
 Volta52:
 
         If fSeJaExisteTabela("ESO_COND_DIF_TERMINO") Then
             sSQL = "DROP TABLE ESO_COND_DIF_TERMINO"
-            vSqlExc.Push(53)
+            vPilhaRetorno.Push(53)
             GoTo Proximo
         End If
 Volta53:
 
         If fSeJaExisteTabela("ESO_ESTABIL_INICIO") Then
             sSQL = "DROP TABLE ESO_ESTABIL_INICIO"
-            vSqlExc.Push(54)
+            vPilhaRetorno.Push(54)
             GoTo Proximo
         End If
 Volta54:
 
         If fSeJaExisteTabela("ESO_ESTABIL_TERMINO") Then
             sSQL = "DROP TABLE ESO_ESTABIL_TERMINO"
-            vSqlExc.Push(55)
+            vPilhaRetorno.Push(55)
             GoTo Proximo
         End If
 Volta55:
 
         If fSeJaExisteTabela("ESO_GPS_COMPLEMENTO") Then
             sSQL = "DROP TABLE ESO_GPS_COMPLEMENTO"
-            vSqlExc.Push(56)
+            vPilhaRetorno.Push(56)
             GoTo Proximo
         End If
 Volta56:
 
         If fSeJaExisteTabela("ESO_GPS_ESPETAC_DESP_DESP_MO") Then
             sSQL = "DROP TABLE ESO_GPS_ESPETAC_DESP_DESP_MO"
-            vSqlExc.Push(57)
+            vPilhaRetorno.Push(57)
             GoTo Proximo
         End If
 Volta57:
 
         If fSeJaExisteTabela("ESO_GPS_ESPETAC_DESP_DESPESAS") Then
             sSQL = "DROP TABLE ESO_GPS_ESPETAC_DESP_DESPESAS"
-            vSqlExc.Push(58)
+            vPilhaRetorno.Push(58)
             GoTo Proximo
         End If
 Volta58:
 
         If fSeJaExisteTabela("ESO_GPS_ESPETAC_DESP_INGRESSOS") Then
             sSQL = "DROP TABLE ESO_GPS_ESPETAC_DESP_INGRESSOS"
-            vSqlExc.Push(59)
+            vPilhaRetorno.Push(59)
             GoTo Proximo
         End If
 Volta59:
 
         If fSeJaExisteTabela("ESO_GPS_ESPETAC_DESP_OUTR_REC") Then
             sSQL = "DROP TABLE ESO_GPS_ESPETAC_DESP_OUTR_REC"
-            vSqlExc.Push(60)
+            vPilhaRetorno.Push(60)
             GoTo Proximo
         End If
 Volta60:
 
         If fSeJaExisteTabela("ESO_GPS_ESPETAC_DESP_REC_INGR") Then
             sSQL = "DROP TABLE ESO_GPS_ESPETAC_DESP_REC_INGR"
-            vSqlExc.Push(61)
+            vPilhaRetorno.Push(61)
             GoTo Proximo
         End If
 Volta61:
 
         If fSeJaExisteTabela("ESO_GPS_ESPETAC_DESPORT") Then
             sSQL = "DROP TABLE ESO_GPS_ESPETAC_DESPORT"
-            vSqlExc.Push(62)
+            vPilhaRetorno.Push(62)
             GoTo Proximo
         End If
 Volta62:
 
         If fSeJaExisteTabela("ESO_GPS_REC_REC_CLUBE") Then
             sSQL = "DROP TABLE ESO_GPS_REC_REC_CLUBE"
-            vSqlExc.Push(63)
+            vPilhaRetorno.Push(63)
             GoTo Proximo
         End If
 Volta63:
 
         If fSeJaExisteTabela("ESO_GPS_REC_REP_CLUBE") Then
             sSQL = "DROP TABLE ESO_GPS_REC_REP_CLUBE"
-            vSqlExc.Push(64)
+            vPilhaRetorno.Push(64)
             GoTo Proximo
         End If
 Volta64:
 
         If fSeJaExisteTabela("ESO_GPS_SERV_PREST_COOP") Then
             sSQL = "DROP TABLE ESO_GPS_SERV_PREST_COOP"
-            vSqlExc.Push(65)
+            vPilhaRetorno.Push(65)
             GoTo Proximo
         End If
 Volta65:
 
         If fSeJaExisteTabela("ESO_GPS_SERV_PRESTADOS") Then
             sSQL = "DROP TABLE ESO_GPS_SERV_PRESTADOS"
-            vSqlExc.Push(66)
+            vPilhaRetorno.Push(66)
             GoTo Proximo
         End If
 Volta66:
 
         If fSeJaExisteTabela("ESO_GPS_SERV_PRESTADOS_ITEM_NF") Then
             sSQL = "DROP TABLE ESO_GPS_SERV_PRESTADOS_ITEM_NF"
-            vSqlExc.Push(67)
+            vPilhaRetorno.Push(67)
             GoTo Proximo
         End If
 Volta67:
 
         If fSeJaExisteTabela("ESO_GPS_SERV_TOM_COOP") Then
             sSQL = "DROP TABLE ESO_GPS_SERV_TOM_COOP"
-            vSqlExc.Push(68)
+            vPilhaRetorno.Push(68)
             GoTo Proximo
         End If
 Volta68:
 
         If fSeJaExisteTabela("ESO_GPS_SERV_TOMADOS") Then
             sSQL = "DROP TABLE ESO_GPS_SERV_TOMADOS"
-            vSqlExc.Push(69)
+            vPilhaRetorno.Push(69)
             GoTo Proximo
         End If
 Volta69:
 
         If fSeJaExisteTabela("ESO_GPS_SERV_TOMADOS_ITEM_NF") Then
             sSQL = "DROP TABLE ESO_GPS_SERV_TOMADOS_ITEM_NF"
-            vSqlExc.Push(70)
+            vPilhaRetorno.Push(70)
             GoTo Proximo
         End If
 Volta70:
 
         If fSeJaExisteTabela("ESO_PAGTO_DIVERSOS") Then
             sSQL = "DROP TABLE ESO_PAGTO_DIVERSOS"
-            vSqlExc.Push(71)
+            vPilhaRetorno.Push(71)
             GoTo Proximo
         End If
 Volta71:
 
         If fSeJaExisteTabela("ESO_PAGTO_DIVERSOS_BPJ") Then
             sSQL = "DROP TABLE ESO_PAGTO_DIVERSOS_BPJ"
-            vSqlExc.Push(72)
+            vPilhaRetorno.Push(72)
             GoTo Proximo
         End If
 Volta72:
 
         If fSeJaExisteTabela("ESO_PAGTO_DIVERSOS_NRES") Then
             sSQL = "DROP TABLE ESO_PAGTO_DIVERSOS_NRES"
-            vSqlExc.Push(73)
+            vPilhaRetorno.Push(73)
             GoTo Proximo
         End If
 Volta73:
 
         If fSeJaExisteTabela("ESO_PAGTO_DIVERSOS_PRJUD") Then
             sSQL = "DROP TABLE ESO_PAGTO_DIVERSOS_PRJUD"
-            vSqlExc.Push(74)
+            vPilhaRetorno.Push(74)
             GoTo Proximo
         End If
 Volta74:
 
         If fSeJaExisteTabela("ESO_PAGTO_DIVERSOS_PRJUD_ADV") Then
             sSQL = "DROP TABLE ESO_PAGTO_DIVERSOS_PRJUD_ADV"
-            vSqlExc.Push(75)
+            vPilhaRetorno.Push(75)
             GoTo Proximo
         End If
 Volta75:
 
         If fSeJaExisteTabela("ESO_PAGTO_DIVERSOS_PRJUD_VLR") Then
             sSQL = "DROP TABLE ESO_PAGTO_DIVERSOS_PRJUD_VLR"
-            vSqlExc.Push(76)
+            vPilhaRetorno.Push(76)
             GoTo Proximo
         End If
 Volta76:
 
         If fSeJaExisteTabela("ESO_PAGTO_DIVERSOS_RRA") Then
             sSQL = "DROP TABLE ESO_PAGTO_DIVERSOS_RRA"
-            vSqlExc.Push(77)
+            vPilhaRetorno.Push(77)
             GoTo Proximo
         End If
 Volta77:
 
         If fSeJaExisteTabela("ESO_PAGTO_DIVERSOS_RRA_ADV") Then
             sSQL = "DROP TABLE ESO_PAGTO_DIVERSOS_RRA_ADV"
-            vSqlExc.Push(78)
+            vPilhaRetorno.Push(78)
             GoTo Proximo
         End If
 Volta78:
 
         If fSeJaExisteTabela("ESO_PAGTO_DIVERSOS_RRA_VLR") Then
             sSQL = "DROP TABLE ESO_PAGTO_DIVERSOS_RRA_VLR"
-            vSqlExc.Push(79)
+            vPilhaRetorno.Push(79)
             GoTo Proximo
         End If
 Volta79:
 
         If fSeJaExisteTabela("ESO_S1100_MENSAL_ABERTURA") Then
             sSQL = "DROP TABLE ESO_S1100_MENSAL_ABERTURA"
-            vSqlExc.Push(80)
+            vPilhaRetorno.Push(80)
             GoTo Proximo
         End If
 Volta80:
 
         If fSeJaExisteTabela("ESO_S1310_MENSAL_SERV_TOM") Then
             sSQL = "DROP TABLE ESO_S1310_MENSAL_SERV_TOM"
-            vSqlExc.Push(81)
+            vPilhaRetorno.Push(81)
             GoTo Proximo
         End If
 Volta81:
 
         If fSeJaExisteTabela("ESO_S1310_MENSAL_SERV_TOM_NF") Then
             sSQL = "DROP TABLE ESO_S1310_MENSAL_SERV_TOM_NF"
-            vSqlExc.Push(82)
+            vPilhaRetorno.Push(82)
             GoTo Proximo
         End If
 Volta82:
 
         If fSeJaExisteTabela("ESO_S1320_MENSAL_SERV_PREST") Then
             sSQL = "DROP TABLE ESO_S1320_MENSAL_SERV_PREST"
-            vSqlExc.Push(83)
+            vPilhaRetorno.Push(83)
             GoTo Proximo
         End If
 Volta83:
 
         If fSeJaExisteTabela("ESO_S1320_MENSAL_SERV_PREST_NF") Then
             sSQL = "DROP TABLE ESO_S1320_MENSAL_SERV_PREST_NF"
-            vSqlExc.Push(84)
+            vPilhaRetorno.Push(84)
             GoTo Proximo
         End If
 Volta84:
 
         If fSeJaExisteTabela("ESO_S1330_MENSAL_SERV_TOM_COOP") Then
             sSQL = "DROP TABLE ESO_S1330_MENSAL_SERV_TOM_COOP"
-            vSqlExc.Push(85)
+            vPilhaRetorno.Push(85)
             GoTo Proximo
         End If
 Volta85:
 
         If fSeJaExisteTabela("ESO_S1340_MENSAL_SRV_PRST_COOP") Then
             sSQL = "DROP TABLE ESO_S1340_MENSAL_SRV_PRST_COOP"
-            vSqlExc.Push(86)
+            vPilhaRetorno.Push(86)
             GoTo Proximo
         End If
 Volta86:
 
         If fSeJaExisteTabela("ESO_S1370_MENSAL_RECURSO_CLUBE") Then
             sSQL = "DROP TABLE ESO_S1370_MENSAL_RECURSO_CLUBE"
-            vSqlExc.Push(87)
+            vPilhaRetorno.Push(87)
             GoTo Proximo
         End If
 Volta87:
 
         If fSeJaExisteTabela("ESO_S1380_MENSAL_INF_DESON") Then
             sSQL = "DROP TABLE ESO_S1380_MENSAL_INF_DESON"
-            vSqlExc.Push(88)
+            vPilhaRetorno.Push(88)
             GoTo Proximo
         End If
 Volta88:
 
         If fSeJaExisteTabela("ESO_S1390_MENSAL_ATIV_CONC") Then
             sSQL = "DROP TABLE ESO_S1390_MENSAL_ATIV_CONC"
-            vSqlExc.Push(89)
+            vPilhaRetorno.Push(89)
             GoTo Proximo
         End If
 Volta89:
 
         If fSeJaExisteTabela("ESO_S1399_MENSAL_FECHAMENTO") Then
             sSQL = "DROP TABLE ESO_S1399_MENSAL_FECHAMENTO"
-            vSqlExc.Push(90)
+            vPilhaRetorno.Push(90)
             GoTo Proximo
         End If
 Volta90:
 
         If fSeJaExisteTabela("ESO_S1800_ESP_DESPOR_DESP_MO") Then
             sSQL = "DROP TABLE ESO_S1800_ESP_DESPOR_DESP_MO"
-            vSqlExc.Push(91)
+            vPilhaRetorno.Push(91)
             GoTo Proximo
         End If
 Volta91:
 
         If fSeJaExisteTabela("ESO_S1800_ESP_DESPOR_DESPESAS") Then
             sSQL = "DROP TABLE ESO_S1800_ESP_DESPOR_DESPESAS"
-            vSqlExc.Push(92)
+            vPilhaRetorno.Push(92)
             GoTo Proximo
         End If
 Volta92:
 
         If fSeJaExisteTabela("ESO_S1800_ESP_DESPOR_INGRESSOS") Then
             sSQL = "DROP TABLE ESO_S1800_ESP_DESPOR_INGRESSOS"
-            vSqlExc.Push(93)
+            vPilhaRetorno.Push(93)
             GoTo Proximo
         End If
 Volta93:
 
         If fSeJaExisteTabela("ESO_S1800_ESP_DESPOR_OUTR_REC") Then
             sSQL = "DROP TABLE ESO_S1800_ESP_DESPOR_OUTR_REC"
-            vSqlExc.Push(94)
+            vPilhaRetorno.Push(94)
             GoTo Proximo
         End If
 Volta94:
 
         If fSeJaExisteTabela("ESO_S1800_ESP_DESPOR_REC_INGR") Then
             sSQL = "DROP TABLE ESO_S1800_ESP_DESPOR_REC_INGR"
-            vSqlExc.Push(95)
+            vPilhaRetorno.Push(95)
             GoTo Proximo
         End If
 Volta95:
 
         If fSeJaExisteTabela("ESO_S1800_ESP_DESPORTIVO") Then
             sSQL = "DROP TABLE ESO_S1800_ESP_DESPORTIVO"
-            vSqlExc.Push(96)
+            vPilhaRetorno.Push(96)
             GoTo Proximo
         End If
 Volta96:
 
         If fSeJaExisteTabela("ESO_ESTABIL_INICIO") Then
             sSQL = "DROP TABLE ESO_ESTABIL_INICIO"
-            vSqlExc.Push(97)
+            vPilhaRetorno.Push(97)
             GoTo Proximo
         End If
 Volta97:
 
         If fSeJaExisteTabela("ESO_ESTABIL_TERMINO") Then
             sSQL = "DROP TABLE ESO_ESTABIL_TERMINO"
-            vSqlExc.Push(98)
+            vPilhaRetorno.Push(98)
             GoTo Proximo
         End If
 Volta98:
@@ -642,19 +642,19 @@ Volta98:
         ' The column clause sits between the fragments filled by InicializaVariaveis. Both steps
         ' on this table push their own return number, so the second ALTER runs even when the first
         ' one failed and the user chose to continue.
-        sSQL = "ALTER TABLE HIST_ACIDTRAB_DOENCA_OCUP" & sBegin & sCommit
+        sSQL = "ALTER TABLE HIST_ACIDTRAB_DOENCA_OCUP" & sAlt & sAP
         'OSP 65.122
         sSQL = sSQL & "hacNroCAT " & fTpDado(eTPDADO_Caracter, 50, False, cALTERMODO_AlterColumn)
-        sSQL = sSQL & sRollback
-        vSqlExc.Push(7)
+        sSQL = sSQL & sFP
+        vPilhaRetorno.Push(7)
         GoTo Proximo
 Volta7:
         sTbl = "Alterando HIST_ACIDTRAB_DOENCA_OCUP"
-        sSQL = "ALTER TABLE HIST_ACIDTRAB_DOENCA_OCUP" & sBegin & sCommit
+        sSQL = "ALTER TABLE HIST_ACIDTRAB_DOENCA_OCUP" & sAlt & sAP
         'OSP 65.122
         sSQL = sSQL & "hacESNrCATOrigem " & fTpDado(eTPDADO_Caracter, 50, False, cALTERMODO_AlterColumn)
-        sSQL = sSQL & sRollback
-        vSqlExc.Push(8)
+        sSQL = sSQL & sFP
+        vPilhaRetorno.Push(8)
         GoTo Proximo
 Volta8:
         If fSeJaExisteTabela("ESO_EXCLUSAO_EVENTOS") Then
@@ -662,7 +662,7 @@ Volta8:
             ' the layout below replaces it.
             If fSeJaExisteColuna("ESO_EXCLUSAO_EVENTOS", "indSegmento") Then
                 sSQL = "DROP TABLE ESO_EXCLUSAO_EVENTOS"
-                vSqlExc.Push(9)
+                vPilhaRetorno.Push(9)
                 GoTo Proximo
             End If
         End If
@@ -703,7 +703,7 @@ Volta9:
                 sSQL = sSQL & ")"
             End If
 
-            vSqlExc.Push(10)
+            vPilhaRetorno.Push(10)
             GoTo Proximo
         End If
 Volta10:
@@ -712,21 +712,21 @@ Volta10:
             ' further down.
             If fSeJaExisteColuna("ESO_AFAST_TEMPORARIO", "indSegmento") Then
                 sSQL = "DROP TABLE ESO_AFAST_TEMPORARIO"
-                vSqlExc.Push(11)
+                vPilhaRetorno.Push(11)
                 GoTo Proximo
             End If
         End If
 Volta11:
         If fSeJaExisteTabela("ESO_AFAST_TEMP_ALTERACAO") Then
             sSQL = "DROP TABLE ESO_AFAST_TEMP_ALTERACAO"
-            vSqlExc.Push(99)
+            vPilhaRetorno.Push(99)
             GoTo Proximo
         End If
 Volta99:
 
         If fSeJaExisteTabela("ESO_AFAST_TEMP_RETORNO") Then
             sSQL = "DROP TABLE ESO_AFAST_TEMP_RETORNO"
-            vSqlExc.Push(100)
+            vPilhaRetorno.Push(100)
             GoTo Proximo
         End If
 Volta100:
@@ -812,7 +812,7 @@ Volta100:
                 sSQL = sSQL & ")"
             End If
 
-            vSqlExc.Push(12)
+            vPilhaRetorno.Push(12)
             GoTo Proximo
         End If
 Volta12:
@@ -820,20 +820,20 @@ Volta12:
         ' column a second time.
         If Not fSeJaExisteColuna("GRAUINST", "cadGrauInstESocial") Then
             sTbl = "Alterando GRAUINST"
-            sSQL = "ALTER TABLE GRAUINST" & sEnd & sCommit
+            sSQL = "ALTER TABLE GRAUINST" & sInc & sAP
             sSQL = sSQL & "cadGrauInstESocial " & fTpDado(eTPDADO_Caracter, 2, , cALTERMODO_OpcionalNull)
-            sSQL = sSQL & sRollback
-            vSqlExc.Push(13)
+            sSQL = sSQL & sFP
+            vPilhaRetorno.Push(13)
             GoTo Proximo
         End If
 Volta13:
         ' Same guard as GRAUINST. The column is added only when it is absent.
         If Not fSeJaExisteColuna("RACACOR", "cadCodRAIS") Then
             sTbl = "Alterando RACACOR"
-            sSQL = "ALTER TABLE RACACOR" & sEnd & sCommit
+            sSQL = "ALTER TABLE RACACOR" & sInc & sAP
             sSQL = sSQL & "cadCodRAIS " & fTpDado(eTPDADO_Caracter, 2, , cALTERMODO_OpcionalNull)
-            sSQL = sSQL & sRollback
-            vSqlExc.Push(14)
+            sSQL = sSQL & sFP
+            vPilhaRetorno.Push(14)
             GoTo Proximo
         End If
 Volta14:
@@ -898,7 +898,7 @@ Volta14:
                 sSQL = sSQL & ")"
             End If
 
-            vSqlExc.Push(15)
+            vPilhaRetorno.Push(15)
             GoTo Proximo
         End If
 Volta15:
@@ -935,7 +935,7 @@ Volta15:
                 sSQL = sSQL & ")"
             End If
 
-            vSqlExc.Push(16)
+            vPilhaRetorno.Push(16)
             GoTo Proximo
         End If
 Volta16:
@@ -979,7 +979,7 @@ Volta16:
             Else
                 sSQL = sSQL & ")"
             End If
-            vSqlExc.Push(17)
+            vPilhaRetorno.Push(17)
             GoTo Proximo
         End If
 Volta17:
@@ -1014,27 +1014,27 @@ Volta17:
                 sSQL = sSQL & ")"
             End If
 
-            vSqlExc.Push(18)
+            vPilhaRetorno.Push(18)
             GoTo Proximo
         End If
 Volta18:
         ' This is added only when missing, which makes a repeated run skip the step.
         If Not fSeJaExisteColuna("EXAME_MEDICO_PESSOA", "expESCodCNES") Then
             sTbl = "Alterando EXAME_MEDICO_PESSOA"
-            sSQL = "ALTER TABLE EXAME_MEDICO_PESSOA" & sEnd & sCommit
+            sSQL = "ALTER TABLE EXAME_MEDICO_PESSOA" & sInc & sAP
             sSQL = sSQL & "expESCodCNES " & fTpDado(eTPDADO_Caracter, 20, , cALTERMODO_OpcionalNull)
-            sSQL = sSQL & sRollback
-            vSqlExc.Push(19)
+            sSQL = sSQL & sFP
+            vPilhaRetorno.Push(19)
             GoTo Proximo
         End If
 Volta19:
         ' This is added only when missing, which makes a repeated run skip the step.
         If Not fSeJaExisteColuna("SAU_ASO", "asoESprocRealizado") Then
             sTbl = "Alterando SAU_ASO"
-            sSQL = "ALTER TABLE SAU_ASO" & sEnd & sCommit
+            sSQL = "ALTER TABLE SAU_ASO" & sInc & sAP
             sSQL = sSQL & "asoESprocRealizado " & fTpDado(eTPDADO_Caracter, 20, , cALTERMODO_OpcionalNull)
-            sSQL = sSQL & sRollback
-            vSqlExc.Push(20)
+            sSQL = sSQL & sFP
+            vPilhaRetorno.Push(20)
             GoTo Proximo
         End If
 Volta20:
@@ -1092,7 +1092,7 @@ Volta20:
             Else
                 sSQL = sSQL & ")"
             End If
-            vSqlExc.Push(21)
+            vPilhaRetorno.Push(21)
             GoTo Proximo
         End If
 Volta21:
@@ -1101,7 +1101,7 @@ Volta21:
             ' dropped first.
             If Not fSeJaExisteColuna("ESO_COND_AMB_TRAB_ATIV", "dscAtivDes1") Then
                 sSQL = "DROP TABLE ESO_COND_AMB_TRAB_ATIV"
-                vSqlExc.Push(22)
+                vPilhaRetorno.Push(22)
                 GoTo Proximo
             End If
         End If
@@ -1137,7 +1137,7 @@ Volta22:
             Else
                 sSQL = sSQL & ")"
             End If
-            vSqlExc.Push(23)
+            vPilhaRetorno.Push(23)
             GoTo Proximo
         End If
 Volta23:
@@ -1174,7 +1174,7 @@ Volta23:
             Else
                 sSQL = sSQL & ")"
             End If
-            vSqlExc.Push(24)
+            vPilhaRetorno.Push(24)
             GoTo Proximo
         End If
 Volta24:
@@ -1183,7 +1183,7 @@ Volta24:
             ' dropped first.
             If Not fSeJaExisteColuna("ESO_COND_AMB_TRAB_EPI", "eficaciaEpi") Then
                 sSQL = "DROP TABLE ESO_COND_AMB_TRAB_EPI"
-                vSqlExc.Push(25)
+                vPilhaRetorno.Push(25)
                 GoTo Proximo
             End If
         End If
@@ -1226,7 +1226,7 @@ Volta25:
             Else
                 sSQL = sSQL & ")"
             End If
-            vSqlExc.Push(26)
+            vPilhaRetorno.Push(26)
             GoTo Proximo
         End If
 Volta26:
@@ -1235,7 +1235,7 @@ Volta26:
             ' so it is dropped first.
             If Not fSeJaExisteColuna("ESO_COND_INS_PER_APOS", "AposEspDtAltCondicao") Then
                 sSQL = "DROP TABLE ESO_COND_INS_PER_APOS"
-                vSqlExc.Push(27)
+                vPilhaRetorno.Push(27)
                 GoTo Proximo
             End If
         End If
@@ -1302,7 +1302,7 @@ Volta27:
                 sSQL = sSQL & ")"
             End If
 
-            vSqlExc.Push(28)
+            vPilhaRetorno.Push(28)
             GoTo Proximo
         End If
 Volta28:
@@ -1338,7 +1338,7 @@ Volta28:
                 sSQL = sSQL & ")"
             End If
 
-            vSqlExc.Push(29)
+            vPilhaRetorno.Push(29)
             GoTo Proximo
         End If
 Volta29:
@@ -1376,7 +1376,7 @@ Volta29:
                 sSQL = sSQL & ")"
             End If
 
-            vSqlExc.Push(30)
+            vPilhaRetorno.Push(30)
             GoTo Proximo
         End If
 Volta30:
@@ -1420,7 +1420,7 @@ Volta30:
                 sSQL = sSQL & ")"
             End If
 
-            vSqlExc.Push(31)
+            vPilhaRetorno.Push(31)
             GoTo Proximo
         End If
 Volta31:
@@ -1429,7 +1429,7 @@ Volta31:
             ' is dropped first.
             If Not fSeJaExisteColuna("ESO_SAU_LOT_CARGO_RISCO_EPI", "emeESeficaciaEpi") Then
                 sSQL = "DROP TABLE ESO_SAU_LOT_CARGO_RISCO_EPI"
-                vSqlExc.Push(32)
+                vPilhaRetorno.Push(32)
                 GoTo Proximo
             End If
         End If
@@ -1462,14 +1462,14 @@ Volta32:
                 sSQL = sSQL & ")"
             End If
 
-            vSqlExc.Push(33)
+            vPilhaRetorno.Push(33)
             GoTo Proximo
         End If
 Volta33:
         ' Dropped whenever present. No create for this table follows.
         If fSeJaExisteTabela("ESO_AVISO_FERIAS") Then
             sSQL = "DROP TABLE ESO_AVISO_FERIAS"
-            vSqlExc.Push(34)
+            vPilhaRetorno.Push(34)
             GoTo Proximo
         End If
 Volta34:
@@ -1478,7 +1478,7 @@ Volta34:
             ' it.
             If fSeJaExisteColuna("ESO_AVISO_PREVIO", "indSegmento") Then
                 sSQL = "DROP TABLE ESO_AVISO_PREVIO"
-                vSqlExc.Push(35)
+                vPilhaRetorno.Push(35)
                 GoTo Proximo
             End If
         End If
@@ -1487,7 +1487,7 @@ Volta35:
         ' dtCancAvisoPrevio and motivoCancAvisoPrevio.
         If fSeJaExisteTabela("ESO_AVISO_PREVIO_CANC") Then
             sSQL = "DROP TABLE ESO_AVISO_PREVIO_CANC"
-            vSqlExc.Push(36)
+            vPilhaRetorno.Push(36)
             GoTo Proximo
         End If
 Volta36:
@@ -1550,7 +1550,7 @@ Volta36:
                 sSQL = sSQL & ")"
             End If
 
-            vSqlExc.Push(37)
+            vPilhaRetorno.Push(37)
             GoTo Proximo
         End If
 Volta37:
@@ -1559,7 +1559,7 @@ Volta37:
             ' replaces it.
             If fSeJaExisteColuna("ESO_REINTEGRACAO", "indSegmento") Then
                 sSQL = "DROP TABLE ESO_REINTEGRACAO"
-                vSqlExc.Push(38)
+                vPilhaRetorno.Push(38)
                 GoTo Proximo
             End If
         End If
@@ -1614,7 +1614,7 @@ Volta38:
             Else
                 sSQL = sSQL & ")"
             End If
-            vSqlExc.Push(39)
+            vPilhaRetorno.Push(39)
             GoTo Proximo
         End If
 Volta39:
@@ -1650,7 +1650,7 @@ Volta39:
                 sSQL = sSQL & ")"
             End If
 
-            vSqlExc.Push(40)
+            vPilhaRetorno.Push(40)
             GoTo Proximo
         End If
 Volta40:
@@ -1658,7 +1658,7 @@ Volta40:
         ' running anything.
         If fSeJaExisteTabela("ESO_ADESAO_ANTECIPADA") Then
             sSQL = "DROP TABLE ESO_ADESAO_ANTECIPADA"
-            vSqlExc.Push(41)
+            vPilhaRetorno.Push(41)
             GoTo Proximo
         End If
 Volta41:
@@ -1667,7 +1667,7 @@ Volta41:
             ' its own condition.
             If fSeJaExisteColuna("ESO_S1350_MENSAL_AQS_PRODUCAO", "indSegmento") Then
                 sSQL = "DROP TABLE ESO_S1350_MENSAL_AQS_PRODUCAO"
-                vSqlExc.Push(42)
+                vPilhaRetorno.Push(42)
                 GoTo Proximo
             End If
         End If
@@ -1743,7 +1743,7 @@ Volta42:
                 sSQL = sSQL & ")"
             End If
 
-            vSqlExc.Push(43)
+            vPilhaRetorno.Push(43)
             GoTo Proximo
         End If
 Volta43:
@@ -1752,7 +1752,7 @@ Volta43:
             ' dropped first.
             If Not fSeJaExisteColuna("ESO_S1260_MENSAL_COM_PRODUCAO", "nrProcJud") Then
                 sSQL = "DROP TABLE ESO_S1260_MENSAL_COM_PRODUCAO"
-                vSqlExc.Push(44)
+                vPilhaRetorno.Push(44)
                 GoTo Proximo
             End If
         End If
@@ -1813,7 +1813,7 @@ Volta44:
                 sSQL = sSQL & ")"
             End If
 
-            vSqlExc.Push(45)
+            vPilhaRetorno.Push(45)
             GoTo Proximo
         End If
         ' This is reached when the last table already exists. When it does not, the step pushes 45
@@ -1879,8 +1879,8 @@ Passar:
 Despacha:
         ' An empty stack means a statement ran without a recorded return point. Raising the error
         ' sends control to Trata_Erro instead of guessing where to resume.
-        If vSqlExc.Count = 0 Then Err.Raise(3)
-        Select Case vSqlExc.Pop()
+        If vPilhaRetorno.Count = 0 Then Err.Raise(3)
+        Select Case vPilhaRetorno.Pop()
             Case 1 : GoTo Volta1
             Case 2 : GoTo Volta2
             Case 3 : GoTo Volta3

@@ -28,12 +28,12 @@ Partial Module Pack1
         Dim sProcesso As String = ""
         Dim sTabela As String = ""
         Dim sErro As String = ""
-        Dim sChaveDestino As String = ""
-        Dim sChaveOrigem As String = ""
-        Dim sChaveAlt As String = ""
-        Dim sChaveExc As String = ""
+        Dim sInc As String = ""
+        Dim sAlt As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
-        InicializaVariaveis(sChaveOrigem, sChaveDestino, sChaveAlt, sChaveExc)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
         dFator = 100 / 29
 
         'Atualização de Versão

@@ -23,12 +23,12 @@ Partial Module Pack1
         Dim lvTab As String = ""
         Dim lvDDL As String = ""
         Dim lvMSG As String = ""
-        Dim lvOwner As String = ""
-        Dim lvTable As String = ""
-        Dim lvColumns As String = ""
-        Dim ldfLinha As String = ""
+        Dim lvAlt As String = ""
+        Dim lvInc As String = ""
+        Dim lvAP As String = ""
+        Dim lvFP As String = ""
 
-        InicializaVariaveis(lvOwner, lvTable, lvColumns, ldfLinha)
+        InicializaVariaveis(lvAlt, lvInc, lvAP, lvFP)
 
         Dim wvCodErr As Short
         Dim wvCnt As Short

@@ -24,16 +24,16 @@ Partial Module Pack1
         Dim sProcesso As String = ""
         Dim sNomeTabela As String = ""
         Dim sErro As String = ""
-        Dim sCamposIni As String = ""
-        Dim sAlteraIni As String = ""
-        Dim sCamposIni2 As String = ""
-        Dim sCamposFim As String = ""
+        Dim sInc As String = ""
+        Dim sAlt As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         ' Fills the four fragments that wrap every ALTER column list, so this call must come
         ' before the first statement is built. Most ALTERs put the table name directly before
-        ' sCamposIni or sAlteraIni with no space between them, so those fragments must bring their
+        ' sInc or sAlt with no space between them, so those fragments must bring their
         ' own leading separator.
-        InicializaVariaveis(sAlteraIni, sCamposIni, sCamposIni2, sCamposFim)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         '--------------------------------------------
         '--Alterando TPLOGRAD
@@ -43,12 +43,12 @@ Partial Module Pack1
             ' added in one statement. If it exists, the step is skipped and control falls into the
             ' next label without pushing anything.
             sProcesso = "Alterando TPLOGRAD"
-            sSQL = "ALTER TABLE TPLOGRAD " & sCamposIni & sCamposIni2
+            sSQL = "ALTER TABLE TPLOGRAD " & sInc & sAP
             ' In the column-adding ALTERs, the last argument of fTpDado is 3 for every column
             ' except the last, which gets 4. A column appended to a step takes the 4, and the
             ' column before it changes to 3.
             sSQL = sSQL & "cadCodRAIS " & fTpDado(dbTexto, 10, False, 4)
-            sSQL = sSQL & sCamposFim
+            sSQL = sSQL & sFP
             sSeqCmds.Push(1)
             GoTo EXECUTA_CMD
         End If
@@ -90,12 +90,12 @@ Novo_MONITBIO:
         '--------------------------------------------
 RGL_HORARIO:
         ' This step has no existence check, so it runs on every pass of the pack. It uses
-        ' sAlteraIni instead of sCamposIni and passes 2 as fTpDado's last argument, unlike the
+        ' sAlt instead of sInc and passes 2 as fTpDado's last argument, unlike the
         ' column-adding steps.
         sProcesso = "Alterando RGL_HORARIO"
-        sSQL = "ALTER TABLE RGL_HORARIO" & sAlteraIni & sCamposIni2
+        sSQL = "ALTER TABLE RGL_HORARIO" & sAlt & sAP
         sSQL = sSQL & "RegRevezamento " & fTpDado(dbTexto, 100, False, 2)
-        sSQL = sSQL & sCamposFim
+        sSQL = sSQL & sFP
         sSeqCmds.Push(3)
         GoTo EXECUTA_CMD
 
@@ -105,12 +105,12 @@ RGL_HORARIO:
 RGL_HORARIO_2:
         If fSeJaExisteColuna("RGL_HORARIO", "ESHorDiaVariavel") = False Then
             sProcesso = "Alterando RGL_HORARIO"
-            sSQL = "ALTER TABLE RGL_HORARIO" & sCamposIni & sCamposIni2
+            sSQL = "ALTER TABLE RGL_HORARIO" & sInc & sAP
             sSQL = sSQL & "ESHorDiaVariavel " & fTpDado(dbInteger, 0, False, 3)
             sSQL = sSQL & "ESHorDeltaEntrada " & fTpDado(dbInteger, 0, False, 3)
             sSQL = sSQL & "ESHorDeltaSaida " & fTpDado(dbInteger, 0, False, 3)
             sSQL = sSQL & "ESDescTpJorOutros " & fTpDado(dbTexto, 100, False, 4)
-            sSQL = sSQL & sCamposFim
+            sSQL = sSQL & sFP
             sSeqCmds.Push(4)
             GoTo EXECUTA_CMD
         End If
@@ -121,7 +121,7 @@ RGL_HORARIO_2:
 RGL_HORARIO_DIA:
         If fSeJaExisteColuna("RGL_HORARIO_DIA", "ESTpIntervVariavel") = False Then
             sProcesso = "Alterando RGL_HORARIO_DIA"
-            sSQL = "ALTER TABLE RGL_HORARIO_DIA" & sCamposIni & sCamposIni2
+            sSQL = "ALTER TABLE RGL_HORARIO_DIA" & sInc & sAP
             sSQL = sSQL & "ESTpIntervVariavel " & fTpDado(dbInteger, 0, False, 3)
             sSQL = sSQL & "ESTpIntervFx1Ini " & fTpDado(dbTexto, 4, False, 3)
             sSQL = sSQL & "ESTpIntervFx1Fim " & fTpDado(dbTexto, 4, False, 3)
@@ -131,7 +131,7 @@ RGL_HORARIO_DIA:
             sSQL = sSQL & "ESTpIntervFx3Fim " & fTpDado(dbTexto, 4, False, 3)
             sSQL = sSQL & "ESTpIntervFx4Ini " & fTpDado(dbTexto, 4, False, 3)
             sSQL = sSQL & "ESTpIntervFx4Fim " & fTpDado(dbTexto, 4, False, 4)
-            sSQL = sSQL & sCamposFim
+            sSQL = sSQL & sFP
             sSeqCmds.Push(5)
             GoTo EXECUTA_CMD
         End If
@@ -142,9 +142,9 @@ RGL_HORARIO_DIA:
 ALT_GPRS:
         If fSeJaExisteColuna("GPRS", "grpIdSubstContrPatrObra") = False Then
             sProcesso = "Alterando GPRS"
-            sSQL = "ALTER TABLE GPRS" & sCamposIni & sCamposIni2
+            sSQL = "ALTER TABLE GPRS" & sInc & sAP
             sSQL = sSQL & "grpIdSubstContrPatrObra " & fTpDado(dbInteger, 0, False, 4)
-            sSQL = sSQL & sCamposFim
+            sSQL = sSQL & sFP
             sSeqCmds.Push(6)
             GoTo EXECUTA_CMD
         End If
@@ -155,12 +155,12 @@ ALT_GPRS:
 ALT_PESSOA_FIS_FUNC:
         If fSeJaExisteColuna("PESSOA_FIS_FUNC", "pffESProcJudIRRF") = False Then
             sProcesso = "Alterando PESSOA_FIS_FUNC"
-            sSQL = "ALTER TABLE PESSOA_FIS_FUNC" & sCamposIni & sCamposIni2
+            sSQL = "ALTER TABLE PESSOA_FIS_FUNC" & sInc & sAP
             sSQL = sSQL & "pffESProcJudIRRF " & fTpDado(dbInteger, 0, False, 3)
             sSQL = sSQL & "pffESProcJudIRRFNro " & fTpDado(dbTexto, 30, False, 3)
             sSQL = sSQL & "pffESProcJudINSS " & fTpDado(dbInteger, 0, False, 3)
             sSQL = sSQL & "pffESProcJudINSSNro " & fTpDado(dbTexto, 30, False, 4)
-            sSQL = sSQL & sCamposFim
+            sSQL = sSQL & sFP
             sSeqCmds.Push(7)
             GoTo EXECUTA_CMD
         End If
@@ -238,9 +238,9 @@ ALT_ESO_GPS_REC_REC_CLUBE:
         ' estVlrRetencao only if it lacks its own.
         If fSeJaExisteColuna("ESO_GPS_REC_REC_CLUBE", "estVlrRetencao") = False Then
             sProcesso = "Alterando ESO_GPS_REC_REC_CLUBE"
-            sSQL = "ALTER TABLE ESO_GPS_REC_REC_CLUBE" & sCamposIni & sCamposIni2
+            sSQL = "ALTER TABLE ESO_GPS_REC_REC_CLUBE" & sInc & sAP
             sSQL = sSQL & "estVlrRetencao " & fTpDado(7, 0, False, 4)
-            sSQL = sSQL & sCamposFim
+            sSQL = sSQL & sFP
             sSeqCmds.Push(10)
             GoTo EXECUTA_CMD
         End If
@@ -251,9 +251,9 @@ ALT_ESO_GPS_REC_REC_CLUBE:
 ALT_ESO_GPS_REC_REP_CLUBE:
         If fSeJaExisteColuna("ESO_GPS_REC_REP_CLUBE", "estVlrRetencao") = False Then
             sProcesso = "Alterando ESO_GPS_REC_REP_CLUBE"
-            sSQL = "ALTER TABLE ESO_GPS_REC_REP_CLUBE" & sCamposIni & sCamposIni2
+            sSQL = "ALTER TABLE ESO_GPS_REC_REP_CLUBE" & sInc & sAP
             sSQL = sSQL & "estVlrRetencao " & fTpDado(7, 0, False, 4)
-            sSQL = sSQL & sCamposFim
+            sSQL = sSQL & sFP
             sSeqCmds.Push(11)
             GoTo EXECUTA_CMD
         End If
@@ -449,10 +449,10 @@ Sel_ESO_GPS_ESPETAC_DESP_DESP_MO:
 ALT_PESSOA_FISICA:
         If fSeJaExisteColuna("PESSOA_FISICA", "pfiESDeficDeMental") = False Then
             sProcesso = "Alterando PESSOA_FISICA"
-            sSQL = "ALTER TABLE PESSOA_FISICA" & sCamposIni & sCamposIni2
+            sSQL = "ALTER TABLE PESSOA_FISICA" & sInc & sAP
             sSQL = sSQL & "pfiESDeficDeMental " & fTpDado(dbInteger, 0, False, 3)
             sSQL = sSQL & "pfiESDeficDeIntelectual " & fTpDado(dbInteger, 0, False, 4)
-            sSQL = sSQL & sCamposFim
+            sSQL = sSQL & sFP
             sSeqCmds.Push(18)
             GoTo EXECUTA_CMD
         End If
@@ -463,13 +463,13 @@ ALT_PESSOA_FISICA:
 ALT_PESSOA_FIS_FUNC_2:
         If fSeJaExisteColuna("PESSOA_FIS_FUNC", "pffESTpRegimeJor") = False Then
             sProcesso = "Alterando PESSOA_FIS_FUNC"
-            sSQL = "ALTER TABLE PESSOA_FIS_FUNC" & sCamposIni & sCamposIni2
+            sSQL = "ALTER TABLE PESSOA_FIS_FUNC" & sInc & sAP
             sSQL = sSQL & "pffESTpRegimeJor " & fTpDado(dbInteger, 0, False, 3)
             sSQL = sSQL & "pffESmotivoContratacao " & fTpDado(dbInteger, 0, False, 3)
             sSQL = sSQL & "pffEScpfSubstituido " & fTpDado(dbTexto, 20, False, 3)
             sSQL = sSQL & "pffESmatricTrabSubstituido " & fTpDado(dbTexto, 30, False, 3)
             sSQL = sSQL & "pffESdescSalVariavel " & fTpDado(dbTexto, 100, False, 4)
-            sSQL = sSQL & sCamposFim
+            sSQL = sSQL & sFP
             sSeqCmds.Push(19)
             GoTo EXECUTA_CMD
         End If
@@ -479,9 +479,9 @@ ALT_PESSOA_FIS_FUNC_APOSENT:
         ' group of columns is added on its own.
         If fSeJaExisteColuna("PESSOA_FIS_FUNC", "pffEStrabAposentado") = False Then
             sProcesso = "Alterando PESSOA_FIS_FUNC"
-            sSQL = "ALTER TABLE PESSOA_FIS_FUNC" & sCamposIni & sCamposIni2
+            sSQL = "ALTER TABLE PESSOA_FIS_FUNC" & sInc & sAP
             sSQL = sSQL & "pffEStrabAposentado " & fTpDado(dbInteger, 0, False, 4)
-            sSQL = sSQL & sCamposFim
+            sSQL = sSQL & sFP
             sSeqCmds.Push(20)
             GoTo EXECUTA_CMD
         End If
@@ -495,7 +495,7 @@ ALT_LOTE_INFO_ADM:
         ' the whole ALTER fails.
         If fSeJaExisteColuna("LOTE_INFO_ADM", "liaESIndMV") = False Then
             sProcesso = "Alterando LOTE_INFO_ADM"
-            sSQL = "ALTER TABLE LOTE_INFO_ADM" & sCamposIni & sCamposIni2
+            sSQL = "ALTER TABLE LOTE_INFO_ADM" & sInc & sAP
             sSQL = sSQL & "liaCodPessoaSupervAdic " & fTpDado(dbLong, 0, False, 3)
             sSQL = sSQL & "liaESIndMV " & fTpDado(dbInteger, 0, False, 3)
             sSQL = sSQL & "liaESIndSimples " & fTpDado(dbInteger, 0, False, 3)
@@ -551,7 +551,7 @@ ALT_LOTE_INFO_ADM:
             sSQL = sSQL & "liaESExtBairro " & fTpDado(dbTexto, 50, False, 3)
             sSQL = sSQL & "liaESExtNomeCidade " & fTpDado(dbTexto, 50, False, 3)
             sSQL = sSQL & "liaESExtCodPostal " & fTpDado(dbTexto, 20, False, 4)
-            sSQL = sSQL & sCamposFim
+            sSQL = sSQL & sFP
             sSeqCmds.Push(21)
             GoTo EXECUTA_CMD
         End If
@@ -561,12 +561,12 @@ ALT_LOTE_INFO_ADM_2:
         ' on databases where the first LOTE_INFO_ADM group was already present.
         If fSeJaExisteColuna("LOTE_INFO_ADM", "liaESTpRegimeJor") = False Then
             sProcesso = "Alterando LOTE_INFO_ADM"
-            sSQL = "ALTER TABLE LOTE_INFO_ADM" & sCamposIni & sCamposIni2
+            sSQL = "ALTER TABLE LOTE_INFO_ADM" & sInc & sAP
             sSQL = sSQL & "liaESTpRegimeJor " & fTpDado(dbInteger, 0, False, 3)
             sSQL = sSQL & "liaESmotivoContratacao " & fTpDado(dbInteger, 0, False, 3)
             sSQL = sSQL & "liaEScpfSubstituido " & fTpDado(dbTexto, 20, False, 3)
             sSQL = sSQL & "liaESmatricTrabSubstituido " & fTpDado(dbTexto, 30, False, 4)
-            sSQL = sSQL & sCamposFim
+            sSQL = sSQL & sFP
             sSeqCmds.Push(22)
             GoTo EXECUTA_CMD
         End If
@@ -577,12 +577,12 @@ ALT_LOTE_INFO_ADM_2:
 ALT_SAU_EXM_COMPL_QI:
         If fSeJaExisteColuna("SAU_EXM_COMPL_QI", "sq1Observacao1") = False Then
             sProcesso = "Alterando SAU_EXM_COMPL_QI"
-            sSQL = "ALTER TABLE SAU_EXM_COMPL_QI" & sCamposIni & sCamposIni2
+            sSQL = "ALTER TABLE SAU_EXM_COMPL_QI" & sInc & sAP
             sSQL = sSQL & "sq1Observacao1 " & fTpDado(dbTexto, 250, False, 3)
             sSQL = sSQL & "sq1Observacao2 " & fTpDado(dbTexto, 250, False, 3)
             sSQL = sSQL & "sq1Observacao3 " & fTpDado(dbTexto, 250, False, 3)
             sSQL = sSQL & "sq1CodMonitBiologica " & fTpDado(dbTexto, 3, False, 4)
-            sSQL = sSQL & sCamposFim
+            sSQL = sSQL & sFP
             sSeqCmds.Push(23)
             GoTo EXECUTA_CMD
         End If
@@ -592,12 +592,12 @@ ALT_SAU_EXM_COMPL_QI:
 ALT_SAU_EXM_COMPL_QII:
         If fSeJaExisteColuna("SAU_EXM_COMPL_QII", "sq2Observacao1") = False Then
             sProcesso = "Alterando SAU_EXM_COMPL_QII"
-            sSQL = "ALTER TABLE SAU_EXM_COMPL_QII" & sCamposIni & sCamposIni2
+            sSQL = "ALTER TABLE SAU_EXM_COMPL_QII" & sInc & sAP
             sSQL = sSQL & "sq2Observacao1 " & fTpDado(dbTexto, 250, False, 3)
             sSQL = sSQL & "sq2Observacao2 " & fTpDado(dbTexto, 250, False, 3)
             sSQL = sSQL & "sq2Observacao3 " & fTpDado(dbTexto, 250, False, 3)
             sSQL = sSQL & "sq2CodMonitBiologica " & fTpDado(dbTexto, 3, False, 4)
-            sSQL = sSQL & sCamposFim
+            sSQL = sSQL & sFP
             sSeqCmds.Push(24)
             GoTo EXECUTA_CMD
         End If
@@ -608,10 +608,10 @@ ALT_SAU_EXM_COMPL_QII:
 ALT_EXAME_MEDICO_PESSOA:
         If fSeJaExisteColuna("EXAME_MEDICO_PESSOA", "expCodMonitBiologica") = False Then
             sProcesso = "Alterando EXAME_MEDICO_PESSOA"
-            sSQL = "ALTER TABLE EXAME_MEDICO_PESSOA" & sCamposIni & sCamposIni2
+            sSQL = "ALTER TABLE EXAME_MEDICO_PESSOA" & sInc & sAP
             sSQL = sSQL & "expCodMonitBiologica " & fTpDado(dbTexto, 3, False, 3)
             sSQL = sSQL & "expExpExcessiva " & fTpDado(dbInteger, 0, False, 4)
-            sSQL = sSQL & sCamposFim
+            sSQL = sSQL & sFP
             sSeqCmds.Push(25)
             GoTo EXECUTA_CMD
         End If
@@ -622,11 +622,11 @@ ALT_EXAME_MEDICO_PESSOA_3:
         ' group above, so either group can be added without the other.
         If fSeJaExisteColuna("EXAME_MEDICO_PESSOA", "expMonitBiologica") = False Then
             sProcesso = "Alterando EXAME_MEDICO_PESSOA"
-            sSQL = "ALTER TABLE EXAME_MEDICO_PESSOA" & sCamposIni & sCamposIni2
+            sSQL = "ALTER TABLE EXAME_MEDICO_PESSOA" & sInc & sAP
             sSQL = sSQL & "expMonitBiologica " & fTpDado(dbInteger, 0, False, 3)
             sSQL = sSQL & "expDtIniMonitoracao " & fTpDado(8, 0, False, 3)
             sSQL = sSQL & "expDtFimMonitoracao " & fTpDado(8, 0, False, 4)
-            sSQL = sSQL & sCamposFim
+            sSQL = sSQL & sFP
             sSeqCmds.Push(26)
             GoTo EXECUTA_CMD
         End If
@@ -667,11 +667,11 @@ ALT_SAU_LOT_CARGO_RISCO_EXAME:
 ALT_SAU_LOT_CARGO_RISCO:
         If fSeJaExisteColuna("SAU_LOT_CARGO_RISCO", "slrMonitBiologica") = False Then
             sProcesso = "Alterando SAU_LOT_CARGO_RISCO"
-            sSQL = "ALTER TABLE SAU_LOT_CARGO_RISCO" & sCamposIni & sCamposIni2
+            sSQL = "ALTER TABLE SAU_LOT_CARGO_RISCO" & sInc & sAP
             sSQL = sSQL & "slrMonitBiologica " & fTpDado(dbInteger, 0, False, 3)
             sSQL = sSQL & "slrDtIniMonitoracao " & fTpDado(8, 0, False, 3)
             sSQL = sSQL & "slrDtFimMonitoracao " & fTpDado(8, 0, False, 4)
-            sSQL = sSQL & sCamposFim
+            sSQL = sSQL & sFP
             sSeqCmds.Push(28)
             GoTo EXECUTA_CMD
         End If
@@ -716,10 +716,10 @@ ALT_FICHAFINANC_DETALHE_BENEF:
         ' sets the type column.
         If fSeJaExisteColuna("FICHAFINANC_DETALHE_BENEF", "finCodigoIdentificacao") = False Then
             sProcesso = "Alterando FICHAFINANC_DETALHE_BENEF"
-            sSQL = "ALTER TABLE FICHAFINANC_DETALHE_BENEF" & sCamposIni & sCamposIni2
+            sSQL = "ALTER TABLE FICHAFINANC_DETALHE_BENEF" & sInc & sAP
             sSQL = sSQL & "finCodigoIdentificacao " & fTpDado(dbTexto, 10, False, 3)
             sSQL = sSQL & "finCodigoIdentificacaoTipo " & fTpDado(dbInteger, 0, False, 4)
-            sSQL = sSQL & sCamposFim
+            sSQL = sSQL & sFP
             sSeqCmds.Push(30)
             GoTo EXECUTA_CMD
         Else
@@ -778,10 +778,10 @@ CRIA_PARAMETRO_ESOCIAL_EMPRESA:
 ALT_SAU_PERFIL_PROF_RESP:
         If fSeJaExisteColuna("SAU_PERFIL_PROF_RESP", "scrCodEmpMedico") = False Then
             sProcesso = "Alterando SAU_PERFIL_PROF_RESP"
-            sSQL = "ALTER TABLE SAU_PERFIL_PROF_RESP" & sCamposIni & sCamposIni2
+            sSQL = "ALTER TABLE SAU_PERFIL_PROF_RESP" & sInc & sAP
             sSQL = sSQL & "scrCodEmpMedico " & fTpDado(dbTexto, 3, False, 3)
             sSQL = sSQL & "scrCodMedico " & fTpDado(dbLong, 0, False, 4)
-            sSQL = sSQL & sCamposFim
+            sSQL = sSQL & sFP
             sSeqCmds.Push(33)
             GoTo EXECUTA_CMD
         End If
@@ -793,9 +793,9 @@ ALT_SAU_CIPA_MEMBRO:
         '--------------------------------------------
         If fSeJaExisteColuna("SAU_CIPA_MEMBRO", "cipESTipoMembro") = False Then
             sProcesso = "Alterando SAU_CIPA_MEMBRO"
-            sSQL = "ALTER TABLE SAU_CIPA_MEMBRO" & sCamposIni & sCamposIni2
+            sSQL = "ALTER TABLE SAU_CIPA_MEMBRO" & sInc & sAP
             sSQL = sSQL & "cipESTipoMembro " & fTpDado(dbInteger, 0, False, 4)
-            sSQL = sSQL & sCamposFim
+            sSQL = sSQL & sFP
             sSeqCmds.Push(34)
             GoTo EXECUTA_CMD
         End If
@@ -806,14 +806,14 @@ ALT_PESSOA_FIS_FUNC_3:
         '--------------------------------------------
         If fSeJaExisteColuna("PESSOA_FIS_FUNC", "pffEStrabNaoResidente") = False Then
             sProcesso = "Alterando PESSOA_FIS_FUNC"
-            sSQL = "ALTER TABLE PESSOA_FIS_FUNC" & sCamposIni & sCamposIni2
+            sSQL = "ALTER TABLE PESSOA_FIS_FUNC" & sInc & sAP
             sSQL = sSQL & "pffEStrabNaoResidente " & fTpDado(dbInteger, 0, False, 3)
             sSQL = sSQL & "pffESindNIF " & fTpDado(dbInteger, 0, False, 3)
             sSQL = sSQL & "pffESnifBeneficiario " & fTpDado(dbTexto, 20, False, 3)
             sSQL = sSQL & "pffESrelFontePagadora " & fTpDado(dbLong, 0, False, 3)
             sSQL = sSQL & "pffESindSuspExigibilidade " & fTpDado(dbInteger, 0, False, 3)
             sSQL = sSQL & "pffESdtLaudoMolestia " & fTpDado(8, 0, False, 4)
-            sSQL = sSQL & sCamposFim
+            sSQL = sSQL & sFP
             ' There is no GoTo here. Leaving the If falls straight onto EXECUTA_CMD, and Case 35
             ' then ends at Finaliza.
             sSeqCmds.Push(35)

@@ -14,10 +14,10 @@ Partial Module Pack1
         Dim sMsg As String = ""
         Dim iAtual As Short
         Dim nProgresso As Double
-        Dim sCodFuncao As String = ""
-        Dim sDenFuncao As String = ""
-        Dim sDatIniVigencia As String = ""
-        Dim sDatFimVigencia As String = ""
+        Dim sAlt As String = ""
+        Dim sInc As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
         ' Stands in for GoSub: each step pushes the label number to come back to, jumps to Trata,
         ' and Trata pops it. Every push needs a matching Case in the Select at the end.
         Dim st_giro_pilha As New System.Collections.Generic.Stack(Of Integer)
@@ -41,7 +41,7 @@ Partial Module Pack1
             End If
         End If
         'Inicializa as variaveis
-        Call InicializaVariaveis(sCodFuncao, sDenFuncao, sDatIniVigencia, sDatFimVigencia)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
         ' Each table is created only when missing, so rerunning the upgrade skips work that is
         ' already done.
         If Not fSeJaExisteTabela("LINHA_NEGOCIO") Then
@@ -169,10 +169,10 @@ Trata:
         Dim sMsg As String = ""
         Dim iAtual As Short
         Dim nProgresso As Double
-        Dim sCodFuncao As String = ""
-        Dim sDenFuncao As String = ""
-        Dim sDatIniVigencia As String = ""
-        Dim sDatFimVigencia As String = ""
+        Dim sAlt As String = ""
+        Dim sInc As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
         Dim st_giro_pilha As New System.Collections.Generic.Stack(Of Integer)
         With oProg
             .CR_iAtivaGlobal = False
@@ -194,7 +194,7 @@ Trata:
             End If
         End If
         'Inicializa as variaveis
-        Call InicializaVariaveis(sCodFuncao, sDenFuncao, sDatIniVigencia, sDatFimVigencia)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         ' Dropping discards every row in the existing table, which is then rebuilt with the layout
         ' below.
@@ -299,10 +299,10 @@ Trata:
         Dim sMsg As String = ""
         Dim iAtual As Short
         Dim nProgresso As Double
-        Dim sCodFuncao As String = ""
-        Dim sDenFuncao As String = ""
-        Dim sDatIniVigencia As String = ""
-        Dim sDatFimVigencia As String = ""
+        Dim sAlt As String = ""
+        Dim sInc As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
         Dim st_giro_pilha As New System.Collections.Generic.Stack(Of Integer)
         With oProg
             .CR_iAtivaGlobal = False
@@ -324,7 +324,7 @@ Trata:
             End If
         End If
         'Inicializa as variaveis
-        Call InicializaVariaveis(sCodFuncao, sDenFuncao, sDatIniVigencia, sDatFimVigencia)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         ' The primary key spans nine columns, so one row per combination of local company,
         ' station, person, edition, level, period, company, branch and lotação.

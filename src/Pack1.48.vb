@@ -26,13 +26,13 @@ Partial Module Pack1
         '<VERSAO><DATA>04/02/2008</DATA><MOTIVO>SVC 597 - Atualizações estruturais</MOTIVO>
         Dim sSQL As String = ""
         Dim sProcesso As String = ""
-        Dim sTableComplemento As String = ""
+        Dim sAlt As String = ""
         Dim sMsg As String = ""
         Dim iPos As Short
         Dim iPos1 As Short
-        Dim sTabela As String = ""
-        Dim sLinha As String = ""
-        Dim sLinhaFim As String = ""
+        Dim sInc As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
         Dim iProg As Short
         Dim lQtd As Double
         Dim rs As Recordset
@@ -71,19 +71,19 @@ Partial Module Pack1
             End If
         End If
 
-        InicializaVariaveis(sTableComplemento, sTabela, sLinha, sLinhaFim)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         ' Only FimAvalAuto is checked, since all three columns are added in one statement.
         If Not fSeJaExisteColuna("AVD_FICHA_PESSOA_HEADER", "FimAvalAuto") Then
             sProcesso = "Alterando AVD_FICHA_PESSOA_HEADER"
 
-            sSQL = "ALTER TABLE AVD_FICHA_PESSOA_HEADER" & sTabela & sLinha
+            sSQL = "ALTER TABLE AVD_FICHA_PESSOA_HEADER" & sInc & sAP
             sSQL = sSQL & "FimAvalAuto " & fTpDado(3, 0, False, 3)
             sSQL = sSQL & "FimAvalGestor " & fTpDado(3, 0, False, 3)
-            ' The last column of each ALTER list passes 4 where earlier ones pass 3, and sLinhaFim
+            ' The last column of each ALTER list passes 4 where earlier ones pass 3, and sFP
             ' follows it.
             sSQL = sSQL & "FimAvalFinal " & fTpDado(3, 0, False, 4)
-            sSQL = sSQL & sLinhaFim
+            sSQL = sSQL & sFP
 
             ' Every push value needs a matching label and a matching Case in the executor.
             iStack.Push(1)
@@ -94,10 +94,10 @@ Partial Module Pack1
         If Not fSeJaExisteColuna("AVD_FICHA_PESSOA", "NotaAuto") Then
             sProcesso = "Alterando AVD_FICHA_PESSOA"
 
-            sSQL = "ALTER TABLE AVD_FICHA_PESSOA" & sTabela & sLinha
+            sSQL = "ALTER TABLE AVD_FICHA_PESSOA" & sInc & sAP
             sSQL = sSQL & "NotaAuto " & fTpDado(3, 0, False, 3)
             sSQL = sSQL & "NotaGestor " & fTpDado(3, 0, False, 4)
-            sSQL = sSQL & sLinhaFim
+            sSQL = sSQL & sFP
 
             iStack.Push(2)
             GoTo AddTabelaSvcPack
@@ -139,10 +139,10 @@ Partial Module Pack1
         If Not fSeJaExisteColuna("WEB_AVALDESEMP_PARAMETRO", "DataFim") Then
             sProcesso = "Alterando WEB_AVALDESEMP_PARAMETRO"
 
-            sSQL = "ALTER TABLE WEB_AVALDESEMP_PARAMETRO" & sTabela & sLinha
+            sSQL = "ALTER TABLE WEB_AVALDESEMP_PARAMETRO" & sInc & sAP
             sSQL = sSQL & "DataFim " & fTpDado(oLib.CR_nTipoCampoData, 0, False, 3)
             sSQL = sSQL & "DataAntecedencia " & fTpDado(oLib.CR_nTipoCampoData, 0, False, 4)
-            sSQL = sSQL & sLinhaFim
+            sSQL = sSQL & sFP
 
             iStack.Push(4)
             GoTo AddTabelaSvcPack
@@ -179,9 +179,9 @@ Partial Module Pack1
         If Not fSeJaExisteColuna("AVD_FICHA_PESSOA_HEADER", "NotaMediaTecnica") Then
             sProcesso = "Alterando AVD_FICHA_PESSOA_HEADER"
 
-            sSQL = "ALTER TABLE AVD_FICHA_PESSOA_HEADER" & sTabela & sLinha
+            sSQL = "ALTER TABLE AVD_FICHA_PESSOA_HEADER" & sInc & sAP
             sSQL = sSQL & "NotaMediaTecnica " & fTpDado(oLib.CR_nTipoCampoNumero, 0, False, 4)
-            sSQL = sSQL & sLinhaFim
+            sSQL = sSQL & sFP
 
             iStack.Push(6)
             GoTo AddTabelaSvcPack
@@ -191,10 +191,10 @@ Partial Module Pack1
         If Not fSeJaExisteColuna("AVD_NIVEL_HIERARQUICO", "PesoMediaTecnica") Then
             sProcesso = "Alterando AVD_NIVEL_HIERARQUICO"
 
-            sSQL = "ALTER TABLE AVD_NIVEL_HIERARQUICO" & sTabela & sLinha
+            sSQL = "ALTER TABLE AVD_NIVEL_HIERARQUICO" & sInc & sAP
             sSQL = sSQL & "PesoMediaTecnica " & fTpDado(oLib.CR_nTipoCampoNumero, 0, False, 3)
             sSQL = sSQL & "PesoMediaAvaliacao " & fTpDado(oLib.CR_nTipoCampoNumero, 0, False, 4)
-            sSQL = sSQL & sLinhaFim
+            sSQL = sSQL & sFP
 
             iStack.Push(7)
             GoTo AddTabelaSvcPack
@@ -296,14 +296,14 @@ AddTabelaSvcPack:
         '<VERSAO><DATA>07/04/2008</DATA><MOTIVO>SVC 598 - Atualizações estruturais</MOTIVO>
         Dim sSQL As String = ""
         Dim sProcesso As String = ""
-        Dim sTableComplemento As String = ""
+        Dim sAlt As String = ""
         Dim sMsg As String = ""
         Dim iPos As Short
         Dim iPos1 As Short
-        Dim sTabela As String = ""
+        Dim sInc As String = ""
         Dim sNomeTabela As String = ""
-        Dim sLinha As String = ""
-        Dim sLinhaFim As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
         Dim iProg As Short
         Dim lQtd As Double
         Dim iStack As New Stack(Of Integer)
@@ -335,7 +335,7 @@ AddTabelaSvcPack:
             End If
         End If
 
-        InicializaVariaveis(sTableComplemento, sTabela, sLinha, sLinhaFim)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         sProcesso = "Atualizando Características..."
 
@@ -450,14 +450,14 @@ SQLExec:
         '<VERSAO><DATA>30/04/2008</DATA>
         Dim sSQL As String = ""
         Dim sProcesso As String = ""
-        Dim sTableComplemento As String = ""
+        Dim sAlt As String = ""
         Dim sMsg As String = ""
         Dim iPos As Short
         Dim iPos1 As Short
-        Dim sTabela As String = ""
+        Dim sInc As String = ""
         Dim sNomeTabela As String = ""
-        Dim sLinha As String = ""
-        Dim sLinhaFim As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
         Dim iProg As Short
         Dim lQtd As Double
         Dim iStack As New Stack(Of Integer)
@@ -489,7 +489,7 @@ SQLExec:
             End If
         End If
 
-        InicializaVariaveis(sTableComplemento, sTabela, sLinha, sLinhaFim)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         ' The drops must come before the creates so the tables are rebuilt with the column lists
         ' below.

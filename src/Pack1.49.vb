@@ -35,9 +35,9 @@ Partial Module Pack1
 		Dim iConta As Short
 
 		' Usado em campo tipo DATA ("D/N/") e "DH/N/"
-		Dim sTemp As String = "", sTemp1 As String = "", sTemp2 As String = ""
+		Dim sAlt As String = "", sInc As String = "", sAP As String = ""
 
-		Dim sScript As String = ""
+		Dim sFP As String = ""
 
 		With oProg
 			.CR_iAtivaGlobal = False
@@ -67,7 +67,7 @@ Partial Module Pack1
 			End If
 		End If
 		' Inicializa Variaveis por tipo de banco de Dados.
-		InicializaVariaveis(sTemp, sTemp1, sTemp2, sScript)
+		InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
 		PASSO: 
 		'--------------------------------------------------------------------------------------------------
@@ -219,9 +219,9 @@ Partial Module Pack1
 		Dim sTextoErro As String = ""
 
 		' Usado em campo tipo DATA ("D/N/") e "DH/N/"
-		Dim sTemp As String = "", sTemp1 As String = "", sTemp2 As String = ""
+		Dim sAlt As String = "", sInc As String = "", sAP As String = ""
 
-		Dim sScript As String = ""
+		Dim sFP As String = ""
 
 		With oProg
 			.CR_iAtivaGlobal = False
@@ -250,7 +250,7 @@ Partial Module Pack1
 		End If
 
 		' Inicializa Variaveis por tipo de banco de Dados.
-		InicializaVariaveis(sTemp, sTemp1, sTemp2, sScript)
+		InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
 		' If CPA_IMAGEM_PONTO already has Cracha, the whole pack is treated as applied and every
 		' step below is skipped.
@@ -271,9 +271,9 @@ Partial Module Pack1
 		'¨ SE GUIA Usa qualquer outro conector, insira os passos dele aqui, para
 		If mClasseBD = 0 Then
 			'¨ Alterando o campo Codigo...
-			sComando = "ALTER TABLE CPA_CRACHA" & sTemp & sTemp2
+			sComando = "ALTER TABLE CPA_CRACHA" & sAlt & sAP
 			sComando = sComando & "Codigo " & fTpDado(10, 50, True, 4) 'Depende
-			sComando = sComando & sScript
+			sComando = sComando & sFP
 			vPassos.Push(1)
 			GoTo SCRIPT
 		Else
@@ -330,9 +330,9 @@ Partial Module Pack1
 		'¨ SE GUIA Usa qualquer outro conector, insira os passos dele aqui, para
 		If mClasseBD = 0 Then
 			'¨ Alterando o campo Cracha...
-			sComando = "ALTER TABLE CPA_ESCALA_DETALHE" & sTemp & sTemp2
+			sComando = "ALTER TABLE CPA_ESCALA_DETALHE" & sAlt & sAP
 			sComando = sComando & "Cracha " & fTpDado(10, 50, True, 4) 'Depende
-			sComando = sComando & sScript
+			sComando = sComando & sFP
 			vPassos.Push(5)
 			GoTo SCRIPT
 		Else
@@ -386,9 +386,9 @@ Partial Module Pack1
 		'¨ SE GUIA Usa qualquer outro conector, insira os passos dele aqui, para
 		If mClasseBD = 0 Then
 			'¨ Alterando o campo Cracha...
-			sComando = "ALTER TABLE CPA_PESSOA" & sTemp & sTemp2
+			sComando = "ALTER TABLE CPA_PESSOA" & sAlt & sAP
 			sComando = sComando & "Cracha " & fTpDado(10, 50, False, 4)  'Depende
-			sComando = sComando & sScript
+			sComando = sComando & sFP
 			vPassos.Push(9)
 			GoTo SCRIPT
 		Else
@@ -440,13 +440,13 @@ Partial Module Pack1
 		'--------------------------------------------------
 		'
 		If fSeJaExisteColuna("CPA_IMAGEM_PONTO", "Cracha") = False Then
-			' This column is added by ALTER on every engine. It uses sTemp1 rather than the sTemp
+			' This column is added by ALTER on every engine. It uses sInc rather than the sAlt
 			' prefix used by the mClasseBD = 0 alters.
 			sProcesso = "Alterando CPA_IMAGEM_PONTO"
 			'¨ SE GUIA Usa qualquer outro conector, insira os passos dele aqui, para
-			sComando = "ALTER TABLE CPA_IMAGEM_PONTO" & sTemp1 & sTemp2
+			sComando = "ALTER TABLE CPA_IMAGEM_PONTO" & sInc & sAP
 			sComando = sComando & "Cracha " & fTpDado(10, 50, False, 4)  'Depende
-			sComando = sComando & sScript
+			sComando = sComando & sFP
 			vPassos.Push(13)
 			GoTo SCRIPT
 		End If

@@ -17,13 +17,13 @@ Partial Module Pack1
 		) As String
 		Dim sSql As String
 		Dim nPos1, nPos2 As Short
-		Dim sCmd, sPack60, sObs As String
+		Dim sProcesso, sPack60, sObs As String
 		Dim n_Produto, nPos As Short
 		Dim nPesoProg, nCountProg As Double
 		Dim sErro, sParam As String
-		Dim sEspec As String
-		Dim sFlx As String
-		Dim sOldTabela, sOldTabela1 As String
+		Dim sFP As String
+		Dim sAP As String
+		Dim sOldTabela, sInc As String
 		Dim nVezes As Short
         Dim iStatus As Short
 
@@ -52,7 +52,7 @@ Partial Module Pack1
 		' Oracle tables need both a data and an index tablespace. If the dialog ends without them,
 		' nothing is created.
 		If mClasseBD = ORACLE_ And (gsTSDADOS = "" Or gsTSINDEX = "") Then
-			sCmd = ("Solicitação Tablespaces")
+			sProcesso = ("Solicitação Tablespaces")
 			SPTablespace.ShowDialog()
 			If Not gfTSStatus Then
 				fSvcPack602 = "Tablespaces não informadas!"
@@ -61,10 +61,10 @@ Partial Module Pack1
 			End If
 		End If
 
-		InicializaVariaveis(sOldTabela, sOldTabela1, sFlx, sEspec)
+		InicializaVariaveis(sOldTabela, sInc, sAP, sFP)
 		
 		If Not fSeJaExisteTabela("CST_CRL_HIST_PROFISSIONAL") Then
-			sCmd = "Criando CST_CRL_HIST_PROFISSIONAL"
+			sProcesso = "Criando CST_CRL_HIST_PROFISSIONAL"
 			sSql = "CREATE " & mTableComplemento & " TABLE CST_CRL_HIST_PROFISSIONAL ("
 			sSql = sSql & "CodPessoa " & fTpDado(TpLong_, 0, True) 'NÃO NULO
 			sSql = sSql & "NroSequencial " & fTpDado(TpTiny_, 0, True) 'NÃO NULO
@@ -100,7 +100,7 @@ Partial Module Pack1
         '
 NEXTSTEP1:
         If Not fSeJaExisteTabela("CST_DIVULGACOES_TEC") Then
-			sCmd = "Criando CST_DIVULGACOES_TEC"
+			sProcesso = "Criando CST_DIVULGACOES_TEC"
 			sSql = "CREATE " & mTableComplemento & " TABLE CST_DIVULGACOES_TEC ("
 			sSql = sSql & "CodPessoa " & fTpDado(TpLong_, 0, True) 'NÃO NULO
 			sSql = sSql & "NroSequencial " & fTpDado(TpTiny_, 0, True) 'NÃO NULO
@@ -126,7 +126,7 @@ NEXTSTEP1:
         '
 NEXTSTEP2:
         If Not fSeJaExisteTabela("CST_IDIOMAS") Then
-			sCmd = "Criando CST_IDIOMAS"
+			sProcesso = "Criando CST_IDIOMAS"
 			sSql = "CREATE " & mTableComplemento & " TABLE CST_IDIOMAS ("
 			sSql = sSql & "CodPessoa " & fTpDado(TpLong_, 0, True) 'NÃO NULO
 			sSql = sSql & "NroSequencial " & fTpDado(TpTiny_, 0, True) 'NÃO NULO
@@ -151,7 +151,7 @@ NEXTSTEP2:
         '
 NEXTSTEP3:
         If Not fSeJaExisteTabela("NVLIDIOM") Then
-			sCmd = "Criando NVLIDIOM"
+			sProcesso = "Criando NVLIDIOM"
 			sSql = "CREATE " & mTableComplemento & " TABLE NVLIDIOM ("
 			sSql = sSql & "cadCodDetAssunto " & fTpDado(TpTexto_, 10, True) 'NÃO NULO
 			sSql = sSql & "cadDenominacao " & fTpDado(TpTexto_, 50)
@@ -169,7 +169,7 @@ NEXTSTEP3:
 		End If
         '
 NEXTSTEP4:
-        sCmd = "Atualizando Características..."
+        sProcesso = "Atualizando Características..."
 		' Deleting before inserting lets the characteristic be registered again without
 		' duplicating it. This runs even when every table already existed.
 		sSql = "DELETE FROM CARACTERISTICA_HEADER WHERE cahCodAssunto='NVLIDIOM'"
@@ -190,7 +190,7 @@ fim0:
         Exit Function
         '
 NextStep:
-		sErro = "(" & CStr(Err.Number) & ")-" & Err.Description & vbCrLf & "Processo: " & sCmd & vbCrLf & sSql
+		sErro = "(" & CStr(Err.Number) & ")-" & Err.Description & vbCrLf & "Processo: " & sProcesso & vbCrLf & sSql
 		If MsgBox6(sErro & "!Continua atualização?", MsgBoxStyle.YesNo, "Confirmação") = MsgBoxResult.Yes Then
 			' Resume Next continues after the failed statement. The return number was pushed
 			' before the jump, so a failed Execute still reaches the pop and returns to the next
@@ -214,7 +214,7 @@ Executa0:
         End If
         '
         nVezes = nVezes + 1
-        nPos = oProg.CR_SetProgresso(sCmd, nVezes * nCountProg)
+        nPos = oProg.CR_SetProgresso(sProcesso, nVezes * nCountProg)
         DoEvents6()
         '
         If Pilha.Count = 0 Then

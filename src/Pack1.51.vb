@@ -27,10 +27,10 @@ Partial Module Pack1
         Dim viCount As Short, viMax As Double
         Dim vMsg As String
         Dim voPilha As New Stack(Of Int32)
-        Dim vbAlteraColunas As String
-        Dim vbCriaPKs As String
-        Dim vRegistroDDL As String
-        Dim vRegistroLog As String
+        Dim vAlt As String
+        Dim vInc As String
+        Dim vAP As String
+        Dim vFP As String
 
         On Error GoTo RotErro
 
@@ -65,7 +65,7 @@ Partial Module Pack1
         End If
 
         ' Called for the same setup as other packs. Nothing below reads these four values.
-        InicializaVariaveis(vbAlteraColunas, vbCriaPKs, vRegistroDDL, vRegistroLog)
+        InicializaVariaveis(vAlt, vInc, vAP, vFP)
 
 Inicio:
 
@@ -463,10 +463,10 @@ FimTable:
         Dim viCount As Short, viMax As Double
         Dim vMsg As String
         Dim voPilha As New Stack(Of Int32)
-        Dim vbAlteraColunas As String
-        Dim vbCriaPKs As String
-        Dim vRegistroDDL As String
-        Dim vRegistroLog As String
+        Dim vAlt As String
+        Dim vInc As String
+        Dim vAP As String
+        Dim vFP As String
 
         On Error GoTo RotErro
 
@@ -498,7 +498,7 @@ FimTable:
             End If
         End If
 
-        InicializaVariaveis(vbAlteraColunas, vbCriaPKs, vRegistroDDL, vRegistroLog)
+        InicializaVariaveis(vAlt, vInc, vAP, vFP)
 
 Inicio:
 

@@ -24,11 +24,11 @@ Partial Module Pack1
         Dim iPosFim As Short
         Dim sTabelaCriar As String = ""
         Dim sErro As String = ""
-        Dim sCR_Nome As String = ""
-        Dim sCR_Tipo As String = ""
+        Dim sAlt As String = ""
+        Dim sAP As String = ""
 
-        Dim sCr_Operador As String = ""
-        Dim sCR_Terminator As String = ""
+        Dim sInc As String = ""
+        Dim sFP As String = ""
         Dim dContador As Double
         Dim iProgress As Short
 
@@ -55,13 +55,13 @@ Partial Module Pack1
             End If
         End If
 
-        InicializaVariaveis(sCR_Nome, sCr_Operador, sCR_Tipo, sCR_Terminator)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
         If Not fSeJaExisteColuna("WEB_AVALDESEMP_PARAMETRO", "DataFim") Then
             sOperacao = "Alterando WEB_AVALDESEMP_PARAMETRO"
-            I_Sql = "ALTER TABLE WEB_AVALDESEMP_PARAMETRO" & sCr_Operador & sCR_Tipo
+            I_Sql = "ALTER TABLE WEB_AVALDESEMP_PARAMETRO" & sInc & sAP
             I_Sql = I_Sql & "DataFim " & fTpDado(8, 0, False, 3)
             I_Sql = I_Sql & "DataAntecedencia " & fTpDado(8, 0, False, 4)
-            I_Sql = I_Sql & sCR_Terminator
+            I_Sql = I_Sql & sFP
 
             ' Code 1 returns to Linha_Abre_Parametros, so DataFim is filled right after the column
             ' exists.
@@ -105,9 +105,9 @@ Linha_Processa_Parametros_Fim:
 Linha_Verifica_Antecedencia:
         If Not fSeJaExisteColuna("WEB_AVALDESEMP_PARAMETRO", "DataAntecedencia") Then
             sOperacao = "Alterando WEB_AVALDESEMP_PARAMETRO"
-            I_Sql = "ALTER TABLE WEB_AVALDESEMP_PARAMETRO" & sCr_Operador & sCR_Tipo
+            I_Sql = "ALTER TABLE WEB_AVALDESEMP_PARAMETRO" & sInc & sAP
             I_Sql = I_Sql & "DataAntecedencia " & fTpDado(8, 0, False, 4)
-            I_Sql = I_Sql & sCR_Terminator
+            I_Sql = I_Sql & sFP
             pilha.Push(3)
         Else
             GoTo Linha_Setando_Versao
@@ -184,11 +184,11 @@ Linha_Executa:
         Dim iPosFim As Short
         Dim sTabelaCriar As String = ""
         Dim sErro As String = ""
-        Dim sCR_Nome As String = ""
-        Dim sCR_Tipo As String = ""
+        Dim sAlt As String = ""
+        Dim sAP As String = ""
 
-        Dim sCr_Operador As String = ""
-        Dim sCR_Terminator As String = ""
+        Dim sInc As String = ""
+        Dim sFP As String = ""
         Dim dContador As Double
         Dim iProgress As Short
 
@@ -213,16 +213,16 @@ Linha_Executa:
             End If
         End If
 
-        InicializaVariaveis(sCR_Nome, sCr_Operador, sCR_Tipo, sCR_Terminator)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
         ' Only finCodigoIdentificacao decides. When it exists, nothing runs, whatever the state of
         ' finCodigoIdentificacaoTipo.
         If Not fSeJaExisteColuna("FICHAFINANC_DETALHE_BENEF", "finCodigoIdentificacao") Then
             sOperacao = "Alterando FICHAFINANC_DETALHE_BENEF"
             'FICHAFINANC_DETALHE_BENEF
-            I_Sql = "ALTER TABLE FICHAFINANC_DETALHE_BENEF" & sCr_Operador & sCR_Tipo
+            I_Sql = "ALTER TABLE FICHAFINANC_DETALHE_BENEF" & sInc & sAP
             I_Sql = I_Sql & "finCodigoIdentificacao " & fTpDado(10, 10, False, 3)
             I_Sql = I_Sql & "finCodigoIdentificacaoTipo " & fTpDado(3, 0, False, 4)
-            I_Sql = I_Sql & sCR_Terminator
+            I_Sql = I_Sql & sFP
 
             pilha.Push(1)
             GoTo Linha_Processa_FICHAFINANC_DETALHE_BENEF

@@ -16,14 +16,14 @@ Partial Module Pack1
         Dim vTamanho As Short
         Dim vPosicao As Short
         Dim vNomTabela As String = ""
-        Dim vCodFuncao As String = ""
+        Dim vInc As String = ""
         Dim vAux As String = ""
         Dim X As Short
         Dim mPercent As Double
         Dim vNomeServico As String = ""
-        Dim vVersao As String = ""
-        Dim vCodSistema As String = ""
-        Dim vTotalEnvelope As String = ""
+        Dim vAlt As String = ""
+        Dim vAP As String = ""
+        Dim vFP As String = ""
 
         ' Step ids pushed before each jump to PROCESSA_SQL so the dispatch at its end knows where
         ' to resume. The values must stay distinct, because the Select Case matches on them.
@@ -80,7 +80,7 @@ Partial Module Pack1
                 Exit Function
             End If
         End If
-        InicializaVariaveis(vVersao, vCodFuncao, vCodSistema, vTotalEnvelope)
+        InicializaVariaveis(vAlt, vInc, vAP, vFP)
 
         'SP#937
         '------
@@ -554,14 +554,14 @@ PROCESSA_SQL:
         Dim vTamanho As Short
         Dim vPosicao As Short
         Dim vNomTabela As String = ""
-        Dim vCodFuncao As String = ""
+        Dim vInc As String = ""
         Dim vAux As String = ""
         Dim X As Short
         Dim mPercent As Double
         Dim vNomeServico As String = ""
-        Dim vVersao As String = ""
-        Dim vCodSistema As String = ""
-        Dim vTotalEnvelope As String = ""
+        Dim vAlt As String = ""
+        Dim vAP As String = ""
+        Dim vFP As String = ""
         Const SP_NOVA_CTRL_SERVICO As Integer = 1
 
         vSql = ""
@@ -585,7 +585,7 @@ PROCESSA_SQL:
                 Exit Function
             End If
         End If
-        InicializaVariaveis(vVersao, vCodFuncao, vCodSistema, vTotalEnvelope)
+        InicializaVariaveis(vAlt, vInc, vAP, vFP)
         'SP#121 - SIS_CONTROLE_SERVICO
         '------------------------------
         If Not fSeJaExisteTabela("SIS_CONTROLE_SERVICO") Then

@@ -18,15 +18,15 @@ Partial Module Pack1
         On Error GoTo TrataErro
 
         Dim lrsAux As Recordset
-        Dim lsCas As String = ""
+        Dim lsMsgErro As String = ""
         Dim lsTabela As String = ""
-        Dim lsEntidades As String = ""
+        Dim lsNomeTabela As String = ""
         Dim liNumAux As Short
         Dim liNumReg As Double
-        Dim lsCodigo As String = ""
-        Dim lsDescricao As String = ""
-        Dim lsCodAux As String = ""
-        Dim lsDescrAux As String = ""
+        Dim lsInc As String = ""
+        Dim lsAlt As String = ""
+        Dim lsAP As String = ""
+        Dim lsFP As String = ""
         Dim lsCodInfAlvo As String = ""
         Dim lsTipoBanco As String = ""
         Dim lsCodClausula As String = ""
@@ -67,7 +67,7 @@ Partial Module Pack1
         End If
 
 
-        Call InicializaVariaveis(lsDescricao, lsCodigo, lsCodAux, lsDescrAux)
+        Call InicializaVariaveis(lsAlt, lsInc, lsAP, lsFP)
         ' When the table does not exist, the Else branch finishes with "" and no
         ' SIS_CONTROLE_SERVICO row is written.
         If fSeJaExisteTabela("GRL_INFALVO_CLAUSULA") Then
@@ -178,8 +178,8 @@ ProcessaSQL:
             liPos1 = InStr(lsSQL, "CREATE " & mTableComplemento & " TABLE")
             If liPos1 Then
                 liPos2 = InStr(lsSQL, "(")
-                lsEntidades = Trim(Mid(lsSQL, liPos1 + Len("CREATE " & mTableComplemento & " TABLE"), liPos2 - liPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
-                Call sSetPermiteStrNula(lsEntidades)
+                lsNomeTabela = Trim(Mid(lsSQL, liPos1 + Len("CREATE " & mTableComplemento & " TABLE"), liPos2 - liPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
+                Call sSetPermiteStrNula(lsNomeTabela)
             End If
         End If
 
@@ -202,16 +202,16 @@ ProcessaSQL:
         Exit Function
 
 TrataErro:
-        lsCas = "(" & Err.Number & ")-" & Err.Description & vbNewLine & _
+        lsMsgErro = "(" & Err.Number & ")-" & Err.Description & vbNewLine & _
             "Processo: " & lsTabela & vbNewLine & _
             lsSQL
 
         ' Yes resumes after the failing statement, so the command sequence goes on. A failed
         ' DELETE is still followed by its INSERT. No returns the error text and ends the update.
-        If VB6Methods.MsgBox6(lsCas & "!Continua atualização?", MsgBoxStyle.YesNo, "Confirmação") = MsgBoxResult.Yes Then
+        If VB6Methods.MsgBox6(lsMsgErro & "!Continua atualização?", MsgBoxStyle.YesNo, "Confirmação") = MsgBoxResult.Yes Then
             Resume Next
         Else
-            fSvcPack609 = lsCas
+            fSvcPack609 = lsMsgErro
             Resume Final
         End If
 
@@ -237,15 +237,15 @@ Final:
 
         On Error GoTo TrataErro
 
-        Dim lsCas As String = ""
+        Dim lsMsgErro As String = ""
         Dim lsTabela As String = ""
-        Dim lsEntidades As String = ""
+        Dim lsNomeTabela As String = ""
         Dim liNumAux As Short
         Dim liNumReg As Double
-        Dim lsCodSubTitulo As String = ""
-        Dim lsDescrSubTitulo As String = ""
-        Dim lsCodPosicao As String = ""
-        Dim lsDescrPosicao As String = ""
+        Dim lsFP As String = ""
+        Dim lsAP As String = ""
+        Dim lsInc As String = ""
+        Dim lsAlt As String = ""
         Const lpSvcPack As String = "610" 'Versão
         Dim cmdStack As New Stack(Of Integer)
         Const cmdTab01 = 1
@@ -273,7 +273,7 @@ Final:
         End If
 
 
-        Call InicializaVariaveis(lsDescrPosicao, lsCodPosicao, lsDescrSubTitulo, lsCodSubTitulo)
+        Call InicializaVariaveis(lsAlt, lsInc, lsAP, lsFP)
 
         If Not fSeJaExisteTabela("LCTO_CONTABIL_PROJ_ATIV") Then
             lsTabela = "Criando LCTO_CONTABIL_PROJ_ATIV"
@@ -371,8 +371,8 @@ DoSQL:
             liPos1 = InStr(lsSQL, "CREATE " & mTableComplemento & " TABLE")
             If liPos1 Then
                 liPos2 = InStr(lsSQL, "(")
-                lsEntidades = Trim(Mid(lsSQL, liPos1 + Len("CREATE " & mTableComplemento & " TABLE"), liPos2 - liPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
-                Call sSetPermiteStrNula(lsEntidades)
+                lsNomeTabela = Trim(Mid(lsSQL, liPos1 + Len("CREATE " & mTableComplemento & " TABLE"), liPos2 - liPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
+                Call sSetPermiteStrNula(lsNomeTabela)
             End If
         End If
 
@@ -390,14 +390,14 @@ DoSQL:
         Exit Function
 
 TrataErro:
-        lsCas = "(" & Err.Number & ")-" & Err.Description & vbNewLine & _
+        lsMsgErro = "(" & Err.Number & ")-" & Err.Description & vbNewLine & _
             "Processo: " & lsTabela & vbNewLine & _
             lsSQL
 
-        If VB6Methods.MsgBox6(lsCas & "!Continua atualização?", MsgBoxStyle.YesNo, "Confirmação") = MsgBoxResult.Yes Then
+        If VB6Methods.MsgBox6(lsMsgErro & "!Continua atualização?", MsgBoxStyle.YesNo, "Confirmação") = MsgBoxResult.Yes Then
             Resume Next
         Else
-            fSvcPack610 = lsCas
+            fSvcPack610 = lsMsgErro
             Resume Final
         End If
 
@@ -416,15 +416,15 @@ Final:
 
         On Error GoTo TrataErro
 
-        Dim lsCas As String = ""
+        Dim lsMsgErro As String = ""
         Dim lsTabela As String = ""
-        Dim lsEntidades As String = ""
+        Dim lsNomeTabela As String = ""
         Dim liNumAux As Short
         Dim liNumReg As Double
-        Dim lsCodigoMaoObra As String = ""
-        Dim lsDescrCodigoMaoObra As String = ""
-        Dim lsCodAtividade As String = ""
-        Dim lsDescrAtividade As String = ""
+        Dim lsFP As String = ""
+        Dim lsAP As String = ""
+        Dim lsInc As String = ""
+        Dim lsAlt As String = ""
         Const lpSvcPack As String = "611" 'Versão
 
         With oProg
@@ -449,7 +449,7 @@ Final:
         End If
 
 
-        Call InicializaVariaveis(lsDescrAtividade, lsCodAtividade, lsDescrCodigoMaoObra, lsCodigoMaoObra)
+        Call InicializaVariaveis(lsAlt, lsInc, lsAP, lsFP)
         ' DoSQL is never reached from here, so this step writes nothing to the database.
         oProg.CR_SetProgresso("Setando Versão", 100)
         fSvcPack611 = ""
@@ -463,8 +463,8 @@ DoSQL:
             liPos1 = InStr(lsSQL, "CREATE " & mTableComplemento & " TABLE")
             If liPos1 Then
                 liPos2 = InStr(lsSQL, "(")
-                lsEntidades = Trim(Mid(lsSQL, liPos1 + Len("CREATE " & mTableComplemento & " TABLE"), liPos2 - liPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
-                Call sSetPermiteStrNula(lsEntidades)
+                lsNomeTabela = Trim(Mid(lsSQL, liPos1 + Len("CREATE " & mTableComplemento & " TABLE"), liPos2 - liPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
+                Call sSetPermiteStrNula(lsNomeTabela)
             End If
         End If
 
@@ -477,14 +477,14 @@ DoSQL:
         Exit Function
 
 TrataErro:
-        lsCas = "(" & Err.Number & ")-" & Err.Description & vbNewLine & _
+        lsMsgErro = "(" & Err.Number & ")-" & Err.Description & vbNewLine & _
             "Processo: " & lsTabela & vbNewLine & _
             lsSQL
 
-        If VB6Methods.MsgBox6(lsCas & "!Continua atualização?", MsgBoxStyle.YesNo, "Confirmação") = MsgBoxResult.Yes Then
+        If VB6Methods.MsgBox6(lsMsgErro & "!Continua atualização?", MsgBoxStyle.YesNo, "Confirmação") = MsgBoxResult.Yes Then
             Resume Next
         Else
-            fSvcPack611 = lsCas
+            fSvcPack611 = lsMsgErro
             Resume Final
         End If
 
@@ -503,15 +503,15 @@ Final:
 
         On Error GoTo TrataErro
 
-        Dim lsCas As String = ""
+        Dim lsMsgErro As String = ""
         Dim lsTabela As String = ""
-        Dim lsEntidades As String = ""
+        Dim lsNomeTabela As String = ""
         Dim liNumAux As Short
         Dim liNumReg As Double
-        Dim lsCodFilial As String = ""
-        Dim lsRazaoFilial As String = ""
-        Dim lsCnpj As String = ""
-        Dim lsNomeFantasia As String = ""
+        Dim lsAP As String = ""
+        Dim lsInc As String = ""
+        Dim lsAlt As String = ""
+        Dim lsFP As String = ""
         Const lpSvcPack As String = "612" 'Versão
         Dim cmdStack As New Stack(Of Integer)
         Const cmdTab01 = 1
@@ -538,7 +538,7 @@ Final:
         End If
 
 
-        Call InicializaVariaveis(lsCnpj, lsRazaoFilial, lsCodFilial, lsNomeFantasia)
+        Call InicializaVariaveis(lsAlt, lsInc, lsAP, lsFP)
         If Not fSeJaExisteTabela("CPA_PARAMETRO") Then
             lsTabela = "Criando CPA_PARAMETRO"
             lsSQL = "CREATE " & mTableComplemento & " TABLE CPA_PARAMETRO ("
@@ -573,8 +573,8 @@ DoSQL:
             liPos1 = InStr(lsSQL, "CREATE " & mTableComplemento & " TABLE")
             If liPos1 Then
                 liPos2 = InStr(lsSQL, "(")
-                lsEntidades = Trim(Mid(lsSQL, liPos1 + Len("CREATE " & mTableComplemento & " TABLE"), liPos2 - liPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
-                Call sSetPermiteStrNula(lsEntidades)
+                lsNomeTabela = Trim(Mid(lsSQL, liPos1 + Len("CREATE " & mTableComplemento & " TABLE"), liPos2 - liPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
+                Call sSetPermiteStrNula(lsNomeTabela)
             End If
         End If
 
@@ -591,14 +591,14 @@ DoSQL:
         Exit Function
 
 TrataErro:
-        lsCas = "(" & Err.Number & ")-" & Err.Description & vbNewLine & _
+        lsMsgErro = "(" & Err.Number & ")-" & Err.Description & vbNewLine & _
             "Processo: " & lsTabela & vbNewLine & _
             lsSQL
 
-        If VB6Methods.MsgBox6(lsCas & "!Continua atualização?", MsgBoxStyle.YesNo, "Confirmação") = MsgBoxResult.Yes Then
+        If VB6Methods.MsgBox6(lsMsgErro & "!Continua atualização?", MsgBoxStyle.YesNo, "Confirmação") = MsgBoxResult.Yes Then
             Resume Next
         Else
-            fSvcPack612 = lsCas
+            fSvcPack612 = lsMsgErro
             Resume Final
         End If
 

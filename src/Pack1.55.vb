@@ -21,10 +21,10 @@ Partial Module Pack1
         Dim mMSG As String
         Dim J As Short
         Dim mTaxa As Double
-        Dim mBeginTable As String
-        Dim mBeginColumn As String
-        Dim mBetweenColumn As String
-        Dim mEndTable As String
+        Dim mAlt As String
+        Dim mInc As String
+        Dim mAP As String
+        Dim mFP As String
 
         iStep = New Stack(Of Integer)
 
@@ -37,10 +37,10 @@ Partial Module Pack1
         mProcesso = ""
         mTable = ""
         mMSG = ""
-        mBeginColumn = ""
-        mBeginTable = ""
-        mBetweenColumn = ""
-        mEndTable = ""
+        mInc = ""
+        mAlt = ""
+        mAP = ""
+        mFP = ""
 
         'Inicializa BARRA DE PROGRESSO --------------------------------------------------------------------------
         With oProg
@@ -69,14 +69,14 @@ Partial Module Pack1
             End If
         End If
 
-        InicializaVariaveis(mBeginTable, mBeginColumn, mBetweenColumn, mEndTable)
+        InicializaVariaveis(mAlt, mInc, mAP, mFP)
 
         ' Only Desabilitado is checked. If it already exists the whole ALTER is skipped, so the
         ' Descricao columns are never added on their own.
         If fSeJaExisteColuna("SIS_PERFIL", "Desabilitado") = 0 Then
             mProcesso = "Alterando SIS_PERFIL"
 
-            mSQL = "ALTER TABLE SIS_PERFIL" & mBeginColumn & mBetweenColumn
+            mSQL = "ALTER TABLE SIS_PERFIL" & mInc & mAP
             ' In this file the last fTpDado argument is 3 for every ALTER column except the last,
             ' 4 for the last, and 0 inside CREATE TABLE. Keep that pattern when adding or
             ' reordering columns.
@@ -91,7 +91,7 @@ Partial Module Pack1
             mSQL = mSQL & "Descricao7 " & fTpDado(10, 250, False, 3)
             mSQL = mSQL & "Descricao8 " & fTpDado(10, 250, False, 3)
             mSQL = mSQL & "Descricao9 " & fTpDado(10, 250, False, 4)
-            mSQL = mSQL & mEndTable
+            mSQL = mSQL & mFP
             mSQL = mSQL
 
             iStep.Push(1)
@@ -296,10 +296,10 @@ setverssao:
         Dim mMSG As String
         Dim J As Short
         Dim mTaxa As Double
-        Dim mBeginTable As String
-        Dim mBeginColumn As String
-        Dim mBetweenColumn As String
-        Dim mEndTable As String
+        Dim mAlt As String
+        Dim mInc As String
+        Dim mAP As String
+        Dim mFP As String
 
         iStep = New Stack(Of Integer)
 
@@ -309,10 +309,10 @@ setverssao:
         mProcesso = ""
         mTable = ""
         mMSG = ""
-        mBeginColumn = ""
-        mBeginTable = ""
-        mBetweenColumn = ""
-        mEndTable = ""
+        mInc = ""
+        mAlt = ""
+        mAP = ""
+        mFP = ""
 
         'Inicializa BARRA DE PROGRESSO --------------------------------------------------------------------------
         With oProg
@@ -337,7 +337,7 @@ setverssao:
             End If
         End If
 
-        InicializaVariaveis(mBeginTable, mBeginColumn, mBetweenColumn, mEndTable)
+        InicializaVariaveis(mAlt, mInc, mAP, mFP)
 
         ' If UNIDADE_NEGOCIO already exists, control falls through to the second table.
         If fSeJaExisteTabela("UNIDADE_NEGOCIO") = 0 Then
@@ -455,10 +455,10 @@ setverssao:
         Dim mMSG As String
         Dim J As Short
         Dim mTaxa As Double
-        Dim mBeginTable As String
-        Dim mBeginColumn As String
-        Dim mBetweenColumn As String
-        Dim mEndTable As String
+        Dim mAlt As String
+        Dim mInc As String
+        Dim mAP As String
+        Dim mFP As String
 
         iStep = New Stack(Of Integer)
 
@@ -468,10 +468,10 @@ setverssao:
         mProcesso = ""
         mTable = ""
         mMSG = ""
-        mBeginColumn = ""
-        mBeginTable = ""
-        mBetweenColumn = ""
-        mEndTable = ""
+        mInc = ""
+        mAlt = ""
+        mAP = ""
+        mFP = ""
 
         'Inicializa BARRA DE PROGRESSO --------------------------------------------------------------------------
         With oProg
@@ -496,16 +496,16 @@ setverssao:
             End If
         End If
 
-        InicializaVariaveis(mBeginTable, mBeginColumn, mBetweenColumn, mEndTable)
+        InicializaVariaveis(mAlt, mInc, mAP, mFP)
 
         ' If the column exists, the jump to FIM also skips the DELETE and INSERT. The control row
         ' is therefore written only in the run that adds the column.
         If fSeJaExisteColuna("PROGRAMACAO_FERIAS", "prfDataFimEstabilidade") = 0 Then
             mProcesso = "Alterando PROGRAMACAO_FERIAS"
 
-            mSQL = "ALTER TABLE PROGRAMACAO_FERIAS" & mBeginColumn & mBetweenColumn
+            mSQL = "ALTER TABLE PROGRAMACAO_FERIAS" & mInc & mAP
             mSQL = mSQL & "prfDataFimEstabilidade " & fTpDado(8, 0, False, 4)
-            mSQL = mSQL & mEndTable
+            mSQL = mSQL & mFP
 
             iStep.Push(1)
             GoTo EXECUTA

@@ -14,7 +14,7 @@ Partial Module Pack1
     Public Function fSvcPack616() As String
 
         Dim sSQL As String
-        Dim ContaParenteses As Short
+        Dim iPosParentese As Short
         Dim sNomeTabela As String = ""
         Dim iNroPos As Short
         ' Holds the return point for executa. Each step pushes its code and jumps there, and
@@ -25,10 +25,10 @@ Partial Module Pack1
         Dim sMsgErro As String = ""
         Dim iFase As Short
         Dim vPerc As Double
-        Dim sVazio As String = ""
-        Dim sNULO As String = ""
-        Dim sADD As String = ""
-        Dim sNULLCOMANDO As String = ""
+        Dim sInc As String = ""
+        Dim sAlt As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         On Error GoTo TrataErro
 
@@ -60,7 +60,7 @@ Partial Module Pack1
             End If
         End If
 
-        Call InicializaVariaveis(sNULO, sVazio, sADD, sNULLCOMANDO)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         If Not fSeJaExisteTabela("CST_COBERTURA") Then
 
@@ -140,8 +140,8 @@ executa:
         If mClasseBD = 0 Then
             iNroPos = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iNroPos Then
-                ContaParenteses = InStr(sSQL, "(")
-                sNomeTabela = Trim(Mid(sSQL, iNroPos + Len("CREATE " & mTableComplemento & " TABLE"), ContaParenteses - iNroPos - Len("CREATE " & mTableComplemento & " TABLE")))
+                iPosParentese = InStr(sSQL, "(")
+                sNomeTabela = Trim(Mid(sSQL, iNroPos + Len("CREATE " & mTableComplemento & " TABLE"), iPosParentese - iNroPos - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(sNomeTabela)
             End If
         End If
@@ -176,7 +176,7 @@ executa:
     Public Function fSvcPack617() As String
 
         Dim sSQL As String
-        Dim ContaParenteses As Short
+        Dim iPosParentese As Short
         Dim sNomeTabela As String = ""
         Dim iNroPos As Short
         Dim asComando As New Stack(Of Integer)
@@ -185,10 +185,10 @@ executa:
         Dim iFase As Short
         Dim vPerc As Double
         Dim bFlag As Boolean
-        Dim sVazio As String = ""
-        Dim sNULO As String = ""
-        Dim sADD As String = ""
-        Dim sNULLCOMANDO As String = ""
+        Dim sInc As String = ""
+        Dim sAlt As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         On Error GoTo TrataErro
 
@@ -219,16 +219,16 @@ executa:
             End If
         End If
 
-        ' Fills sVazio, sADD and sNULLCOMANDO, which complete the ALTER TABLE text below.
-        Call InicializaVariaveis(sNULO, sVazio, sADD, sNULLCOMANDO)
+        ' Fills sInc, sAP and sFP, which complete the ALTER TABLE text below.
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         If Not fSeJaExisteColuna("BNF_OPCAO_PESSOA", "bopDataInclusaoBenef") Then
 
             sNomeProcesso = "Alterando BNF_OPCAO_PESSOA"
 
-            sSQL = "ALTER TABLE BNF_OPCAO_PESSOA" & sVazio & sADD
+            sSQL = "ALTER TABLE BNF_OPCAO_PESSOA" & sInc & sAP
             sSQL = sSQL & "bopDataInclusaoBenef " & fTpDado(8, 0, False, 4)
-            sSQL = sSQL & sNULLCOMANDO
+            sSQL = sSQL & sFP
             asComando.Push(1)
             GoTo executa
 
@@ -245,9 +245,9 @@ SeJaExisteColuna1:
 
             sNomeProcesso = "Alterando BNF_HIST_INDIV"
 
-            sSQL = "ALTER TABLE BNF_HIST_INDIV" & sVazio & sADD
+            sSQL = "ALTER TABLE BNF_HIST_INDIV" & sInc & sAP
             sSQL = sSQL & "bhiDataInclusaoBenef " & fTpDado(8, 0, False, 4)
-            sSQL = sSQL & sNULLCOMANDO
+            sSQL = sSQL & sFP
             asComando.Push(2)
             GoTo executa
 
@@ -311,8 +311,8 @@ executa:
         If mClasseBD = 0 Then
             iNroPos = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iNroPos Then
-                ContaParenteses = InStr(sSQL, "(")
-                sNomeTabela = Trim(Mid(sSQL, iNroPos + Len("CREATE " & mTableComplemento & " TABLE"), ContaParenteses - iNroPos - Len("CREATE " & mTableComplemento & " TABLE")))
+                iPosParentese = InStr(sSQL, "(")
+                sNomeTabela = Trim(Mid(sSQL, iNroPos + Len("CREATE " & mTableComplemento & " TABLE"), iPosParentese - iNroPos - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(sNomeTabela)
             End If
         End If
@@ -348,7 +348,7 @@ executa:
     Public Function fSvcPack618() As String
 
         Dim sSQL As String
-        Dim ContaParenteses As Short
+        Dim iPosParentese As Short
         Dim sNomeTabela As String = ""
         Dim iNroPos As Short
         Dim asComando As New Stack(Of Integer)
@@ -356,10 +356,10 @@ executa:
         Dim sMsgErro As String = ""
         Dim iFase As Short
         Dim vPerc As Double
-        Dim sVazio As String = ""
-        Dim sNULO As String = ""
-        Dim sADD As String = ""
-        Dim sNULLCOMANDO As String = ""
+        Dim sInc As String = ""
+        Dim sAlt As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         On Error GoTo TrataErro
 
@@ -389,7 +389,7 @@ executa:
             End If
         End If
 
-        Call InicializaVariaveis(sNULO, sVazio, sADD, sNULLCOMANDO)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         ' When the table exists, execution falls through to proxima.
         If Not fSeJaExisteTabela("CPA_MIRA") Then
@@ -439,8 +439,8 @@ executa:
         If mClasseBD = 0 Then
             iNroPos = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iNroPos Then
-                ContaParenteses = InStr(sSQL, "(")
-                sNomeTabela = Trim(Mid(sSQL, iNroPos + Len("CREATE " & mTableComplemento & " TABLE"), ContaParenteses - iNroPos - Len("CREATE " & mTableComplemento & " TABLE")))
+                iPosParentese = InStr(sSQL, "(")
+                sNomeTabela = Trim(Mid(sSQL, iNroPos + Len("CREATE " & mTableComplemento & " TABLE"), iPosParentese - iNroPos - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(sNomeTabela)
             End If
         End If

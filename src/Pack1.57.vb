@@ -24,10 +24,10 @@ Partial Module Pack1
         ' entry.
         Dim Pilha As Stack(Of Integer) = New Stack(Of Integer)
         Dim nCarga As Short, nTotal As Double
-        Dim ComCompos As String
-        Dim ComCompeten As String
-        Dim ComPK As String
-        Dim ComCompletCmd As String
+        Dim mInc As String
+        Dim mAlt As String
+        Dim mAP As String
+        Dim mFP As String
         Dim mValorAux As String
         ' In VB.NET this declaration gives both variables the Recordset type.
         Dim RsRelac1, RsRelac2 As ADODB.Recordset
@@ -41,10 +41,10 @@ Partial Module Pack1
         mTitulo = ""
         mMsgErro = ""
         mNomeTabela = ""
-        ComCompos = ""
-        ComCompeten = ""
-        ComPK = ""
-        ComCompletCmd = ""
+        mInc = ""
+        mAlt = ""
+        mAP = ""
+        mFP = ""
         mValorAux = ""
 
         With oProg
@@ -73,9 +73,9 @@ Partial Module Pack1
                 Exit Function
             End If
         End If
-        ' ComCompeten, ComCompos, ComPK and ComCompletCmd start as "" and are not assigned
+        ' mAlt, mInc, mAP and mFP start as "" and are not assigned
         ' anywhere else here. Every ALTER below is built from what this call leaves in them.
-        InicializaVariaveis(ComCompeten, ComCompos, ComPK, ComCompletCmd)
+        InicializaVariaveis(mAlt, mInc, mAP, mFP)
         fSvcPack642 = fSvcPack502()
         If fSvcPack642 <> "" Then GoTo Finaliza
 
@@ -108,7 +108,7 @@ Partial Module Pack1
         ' so finding T4Entrada skips the other five as well.
         If Not fSeJaExisteColuna("CPA_IMAGEM_PONTO", "T4Entrada") Then
             mTitulo = "Alterando CPA_IMAGEM_PONTO"
-            mSql = "ALTER TABLE CPA_IMAGEM_PONTO" & ComCompos & ComPK
+            mSql = "ALTER TABLE CPA_IMAGEM_PONTO" & mInc & mAP
             ' Across the file the last fTpDado argument follows one pattern: 0 inside CREATE, 2
             ' for a lone added column, 3 for each column before the last, and 4 for the last. Keep
             ' that pattern when adding columns.
@@ -118,19 +118,19 @@ Partial Module Pack1
             mSql = mSql & "T5Saida " & fTpDado(10, 4, False, 3)
             mSql = mSql & "T6Entrada " & fTpDado(10, 4, False, 3)
             mSql = mSql & "T6Saida " & fTpDado(10, 4, False, 4)
-            mSql = mSql & ComCompletCmd
+            mSql = mSql & mFP
             Pilha.Push(1)
             GoTo DMLExecute
         End If
 MsgTrataErro1:
 
         ' Unlike the other steps, this one runs when the column already exists, so it repeats on
-        ' every run. It uses ComCompeten in place of ComCompos.
+        ' every run. It uses mAlt in place of mInc.
         If fSeJaExisteColuna("CPA_IMAGEM_PONTO", "Controle") Then
             mTitulo = "Alterando CPA_IMAGEM_PONTO"
-            mSql = "ALTER TABLE CPA_IMAGEM_PONTO" & ComCompeten & ComPK
+            mSql = "ALTER TABLE CPA_IMAGEM_PONTO" & mAlt & mAP
             mSql = mSql & "Controle " & fTpDado(10, 12, False, 2)
-            mSql = mSql & ComCompletCmd
+            mSql = mSql & mFP
             Pilha.Push(2)
             GoTo DMLExecute
         End If
@@ -195,9 +195,9 @@ MsgTrataErro4:
         ' MsgTrataErro5). Existing values are never touched on later runs.
         If Not fSeJaExisteColuna("CPA_OCORRENCIA", "Habilitado") Then
             mTitulo = "Alterando CPA_OCORRENCIA"
-            mSql = "ALTER TABLE CPA_OCORRENCIA" & ComCompos & ComPK
+            mSql = "ALTER TABLE CPA_OCORRENCIA" & mInc & mAP
             mSql = mSql & "Habilitado " & fTpDado(3, 0, False, 2)
-            mSql = mSql & ComCompletCmd
+            mSql = mSql & mFP
             Pilha.Push(4)
             GoTo DMLExecute
         Else
@@ -214,10 +214,10 @@ MsgTrataErro6:
         ' PagoNeg decides for both PagoNeg and PagoPos.
         If Not fSeJaExisteColuna("CPA_BANCO_HORAS", "PagoNeg") Then
             mTitulo = "Alterando CPA_BANCO_HORAS"
-            mSql = "ALTER TABLE CPA_BANCO_HORAS " & ComCompos & ComPK
+            mSql = "ALTER TABLE CPA_BANCO_HORAS " & mInc & mAP
             mSql = mSql & "PagoNeg " & fTpDado(4, 0, False, 3)
             mSql = mSql & "PagoPos " & fTpDado(4, 0, False, 4)
-            mSql = mSql & ComCompletCmd
+            mSql = mSql & mFP
             Pilha.Push(5)
             GoTo DMLExecute
         End If
@@ -308,9 +308,9 @@ MsgTrataErro10:
 
         If Not fSeJaExisteColuna("CPA_IMAGEM_PONTO", "Feriado") Then
             mTitulo = "Alterando CPA_IMAGEM_PONTO"
-            mSql = "ALTER TABLE CPA_IMAGEM_PONTO" & ComCompos & ComPK
+            mSql = "ALTER TABLE CPA_IMAGEM_PONTO" & mInc & mAP
             mSql = mSql & "Feriado " & fTpDado(3, 0, False, 2)
-            mSql = mSql & ComCompletCmd
+            mSql = mSql & mFP
             Pilha.Push(9)
             GoTo DMLExecute
         End If
@@ -318,9 +318,9 @@ MsgTrataErro11:
 
         If Not fSeJaExisteColuna("CPA_AFD_TR3", "PontoWEB") Then
             mTitulo = "Alterando CPA_AFD_TR3"
-            mSql = "ALTER TABLE CPA_AFD_TR3" & ComCompos & ComPK
+            mSql = "ALTER TABLE CPA_AFD_TR3" & mInc & mAP
             mSql = mSql & "PontoWEB " & fTpDado(3, 0, False, 2)
-            mSql = mSql & ComCompletCmd
+            mSql = mSql & mFP
             Pilha.Push(10)
             GoTo DMLExecute
         End If
@@ -394,14 +394,14 @@ MsgTrataErro14:
         ' HCPagoPos decides for all six HC columns added in the same statement.
         If Not fSeJaExisteColuna("CPA_BANCO_HORAS", "HCPagoPos") Then
             mTitulo = "Alterando CPA_BANCO_HORAS"
-            mSql = "ALTER TABLE CPA_BANCO_HORAS " & ComCompos & ComPK
+            mSql = "ALTER TABLE CPA_BANCO_HORAS " & mInc & mAP
             mSql = mSql & "HCSaldoNeg " & fTpDado(4, 0, False, 3)
             mSql = mSql & "HCSaldoPos " & fTpDado(4, 0, False, 3)
             mSql = mSql & "HCAtualNeg " & fTpDado(4, 0, False, 3)
             mSql = mSql & "HCAtualPos " & fTpDado(4, 0, False, 3)
             mSql = mSql & "HCPagoNeg " & fTpDado(4, 0, False, 3)
             mSql = mSql & "HCPagoPos " & fTpDado(4, 0, False, 4)
-            mSql = mSql & ComCompletCmd
+            mSql = mSql & mFP
             Pilha.Push(13)
             GoTo DMLExecute
         End If
@@ -441,10 +441,10 @@ MsgTrataErro16:
         ' Pagamento decides for both Pagamento and Desconto.
         If Not fSeJaExisteColuna("CPA_OCORRENCIA_BH", "Pagamento") Then
             mTitulo = "Alterando CPA_OCORRENCIA_BH"
-            mSql = "ALTER TABLE CPA_OCORRENCIA_BH" & ComCompos & ComPK
+            mSql = "ALTER TABLE CPA_OCORRENCIA_BH" & mInc & mAP
             mSql = mSql & "Pagamento " & fTpDado(10, 50, False, 3)
             mSql = mSql & "Desconto " & fTpDado(10, 50, False, 4)
-            mSql = mSql & ComCompletCmd
+            mSql = mSql & mFP
             Pilha.Push(15)
             GoTo DMLExecute
         End If
@@ -452,9 +452,9 @@ MsgTrataErro17:
 
         If Not fSeJaExisteColuna("CPA_OCORRENCIA_BH", "Compensacao") Then
             mTitulo = "Alterando CPA_OCORRENCIA_BH"
-            mSql = "ALTER TABLE CPA_OCORRENCIA_BH" & ComCompos & ComPK
+            mSql = "ALTER TABLE CPA_OCORRENCIA_BH" & mInc & mAP
             mSql = mSql & "Compensacao " & fTpDado(10, 50, False, 2)
-            mSql = mSql & ComCompletCmd
+            mSql = mSql & mFP
             Pilha.Push(16)
             GoTo DMLExecute
         End If
@@ -462,9 +462,9 @@ MsgTrataErro18:
 
         If Not fSeJaExisteColuna("CPA_HORARIO", "ValorDSR") Then
             mTitulo = "Alterando CPA_HORARIO"
-            mSql = "ALTER TABLE CPA_HORARIO" & ComCompos & ComPK
+            mSql = "ALTER TABLE CPA_HORARIO" & mInc & mAP
             mSql = mSql & "ValorDSR " & fTpDado(7, 0, False, 2)
-            mSql = mSql & ComCompletCmd
+            mSql = mSql & mFP
             Pilha.Push(17)
             GoTo DMLExecute
         End If
@@ -473,9 +473,9 @@ MsgTrataErro19:
 
         If Not fSeJaExisteColuna("CPA_OCORRENCIA_DSR", "Proporcional") Then
             mTitulo = "Alterando CPA_OCORRENCIA_DSR"
-            mSql = "ALTER TABLE CPA_OCORRENCIA_DSR" & ComCompos & ComPK
+            mSql = "ALTER TABLE CPA_OCORRENCIA_DSR" & mInc & mAP
             mSql = mSql & "Proporcional " & fTpDado(3, 0, False, 2)
-            mSql = mSql & ComCompletCmd
+            mSql = mSql & mFP
             Pilha.Push(18)
             GoTo DMLExecute
         End If
@@ -510,9 +510,9 @@ MsgTrataErro21:
 
         If Not fSeJaExisteColuna("CPA_VALORIZACAO_HORAS", "ValorCent") Then
             mTitulo = "Alterando CPA_VALORIZACAO_HORAS"
-            mSql = "ALTER TABLE CPA_VALORIZACAO_HORAS" & ComCompos & ComPK
+            mSql = "ALTER TABLE CPA_VALORIZACAO_HORAS" & mInc & mAP
             mSql = mSql & "ValorCent " & fTpDado(7, 0, False, 2)
-            mSql = mSql & ComCompletCmd
+            mSql = mSql & mFP
             Pilha.Push(20)
             GoTo DMLExecute
         End If
@@ -520,12 +520,12 @@ MsgTrataErro22:
 
         If Not fSeJaExisteColuna("CPA_VALORIZACAO_HORAS", "BancoPOSCent") Then
             mTitulo = "Alterando CPA_VALORIZACAO_HORAS"
-            mSql = "ALTER TABLE CPA_VALORIZACAO_HORAS" & ComCompos & ComPK
+            mSql = "ALTER TABLE CPA_VALORIZACAO_HORAS" & mInc & mAP
             mSql = mSql & "BancoPOSCent " & fTpDado(7, 0, False, 3)
             mSql = mSql & "BancoNEGCent " & fTpDado(7, 0, False, 3)
             mSql = mSql & "PagamentoCent " & fTpDado(7, 0, False, 3)
             mSql = mSql & "DescontoCent " & fTpDado(7, 0, False, 4)
-            mSql = mSql & ComCompletCmd
+            mSql = mSql & mFP
             Pilha.Push(21)
             GoTo DMLExecute
         End If
@@ -554,10 +554,10 @@ MsgTrataErro24:
 
         If Not fSeJaExisteColuna("CPA_VALORIZACAO_HORAS_SALDO", "SaldoIni") Then
             mTitulo = "Alterando CPA_VALORIZACAO_HORAS_SALDO"
-            mSql = "ALTER TABLE CPA_VALORIZACAO_HORAS_SALDO" & ComCompos & ComPK
+            mSql = "ALTER TABLE CPA_VALORIZACAO_HORAS_SALDO" & mInc & mAP
             mSql = mSql & "SaldoIni " & fTpDado(7, 0, False, 3)
             mSql = mSql & "SaldoFim " & fTpDado(7, 0, False, 4)
-            mSql = mSql & ComCompletCmd
+            mSql = mSql & mFP
             Pilha.Push(23)
             GoTo DMLExecute
         End If
@@ -565,7 +565,7 @@ MsgTrataErro25:
 
         If Not fSeJaExisteColuna("CPA_HORARIO_JORNADA", "Interv1Ini") Then
             mTitulo = "Alterando CPA_HORARIO_JORNADA"
-            mSql = "ALTER TABLE CPA_HORARIO_JORNADA" & ComCompos & ComPK
+            mSql = "ALTER TABLE CPA_HORARIO_JORNADA" & mInc & mAP
             mSql = mSql & "Interv1Ini " & fTpDado(3, 0, False, 3)
             mSql = mSql & "Interv1Fim " & fTpDado(3, 0, False, 3)
             mSql = mSql & "Interv2Ini " & fTpDado(3, 0, False, 3)
@@ -574,7 +574,7 @@ MsgTrataErro25:
             mSql = mSql & "DurInterv2 " & fTpDado(3, 0, False, 3)
             mSql = mSql & "TipoIntervalo1 " & fTpDado(3, 0, False, 3)
             mSql = mSql & "TipoIntervalo2 " & fTpDado(3, 0, False, 4)
-            mSql = mSql & ComCompletCmd
+            mSql = mSql & mFP
             Pilha.Push(24)
             GoTo DMLExecute
         End If
@@ -582,9 +582,9 @@ MsgTrataErro26:
 
         If Not fSeJaExisteColuna("CPA_HORARIO", "IntervaloAdicional") Then
             mTitulo = "Alterando CPA_HORARIO"
-            mSql = "ALTER TABLE CPA_HORARIO" & ComCompos & ComPK
+            mSql = "ALTER TABLE CPA_HORARIO" & mInc & mAP
             mSql = mSql & "IntervaloAdicional " & fTpDado(3, 0, False, 2)
-            mSql = mSql & ComCompletCmd
+            mSql = mSql & mFP
             Pilha.Push(25)
             GoTo DMLExecute
         End If
@@ -592,9 +592,9 @@ MsgTrataErro27:
 
         If Not fSeJaExisteColuna("CPA_REL_JORNADA", "Aux1") Then
             mTitulo = "Alterando CPA_REL_JORNADA"
-            mSql = "ALTER TABLE CPA_REL_JORNADA" & ComCompos & ComPK
+            mSql = "ALTER TABLE CPA_REL_JORNADA" & mInc & mAP
             mSql = mSql & "Aux1 " & fTpDado(10, 5, False, 2)
-            mSql = mSql & ComCompletCmd
+            mSql = mSql & mFP
             Pilha.Push(26)
             GoTo DMLExecute
         End If
@@ -652,9 +652,9 @@ MsgTrataErro30:
 
         If Not fSeJaExisteColuna("CPA_HORARIO", "DescontaIntervaloTunico") Then
             mTitulo = "Alterando CPA_HORARIO"
-            mSql = "ALTER TABLE CPA_HORARIO" & ComCompos & ComPK
+            mSql = "ALTER TABLE CPA_HORARIO" & mInc & mAP
             mSql = mSql & "DescontaIntervaloTunico " & fTpDado(3, 0, False, 2)
-            mSql = mSql & ComCompletCmd
+            mSql = mSql & mFP
             Pilha.Push(29)
             GoTo DMLExecute
         End If
@@ -662,10 +662,10 @@ MsgTrataErro31:
 
         If Not fSeJaExisteColuna("CPA_HORARIO_JORNADA", "TUHorasTrab") Then
             mTitulo = "Alterando CPA_HORARIO_JORNADA"
-            mSql = "ALTER TABLE CPA_HORARIO_JORNADA" & ComCompos & ComPK
+            mSql = "ALTER TABLE CPA_HORARIO_JORNADA" & mInc & mAP
             mSql = mSql & "TUHorasTrab " & fTpDado(3, 0, False, 3)
             mSql = mSql & "TUInterv " & fTpDado(3, 0, False, 4)
-            mSql = mSql & ComCompletCmd
+            mSql = mSql & mFP
             Pilha.Push(30)
             GoTo DMLExecute
         End If
@@ -696,9 +696,9 @@ MsgTrataErro33:
         ' MsgTrataErro34). When the column exists, the fill is skipped.
         If Not fSeJaExisteColuna("CPA_AUDITA_ABONO", "caaCodPessoa") Then
             mTitulo = "Alterando CPA_AUDITA_ABONO"
-            mSql = "ALTER TABLE CPA_AUDITA_ABONO" & ComCompos & ComPK
+            mSql = "ALTER TABLE CPA_AUDITA_ABONO" & mInc & mAP
             mSql = mSql & "caaCodPessoa " & fTpDado(4, 0, False, 2)
-            mSql = mSql & ComCompletCmd
+            mSql = mSql & mFP
             Pilha.Push(32)
             GoTo DMLExecute
         Else
@@ -747,9 +747,9 @@ MsgTrataErro34:
 MsgTrataErro35:
         If Not fSeJaExisteColuna("CPA_PESSOA", "Geolocalizacao") Then
             mTitulo = "Alterando CPA_PESSOA"
-            mSql = "ALTER TABLE CPA_PESSOA" & ComCompos & ComPK
+            mSql = "ALTER TABLE CPA_PESSOA" & mInc & mAP
             mSql = mSql & "Geolocalizacao " & fTpDado(3, 0, False, 2)
-            mSql = mSql & ComCompletCmd
+            mSql = mSql & mFP
             Pilha.Push(33)
             GoTo DMLExecute
         End If
@@ -757,9 +757,9 @@ MsgTrataErro35:
 MsgTrataErro36:
         If Not fSeJaExisteColuna("CPA_HORARIO", "MudaFlexFixo") Then
             mTitulo = "Alterando CPA_HORARIO"
-            mSql = "ALTER TABLE CPA_HORARIO" & ComCompos & ComPK
+            mSql = "ALTER TABLE CPA_HORARIO" & mInc & mAP
             mSql = mSql & "MudaFlexFixo " & fTpDado(3, 0, False, 2)
-            mSql = mSql & ComCompletCmd
+            mSql = mSql & mFP
             Pilha.Push(34)
             GoTo DMLExecute
         End If
@@ -767,9 +767,9 @@ MsgTrataErro36:
 MsgTrataErro37:
         If Not fSeJaExisteColuna("CPA_AFD_TR3", "CodPessoa") Then
             mTitulo = "Alterando CPA_AFD_TR3"
-            mSql = "ALTER TABLE CPA_AFD_TR3" & ComCompos & ComPK
+            mSql = "ALTER TABLE CPA_AFD_TR3" & mInc & mAP
             mSql = mSql & "CodPessoa " & fTpDado(4, 0, False, 2)
-            mSql = mSql & ComCompletCmd
+            mSql = mSql & mFP
             Pilha.Push(35)
             GoTo DMLExecute
         End If
@@ -819,9 +819,9 @@ MsgTrataErro40:
         ' then ends at MsgTrataErroFim.
         If Not fSeJaExisteColuna("CPA_HORARIO", "HorCargaReduzida") Then
             mTitulo = "Alterando CPA_HORARIO"
-            mSql = "ALTER TABLE CPA_HORARIO" & ComCompos & ComPK
+            mSql = "ALTER TABLE CPA_HORARIO" & mInc & mAP
             mSql = mSql & "HorCargaReduzida " & fTpDado(3, 0, False, 2)
-            mSql = mSql & ComCompletCmd
+            mSql = mSql & mFP
             Pilha.Push(38)
         Else
             GoTo MsgTrataErroFim

@@ -19,10 +19,10 @@ Partial Module Pack1
         Dim stMsg As String = ""
         Dim I As Short
         Dim iPrc As Double
-        Dim sCmdGRANT As String = ""
-        Dim sCmdSIN As String = ""
-        Dim sCmdSYN As String = ""
-        Dim sCmdGRT As String = ""
+        Dim sAlt As String = ""
+        Dim sInc As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         ' Every step sets up the shared progress window the same way. Interruption is off, so a
         ' step runs to its end or stops only at the error prompt.
@@ -53,7 +53,7 @@ Partial Module Pack1
             End If
         End If
 
-        Call InicializaVariaveis(sCmdGRANT, sCmdSIN, sCmdSYN, sCmdGRT)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         ' fSvcPack593B, C and D run in this order.
         fSvcPack641 = fSvcPack593B()
@@ -100,10 +100,10 @@ TrataErro:
         Dim stMsg As String = ""
         Dim I As Short
         Dim iPrc As Double
-        Dim sCmdGRANT As String = ""
-        Dim sCmdSIN As String = ""
-        Dim sCmdSYN As String = ""
-        Dim sCmdGRT As String = ""
+        Dim sAlt As String = ""
+        Dim sInc As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -129,7 +129,7 @@ TrataErro:
             End If
         End If
 
-        Call InicializaVariaveis(sCmdGRANT, sCmdSIN, sCmdSYN, sCmdGRT)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         ' The CREATE runs only for a missing table, so running this step again is harmless.
         If Not fSeJaExisteTabela("CST_FICHAFREQ") Then
@@ -228,10 +228,10 @@ begin:
         Dim stMsg As String = ""
         Dim I As Short
         Dim iPrc As Double
-        Dim sCmdGRANT As String = ""
-        Dim sCmdSIN As String = ""
-        Dim sCmdSYN As String = ""
-        Dim sCmdGRT As String = ""
+        Dim sAlt As String = ""
+        Dim sInc As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -257,7 +257,7 @@ begin:
             End If
         End If
 
-        Call InicializaVariaveis(sCmdGRANT, sCmdSIN, sCmdSYN, sCmdGRT)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         If Not fSeJaExisteTabela("HIST_CHEFIAS") Then
             sTitulo = "Criando HIST_CHEFIAS"
@@ -341,10 +341,10 @@ begin:
         Dim stMsg As String = ""
         Dim I As Short
         Dim iPrc As Double
-        Dim sCmdGRANT As String = ""
-        Dim sCmdSIN As String = ""
-        Dim sCmdSYN As String = ""
-        Dim sCmdGRT As String = ""
+        Dim sAlt As String = ""
+        Dim sInc As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -370,7 +370,7 @@ begin:
             End If
         End If
 
-        Call InicializaVariaveis(sCmdGRANT, sCmdSIN, sCmdSYN, sCmdGRT)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         ' When the table exists, control goes straight to JUMP_OVER, past the DELETE and INSERT.
         If Not fSeJaExisteTabela("CST_LOTACAO_SINDICATO_MO") Then
@@ -484,10 +484,10 @@ begin:
         Dim stMsg As String = ""
         Dim I As Short
         Dim iPrc As Double
-        Dim sCmdGRANT As String = ""
-        Dim sCmdSIN As String = ""
-        Dim sCmdSYN As String = ""
-        Dim sCmdGRT As String = ""
+        Dim sAlt As String = ""
+        Dim sInc As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -513,7 +513,7 @@ begin:
             End If
         End If
 
-        Call InicializaVariaveis(sCmdGRANT, sCmdSIN, sCmdSYN, sCmdGRT)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         ' The DROP runs without checking that the table exists. On a database without it the DROP
         ' fails and the user is asked whether to continue. Yes still leads to the create step.

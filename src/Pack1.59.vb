@@ -21,10 +21,10 @@ Partial Module Pack1
         Dim sMsgErro       As String = ""
         Dim i              As Short
         Dim nQtdeReg       As Double
-        Dim sPrefAlterCol  As String = ""
-        Dim sPrefAddCol    As String = ""
-        Dim sPrefAddChave  As String = ""
-        Dim sPrefPosSQL    As String = ""
+        Dim sInc  As String = ""
+        Dim sAP    As String = ""
+        Dim sAlt  As String = ""
+        Dim sFP    As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -49,12 +49,12 @@ Partial Module Pack1
             End If
         End If
 
-        Call InicializaVariaveis(sPrefAddChave, sPrefAlterCol, sPrefAddCol, sPrefPosSQL)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         '-- Alterando PESSOA_FIS_FUNC
         If Not fSeJaExisteColuna("PESSOA_FIS_FUNC", "pffEStrabNaoResidente") Then
             sNomeTab = "Alterando PESSOA_FIS_FUNC"
-            sSql = "ALTER TABLE PESSOA_FIS_FUNC" & sPrefAlterCol & sPrefAddCol
+            sSql = "ALTER TABLE PESSOA_FIS_FUNC" & sInc & sAP
             sSql = sSql & "pffEStrabNaoResidente " & fTpDado(tpINT, 0, False, 3)
             sSql = sSql & "pffESindNIF " & fTpDado(tpINT, 0, False, 3)
             sSql = sSql & "pffESnifBeneficiario " & fTpDado(tpSTRING, 20, False, 3)
@@ -62,7 +62,7 @@ Partial Module Pack1
             sSql = sSql & "pffESindSuspExigibilidade " & fTpDado(tpINT, 0, False, 3)
             sSql = sSql & "pffESdtLaudoMolestia " & fTpDado(tpDATA, 0, False, 4)
             ' All six columns go in one ALTER, so they are added together or not at all.
-            sSql = sSql & sPrefPosSQL
+            sSql = sSql & sFP
             pilhaGoSub.Push(1)
             GoTo Tratar_Tabela
         End If
@@ -134,10 +134,10 @@ Public Function fSvcPack623() As String
         Dim sMsgErro       As String = ""
         Dim i              As Short
         Dim nQtdeReg       As Double
-        Dim sPrefAlterCol  As String = ""
-        Dim sPrefAddCol    As String = ""
-        Dim sPrefAddChave  As String = ""
-        Dim sPrefPosSQL    As String = ""
+        Dim sInc  As String = ""
+        Dim sAP    As String = ""
+        Dim sAlt  As String = ""
+        Dim sFP    As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -160,7 +160,7 @@ Public Function fSvcPack623() As String
             End If
         End If
 
-        Call InicializaVariaveis(sPrefAddChave, sPrefAlterCol, sPrefAddCol, sPrefPosSQL)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         'Script do SP 608
         sMsgErro = fSvcPack608()
@@ -308,10 +308,10 @@ Public Function fSvcPack624() As String
         Dim sMsgErro       As String = ""
         Dim i              As Short
         Dim nQtdeReg       As Double
-        Dim sPrefAlterCol  As String = ""
-        Dim sPrefAddCol    As String = ""
-        Dim sPrefAddChave  As String = ""
-        Dim sPrefPosSQL    As String = ""
+        Dim sInc  As String = ""
+        Dim sAP    As String = ""
+        Dim sAlt  As String = ""
+        Dim sFP    As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -334,14 +334,14 @@ Public Function fSvcPack624() As String
             End If
         End If
 
-        Call InicializaVariaveis(sPrefAddChave, sPrefAlterCol, sPrefAddCol, sPrefPosSQL)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         '-- Alterando WEB_AVALDESEMP_PARAMETRO
         If Not fSeJaExisteColuna("WEB_AVALDESEMP_PARAMETRO", "TempoIndeterminado") Then
             sNomeTab = "Alterando WEB_AVALDESEMP_PARAMETRO"
-            sSql = "ALTER TABLE WEB_AVALDESEMP_PARAMETRO" & sPrefAlterCol & sPrefAddCol
+            sSql = "ALTER TABLE WEB_AVALDESEMP_PARAMETRO" & sInc & sAP
             sSql = sSql & "TempoIndeterminado " & fTpDado(tpINT, 0, False, 4)
-            sSql = sSql & sPrefPosSQL
+            sSql = sSql & sFP
             pilhaGoSub.Push(1)
             GoTo Tratar_Tabela
         End If
@@ -402,10 +402,10 @@ Public Function fSvcPack625() As String
         Dim sMsgErro       As String = ""
         Dim i              As Short
         Dim nQtdeReg       As Double
-        Dim sPrefAlterCol  As String = ""
-        Dim sPrefAddCol    As String = ""
-        Dim sPrefAddChave  As String = ""
-        Dim sPrefPosSQL    As String = ""
+        Dim sInc  As String = ""
+        Dim sAP    As String = ""
+        Dim sAlt  As String = ""
+        Dim sFP    As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -428,7 +428,7 @@ Public Function fSvcPack625() As String
             End If
         End If
 
-        Call InicializaVariaveis(sPrefAddChave, sPrefAlterCol, sPrefAddCol, sPrefPosSQL)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         'Script do SP 608
         sMsgErro = fSvcPack608()
@@ -441,10 +441,10 @@ Public Function fSvcPack625() As String
         '-- Alterando RUBRICA_FIXA
         If Not fSeJaExisteColuna("RUBRICA_FIXA", "rfxDataDesconto") Then
             sNomeTab = "Alterando RUBRICA_FIXA"
-            sSql = "ALTER TABLE RUBRICA_FIXA" & sPrefAlterCol & sPrefAddCol
+            sSql = "ALTER TABLE RUBRICA_FIXA" & sInc & sAP
             sSql = sSql & "rfxDataDesconto " & fTpDado(tpDATA, 0, False, 3)
             sSql = sSql & "rfxDataPagamento " & fTpDado(tpDATA, 0, False, 4)
-            sSql = sSql & sPrefPosSQL
+            sSql = sSql & sFP
             pilhaGoSub.Push(1)
             GoTo Tratar_Tabela
         Else
@@ -535,10 +535,10 @@ Public Function fSvcPack626() As String
         Dim sMsgErro       As String = ""
         Dim i              As Short
         Dim nQtdeReg       As Double
-        Dim sPrefAlterCol  As String = ""
-        Dim sPrefAddCol    As String = ""
-        Dim sPrefAddChave  As String = ""
-        Dim sPrefPosSQL    As String = ""
+        Dim sInc  As String = ""
+        Dim sAP    As String = ""
+        Dim sAlt  As String = ""
+        Dim sFP    As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -562,7 +562,7 @@ Public Function fSvcPack626() As String
             End If
         End If
 
-        Call InicializaVariaveis(sPrefAddChave, sPrefAlterCol, sPrefAddCol, sPrefPosSQL)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         '-- Alterando PARAMCALC
         sSql = "SELECT * FROM PARAMCALC"
@@ -570,10 +570,10 @@ Public Function fSvcPack626() As String
         rRs = mHdlADO.Execute(sSql, , 0)
         If rRs.EOF Then
             sNomeTab = "Alterando PARAMCALC"
-            ' This ALTER is built with sPrefAddChave, not sPrefAlterCol.
-            sSql = "ALTER TABLE PARAMCALC" & sPrefAddChave & sPrefAddCol
+            ' This ALTER is built with sAlt, not sInc.
+            sSql = "ALTER TABLE PARAMCALC" & sAlt & sAP
             sSql = sSql & "pclESDtAcordo " & fTpDado(tpDATA, 0, False, 2)
-            sSql = sSql & sPrefPosSQL
+            sSql = sSql & sFP
             pilhaGoSub.Push(1)
             GoTo Tratar_Tabela
         End If

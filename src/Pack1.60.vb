@@ -18,12 +18,12 @@ Partial Module Pack1
         Dim nRegra As Double
         Dim iPos As Short
         Dim iParenteses As Short
-        Dim sTit As String = ""
+        Dim sInc As String = ""
         Dim sTab As String = ""
-        Dim sVersaoBco As String = ""
+        Dim sAlt As String = ""
 
-        Dim sDescLog As String = ""
-        Dim sCod As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -52,7 +52,7 @@ Partial Module Pack1
                 Exit Function
             End If
         End If
-        Call InicializaVariaveis(sVersaoBco, sTit, sDescLog, sCod)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         'BUG 44252
         If (Not fSeJaExisteTabela("CAD_END_BAIRRO")) Then
@@ -227,12 +227,12 @@ JUMP:
         Dim sTabela As String = ""
         Dim sMsg As String = ""
 
-        Dim sTit As String = ""
+        Dim sInc As String = ""
         Dim sTab As String = ""
-        Dim sVersaoBco As String = ""
+        Dim sAlt As String = ""
 
-        Dim sDescLog As String = ""
-        Dim sCod As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         Dim i As Short
         Dim nRegra As Double
@@ -258,7 +258,7 @@ JUMP:
                 Exit Function
             End If
         End If
-        Call InicializaVariaveis(sVersaoBco, sTit, sDescLog, sCod)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         sMsg = fSvcPack608()
         If Trim(sMsg) <> "" Then
@@ -440,12 +440,12 @@ JUMP:
         Dim nRegra As Double
         Dim iPos As Short
         Dim iParenteses As Short
-        Dim sTit As String = ""
+        Dim sInc As String = ""
         Dim sTab As String = ""
-        Dim sVersaoBco As String = ""
+        Dim sAlt As String = ""
 
-        Dim sDescLog As String = ""
-        Dim sCod As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -468,7 +468,7 @@ JUMP:
                 Exit Function
             End If
         End If
-        Call InicializaVariaveis(sVersaoBco, sTit, sDescLog, sCod)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         If (Not fSeJaExisteTabela("SINDICATO_DIAS_EXCL_FCOLET")) Then
             sTab = "Criando SINDICATO_DIAS_EXCL_FCOLET"

@@ -14,12 +14,12 @@ Partial Module Pack1
         Dim lsMsgErro As String = ""
         Dim liPosIni, liPosFim As Short
         Dim lsMsgErroCriarTab As String = ""
-        Dim lsNomeCpoLong As String = ""
-        Dim lsTpLong As String = ""
-        Dim lsTStart As String = ""
-        Dim lsTEnd As String = ""
+        Dim lsInc As String = ""
+        Dim lsAlt As String = ""
+        Dim lsAP As String = ""
+        Dim lsFP As String = ""
 
-        Dim lLogControl As New Stack(Of Integer)
+        Dim lPilhaRetorno As New Stack(Of Integer)
 
         On Error GoTo PrepararErro
         With oProg
@@ -49,7 +49,7 @@ Partial Module Pack1
         End If
 
         'Formatação específica do banco de dados
-        InicializaVariaveis(lsTpLong, lsNomeCpoLong, lsTStart, lsTEnd)
+        InicializaVariaveis(lsAlt, lsInc, lsAP, lsFP)
 
 
         ' Every step checks existence first, so the pack can run again over a partly updated
@@ -86,7 +86,7 @@ Partial Module Pack1
 
             ' Each step pushes its successor before jumping to the shared executor, which pops it
             ' to decide where to resume. Push before every GoTo proximocontrole.
-            lLogControl.Push(1)
+            lPilhaRetorno.Push(1)
             GoTo proximocontrole
         End If
 
@@ -113,7 +113,7 @@ LBL1:
             Else
                 lsSql &= ")"
             End If
-            lLogControl.Push(2)
+            lPilhaRetorno.Push(2)
             GoTo proximocontrole
         End If
 
@@ -162,10 +162,10 @@ proximocontrole:
 
         ' An empty stack means the executor was reached without a successor; error 3 sends this to
         ' the error dialog instead of an unhandled Pop.
-        If lLogControl.Count = 0 Then
+        If lPilhaRetorno.Count = 0 Then
             Err.Raise(3)
         End If
-        Select Case lLogControl.Pop
+        Select Case lPilhaRetorno.Pop
             Case 1
                 GoTo LBL1
             Case 2
@@ -186,13 +186,13 @@ proximocontrole:
         Dim lsProcesso As String = ""
         Dim lsNomeTab As String = ""
         Dim lsMsgErro As String = ""
-        Dim lsTStart As String = ""
+        Dim lsAP As String = ""
         Dim lsMsgErroCriarTab As String = ""
-        Dim lsTEnd As String = ""
-        Dim lsCriaTempdb As String = ""
+        Dim lsFP As String = ""
+        Dim lsInc As String = ""
 
 
-        Dim lLogControl As Stack(Of Integer) = New Stack(Of Integer)
+        Dim lPilhaRetorno As Stack(Of Integer) = New Stack(Of Integer)
 
 
         On Error GoTo PrepararErro
@@ -227,7 +227,7 @@ proximocontrole:
         End If
 
         'Formatação específica do banco de dados
-        InicializaVariaveis(lsMsgErroCriarTab, lsCriaTempdb, lsTStart, lsTEnd)
+        InicializaVariaveis(lsMsgErroCriarTab, lsInc, lsAP, lsFP)
 
         lsMsgErro = fSvcPack608()
         ' Any message from pack 608 aborts this pack and is returned as its own result.
@@ -239,14 +239,14 @@ proximocontrole:
         If Not fSeJaExisteColuna("RGL_LOG_APROVACAO", "UsuarioAprovador01") Then
             lsProcesso = "Alterando RGL_LOG_APROVACAO"
             lsSql = "ALTER TABLE RGL_LOG_APROVACAO"
-            lsSql &= lsCriaTempdb
-            lsSql &= lsTStart
+            lsSql &= lsInc
+            lsSql &= lsAP
             ' The last column uses 4 as the final fTpDado argument and the others 3; keep that
             ' pattern when adding columns.
             lsSql &= "UsuarioAprovador01 " & fTpDado(10, 15, False, 3)
             lsSql &= "UsuarioAprovador02 " & fTpDado(10, 15, False, 4)
-            lsSql &= lsTEnd
-            lLogControl.Push(1)
+            lsSql &= lsFP
+            lPilhaRetorno.Push(1)
             GoTo proximocontrole
         Else
             ' When the column already exists, the control row is not rewritten.
@@ -258,7 +258,7 @@ LBL0:
         ' The delete runs before the insert so that running the pack again leaves a single row for
         ' this Versao and NroServico.
         lsSql = "DELETE FROM SIS_CONTROLE_SERVICO WHERE Versao = '7770' AND NroServico = 631"
-        lLogControl.Push(2)
+        lPilhaRetorno.Push(2)
         GoTo proximocontrole
 
 LBL1:
@@ -272,7 +272,7 @@ LBL1:
         lsSql &= "," & oLib.CR_fFormatDataEdit(Format6(Today, "dd/mm/yyyy", 0, 0), mClasseBD, "")
 
         lsSql &= ")"
-        lLogControl.Push(3)
+        lPilhaRetorno.Push(3)
         GoTo proximocontrole
 
 LBL2:
@@ -312,12 +312,12 @@ proximocontrole:
         liPosIni = oProg.CR_SetProgresso(lsProcesso, liTam * lrQde)
         DoEvents6()
 
-        If lLogControl.Count = 0 Then
+        If lPilhaRetorno.Count = 0 Then
             Err.Raise(3)
         End If
         ' Order of steps: ALTER (1) leads to DELETE, DELETE (2) leads to INSERT, and INSERT (3)
         ' leads to the finish.
-        Select Case lLogControl.Pop
+        Select Case lPilhaRetorno.Pop
             Case 1
                 GoTo LBL0
 
@@ -340,13 +340,13 @@ proximocontrole:
         Dim lsProcesso As String = ""
         Dim lsNomeTab As String = ""
         Dim lsMsgErro As String = ""
-        Dim lsTStart As String = ""
+        Dim lsAP As String = ""
         Dim lsMsgErroCriarTab As String = ""
-        Dim lsTEnd As String = ""
-        Dim lsCriaTempdb As String = ""
+        Dim lsFP As String = ""
+        Dim lsInc As String = ""
 
 
-        Dim lLogControl As Stack(Of Integer) = New Stack(Of Integer)
+        Dim lPilhaRetorno As Stack(Of Integer) = New Stack(Of Integer)
 
 
         On Error GoTo PrepararErro
@@ -379,7 +379,7 @@ proximocontrole:
         End If
 
         'Formatação específica do banco de dados
-        InicializaVariaveis(lsMsgErroCriarTab, lsCriaTempdb, lsTStart, lsTEnd)
+        InicializaVariaveis(lsMsgErroCriarTab, lsInc, lsAP, lsFP)
 
         lsMsgErro = fSvcPack608()
         If Trim(lsMsgErro) <> "" Then
@@ -389,8 +389,8 @@ proximocontrole:
         If Not fSeJaExisteColuna("PESSOA_CANDIDATO", "pcaPossuiCarro") Then
             lsProcesso = "Alterando PESSOA_CANDIDATO"
             lsSql = "ALTER TABLE PESSOA_CANDIDATO"
-            lsSql &= lsCriaTempdb
-            lsSql &= lsTStart
+            lsSql &= lsInc
+            lsSql &= lsAP
             lsSql &= "pcaPossuiCarro " & fTpDado(3, 0, False, 3)
             lsSql &= "pcaPossuiMoto " & fTpDado(3, 0, False, 3)
             lsSql &= "pcaExerceAtivCarro " & fTpDado(3, 0, False, 3)
@@ -398,8 +398,8 @@ proximocontrole:
             lsSql &= "pcaHabRegulCarro " & fTpDado(3, 0, False, 3)
             ' Only the last column gets 4, matching pack 631.
             lsSql &= "pcaHabRegulMoto " & fTpDado(3, 0, False, 4)
-            lsSql &= lsTEnd
-            lLogControl.Push(1)
+            lsSql &= lsFP
+            lPilhaRetorno.Push(1)
             GoTo proximocontrole
         Else
             GoTo LBL2
@@ -408,7 +408,7 @@ proximocontrole:
 
 LBL0:
         lsSql = "DELETE FROM SIS_CONTROLE_SERVICO WHERE Versao = '7770' AND NroServico = 636"
-        lLogControl.Push(2)
+        lPilhaRetorno.Push(2)
         GoTo proximocontrole
 
 LBL1:
@@ -420,7 +420,7 @@ LBL1:
         lsSql &= "," & oLib.CR_fFormatDataEdit(Format6(Today, "dd/mm/yyyy", 0, 0), mClasseBD, "")
         lsSql &= ")"
 
-        lLogControl.Push(3)
+        lPilhaRetorno.Push(3)
         GoTo proximocontrole
 
 LBL2:
@@ -460,10 +460,10 @@ proximocontrole:
         liPosIni = oProg.CR_SetProgresso(lsProcesso, liTam * lrQde)
         DoEvents6()
 
-        If lLogControl.Count = 0 Then
+        If lPilhaRetorno.Count = 0 Then
             Err.Raise(3)
         End If
-        Select Case lLogControl.Pop
+        Select Case lPilhaRetorno.Pop
             Case 1
                 GoTo LBL0
 

@@ -18,10 +18,10 @@ Partial Module Pack1
         Dim xTabela As String
         Dim xProcesso As String
         Dim xMSGErro As String
-        Dim xParam1 As String
-        Dim xParam2 As String
-        Dim xParam3 As String
-        Dim xROLLBACK As String
+        Dim xInc As String
+        Dim xAP As String
+        Dim xFP As String
+        Dim xAlt As String
 
         ' Every failure, including a failed Execute at 888, lands in Trata_Erro, where the
         ' operator chooses to go on or stop.
@@ -57,7 +57,7 @@ Partial Module Pack1
             End If
         End If
         '
-        Call InicializaVariaveis(xROLLBACK, xParam1, xParam2, xParam3)
+        Call InicializaVariaveis(xAlt, xInc, xAP, xFP)
         '
         If Not fSeJaExisteColuna("AVD_AVALCLIMA_FICHADET", "efdCodFicha") Then
             ' AVD_AVALCLIMA_FICHADET --------------------------------------------------------------------
@@ -418,10 +418,10 @@ Trata_Erro:
         Dim xProcesso As String
         Dim xTabela As String
         Dim xMSGErro As String
-        Dim xParam1 As String
-        Dim xParam2 As String
-        Dim xParam3 As String
-        Dim xROLLBACK As String
+        Dim xInc As String
+        Dim xAP As String
+        Dim xFP As String
+        Dim xAlt As String
 
         On Error GoTo Trata_Erro
         xSQL = ""
@@ -452,7 +452,7 @@ Trata_Erro:
             End If
         End If
         '
-        Call InicializaVariaveis(xROLLBACK, xParam1, xParam2, xParam3)
+        Call InicializaVariaveis(xAlt, xInc, xAP, xFP)
         '
         If Not fSeJaExisteTabela("DIMENSOES") Then
             ' DIMENSOES ---------------------------------------------------------------------------
@@ -481,16 +481,16 @@ TrataTIPO_PLANO:
         If Not fSeJaExisteColuna("TIPO_PLANO", "tplDim1Relvnt") Then
             ' TIPO_PLANO ----------------------------------------------------------------------------------------
             xProcesso = "Alterando TIPO_PLANO"
-            ' xParam1, xParam2 and xParam3 come from InicializaVariaveis and wrap the added
+            ' xInc, xAP and xFP come from InicializaVariaveis and wrap the added
             ' columns. The fTpDado fragments between them carry their own separators.
-            xSQL = "ALTER TABLE TIPO_PLANO" & xParam1 & xParam2
+            xSQL = "ALTER TABLE TIPO_PLANO" & xInc & xAP
             xSQL = xSQL & "tplDim1Relvnt " & fTpDado(10, 1, False, 3)
             xSQL = xSQL & "tplDim2Relvnt " & fTpDado(10, 1, False, 3)
             xSQL = xSQL & "tplDim3Relvnt " & fTpDado(10, 1, False, 3)
             xSQL = xSQL & "tplDim4Relvnt " & fTpDado(10, 1, False, 3)
             xSQL = xSQL & "tplDim5Relvnt " & fTpDado(10, 1, False, 3)
             xSQL = xSQL & "tplPrjRelvnt " & fTpDado(10, 1, False, 4)
-            xSQL = xSQL & xParam3
+            xSQL = xSQL & xFP
         End If
         '
         xPilhaRetorno.Push(2)

@@ -14,13 +14,13 @@ Partial Module Pack1
 		Dim iInStr2 As Short
 		Dim sTabela As String = ""
 		Dim sProcesso As String = ""
-		Dim sMsg As String = ""
+		Dim sAlt As String = ""
 		Dim sErrDesc As String = ""
 		Dim iProgDesc As Short
 		Dim dProgTotal As Double
-		Dim sTSDados As String = ""
-		Dim sTSIndex As String = ""
-		Dim sComplemento As String = ""
+		Dim sAP As String = ""
+		Dim sFP As String = ""
+		Dim sInc As String = ""
 		
 		On Error GoTo TratarErro
 		
@@ -49,7 +49,7 @@ Partial Module Pack1
 			End If
 		End If
 		
-		CRRotinas.InicializaVariaveis(sMsg, sComplemento, sTSDados, sTSIndex)
+		CRRotinas.InicializaVariaveis(sAlt, sInc, sAP, sFP)
 		
 		' *****************************************************
 		' PASSOS ANTERIORES
@@ -64,9 +64,9 @@ Partial Module Pack1
 		' When the column already exists, the control row for 634 is neither deleted nor inserted.
 		If CRRotinas.fSeJaExisteColuna("CES_QL_VAGA_OCUPACAO", "NroRequisicao") = False Then
 			sProcesso = "Alterando CES_QL_VAGA_OCUPACAO"
-			sSql = "ALTER TABLE CES_QL_VAGA_OCUPACAO" & sComplemento & sTSDados
+			sSql = "ALTER TABLE CES_QL_VAGA_OCUPACAO" & sInc & sAP
 			sSql = sSql & "NroRequisicao " & CRRotinas.fTpDado(4, 0, False, 4)
-			sSql = sSql & sTSIndex
+			sSql = sSql & sFP
 			GoSubStack.Push(1)
 			GoTo ExecutaSql
 		Else

@@ -19,14 +19,14 @@ Partial Module Pack1
 
 		Dim iPosAnt, iPosAtu As Short
 		Dim mNomeTabela As String = ""
-		Dim mHelp As String = ""
+		Dim mProcesso As String = ""
 		Dim mMsgErro As String = ""
 
-		Dim mTs As String = ""
+		Dim mAlt As String = ""
 
-		Dim mch_Oracle As String = ""
-		Dim mch_Sybase As String = ""
-		Dim mch_SQLServer As String = ""
+		Dim mInc As String = ""
+		Dim mAP As String = ""
+		Dim mFP As String = ""
 
 
 		With oProg
@@ -38,16 +38,16 @@ Partial Module Pack1
 			.CR_iTituloProcesso = "Atualizando tabelas..."
 		End With
 
-		Dim pProcesso As Double = 100 / 17
+		Dim pPasso As Double = 100 / 17
 		Dim pCont As Short = 0
-		oProg.CR_SetProgresso("Verificação", pProcesso * CDbl(1))
+		oProg.CR_SetProgresso("Verificação", pPasso * CDbl(1))
 		VBLibrary.VB6Methods.DoEvents6()
 
 		' The tablespace clauses are only added when mClasseBD is 1. The prompt is only shown
 		' there, and only if either name is still blank. If the dialog leaves gfTSStatus False,
 		' the function returns before any statement is built.
 		If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
-			mHelp = "Solicitação Tablespaces"
+			mProcesso = "Solicitação Tablespaces"
 			SPTablespace.Show(1, Nothing)
 
 			If gfTSStatus = False Then
@@ -59,12 +59,12 @@ Partial Module Pack1
 
 		' This fills the pieces that the ALTER statements put around their column lists, so it
 		' must run before the first ALTER.
-		InicializaVariaveis(mTs, mch_Oracle, mch_Sybase, mch_SQLServer)
+		InicializaVariaveis(mAlt, mInc, mAP, mFP)
 
 		' Every step checks first whether its table or column exists, so the update can run again
 		' and only adds what is still missing.
 		If fSeJaExisteTabela("SAU_CAD_ATIV_ELEIT") = False Then
-			mHelp = "Criando SAU_CAD_ATIV_ELEIT"
+			mProcesso = "Criando SAU_CAD_ATIV_ELEIT"
 
 			vSql = "CREATE " & mTableComplemento & " TABLE SAU_CAD_ATIV_ELEIT ("
 			' Each column named in the primary key passes True as the third argument, and no other
@@ -89,7 +89,7 @@ Partial Module Pack1
 SAU_CAD_ATIV_SIPAT:
 
 		If fSeJaExisteTabela("SAU_CAD_ATIV_SIPAT") = False Then
-			mHelp = "Criando SAU_CAD_ATIV_SIPAT"
+			mProcesso = "Criando SAU_CAD_ATIV_SIPAT"
 
 			vSql = "CREATE " & mTableComplemento & " TABLE SAU_CAD_ATIV_SIPAT ("
 			vSql = vSql & "sasCodEmpresa " & fTpDado(10, 3, True)
@@ -112,7 +112,7 @@ SAU_CAD_ATIV_SIPAT:
 SAU_CAD_ATIV_CIPA:
 
 		If fSeJaExisteTabela("SAU_CAD_ATIV_CIPA") = False Then
-			mHelp = "Criando SAU_CAD_ATIV_CIPA"
+			mProcesso = "Criando SAU_CAD_ATIV_CIPA"
 
 			vSql = "CREATE " & mTableComplemento & " TABLE SAU_CAD_ATIV_CIPA ("
 			vSql = vSql & "sccCodEmpresa " & fTpDado(10, 3, True)
@@ -137,8 +137,8 @@ SAU_CIPA_CodAnteriorCIPA:
 		' Only the first new column is checked. If cipCodAnteriorCIPA exists, cipVotosBrancos and
 		' cipVotosNulos are not added either.
 		If fSeJaExisteColuna("SAU_CIPA", "cipCodAnteriorCIPA") = False Then
-			mHelp = "Alterando SAU_CIPA"
-			vSql = "ALTER TABLE SAU_CIPA" & mch_Oracle & mch_Sybase
+			mProcesso = "Alterando SAU_CIPA"
+			vSql = "ALTER TABLE SAU_CIPA" & mInc & mAP
 
 			' In every ALTER, the last column passes 4 as the fourth argument to fTpDado and the
 			' columns before it pass 3.
@@ -147,7 +147,7 @@ SAU_CIPA_CodAnteriorCIPA:
 
 			vSql = vSql & "cipVotosNulos " & fTpDado(4, , , 4)
 
-			vSql = vSql & mch_SQLServer
+			vSql = vSql & mFP
 
 			cStack.Push(4)
 			GoTo ExecutaSQL
@@ -156,13 +156,13 @@ SAU_CIPA_MEMBRO_Votacao:
 
 		' The presence of cipVotos stands for cipSituacao as well.
 		If fSeJaExisteColuna("SAU_CIPA_MEMBRO", "cipVotos") = False Then
-			mHelp = "Alterando SAU_CIPA_MEMBRO"
-			vSql = "ALTER TABLE SAU_CIPA_MEMBRO" & mch_Oracle & mch_Sybase
+			mProcesso = "Alterando SAU_CIPA_MEMBRO"
+			vSql = "ALTER TABLE SAU_CIPA_MEMBRO" & mInc & mAP
 
 			vSql = vSql & "cipVotos " & fTpDado(4, , , 3)
 			vSql = vSql & "cipSituacao " & fTpDado(3, , , 4)
 
-			vSql = vSql & mch_SQLServer
+			vSql = vSql & mFP
 
 			cStack.Push(5)
 			GoTo ExecutaSQL
@@ -170,7 +170,7 @@ SAU_CIPA_MEMBRO_Votacao:
 SAU_CIPA_EMPREGADOR_RESP:
 
 		If fSeJaExisteTabela("SAU_CIPA_EMPREGADOR_RESP") = False Then
-			mHelp = "Criando SAU_CIPA_EMPREGADOR_RESP"
+			mProcesso = "Criando SAU_CIPA_EMPREGADOR_RESP"
 
 			vSql = "CREATE " & mTableComplemento & " TABLE SAU_CIPA_EMPREGADOR_RESP ("
 			vSql = vSql & "crpCodEmpresa " & fTpDado(10, 3, True)
@@ -195,7 +195,7 @@ SAU_CIPA_EMPREGADOR_RESP:
 SAU_CAD_ATIV_COMIS_ELEITORAL:
 
 		If fSeJaExisteTabela("SAU_CIPA_COMIS_ELEIT") = False Then
-			mHelp = "Criando SAU_CIPA_COMIS_ELEIT"
+			mProcesso = "Criando SAU_CIPA_COMIS_ELEIT"
 
 			vSql = "CREATE " & mTableComplemento & " TABLE SAU_CIPA_COMIS_ELEIT ("
 			vSql = vSql & "cceCodEmpresa " & fTpDado(10, 3, True)
@@ -221,7 +221,7 @@ SAU_CAD_ATIV_COMIS_ELEITORAL:
 SAU_CIPA_ATIV_PROC_ELEIT:
 
 		If fSeJaExisteTabela("SAU_CIPA_ATIV_PROC_ELEIT") = False Then
-			mHelp = "Criando SAU_CIPA_ATIV_PROC_ELEIT"
+			mProcesso = "Criando SAU_CIPA_ATIV_PROC_ELEIT"
 
 			vSql = "CREATE " & mTableComplemento & " TABLE SAU_CIPA_ATIV_PROC_ELEIT ("
 			vSql = vSql & "caeCodEmpresa " & fTpDado(10, 3, True)
@@ -246,7 +246,7 @@ SAU_CIPA_ATIV_PROC_ELEIT:
 SAU_CIPA_REUNIAO_ORD:
 
 		If fSeJaExisteTabela("SAU_CIPA_REUNIAO_ORD") = False Then
-			mHelp = "Criando SAU_CIPA_REUNIAO_ORD"
+			mProcesso = "Criando SAU_CIPA_REUNIAO_ORD"
 
 			vSql = "CREATE " & mTableComplemento & " TABLE SAU_CIPA_REUNIAO_ORD ("
 			vSql = vSql & "croCodEmpresa " & fTpDado(10, 3, True)
@@ -282,7 +282,7 @@ SAU_CIPA_REUNIAO_ORD:
 SAU_CIPA_REUNIAO_ORD_ATA:
 
 		If fSeJaExisteTabela("SAU_CIPA_REUNIAO_ORD_ATA") = False Then
-			mHelp = "Criando SAU_CIPA_REUNIAO_ORD_ATA"
+			mProcesso = "Criando SAU_CIPA_REUNIAO_ORD_ATA"
 
 			vSql = "CREATE " & mTableComplemento & " TABLE SAU_CIPA_REUNIAO_ORD_ATA ("
 			vSql = vSql & "craCodEmpresa " & fTpDado(10, 3, True)
@@ -306,7 +306,7 @@ SAU_CIPA_REUNIAO_ORD_ATA:
 SAU_CIPA_SIPAT:
 
 		If fSeJaExisteTabela("SAU_CIPA_SIPAT") = False Then
-			mHelp = "Criando SAU_CIPA_SIPAT"
+			mProcesso = "Criando SAU_CIPA_SIPAT"
 
 			vSql = "CREATE " & mTableComplemento & " TABLE SAU_CIPA_SIPAT ("
 			vSql = vSql & "csiCodEmpresa " & fTpDado(10, 3, True)
@@ -332,7 +332,7 @@ SAU_CIPA_SIPAT:
 SAU_CIPA_REUNIAO_CONVOC:
 
 		If fSeJaExisteTabela("SAU_CIPA_REUNIAO_CONVOC") = False Then
-			mHelp = "Criando SAU_CIPA_REUNIAO_CONVOC"
+			mProcesso = "Criando SAU_CIPA_REUNIAO_CONVOC"
 
 			vSql = "CREATE " & mTableComplemento & " TABLE SAU_CIPA_REUNIAO_CONVOC ("
 			vSql = vSql & "crcCodEmpresa " & fTpDado(10, 3, True)
@@ -361,7 +361,7 @@ SAU_CIPA_REUNIAO_CONVOC:
 SAU_CIPA_REUNIAO_EXTR_ATA:
 
 		If fSeJaExisteTabela("SAU_CIPA_REUNIAO_EXTR_ATA") = False Then
-			mHelp = "Criando SAU_CIPA_REUNIAO_EXTR_ATA"
+			mProcesso = "Criando SAU_CIPA_REUNIAO_EXTR_ATA"
 
 			vSql = "CREATE " & mTableComplemento & " TABLE SAU_CIPA_REUNIAO_EXTR_ATA ("
 			vSql = vSql & "creCodEmpresa " & fTpDado(10, 3, True)
@@ -385,7 +385,7 @@ SAU_CIPA_REUNIAO_EXTR_ATA:
 SAU_CIPA_ATIVIDADES:
 
 		If fSeJaExisteTabela("SAU_CIPA_ATIVIDADES") = False Then
-			mHelp = "Criando SAU_CIPA_ATIVIDADES"
+			mProcesso = "Criando SAU_CIPA_ATIVIDADES"
 
 			vSql = "CREATE " & mTableComplemento & " TABLE SAU_CIPA_ATIVIDADES ("
 			vSql = vSql & "csaCodEmpresa " & fTpDado(10, 3, True)
@@ -421,12 +421,12 @@ SAU_CIPA_ATIVIDADES:
 SAU_CIPA_DATA_VOTACAO:
 
 		If fSeJaExisteColuna("SAU_CIPA", "cipDataVotacao") = False Then
-			mHelp = "Alterando SAU_CIPA"
-			vSql = "ALTER TABLE SAU_CIPA" & mch_Oracle & mch_Sybase
+			mProcesso = "Alterando SAU_CIPA"
+			vSql = "ALTER TABLE SAU_CIPA" & mInc & mAP
 
 			vSql = vSql & "cipDataVotacao " & fTpDado(8, , , 4)
 
-			vSql = vSql & mch_SQLServer
+			vSql = vSql & mFP
 
 			cStack.Push(15)
 			GoTo ExecutaSQL
@@ -434,12 +434,12 @@ SAU_CIPA_DATA_VOTACAO:
 SAU_CIPA_MEMBRO_nCodSeq:
 
 		If fSeJaExisteColuna("SAU_CIPA_MEMBRO", "cipNroSeq") = False Then
-			mHelp = "Alterando SAU_CIPA_MEMBRO"
-			vSql = "ALTER TABLE SAU_CIPA_MEMBRO" & mch_Oracle & mch_Sybase
+			mProcesso = "Alterando SAU_CIPA_MEMBRO"
+			vSql = "ALTER TABLE SAU_CIPA_MEMBRO" & mInc & mAP
 
 			vSql = vSql & "cipNroSeq " & fTpDado(4, , , 4)
 
-			vSql = vSql & mch_SQLServer
+			vSql = vSql & mFP
 
 			cStack.Push(16)
 			GoTo ExecutaSQL
@@ -447,12 +447,12 @@ SAU_CIPA_MEMBRO_nCodSeq:
 SAU_CARGOSIPA_COD_RAIS:
 
 		If fSeJaExisteColuna("CARGOCIP", "cadCodRAIS") = False Then
-			mHelp = "Alterando CARGOCIP"
-			vSql = "ALTER TABLE CARGOCIP " & mch_Oracle & mch_Sybase
+			mProcesso = "Alterando CARGOCIP"
+			vSql = "ALTER TABLE CARGOCIP " & mInc & mAP
 
 			vSql = vSql & "cadCodRAIS " & fTpDado(10, 2, , 4)
 
-			vSql = vSql & mch_SQLServer
+			vSql = vSql & mFP
 
 			cStack.Push(17)
 			GoTo ExecutaSQL
@@ -468,7 +468,7 @@ fimFunction:
 ' still counts toward progress and still pops the stack, so the next step runs.
 TrataErro:
 		mMsgErro = "(" & Err.Number & ")-" & Err.Description & vbCrLf & _
-			"Processo: " & mHelp & vbCrLf & _
+			"Processo: " & mProcesso & vbCrLf & _
 			vSql
 
 		If VBLibrary.VB6Methods.MsgBox6(mMsgErro & "!Continua atualização?", _
@@ -497,10 +497,10 @@ ExecutaSQL:
 				sSetPermiteStrNula(mNomeTabela)
 			End If
 		End If
-		' Progress grows by pProcesso (100 / 17) for each executed statement, so it stays within
+		' Progress grows by pPasso (100 / 17) for each executed statement, so it stays within
 		' 100.
 		pCont = pCont + 1
-		iPosAnt = oProg.CR_SetProgresso(mHelp, pCont * pProcesso)
+		iPosAnt = oProg.CR_SetProgresso(mProcesso, pCont * pPasso)
 		VBLibrary.VB6Methods.DoEvents6()
 
 		' If control reaches this point with nothing pushed, there is no step to return to.

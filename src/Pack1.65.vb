@@ -10,14 +10,14 @@ Partial Module Pack1
         Dim mSQLAtualiza As String = ""
         Dim i As Short, iPos As Short
         Dim TableName As String = ""
-        Dim sVerErro As String = ""
+        Dim sNomeTabela As String = ""
         Dim slError As String = ""
-        Dim MenError As Short
+        Dim iContador As Short
         Dim Percentual As Double
-        Dim sTBS1 As String = ""
-        Dim sTBS1Acao As String = ""
-        Dim sTBS1Param As String = ""
-        Dim sVariavel As String = ""
+        Dim sInc As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
+        Dim sAlt As String = ""
         Dim stPos As New Stack(Of Integer)
 
         ' Every failure, including the error raised below for an empty stack, goes to TrataErro.
@@ -32,7 +32,7 @@ Partial Module Pack1
         End With
 
         Percentual = 100
-        MenError = 0
+        iContador = 0
         oProg.CR_SetProgresso("Verificação", CShort(Percentual * 1))
         VB6Methods.DoEvents6()
 
@@ -52,7 +52,7 @@ Partial Module Pack1
         End If
 
         ' TRATA VARIÁVEIS DO TIPO DE BANCO UTILIZADO NESTA ROTINA
-        Call InicializaVariaveis(sVariavel, sTBS1, sTBS1Acao, sTBS1Param)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         ' Cria a tabela SIS_CONFIG_B1
         If fSeJaExisteTabela("SIS_CONFIG_B1") = False Then
@@ -108,15 +108,15 @@ Terminar:
             If iPos Then
                 i = InStr(mSQLAtualiza, "(")
                 ' The table name is cut from the end of the CREATE prefix up to the first "(".
-                sVerErro = Trim(Mid(mSQLAtualiza, iPos + Len("CREATE " & mTableComplemento & " TABLE"), i - iPos - Len("CREATE " & mTableComplemento & " TABLE")))
-                Call sSetPermiteStrNula(sVerErro)
+                sNomeTabela = Trim(Mid(mSQLAtualiza, iPos + Len("CREATE " & mTableComplemento & " TABLE"), i - iPos - Len("CREATE " & mTableComplemento & " TABLE")))
+                Call sSetPermiteStrNula(sNomeTabela)
             End If
         End If
 
-        MenError = MenError + 1
+        iContador = iContador + 1
         ' Progress is step count times Percentual. One step gives 100; fSvcPack638 and fSvcPack639,
         ' with five steps each, use 100 / 5 so they also end at 100.
-        iPos = CShort(oProg.CR_SetProgresso(TableName, CShort(MenError * Percentual)))
+        iPos = CShort(oProg.CR_SetProgresso(TableName, CShort(iContador * Percentual)))
         VB6Methods.DoEvents6()
 
         ' An empty stack means this block was reached without a return code. Raising error 3 sends
@@ -155,14 +155,14 @@ TrataErro:
         Dim mSQLAtualiza As String = ""
         Dim i As Short, iPos As Short
         Dim TableName As String = ""
-        Dim sVerErro As String = ""
+        Dim sNomeTabela As String = ""
         Dim slError As String = ""
-        Dim MenError As Short
+        Dim iContador As Short
         Dim Percentual As Double
-        Dim sTBS1 As String = ""
-        Dim sTBS1Acao As String = ""
-        Dim sTBS1Param As String = ""
-        Dim sVariavel As String = ""
+        Dim sInc As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
+        Dim sAlt As String = ""
         Dim stPos As New Stack(Of Integer)
         On Error GoTo TrataErro
 
@@ -174,7 +174,7 @@ TrataErro:
         End With
 
         Percentual = 100
-        MenError = 0
+        iContador = 0
         oProg.CR_SetProgresso("Verificação", CShort(Percentual * 1))
         VB6Methods.DoEvents6()
 
@@ -192,7 +192,7 @@ TrataErro:
         End If
 
         ' TRATA VARIÁVEIS DO TIPO DE BANCO UTILIZADO NESTA ROTINA
-        Call InicializaVariaveis(sVariavel, sTBS1, sTBS1Acao, sTBS1Param)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
 
         If fSeJaExisteTabela("EML_CONTROLE_AVISO") = False Then
@@ -232,13 +232,13 @@ Terminar:
             iPos = InStr(mSQLAtualiza, "CREATE " & mTableComplemento & " TABLE")
             If iPos Then
                 i = InStr(mSQLAtualiza, "(")
-                sVerErro = Trim(Mid(mSQLAtualiza, iPos + Len("CREATE " & mTableComplemento & " TABLE"), i - iPos - Len("CREATE " & mTableComplemento & " TABLE")))
-                Call sSetPermiteStrNula(sVerErro)
+                sNomeTabela = Trim(Mid(mSQLAtualiza, iPos + Len("CREATE " & mTableComplemento & " TABLE"), i - iPos - Len("CREATE " & mTableComplemento & " TABLE")))
+                Call sSetPermiteStrNula(sNomeTabela)
             End If
         End If
 
-        MenError = MenError + 1
-        iPos = CShort(oProg.CR_SetProgresso(TableName, CShort(MenError * Percentual)))
+        iContador = iContador + 1
+        iPos = CShort(oProg.CR_SetProgresso(TableName, CShort(iContador * Percentual)))
         VB6Methods.DoEvents6()
 
         If stPos.Count = 0 Then
@@ -272,14 +272,14 @@ TrataErro:
         Dim mSQLAtualiza As String = ""
         Dim i As Short, iPos As Short
         Dim TableName As String = ""
-        Dim sVerErro As String = ""
+        Dim sNomeTabela As String = ""
         Dim slError As String = ""
-        Dim MenError As Short
+        Dim iContador As Short
         Dim Percentual As Double
-        Dim sTBS1 As String = ""
-        Dim sTBS1Acao As String = ""
-        Dim sTBS1Param As String = ""
-        Dim sVariavel As String = ""
+        Dim sInc As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
+        Dim sAlt As String = ""
         Dim stPos As New Stack(Of Integer)
         On Error GoTo TrataErro
 
@@ -291,7 +291,7 @@ TrataErro:
         End With
 
         Percentual = 100 / 5
-        MenError = 0
+        iContador = 0
         oProg.CR_SetProgresso("Verificação", CShort(Percentual * 1))
         VB6Methods.DoEvents6()
 
@@ -309,7 +309,7 @@ TrataErro:
         End If
 
         ' TRATA VARIÁVEIS DO TIPO DE BANCO UTILIZADO NESTA ROTINA
-        Call InicializaVariaveis(sVariavel, sTBS1, sTBS1Acao, sTBS1Param)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         ' Traz as alterações do 608
         slError = fSvcPack608()
@@ -322,13 +322,13 @@ TrataErro:
 
         If fSeJaExisteColuna("EXAME_MEDICO", "exmExmMedCplMenor18") = False Then
             TableName = "Alterando EXAME_MEDICO"
-            mSQLAtualiza = "ALTER TABLE EXAME_MEDICO" & sTBS1 & sTBS1Acao
+            mSQLAtualiza = "ALTER TABLE EXAME_MEDICO" & sInc & sAP
             ' In an ALTER, every added column passes 3 as the last argument of fTpDado except the
             ' final one, which passes 4. Keep this when adding or reordering columns.
             mSQLAtualiza = mSQLAtualiza & "exmExmMedCplMenor18 " & fTpDado(3, 0, False, 3)
             mSQLAtualiza = mSQLAtualiza & "exmExmMedCpl18a45 " & fTpDado(3, 0, False, 3)
             mSQLAtualiza = mSQLAtualiza & "exmExmMedCplMaior45 " & fTpDado(3, 0, False, 4)
-            mSQLAtualiza = mSQLAtualiza & sTBS1Param
+            mSQLAtualiza = mSQLAtualiza & sFP
             stPos.Push(1)
             ' GoTo Executa with a pushed code works as a call: Executa runs the statement and then
             ' jumps back to the RetornoN label that matches the code.
@@ -337,11 +337,11 @@ TrataErro:
 Retorno1:
         If fSeJaExisteColuna("SAU_LOT_CARGO_EXAME", "sleExmMedCplMenor18") = False Then
             TableName = "Alterando SAU_LOT_CARGO_EXAME"
-            mSQLAtualiza = "ALTER TABLE SAU_LOT_CARGO_EXAME" & sTBS1 & sTBS1Acao
+            mSQLAtualiza = "ALTER TABLE SAU_LOT_CARGO_EXAME" & sInc & sAP
             mSQLAtualiza = mSQLAtualiza & "sleExmMedCplMenor18 " & fTpDado(3, 0, False, 3)
             mSQLAtualiza = mSQLAtualiza & "sleExmMedCpl18a45 " & fTpDado(3, 0, False, 3)
             mSQLAtualiza = mSQLAtualiza & "sleExmMedCplMaior45 " & fTpDado(3, 0, False, 4)
-            mSQLAtualiza = mSQLAtualiza & sTBS1Param
+            mSQLAtualiza = mSQLAtualiza & sFP
             stPos.Push(2)
             GoTo Executa
         End If
@@ -350,11 +350,11 @@ Retorno2:
         ' when SAU_LOT_CARGO_EXAME already has its column.
         If fSeJaExisteColuna("SAU_EXAME_INDIV", "seiExmMedCplMenor18") = False Then
             TableName = "Alterando SAU_EXAME_INDIV"
-            mSQLAtualiza = "ALTER TABLE SAU_EXAME_INDIV" & sTBS1 & sTBS1Acao
+            mSQLAtualiza = "ALTER TABLE SAU_EXAME_INDIV" & sInc & sAP
             mSQLAtualiza = mSQLAtualiza & "seiExmMedCplMenor18 " & fTpDado(3, 0, False, 3)
             mSQLAtualiza = mSQLAtualiza & "seiExmMedCpl18a45 " & fTpDado(3, 0, False, 3)
             mSQLAtualiza = mSQLAtualiza & "seiExmMedCplMaior45 " & fTpDado(3, 0, False, 4)
-            mSQLAtualiza = mSQLAtualiza & sTBS1Param
+            mSQLAtualiza = mSQLAtualiza & sFP
             stPos.Push(3)
             GoTo Executa
 Retorno3:
@@ -405,13 +405,13 @@ Executa:
             iPos = InStr(mSQLAtualiza, "CREATE " & mTableComplemento & " TABLE")
             If iPos Then
                 i = InStr(mSQLAtualiza, "(")
-                sVerErro = Trim(Mid(mSQLAtualiza, iPos + Len("CREATE " & mTableComplemento & " TABLE"), i - iPos - Len("CREATE " & mTableComplemento & " TABLE")))
-                Call sSetPermiteStrNula(sVerErro)
+                sNomeTabela = Trim(Mid(mSQLAtualiza, iPos + Len("CREATE " & mTableComplemento & " TABLE"), i - iPos - Len("CREATE " & mTableComplemento & " TABLE")))
+                Call sSetPermiteStrNula(sNomeTabela)
             End If
         End If
 
-        MenError = MenError + 1
-        iPos = CShort(oProg.CR_SetProgresso(TableName, CShort(MenError * Percentual)))
+        iContador = iContador + 1
+        iPos = CShort(oProg.CR_SetProgresso(TableName, CShort(iContador * Percentual)))
         VB6Methods.DoEvents6()
 
         If stPos.Count = 0 Then
@@ -446,14 +446,14 @@ Executa:
         Dim mSQLAtualiza As String = ""
         Dim i As Short, iPos As Short
         Dim TableName As String = ""
-        Dim sVerErro As String = ""
+        Dim sNomeTabela As String = ""
         Dim slError As String = ""
-        Dim MenError As Short
+        Dim iContador As Short
         Dim Percentual As Double
-        Dim sTBS1 As String = ""
-        Dim sTBS1Acao As String = ""
-        Dim sTBS1Param As String = ""
-        Dim sVariavel As String = ""
+        Dim sInc As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
+        Dim sAlt As String = ""
         Dim stPos As New Stack(Of Integer)
         On Error GoTo TrataErro
 
@@ -465,7 +465,7 @@ Executa:
         End With
 
         Percentual = 100 / 5
-        MenError = 0
+        iContador = 0
         oProg.CR_SetProgresso("Verificação", CShort(Percentual * 1))
         VB6Methods.DoEvents6()
 
@@ -483,15 +483,15 @@ Executa:
         End If
 
         ' TRATA VARIÁVEIS DO TIPO DE BANCO UTILIZADO NESTA ROTINA
-        Call InicializaVariaveis(sVariavel, sTBS1, sTBS1Acao, sTBS1Param)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         If fSeJaExisteColuna("PESSOA_FISICA", "pfiMobilityId") = False Then
             TableName = "Alterando PESSOA_FISICA"
-            mSQLAtualiza = "ALTER TABLE PESSOA_FISICA" & sTBS1 & sTBS1Acao
+            mSQLAtualiza = "ALTER TABLE PESSOA_FISICA" & sInc & sAP
             mSQLAtualiza = mSQLAtualiza & "pfiMobilityId " & fTpDado(3, 0, False, 3)
             mSQLAtualiza = mSQLAtualiza & "pfiMobilityInicio " & fTpDado(8, 0, False, 3)
             mSQLAtualiza = mSQLAtualiza & "pfiMobilityFinal " & fTpDado(8, 0, False, 4)
-            mSQLAtualiza = mSQLAtualiza & sTBS1Param
+            mSQLAtualiza = mSQLAtualiza & sFP
             stPos.Push(1)
             GoTo Executa
 Retorno1:
@@ -504,12 +504,12 @@ Retorno1:
 Retorno2:
         If fSeJaExisteColuna("PESSOA_FUNC", "pfuExpCodBancoPgto") = False Then
             TableName = "Alterando PESSOA_FUNC"
-            mSQLAtualiza = "ALTER TABLE PESSOA_FUNC" & sTBS1 & sTBS1Acao
+            mSQLAtualiza = "ALTER TABLE PESSOA_FUNC" & sInc & sAP
             mSQLAtualiza = mSQLAtualiza & "pfuExpCodBancoPgto " & fTpDado(10, 8, False, 3)
             mSQLAtualiza = mSQLAtualiza & "pfuExpNroDigCCorrente " & fTpDado(10, 20, False, 3)
             mSQLAtualiza = mSQLAtualiza & "pfuMandTimeRep " & fTpDado(3, 0, False, 3)
             mSQLAtualiza = mSQLAtualiza & "pfuBranch " & fTpDado(3, 0, False, 4)
-            mSQLAtualiza = mSQLAtualiza & sTBS1Param
+            mSQLAtualiza = mSQLAtualiza & sFP
             stPos.Push(3)
             GoTo Executa
 Retorno3:
@@ -579,13 +579,13 @@ Executa:
             iPos = InStr(mSQLAtualiza, "CREATE " & mTableComplemento & " TABLE")
             If iPos Then
                 i = InStr(mSQLAtualiza, "(")
-                sVerErro = Trim(Mid(mSQLAtualiza, iPos + Len("CREATE " & mTableComplemento & " TABLE"), i - iPos - Len("CREATE " & mTableComplemento & " TABLE")))
-                Call sSetPermiteStrNula(sVerErro)
+                sNomeTabela = Trim(Mid(mSQLAtualiza, iPos + Len("CREATE " & mTableComplemento & " TABLE"), i - iPos - Len("CREATE " & mTableComplemento & " TABLE")))
+                Call sSetPermiteStrNula(sNomeTabela)
             End If
         End If
 
-        MenError = MenError + 1
-        iPos = CShort(oProg.CR_SetProgresso(TableName, CShort(MenError * Percentual)))
+        iContador = iContador + 1
+        iPos = CShort(oProg.CR_SetProgresso(TableName, CShort(iContador * Percentual)))
         VB6Methods.DoEvents6()
 
         If stPos.Count = 0 Then

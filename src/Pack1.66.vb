@@ -20,10 +20,10 @@ Partial Module Pack1
         Dim sAux As String
         Dim iReg As Short
         Dim dPctAnterior As Double
-        Dim sNomeColuna As String
-        Dim sCR As String
-        Dim sSet As String
-        Dim sWhere As String
+        Dim sFP As String
+        Dim sAlt As String
+        Dim sInc As String
+        Dim sAP As String
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -48,18 +48,18 @@ Partial Module Pack1
             End If
         End If
 
-        ' Fills sSet, sWhere and sNomeColuna, which wrap every ALTER TABLE below. It must run
+        ' Fills sInc, sAP and sFP, which wrap every ALTER TABLE below. It must run
         ' before the first ALTER.
-        InicializaVariaveis(sCR, sSet, sWhere, sNomeColuna)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
 
         ' Each ALTER and CREATE is guarded by an existence check. On a repeated run a step already
         ' done pushes nothing and falls through to the next label.
         If (Not fSeJaExisteColuna("CRL_FORMACAO_ESCOLAR", "SitValidade")) Then
             sVerificando = "Alterando CRL_FORMACAO_ESCOLAR"
-            sSQL = "ALTER TABLE CRL_FORMACAO_ESCOLAR" & sSet & sWhere
+            sSQL = "ALTER TABLE CRL_FORMACAO_ESCOLAR" & sInc & sAP
             sSQL = sSQL & "SitValidade " & fTpDado(3, 0, False, 4)
-            sSQL = sSQL & sNomeColuna
+            sSQL = sSQL & sFP
             ' The push comes before the jump. If Execute fails and the operator continues, Resume
             ' Next still finds this code and the update moves on to L0.
             aStk.Push(1)
@@ -69,9 +69,9 @@ Partial Module Pack1
 L0:
         If (Not fSeJaExisteColuna("PESSOA_FUNC", "pfuActingManager")) Then
             sVerificando = "Alterando PESSOA_FUNC"
-            sSQL = "ALTER TABLE PESSOA_FUNC" & sSet & sWhere
+            sSQL = "ALTER TABLE PESSOA_FUNC" & sInc & sAP
             sSQL = sSQL & "pfuActingManager " & fTpDado(3, 0, False, 4)
-            sSQL = sSQL & sNomeColuna
+            sSQL = sSQL & sFP
             aStk.Push(2)
             GoTo Proximo
         End If
@@ -79,9 +79,9 @@ L0:
 L1:
         If (Not fSeJaExisteColuna("CRL_CONHEC_ESPECIF", "CodTPConhen")) Then
             sVerificando = "Alterando CRL_CONHEC_ESPECIF"
-            sSQL = "ALTER TABLE CRL_CONHEC_ESPECIF" & sSet & sWhere
+            sSQL = "ALTER TABLE CRL_CONHEC_ESPECIF" & sInc & sAP
             sSQL = sSQL & "CodTPConhen " & fTpDado(10, 10, False, 4)
-            sSQL = sSQL & sNomeColuna
+            sSQL = sSQL & sFP
             aStk.Push(3)
             GoTo Proximo
         End If
@@ -306,10 +306,10 @@ Proximo:
         Dim sAux As String
         Dim iReg As Short
         Dim dPctAnterior As Double
-        Dim sNomeColuna As String
-        Dim sCR As String
-        Dim sSet As String
-        Dim sWhere As String
+        Dim sFP As String
+        Dim sAlt As String
+        Dim sInc As String
+        Dim sAP As String
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -331,16 +331,16 @@ Proximo:
             End If
         End If
 
-        InicializaVariaveis(sCR, sSet, sWhere, sNomeColuna)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
 
         ' Repeats the 643 steps for CodTPConhen, attribute 50 and TPCONHEN. The guards and the
         ' delete-before-insert mean a run after 643 adds no second column, table or row.
         If (Not fSeJaExisteColuna("CRL_CONHEC_ESPECIF", "CodTPConhen")) Then
             sVerificando = "Alterando CRL_CONHEC_ESPECIF"
-            sSQL = "ALTER TABLE CRL_CONHEC_ESPECIF" & sSet & sWhere
+            sSQL = "ALTER TABLE CRL_CONHEC_ESPECIF" & sInc & sAP
             sSQL = sSQL & "CodTPConhen " & fTpDado(10, 10, False, 4)
-            sSQL = sSQL & sNomeColuna
+            sSQL = sSQL & sFP
             aStk.Push(1)
             GoTo Proximo
         End If
@@ -444,11 +444,11 @@ Proximo:
         Dim sAux As String
         Dim iReg As Short
         Dim dPctAnterior As Double
-        Dim sNomeColuna As String
+        Dim sFP As String
 
-        Dim sCR As String
-        Dim sSet As String
-        Dim sWhere As String
+        Dim sAlt As String
+        Dim sInc As String
+        Dim sAP As String
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -470,15 +470,15 @@ Proximo:
             End If
         End If
 
-        InicializaVariaveis(sCR, sSet, sWhere, sNomeColuna)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         ' The only step of this pack. L0 is reached directly when the column exists, or through
         ' Case 1 after it is added.
         If (Not fSeJaExisteColuna("PRESTADOR_VINC_LOCAL", "DeParaLocalFilial")) Then
             sVerificando = "Alterando PRESTADOR_VINC_LOCAL"
-            sSQL = "ALTER TABLE PRESTADOR_VINC_LOCAL" & sSet & sWhere
+            sSQL = "ALTER TABLE PRESTADOR_VINC_LOCAL" & sInc & sAP
             sSQL = sSQL & "DeParaLocalFilial " & fTpDado(10, 10, False, 4)
-            sSQL = sSQL & sNomeColuna
+            sSQL = sSQL & sFP
             aStk.Push(1)
             GoTo Proximo
         End If
@@ -536,10 +536,10 @@ Proximo:
         Dim sAux As String
         Dim iReg As Short
         Dim dPctAnterior As Double
-        Dim sNomeColuna As String
-        Dim sCR As String
-        Dim sSet As String
-        Dim sWhere As String
+        Dim sFP As String
+        Dim sAlt As String
+        Dim sInc As String
+        Dim sAP As String
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -561,13 +561,13 @@ Proximo:
             End If
         End If
 
-        InicializaVariaveis(sCR, sSet, sWhere, sNomeColuna)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         If (Not fSeJaExisteColuna("CES_CARGO", "CES_CARGO")) Then
             sVerificando = "Alterando CES_CARGO"
-            sSQL = "ALTER TABLE CES_CARGO" & sSet & sWhere
+            sSQL = "ALTER TABLE CES_CARGO" & sInc & sAP
             sSQL = sSQL & "CES_CARGO " & fTpDado(3, 0, False, 4)
-            sSQL = sSQL & sNomeColuna
+            sSQL = sSQL & sFP
             aStk.Push(1)
             GoTo Proximo
         End If
@@ -575,9 +575,9 @@ Proximo:
 L0:
         If (Not fSeJaExisteColuna("CES_CARGO", "IdSecretaria")) Then
             sVerificando = "Alterando CES_CARGO"
-            sSQL = "ALTER TABLE CES_CARGO" & sSet & sWhere
+            sSQL = "ALTER TABLE CES_CARGO" & sInc & sAP
             sSQL = sSQL & "IdSecretaria " & fTpDado(3, 0, False, 4)
-            sSQL = sSQL & sNomeColuna
+            sSQL = sSQL & sFP
             aStk.Push(2)
             GoTo Proximo
         End If
@@ -585,9 +585,9 @@ L0:
 L1:
         If (Not fSeJaExisteColuna("PESSOA_FUNC", "pfuCodSecretaria1")) Then
             sVerificando = "Alterando PESSOA_FUNC"
-            sSQL = "ALTER TABLE PESSOA_FUNC" & sSet & sWhere
+            sSQL = "ALTER TABLE PESSOA_FUNC" & sInc & sAP
             sSQL = sSQL & "pfuCodSecretaria1 " & fTpDado(4, 0, False, 4)
-            sSQL = sSQL & sNomeColuna
+            sSQL = sSQL & sFP
             sSQL = sSQL
             aStk.Push(3)
             GoTo Proximo
@@ -596,9 +596,9 @@ L1:
 L2:
         If (Not fSeJaExisteColuna("PESSOA_FUNC", "pfuCodSecretaria2")) Then
             sVerificando = "Alterando PESSOA_FUNC"
-            sSQL = "ALTER TABLE PESSOA_FUNC" & sSet & sWhere
+            sSQL = "ALTER TABLE PESSOA_FUNC" & sInc & sAP
             sSQL = sSQL & "pfuCodSecretaria2 " & fTpDado(4, 0, False, 4)
-            sSQL = sSQL & sNomeColuna
+            sSQL = sSQL & sFP
             sSQL = sSQL
             ' Unlike the other steps, this one does not jump from here. Its push is consumed by
             ' the GoTo Proximo at L3, and Case 4 then resumes at L4.

@@ -10,10 +10,10 @@ Partial Module Pack1
         Dim sSQL As String, nPosNome As Short, nPosAux As Short
         Dim sNomeTabela As String, cIdent As String
         Dim iTotal As Short, sTexto As String
-        Dim COMMAND_DROP As String
-        Dim CONSTRAINT_DROP As String
-        Dim CONSTRAINT_ADD As String
-        Dim lAtualiza As String
+        Dim sFP As String
+        Dim sAP As String
+        Dim sInc As String
+        Dim sAlt As String
         Dim dPercent As Double
 
         ' Each step pushes its own number here before jumping to TrataErro, and Continua pops it
@@ -29,10 +29,10 @@ Partial Module Pack1
         cIdent = ""
         sNomeTabela = ""
         sTexto = ""
-        CONSTRAINT_ADD = ""
-        lAtualiza = ""
-        CONSTRAINT_DROP = ""
-        COMMAND_DROP = ""
+        sInc = ""
+        sAlt = ""
+        sAP = ""
+        sFP = ""
         With oProg
             .CR_iAtivaGlobal = False
             .CR_iPermiteInterromper = False
@@ -54,9 +54,9 @@ Partial Module Pack1
             If Not gfTSStatus Then oProg.CR_Termina() : Return "Tablespaces não informadas!"
         End If
 
-        ' This must run before any ALTER, because those statements are built from CONSTRAINT_ADD,
-        ' CONSTRAINT_DROP and COMMAND_DROP, which start empty.
-        InicializaVariaveis(lAtualiza, CONSTRAINT_ADD, CONSTRAINT_DROP, COMMAND_DROP)
+        ' This must run before any ALTER, because those statements are built from sInc,
+        ' sAP and sFP, which start empty.
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
         ' Creation is skipped when the table already exists, so running this pack again leaves
         ' existing data alone.
         If Not fSeJaExisteTabela("ORGCLASS") Then
@@ -136,7 +136,7 @@ FimNroPasso4:
         ' added, so they must be added or removed together.
         If Not fSeJaExisteColuna("PESSOA_FISICA", "pfiMobilityJob") Then
             cIdent = "Alterando PESSOA_FISICA"
-            sSQL = "ALTER TABLE PESSOA_FISICA" & CONSTRAINT_ADD & CONSTRAINT_DROP
+            sSQL = "ALTER TABLE PESSOA_FISICA" & sInc & sAP
             sSQL = sSQL & "pfiMobilityJob " & fTpDado(10, 100, False, 3)
             sSQL = sSQL & "pfiMobilityPrograma " & fTpDado(10, 100, False, 3)
             sSQL = sSQL & "pfiMobilityHome " & fTpDado(10, 100, False, 3)
@@ -144,7 +144,7 @@ FimNroPasso4:
             ' The last column is built with 4 and the others with 3, as in step 6 and in
             ' fSvcPack649.
             sSQL = sSQL & "pfiMobilityProgr2 " & fTpDado(8, 0, False, 4)
-            sSQL = sSQL & COMMAND_DROP
+            sSQL = sSQL & sFP
             iPilhaValor.Push(5)
             GoTo TrataErro
         End If
@@ -152,9 +152,9 @@ FimNroPasso4:
 FimNroPasso5:
         If Not fSeJaExisteColuna("PESSOA_FISICA", "pfiMobilityEmailHome") Then
             cIdent = "Alterando PESSOA_FISICA"
-            sSQL = "ALTER TABLE PESSOA_FISICA" & CONSTRAINT_ADD & CONSTRAINT_DROP
+            sSQL = "ALTER TABLE PESSOA_FISICA" & sInc & sAP
             sSQL = sSQL & "pfiMobilityEmailHome " & fTpDado(10, 100, False, 4)
-            sSQL = sSQL & COMMAND_DROP
+            sSQL = sSQL & sFP
             iPilhaValor.Push(6)
             GoTo TrataErro
         End If
@@ -234,10 +234,10 @@ Continua:
         Dim sSQL As String, nPosNome As Short, nPosAux As Short
         Dim sNomeTabela As String, cIdent As String
         Dim iTotal As Short, sTexto As String
-        Dim COMMAND_DROP As String
-        Dim CONSTRAINT_DROP As String
-        Dim CONSTRAINT_ADD As String
-        Dim lAtualiza As String
+        Dim sFP As String
+        Dim sAP As String
+        Dim sInc As String
+        Dim sAlt As String
         Dim dPercent As Double
 
         ' This uses the same step and stack scheme as fSvcPack644. Each new step needs a push, a
@@ -250,10 +250,10 @@ Continua:
         cIdent = ""
         sNomeTabela = ""
         sTexto = ""
-        CONSTRAINT_ADD = ""
-        lAtualiza = ""
-        CONSTRAINT_DROP = ""
-        COMMAND_DROP = ""
+        sInc = ""
+        sAlt = ""
+        sAP = ""
+        sFP = ""
         With oProg
             .CR_iAtivaGlobal = False
             .CR_iPermiteInterromper = False
@@ -273,14 +273,14 @@ Continua:
             If Not gfTSStatus Then oProg.CR_Termina() : Return "Tablespaces não informadas!"
         End If
 
-        InicializaVariaveis(lAtualiza, CONSTRAINT_ADD, CONSTRAINT_DROP, COMMAND_DROP)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
         ' The contract code column on PESSOA_FUNC and the key cttCodContrato in CONTRATO_GPS are
         ' both built with length 17. Keep them equal if either changes.
         If Not fSeJaExisteColuna("PESSOA_FUNC", "pfuCodContratoGPS") Then
             cIdent = "Alterando PESSOA_FUNC"
-            sSQL = "ALTER TABLE PESSOA_FUNC" & CONSTRAINT_ADD & CONSTRAINT_DROP
+            sSQL = "ALTER TABLE PESSOA_FUNC" & sInc & sAP
             sSQL = sSQL & "pfuCodContratoGPS " & fTpDado(10, 17, False, 4)
-            sSQL = sSQL & COMMAND_DROP
+            sSQL = sSQL & sFP
             sSQL = sSQL & ""
             iPilhaValor.Push(1)
             GoTo TrataErro
@@ -359,10 +359,10 @@ Continua:
         Dim sSQL As String, nPosNome As Short, nPosAux As Short
         Dim sNomeTabela As String, cIdent As String
         Dim iTotal As Short, sTexto As String
-        Dim COMMAND_DROP As String
-        Dim CONSTRAINT_DROP As String
-        Dim CONSTRAINT_ADD As String
-        Dim lAtualiza As String
+        Dim sFP As String
+        Dim sAP As String
+        Dim sInc As String
+        Dim sAlt As String
         Dim dPercent As Double
 
         Dim iPilhaValor As New Stack(Of Integer)
@@ -373,10 +373,10 @@ Continua:
         cIdent = ""
         sNomeTabela = ""
         sTexto = ""
-        CONSTRAINT_ADD = ""
-        lAtualiza = ""
-        CONSTRAINT_DROP = ""
-        COMMAND_DROP = ""
+        sInc = ""
+        sAlt = ""
+        sAP = ""
+        sFP = ""
         With oProg
             .CR_iAtivaGlobal = False
             .CR_iPermiteInterromper = False
@@ -396,7 +396,7 @@ Continua:
             If Not gfTSStatus Then oProg.CR_Termina() : Return "Tablespaces não informadas!"
         End If
 
-        InicializaVariaveis(lAtualiza, CONSTRAINT_ADD, CONSTRAINT_DROP, COMMAND_DROP)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
         ' Each hour table is checked and created on its own, so a run that stopped partway creates
         ' only the tables that are still missing.
         If Not fSeJaExisteTabela("CST_IMPORTADOR_HORAS") Then

@@ -16,10 +16,10 @@ Partial Module Pack1
         Dim iContador As Short
         Dim MaxProc As Double
 
-        Dim sSQLClausulas As String
-        Dim sCLRetiraUnique As String
-        Dim sCLPossibilitaNulos As String
-        Dim sCLRetornoCriaTabela As String
+        Dim sInc As String
+        Dim sAlt As String
+        Dim sAP As String
+        Dim sFP As String
 
         oProg.CR_iAtivaGlobal = False
         oProg.CR_iPermiteInterromper = False
@@ -46,16 +46,16 @@ Partial Module Pack1
         End If
 
         'Inicializar as clausulas pelo tipo de banco de dados
-        Call InicializaVariaveis(sCLRetiraUnique, sSQLClausulas, sCLPossibilitaNulos, sCLRetornoCriaTabela)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         'Tabela CPJ_ADVOGADO
         If Not fSeJaExisteColuna("CPJ_ADVOGADO", "Telefone") Then
             sNomeRotina = "Alterando CPJ_ADVOGADO"
-            sSQLTabela = "ALTER TABLE CPJ_ADVOGADO" & sSQLClausulas & sCLPossibilitaNulos
+            sSQLTabela = "ALTER TABLE CPJ_ADVOGADO" & sInc & sAP
             ' In every ALTER here, the last column passes 4 to fTpDado and the others pass 3. Keep
             ' that pattern when adding a column at the end.
             sSQLTabela = sSQLTabela & "Telefone " & fTpDado(10, 15, False, 4)
-            sSQLTabela = sSQLTabela & sCLRetornoCriaTabela
+            sSQLTabela = sSQLTabela & sFP
             iStackProcRetorno.Push(1)
             GoTo DefinirEstrutura
         End If
@@ -65,12 +65,12 @@ Retorno_1:
             ' Only Provisao is checked, but four columns are added. If the table already had some
             ' of the others without Provisao, this ALTER would fail and go to the prompt.
             sNomeRotina = "Alterando CPJ_PROCESSO"
-            sSQLTabela = "ALTER TABLE CPJ_PROCESSO" & sSQLClausulas & sCLPossibilitaNulos
+            sSQLTabela = "ALTER TABLE CPJ_PROCESSO" & sInc & sAP
             sSQLTabela = sSQLTabela & "CodComarca " & fTpDado(3, 0, False, 3)
             sSQLTabela = sSQLTabela & "CodRegiao " & fTpDado(3, 0, False, 3)
             sSQLTabela = sSQLTabela & "Provisao " & fTpDado(7, 0, False, 3)
             sSQLTabela = sSQLTabela & "GrauRisco " & fTpDado(7, 0, False, 4)
-            sSQLTabela = sSQLTabela & sCLRetornoCriaTabela
+            sSQLTabela = sSQLTabela & sFP
             iStackProcRetorno.Push(2)
             GoTo DefinirEstrutura
         End If
@@ -78,9 +78,9 @@ Retorno_2:
         'Tabela CPJ_PROCESSO
         If Not fSeJaExisteColuna("CPJ_PROCESSO", "TipoCnjTst") Then
             sNomeRotina = "Alterando CPJ_PROCESSO"
-            sSQLTabela = "ALTER TABLE CPJ_PROCESSO" & sSQLClausulas & sCLPossibilitaNulos
+            sSQLTabela = "ALTER TABLE CPJ_PROCESSO" & sInc & sAP
             sSQLTabela = sSQLTabela & "TipoCnjTst " & fTpDado(3, 0, False, 4)
-            sSQLTabela = sSQLTabela & sCLRetornoCriaTabela
+            sSQLTabela = sSQLTabela & sFP
             iStackProcRetorno.Push(3)
             GoTo DefinirEstrutura
         End If
@@ -89,13 +89,13 @@ Retorno_3:
         If Not fSeJaExisteColuna("CPJ_PROCESSO", "Email1") Then
             ' Email1 alone guards all five Email columns.
             sNomeRotina = "Alterando CPJ_PROCESSO"
-            sSQLTabela = "ALTER TABLE CPJ_PROCESSO" & sSQLClausulas & sCLPossibilitaNulos
+            sSQLTabela = "ALTER TABLE CPJ_PROCESSO" & sInc & sAP
             sSQLTabela = sSQLTabela & "Email1 " & fTpDado(10, 100, False, 3)
             sSQLTabela = sSQLTabela & "Email2 " & fTpDado(10, 100, False, 3)
             sSQLTabela = sSQLTabela & "Email3 " & fTpDado(10, 100, False, 3)
             sSQLTabela = sSQLTabela & "Email4 " & fTpDado(10, 100, False, 3)
             sSQLTabela = sSQLTabela & "Email5 " & fTpDado(10, 100, False, 4)
-            sSQLTabela = sSQLTabela & sCLRetornoCriaTabela
+            sSQLTabela = sSQLTabela & sFP
             iStackProcRetorno.Push(4)
             GoTo DefinirEstrutura
         End If
@@ -233,14 +233,14 @@ Retorno_10:
         If Not fSeJaExisteColuna("CPJ_FASE_AUDIENCIA", "Observacao1") Then
             ' Observacao1 alone guards all six Observacao columns.
             sNomeRotina = "Alterando CPJ_FASE_AUDIENCIA"
-            sSQLTabela = "ALTER TABLE CPJ_FASE_AUDIENCIA" & sSQLClausulas & sCLPossibilitaNulos
+            sSQLTabela = "ALTER TABLE CPJ_FASE_AUDIENCIA" & sInc & sAP
             sSQLTabela = sSQLTabela & "Observacao1 " & fTpDado(10, 250, False, 3)
             sSQLTabela = sSQLTabela & "Observacao2 " & fTpDado(10, 250, False, 3)
             sSQLTabela = sSQLTabela & "Observacao3 " & fTpDado(10, 250, False, 3)
             sSQLTabela = sSQLTabela & "Observacao4 " & fTpDado(10, 250, False, 3)
             sSQLTabela = sSQLTabela & "Observacao5 " & fTpDado(10, 250, False, 3)
             sSQLTabela = sSQLTabela & "Observacao6 " & fTpDado(10, 250, False, 4)
-            sSQLTabela = sSQLTabela & sCLRetornoCriaTabela
+            sSQLTabela = sSQLTabela & sFP
             iStackProcRetorno.Push(11)
             GoTo DefinirEstrutura
         End If
@@ -481,10 +481,10 @@ TrataErro:
         Dim iContador As Short
         Dim MaxProc As Double
 
-        Dim sSQLClausulas As String
-        Dim sCLRetiraUnique As String
-        Dim sCLPossibilitaNulos As String
-        Dim sCLRetornoCriaTabela As String
+        Dim sInc As String
+        Dim sAlt As String
+        Dim sAP As String
+        Dim sFP As String
 
         oProg.CR_iAtivaGlobal = False
         oProg.CR_iPermiteInterromper = False
@@ -510,14 +510,14 @@ TrataErro:
         End If
 
         'Inicializar as clausulas pelo tipo de banco de dados
-        Call InicializaVariaveis(sCLRetiraUnique, sSQLClausulas, sCLPossibilitaNulos, sCLRetornoCriaTabela)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         'Tabela WEB_PESSOA_ENDERECO
         If Not fSeJaExisteColuna("WEB_PESSOA_ENDERECO", "ESEndTpLogradouro") Then
             ' ESEndTpLogradouro alone guards all ten address columns, so a rerun after success
             ' skips the ALTER.
             sNomeRotina = "Alterando WEB_PESSOA_ENDERECO"
-            sSQLTabela = "ALTER TABLE WEB_PESSOA_ENDERECO" & sSQLClausulas & sCLPossibilitaNulos
+            sSQLTabela = "ALTER TABLE WEB_PESSOA_ENDERECO" & sInc & sAP
             sSQLTabela = sSQLTabela & "ESEndTpLogradouro " & fTpDado(10, 2, False, 3)
             sSQLTabela = sSQLTabela & "ESEndCodMunicipio " & fTpDado(10, 20, False, 3)
             sSQLTabela = sSQLTabela & "ESExtPaisResidencia " & fTpDado(10, 10, False, 3)
@@ -528,7 +528,7 @@ TrataErro:
             sSQLTabela = sSQLTabela & "ESExtBairro " & fTpDado(10, 50, False, 3)
             sSQLTabela = sSQLTabela & "ESExtNomeCidade " & fTpDado(10, 50, False, 3)
             sSQLTabela = sSQLTabela & "ESExtCodPostal " & fTpDado(10, 20, False, 4)
-            sSQLTabela = sSQLTabela & sCLRetornoCriaTabela
+            sSQLTabela = sSQLTabela & sFP
             iStackProcRetorno.Push(1)
             GoTo DefinirEstrutura
         End If

@@ -16,16 +16,16 @@ Partial Module Pack1
       On Error GoTo ERRO
 		Dim mSQL As String = ""
 		Dim mFase As String = ""
-		Dim mProcesso As String = ""
+		Dim mNomeTabela As String = ""
 		Dim mAux As Short
 		Dim mInd As Short
         Dim mMens As String = ""
       Dim mTotalProgresso As Double
       Dim mProgresso As Short
-      Dim mTableName As String = ""
-      Dim mColumnName As String = ""
-      Dim mComplemento As String = ""
-      Dim mParam As String = ""
+      Dim mAP As String = ""
+      Dim mFP As String = ""
+      Dim mInc As String = ""
+      Dim mAlt As String = ""
       ' oPilha works as a return address. Each step pushes its number before GoTo Update, and
       ' Update pops it to jump to the label after that step. A step that reaches Update without
       ' pushing gets Err.Raise(3) there.
@@ -55,14 +55,14 @@ Partial Module Pack1
 			End If
 		End If
 
-      InicializaVariaveis(mParam, mComplemento, mTableName, mColumnName)
+      InicializaVariaveis(mAlt, mInc, mAP, mFP)
 
       ' When the column already exists, execution falls straight into Init01.
       If (fSeJaExisteColuna("CES_CARGO", "IdJobId") = False) Then
           mFase = "Alterando CES_CARGO"
-          mSQL = "ALTER TABLE CES_CARGO" & mComplemento & mTableName
+          mSQL = "ALTER TABLE CES_CARGO" & mInc & mAP
           mSQL = mSQL & "IdJobId " & fTpDado(3, 0, False, 4)
-          mSQL = mSQL & mColumnName
+          mSQL = mSQL & mFP
           oPilha.Push(1)
           GoTo Update
       End If
@@ -99,10 +99,10 @@ Init02:
       ' exists, pesSapid is not added here either.
       If (fSeJaExisteColuna("PESSOA_PESS", "pesGpid") = False) Then
           mFase = "Alterando PESSOA_PESS"
-          mSQL = "ALTER TABLE PESSOA_PESS" & mComplemento & mTableName
+          mSQL = "ALTER TABLE PESSOA_PESS" & mInc & mAP
           mSQL = mSQL & "pesGpid " & fTpDado(10, 50, False, 3)
           mSQL = mSQL & "pesSapid " & fTpDado(10, 50, False, 4)
-          mSQL = mSQL & mColumnName
+          mSQL = mSQL & mFP
           oPilha.Push(3)
       Else
           ' The last step has no later label to fall into, so when skipped it jumps to FimProcesso
@@ -155,8 +155,8 @@ Update:
               ' after it whatever mTableComplemento holds.
               ' mAux and mInd are Short, so a statement longer than 32767 characters would
               ' overflow them.
-              mProcesso = Trim(Mid(mSQL, mAux + Len("CREATE " & mTableComplemento & " TABLE"), mInd - mAux - Len("CREATE " & mTableComplemento & " TABLE")))
-              sSetPermiteStrNula(mProcesso)
+              mNomeTabela = Trim(Mid(mSQL, mAux + Len("CREATE " & mTableComplemento & " TABLE"), mInd - mAux - Len("CREATE " & mTableComplemento & " TABLE")))
+              sSetPermiteStrNula(mNomeTabela)
           End If
       End If
 
@@ -193,16 +193,16 @@ Update:
       On Error GoTo ERRO
         Dim mSQL As String = ""
         Dim mFase As String = ""
-        Dim mProcesso As String = ""
+        Dim mNomeTabela As String = ""
         Dim mAux As Short
         Dim mInd As Short
         Dim mMens As String = ""
         Dim mTotalProgresso As Double
         Dim mProgresso As Short
-        Dim mTableName As String = ""
-        Dim mColumnName As String = ""
-        Dim mComplemento As String = ""
-        Dim mParam As String = ""
+        Dim mAP As String = ""
+        Dim mFP As String = ""
+        Dim mInc As String = ""
+        Dim mAlt As String = ""
         Dim oPilha As New Stack(Of Int32)
 
         With oProg
@@ -226,7 +226,7 @@ Update:
             End If
         End If
 
-        InicializaVariaveis(mParam, mComplemento, mTableName, mColumnName)
+        InicializaVariaveis(mAlt, mInc, mAP, mFP)
 
         ' An existing RUBRICA_VINC_BENEFS is dropped and recreated on every run, so its rows are
         ' lost. After the drop, init01 finds the table missing and creates it empty.
@@ -313,8 +313,8 @@ Update:
             mAux = InStr(mSQL, "CREATE " & mTableComplemento & " TABLE")
             If (mAux <> 0) Then
                 mInd = InStr(mSQL, "(")
-                mProcesso = Trim(Mid(mSQL, mAux + Len("CREATE " & mTableComplemento & " TABLE"), mInd - mAux - Len("CREATE " & mTableComplemento & " TABLE")))
-                sSetPermiteStrNula(mProcesso)
+                mNomeTabela = Trim(Mid(mSQL, mAux + Len("CREATE " & mTableComplemento & " TABLE"), mInd - mAux - Len("CREATE " & mTableComplemento & " TABLE")))
+                sSetPermiteStrNula(mNomeTabela)
             End If
         End If
 
@@ -347,16 +347,16 @@ Update:
       On Error GoTo ERRO
         Dim mSQL As String = ""
         Dim mFase As String = ""
-        Dim mProcesso As String = ""
+        Dim mNomeTabela As String = ""
         Dim mAux As Short
         Dim mInd As Short
         Dim mMens As String = ""
         Dim mTotalProgresso As Double
         Dim mProgresso As Short
-        Dim mTableName As String = ""
-        Dim mColumnName As String = ""
-        Dim mComplemento As String = ""
-        Dim mParam As String = ""
+        Dim mAP As String = ""
+        Dim mFP As String = ""
+        Dim mInc As String = ""
+        Dim mAlt As String = ""
         Dim oPilha As New Stack(Of Int32)
 
         With oProg
@@ -380,7 +380,7 @@ Update:
             End If
         End If
 
-        InicializaVariaveis(mParam, mComplemento, mTableName, mColumnName)
+        InicializaVariaveis(mAlt, mInc, mAP, mFP)
 
         If (fSeJaExisteTabela("WEB_PESSOA_FOTO1") = False) Then
             mFase = "Criando WEB_PESSOA_FOTO1"
@@ -431,8 +431,8 @@ Update:
             mAux = InStr(mSQL, "CREATE " & mTableComplemento & " TABLE")
             If (mAux <> 0) Then
                 mInd = InStr(mSQL, "(")
-                mProcesso = Trim(Mid(mSQL, mAux + Len("CREATE " & mTableComplemento & " TABLE"), mInd - mAux - Len("CREATE " & mTableComplemento & " TABLE")))
-                sSetPermiteStrNula(mProcesso)
+                mNomeTabela = Trim(Mid(mSQL, mAux + Len("CREATE " & mTableComplemento & " TABLE"), mInd - mAux - Len("CREATE " & mTableComplemento & " TABLE")))
+                sSetPermiteStrNula(mNomeTabela)
             End If
         End If
 
@@ -461,16 +461,16 @@ Update:
       On Error GoTo ERRO
         Dim mSQL As String = ""
         Dim mFase As String = ""
-        Dim mProcesso As String = ""
+        Dim mNomeTabela As String = ""
         Dim mAux As Short
         Dim mInd As Short
         Dim mMens As String = ""
         Dim mTotalProgresso As Double
         Dim mProgresso As Short
-        Dim mTableName As String = ""
-        Dim mColumnName As String = ""
-        Dim mComplemento As String = ""
-        Dim mParam As String = ""
+        Dim mAP As String = ""
+        Dim mFP As String = ""
+        Dim mInc As String = ""
+        Dim mAlt As String = ""
         Dim oPilha As New Stack(Of Int32)
 
         With oProg
@@ -494,7 +494,7 @@ Update:
             End If
         End If
 
-        InicializaVariaveis(mParam, mComplemento, mTableName, mColumnName)
+        InicializaVariaveis(mAlt, mInc, mAP, mFP)
 
         If (fSeJaExisteTabela("CAD_ATIV_CTRL") = False) Then
             mFase = "Criando CAD_ATIV_CTRL"
@@ -604,8 +604,8 @@ Update:
             mAux = InStr(mSQL, "CREATE " & mTableComplemento & " TABLE")
             If (mAux <> 0) Then
                 mInd = InStr(mSQL, "(")
-                mProcesso = Trim(Mid(mSQL, mAux + Len("CREATE " & mTableComplemento & " TABLE"), mInd - mAux - Len("CREATE " & mTableComplemento & " TABLE")))
-                sSetPermiteStrNula(mProcesso)
+                mNomeTabela = Trim(Mid(mSQL, mAux + Len("CREATE " & mTableComplemento & " TABLE"), mInd - mAux - Len("CREATE " & mTableComplemento & " TABLE")))
+                sSetPermiteStrNula(mNomeTabela)
             End If
         End If
 

@@ -15,10 +15,10 @@ Partial Module Pack1
 		Dim sMsgErro As String
 		Dim iProc As Short
 		Dim lNumRegsProc As Double
-		Dim sChaveA As String
-		Dim sChaveB As String
-		Dim sChaveC As String
-		Dim sRef As String
+		Dim sAlt As String
+		Dim sInc As String
+		Dim sAP As String
+		Dim sFP As String
 		' Return points for the shared Continua block. Each step pushes the number of the label to
 		' resume at, and Continua pops it after running the command, like GoSub/Return.
 		Dim PilhaAtu As Stack(Of Integer) = New Stack(Of Integer)
@@ -44,7 +44,7 @@ Partial Module Pack1
 				GoTo Saida
 			End If
 		End If
-		Call InicializaVariaveis(sChaveA, sChaveB, sChaveC, sRef)
+		Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 		' Every table is checked on its own, so a rerun after a partial update creates only the
 		' tables still missing.
 		If Not fSeJaExisteTabela("CES_LOTACAO_LOCAL_HIST") Then
@@ -230,10 +230,10 @@ Continua:
 		Dim sMsgErro As String
 		Dim iProc As Short
 		Dim lNumRegsProc As Double
-		Dim sChaveA As String
-		Dim sChaveB As String
-		Dim sChaveC As String
-		Dim sRef As String
+		Dim sAlt As String
+		Dim sInc As String
+		Dim sAP As String
+		Dim sFP As String
 		Dim PilhaAtu As Stack(Of Integer) = New Stack(Of Integer)
 		On Error GoTo TrataErro
 		sComando = ""
@@ -256,7 +256,7 @@ Continua:
 				Exit Function
 			End If
 		End If
-		Call InicializaVariaveis(sChaveA, sChaveB, sChaveC, sRef)
+		Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 		If Not fSeJaExisteTabela("SAU_CIPA_GRUPO") Then
 			sNomeObjeto = "Criando SAU_CIPA_GRUPO"
 			sComando = "CREATE " & mTableComplemento & " TABLE SAU_CIPA_GRUPO ("
@@ -377,10 +377,10 @@ Continua:
 		Dim iProc As Short
 		Dim lNumRegsProc As Double
 		'Propriedades da Versão - Padrão
-		Dim sChaveA As String
-		Dim sChaveB As String
-		Dim sChaveC As String
-		Dim sRef As String
+		Dim sAlt As String
+		Dim sInc As String
+		Dim sAP As String
+		Dim sFP As String
 
 		On Error GoTo TrataErro
 		sComando = ""
@@ -403,19 +403,19 @@ Continua:
 				Exit Function
 			End If
 		End If
-		Call InicializaVariaveis(sChaveA, sChaveB, sChaveC, sRef)
+		Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 		' Only pfuPossuiCarro is checked. If it exists, the other three columns are assumed
 		' present and none of the four is added.
 		If Not fSeJaExisteColuna("PESSOA_FUNC", "pfuPossuiCarro") Then
 			sNomeObjeto = "Alterando PESSOA_FUNC"
-			' sChaveB, sChaveC and sRef come from InicializaVariaveis and supply the
+			' sInc, sAP and sFP come from InicializaVariaveis and supply the
 			' database-specific ALTER syntax around the column list.
-			sComando = "ALTER TABLE PESSOA_FUNC" & sChaveB & sChaveC
+			sComando = "ALTER TABLE PESSOA_FUNC" & sInc & sAP
 			sComando = sComando & "pfuPossuiCarro " & fTpDado(3, 0, 0, 3)
 			sComando = sComando & "pfuDtInicioCarro " & fTpDado(8, 10, 0, 3)
 			sComando = sComando & "pfuDtFimCarro " & fTpDado(8, 10, 0, 3)
 			sComando = sComando & "pfuValorReembolsoCarro " & fTpDado(7, 0, 0, 4)
-			sComando = sComando & sRef
+			sComando = sComando & sFP
 			PilhaAtu.Push(1)
 			GoTo Continua
 		End If
@@ -474,10 +474,10 @@ Continua:
 		Dim iProc As Short
 		Dim lNumRegsProc As Double
 		'Propriedades da Versão - Padrão
-		Dim sChaveA As String
-		Dim sChaveB As String
-		Dim sChaveC As String
-		Dim sRef As String
+		Dim sAlt As String
+		Dim sInc As String
+		Dim sAP As String
+		Dim sFP As String
 
 		On Error GoTo TrataErro
 		sComando = ""
@@ -500,14 +500,14 @@ Continua:
 				Exit Function
 			End If
 		End If
-		Call InicializaVariaveis(sChaveA, sChaveB, sChaveC, sRef)
+		Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 		' This single column check decides whether the ALTER runs at all. Rerunning the update
 		' when the column already exists does nothing.
 		If Not fSeJaExisteColuna("PESSOA_PESS", "pesUserPwdTemp") Then
 			sNomeObjeto = "Alterando PESSOA_PESS"
-			sComando = "ALTER TABLE PESSOA_PESS" & sChaveB & sChaveC
+			sComando = "ALTER TABLE PESSOA_PESS" & sInc & sAP
 			sComando = sComando & "pesUserPwdTemp " & fTpDado(10, 25, 0, 4)
-			sComando = sComando & sRef
+			sComando = sComando & sFP
 			sComando = sComando
 			PilhaAtu.Push(1)
 			GoTo Continua

@@ -23,10 +23,10 @@ Partial Module Pack1
         Dim sText As String = ""
         Dim iQtdeTotal As Short
         Dim dPercent As Double
-        Dim sCampo_e As String = ""
-        Dim sCampo_a As String = ""
-        Dim sValor_e As String = ""
-        Dim sValor_a As String = ""
+        Dim sInc As String = ""
+        Dim sAlt As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -54,7 +54,7 @@ Partial Module Pack1
             End If
         End If
 
-        Call InicializaVariaveis(sCampo_a, sCampo_e, sValor_e, sValor_a)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         '------------------------------------------
         If Not fSeJaExisteTabela("FIN_CALENDARIO_CORES") Then
@@ -202,10 +202,10 @@ Prox_Tabela:
         Dim sText As String = ""
         Dim iQtdeTotal As Short
         Dim dPercent As Double
-        Dim sCampo_e As String = ""
-        Dim sCampo_a As String = ""
-        Dim sValor_e As String = ""
-        Dim sValor_a As String = ""
+        Dim sInc As String = ""
+        Dim sAlt As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -227,7 +227,7 @@ Prox_Tabela:
             End If
         End If
 
-        Call InicializaVariaveis(sCampo_a, sCampo_e, sValor_e, sValor_a)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         '------------------------------------------
         If Not fSeJaExisteTabela("CTB_CAPA_LOTE") Then
@@ -366,10 +366,10 @@ Prox_Tabela:
         Dim sText As String = ""
         Dim iQtdeTotal As Short
         Dim dPercent As Double
-        Dim sCampo_e As String = ""
-        Dim sCampo_a As String = ""
-        Dim sValor_e As String = ""
-        Dim sValor_a As String = ""
+        Dim sInc As String = ""
+        Dim sAlt As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -391,7 +391,7 @@ Prox_Tabela:
             End If
         End If
 
-        Call InicializaVariaveis(sCampo_a, sCampo_e, sValor_e, sValor_a)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         '------------------------------------------
         If Not fSeJaExisteColuna("CPA_ESCALA", "Descricao") Then
@@ -497,12 +497,12 @@ Versao663_Tab3:
 Versao663_Tab4:
         If Not fSeJaExisteColuna("CPA_PESSOA", "CodEscala") Then
             sRotina = "Alterando CPA_PESSOA"
-            ' sCampo_e, sValor_e and sValor_a come from InicializaVariaveis, so that call must
+            ' sInc, sAP and sFP come from InicializaVariaveis, so that call must
             ' stay before this step. This is not a CREATE, so Prox_Tabela skips sSetPermiteStrNula
             ' for it.
-            sSql = "ALTER TABLE CPA_PESSOA" & sCampo_e & sValor_e
+            sSql = "ALTER TABLE CPA_PESSOA" & sInc & sAP
             sSql = sSql & "CodEscala " & fTpDado(10, 10, False, 2)
-            sSql = sSql & sValor_a
+            sSql = sSql & sFP
 
             stkRetorno.Push(5)
             GoTo Prox_Tabela

@@ -38,7 +38,7 @@ Function fSvcPack664() As String
     Dim sResp As String
     Dim mProg As Short
     Dim mProgStep As Double
-    Dim sTmp1 As String, sTmp2 As String, sTmp3 As String, sTmp4 As String
+    Dim sAlt As String, sInc As String, sAP As String, sFP As String
     ' Stands in for GoSub/Return. Each step pushes a return code and jumps to LabExecSQL, which
     ' pops the code and jumps back. Every pushed number needs a matching Case in the final Select;
     ' otherwise the function reaches End Function and returns Nothing.
@@ -76,9 +76,9 @@ Function fSvcPack664() As String
       End If
     End If
 
-    ' Fills sTmp2 to sTmp4, which wrap the column list of the ALTER statements. It must run before
+    ' Fills sInc to sFP, which wrap the column list of the ALTER statements. It must run before
     ' those strings are built.
-    InicializaVariaveis(sTmp1, sTmp2, sTmp3, sTmp4)
+    InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
 '     Atualização de Tabela Existente
 
@@ -86,10 +86,10 @@ Function fSvcPack664() As String
 
       sProcesso = "Alterando DEPENDENTE"
 
-            ssql = "ALTER TABLE DEPENDENTE" & sTmp2 & sTmp3
+            ssql = "ALTER TABLE DEPENDENTE" & sInc & sAP
             ssql = ssql & "depIdFalecimento " & fTpDado(tDados.InteiroCurto, 0, False, 3)
             ssql = ssql & "depDtFalecimento " & fTpDado(tDados.Data, 0, False, 4)
-            ssql = ssql & sTmp4
+            ssql = ssql & sFP
 
             ' Code 1 resumes at LabFim once the ALTER has run.
             iGoTo.Push(1)
@@ -182,7 +182,7 @@ Function fSvcPack665() As String
     Dim sResp As String
     Dim mProg As Short
     Dim mProgStep As Double
-    Dim sTmp1 As String, sTmp2 As String, sTmp3 As String, sTmp4 As String
+    Dim sAlt As String, sInc As String, sAP As String, sFP As String
     Dim iGoTo As New Stack(Of Integer) 'Pilha do GoTo
 
     On Error GoTo TrataErro
@@ -213,7 +213,7 @@ Function fSvcPack665() As String
       End If
     End If
 
-    InicializaVariaveis(sTmp1, sTmp2, sTmp3, sTmp4)
+    InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
 '     Atualização de Tabela Existente
 
@@ -221,9 +221,9 @@ Function fSvcPack665() As String
 
       sProcesso = "Alterando RGL_HISTORICO_HORARIO"
 
-            ssql = "ALTER TABLE RGL_HISTORICO_HORARIO" & sTmp2 & sTmp3
+            ssql = "ALTER TABLE RGL_HISTORICO_HORARIO" & sInc & sAP
             ssql = ssql & "Status " & fTpDado(tDados.InteiroCurto, 0, False, 4)
-            ssql = ssql & sTmp4
+            ssql = ssql & sFP
 
             iGoTo.Push(1)
             GoTo LabExecSQL
@@ -300,7 +300,7 @@ Function fSvcPack666() As String
     Dim sResp As String
     Dim mProg As Short
     Dim mProgStep As Double
-    Dim sTmp1 As String, sTmp2 As String, sTmp3 As String, sTmp4 As String
+    Dim sAlt As String, sInc As String, sAP As String, sFP As String
     Dim iGoTo As New Stack(Of Integer) 'Pilha do GoTo
 
     On Error GoTo TrataErro
@@ -331,7 +331,7 @@ Function fSvcPack666() As String
       End If
     End If
 
-    InicializaVariaveis(sTmp1, sTmp2, sTmp3, sTmp4)
+    InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
 '     Atualização de Tabela Existente
 
@@ -585,7 +585,7 @@ Function fSvcPack667() As String
     Dim sResp As String
     Dim mProg As Short
     Dim mProgStep As Double
-    Dim sTmp1 As String, sTmp2 As String, sTmp3 As String, sTmp4 As String
+    Dim sAlt As String, sInc As String, sAP As String, sFP As String
     Dim iGoTo As New Stack(Of Integer) 'Pilha do GoTo
 
     On Error GoTo TrataErro
@@ -616,7 +616,7 @@ Function fSvcPack667() As String
       End If
     End If
 
-    InicializaVariaveis(sTmp1, sTmp2, sTmp3, sTmp4)
+    InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
 '     Atualização de Tabela Existente
 

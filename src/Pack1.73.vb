@@ -38,8 +38,8 @@ Partial Module Pack1
         'variavel para montar a instruçao sql dinamicame
         Dim lngText As String = ""
 
-        Dim sPrefixo As String = ""
-        Dim IniTabelaPostgres As Short
+        Dim sInc As String = ""
+        Dim IniTabela As Short
 
         Dim sTabela As String = ""
         Dim sMsgErro As String = ""
@@ -49,12 +49,12 @@ Partial Module Pack1
         'eh disparado RunTime Error 94. O tratamento abaixo evita esta contingencia.
         Dim xPercent As Double
         Dim xinc As Short
-        Dim sCodMsg As String = ""
+        Dim sNomeTabela As String = ""
 
-        'cMsgSvcPack(SP) - vide os inicializadores na rotina InicializaVariaveis
-        Dim sSetSP As String = ""
-        Dim sMsgSucessoSP As String = ""
-        Dim sCompilacaoSP As String = ""
+        'vide os inicializadores na rotina InicializaVariaveis
+        Dim sAP As String = ""
+        Dim sAlt As String = ""
+        Dim sFP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -89,17 +89,17 @@ Partial Module Pack1
 
         End If
 
-        ' Fills sPrefixo, sSetSP and sCompilacaoSP, which wrap every ALTER TABLE below. It must
+        ' Fills sInc, sAP and sFP, which wrap every ALTER TABLE below. It must
         ' run before the first step is built.
-        Call InicializaVariaveis(sMsgSucessoSP, sPrefixo, sSetSP, sCompilacaoSP)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         'INICIO - MODIFICACOES
         If Not fSeJaExisteColuna("PESSOA_FISICA", "pfiEscaninho") Then
             sTabela = "Alterando PESSOA_FISICA"
             Dim nCmd_0002 As String
-            lngText = "ALTER TABLE PESSOA_FISICA" & sPrefixo & sSetSP
+            lngText = "ALTER TABLE PESSOA_FISICA" & sInc & sAP
             nCmd_0002 = "pfiEscaninho " & fTpDado(eTpDado.eChar, 20, False, 4)
-            lngText = lngText & nCmd_0002 & sCompilacaoSP
+            lngText = lngText & nCmd_0002 & sFP
             ' The number pushed must match a Case in the Select Case after ProximoBloco. That Case
             ' jumps back to Apoio1 so execution carries on after this step.
             lStack.Push(1)
@@ -144,26 +144,26 @@ ProximoBloco:
 
         'se for Access
         If mClasseBD = eBancoDeDados.eAccess Then
-            IniTabelaPostgres = InStr(lngText, "CREATE " & mTableComplemento & " TABLE")
+            IniTabela = InStr(lngText, "CREATE " & mTableComplemento & " TABLE")
 
             'obtem o nome da tabela
-            If IniTabelaPostgres <> 0 Then
+            If IniTabela <> 0 Then
                 'detecta final do nome da tabela
 
                 i = InStr(lngText, "(")
 
                 ' Only CREATE TABLE text gets here. ALTER and DROP statements do not match the
                 ' InStr, so sSetPermiteStrNula is called only for tables created in this pack.
-                sCodMsg = Trim$(Mid$(lngText, IniTabelaPostgres + Len("CREATE " & mTableComplemento & " TABLE"), i - IniTabelaPostgres - Len("CREATE " & mTableComplemento & " TABLE")))
-                'seta a execuçao de SPs
-                Call sSetPermiteStrNula(sCodMsg)
+                sNomeTabela = Trim$(Mid$(lngText, IniTabela + Len("CREATE " & mTableComplemento & " TABLE"), i - IniTabela - Len("CREATE " & mTableComplemento & " TABLE")))
+                'permite string nula nos campos texto da tabela criada
+                Call sSetPermiteStrNula(sNomeTabela)
             End If
         End If
 
         'incrementa p/ que o progresso sempre avance alem do jah informado
         xinc += 1
         'atualiza informes de progresso
-        IniTabelaPostgres = oProg.CR_SetProgresso(sTabela, xinc * (xPercent))
+        IniTabela = oProg.CR_SetProgresso(sTabela, xinc * (xPercent))
         'p/ entrar no evento q' testa se o usuario clicou no botao cancela
         VB6Methods.DoEvents6()
 
@@ -199,8 +199,8 @@ ProximoBloco:
         'variavel para montar a instruçao sql dinamicame
         Dim lngText As String = ""
 
-        Dim sPrefixo As String = ""
-        Dim IniTabelaPostgres As Short
+        Dim sInc As String = ""
+        Dim IniTabela As Short
 
         Dim sTabela As String = ""
         Dim sMsgErro As String = ""
@@ -210,12 +210,12 @@ ProximoBloco:
         'eh disparado RunTime Error 94. O tratamento abaixo evita esta contingencia.
         Dim xPercent As Double
         Dim xinc As Short
-        Dim sCodMsg As String = ""
+        Dim sNomeTabela As String = ""
 
-        'cMsgSvcPack(SP) - vide os inicializadores na rotina InicializaVariaveis
-        Dim sSetSP As String = ""
-        Dim sMsgSucessoSP As String = ""
-        Dim sCompilacaoSP As String = ""
+        'vide os inicializadores na rotina InicializaVariaveis
+        Dim sAP As String = ""
+        Dim sAlt As String = ""
+        Dim sFP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -245,7 +245,7 @@ ProximoBloco:
 
         End If
 
-        Call InicializaVariaveis(sMsgSucessoSP, sPrefixo, sSetSP, sCompilacaoSP)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         'INICIO - MODIFICACOES
         If fSeJaExisteTabela("CST_INTEGCONSIGNADO") Then
@@ -350,24 +350,24 @@ ProximoBloco:
 
         'se for Access
         If mClasseBD = eBancoDeDados.eAccess Then
-            IniTabelaPostgres = InStr(lngText, "CREATE " & mTableComplemento & " TABLE")
+            IniTabela = InStr(lngText, "CREATE " & mTableComplemento & " TABLE")
 
             'obtem o nome da tabela
-            If IniTabelaPostgres <> 0 Then
+            If IniTabela <> 0 Then
                 'detecta final do nome da tabela
 
                 i = InStr(lngText, "(")
 
-                sCodMsg = Trim$(Mid$(lngText, IniTabelaPostgres + Len("CREATE " & mTableComplemento & " TABLE"), i - IniTabelaPostgres - Len("CREATE " & mTableComplemento & " TABLE")))
-                'seta a execuçao de SPs
-                Call sSetPermiteStrNula(sCodMsg)
+                sNomeTabela = Trim$(Mid$(lngText, IniTabela + Len("CREATE " & mTableComplemento & " TABLE"), i - IniTabela - Len("CREATE " & mTableComplemento & " TABLE")))
+                'permite string nula nos campos texto da tabela criada
+                Call sSetPermiteStrNula(sNomeTabela)
             End If
         End If
 
         'incrementa p/ que o progresso sempre avance alem do jah informado
         xinc += 1
         'atualiza informes de progresso
-        IniTabelaPostgres = oProg.CR_SetProgresso(sTabela, xinc * (xPercent))
+        IniTabela = oProg.CR_SetProgresso(sTabela, xinc * (xPercent))
         'p/ entrar no evento q' testa se o usuario clicou no botao cancela
         VB6Methods.DoEvents6()
 
@@ -401,8 +401,8 @@ ProximoBloco:
         'variavel para montar a instruçao sql dinamicame
         Dim lngText As String = ""
 
-        Dim sPrefixo As String = ""
-        Dim IniTabelaPostgres As Short
+        Dim sInc As String = ""
+        Dim IniTabela As Short
 
         Dim sTabela As String = ""
         Dim sMsgErro As String = ""
@@ -412,12 +412,12 @@ ProximoBloco:
         'eh disparado RunTime Error 94. O tratamento abaixo evita esta contingencia.
         Dim xPercent As Double
         Dim xinc As Short
-        Dim sCodMsg As String = ""
+        Dim sNomeTabela As String = ""
 
-        'cMsgSvcPack(SP) - vide os inicializadores na rotina InicializaVariaveis
-        Dim sSetSP As String = ""
-        Dim sMsgSucessoSP As String = ""
-        Dim sCompilacaoSP As String = ""
+        'vide os inicializadores na rotina InicializaVariaveis
+        Dim sAP As String = ""
+        Dim sAlt As String = ""
+        Dim sFP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -447,7 +447,7 @@ ProximoBloco:
 
         End If
 
-        Call InicializaVariaveis(sMsgSucessoSP, sPrefixo, sSetSP, sCompilacaoSP)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         'INICIO - MODIFICACOES
         If Not fSeJaExisteTabela("CAD_CNES") Then
@@ -520,9 +520,9 @@ Apoio1:
         If Not fSeJaExisteColuna("EXAME_MEDICO_PESSOA", "expESCodCNES") Then
             sTabela = "Alterando EXAME_MEDICO_PESSOA"
             Dim nCmd_0030 As String
-            lngText = "ALTER TABLE EXAME_MEDICO_PESSOA" & sPrefixo & sSetSP
+            lngText = "ALTER TABLE EXAME_MEDICO_PESSOA" & sInc & sAP
             nCmd_0030 = "expESCodCNES " & fTpDado(eTpDado.eChar, 20, False, 4)
-            lngText = lngText & nCmd_0030 & sCompilacaoSP
+            lngText = lngText & nCmd_0030 & sFP
             lStack.Push(2)
             GoTo ProximoBloco
         End If
@@ -531,9 +531,9 @@ Apoio2:
         If Not fSeJaExisteColuna("SAU_ASO", "asoESprocRealizado") Then
             sTabela = "Alterando SAU_ASO"
             Dim nCmd_0031 As String
-            lngText = "ALTER TABLE SAU_ASO" & sPrefixo & sSetSP
+            lngText = "ALTER TABLE SAU_ASO" & sInc & sAP
             nCmd_0031 = "asoESprocRealizado " & fTpDado(eTpDado.eChar, 10, False, 4)
-            lngText = lngText & nCmd_0031 & sCompilacaoSP
+            lngText = lngText & nCmd_0031 & sFP
             lStack.Push(3)
             GoTo ProximoBloco
         End If
@@ -542,9 +542,9 @@ Apoio3:
         If Not fSeJaExisteColuna("RACACOR", "cadCodRAIS") Then
             sTabela = "Alterando RACACOR"
             Dim nCmd_0032 As String
-            lngText = "ALTER TABLE RACACOR" & sPrefixo & sSetSP
+            lngText = "ALTER TABLE RACACOR" & sInc & sAP
             nCmd_0032 = "cadCodRAIS " & fTpDado(eTpDado.eChar, 2, False, 4)
-            lngText = lngText & nCmd_0032 & sCompilacaoSP
+            lngText = lngText & nCmd_0032 & sFP
             lStack.Push(4)
             GoTo ProximoBloco
         End If
@@ -582,24 +582,24 @@ ProximoBloco:
 
         'se for Access
         If mClasseBD = eBancoDeDados.eAccess Then
-            IniTabelaPostgres = InStr(lngText, "CREATE " & mTableComplemento & " TABLE")
+            IniTabela = InStr(lngText, "CREATE " & mTableComplemento & " TABLE")
 
             'obtem o nome da tabela
-            If IniTabelaPostgres <> 0 Then
+            If IniTabela <> 0 Then
                 'detecta final do nome da tabela
 
                 i = InStr(lngText, "(")
 
-                sCodMsg = Trim$(Mid$(lngText, IniTabelaPostgres + Len("CREATE " & mTableComplemento & " TABLE"), i - IniTabelaPostgres - Len("CREATE " & mTableComplemento & " TABLE")))
-                'seta a execuçao de SPs
-                Call sSetPermiteStrNula(sCodMsg)
+                sNomeTabela = Trim$(Mid$(lngText, IniTabela + Len("CREATE " & mTableComplemento & " TABLE"), i - IniTabela - Len("CREATE " & mTableComplemento & " TABLE")))
+                'permite string nula nos campos texto da tabela criada
+                Call sSetPermiteStrNula(sNomeTabela)
             End If
         End If
 
         'incrementa p/ que o progresso sempre avance alem do jah informado
         xinc += 1
         'atualiza informes de progresso
-        IniTabelaPostgres = oProg.CR_SetProgresso(sTabela, xinc * (xPercent))
+        IniTabela = oProg.CR_SetProgresso(sTabela, xinc * (xPercent))
         'p/ entrar no evento q' testa se o usuario clicou no botao cancela
         VB6Methods.DoEvents6()
 
@@ -637,8 +637,8 @@ ProximoBloco:
         'variavel para montar a instruçao sql dinamicame
         Dim lngText As String = ""
 
-        Dim sPrefixo As String = ""
-        Dim IniTabelaPostgres As Short
+        Dim sInc As String = ""
+        Dim IniTabela As Short
 
         Dim sTabela As String = ""
         Dim sMsgErro As String = ""
@@ -648,12 +648,12 @@ ProximoBloco:
         'eh disparado RunTime Error 94. O tratamento abaixo evita esta contingencia.
         Dim xPercent As Double
         Dim xinc As Short
-        Dim sCodMsg As String = ""
+        Dim sNomeTabela As String = ""
 
-        'cMsgSvcPack(SP) - vide os inicializadores na rotina InicializaVariaveis
-        Dim sSetSP As String = ""
-        Dim sMsgSucessoSP As String = ""
-        Dim sCompilacaoSP As String = ""
+        'vide os inicializadores na rotina InicializaVariaveis
+        Dim sAP As String = ""
+        Dim sAlt As String = ""
+        Dim sFP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -683,7 +683,7 @@ ProximoBloco:
 
         End If
 
-        Call InicializaVariaveis(sMsgSucessoSP, sPrefixo, sSetSP, sCompilacaoSP)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         'INICIO - MODIFICACOES
         If Not fSeJaExisteTabela("HIST_FUNCAO_CONFIANCA") Then
@@ -775,12 +775,12 @@ Apoio1:
         If Not fSeJaExisteColuna("CES_CARGO", "ElegivelFuncConf") Then
             sTabela = "Alterando CES_CARGO"
             Dim nCmd_0056 As String
-            lngText = "ALTER TABLE CES_CARGO" & sPrefixo & sSetSP
+            lngText = "ALTER TABLE CES_CARGO" & sInc & sAP
             ' The single-column alters in fSvcPack673 and fSvcPack675 pass 4 as the last argument.
             ' This one passes 2, the same value as the final column of the multi-column alters
             ' below.
             nCmd_0056 = "ElegivelFuncConf " & fTpDado(eTpDado.eBoolean, 0, False, 2)
-            lngText = lngText & nCmd_0056 & sCompilacaoSP
+            lngText = lngText & nCmd_0056 & sFP
             lStack.Push(2)
             GoTo ProximoBloco
         End If
@@ -798,9 +798,9 @@ Apoio2:
             Dim nCmd_0062 As String
             Dim nCmd_0063 As String
             Dim nCmd_0064 As String
-            lngText = "ALTER TABLE GRATIF_PESSOA" & sPrefixo & sSetSP
+            lngText = "ALTER TABLE GRATIF_PESSOA" & sInc & sAP
             ' Every column except the last passes 3 as the last fTpDado argument, and the last
-            ' passes 2 before sCompilacaoSP closes the statement. Keep that split when adding or
+            ' passes 2 before sFP closes the statement. Keep that split when adding or
             ' reordering columns.
             nCmd_0057 = "gpsAtoDesignacao " & fTpDado(eTpDado.eChar, 50, False, 3)
             lngText = lngText & nCmd_0057
@@ -817,7 +817,7 @@ Apoio2:
             nCmd_0063 = "gpsDataIncorporacao " & fTpDado(eTpDado.eDate, 0, False, 3)
             lngText = lngText + nCmd_0063
             nCmd_0064 = "gpsValorIncorporacao " & fTpDado(eTpDado.eDecimal, 0, False, 2)
-            lngText = lngText & nCmd_0064 & sCompilacaoSP
+            lngText = lngText & nCmd_0064 & sFP
             lStack.Push(3)
             GoTo ProximoBloco
         End If
@@ -835,7 +835,7 @@ Apoio3:
             Dim nCmd_0070 As String
             Dim nCmd_0071 As String
             Dim nCmd_0072 As String
-            lngText = "ALTER TABLE RGL_HISTORICO_GRATIFICACAO" & sPrefixo & sSetSP
+            lngText = "ALTER TABLE RGL_HISTORICO_GRATIFICACAO" & sInc & sAP
             nCmd_0065 = "AtoDesignacao " & fTpDado(eTpDado.eChar, 50, False, 3)
             lngText = lngText & nCmd_0065
             nCmd_0066 = "AtoDispensa " & fTpDado(eTpDado.eChar, 50, False, 3)
@@ -851,7 +851,7 @@ Apoio3:
             nCmd_0071 = "DataIncorporacao " & fTpDado(eTpDado.eDate, 0, False, 3)
             lngText = lngText + nCmd_0071
             nCmd_0072 = "ValorIncorporacao " & fTpDado(eTpDado.eDecimal, 0, False, 2)
-            lngText = lngText & nCmd_0072 & sCompilacaoSP
+            lngText = lngText & nCmd_0072 & sFP
             lStack.Push(4)
             GoTo ProximoBloco
         Else
@@ -890,24 +890,24 @@ ProximoBloco:
 
         'se for Access
         If mClasseBD = eBancoDeDados.eAccess Then
-            IniTabelaPostgres = InStr(lngText, "CREATE " & mTableComplemento & " TABLE")
+            IniTabela = InStr(lngText, "CREATE " & mTableComplemento & " TABLE")
 
             'obtem o nome da tabela
-            If IniTabelaPostgres <> 0 Then
+            If IniTabela <> 0 Then
                 'detecta final do nome da tabela
 
                 i = InStr(lngText, "(")
 
-                sCodMsg = Trim$(Mid$(lngText, IniTabelaPostgres + Len("CREATE " & mTableComplemento & " TABLE"), i - IniTabelaPostgres - Len("CREATE " & mTableComplemento & " TABLE")))
-                'seta a execuçao de SPs
-                Call sSetPermiteStrNula(sCodMsg)
+                sNomeTabela = Trim$(Mid$(lngText, IniTabela + Len("CREATE " & mTableComplemento & " TABLE"), i - IniTabela - Len("CREATE " & mTableComplemento & " TABLE")))
+                'permite string nula nos campos texto da tabela criada
+                Call sSetPermiteStrNula(sNomeTabela)
             End If
         End If
 
         'incrementa p/ que o progresso sempre avance alem do jah informado
         xinc += 1
         'atualiza informes de progresso
-        IniTabelaPostgres = oProg.CR_SetProgresso(sTabela, xinc * (xPercent))
+        IniTabela = oProg.CR_SetProgresso(sTabela, xinc * (xPercent))
         'p/ entrar no evento q' testa se o usuario clicou no botao cancela
         VB6Methods.DoEvents6()
 

@@ -24,11 +24,11 @@ Partial Module Pack1
 		Dim sIdentProcesso As String = ""
 		Dim sTabela As String = ""
 		Dim sMensagem As String = ""
-		Dim sDefPK As String = ""
+		Dim sAlt As String = ""
 		
-		Dim sTraco As String = ""
-		Dim sCarVar As String = ""
-		Dim sAspas As String = ""
+		Dim sAP As String = ""
+		Dim sInc As String = ""
+		Dim sFP As String = ""
 		
 		
 		
@@ -59,16 +59,16 @@ Partial Module Pack1
 			End If
 		End If
 		
-		' This fills sDefPK, sCarVar, sTraco and sAspas for the current database, and it must run
+		' This fills sAlt, sInc, sAP and sFP for the current database, and it must run
 		' before any statement is built.
-		CRRotinas.InicializaVariaveis(sDefPK, sCarVar, sTraco, sAspas)
+		CRRotinas.InicializaVariaveis(sAlt, sInc, sAP, sFP)
 		
 		
 		If Not CRRotinas.fSeJaExisteColuna("PESSOA_FISICA", "pfiRacaCor") Then
 			sIdentProcesso = "Alterando PESSOA_FISICA"
-			sSQL = "ALTER TABLE PESSOA_FISICA" & sCarVar & sTraco
+			sSQL = "ALTER TABLE PESSOA_FISICA" & sInc & sAP
 			sSQL = sSQL & "pfiRacaCor " & CRRotinas.fTpDado(10, 20, False, 4)
-			sSQL = sSQL & sAspas
+			sSQL = sSQL & sFP
 			
 			lStep.Push(1)
 			GoTo Proximo
@@ -149,11 +149,11 @@ Relacoes:
 		Dim sIdentProcesso As String = ""
 		Dim sTabela As String = ""
 		Dim sMensagem As String = ""
-		Dim sDefPK As String = ""
+		Dim sAlt As String = ""
 		
-		Dim sTraco As String = ""
-		Dim sCarVar As String = ""
-		Dim sAspas As String = ""
+		Dim sAP As String = ""
+		Dim sInc As String = ""
+		Dim sFP As String = ""
 		
 		
 		
@@ -181,14 +181,14 @@ Relacoes:
 			End If
 		End If
 		
-		CRRotinas.InicializaVariaveis(sDefPK, sCarVar, sTraco, sAspas)
+		CRRotinas.InicializaVariaveis(sAlt, sInc, sAP, sFP)
 		
 		
 		If Not CRRotinas.fSeJaExisteColuna("PESSOA_FIS_FUNC", "pffPerAquisitivoLP") Then
 			sIdentProcesso = "Alterando PESSOA_FIS_FUNC"
-			sSQL = "ALTER TABLE PESSOA_FIS_FUNC" & sCarVar & sTraco
+			sSQL = "ALTER TABLE PESSOA_FIS_FUNC" & sInc & sAP
 			sSQL = sSQL & "pffPerAquisitivoLP " & CRRotinas.fTpDado(8, 0, False, 4)
-			sSQL = sSQL & sAspas
+			sSQL = sSQL & sFP
 			
 			lStep.Push(1)
 			GoTo Proximo
@@ -200,13 +200,13 @@ Pular1:
 		' is.
 		If Not CRRotinas.fSeJaExisteColuna("PROGRAMACAO_FERIAS", "prfAdtoCompetIniDesc") Then
 			sIdentProcesso = "Alterando PROGRAMACAO_FERIAS"
-			sSQL = "ALTER TABLE PROGRAMACAO_FERIAS" & sCarVar & sTraco
+			sSQL = "ALTER TABLE PROGRAMACAO_FERIAS" & sInc & sAP
 			' In each ALTER the last column passes 4 and any earlier column passes 3. The
 			' single-column ALTERs pass 4. Keep that pattern when adding columns.
 			sSQL = sSQL & "prfAdtoSalario " & CRRotinas.fTpDado(3, 0, False, 3)
 			sSQL = sSQL & "prfAdtoNroParcelasDesc " & CRRotinas.fTpDado(3, 0, False, 3)
 			sSQL = sSQL & "prfAdtoCompetIniDesc " & CRRotinas.fTpDado(4, 0, False, 4)
-			sSQL = sSQL & sAspas
+			sSQL = sSQL & sFP
 			
 			lStep.Push(2)
 			GoTo Proximo
@@ -461,11 +461,11 @@ Relacoes:
 		Dim sIdentProcesso As String = ""
 		Dim sTabela As String = ""
 		Dim sMensagem As String = ""
-		Dim sDefPK As String = ""
+		Dim sAlt As String = ""
 		
-		Dim sTraco As String = ""
-		Dim sCarVar As String = ""
-		Dim sAspas As String = ""
+		Dim sAP As String = ""
+		Dim sInc As String = ""
+		Dim sFP As String = ""
 		
 		
 		
@@ -493,7 +493,7 @@ Relacoes:
 			End If
 		End If
 		
-		CRRotinas.InicializaVariaveis(sDefPK, sCarVar, sTraco, sAspas)
+		CRRotinas.InicializaVariaveis(sAlt, sInc, sAP, sFP)
 		
 		
 		If Not CRRotinas.fSeJaExisteTabela("FILIAL_CALENDARIO") Then

@@ -24,10 +24,10 @@ Partial Module Pack1
         Dim sErro$ = ""
         Dim lgCont As Short
         Dim lgIntervalo As Double
-        Dim sTipoSistema$ = ""
-        Dim sAliasTabelaStruct$ = ""
-        Dim sSistema$ = ""
-        Dim nCampo$ = ""
+        Dim sInc$ = ""
+        Dim sAlt$ = ""
+        Dim sAP$ = ""
+        Dim sFP$ = ""
         Dim sTabela$ = ""
         '
         With oProg
@@ -53,7 +53,7 @@ Partial Module Pack1
             End If
         End If
         '
-        CRRotinas.InicializaVariaveis(sAliasTabelaStruct, sTipoSistema, sSistema, nCampo)
+        CRRotinas.InicializaVariaveis(sAlt, sInc, sAP, sFP)
         '
         sTabela$ = "SIS_TRILHA_EXECUCAO"
         nProcesso$ = "Alterando " & sTabela$

@@ -26,17 +26,17 @@ Partial Module Pack1
         On Error GoTo TrataErro
         Const NUMSTEPS = 1
 
-        Dim lDIniciaFim As String = ""
+        Dim lProcesso As String = ""
 
         Dim lCREATE As String = ""
         Dim lcTabela As String = ""
         Dim lciOffset As Short
         Dim lciFim As Short
 
-        Dim sDelimitadorOrigem As String = ""
-        Dim sDelimitadorDestino As String = ""
-        Dim sDelimitadorFimPlsql As String = ""
-        Dim sDelimitadorFimScrit As String = ""
+        Dim sAlt As String = ""
+        Dim sInc As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         Dim xStep As Double
         Dim lciCont As Short
@@ -52,7 +52,7 @@ Partial Module Pack1
         oProg.CR_SetProgresso("Verificação", 1 * xStep)
         DoEvents6()
         If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
-            lDIniciaFim = "Solicitação Tablespaces"
+            lProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
                 fSvcPack682 = "Tablespaces não informadas!"
@@ -61,13 +61,13 @@ Partial Module Pack1
             End If
         End If
 
-        InicializaVariaveis(sDelimitadorOrigem, sDelimitadorDestino, sDelimitadorFimPlsql, sDelimitadorFimScrit)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         If Not fSeJaExisteColuna("PESSOA_FUNC", "pfuCodPessoaSubstituto") Then
-            lDIniciaFim = "Alterando PESSOA_FUNC"
-            lCREATE = "ALTER TABLE PESSOA_FUNC" & sDelimitadorDestino & sDelimitadorFimPlsql
+            lProcesso = "Alterando PESSOA_FUNC"
+            lCREATE = "ALTER TABLE PESSOA_FUNC" & sInc & sAP
             lCREATE = lCREATE & "pfuCodPessoaSubstituto " & fTpDado(enumTipoDado.tdNumericoLongInteger, 0, False, 4)
-            lCREATE = lCREATE & sDelimitadorFimScrit
+            lCREATE = lCREATE & sFP
             ' The single step pushes 1, so the dispatch returns to Prox1, which finishes the
             ' function.
             m_proxstep.Push(1)
@@ -83,7 +83,7 @@ FimFuncao:
 
 TrataErro:
         Dim fMensagem As String
-        fMensagem = "(" & Err.Number & ")-" & Err.Description & vbCrLf & "Processo: " & lDIniciaFim & vbCrLf & lCREATE
+        fMensagem = "(" & Err.Number & ")-" & Err.Description & vbCrLf & "Processo: " & lProcesso & vbCrLf & lCREATE
 
         If MsgBox6(fMensagem & "!Continua atualização?", vbYesNo, "Confirmação") = vbYes Then Resume Next
         fSvcPack682 = fMensagem
@@ -104,7 +104,7 @@ Voltar:
         End If
 
         lciCont = lciCont + 1
-        lciOffset = oProg.CR_SetProgresso(lDIniciaFim, lciCont * xStep)
+        lciOffset = oProg.CR_SetProgresso(lProcesso, lciCont * xStep)
 
         DoEvents6()
 
@@ -127,17 +127,17 @@ Voltar:
         On Error GoTo TrataErro
         Const NUMSTEPS = 4
 
-        Dim lDIniciaFim As String = ""
+        Dim lProcesso As String = ""
 
         Dim lCREATE As String = ""
         Dim lcTabela As String = ""
         Dim lciOffset As Short
         Dim lciFim As Short
 
-        Dim sDelimitadorOrigem As String = ""
-        Dim sDelimitadorDestino As String = ""
-        Dim sDelimitadorFimPlsql As String = ""
-        Dim sDelimitadorFimScrit As String = ""
+        Dim sAlt As String = ""
+        Dim sInc As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         Dim xStep As Double
         Dim lciCont As Short
@@ -157,7 +157,7 @@ Voltar:
         ' The modal SPTablespace prompt appears only when mClasseBD = 1 and a tablespace name is
         ' empty. If gfTSStatus comes back False, a message is returned before any statement runs.
         If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
-            lDIniciaFim = "Solicitação Tablespaces"
+            lProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
                 fSvcPack685 = "Tablespaces não informadas!"
@@ -168,20 +168,20 @@ Voltar:
 
         ' InicializaVariaveis fills the delimiters that the ALTER TABLE statements are built from,
         ' so it must run before any step builds one.
-        InicializaVariaveis(sDelimitadorOrigem, sDelimitadorDestino, sDelimitadorFimPlsql, sDelimitadorFimScrit)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         ' An existing TIPO_CONTRIB is dropped on every run, so its rows are lost. The check at
         ' Prox1 then finds it gone and recreates it. If the DROP fails and the user continues, the
         ' table still exists and creation is skipped.
         If fSeJaExisteTabela("TIPO_CONTRIB") Then   'REMOVER TABELAS QUE JA EXISTIAM
-            lDIniciaFim = "Removendo TIPO_CONTRIB"
+            lProcesso = "Removendo TIPO_CONTRIB"
             lCREATE = "DROP TABLE TIPO_CONTRIB"
             m_proxstep.Push(1)
             GoTo Voltar
         End If
 Prox1:
         If Not fSeJaExisteTabela("TIPO_CONTRIB") Then
-            lDIniciaFim = "Criando TIPO_CONTRIB"
+            lProcesso = "Criando TIPO_CONTRIB"
             lCREATE = "CREATE " & mTableComplemento & " TABLE TIPO_CONTRIB ("
             lCREATE = lCREATE & "ctbCodEmpresa " & fTpDado(enumTipoDado.tdCaracterQtd, 3, True, 0)
             lCREATE = lCREATE & "ctbCodPlano " & fTpDado(enumTipoDado.tdCaracterQtd, 4, True, 0)
@@ -206,14 +206,14 @@ Prox2:
         ' Same drop-then-recreate as TIPO_CONTRIB: rows are lost on every run, and a failed DROP
         ' leaves the old table in place.
         If fSeJaExisteTabela("TIPO_SALREAL") Then   'REMOVER TABELAS QUE JA EXISTIAM
-            lDIniciaFim = "Removendo TIPO_SALREAL"
+            lProcesso = "Removendo TIPO_SALREAL"
             lCREATE = "DROP TABLE TIPO_SALREAL"
             m_proxstep.Push(3)
             GoTo Voltar
         End If
 Prox3:
         If Not fSeJaExisteTabela("TIPO_SALREAL") Then
-            lDIniciaFim = "Criando TIPO_SALREAL"
+            lProcesso = "Criando TIPO_SALREAL"
             lCREATE = "CREATE " & mTableComplemento & " TABLE TIPO_SALREAL ("
             lCREATE = lCREATE & "srlCodEmpresa " & fTpDado(enumTipoDado.tdCaracterQtd, 3, True, 0)
             lCREATE = lCREATE & "srlCodPlano " & fTpDado(enumTipoDado.tdCaracterQtd, 4, True, 0)
@@ -248,7 +248,7 @@ TrataErro:
         Dim fMensagem As String
         ' The message carries the error number, description, current step label and the statement
         ' text, so a stop shows exactly which statement failed, e.g. "(3)-Return without GoSub".
-        fMensagem = "(" & Err.Number & ")-" & Err.Description & vbCrLf & "Processo: " & lDIniciaFim & vbCrLf & lCREATE
+        fMensagem = "(" & Err.Number & ")-" & Err.Description & vbCrLf & "Processo: " & lProcesso & vbCrLf & lCREATE
 
         ' Yes resumes at the statement after the failing one. A failed Execute therefore still
         ' counts as a step, and the popped label carries the run on with that change skipped. No
@@ -277,7 +277,7 @@ Prox:
         End If
 
         lciCont = lciCont + 1
-        lciOffset = oProg.CR_SetProgresso(lDIniciaFim, lciCont * xStep)
+        lciOffset = oProg.CR_SetProgresso(lProcesso, lciCont * xStep)
 
         DoEvents6()
 
@@ -307,17 +307,17 @@ Prox:
         On Error GoTo TrataErro
         Const NUMSTEPS = 8
 
-        Dim lDIniciaFim As String = ""
+        Dim lProcesso As String = ""
 
         Dim lCREATE As String = ""
         Dim lcTabela As String = ""
         Dim lciOffset As Short
         Dim lciFim As Short
 
-        Dim sDelimitadorOrigem As String = ""
-        Dim sDelimitadorDestino As String = ""
-        Dim sDelimitadorFimPlsql As String = ""
-        Dim sDelimitadorFimScrit As String = ""
+        Dim sAlt As String = ""
+        Dim sInc As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         Dim xStep As Double
         Dim lciCont As Short
@@ -333,7 +333,7 @@ Prox:
         oProg.CR_SetProgresso("Verificação", 1 * xStep)
         DoEvents6()
         If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
-            lDIniciaFim = "Solicitação Tablespaces"
+            lProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
                 fSvcPack686 = "Tablespaces não informadas!"
@@ -342,10 +342,10 @@ Prox:
             End If
         End If
 
-        InicializaVariaveis(sDelimitadorOrigem, sDelimitadorDestino, sDelimitadorFimPlsql, sDelimitadorFimScrit)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         If Not fSeJaExisteTabela("TPDOCUM") Then
-            lDIniciaFim = "Criando TPDOCUM"
+            lProcesso = "Criando TPDOCUM"
             lCREATE = "CREATE " & mTableComplemento & " TABLE TPDOCUM ("
             lCREATE = lCREATE & "cadCodDetAssunto " & fTpDado(enumTipoDado.tdCaracterQtd, 10, True, 0)
             lCREATE = lCREATE & "cadDenominacao " & fTpDado(enumTipoDado.tdCaracterQtd, 70, False, 0)
@@ -363,10 +363,10 @@ Prox:
             GoTo Voltar
         End If
 ' The DELETE before the INSERT keeps a single TPDOCUM header row across reruns. Both statements
-' run on every call, whatever the earlier checks found. lDIniciaFim is not changed for the INSERT,
+' run on every call, whatever the earlier checks found. lProcesso is not changed for the INSERT,
 ' so both report the same label.
 Prox1:
-        lDIniciaFim = "Atualizando Características..."
+        lProcesso = "Atualizando Características..."
         lCREATE = "DELETE FROM CARACTERISTICA_HEADER WHERE cahCodAssunto='TPDOCUM'"
         m_proxstep.Push(2)
         GoTo Voltar
@@ -376,37 +376,37 @@ Prox2:
         GoTo Voltar
 Prox3:
         If Not fSeJaExisteColuna("HIST_LOTACAO", "hltNroDocumento") Then
-            lDIniciaFim = "Alterando HIST_LOTACAO"
-            lCREATE = "ALTER TABLE HIST_LOTACAO" & sDelimitadorDestino & sDelimitadorFimPlsql
+            lProcesso = "Alterando HIST_LOTACAO"
+            lCREATE = "ALTER TABLE HIST_LOTACAO" & sInc & sAP
             lCREATE = lCREATE & "hltNroDocumento " & fTpDado(enumTipoDado.tdCaracterQtd, 40, False, 3)
             lCREATE = lCREATE & "hltTipoDocumento " & fTpDado(enumTipoDado.tdCaracterQtd, 3, False, 3)
             lCREATE = lCREATE & "hltDataDocumento " & fTpDado(enumTipoDado.tdDatahora, 0, False, 3)
             lCREATE = lCREATE & "hltObservacaoDocumento " & fTpDado(enumTipoDado.tdCaracterQtd, 250, False, 4)
-            lCREATE = lCREATE & sDelimitadorFimScrit
+            lCREATE = lCREATE & sFP
             m_proxstep.Push(4)
             GoTo Voltar
         End If
 Prox4:
         If Not fSeJaExisteColuna("HIST_MOVIMENTACAO", "hmvNroDocumento") Then
-            lDIniciaFim = "Alterando HIST_MOVIMENTACAO"
-            lCREATE = "ALTER TABLE HIST_MOVIMENTACAO" & sDelimitadorDestino & sDelimitadorFimPlsql
+            lProcesso = "Alterando HIST_MOVIMENTACAO"
+            lCREATE = "ALTER TABLE HIST_MOVIMENTACAO" & sInc & sAP
             lCREATE = lCREATE & "hmvNroDocumento " & fTpDado(enumTipoDado.tdCaracterQtd, 40, False, 3)
             lCREATE = lCREATE & "hmvTipoDocumento " & fTpDado(enumTipoDado.tdCaracterQtd, 3, False, 3)
             lCREATE = lCREATE & "hmvDataDocumento " & fTpDado(enumTipoDado.tdDatahora, 0, False, 3)
             lCREATE = lCREATE & "hmvObservacaoDocumento " & fTpDado(enumTipoDado.tdCaracterQtd, 250, False, 4)
-            lCREATE = lCREATE & sDelimitadorFimScrit
+            lCREATE = lCREATE & sFP
             m_proxstep.Push(5)
             GoTo Voltar
         End If
 Prox5:
         If Not fSeJaExisteColuna("RGL_HISTORICO_SALARIAL", "NroDocumento") Then
-            lDIniciaFim = "Alterando RGL_HISTORICO_SALARIAL"
-            lCREATE = "ALTER TABLE RGL_HISTORICO_SALARIAL" & sDelimitadorDestino & sDelimitadorFimPlsql
+            lProcesso = "Alterando RGL_HISTORICO_SALARIAL"
+            lCREATE = "ALTER TABLE RGL_HISTORICO_SALARIAL" & sInc & sAP
             lCREATE = lCREATE & "NroDocumento " & fTpDado(enumTipoDado.tdCaracterQtd, 40, False, 3)
             lCREATE = lCREATE & "TipoDocumento " & fTpDado(enumTipoDado.tdCaracterQtd, 3, False, 3)
             lCREATE = lCREATE & "DataDocumento " & fTpDado(enumTipoDado.tdDatahora, 0, False, 3)
             lCREATE = lCREATE & "ObservacaoDocumento " & fTpDado(enumTipoDado.tdCaracterQtd, 250, False, 4)
-            lCREATE = lCREATE & sDelimitadorFimScrit
+            lCREATE = lCREATE & sFP
             m_proxstep.Push(6)
             GoTo Voltar
         End If
@@ -415,23 +415,23 @@ Prox6:
         ' tables to be present. When RGL_HISTORICO_HORARIO is absent, control goes on to Prox7.
         If fSeJaExisteTabela("RGL_HISTORICO_HORARIO") Then
             If Not fSeJaExisteColuna("RGL_HISTORICO_HORARIO", "NroDocumento") Then
-                lDIniciaFim = "Alterando RGL_HISTORICO_HORARIO"
-                lCREATE = "ALTER TABLE RGL_HISTORICO_HORARIO" & sDelimitadorDestino & sDelimitadorFimPlsql
+                lProcesso = "Alterando RGL_HISTORICO_HORARIO"
+                lCREATE = "ALTER TABLE RGL_HISTORICO_HORARIO" & sInc & sAP
                 lCREATE = lCREATE & "NroDocumento " & fTpDado(enumTipoDado.tdCaracterQtd, 40, False, 3)
                 lCREATE = lCREATE & "TipoDocumento " & fTpDado(enumTipoDado.tdCaracterQtd, 3, False, 3)
                 lCREATE = lCREATE & "DataDocumento " & fTpDado(enumTipoDado.tdDatahora, 0, False, 3)
                 lCREATE = lCREATE & "ObservacaoDocumento " & fTpDado(enumTipoDado.tdCaracterQtd, 250, False, 4)
-                lCREATE = lCREATE & sDelimitadorFimScrit
+                lCREATE = lCREATE & sFP
                 m_proxstep.Push(7)
                 GoTo Voltar
             End If
         End If
 Prox7:
         If Not fSeJaExisteColuna("TIPO_PESSOA", "tppDVAtivo") Then
-            lDIniciaFim = "Alterando TIPO_PESSOA"
-            lCREATE = "ALTER TABLE TIPO_PESSOA" & sDelimitadorDestino & sDelimitadorFimPlsql
+            lProcesso = "Alterando TIPO_PESSOA"
+            lCREATE = "ALTER TABLE TIPO_PESSOA" & sInc & sAP
             lCREATE = lCREATE & "tppDVAtivo " & fTpDado(enumTipoDado.tdNumericoSmallInt, 0, False, 4)
-            lCREATE = lCREATE & sDelimitadorFimScrit
+            lCREATE = lCREATE & sFP
             m_proxstep.Push(8)
         Else
             GoTo Prox8
@@ -449,7 +449,7 @@ FimFuncao:
 
 TrataErro:
         Dim fMensagem As String
-        fMensagem = "(" & Err.Number & ")-" & Err.Description & vbCrLf & "Processo: " & lDIniciaFim & vbCrLf & lCREATE
+        fMensagem = "(" & Err.Number & ")-" & Err.Description & vbCrLf & "Processo: " & lProcesso & vbCrLf & lCREATE
 
         If MsgBox6(fMensagem & "!Continua atualização?", vbYesNo, "Confirmação") = vbYes Then Resume Next
         fSvcPack686 = fMensagem
@@ -470,7 +470,7 @@ Prox:
         End If
 
         lciCont = lciCont + 1
-        lciOffset = oProg.CR_SetProgresso(lDIniciaFim, lciCont * xStep)
+        lciOffset = oProg.CR_SetProgresso(lProcesso, lciCont * xStep)
 
         DoEvents6()
 
@@ -500,17 +500,17 @@ Prox:
         On Error GoTo TrataErro
         Const NUMSTEPS = 2
 
-        Dim lDIniciaFim As String = ""
+        Dim lProcesso As String = ""
 
         Dim lCREATE As String = ""
         Dim lcTabela As String = ""
         Dim lciOffset As Short
         Dim lciFim As Short
 
-        Dim sDelimitadorOrigem As String = ""
-        Dim sDelimitadorDestino As String = ""
-        Dim sDelimitadorFimPlsql As String = ""
-        Dim sDelimitadorFimScrit As String = ""
+        Dim sAlt As String = ""
+        Dim sInc As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         Dim xStep As Double
         Dim lciCont As Short
@@ -526,7 +526,7 @@ Prox:
         oProg.CR_SetProgresso("Verificação", 1 * xStep)
         DoEvents6()
         If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
-            lDIniciaFim = "Solicitação Tablespaces"
+            lProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
                 fSvcPack687 = "Tablespaces não informadas!"
@@ -535,10 +535,10 @@ Prox:
             End If
         End If
 
-        InicializaVariaveis(sDelimitadorOrigem, sDelimitadorDestino, sDelimitadorFimPlsql, sDelimitadorFimScrit)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         If Not fSeJaExisteTabela("CPA_HORARIO_NUCLEO") Then
-            lDIniciaFim = "Criando CPA_HORARIO_NUCLEO"
+            lProcesso = "Criando CPA_HORARIO_NUCLEO"
             lCREATE = "CREATE " & mTableComplemento & " TABLE CPA_HORARIO_NUCLEO ("
             lCREATE = lCREATE & "CodEmpHorario " & fTpDado(enumTipoDado.tdCaracterQtd, 3, True, 0)
             lCREATE = lCREATE & "CodHorario " & fTpDado(enumTipoDado.tdCaracterQtd, 8, True, 0)
@@ -564,7 +564,7 @@ Prox:
         End If
 Prox1:
         If Not fSeJaExisteTabela("CPA_OCORRENCIA_DSR") Then
-            lDIniciaFim = "Criando CPA_OCORRENCIA_DSR"
+            lProcesso = "Criando CPA_OCORRENCIA_DSR"
             lCREATE = "CREATE " & mTableComplemento & " TABLE CPA_OCORRENCIA_DSR ("
             lCREATE = lCREATE & "Sindicato " & fTpDado(enumTipoDado.tdCaracterQtd, 3, True, 0)
             lCREATE = lCREATE & "CodigoOcor " & fTpDado(enumTipoDado.tdNumericoTinyInt, 0, True, 0)
@@ -599,7 +599,7 @@ FimFuncao:
 
 TrataErro:
         Dim fMensagem As String
-        fMensagem = "(" & Err.Number & ")-" & Err.Description & vbCrLf & "Processo: " & lDIniciaFim & vbCrLf & lCREATE
+        fMensagem = "(" & Err.Number & ")-" & Err.Description & vbCrLf & "Processo: " & lProcesso & vbCrLf & lCREATE
 
         If MsgBox6(fMensagem & "!Continua atualização?", vbYesNo, "Confirmação") = vbYes Then Resume Next
         fSvcPack687 = fMensagem
@@ -620,7 +620,7 @@ Prox:
         End If
 
         lciCont = lciCont + 1
-        lciOffset = oProg.CR_SetProgresso(lDIniciaFim, lciCont * xStep)
+        lciOffset = oProg.CR_SetProgresso(lProcesso, lciCont * xStep)
 
         DoEvents6()
 

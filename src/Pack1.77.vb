@@ -24,10 +24,10 @@ Partial Module Pack1
 		Dim sMsgErro As String = ""
 		Dim nNumRegs As Short
 		Dim nPercent As Double
-		Dim sCampos As String = ""
-		Dim sValores As String = ""
-		Dim sKeys As String = ""
-		Dim sFim As String = ""
+		Dim sInc As String = ""
+		Dim sAP As String = ""
+		Dim sAlt As String = ""
+		Dim sFP As String = ""
 		
 		With oProg
 			.CR_iAtivaGlobal = False
@@ -53,16 +53,16 @@ Partial Module Pack1
 			End If
 		End If
 		
-		Call InicializaVariaveis(sKeys, sCampos, sValores, sFim)
+		Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 		
 		' The ALTER runs only when the column already exists, so it changes the column's
 		' definition. When the column is absent, nothing is executed and the step still reports
 		' success.
 		If (fSeJaExisteColuna("CRL_CONHEC_ESPECIF", "CodTPConhen")) Then
 			sProcesso = "Alterando CRL_CONHEC_ESPECIF"
-			sSql = "ALTER TABLE CRL_CONHEC_ESPECIF" & sKeys & sValores
+			sSql = "ALTER TABLE CRL_CONHEC_ESPECIF" & sAlt & sAP
 			sSql = sSql & "CodTPConhen " & fTpDado(10, 10, False, 2)
-			sSql = sSql & sFim
+			sSql = sSql & sFP
 			' The stack stands in for GoSub. The pushed number picks the label that SQL_Alter
 			' returns to, so it must match a Case there.
 			GoSubStack.Push(1)
@@ -143,10 +143,10 @@ SQL_Alter:
 		Dim sMsgErro As String = ""
 		Dim nNumRegs As Short
 		Dim nPercent As Double
-		Dim sCampos As String = ""
-		Dim sValores As String = ""
-		Dim sKeys As String = ""
-		Dim sFim As String = ""
+		Dim sInc As String = ""
+		Dim sAP As String = ""
+		Dim sAlt As String = ""
+		Dim sFP As String = ""
 		
 		With oProg
 			.CR_iAtivaGlobal = False
@@ -170,7 +170,7 @@ SQL_Alter:
 			End If
 		End If
 		
-		Call InicializaVariaveis(sKeys, sCampos, sValores, sFim)
+		Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 		
 		If fSeJaExisteTabela("CST_INTEGCONSIGNADO_HEADER") Then
 			sProcesso = "Removendo CST_INTEGCONSIGNADO_HEADER"

@@ -13,7 +13,7 @@ Partial Module Pack1
     ''' tablespaces are required but not given.
     ''' </summary>
     Public Function fSvcPack690() As String
-        Dim lErrStack As New System.Collections.Generic.Stack(Of Integer)
+        Dim lPilhaRetorno As New System.Collections.Generic.Stack(Of Integer)
         ' Set before any other step, so errors in the tablespace dialog, InicializaVariaveis or
         ' any table block all reach the continue-or-stop prompt.
         On Error GoTo err_handler
@@ -27,10 +27,10 @@ Partial Module Pack1
         Dim iID_Atual As Short
         Dim fPerc As Double
         'Variaveis de carga
-        Dim sINFO_CRED_FOFAC As String = ""
-        Dim sINFO_COMPL_CONTRALAUDO As String = ""
-        Dim sVl_Tabela_INSS_BC As String = ""
-        Dim sVL_Tabela_INSS_Aliq As String = ""
+        Dim sInc As String = ""
+        Dim sAlt As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
 
         ' This function never checks for an interruption; stopping midway happens only by
@@ -67,7 +67,7 @@ Partial Module Pack1
         End If
 
         ' Runs after the tablespace check, so returning for missing tablespaces skips it.
-        Call CRRotinas.InicializaVariaveis(sINFO_COMPL_CONTRALAUDO, sINFO_CRED_FOFAC, sVl_Tabela_INSS_BC, sVL_Tabela_INSS_Aliq)
+        Call CRRotinas.InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
 
         ' A table that does not exist is skipped: no statement runs and iID_Atual is not advanced,
@@ -81,7 +81,7 @@ Partial Module Pack1
             ' This number must be unique and match a Case that jumps to L_0001, the label right
             ' after this block. Adding a table means adding a new block, a new label and a new
             ' Case together.
-            lErrStack.Push(1)
+            lPilhaRetorno.Push(1)
             GoTo Prox_9000
 
         End If
@@ -92,7 +92,7 @@ L_0001:
 
             sProcesso = "Removendo registros de ESO_CAD_TRABALHADOR_DEP"
             sSQL = "DELETE FROM ESO_CAD_TRABALHADOR_DEP"
-            lErrStack.Push(2)
+            lPilhaRetorno.Push(2)
             GoTo Prox_9000
 
         End If
@@ -103,7 +103,7 @@ L_0002:
 
             sProcesso = "Removendo registros de ESO_ACID_TRABALHO"
             sSQL = "DELETE FROM ESO_ACID_TRABALHO"
-            lErrStack.Push(3)
+            lPilhaRetorno.Push(3)
             GoTo Prox_9000
 
         End If
@@ -114,7 +114,7 @@ L_0003:
 
             sProcesso = "Removendo registros de ESO_ACID_TRAB_PART_ATINGIDA"
             sSQL = "DELETE FROM ESO_ACID_TRAB_PART_ATINGIDA"
-            lErrStack.Push(4)
+            lPilhaRetorno.Push(4)
             GoTo Prox_9000
 
         End If
@@ -125,7 +125,7 @@ L_0004:
 
             sProcesso = "Removendo registros de ESO_ACID_TRAB_AG_CAUSADOR"
             sSQL = "DELETE FROM ESO_ACID_TRAB_AG_CAUSADOR"
-            lErrStack.Push(5)
+            lPilhaRetorno.Push(5)
             GoTo Prox_9000
 
         End If
@@ -136,7 +136,7 @@ L_0005:
 
             sProcesso = "Removendo registros de ESO_AVISO_PREVIO"
             sSQL = "DELETE FROM ESO_AVISO_PREVIO"
-            lErrStack.Push(6)
+            lPilhaRetorno.Push(6)
             GoTo Prox_9000
 
         End If
@@ -147,7 +147,7 @@ L_0006:
 
             sProcesso = "Removendo registros de ESO_AFAST_TEMPORARIO"
             sSQL = "DELETE FROM ESO_AFAST_TEMPORARIO"
-            lErrStack.Push(7)
+            lPilhaRetorno.Push(7)
             GoTo Prox_9000
 
         End If
@@ -158,7 +158,7 @@ L_0007:
 
             sProcesso = "Removendo registros de ESO_REINTEGRACAO"
             sSQL = "DELETE FROM ESO_REINTEGRACAO"
-            lErrStack.Push(8)
+            lPilhaRetorno.Push(8)
             GoTo Prox_9000
 
         End If
@@ -169,7 +169,7 @@ L_0008:
 
             sProcesso = "Removendo registros de ESO_EVENTO_CONTROLE"
             sSQL = "DELETE FROM ESO_EVENTO_CONTROLE"
-            lErrStack.Push(9)
+            lPilhaRetorno.Push(9)
             GoTo Prox_9000
 
         End If
@@ -180,7 +180,7 @@ L_0009:
 
             sProcesso = "Removendo registros de ESO_EXCLUSAO_EVENTOS"
             sSQL = "DELETE FROM ESO_EXCLUSAO_EVENTOS"
-            lErrStack.Push(10)
+            lPilhaRetorno.Push(10)
             GoTo Prox_9000
 
         End If
@@ -191,7 +191,7 @@ L_00010:
 
             sProcesso = "Removendo registros de ESO_MONIT_SAU_TRAB"
             sSQL = "DELETE FROM ESO_MONIT_SAU_TRAB"
-            lErrStack.Push(11)
+            lPilhaRetorno.Push(11)
             GoTo Prox_9000
 
         End If
@@ -202,7 +202,7 @@ L_00011:
 
             sProcesso = "Removendo registros de ESO_MONIT_SAU_TRAB_MONITBIO"
             sSQL = "DELETE FROM ESO_MONIT_SAU_TRAB_MONITBIO"
-            lErrStack.Push(12)
+            lPilhaRetorno.Push(12)
             GoTo Prox_9000
 
         End If
@@ -213,7 +213,7 @@ L_00012:
 
             sProcesso = "Removendo registros de ESO_MONIT_SAU_TRAB_EXAMES"
             sSQL = "DELETE FROM ESO_MONIT_SAU_TRAB_EXAMES"
-            lErrStack.Push(13)
+            lPilhaRetorno.Push(13)
             GoTo Prox_9000
 
         End If
@@ -224,7 +224,7 @@ L_00013:
 
             sProcesso = "Removendo registros de ESO_COND_AMB_TRAB"
             sSQL = "DELETE FROM ESO_COND_AMB_TRAB"
-            lErrStack.Push(14)
+            lPilhaRetorno.Push(14)
             GoTo Prox_9000
 
         End If
@@ -235,7 +235,7 @@ L_00014:
 
             sProcesso = "Removendo registros de ESO_COND_AMB_TRAB_RISCO"
             sSQL = "DELETE FROM ESO_COND_AMB_TRAB_RISCO"
-            lErrStack.Push(15)
+            lPilhaRetorno.Push(15)
             GoTo Prox_9000
 
         End If
@@ -246,7 +246,7 @@ L_00015:
 
             sProcesso = "Removendo registros de ESO_COND_AMB_TRAB_EPI"
             sSQL = "DELETE FROM ESO_COND_AMB_TRAB_EPI"
-            lErrStack.Push(16)
+            lPilhaRetorno.Push(16)
             GoTo Prox_9000
 
         End If
@@ -257,7 +257,7 @@ L_00016:
 
             sProcesso = "Removendo registros de ESO_COND_AMB_TRAB_ATIV"
             sSQL = "DELETE FROM ESO_COND_AMB_TRAB_ATIV"
-            lErrStack.Push(17)
+            lPilhaRetorno.Push(17)
             GoTo Prox_9000
 
         End If
@@ -267,7 +267,7 @@ L_00017:
 
             sProcesso = "Removendo registros de ESO_COND_APOS_RISCO"
             sSQL = "DELETE FROM ESO_COND_APOS_RISCO"
-            lErrStack.Push(18)
+            lPilhaRetorno.Push(18)
             GoTo Prox_9000
 
         End If
@@ -277,7 +277,7 @@ L_00018:
 
             sProcesso = "Removendo registros de ESO_COND_INS_PER_APOS"
             sSQL = "DELETE FROM ESO_COND_INS_PER_APOS"
-            lErrStack.Push(19)
+            lPilhaRetorno.Push(19)
             GoTo Prox_9000
 
         End If
@@ -287,7 +287,7 @@ L_00019:
 
             sProcesso = "Removendo registros de ESO_COND_INS_PER_RISCO"
             sSQL = "DELETE FROM ESO_COND_INS_PER_RISCO"
-            lErrStack.Push(20)
+            lPilhaRetorno.Push(20)
             GoTo Prox_9000
 
         End If
@@ -298,7 +298,7 @@ L_00020:
 
             sProcesso = "Removendo registros de ESO_S1000_TAB_EMPREGADOR"
             sSQL = "DELETE FROM ESO_S1000_TAB_EMPREGADOR"
-            lErrStack.Push(21)
+            lPilhaRetorno.Push(21)
             GoTo Prox_9000
 
         End If
@@ -309,7 +309,7 @@ L_00021:
 
             sProcesso = "Removendo registros de ESO_S1000_TAB_EMPR_ALIQENT"
             sSQL = "DELETE FROM ESO_S1000_TAB_EMPR_ALIQENT"
-            lErrStack.Push(22)
+            lPilhaRetorno.Push(22)
             GoTo Prox_9000
 
         End If
@@ -320,7 +320,7 @@ L_00022:
 
             sProcesso = "Removendo registros de ESO_S1000_TAB_EMPR_LIMENT"
             sSQL = "DELETE FROM ESO_S1000_TAB_EMPR_LIMENT"
-            lErrStack.Push(23)
+            lPilhaRetorno.Push(23)
             GoTo Prox_9000
 
         End If
@@ -331,7 +331,7 @@ L_00023:
 
             sProcesso = "Removendo registros de ESO_S1000_TAB_EMPR_SHOUSE"
             sSQL = "DELETE FROM ESO_S1000_TAB_EMPR_SHOUSE"
-            lErrStack.Push(24)
+            lPilhaRetorno.Push(24)
             GoTo Prox_9000
 
         End If
@@ -342,7 +342,7 @@ L_00024:
 
             sProcesso = "Removendo registros de ESO_S1005_TAB_ESTABELECIMENTO"
             sSQL = "DELETE FROM ESO_S1005_TAB_ESTABELECIMENTO"
-            lErrStack.Push(25)
+            lPilhaRetorno.Push(25)
             GoTo Prox_9000
 
         End If
@@ -353,7 +353,7 @@ L_00025:
 
             sProcesso = "Removendo registros de ESO_S1010_TAB_RUBRICA"
             sSQL = "DELETE FROM ESO_S1010_TAB_RUBRICA"
-            lErrStack.Push(26)
+            lPilhaRetorno.Push(26)
             GoTo Prox_9000
 
         End If
@@ -364,7 +364,7 @@ L_00026:
 
             sProcesso = "Removendo registros de ESO_S1020_TAB_LOTACAO"
             sSQL = "DELETE FROM ESO_S1020_TAB_LOTACAO"
-            lErrStack.Push(27)
+            lPilhaRetorno.Push(27)
             GoTo Prox_9000
 
         End If
@@ -374,7 +374,7 @@ L_00027:
 
             sProcesso = "Removendo registros de ESO_S1030_TAB_CARGO"
             sSQL = "DELETE FROM ESO_S1030_TAB_CARGO"
-            lErrStack.Push(28)
+            lPilhaRetorno.Push(28)
             GoTo Prox_9000
 
         End If
@@ -384,7 +384,7 @@ L_00028:
 
             sProcesso = "Removendo registros de ESO_S1040_TAB_FUNCAOCC"
             sSQL = "DELETE FROM ESO_S1040_TAB_FUNCAOCC"
-            lErrStack.Push(29)
+            lPilhaRetorno.Push(29)
             GoTo Prox_9000
 
         End If
@@ -394,7 +394,7 @@ L_00029:
 
             sProcesso = "Removendo registros de ESO_S1050_TAB_HORARIO"
             sSQL = "DELETE FROM ESO_S1050_TAB_HORARIO"
-            lErrStack.Push(30)
+            lPilhaRetorno.Push(30)
             GoTo Prox_9000
 
         End If
@@ -404,7 +404,7 @@ L_00030:
 
             sProcesso = "Removendo registros de ESO_S1060_TAB_AMB_TRABALHO"
             sSQL = "DELETE FROM ESO_S1060_TAB_AMB_TRABALHO"
-            lErrStack.Push(31)
+            lPilhaRetorno.Push(31)
             GoTo Prox_9000
 
         End If
@@ -415,7 +415,7 @@ L_00031:
 
             sProcesso = "Removendo registros de ESO_S1070_TAB_PROCESSO"
             sSQL = "DELETE FROM ESO_S1070_TAB_PROCESSO"
-            lErrStack.Push(32)
+            lPilhaRetorno.Push(32)
             GoTo Prox_9000
 
         End If
@@ -425,7 +425,7 @@ L_00032:
 
             sProcesso = "Removendo registros de ESO_S1080_TAB_OPERPORTUARIO"
             sSQL = "DELETE FROM ESO_S1080_TAB_OPERPORTUARIO"
-            lErrStack.Push(33)
+            lPilhaRetorno.Push(33)
             GoTo Prox_9000
 
         End If
@@ -436,7 +436,7 @@ L_00033:
 
             sProcesso = "Removendo registros de ESO_S1200_REMUN"
             sSQL = "DELETE FROM ESO_S1200_REMUN"
-            lErrStack.Push(34)
+            lPilhaRetorno.Push(34)
             GoTo Prox_9000
 
         End If
@@ -446,7 +446,7 @@ L_00034:
 
             sProcesso = "Removendo registros de ESO_S1200_REMUN_OUTR_REM_MV"
             sSQL = "DELETE FROM ESO_S1200_REMUN_OUTR_REM_MV"
-            lErrStack.Push(35)
+            lPilhaRetorno.Push(35)
             GoTo Prox_9000
 
         End If
@@ -456,7 +456,7 @@ L_00035:
 
             sProcesso = "Removendo registros de ESO_S1200_REMUN_PROC_JUDICIAL"
             sSQL = "DELETE FROM ESO_S1200_REMUN_PROC_JUDICIAL"
-            lErrStack.Push(36)
+            lPilhaRetorno.Push(36)
             GoTo Prox_9000
 
         End If
@@ -466,7 +466,7 @@ L_00036:
 
             sProcesso = "Removendo registros de ESO_S1200_REMUN_REC"
             sSQL = "DELETE FROM ESO_S1200_REMUN_REC"
-            lErrStack.Push(37)
+            lPilhaRetorno.Push(37)
             GoTo Prox_9000
 
         End If
@@ -476,7 +476,7 @@ L_00037:
 
             sProcesso = "Removendo registros de ESO_S1200_REMUN_REC_ITENS"
             sSQL = "DELETE FROM ESO_S1200_REMUN_REC_ITENS"
-            lErrStack.Push(38)
+            lPilhaRetorno.Push(38)
             GoTo Prox_9000
 
         End If
@@ -486,7 +486,7 @@ L_00038:
 
             sProcesso = "Removendo registros de ESO_S1200_REMUN_REC_PLSAUOP"
             sSQL = "DELETE FROM ESO_S1200_REMUN_REC_PLSAUOP"
-            lErrStack.Push(39)
+            lPilhaRetorno.Push(39)
             GoTo Prox_9000
 
         End If
@@ -496,7 +496,7 @@ L_00039:
 
             sProcesso = "Removendo registros de ESO_S1200_REMUN_REC_PLSAUOPDP"
             sSQL = "DELETE FROM ESO_S1200_REMUN_REC_PLSAUOPDP"
-            lErrStack.Push(40)
+            lPilhaRetorno.Push(40)
             GoTo Prox_9000
 
         End If
@@ -506,7 +506,7 @@ L_00040:
 
             sProcesso = "Removendo registros de ESO_S1200_REMUN_REC_PENSAO"
             sSQL = "DELETE FROM ESO_S1200_REMUN_REC_PENSAO"
-            lErrStack.Push(41)
+            lPilhaRetorno.Push(41)
             GoTo Prox_9000
 
         End If
@@ -517,7 +517,7 @@ L_00041:
 
             sProcesso = "Removendo registros de ESO_S1200_REMUN_REC_PA"
             sSQL = "DELETE FROM ESO_S1200_REMUN_REC_PA"
-            lErrStack.Push(42)
+            lPilhaRetorno.Push(42)
             GoTo Prox_9000
 
         End If
@@ -527,7 +527,7 @@ L_00042:
 
             sProcesso = "Removendo registros de ESO_S1200_REMUN_REC_ITENS_PA"
             sSQL = "DELETE FROM ESO_S1200_REMUN_REC_ITENS_PA"
-            lErrStack.Push(43)
+            lPilhaRetorno.Push(43)
             GoTo Prox_9000
         End If
 
@@ -537,7 +537,7 @@ L_00043:
 
             sProcesso = "Removendo registros de ESO_S1200_REMUN_REC_PENSAO_PA"
             sSQL = "DELETE FROM ESO_S1200_REMUN_REC_PENSAO_PA"
-            lErrStack.Push(44)
+            lPilhaRetorno.Push(44)
             GoTo Prox_9000
 
         End If
@@ -547,7 +547,7 @@ L_00044:
 
             sProcesso = "Removendo registros de ESO_S1202_RMRPPS"
             sSQL = "DELETE FROM ESO_S1202_RMRPPS"
-            lErrStack.Push(45)
+            lPilhaRetorno.Push(45)
             GoTo Prox_9000
 
         End If
@@ -558,7 +558,7 @@ L_00045:
 
             sProcesso = "Removendo registros de ESO_S1202_RMRPPS_PROC_JUDICIAL"
             sSQL = "DELETE FROM ESO_S1202_RMRPPS_PROC_JUDICIAL"
-            lErrStack.Push(46)
+            lPilhaRetorno.Push(46)
             GoTo Prox_9000
 
         End If
@@ -568,7 +568,7 @@ L_00046:
 
             sProcesso = "Removendo registros de ESO_S1202_RMRPPS_REC"
             sSQL = "DELETE FROM ESO_S1202_RMRPPS_REC"
-            lErrStack.Push(47)
+            lPilhaRetorno.Push(47)
             GoTo Prox_9000
 
         End If
@@ -578,7 +578,7 @@ L_00047:
 
             sProcesso = "Removendo registros de ESO_S1202_RMRPPS_REC_ITENS"
             sSQL = "DELETE FROM ESO_S1202_RMRPPS_REC_ITENS"
-            lErrStack.Push(48)
+            lPilhaRetorno.Push(48)
             GoTo Prox_9000
 
         End If
@@ -588,7 +588,7 @@ L_00048:
 
             sProcesso = "Removendo registros de ESO_S1202_RMRPPS_REC_PLSAUOP"
             sSQL = "DELETE FROM ESO_S1202_RMRPPS_REC_PLSAUOP"
-            lErrStack.Push(49)
+            lPilhaRetorno.Push(49)
             GoTo Prox_9000
 
         End If
@@ -598,7 +598,7 @@ L_00049:
 
             sProcesso = "Removendo registros de ESO_S1202_RMRPPS_REC_PLSAUOPDP"
             sSQL = "DELETE FROM ESO_S1202_RMRPPS_REC_PLSAUOPDP"
-            lErrStack.Push(50)
+            lPilhaRetorno.Push(50)
             GoTo Prox_9000
 
         End If
@@ -608,7 +608,7 @@ L_00050:
 
             sProcesso = "Removendo registros de ESO_S1202_RMRPPS_REC_PENSAO"
             sSQL = "DELETE FROM ESO_S1202_RMRPPS_REC_PENSAO"
-            lErrStack.Push(51)
+            lPilhaRetorno.Push(51)
             GoTo Prox_9000
 
         End If
@@ -619,7 +619,7 @@ L_00051:
 
             sProcesso = "Removendo registros de ESO_S1202_RMRPPS_REC_PA"
             sSQL = "DELETE FROM ESO_S1202_RMRPPS_REC_PA"
-            lErrStack.Push(52)
+            lPilhaRetorno.Push(52)
             GoTo Prox_9000
 
         End If
@@ -629,7 +629,7 @@ L_00052:
 
             sProcesso = "Removendo registros de ESO_S1202_RMRPPS_REC_ITENS_PA"
             sSQL = "DELETE FROM ESO_S1202_RMRPPS_REC_ITENS_PA"
-            lErrStack.Push(53)
+            lPilhaRetorno.Push(53)
             GoTo Prox_9000
 
         End If
@@ -639,7 +639,7 @@ L_00053:
 
             sProcesso = "Removendo registros de ESO_S1202_RMRPPS_REC_PENSAO_PA"
             sSQL = "DELETE FROM ESO_S1202_RMRPPS_REC_PENSAO_PA"
-            lErrStack.Push(54)
+            lPilhaRetorno.Push(54)
             GoTo Prox_9000
 
         End If
@@ -649,7 +649,7 @@ L_00054:
 
             sProcesso = "Removendo registros de ESO_S1210_PAGTO_REND_TRAB"
             sSQL = "DELETE FROM ESO_S1210_PAGTO_REND_TRAB"
-            lErrStack.Push(55)
+            lPilhaRetorno.Push(55)
             GoTo Prox_9000
 
         End If
@@ -659,7 +659,7 @@ L_00055:
 
             sProcesso = "Removendo registros de ESO_S1210_PAGTO_REND_TRAB_PAG"
             sSQL = "DELETE FROM ESO_S1210_PAGTO_REND_TRAB_PAG"
-            lErrStack.Push(56)
+            lPilhaRetorno.Push(56)
             GoTo Prox_9000
 
         End If
@@ -669,7 +669,7 @@ L_00056:
 
             sProcesso = "Removendo registros de ESO_S1220_PAGTO_BENEF_NI"
             sSQL = "DELETE FROM ESO_S1220_PAGTO_BENEF_NI"
-            lErrStack.Push(57)
+            lPilhaRetorno.Push(57)
             GoTo Prox_9000
 
         End If
@@ -679,7 +679,7 @@ L_00057:
 
             sProcesso = "Removendo registros de ESO_S1250_MENSAL_AQS_PRODUCAO"
             sSQL = "DELETE FROM ESO_S1250_MENSAL_AQS_PRODUCAO"
-            lErrStack.Push(58)
+            lPilhaRetorno.Push(58)
             GoTo Prox_9000
 
         End If
@@ -689,7 +689,7 @@ L_00058:
 
             sProcesso = "Removendo registros de ESO_S1260_MENSAL_COM_PRODUCAO"
             sSQL = "DELETE FROM ESO_S1260_MENSAL_COM_PRODUCAO"
-            lErrStack.Push(59)
+            lPilhaRetorno.Push(59)
             GoTo Prox_9000
 
         End If
@@ -700,7 +700,7 @@ L_00059:
 
             sProcesso = "Removendo registros de ESO_S1270_CAD_TRAB_AVUL_NP"
             sSQL = "DELETE FROM ESO_S1270_CAD_TRAB_AVUL_NP"
-            lErrStack.Push(60)
+            lPilhaRetorno.Push(60)
             GoTo Prox_9000
 
         End If
@@ -711,7 +711,7 @@ L_00060:
 
             sProcesso = "Removendo registros de ESO_S1280_INFO_COMPL_PERIODIC"
             sSQL = "DELETE FROM ESO_S1280_INFO_COMPL_PERIODIC"
-            lErrStack.Push(61)
+            lPilhaRetorno.Push(61)
             GoTo Prox_9000
 
         End If
@@ -721,7 +721,7 @@ L_00061:
 
             sProcesso = "Removendo registros de ESO_S1298_REABERTURA_EVENTO"
             sSQL = "DELETE FROM ESO_S1298_REABERTURA_EVENTO"
-            lErrStack.Push(62)
+            lPilhaRetorno.Push(62)
             GoTo Prox_9000
 
         End If
@@ -731,7 +731,7 @@ L_00062:
 
             sProcesso = "Removendo registros de ESO_S1299_FECHAMENTO_EVENTO"
             sSQL = "DELETE FROM ESO_S1299_FECHAMENTO_EVENTO"
-            lErrStack.Push(63)
+            lPilhaRetorno.Push(63)
             GoTo Prox_9000
 
         End If
@@ -741,7 +741,7 @@ L_00063:
 
             sProcesso = "Removendo registros de ESO_S1300_CONTR_SIND_PATRON"
             sSQL = "DELETE FROM ESO_S1300_CONTR_SIND_PATRON"
-            lErrStack.Push(64)
+            lPilhaRetorno.Push(64)
             GoTo Prox_9000
 
         End If
@@ -751,7 +751,7 @@ L_00064:
 
             sProcesso = "Removendo registros de ESO_S2299_REMUN"
             sSQL = "DELETE FROM ESO_S2299_REMUN"
-            lErrStack.Push(65)
+            lPilhaRetorno.Push(65)
             GoTo Prox_9000
 
         End If
@@ -761,7 +761,7 @@ L_00065:
 
             sProcesso = "Removendo registros de ESO_S2299_REMUN_REC"
             sSQL = "DELETE FROM ESO_S2299_REMUN_REC"
-            lErrStack.Push(66)
+            lPilhaRetorno.Push(66)
             GoTo Prox_9000
 
         End If
@@ -771,7 +771,7 @@ L_00066:
 
             sProcesso = "Removendo registros de ESO_S2299_REMUN_REC_ITENS"
             sSQL = "DELETE FROM ESO_S2299_REMUN_REC_ITENS"
-            lErrStack.Push(67)
+            lPilhaRetorno.Push(67)
             GoTo Prox_9000
 
         End If
@@ -781,7 +781,7 @@ L_00067:
 
             sProcesso = "Removendo registros de ESO_S2299_REMUN_PROC_JUDICIAL"
             sSQL = "DELETE FROM ESO_S2299_REMUN_PROC_JUDICIAL"
-            lErrStack.Push(68)
+            lPilhaRetorno.Push(68)
             GoTo Prox_9000
 
         End If
@@ -791,7 +791,7 @@ L_00068:
 
             sProcesso = "Removendo registros de ESO_S2399_REMUN"
             sSQL = "DELETE FROM ESO_S2399_REMUN"
-            lErrStack.Push(69)
+            lPilhaRetorno.Push(69)
             GoTo Prox_9000
 
         End If
@@ -801,7 +801,7 @@ L_00069:
 
             sProcesso = "Removendo registros de ESO_S2399_REMUN_REC"
             sSQL = "DELETE FROM ESO_S2399_REMUN_REC"
-            lErrStack.Push(70)
+            lPilhaRetorno.Push(70)
             GoTo Prox_9000
 
         End If
@@ -811,7 +811,7 @@ L_00070:
 
             sProcesso = "Removendo registros de ESO_S2399_REMUN_REC_ITENS"
             sSQL = "DELETE FROM ESO_S2399_REMUN_REC_ITENS"
-            lErrStack.Push(71)
+            lPilhaRetorno.Push(71)
             GoTo Prox_9000
 
         End If
@@ -821,7 +821,7 @@ L_00071:
 
             sProcesso = "Removendo registros de ESO_PROT_CONT"
             sSQL = "DELETE FROM ESO_PROT_CONT"
-            lErrStack.Push(72)
+            lPilhaRetorno.Push(72)
             GoTo Prox_9000
 
         End If
@@ -831,7 +831,7 @@ L_00072:
 
             sProcesso = "Removendo registros de ESO_PROT_CONT_EVT"
             sSQL = "DELETE FROM ESO_PROT_CONT_EVT"
-            lErrStack.Push(73)
+            lPilhaRetorno.Push(73)
             GoTo Prox_9000
 
         End If
@@ -841,7 +841,7 @@ L_00073:
 
             sProcesso = "Removendo registros de ESO_PROT_CONT_OCR_ENVIO"
             sSQL = "DELETE FROM ESO_PROT_CONT_OCR_ENVIO"
-            lErrStack.Push(74)
+            lPilhaRetorno.Push(74)
             GoTo Prox_9000
 
         End If
@@ -851,7 +851,7 @@ L_00074:
 
             sProcesso = "Removendo registros de ESO_PROT_CONT_OCR_EVT"
             sSQL = "DELETE FROM ESO_PROT_CONT_OCR_EVT"
-            lErrStack.Push(75)
+            lPilhaRetorno.Push(75)
             GoTo Prox_9000
 
         End If
@@ -861,7 +861,7 @@ L_00075:
 
             sProcesso = "Removendo registros de ESO_PROT_CONT_OCR_PROC"
             sSQL = "DELETE FROM ESO_PROT_CONT_OCR_PROC"
-            lErrStack.Push(76)
+            lPilhaRetorno.Push(76)
             GoTo Prox_9000
 
         End If
@@ -927,14 +927,14 @@ Prox_9000:
         ' An empty stack means the tail was entered without a push. Raising VB error 3, Return
         ' without GoSub, sends that through err_handler with a known code instead of letting Pop
         ' throw.
-        If lErrStack.Count = 0 Then
+        If lPilhaRetorno.Count = 0 Then
             Err.Raise(3)
         End If
         ' Each block pushes once and this pops once, so the stack never holds more than one entry.
         ' Case n must jump to the label right after the block that pushed n. From 10 up the labels
         ' carry an extra zero (10 goes to L_00010), so copy names from this list rather than
         ' building them.
-        Select Case lErrStack.Pop()
+        Select Case lPilhaRetorno.Pop()
             Case 1
                 GoTo L_0001
             Case 2

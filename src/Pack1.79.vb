@@ -21,7 +21,7 @@ Partial Module Pack1
 
         ' Holds the return point for FunctionA. Every step pushes exactly one number and FunctionA
         ' pops it, so the stack never holds more than one entry.
-        Dim lServicePack As Stack(Of Integer) = New Stack(Of Integer)
+        Dim lPilhaRetorno As Stack(Of Integer) = New Stack(Of Integer)
       
         ' This covers the whole function, FunctionA included. Any failure reaches TestErr while
         ' lProcesso and lSQL still describe the step that was running.
@@ -38,10 +38,10 @@ Partial Module Pack1
         Dim lTotal As Short
         Dim lPercent As Double
         
-        Dim lNewVersao As String = ""
-        Dim lOldVersao As String = ""
-        Dim lTextoModim As String = ""
-        Dim lICMS As String = ""
+        Dim lInc As String = ""
+        Dim lAlt As String = ""
+        Dim lAP As String = ""
+        Dim lFP As String = ""
         
         With oProg
             .CR_iAtivaGlobal = False
@@ -72,7 +72,7 @@ Partial Module Pack1
             End If
         End If
 
-        InicializaVariaveis(lOldVersao, lNewVersao, lTextoModim, lICMS)
+        InicializaVariaveis(lAlt, lInc, lAP, lFP)
 
         ' An existing ESO_SOLICIT_TOT_BASES without OpcConsult is dropped, rows included. The
         ' check at Label1 then finds it missing and rebuilds it with the current layout.
@@ -80,7 +80,7 @@ Partial Module Pack1
             If Not fSeJaExisteColuna("ESO_SOLICIT_TOT_BASES", "OpcConsult") Then
                 lProcesso = "Removendo ESO_SOLICIT_TOT_BASES"
                 lSQL = "DROP TABLE ESO_SOLICIT_TOT_BASES"
-                lServicePack.Push(1)
+                lPilhaRetorno.Push(1)
                 ' Returns to Label1, so the rebuild below runs in the same pass.
                 GoTo FunctionA
             End If
@@ -131,7 +131,7 @@ Partial Module Pack1
             Else
                 lSQL = lSQL & ")"
             End If
-            lServicePack.Push(2)
+            lPilhaRetorno.Push(2)
             GoTo FunctionA
         End If
         Label2:
@@ -150,7 +150,7 @@ Partial Module Pack1
                 ' On mClasseBD = 1 the index is stored in gsTSINDEX. Other classes use the
                 ' database default.
                 If mClasseBD = 1 Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
-                lServicePack.Push(3)
+                lPilhaRetorno.Push(3)
                 GoTo FunctionA
             End If
         Else
@@ -165,7 +165,7 @@ Partial Module Pack1
             lProcesso = "Criando Indice ID de " & IDX_S2210(1)
             lSQL = "CREATE INDEX " & IDX_S2210(0) & " ON " & IDX_S2210(1) & "(" & IDX_S2210(2) & ")"
             If mClasseBD = 1 Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
-            lServicePack.Push(4)
+            lPilhaRetorno.Push(4)
             GoTo FunctionA
         End If
         Label4:
@@ -175,7 +175,7 @@ Partial Module Pack1
             lProcesso = "Criando Indice ID de " & IDX_S2250(1)
             lSQL = "CREATE INDEX " & IDX_S2250(0) & " ON " & IDX_S2250(1) & "(" & IDX_S2250(2) & ")"
             If mClasseBD = 1 Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
-            lServicePack.Push(5)
+            lPilhaRetorno.Push(5)
             GoTo FunctionA
         End If
         Label5:
@@ -185,7 +185,7 @@ Partial Module Pack1
             lProcesso = "Criando Indice ID de " & IDX_S2230(1)
             lSQL = "CREATE INDEX " & IDX_S2230(0) & " ON " & IDX_S2230(1) & "(" & IDX_S2230(2) & ")"
             If mClasseBD = 1 Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
-            lServicePack.Push(6)
+            lPilhaRetorno.Push(6)
             GoTo FunctionA
         End If
         Label6:
@@ -195,7 +195,7 @@ Partial Module Pack1
             lProcesso = "Criando Indice ID de " & IDX_S2298(1)
             lSQL = "CREATE INDEX " & IDX_S2298(0) & " ON " & IDX_S2298(1) & "(" & IDX_S2298(2) & ")"
             If mClasseBD = 1 Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
-            lServicePack.Push(7)
+            lPilhaRetorno.Push(7)
             GoTo FunctionA
         End If
         Label7:
@@ -205,7 +205,7 @@ Partial Module Pack1
             lProcesso = "Criando Indice ID de " & IDX_S3000(1)
             lSQL = "CREATE INDEX " & IDX_S3000(0) & " ON " & IDX_S3000(1) & "(" & IDX_S3000(2) & ")"
             If mClasseBD = 1 Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
-            lServicePack.Push(8)
+            lPilhaRetorno.Push(8)
             GoTo FunctionA
         End If
         Label8:
@@ -215,7 +215,7 @@ Partial Module Pack1
             lProcesso = "Criando Indice ID de " & IDX_S2220(1)
             lSQL = "CREATE INDEX " & IDX_S2220(0) & " ON " & IDX_S2220(1) & "(" & IDX_S2220(2) & ")"
             If mClasseBD = 1 Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
-            lServicePack.Push(9)
+            lPilhaRetorno.Push(9)
             GoTo FunctionA
         End If
         Label9:
@@ -225,7 +225,7 @@ Partial Module Pack1
             lProcesso = "Criando Indice ID de " & IDX_S2240(1)
             lSQL = "CREATE INDEX " & IDX_S2240(0) & " ON " & IDX_S2240(1) & "(" & IDX_S2240(2) & ")"
             If mClasseBD = 1 Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
-            lServicePack.Push(10)
+            lPilhaRetorno.Push(10)
             GoTo FunctionA
         End If
         Label10:
@@ -235,7 +235,7 @@ Partial Module Pack1
             lProcesso = "Criando Indice ID de " & IDX_S2241(1)
             lSQL = "CREATE INDEX " & IDX_S2241(0) & " ON " & IDX_S2241(1) & "(" & IDX_S2241(2) & ")"
             If mClasseBD = 1 Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
-            lServicePack.Push(11)
+            lPilhaRetorno.Push(11)
             GoTo FunctionA
         End If
         Label11:
@@ -245,7 +245,7 @@ Partial Module Pack1
             lProcesso = "Criando Indice ID de " & IDX_S1000(1)
             lSQL = "CREATE INDEX " & IDX_S1000(0) & " ON " & IDX_S1000(1) & "(" & IDX_S1000(2) & ")"
             If mClasseBD = 1 Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
-            lServicePack.Push(12)
+            lPilhaRetorno.Push(12)
             GoTo FunctionA
         End If
         Label12:
@@ -255,7 +255,7 @@ Partial Module Pack1
             lProcesso = "Criando Indice ID de " & IDX_S1005(1)
             lSQL = "CREATE INDEX " & IDX_S1005(0) & " ON " & IDX_S1005(1) & "(" & IDX_S1005(2) & ")"
             If mClasseBD = 1 Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
-            lServicePack.Push(13)
+            lPilhaRetorno.Push(13)
             GoTo FunctionA
         End If
         Label13:
@@ -265,7 +265,7 @@ Partial Module Pack1
             lProcesso = "Criando Indice ID de " & IDX_S1010(1)
             lSQL = "CREATE INDEX " & IDX_S1010(0) & " ON " & IDX_S1010(1) & "(" & IDX_S1010(2) & ")"
             If mClasseBD = 1 Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
-            lServicePack.Push(14)
+            lPilhaRetorno.Push(14)
             GoTo FunctionA
         End If
         Label14:
@@ -275,7 +275,7 @@ Partial Module Pack1
             lProcesso = "Criando Indice ID de " & IDX_S1020(1)
             lSQL = "CREATE INDEX " & IDX_S1020(0) & " ON " & IDX_S1020(1) & "(" & IDX_S1020(2) & ")"
             If mClasseBD = 1 Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
-            lServicePack.Push(15)
+            lPilhaRetorno.Push(15)
             GoTo FunctionA
         End If
         Label15:
@@ -285,7 +285,7 @@ Partial Module Pack1
             lProcesso = "Criando Indice ID de " & IDX_S1030(1)
             lSQL = "CREATE INDEX " & IDX_S1030(0) & " ON " & IDX_S1030(1) & "(" & IDX_S1030(2) & ")"
             If mClasseBD = 1 Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
-            lServicePack.Push(16)
+            lPilhaRetorno.Push(16)
             GoTo FunctionA
         End If
         Label16:
@@ -295,7 +295,7 @@ Partial Module Pack1
             lProcesso = "Criando Indice ID de " & IDX_S1040(1)
             lSQL = "CREATE INDEX " & IDX_S1040(0) & " ON " & IDX_S1040(1) & "(" & IDX_S1040(2) & ")"
             If mClasseBD = 1 Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
-            lServicePack.Push(17)
+            lPilhaRetorno.Push(17)
             GoTo FunctionA
         End If
         Label17:
@@ -305,7 +305,7 @@ Partial Module Pack1
             lProcesso = "Criando Indice ID de " & IDX_S1050(1)
             lSQL = "CREATE INDEX " & IDX_S1050(0) & " ON " & IDX_S1050(1) & "(" & IDX_S1050(2) & ")"
             If mClasseBD = 1 Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
-            lServicePack.Push(18)
+            lPilhaRetorno.Push(18)
             GoTo FunctionA
         End If
         Label18:
@@ -315,7 +315,7 @@ Partial Module Pack1
             lProcesso = "Criando Indice ID de " & IDX_S1060(1)
             lSQL = "CREATE INDEX " & IDX_S1060(0) & " ON " & IDX_S1060(1) & "(" & IDX_S1060(2) & ")"
             If mClasseBD = 1 Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
-            lServicePack.Push(19)
+            lPilhaRetorno.Push(19)
             GoTo FunctionA
         End If
         Label19:
@@ -325,7 +325,7 @@ Partial Module Pack1
             lProcesso = "Criando Indice ID de " & IDX_S1070(1)
             lSQL = "CREATE INDEX " & IDX_S1070(0) & " ON " & IDX_S1070(1) & "(" & IDX_S1070(2) & ")"
             If mClasseBD = 1 Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
-            lServicePack.Push(20)
+            lPilhaRetorno.Push(20)
             GoTo FunctionA
         End If
         Label20:
@@ -335,7 +335,7 @@ Partial Module Pack1
             lProcesso = "Criando Indice ID de " & IDX_S1080(1)
             lSQL = "CREATE INDEX " & IDX_S1080(0) & " ON " & IDX_S1080(1) & "(" & IDX_S1080(2) & ")"
             If mClasseBD = 1 Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
-            lServicePack.Push(21)
+            lPilhaRetorno.Push(21)
             GoTo FunctionA
         End If
         Label21:
@@ -345,7 +345,7 @@ Partial Module Pack1
             lProcesso = "Criando Indice ID de " & IDX_S1200(1)
             lSQL = "CREATE INDEX " & IDX_S1200(0) & " ON " & IDX_S1200(1) & "(" & IDX_S1200(2) & ")"
             If mClasseBD = 1 Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
-            lServicePack.Push(22)
+            lPilhaRetorno.Push(22)
             GoTo FunctionA
         End If
         Label22:
@@ -355,7 +355,7 @@ Partial Module Pack1
             lProcesso = "Criando Indice ID de " & IDX_S1202(1)
             lSQL = "CREATE INDEX " & IDX_S1202(0) & " ON " & IDX_S1202(1) & "(" & IDX_S1202(2) & ")"
             If mClasseBD = 1 Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
-            lServicePack.Push(23)
+            lPilhaRetorno.Push(23)
             GoTo FunctionA
         End If
         Label23:
@@ -365,7 +365,7 @@ Partial Module Pack1
             lProcesso = "Criando Indice ID de " & IDX_S1210(1)
             lSQL = "CREATE INDEX " & IDX_S1210(0) & " ON " & IDX_S1210(1) & "(" & IDX_S1210(2) & ")"
             If mClasseBD = 1 Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
-            lServicePack.Push(24)
+            lPilhaRetorno.Push(24)
             GoTo FunctionA
         End If
         Label24:
@@ -375,7 +375,7 @@ Partial Module Pack1
             lProcesso = "Criando Indice ID de " & IDX_S1220(1)
             lSQL = "CREATE INDEX " & IDX_S1220(0) & " ON " & IDX_S1220(1) & "(" & IDX_S1220(2) & ")"
             If mClasseBD = 1 Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
-            lServicePack.Push(25)
+            lPilhaRetorno.Push(25)
             GoTo FunctionA
         End If
         Label25:
@@ -385,7 +385,7 @@ Partial Module Pack1
             lProcesso = "Criando Indice ID de " & IDX_S1250(1)
             lSQL = "CREATE INDEX " & IDX_S1250(0) & " ON " & IDX_S1250(1) & "(" & IDX_S1250(2) & ")"
             If mClasseBD = 1 Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
-            lServicePack.Push(26)
+            lPilhaRetorno.Push(26)
             GoTo FunctionA
         End If
         Label26:
@@ -395,7 +395,7 @@ Partial Module Pack1
             lProcesso = "Criando Indice ID de " & IDX_S1260(1)
             lSQL = "CREATE INDEX " & IDX_S1260(0) & " ON " & IDX_S1260(1) & "(" & IDX_S1260(2) & ")"
             If mClasseBD = 1 Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
-            lServicePack.Push(27)
+            lPilhaRetorno.Push(27)
             GoTo FunctionA
         End If
         Label27:
@@ -405,7 +405,7 @@ Partial Module Pack1
             lProcesso = "Criando Indice ID de " & IDX_S1270(1)
             lSQL = "CREATE INDEX " & IDX_S1270(0) & " ON " & IDX_S1270(1) & "(" & IDX_S1270(2) & ")"
             If mClasseBD = 1 Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
-            lServicePack.Push(28)
+            lPilhaRetorno.Push(28)
             GoTo FunctionA
         End If
         Label28:
@@ -415,7 +415,7 @@ Partial Module Pack1
             lProcesso = "Criando Indice ID de " & IDX_S1280(1)
             lSQL = "CREATE INDEX " & IDX_S1280(0) & " ON " & IDX_S1280(1) & "(" & IDX_S1280(2) & ")"
             If mClasseBD = 1 Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
-            lServicePack.Push(29)
+            lPilhaRetorno.Push(29)
             GoTo FunctionA
         End If
         Label29:
@@ -425,7 +425,7 @@ Partial Module Pack1
             lProcesso = "Criando Indice ID de " & IDX_S1298(1)
             lSQL = "CREATE INDEX " & IDX_S1298(0) & " ON " & IDX_S1298(1) & "(" & IDX_S1298(2) & ")"
             If mClasseBD = 1 Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
-            lServicePack.Push(30)
+            lPilhaRetorno.Push(30)
             GoTo FunctionA
         End If
         Label30:
@@ -435,7 +435,7 @@ Partial Module Pack1
             lProcesso = "Criando Indice ID de " & IDX_S1299(1)
             lSQL = "CREATE INDEX " & IDX_S1299(0) & " ON " & IDX_S1299(1) & "(" & IDX_S1299(2) & ")"
             If mClasseBD = 1 Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
-            lServicePack.Push(31)
+            lPilhaRetorno.Push(31)
             GoTo FunctionA
         End If
         Label31:
@@ -445,7 +445,7 @@ Partial Module Pack1
             lProcesso = "Criando Indice ID de " & IDX_S1300(1)
             lSQL = "CREATE INDEX " & IDX_S1300(0) & " ON " & IDX_S1300(1) & "(" & IDX_S1300(2) & ")"
             If mClasseBD = 1 Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
-            lServicePack.Push(32)
+            lPilhaRetorno.Push(32)
             GoTo FunctionA
         End If
         Label32:
@@ -455,7 +455,7 @@ Partial Module Pack1
             lProcesso = "Criando Indice ID de " & IDX_S2299(1)
             lSQL = "CREATE INDEX " & IDX_S2299(0) & " ON " & IDX_S2299(1) & "(" & IDX_S2299(2) & ")"
             If mClasseBD = 1 Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
-            lServicePack.Push(33)
+            lPilhaRetorno.Push(33)
             GoTo FunctionA
         End If
         Label33:
@@ -465,7 +465,7 @@ Partial Module Pack1
             lProcesso = "Criando Indice ID de " & IDX_S2399(1)
             lSQL = "CREATE INDEX " & IDX_S2399(0) & " ON " & IDX_S2399(1) & "(" & IDX_S2399(2) & ")"
             If mClasseBD = 1 Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
-            lServicePack.Push(34)
+            lPilhaRetorno.Push(34)
             GoTo FunctionA
         End If
         Label34:
@@ -479,7 +479,7 @@ Partial Module Pack1
             If mClasseBD = 1 Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
             ' There is no Label35. FunctionA maps 35 to Label36, and from here on each pushed
             ' number N resumes at label N + 1.
-            lServicePack.Push(35)
+            lPilhaRetorno.Push(35)
             GoTo FunctionA
         End If
         Label36:
@@ -492,7 +492,7 @@ Partial Module Pack1
             If Not fSeJaExisteColuna("ESO_EVENTO_CONTROLE", "IdChave") Then
                 lProcesso = "Removendo Tabela ESO_EVENTO_CONTROLE"
                 lSQL = "DROP TABLE ESO_EVENTO_CONTROLE"
-                lServicePack.Push(36)
+                lPilhaRetorno.Push(36)
                 ' Returns to Label37 through case 36, so the drop is always followed by the
                 ' recreate.
                 GoTo FunctionA
@@ -533,7 +533,7 @@ Partial Module Pack1
         Else
             lSQL = lSQL & ")"
         End If
-        lServicePack.Push(37)
+        lPilhaRetorno.Push(37)
         GoTo FunctionA
         ' Reached only through case 37, after the table has just been created, so no existence
         ' check is needed.
@@ -543,7 +543,7 @@ Partial Module Pack1
         lProcesso = "Criando Indice ID de " & IDX_EVTCH(1)
         lSQL = "CREATE INDEX " & IDX_EVTCH(0) & " ON " & IDX_EVTCH(1) & "(" & IDX_EVTCH(2) & ")"
         If mClasseBD = 1 Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
-        lServicePack.Push(38)
+        lPilhaRetorno.Push(38)
         GoTo FunctionA
         ' Reached only through case 38. ProtocoloControle gets its own index in addition to
         ' idchave.
@@ -553,7 +553,7 @@ Partial Module Pack1
         lProcesso = "Criando Indice ID de " & IDX_PRTCT(1)
         lSQL = "CREATE INDEX " & IDX_PRTCT(0) & " ON " & IDX_PRTCT(1) & "(" & IDX_PRTCT(2) & ")"
         If mClasseBD = 1 Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
-        lServicePack.Push(39)
+        lPilhaRetorno.Push(39)
         GoTo FunctionA
         ' From here on each table is created only when absent. No step drops these tables, so an
         ' existing table keeps whatever layout it already has.
@@ -601,7 +601,7 @@ Partial Module Pack1
             Else
                 lSQL = lSQL & ")"
             End If
-            lServicePack.Push(40)
+            lPilhaRetorno.Push(40)
             GoTo FunctionA
         End If
         Label41:
@@ -638,7 +638,7 @@ Partial Module Pack1
             Else
                 lSQL = lSQL & ")"
             End If
-            lServicePack.Push(41)
+            lPilhaRetorno.Push(41)
             GoTo FunctionA
         End If
         Label42:
@@ -675,7 +675,7 @@ Partial Module Pack1
             Else
                 lSQL = lSQL & ")"
             End If
-            lServicePack.Push(42)
+            lPilhaRetorno.Push(42)
             GoTo FunctionA
         End If
         Label43:
@@ -709,7 +709,7 @@ Partial Module Pack1
             Else
                 lSQL = lSQL & ")"
             End If
-            lServicePack.Push(43)
+            lPilhaRetorno.Push(43)
             GoTo FunctionA
         End If
         Label44:
@@ -748,7 +748,7 @@ Partial Module Pack1
             Else
                 lSQL = lSQL & ")"
             End If
-            lServicePack.Push(44)
+            lPilhaRetorno.Push(44)
             GoTo FunctionA
         End If
         Label45:
@@ -792,7 +792,7 @@ Partial Module Pack1
             Else
                 lSQL = lSQL & ")"
             End If
-            lServicePack.Push(45)
+            lPilhaRetorno.Push(45)
             GoTo FunctionA
         End If
         Label46:
@@ -821,7 +821,7 @@ Partial Module Pack1
             Else
                 lSQL = lSQL & ")"
             End If
-            lServicePack.Push(46)
+            lPilhaRetorno.Push(46)
             GoTo FunctionA
         End If
         Label47:
@@ -849,7 +849,7 @@ Partial Module Pack1
             Else
                 lSQL = lSQL & ")"
             End If
-            lServicePack.Push(47)
+            lPilhaRetorno.Push(47)
             GoTo FunctionA
         End If
         Label48:
@@ -950,7 +950,7 @@ Partial Module Pack1
             Else
                 lSQL = lSQL & ")"
             End If
-            lServicePack.Push(48)
+            lPilhaRetorno.Push(48)
             GoTo FunctionA
         End If
         Label49:
@@ -974,7 +974,7 @@ Partial Module Pack1
             Else
                 lSQL = lSQL & ")"
             End If
-            lServicePack.Push(49)
+            lPilhaRetorno.Push(49)
             GoTo FunctionA
         End If
         Label50:
@@ -1035,11 +1035,11 @@ Partial Module Pack1
 
         ' Arriving here with an empty stack means a jump reached FunctionA without pushing a
         ' return number. That is raised as an error so it shows up in TestErr.
-        If lServicePack.Count = 0 Then Err.Raise(3)
+        If lPilhaRetorno.Count = 0 Then Err.Raise(3)
 
         ' Each number must match the push in exactly one step. A new step needs its own push, its
         ' own label and its own Case added together.
-        Select Case lServicePack.Pop()
+        Select Case lPilhaRetorno.Pop()
             Case 1 : GoTo Label1
             Case 2 : GoTo Label2
             Case 3 : GoTo Label3

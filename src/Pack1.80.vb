@@ -27,10 +27,10 @@ Partial Module Pack1
         Dim vsDescProcesso As String = ""
         Dim vsNomeTabela As String = ""
         Dim vsMsg As String = ""
-        Dim vsCaracterisitca As String = ""
-        Dim vsCara As String = ""
-        Dim vsCarant As String = ""
-        Dim vsCarimp As String = ""
+        Dim vsFP As String = ""
+        Dim vsInc As String = ""
+        Dim vsAlt As String = ""
+        Dim vsAP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -59,7 +59,7 @@ Partial Module Pack1
         End If
 
 
-        InicializaVariaveis(vsCarant, vsCara, vsCarimp, vsCaracterisitca)
+        InicializaVariaveis(vsAlt, vsInc, vsAP, vsFP)
 
         ' The drop runs only when the existing table has a column named paEmpConteudoParam. Tag 1
         ' returns to verificacao, which creates the table again with the column list below, so
@@ -184,10 +184,10 @@ Function fSvcPack694() As String
         Dim vsDescProcesso As String = ""
         Dim vsNomeTabela As String = ""
         Dim vsMsg As String = ""
-        Dim vsCaracterisitca As String = ""
-        Dim vsCara As String = ""
-        Dim vsCarant As String = ""
-        Dim vsCarimp As String = ""
+        Dim vsFP As String = ""
+        Dim vsInc As String = ""
+        Dim vsAlt As String = ""
+        Dim vsAP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -212,7 +212,7 @@ Function fSvcPack694() As String
         End If
 
 
-        InicializaVariaveis(vsCarant, vsCara, vsCarimp, vsCaracterisitca)
+        InicializaVariaveis(vsAlt, vsInc, vsAP, vsFP)
 
 
         If Not fSeJaExisteTabela("DIRF_RRA") Then

@@ -23,10 +23,10 @@ Partial Module Pack1
 		Dim sMsg As String = ""
 		Dim nContador As Short
         Dim nIncremento As Double
-		Dim sVlEmprVig As String = ""
-		Dim sVlTerVig As String = ""
-		Dim sVlEmprTempo As String = ""
-        Dim sVlTerTempo As String = ""
+		Dim sInc As String = ""
+		Dim sAlt As String = ""
+		Dim sAP As String = ""
+        Dim sFP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -49,7 +49,7 @@ Partial Module Pack1
 					GoTo Function_Exit
 				End If
 			End If
-		Call InicializaVariaveis(sVlTerVig, sVlEmprVig, sVlEmprTempo, sVlTerTempo)
+		Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         ' Runs only when the table is missing, so a rerun goes straight to Grupo_Proximo.
         If Not fSeJaExisteTabela("CST_APURDIFCONTR") Then

@@ -10,15 +10,15 @@ Partial Module Pack1
         ' Acts as a return-address stack for the GoTo steps. Each step pushes the number of the
         ' label to resume at, then jumps to SEGUE, which executes sCmd and pops that number to
         ' jump back.
-        Dim ErrStack As New Stack(Of Integer)
+        Dim PilhaRetorno As New Stack(Of Integer)
         On Error GoTo STP_ERR
         Dim sCmd As String = "", sTabela As String = ""
         Dim iPosCreate As Short, iPosPAR As Short, iStep As Short
         Dim sProcesso As String = "", sLinhaErr As String = ""
         Dim iCont As Short
         Dim nPorc As Double
-        Dim sComplColuna As String = "", sComplDef As String = ""
-        Dim sComplAlterar As String = "", sComplFimAlterar As String = ""
+        Dim sInc As String = "", sFP As String = ""
+        Dim sComplAlterar As String = "", sAP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -46,9 +46,9 @@ Partial Module Pack1
             End If
         End If
 
-        ' Runs before any step because the ALTER commands below concatenate sComplColuna,
-        ' sComplFimAlterar and sComplDef after this call.
-        Call InicializaVariaveis(sTabela, sComplColuna, sComplFimAlterar, sComplDef)
+        ' Runs before any step because the ALTER commands below concatenate sInc,
+        ' sAP and sFP after this call.
+        Call InicializaVariaveis(sTabela, sInc, sAP, sFP)
 
         ' Each CREATE is skipped when the table already exists, so running the pack again does not
         ' fail on an existing table.
@@ -93,7 +93,7 @@ Partial Module Pack1
             End If
             ' Push the resume label before jumping. SEGUE pops it, and an unpushed step would
             ' raise error 3.
-            ErrStack.Push(1)
+            PilhaRetorno.Push(1)
             GoTo STP_ATUALIZA
         End If
 STP_1:
@@ -102,7 +102,7 @@ STP_1:
         If fSeJaExisteTabela("WEB_APROVACAO_STATUS") Then
             sProcesso = "Removendo WEB_APROVACAO_STATUS"
             sCmd = "DROP TABLE WEB_APROVACAO_STATUS"
-            ErrStack.Push(2)
+            PilhaRetorno.Push(2)
             GoTo STP_ATUALIZA
         End If
 STP_2:
@@ -126,7 +126,7 @@ STP_2:
             Else
                 sCmd = sCmd & ")"
             End If
-            ErrStack.Push(3)
+            PilhaRetorno.Push(3)
             GoTo STP_ATUALIZA
         End If
 STP_3:
@@ -167,14 +167,14 @@ STP_3:
             Else
                 sCmd = sCmd & ")"
             End If
-            ErrStack.Push(4)
+            PilhaRetorno.Push(4)
             GoTo STP_ATUALIZA
         End If
 STP_4:
         If fSeJaExisteTabela("WEB_CES_QL_REQUISICAO_PESSOAL") Then
             sProcesso = "Removendo WEB_CES_QL_REQUISICAO_PESSOAL"
             sCmd = "DROP TABLE WEB_CES_QL_REQUISICAO_PESSOAL"
-            ErrStack.Push(5)
+            PilhaRetorno.Push(5)
             GoTo STP_ATUALIZA
         End If
 STP_5:
@@ -220,7 +220,7 @@ STP_5:
             Else
                 sCmd = sCmd & ")"
             End If
-            ErrStack.Push(6)
+            PilhaRetorno.Push(6)
             GoTo STP_ATUALIZA
         End If
 STP_6:
@@ -228,18 +228,18 @@ STP_6:
         ' whether this ALTER runs.
         If Not fSeJaExisteColuna("CES_QL_REQUISICAO_PESSOAL", "CodRequisitado") Then
             sProcesso = "Alterando CES_QL_REQUISICAO_PESSOAL"
-            sCmd = "ALTER TABLE CES_QL_REQUISICAO_PESSOAL" & sComplColuna & sComplFimAlterar
+            sCmd = "ALTER TABLE CES_QL_REQUISICAO_PESSOAL" & sInc & sAP
             sCmd = sCmd & "CodRequisitado " & fTpDado(4, 0, False, 4)
-            sCmd = sCmd & sComplDef
+            sCmd = sCmd & sFP
             sCmd = sCmd
-            ErrStack.Push(7)
+            PilhaRetorno.Push(7)
             GoTo STP_ATUALIZA
         End If
 STP_7:
         If fSeJaExisteTabela("WEB_PROGRAMACAO_FERIAS") Then
             sProcesso = "Removendo WEB_PROGRAMACAO_FERIAS"
             sCmd = "DROP TABLE WEB_PROGRAMACAO_FERIAS"
-            ErrStack.Push(8)
+            PilhaRetorno.Push(8)
             GoTo STP_ATUALIZA
         End If
 STP_8:
@@ -285,7 +285,7 @@ STP_8:
             End If
             ' The last step pushes without a GoTo and falls through to STP_ATUALIZA. The Else path
             ' skips straight to STP_9. This step must stay directly above STP_ATUALIZA.
-            ErrStack.Push(9)
+            PilhaRetorno.Push(9)
         Else
             GoTo STP_9
         End If
@@ -334,12 +334,12 @@ SEGUE:
         DoEvents6()
         ' Guards against a step that jumped here without pushing a resume label. The error goes to
         ' STP_ERR.
-        If ErrStack.Count = 0 Then
+        If PilhaRetorno.Count = 0 Then
             Err.Raise(3)
         End If
         ' Every pushed number must have a Case here. An unmatched number falls out of the Select
         ' and ends the function without calling STP_9 or CR_Termina.
-        Select Case ErrStack.Pop()
+        Select Case PilhaRetorno.Pop()
             Case 1
                 GoTo STP_1
             Case 2
@@ -367,15 +367,15 @@ SEGUE:
     Public Function fSvcPack696() As String
         ' Return-address stack for the GoTo steps. SEGUE pops the pushed label number after
         ' executing sCmd.
-        Dim ErrStack As New Stack(Of Integer)
+        Dim PilhaRetorno As New Stack(Of Integer)
         On Error GoTo STP_ERR
         Dim sCmd As String = "", sTabela As String = ""
         Dim iPosCreate As Short, iPosPAR As Short, iStep As Short
         Dim sProcesso As String = "", sLinhaErr As String = ""
         Dim iCont As Short
         Dim nPorc As Double
-        Dim sComplColuna As String = "", sComplDef As String = ""
-        Dim sComplAlterar As String = "", sComplFimAlterar As String = ""
+        Dim sInc As String = "", sFP As String = ""
+        Dim sComplAlterar As String = "", sAP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -399,7 +399,7 @@ SEGUE:
             End If
         End If
 
-        Call InicializaVariaveis(sTabela, sComplColuna, sComplFimAlterar, sComplDef)
+        Call InicializaVariaveis(sTabela, sInc, sAP, sFP)
 
         If Not fSeJaExisteTabela("TPMOTMOV") Then
             sProcesso = "Criando TPMOTMOV"
@@ -415,7 +415,7 @@ SEGUE:
             Else
                 sCmd = sCmd & ")"
             End If
-            ErrStack.Push(1)
+            PilhaRetorno.Push(1)
             GoTo STP_ATUALIZA
         End If
 STP_1:
@@ -423,27 +423,27 @@ STP_1:
         ' Runs on every pass, not only when TPMOTMOV is created. Deleting first keeps reruns from
         ' adding a second header row.
         sCmd = "DELETE FROM CARACTERISTICA_HEADER WHERE cahCodAssunto='TPMOTMOV'"
-        ErrStack.Push(2)
+        PilhaRetorno.Push(2)
         GoTo STP_ATUALIZA
 STP_2:
         ' The positional VALUES list depends on CARACTERISTICA_HEADER having exactly four columns
         ' in this order.
         sCmd = "INSERT INTO CARACTERISTICA_HEADER VALUES ('TPMOTMOV','Tipo do Motivo da Movimentação',1,NULL)"
-        ErrStack.Push(3)
+        PilhaRetorno.Push(3)
         GoTo STP_ATUALIZA
 STP_3:
         ' Only hafNroDocumento is checked. If it exists, all five columns are treated as present
         ' and the whole ALTER is skipped.
         If Not fSeJaExisteColuna("HIST_AFASTAMENTO", "hafNroDocumento") Then
             sProcesso = "Alterando HIST_AFASTAMENTO"
-            sCmd = "ALTER TABLE HIST_AFASTAMENTO" & sComplColuna & sComplFimAlterar
+            sCmd = "ALTER TABLE HIST_AFASTAMENTO" & sInc & sAP
             sCmd = sCmd & "hafNroDocumento " & fTpDado(10, 40, False, 3)
             sCmd = sCmd & "hafTipoMotMovim " & fTpDado(10, 3, False, 3)
             sCmd = sCmd & "hafDataDocumento " & fTpDado(8, 0, False, 3)
             sCmd = sCmd & "hafDataRetroatDocumento " & fTpDado(8, 0, False, 3)
             sCmd = sCmd & "hafObservacaoDocumento " & fTpDado(10, 250, False, 4)
-            sCmd = sCmd & sComplDef
-            ErrStack.Push(4)
+            sCmd = sCmd & sFP
+            PilhaRetorno.Push(4)
             GoTo STP_ATUALIZA
         End If
 STP_4:
@@ -451,16 +451,16 @@ STP_4:
         ' document columns.
         If Not fSeJaExisteColuna("HIST_COD_GFIP", "hcgNroDocumento") Then
             sProcesso = "Alterando HIST_COD_GFIP"
-            sCmd = "ALTER TABLE HIST_COD_GFIP" & sComplColuna & sComplFimAlterar
+            sCmd = "ALTER TABLE HIST_COD_GFIP" & sInc & sAP
             sCmd = sCmd & "hcgNroDocumento " & fTpDado(10, 40, False, 3)
             sCmd = sCmd & "hcgTipoDocumento " & fTpDado(10, 3, False, 3)
             sCmd = sCmd & "hcgDataDocumento " & fTpDado(8, 0, False, 3)
             sCmd = sCmd & "hcgDataRetroatDocumento " & fTpDado(8, 0, False, 3)
             sCmd = sCmd & "hcgObservacaoDocumento " & fTpDado(10, 250, False, 4)
-            sCmd = sCmd & sComplDef
+            sCmd = sCmd & sFP
             ' The last step falls through to STP_ATUALIZA. If the columns already exist, the Else
             ' path jumps to STP_9, so this step must stay directly above that label.
-            ErrStack.Push(5)
+            PilhaRetorno.Push(5)
         Else
             GoTo STP_9
         End If
@@ -499,10 +499,10 @@ SEGUE:
         iCont = iCont + 1
         iStep = oProg.CR_SetProgresso(sProcesso, iCont * nPorc)
         DoEvents6()
-        If ErrStack.Count = 0 Then
+        If PilhaRetorno.Count = 0 Then
             Err.Raise(3)
         End If
-        Select Case ErrStack.Pop()
+        Select Case PilhaRetorno.Pop()
             Case 1
                 GoTo STP_1
             Case 2

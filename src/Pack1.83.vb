@@ -16,20 +16,20 @@ Partial Module Pack1
 	Function fSvcPack697() As String ' As String
 		' Acts as a return-address stack for the shared ExecutaSQL block. Each statement pushes
 		' one value and ExecutaSQL pops exactly one, so the stack is empty again between steps.
-		Dim ErrStep As Stack(Of Integer) = New Stack(Of Integer)
+		Dim PilhaRetorno As Stack(Of Integer) = New Stack(Of Integer)
 		On Error GoTo TrataErro
 		Dim vResp As Short
 		Dim vSQL As String = ""
-		Dim sItem As String = ""
-		Dim vMsgSQL As String = ""
-		Dim vMsgCustom As String = ""
-		Dim vComplemento As String = ""
-		Dim vDominio As String = ""
+		Dim vInc As String = ""
+		Dim vProcesso As String = ""
+		Dim vAP As String = ""
+		Dim vFP As String = ""
+		Dim vAlt As String = ""
 		Dim nTableEnd As Short
 		Dim sTableName As String = ""
 		Dim vContador As Short
 		Dim vTotal As Double
-		Dim vinvalida As String = ""
+		Dim vMsgErro As String = ""
 
 		With CRRotinas.oProg
 			.CR_iAtivaGlobal = False
@@ -50,7 +50,7 @@ Partial Module Pack1
 		' them. The dialog opens only when either name is blank. If it ends without a valid
 		' status, the update returns its message before running any SQL.
 		If (CRRotinas.mClasseBD = CRRotinas.eClasseBD.SQLORA7) And (CRRotinas.gsTSDADOS = "" Or CRRotinas.gsTSINDEX = "") Then
-			vMsgSQL = "Solicitação Tablespaces"
+			vProcesso = "Solicitação Tablespaces"
 			SPTablespace.Show(1, Nothing)
 			If CRRotinas.gfTSStatus = False Then
 				fSvcPack697 = "Tablespaces não informadas!"
@@ -60,23 +60,23 @@ Partial Module Pack1
 			End If
 		End If
 
-		' Step10 builds its ALTER TABLE from sItem, vMsgCustom and vComplemento as this call
+		' Step10 builds its ALTER TABLE from vInc, vAP and vFP as this call
 		' leaves them, so the call must stay ahead of Step10.
-		CRRotinas.InicializaVariaveis(vDominio, sItem, vMsgCustom, vComplemento)
+		CRRotinas.InicializaVariaveis(vAlt, vInc, vAP, vFP)
 
 		' Dropping first means the table always gets the layout below, whatever layout an earlier
 		' run left behind.
 		If CRRotinas.fSeJaExisteTabela("WEB_PES_SOLICITACAO_MOVIMENTO") Then
-			vMsgSQL = "Removendo WEB_PES_SOLICITACAO_MOVIMENTO"
+			vProcesso = "Removendo WEB_PES_SOLICITACAO_MOVIMENTO"
 			vSQL = "DROP TABLE WEB_PES_SOLICITACAO_MOVIMENTO"
-			ErrStep.Push(1) : GoTo ExecutaSQL
+			PilhaRetorno.Push(1) : GoTo ExecutaSQL
 		End If
 Step1:
 		' Existence is checked again after the drop. If the drop failed and the user chose to
 		' continue, the table is still there and the create is skipped instead of failing a second
 		' time.
 		If Not CRRotinas.fSeJaExisteTabela("WEB_PES_SOLICITACAO_MOVIMENTO") Then
-			vMsgSQL = "Criando WEB_PES_SOLICITACAO_MOVIMENTO"
+			vProcesso = "Criando WEB_PES_SOLICITACAO_MOVIMENTO"
 			vSQL = "CREATE " & CRRotinas.mTableComplemento & " TABLE WEB_PES_SOLICITACAO_MOVIMENTO "
 			vSQL = vSQL & "("
 			' The columns are concatenated with no separator here, so the statement is valid only
@@ -118,17 +118,17 @@ Step1:
 			Else
 				vSQL = vSQL & ")"
 			End If
-			ErrStep.Push(2) : GoTo ExecutaSQL
+			PilhaRetorno.Push(2) : GoTo ExecutaSQL
 		End If
 Step2:
 		If CRRotinas.fSeJaExisteTabela("WEB_REM_SOLICITACAO_RESCISAO") Then
-			vMsgSQL = "Criando WEB_REM_SOLICITACAO_RESCISAO"
+			vProcesso = "Criando WEB_REM_SOLICITACAO_RESCISAO"
 			vSQL = "DROP TABLE WEB_REM_SOLICITACAO_RESCISAO"
-			ErrStep.Push(3) : GoTo ExecutaSQL
+			PilhaRetorno.Push(3) : GoTo ExecutaSQL
 		End If
 Step3:
 		If Not CRRotinas.fSeJaExisteTabela("WEB_REM_SOLICITACAO_RESCISAO") Then
-			vMsgSQL = "Criando WEB_REM_SOLICITACAO_RESCISAO"
+			vProcesso = "Criando WEB_REM_SOLICITACAO_RESCISAO"
 			vSQL = "CREATE " & CRRotinas.mTableComplemento & " TABLE WEB_REM_SOLICITACAO_RESCISAO ("
 			vSQL = vSQL & "CodEmpresa " & CRRotinas.fTpDado(CRRotinas.eTpDado.tpString, 3, True, 0)
 			vSQL = vSQL & "NroSolicitacao " & CRRotinas.fTpDado(CRRotinas.eTpDado.tpLong, 0, True, 0)
@@ -165,13 +165,13 @@ Step3:
 			Else
 				vSQL = vSQL & ")"
 			End If
-			ErrStep.Push(4) : GoTo ExecutaSQL
+			PilhaRetorno.Push(4) : GoTo ExecutaSQL
 		End If
 Step4:
 		' WEB_APROVACAO is only created, never dropped, so existing approval settings survive
 		' reruns of this update.
 		If Not CRRotinas.fSeJaExisteTabela("WEB_APROVACAO") Then
-			vMsgSQL = "Criando WEB_APROVACAO"
+			vProcesso = "Criando WEB_APROVACAO"
 			vSQL = "CREATE " & CRRotinas.mTableComplemento & " TABLE WEB_APROVACAO ("
 			vSQL = vSQL & "Rotina " & CRRotinas.fTpDado(CRRotinas.eTpDado.tpInteger, 0, True, 0)
 			vSQL = vSQL & "Niveis " & CRRotinas.fTpDado(CRRotinas.eTpDado.tpInteger, 0, False, 0)
@@ -205,11 +205,11 @@ Step4:
 			Else
 				vSQL = vSQL & ")"
 			End If
-			ErrStep.Push(5) : GoTo ExecutaSQL
+			PilhaRetorno.Push(5) : GoTo ExecutaSQL
 		End If
 Step5:
 		If Not CRRotinas.fSeJaExisteTabela("WEB_APROVACAO_STATUS") Then
-			vMsgSQL = "Criando WEB_APROVACAO_STATUS"
+			vProcesso = "Criando WEB_APROVACAO_STATUS"
 			vSQL = "CREATE " & CRRotinas.mTableComplemento & " TABLE WEB_APROVACAO_STATUS ("
 			vSQL = vSQL & "Rotina " & CRRotinas.fTpDado(CRRotinas.eTpDado.tpInteger, 0, True, 0)
 			vSQL = vSQL & "Nivel " & CRRotinas.fTpDado(CRRotinas.eTpDado.tpInteger, 0, True, 0)
@@ -230,17 +230,17 @@ Step5:
 			Else
 				vSQL = vSQL & ")"
 			End If
-			ErrStep.Push(6) : GoTo ExecutaSQL
+			PilhaRetorno.Push(6) : GoTo ExecutaSQL
 		End If
 Step6:
 		If CRRotinas.fSeJaExisteTabela("WEB_CES_QL_VAGA") Then
-			vMsgSQL = "Criando WEB_CES_QL_VAGA"
+			vProcesso = "Criando WEB_CES_QL_VAGA"
 			vSQL = "DROP TABLE WEB_CES_QL_VAGA"
-			ErrStep.Push(7) : GoTo ExecutaSQL
+			PilhaRetorno.Push(7) : GoTo ExecutaSQL
 		End If
 Step7:
 		If Not CRRotinas.fSeJaExisteTabela("WEB_CES_QL_VAGA") Then
-			vMsgSQL = "Criando WEB_CES_QL_VAGA"
+			vProcesso = "Criando WEB_CES_QL_VAGA"
 			vSQL = "CREATE " & CRRotinas.mTableComplemento & " TABLE WEB_CES_QL_VAGA ("
 			vSQL = vSQL & "CodEmpresa " & CRRotinas.fTpDado(CRRotinas.eTpDado.tpString, 3, True, 0)
 			vSQL = vSQL & "NroVaga " & CRRotinas.fTpDado(CRRotinas.eTpDado.tpLong, 0, True, 0)
@@ -276,17 +276,17 @@ Step7:
 			Else
 				vSQL = vSQL & ")"
 			End If
-			ErrStep.Push(8) : GoTo ExecutaSQL
+			PilhaRetorno.Push(8) : GoTo ExecutaSQL
 		End If
 Step8:
 		If CRRotinas.fSeJaExisteTabela("WEB_CES_QL_REQUISICAO_PESSOAL") Then
-			vMsgSQL = "Criando WEB_CES_QL_REQUISICAO_PESSOAL"
+			vProcesso = "Criando WEB_CES_QL_REQUISICAO_PESSOAL"
 			vSQL = "DROP TABLE WEB_CES_QL_REQUISICAO_PESSOAL"
-			ErrStep.Push(9) : GoTo ExecutaSQL
+			PilhaRetorno.Push(9) : GoTo ExecutaSQL
 		End If
 Step9:
 		If Not CRRotinas.fSeJaExisteTabela("WEB_CES_QL_REQUISICAO_PESSOAL") Then
-			vMsgSQL = "Criando WEB_CES_QL_REQUISICAO_PESSOAL"
+			vProcesso = "Criando WEB_CES_QL_REQUISICAO_PESSOAL"
 			vSQL = "CREATE " & CRRotinas.mTableComplemento & " TABLE WEB_CES_QL_REQUISICAO_PESSOAL ("
 			vSQL = vSQL & "CodEmpresa " & CRRotinas.fTpDado(CRRotinas.eTpDado.tpString, 3, True, 0)
 			vSQL = vSQL & "NroRequisicao " & CRRotinas.fTpDado(CRRotinas.eTpDado.tpLong, 0, True, 0)
@@ -327,18 +327,18 @@ Step9:
 			Else
 				vSQL = vSQL & ")"
 			End If
-			ErrStep.Push(10) : GoTo ExecutaSQL
+			PilhaRetorno.Push(10) : GoTo ExecutaSQL
 		End If
 Step10:
 		' This step alters CES_QL_REQUISICAO_PESSOAL, not the WEB_ table rebuilt in Step9. Its
 		' column check is separate from the table checks.
 		If Not CRRotinas.fSeJaExisteColuna("CES_QL_REQUISICAO_PESSOAL", "CodRequisitado") Then
-			vMsgSQL = "Alterando CES_QL_REQUISICAO_PESSOAL"
-			vSQL = "ALTER TABLE CES_QL_REQUISICAO_PESSOAL" & sItem & vMsgCustom
+			vProcesso = "Alterando CES_QL_REQUISICAO_PESSOAL"
+			vSQL = "ALTER TABLE CES_QL_REQUISICAO_PESSOAL" & vInc & vAP
 			vSQL = vSQL & "CodRequisitado " & CRRotinas.fTpDado(CRRotinas.eTpDado.tpLong, 0, False, 4)
-			vSQL = vSQL & vComplemento
+			vSQL = vSQL & vFP
 			vSQL = vSQL
-			ErrStep.Push(11) : GoTo ExecutaSQL
+			PilhaRetorno.Push(11) : GoTo ExecutaSQL
 		End If
 
 Step11:
@@ -347,7 +347,7 @@ Step11:
 		' acquisition period and leave period number, so one acquisition period can hold several
 		' leave periods.
 		If Not CRRotinas.fSeJaExisteTabela("WEB_PROGRAMACAO_FERIAS") Then
-			vMsgSQL = "Criando WEB_PROGRAMACAO_FERIAS"
+			vProcesso = "Criando WEB_PROGRAMACAO_FERIAS"
 			vSQL = "CREATE " & CRRotinas.mTableComplemento & " TABLE WEB_PROGRAMACAO_FERIAS ("
 			vSQL = vSQL & "prfCodPessoa " & CRRotinas.fTpDado(CRRotinas.eTpDado.tpLong, 0, True, 0)
 			vSQL = vSQL & "prfInicPerAquisitivo " & CRRotinas.fTpDado(CRRotinas.eTpDado.tpDate, 0, True, 0)
@@ -385,7 +385,7 @@ Step11:
 			Else
 				vSQL = vSQL & ")"
 			End If
-			ErrStep.Push(12) : GoTo ExecutaSQL
+			PilhaRetorno.Push(12) : GoTo ExecutaSQL
 		End If
 
 Step12:
@@ -406,8 +406,8 @@ FimSub:
 TrataErro:
 		' The message carries the error number, the step description and the full SQL, so the
 		' failing statement can be rerun by hand.
-		vinvalida = "(" & Err.Number & ")-" & Err.Description & vbNewLine & "Processo: " & vMsgSQL & vbNewLine & vSQL
-		If VB6Methods.MsgBox6(vinvalida & "!Continua atualização?", MsgBoxStyle.YesNo, "Confirmação") = MsgBoxResult.Yes Then
+		vMsgErro = "(" & Err.Number & ")-" & Err.Description & vbNewLine & "Processo: " & vProcesso & vbNewLine & vSQL
+		If VB6Methods.MsgBox6(vMsgErro & "!Continua atualização?", MsgBoxStyle.YesNo, "Confirmação") = MsgBoxResult.Yes Then
 			' When the failure came from Execute, Resume Next continues inside ExecutaSQL. The
 			' counter and the pop still run, so the failed statement is skipped and the update
 			' moves on to the following step.
@@ -415,7 +415,7 @@ TrataErro:
 		End If
 		' On No, the error text becomes the return value. Resume FimSub then clears the error
 		' state and still closes the progress window.
-		fSvcPack697 = vinvalida
+		fSvcPack697 = vMsgErro
 		Resume FimSub
 
 ExecutaSQL:
@@ -441,19 +441,19 @@ ExecutaSQL:
 		' Progress advances by vTotal per executed statement. vTotal splits 100 across the twelve
 		' possible statements, so the value stays within 100. Skipped steps add nothing, so the final count depends
 		' on which tables already existed.
-		vResp = CRRotinas.oProg.CR_SetProgresso(vMsgSQL, vContador * vTotal)
+		vResp = CRRotinas.oProg.CR_SetProgresso(vProcesso, vContador * vTotal)
 		VB6Methods.DoEvents6()
 
 		' Reaching ExecutaSQL without a pushed step is raised as error 3, "Return without GoSub".
 		' It goes through TrataErro like any other failure.
-		If ErrStep.Count = 0 Then
+		If PilhaRetorno.Count = 0 Then
 			Err.Raise(3)
 		End If
 
 		' Each step pushes the number of the label to resume at before jumping to ExecutaSQL, so
 		' this pop acts as a return. Every pushed number needs a matching Case. A new step must
 		' push the next unused number and add a Case that jumps to its label.
-		Select Case ErrStep.Pop()
+		Select Case PilhaRetorno.Pop()
 			Case 1 : GoTo Step1
 			Case 2 : GoTo Step2
 			Case 3 : GoTo Step3

@@ -13,17 +13,17 @@ Partial Module Pack1
         On Error GoTo Trata_erro
 
         Dim lSQL As String = ""
-        Dim lTamCamp As Short
-        Dim lTamRest As Short
+        Dim lPosParentese As Short
+        Dim lPosCreate As Short
         Dim lProc As String = ""
         Dim lNomeTabela As String = ""
         Dim lErro As String = ""
         Dim lCntTabelas As Short
         Dim siNroTabelas As Double
-        Dim lDeclare As String = ""
-        Dim lColNullable As String = ""
-        Dim lValidate As String = ""
-        Dim lCloseDeclare As String = ""
+        Dim lAlt As String = ""
+        Dim lInc As String = ""
+        Dim lAP As String = ""
+        Dim lFP As String = ""
         With oProg
             .CR_iAtivaGlobal = False 'Prog em janela separada, não ativar barra de progresso global
             .CR_iPermiteInterromper = False 'Não permite interromper o processo
@@ -49,7 +49,7 @@ Partial Module Pack1
         End If
         ' Fills the prefixes and closer used by the ALTER statements. Called once, before any of
         ' them is composed.
-        InicializaVariaveis(lDeclare, lColNullable, lValidate, lCloseDeclare)
+        InicializaVariaveis(lAlt, lInc, lAP, lFP)
         ' The table is created only when absent, so rerunning this step does not try to create it
         ' again.
         If Not fSeJaExisteTabela("WEB_SOLIC_ALTERACAO_SALARIO") Then
@@ -143,17 +143,17 @@ Cria_Tabela:
         ' For mClasseBD = 0, a newly created table also gets sSetPermiteStrNula. ALTER statements
         ' never match the CREATE text and skip this.
         If mClasseBD = 0 Then
-            lTamRest = InStr(lSQL, "CREATE " & mTableComplemento & " TABLE")
-            If lTamRest Then
-                lTamCamp = InStr(lSQL, "(")
-                lNomeTabela = Trim(Mid(lSQL, lTamRest + Len("CREATE " & mTableComplemento & " TABLE"), lTamCamp - lTamRest - Len("CREATE " & mTableComplemento & " TABLE")))
+            lPosCreate = InStr(lSQL, "CREATE " & mTableComplemento & " TABLE")
+            If lPosCreate Then
+                lPosParentese = InStr(lSQL, "(")
+                lNomeTabela = Trim(Mid(lSQL, lPosCreate + Len("CREATE " & mTableComplemento & " TABLE"), lPosParentese - lPosCreate - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(lNomeTabela)
             End If
         End If
 CriaMaisTabelas:
         lCntTabelas = lCntTabelas + 1
-        ' lTamRest is reused here only as a scratch receiver for the progress call.
-        lTamRest = oProg.CR_SetProgresso(lProc, lCntTabelas * siNroTabelas)
+        ' lPosCreate is reused here only as a scratch receiver for the progress call.
+        lPosCreate = oProg.CR_SetProgresso(lProc, lCntTabelas * siNroTabelas)
         VB6Methods.DoEvents6()
         ' An empty stack means Cria_Tabela was reached without a pushed return point. Error 3 goes
         ' to Trata_erro like any other failure.
@@ -179,17 +179,17 @@ CriaMaisTabelas:
         On Error GoTo Trata_erro
 
         Dim lSQL As String = ""
-        Dim lTamCamp As Short
-        Dim lTamRest As Short
+        Dim lPosParentese As Short
+        Dim lPosCreate As Short
         Dim lProc As String = ""
         Dim lNomeTabela As String = ""
         Dim lErro As String = ""
         Dim lCntTabelas As Short
         Dim siNroTabelas As Double
-        Dim lDeclare As String = ""
-        Dim lColNullable As String = ""
-        Dim lValidate As String = ""
-        Dim lCloseDeclare As String = ""
+        Dim lAlt As String = ""
+        Dim lInc As String = ""
+        Dim lAP As String = ""
+        Dim lFP As String = ""
         With oProg
             .CR_iAtivaGlobal = False 'Prog em janela separada, não ativar barra de progresso global
             .CR_iPermiteInterromper = False 'Não permite interromper o processo
@@ -208,7 +208,7 @@ CriaMaisTabelas:
                 Return "Tablespaces não informadas!"
             End If
         End If
-        InicializaVariaveis(lDeclare, lColNullable, lValidate, lCloseDeclare)
+        InicializaVariaveis(lAlt, lInc, lAP, lFP)
         If Not fSeJaExisteTabela("SAU_TUSS") Then
             lProc = "Criando SAU_TUSS"
             lSQL = "CREATE " & mTableComplemento & " TABLE SAU_TUSS ("
@@ -239,24 +239,24 @@ CriaMaisTabelas:
         End If
 NaoCria1:
         ' Runs only when the column already exists, so it changes its definition using the
-        ' lDeclare prefix rather than adding it.
+        ' lAlt prefix rather than adding it.
         If fSeJaExisteColuna("SAU_EXM_COMPL_QII", "sq2CodMonitBiologica") Then
             lProc = "Alterando SAU_EXM_COMPL_QII"
-            lSQL = "ALTER TABLE SAU_EXM_COMPL_QII" & lDeclare & lValidate
+            lSQL = "ALTER TABLE SAU_EXM_COMPL_QII" & lAlt & lAP
             lSQL = lSQL & "sq2CodMonitBiologica " & fTpDado(10, 10, False, 2) ' 7641
-            lSQL = lSQL & lCloseDeclare
+            lSQL = lSQL & lFP
             StackT.Push(2)
             GoTo Cria_Tabela
         End If
 NaoCria2:
         ' The work sits in the Else branch: the column is added only when missing, using the
-        ' lColNullable prefix.
+        ' lInc prefix.
         If fSeJaExisteColuna("SAU_EXM_COMPL_QII", "sq2TipoMonitBiologica") Then
         Else
             lProc = "Alterando SAU_EXM_COMPL_QII"
-            lSQL = "ALTER TABLE SAU_EXM_COMPL_QII" & lColNullable & lValidate
+            lSQL = "ALTER TABLE SAU_EXM_COMPL_QII" & lInc & lAP
             lSQL = lSQL & "sq2TipoMonitBiologica " & fTpDado(3, 0, False, 4) ' 7641
-            lSQL = lSQL & lCloseDeclare
+            lSQL = lSQL & lFP
             StackT.Push(3)
             GoTo Cria_Tabela
         End If
@@ -265,9 +265,9 @@ NaoCria3:
         If fSeJaExisteColuna("EXAME_MEDICO_PESSOA", "expESTipoProcRealizado") Then
         Else
             lProc = "Alterando EXAME_MEDICO_PESSOA"
-            lSQL = "ALTER TABLE EXAME_MEDICO_PESSOA" & lColNullable & lValidate
+            lSQL = "ALTER TABLE EXAME_MEDICO_PESSOA" & lInc & lAP
             lSQL = lSQL & "expESTipoProcRealizado " & fTpDado(3, 0, False, 4) ' FOI RETIRADO O 7642
-            lSQL = lSQL & lCloseDeclare
+            lSQL = lSQL & lFP
             ' 4 is the last code and leads to SETA_VERSAO.
             StackT.Push(4)
             GoTo Cria_Tabela
@@ -289,16 +289,16 @@ Cria_Tabela:
         AtualizaPostgres(lSQL)
         mHdlADO.Execute(lSQL)
         If mClasseBD = 0 Then
-            lTamRest = InStr(lSQL, "CREATE " & mTableComplemento & " TABLE")
-            If lTamRest Then
-                lTamCamp = InStr(lSQL, "(")
-                lNomeTabela = Trim(Mid(lSQL, lTamRest + Len("CREATE " & mTableComplemento & " TABLE"), lTamCamp - lTamRest - Len("CREATE " & mTableComplemento & " TABLE")))
+            lPosCreate = InStr(lSQL, "CREATE " & mTableComplemento & " TABLE")
+            If lPosCreate Then
+                lPosParentese = InStr(lSQL, "(")
+                lNomeTabela = Trim(Mid(lSQL, lPosCreate + Len("CREATE " & mTableComplemento & " TABLE"), lPosParentese - lPosCreate - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(lNomeTabela)
             End If
         End If
 CriaMaisTabelas:
         lCntTabelas = lCntTabelas + 1
-        lTamRest = oProg.CR_SetProgresso(lProc, lCntTabelas * siNroTabelas)
+        lPosCreate = oProg.CR_SetProgresso(lProc, lCntTabelas * siNroTabelas)
         VB6Methods.DoEvents6()
         If StackT.Count = 0 Then
             Err.Raise(3)
@@ -325,17 +325,17 @@ CriaMaisTabelas:
         On Error GoTo Trata_erro
 
         Dim lSQL As String = ""
-        Dim lTamCamp As Short
-        Dim lTamRest As Short
+        Dim lPosParentese As Short
+        Dim lPosCreate As Short
         Dim lProc As String = ""
         Dim lNomeTabela As String = ""
         Dim lErro As String = ""
         Dim lCntTabelas As Short
         Dim siNroTabelas As Double
-        Dim lDeclare As String = ""
-        Dim lColNullable As String = ""
-        Dim lValidate As String = ""
-        Dim lCloseDeclare As String = ""
+        Dim lAlt As String = ""
+        Dim lInc As String = ""
+        Dim lAP As String = ""
+        Dim lFP As String = ""
         With oProg
             .CR_iAtivaGlobal = False 'Prog em janela separada, não ativar barra de progresso global
             .CR_iPermiteInterromper = False 'Não permite interromper o processo
@@ -354,17 +354,17 @@ CriaMaisTabelas:
                 Return "Tablespaces não informadas!"
             End If
         End If
-        InicializaVariaveis(lDeclare, lColNullable, lValidate, lCloseDeclare)
+        InicializaVariaveis(lAlt, lInc, lAP, lFP)
         ' Only the first of the four columns is checked. If it exists, all four are skipped, so
         ' the set is expected to be added together.
         If Not fSeJaExisteColuna("SAU_LOT_CARGO_RISCO", "slrFrioTrabCamFria") Then
             lProc = "Alterando SAU_LOT_CARGO_RISCO"
-            lSQL = "ALTER TABLE SAU_LOT_CARGO_RISCO" & lColNullable & lValidate
+            lSQL = "ALTER TABLE SAU_LOT_CARGO_RISCO" & lInc & lAP
             lSQL = lSQL & "slrFrioTrabCamFria " & fTpDado(3, 0, False, 3) ' 7722 
             lSQL = lSQL & "slrFrioMovMerc " & fTpDado(3, 0, False, 3) ' 7722 
             lSQL = lSQL & "slrFrioTempMaxExp " & fTpDado(7, 0, False, 3) ' 7722 
             lSQL = lSQL & "slrFrioTempMinDesc " & fTpDado(7, 0, False, 4) ' 7722 
-            lSQL = lSQL & lCloseDeclare
+            lSQL = lSQL & lFP
             StackT.Push(1)
             GoTo Cria_Tabela
         End If
@@ -387,16 +387,16 @@ Cria_Tabela:
         AtualizaPostgres(lSQL)
         mHdlADO.Execute(lSQL)
         If mClasseBD = 0 Then
-            lTamRest = InStr(lSQL, "CREATE " & mTableComplemento & " TABLE")
-            If lTamRest Then
-                lTamCamp = InStr(lSQL, "(")
-                lNomeTabela = Trim(Mid(lSQL, lTamRest + Len("CREATE " & mTableComplemento & " TABLE"), lTamCamp - lTamRest - Len("CREATE " & mTableComplemento & " TABLE")))
+            lPosCreate = InStr(lSQL, "CREATE " & mTableComplemento & " TABLE")
+            If lPosCreate Then
+                lPosParentese = InStr(lSQL, "(")
+                lNomeTabela = Trim(Mid(lSQL, lPosCreate + Len("CREATE " & mTableComplemento & " TABLE"), lPosParentese - lPosCreate - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(lNomeTabela)
             End If
         End If
 CriaMaisTabelas:
         lCntTabelas = lCntTabelas + 1
-        lTamRest = oProg.CR_SetProgresso(lProc, lCntTabelas * siNroTabelas)
+        lPosCreate = oProg.CR_SetProgresso(lProc, lCntTabelas * siNroTabelas)
         VB6Methods.DoEvents6()
         If StackT.Count = 0 Then
             Err.Raise(3)
@@ -416,17 +416,17 @@ CriaMaisTabelas:
         On Error GoTo Trata_erro
 
         Dim lSQL As String = ""
-        Dim lTamCamp As Short
-        Dim lTamRest As Short
+        Dim lPosParentese As Short
+        Dim lPosCreate As Short
         Dim lProc As String = ""
         Dim lNomeTabela As String = ""
         Dim lErro As String = ""
         Dim lCntTabelas As Short
         Dim siNroTabelas As Double
-        Dim lDeclare As String = ""
-        Dim lColNullable As String = ""
-        Dim lValidate As String = ""
-        Dim lCloseDeclare As String = ""
+        Dim lAlt As String = ""
+        Dim lInc As String = ""
+        Dim lAP As String = ""
+        Dim lFP As String = ""
         With oProg
             .CR_iAtivaGlobal = False 'Prog em janela separada, não ativar barra de progresso global
             .CR_iPermiteInterromper = False 'Não permite interromper o processo
@@ -445,13 +445,13 @@ CriaMaisTabelas:
                 Return "Tablespaces não informadas!"
             End If
         End If
-        InicializaVariaveis(lDeclare, lColNullable, lValidate, lCloseDeclare)
+        InicializaVariaveis(lAlt, lInc, lAP, lFP)
         ' Runs only when the column exists; a database without it is left unchanged by this step.
         If fSeJaExisteColuna("HIST_ACIDTRAB_DOENCA_OCUP", "hacESNrInscricaoRgCat") Then
             lProc = "Alterando HIST_ACIDTRAB_DOENCA_OCUP"
-            lSQL = "ALTER TABLE HIST_ACIDTRAB_DOENCA_OCUP" & lDeclare & lValidate
+            lSQL = "ALTER TABLE HIST_ACIDTRAB_DOENCA_OCUP" & lAlt & lAP
             lSQL = lSQL & "hacESNrInscricaoRgCat " & fTpDado(10, 20, False, 2) ' 13047 
-            lSQL = lSQL & lCloseDeclare
+            lSQL = lSQL & lFP
             StackT.Push(1)
             GoTo Cria_Tabela
         End If
@@ -473,16 +473,16 @@ Cria_Tabela:
         AtualizaPostgres(lSQL)
         mHdlADO.Execute(lSQL)
         If mClasseBD = 0 Then
-            lTamRest = InStr(lSQL, "CREATE " & mTableComplemento & " TABLE")
-            If lTamRest Then
-                lTamCamp = InStr(lSQL, "(")
-                lNomeTabela = Trim(Mid(lSQL, lTamRest + Len("CREATE " & mTableComplemento & " TABLE"), lTamCamp - lTamRest - Len("CREATE " & mTableComplemento & " TABLE")))
+            lPosCreate = InStr(lSQL, "CREATE " & mTableComplemento & " TABLE")
+            If lPosCreate Then
+                lPosParentese = InStr(lSQL, "(")
+                lNomeTabela = Trim(Mid(lSQL, lPosCreate + Len("CREATE " & mTableComplemento & " TABLE"), lPosParentese - lPosCreate - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(lNomeTabela)
             End If
         End If
 CriaMaisTabelas:
         lCntTabelas = lCntTabelas + 1
-        lTamRest = oProg.CR_SetProgresso(lProc, lCntTabelas * siNroTabelas)
+        lPosCreate = oProg.CR_SetProgresso(lProc, lCntTabelas * siNroTabelas)
         VB6Methods.DoEvents6()
         If StackT.Count = 0 Then
             Err.Raise(3)
@@ -503,17 +503,17 @@ CriaMaisTabelas:
         On Error GoTo Trata_erro
 
         Dim lSQL As String = ""
-        Dim lTamCamp As Short
-        Dim lTamRest As Short
+        Dim lPosParentese As Short
+        Dim lPosCreate As Short
         Dim lProc As String = ""
         Dim lNomeTabela As String = ""
         Dim lErro As String = ""
         Dim lCntTabelas As Short
         Dim siNroTabelas As Double
-        Dim lDeclare As String = ""
-        Dim lColNullable As String = ""
-        Dim lValidate As String = ""
-        Dim lCloseDeclare As String = ""
+        Dim lAlt As String = ""
+        Dim lInc As String = ""
+        Dim lAP As String = ""
+        Dim lFP As String = ""
         With oProg
             .CR_iAtivaGlobal = False 'Prog em janela separada, não ativar barra de progresso global
             .CR_iPermiteInterromper = False 'Não permite interromper o processo
@@ -532,13 +532,13 @@ CriaMaisTabelas:
                 Return "Tablespaces não informadas!"
             End If
         End If
-        InicializaVariaveis(lDeclare, lColNullable, lValidate, lCloseDeclare)
-        ' Runs only when the column exists, changing its definition with the lDeclare prefix.
+        InicializaVariaveis(lAlt, lInc, lAP, lFP)
+        ' Runs only when the column exists, changing its definition with the lAlt prefix.
         If fSeJaExisteColuna("MOVIMENTO", "movReserva") Then
             lProc = "Alterando MOVIMENTO"
-            lSQL = "ALTER TABLE MOVIMENTO" & lDeclare & lValidate
+            lSQL = "ALTER TABLE MOVIMENTO" & lAlt & lAP
             lSQL = lSQL & "movReserva " & fTpDado(10, 100, False, 2) ' 13685 
-            lSQL = lSQL & lCloseDeclare
+            lSQL = lSQL & lFP
             StackT.Push(1)
             GoTo Cria_Tabela
         End If
@@ -560,16 +560,16 @@ Cria_Tabela:
         AtualizaPostgres(lSQL)
         mHdlADO.Execute(lSQL)
         If mClasseBD = 0 Then
-            lTamRest = InStr(lSQL, "CREATE " & mTableComplemento & " TABLE")
-            If lTamRest Then
-                lTamCamp = InStr(lSQL, "(")
-                lNomeTabela = Trim(Mid(lSQL, lTamRest + Len("CREATE " & mTableComplemento & " TABLE"), lTamCamp - lTamRest - Len("CREATE " & mTableComplemento & " TABLE")))
+            lPosCreate = InStr(lSQL, "CREATE " & mTableComplemento & " TABLE")
+            If lPosCreate Then
+                lPosParentese = InStr(lSQL, "(")
+                lNomeTabela = Trim(Mid(lSQL, lPosCreate + Len("CREATE " & mTableComplemento & " TABLE"), lPosParentese - lPosCreate - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(lNomeTabela)
             End If
         End If
 CriaMaisTabelas:
         lCntTabelas = lCntTabelas + 1
-        lTamRest = oProg.CR_SetProgresso(lProc, lCntTabelas * siNroTabelas)
+        lPosCreate = oProg.CR_SetProgresso(lProc, lCntTabelas * siNroTabelas)
         VB6Methods.DoEvents6()
         If StackT.Count = 0 Then
             Err.Raise(3)

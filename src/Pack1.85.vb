@@ -18,7 +18,7 @@ Partial Module Pack1
         On Error GoTo ErrP
 
         Dim sSQL As String = ""
-        Dim sComando As String = ""
+        Dim sProcesso As String = ""
         Dim iPos1 As Short
         Dim iPos2 As Short
         Dim sTabela As String = ""
@@ -27,7 +27,7 @@ Partial Module Pack1
         Dim iQtdPrg As Short
 
 
-        Dim sDefault As String = "", sCreate As String = "", sAdd As String = "", sPK As String = ""
+        Dim sInc As String = "", sAlt As String = "", sAP As String = "", sFP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -48,7 +48,7 @@ Partial Module Pack1
         If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             ' With mClasseBD = 1 every CREATE TABLE appends the data and index tablespaces, so
             ' both must be known before any DDL runs.
-            sComando = "Solicitação Tablespaces"
+            sProcesso = "Solicitação Tablespaces"
             ' Show(1) opens the form modally, so gfTSStatus is read only after it closes.
             SPTablespace.Show(1)
             If Not gfTSStatus Then
@@ -58,9 +58,9 @@ Partial Module Pack1
             End If
         End If
 
-        ' The ALTER statements below are built from sDefault, sAdd and sPK as set here, so this
+        ' The ALTER statements below are built from sInc, sAP and sFP as set here, so this
         ' must run before the first of them.
-        InicializaVariaveis(sCreate, sDefault, sAdd, sPK)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         'Pontos de Observação
 
@@ -69,14 +69,14 @@ Partial Module Pack1
         'ATIVIDADES REF. À TAREFA 7967
         If Not fSeJaExisteColuna("HIST_AFASTAMENTO", "hafCidPendInd") Then
             ' Only hafCidPendInd is checked, so both columns must stay in this one statement.
-            sComando = "Alterando HIST_AFASTAMENTO"
-            sSQL = "ALTER TABLE HIST_AFASTAMENTO" & sDefault & sAdd
+            sProcesso = "Alterando HIST_AFASTAMENTO"
+            sSQL = "ALTER TABLE HIST_AFASTAMENTO" & sInc & sAP
             ' In every ALTER here the last fTpDado argument is 4 for the last column and 3 for
             ' earlier ones, while CREATE TABLE columns pass 0. Keep that pattern when adding
             ' columns.
             sSQL = sSQL & "hafCidPendInd " & fTpDado(3, 0, False, 3)
             sSQL = sSQL & "hafCidPendData " & fTpDado(8, 0, False, 4)
-            sSQL = sSQL & sPK
+            sSQL = sSQL & sFP
             ' Push the return point before the jump, since ProxComando pops it to come back here,
             ' even after an error the operator chose to continue past.
             cstt.Push(1) : GoTo ProxComando
@@ -92,9 +92,9 @@ Fim:
         oProg.CR_Termina()
         Exit Function
 ErrP:
-        ' The message carries the step name and the SQL text, so sComando and sSQL must be set
+        ' The message carries the step name and the SQL text, so sProcesso and sSQL must be set
         ' before each command runs.
-        sAux = "(" & Err.Number & ")-" & Err.Description & vbCrLf & "Processo: " & sComando & vbCrLf & sSQL
+        sAux = "(" & Err.Number & ")-" & Err.Description & vbCrLf & "Processo: " & sProcesso & vbCrLf & sSQL
         If VB6Methods.MsgBox6(sAux & "!Continua atualização?", vbYesNo, "Confirmação") = vbYes Then
             ' Resume Next continues after the statement that failed. When mHdlADO.Execute fails,
             ' the return point is already on the stack, so the progress step still runs and flow
@@ -131,7 +131,7 @@ ProxComando:
         iQtdPrg += 1 'Incrementar a cada ponto de processamento
         ' Progress rises by lTstamp per executed command, so the third command reports 3 * 100 =
         ' 300.
-        iPos1 = oProg.CR_SetProgresso(sComando, iQtdPrg * lTstamp)
+        iPos1 = oProg.CR_SetProgresso(sProcesso, iQtdPrg * lTstamp)
         VB6Methods.DoEvents6()
 
         ' The stack only ever holds the one return point pushed just before the jump here. It is
@@ -159,7 +159,7 @@ ProxComando:
         On Error GoTo ErrP
 
         Dim sSQL As String = ""
-        Dim sComando As String = ""
+        Dim sProcesso As String = ""
         Dim iPos1 As Short
         Dim iPos2 As Short
         Dim sTabela As String = ""
@@ -168,7 +168,7 @@ ProxComando:
         Dim iQtdPrg As Short
 
 
-        Dim sDefault As String = "", sCreate As String = "", sAdd As String = "", sPK As String = ""
+        Dim sInc As String = "", sAlt As String = "", sAP As String = "", sFP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -186,7 +186,7 @@ ProxComando:
         'Atividades que SEMPRE devem ser observadas - Utilizar oProg.CR_SetProgresso
         'para mostrar na barra de progresso o que esta sendo executado no momento
         If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
-            sComando = "Solicitação Tablespaces"
+            sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1)
             If Not gfTSStatus Then
                 oProg.CR_Termina()
@@ -194,7 +194,7 @@ ProxComando:
             End If
         End If
 
-        InicializaVariaveis(sCreate, sDefault, sAdd, sPK)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         'Pontos de Observação
 
@@ -203,7 +203,7 @@ ProxComando:
         'IMPLEMENTAÇÕES REFERENTE À TAREFA 7867
         'CRIAÇÃO DE TABELAS...
         If Not fSeJaExisteTabela("TRN_FORNECEDOR") Then
-            sComando = "Criando TRN_FORNECEDOR"
+            sProcesso = "Criando TRN_FORNECEDOR"
             sSQL = "CREATE " & mTableComplemento & " TABLE TRN_FORNECEDOR ("
             sSQL = sSQL & "frnCodEmpresa " & fTpDado(10, 3, True, 0)
             sSQL = sSQL & "frnCodPrestador " & fTpDado(10, 8, True, 0)
@@ -236,7 +236,7 @@ ProxComando:
 
 Ponto1:
         If Not fSeJaExisteTabela("TRN_FORNECEDOR_PORTFOLIO") Then
-            sComando = "Criando TRN_FORNECEDOR_PORTFOLIO"
+            sProcesso = "Criando TRN_FORNECEDOR_PORTFOLIO"
             sSQL = "CREATE " & mTableComplemento & " TABLE TRN_FORNECEDOR_PORTFOLIO ("
             sSQL = sSQL & "prtCodEmpresa " & fTpDado(10, 3, True, 0)
             sSQL = sSQL & "prtCodPrestador " & fTpDado(10, 8, True, 0)
@@ -275,7 +275,7 @@ Ponto1:
 
 Ponto2:
         If Not fSeJaExisteTabela("TRN_CURSO_EXTERNO") Then
-            sComando = "Criando TRN_CURSO_EXTERNO"
+            sProcesso = "Criando TRN_CURSO_EXTERNO"
             sSQL = "CREATE " & mTableComplemento & " TABLE TRN_CURSO_EXTERNO ("
             sSQL = sSQL & "creCodEmpresa " & fTpDado(10, 3, True, 0)
             sSQL = sSQL & "creCodCurso " & fTpDado(10, 8, True, 0)
@@ -295,11 +295,11 @@ Ponto2:
 Ponto3:
         ' Only crsCriterioAprov is checked, so crsPublicoAlvo must stay in the same ALTER.
         If Not fSeJaExisteColuna("TRN_CURSO", "crsCriterioAprov") Then
-            sComando = "Alterando TRN_CURSO"
-            sSQL = "ALTER TABLE TRN_CURSO" & sDefault & sAdd
+            sProcesso = "Alterando TRN_CURSO"
+            sSQL = "ALTER TABLE TRN_CURSO" & sInc & sAP
             sSQL = sSQL & "crsPublicoAlvo " & fTpDado(10, 10, False, 3)
             sSQL = sSQL & "crsCriterioAprov " & fTpDado(10, 10, False, 4)
-            sSQL = sSQL & sPK
+            sSQL = sSQL & sFP
             cstt.Push(4) : GoTo ProxComando
         End If
 
@@ -307,7 +307,7 @@ Ponto4:
         ' CRITAPRV and PUBLALVO share the same three-column layout. Their header rows are
         ' rewritten whether or not the table was just created.
         If Not fSeJaExisteTabela("CRITAPRV") Then
-            sComando = "Criando CRITAPRV"
+            sProcesso = "Criando CRITAPRV"
             sSQL = "CREATE " & mTableComplemento & " TABLE CRITAPRV ("
             sSQL = sSQL & "cadCodDetAssunto " & fTpDado(10, 10, True, 0)
             sSQL = sSQL & "cadDenominacao " & fTpDado(10, 70, False, 0)
@@ -324,7 +324,7 @@ Ponto4:
         End If
 
 Ponto5:
-        sComando = "Atualizando Características..."
+        sProcesso = "Atualizando Características..."
         ' This runs every time with no existence check. Deleting first means a rerun leaves one
         ' CRITAPRV header row, provided both commands succeed.
         sSQL = "DELETE FROM CARACTERISTICA_HEADER WHERE cahCodAssunto='CRITAPRV'"
@@ -338,7 +338,7 @@ Ponto6:
 
 Ponto7:
         If Not fSeJaExisteTabela("PUBLALVO") Then
-            sComando = "Criando PUBLALVO"
+            sProcesso = "Criando PUBLALVO"
             sSQL = "CREATE " & mTableComplemento & " TABLE PUBLALVO ("
             sSQL = sSQL & "cadCodDetAssunto " & fTpDado(10, 10, True, 0)
             sSQL = sSQL & "cadDenominacao " & fTpDado(10, 70, False, 0)
@@ -355,7 +355,7 @@ Ponto7:
         End If
 
 Ponto8:
-        sComando = "Atualizando Características..."
+        sProcesso = "Atualizando Características..."
         ' Same delete-then-insert pair as for CRITAPRV, which keeps one PUBLALVO header row per
         ' successful run.
         sSQL = "DELETE FROM CARACTERISTICA_HEADER WHERE cahCodAssunto='PUBLALVO'"
@@ -375,7 +375,7 @@ Fim:
         oProg.CR_Termina()
         Exit Function
 ErrP:
-        sAux = "(" & Err.Number & ")-" & Err.Description & vbCrLf & "Processo: " & sComando & vbCrLf & sSQL
+        sAux = "(" & Err.Number & ")-" & Err.Description & vbCrLf & "Processo: " & sProcesso & vbCrLf & sSQL
         If VB6Methods.MsgBox6(sAux & "!Continua atualização?", vbYesNo, "Confirmação") = vbYes Then
             Resume Next
         Else
@@ -401,7 +401,7 @@ ProxComando:
         End If
 
         iQtdPrg += 1 'Incrementar a cada ponto de processamento
-        iPos1 = oProg.CR_SetProgresso(sComando, iQtdPrg * lTstamp)
+        iPos1 = oProg.CR_SetProgresso(sProcesso, iQtdPrg * lTstamp)
         VB6Methods.DoEvents6()
 
         If cstt.Count = 0 Then
@@ -436,7 +436,7 @@ ProxComando:
         On Error GoTo ErrP
 
         Dim sSQL As String = ""
-        Dim sComando As String = ""
+        Dim sProcesso As String = ""
         Dim iPos1 As Short
         Dim iPos2 As Short
         Dim sTabela As String = ""
@@ -445,7 +445,7 @@ ProxComando:
         Dim iQtdPrg As Short
 
 
-        Dim sDefault As String = "", sCreate As String = "", sAdd As String = "", sPK As String = ""
+        Dim sInc As String = "", sAlt As String = "", sAP As String = "", sFP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -463,7 +463,7 @@ ProxComando:
         'Atividades que SEMPRE devem ser observadas - Utilizar oProg.CR_SetProgresso
         'para mostrar na barra de progresso o que esta sendo executado no momento
         If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
-            sComando = "Solicitação Tablespaces"
+            sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1)
             If Not gfTSStatus Then
                 oProg.CR_Termina()
@@ -471,7 +471,7 @@ ProxComando:
             End If
         End If
 
-        InicializaVariaveis(sCreate, sDefault, sAdd, sPK)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         'Pontos de Observação
 
@@ -480,10 +480,10 @@ ProxComando:
         'IMPLEMENTAÇÕES PARA A TAREFA 6206...
         'Inclusão da coluna scnCodCNES em SAU_CONVOCACAO
         If Not fSeJaExisteColuna("SAU_CONVOCACAO", "scnCodCNES") Then
-            sComando = "Alterando SAU_CONVOCACAO"
-            sSQL = "ALTER TABLE SAU_CONVOCACAO" & sDefault & sAdd
+            sProcesso = "Alterando SAU_CONVOCACAO"
+            sSQL = "ALTER TABLE SAU_CONVOCACAO" & sInc & sAP
             sSQL = sSQL & "scnCodCNES " & fTpDado(10, 10, False, 4)
-            sSQL = sSQL & sPK
+            sSQL = sSQL & sFP
             cstt.Push(1) : GoTo ProxComando
         End If
 
@@ -497,7 +497,7 @@ Fim:
         oProg.CR_Termina()
         Exit Function
 ErrP:
-        sAux = "(" & Err.Number & ")-" & Err.Description & vbCrLf & "Processo: " & sComando & vbCrLf & sSQL
+        sAux = "(" & Err.Number & ")-" & Err.Description & vbCrLf & "Processo: " & sProcesso & vbCrLf & sSQL
         If VB6Methods.MsgBox6(sAux & "!Continua atualização?", vbYesNo, "Confirmação") = vbYes Then
             Resume Next
         Else
@@ -523,7 +523,7 @@ ProxComando:
         End If
 
         iQtdPrg += 1 'Incrementar a cada ponto de processamento
-        iPos1 = oProg.CR_SetProgresso(sComando, iQtdPrg * lTstamp)
+        iPos1 = oProg.CR_SetProgresso(sProcesso, iQtdPrg * lTstamp)
         VB6Methods.DoEvents6()
 
         If cstt.Count = 0 Then
@@ -546,7 +546,7 @@ ProxComando:
         On Error GoTo ErrP
 
         Dim sSQL As String = ""
-        Dim sComando As String = ""
+        Dim sProcesso As String = ""
         Dim iPos1 As Short
         Dim iPos2 As Short
         Dim sTabela As String = ""
@@ -555,7 +555,7 @@ ProxComando:
         Dim iQtdPrg As Short
 
 
-        Dim sDefault As String = "", sCreate As String = "", sAdd As String = "", sPK As String = ""
+        Dim sInc As String = "", sAlt As String = "", sAP As String = "", sFP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -573,7 +573,7 @@ ProxComando:
         'Atividades que SEMPRE devem ser observadas - Utilizar oProg.CR_SetProgresso
         'para mostrar na barra de progresso o que esta sendo executado no momento
         If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
-            sComando = "Solicitação Tablespaces"
+            sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1)
             If Not gfTSStatus Then
                 oProg.CR_Termina()
@@ -581,7 +581,7 @@ ProxComando:
             End If
         End If
 
-        InicializaVariaveis(sCreate, sDefault, sAdd, sPK)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         'Pontos de Observação
 
@@ -590,12 +590,12 @@ ProxComando:
         'IMPLEMENTAÇÕES PARA A TAREFA 5581...
         'Inclusão da coluna sinEstabilDirSindic em SINDICATO
         If Not fSeJaExisteColuna("SINDICATO", "sinEstabilDirSindic") Then
-            sComando = "Alterando SINDICATO"
-            sSQL = "ALTER TABLE SINDICATO" & sDefault & sAdd
+            sProcesso = "Alterando SINDICATO"
+            sSQL = "ALTER TABLE SINDICATO" & sInc & sAP
             ' A single added column passes 4 as the last fTpDado argument, like the last column of
             ' a multi-column ALTER.
             sSQL = sSQL & "sinEstabilDirSindic " & fTpDado(3, 0, False, 4)
-            sSQL = sSQL & sPK
+            sSQL = sSQL & sFP
             cstt.Push(1) : GoTo ProxComando
         End If
 
@@ -609,7 +609,7 @@ Fim:
         oProg.CR_Termina()
         Exit Function
 ErrP:
-        sAux = "(" & Err.Number & ")-" & Err.Description & vbCrLf & "Processo: " & sComando & vbCrLf & sSQL
+        sAux = "(" & Err.Number & ")-" & Err.Description & vbCrLf & "Processo: " & sProcesso & vbCrLf & sSQL
         If VB6Methods.MsgBox6(sAux & "!Continua atualização?", vbYesNo, "Confirmação") = vbYes Then
             Resume Next
         Else
@@ -635,7 +635,7 @@ ProxComando:
         End If
 
         iQtdPrg += 1 'Incrementar a cada ponto de processamento
-        iPos1 = oProg.CR_SetProgresso(sComando, iQtdPrg * lTstamp)
+        iPos1 = oProg.CR_SetProgresso(sProcesso, iQtdPrg * lTstamp)
         VB6Methods.DoEvents6()
 
         If cstt.Count = 0 Then

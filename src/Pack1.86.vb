@@ -34,11 +34,11 @@ Partial Module Pack1
         Dim lnTotal As Short
         Dim laProcesso As Double
         Dim lnCont As Short
-        Dim lsTable As String = ""
+        Dim lsInc As String = ""
         Dim lsTmp As String = ""
-        Dim lsAux As String = ""
-        Dim lsAux2 As String = ""
-        Dim lsTableSpaces As String = ""
+        Dim lsAP As String = ""
+        Dim lsFP As String = ""
+        Dim lsAlt As String = ""
 
         laProcesso = 100 / 4
         lnCont = 0
@@ -58,8 +58,8 @@ Partial Module Pack1
             End If
         End If
 
-        ' Fills lsTable, lsAux and lsAux2, which every ALTER wraps around its column list.
-        InicializaVariaveis(lsTableSpaces, lsTable, lsAux, lsAux2)
+        ' Fills lsInc, lsAP and lsFP, which every ALTER wraps around its column list.
+        InicializaVariaveis(lsAlt, lsInc, lsAP, lsFP)
 
         ''Procedimentos da Versão 7.0.5
 
@@ -253,11 +253,11 @@ PROX_OBJETIVO:
         Dim lnTotal As Short
         Dim laProcesso As Double
         Dim lnCont As Short
-        Dim lsTable As String = ""
+        Dim lsInc As String = ""
         Dim lsTmp As String = ""
-        Dim lsAux As String = ""
-        Dim lsAux2 As String = ""
-        Dim lsTableSpaces As String = ""
+        Dim lsAP As String = ""
+        Dim lsFP As String = ""
+        Dim lsAlt As String = ""
 
         laProcesso = 100 / 2
         lnCont = 0
@@ -275,25 +275,25 @@ PROX_OBJETIVO:
             End If
         End If
 
-        InicializaVariaveis(lsTableSpaces, lsTable, lsAux, lsAux2)
+        InicializaVariaveis(lsAlt, lsInc, lsAP, lsFP)
 
         ''Procedimentos da Versão 7.0.6
         If Not fSeJaExisteColuna("LOTACAO", "lotCodlotacaoMega") Then
             lsProcesso = "Alterando LOTACAO"
-            lsSql = "ALTER TABLE LOTACAO" + lsTable + lsAux
+            lsSql = "ALTER TABLE LOTACAO" + lsInc + lsAP
             ' The fourth fTpDado argument differs from the CREATE columns (2 instead of 0). Keep
             ' it when copying this line.
             lsSql = lsSql + "lotCodlotacaoMega " + fTpDado(10, 17, False, 2)
-            lsSql = lsSql + lsAux2
+            lsSql = lsSql + lsFP
             ListaProcesso.Push(1)
             GoTo PROX_OBJETIVO
         End If
 DW01_7_0_6:
         If Not fSeJaExisteColuna("CENTRO_CUSTO", "ccuCodCentroCustoMega") Then
             lsProcesso = "Alterando CENTRO_CUSTO"
-            lsSql = "ALTER TABLE CENTRO_CUSTO" + lsTable + lsAux
+            lsSql = "ALTER TABLE CENTRO_CUSTO" + lsInc + lsAP
             lsSql = lsSql + "ccuCodCentroCustoMega " + fTpDado(10, 17, False, 2)
-            lsSql = lsSql + lsAux2
+            lsSql = lsSql + lsFP
             ListaProcesso.Push(2)
         Else
             ' The last step found its column already present, so nothing more is executed.
@@ -373,11 +373,11 @@ PROX_OBJETIVO:
         Dim lnTotal As Short
         Dim laProcesso As Double
         Dim lnCont As Short
-        Dim lsTable As String = ""
+        Dim lsInc As String = ""
         Dim lsTmp As String = ""
-        Dim lsAux As String = ""
-        Dim lsAux2 As String = ""
-        Dim lsTableSpaces As String = ""
+        Dim lsAP As String = ""
+        Dim lsFP As String = ""
+        Dim lsAlt As String = ""
 
         laProcesso = 100
         lnCont = 0
@@ -395,16 +395,16 @@ PROX_OBJETIVO:
             End If
         End If
 
-        InicializaVariaveis(lsTableSpaces, lsTable, lsAux, lsAux2)
+        InicializaVariaveis(lsAlt, lsInc, lsAP, lsFP)
 
         ' Only hdcObservacao1 is checked. Its presence alone decides whether both columns are
         ' added.
         If Not fSeJaExisteColuna("RGL_HISTORICO_DISCIPLINAR", "hdcObservacao1") Then
             lsProcesso = "Alterando RGL_HISTORICO_DISCIPLINAR"
-            lsSql = "ALTER TABLE RGL_HISTORICO_DISCIPLINAR" + lsTable + lsAux
+            lsSql = "ALTER TABLE RGL_HISTORICO_DISCIPLINAR" + lsInc + lsAP
             lsSql = lsSql + "hdcObservacao1 " + fTpDado(10, 250, False, 3)
             lsSql = lsSql + "hdcObservacao2 " + fTpDado(10, 250, False, 4)
-            lsSql = lsSql + lsAux2
+            lsSql = lsSql + lsFP
             ListaProcesso.Push(1)
             GoTo PROX_OBJETIVO
         End If
@@ -477,11 +477,11 @@ PROX_OBJETIVO:
         Dim lnTotal As Short
         Dim laProcesso As Double
         Dim lnCont As Short
-        Dim lsTable As String = ""
+        Dim lsInc As String = ""
         Dim lsTmp As String = ""
-        Dim lsAux As String = ""
-        Dim lsAux2 As String = ""
-        Dim lsTableSpaces As String = ""
+        Dim lsAP As String = ""
+        Dim lsFP As String = ""
+        Dim lsAlt As String = ""
 
         laProcesso = 100 / 3
         lnCont = 0
@@ -499,7 +499,7 @@ PROX_OBJETIVO:
             End If
         End If
 
-        InicializaVariaveis(lsTableSpaces, lsTable, lsAux, lsAux2)
+        InicializaVariaveis(lsAlt, lsInc, lsAP, lsFP)
 
         If Not fSeJaExisteTabela("COTAPNP") Then
             lsProcesso = "Criando COTAPNP"
@@ -522,9 +522,9 @@ PROX_OBJETIVO:
 NOVA_TABELA:
         If Not fSeJaExisteColuna("PESSOA_FISICA", "pfiCotaPNP") Then
             lsProcesso = "Alterando PESSOA_FISICA"
-            lsSql = "ALTER TABLE PESSOA_FISICA" + lsTable + lsAux
+            lsSql = "ALTER TABLE PESSOA_FISICA" + lsInc + lsAP
             lsSql = lsSql + "pfiCotaPNP " + fTpDado(3, 0, False, 4)
-            lsSql = lsSql + lsAux2
+            lsSql = lsSql + lsFP
             ListaProcesso.Push(2)
             GoTo PROX_OBJETIVO
         End If
@@ -533,9 +533,9 @@ DW02_7_0_8:
         ' gets the other one added.
         If Not fSeJaExisteColuna("PESSOA_FISICA", "pfiCotaPNE") Then
             lsProcesso = "Alterando PESSOA_FISICA"
-            lsSql = "ALTER TABLE PESSOA_FISICA" + lsTable + lsAux
+            lsSql = "ALTER TABLE PESSOA_FISICA" + lsInc + lsAP
             lsSql = lsSql + "pfiCotaPNE " + fTpDado(3, 0, False, 4)
-            lsSql = lsSql + lsAux2
+            lsSql = lsSql + lsFP
             ListaProcesso.Push(3)
         Else
             GoTo SEM_ATUALIZACAO

@@ -11,13 +11,13 @@ Partial Module Pack1
 
         Dim mSQL As String = ""
         Dim iStart As Short, iEnd As Short
+        Dim sProcesso As String = ""
         Dim sNomeTabela As String = ""
-        Dim sProximaColuna As String = ""
         Dim sMensagem As String = ""
         Dim iRecFinal As Short
         Dim nTotalAProcessar As Double
-        Dim sCamposTXT1 As String = "", sCamposTXT2 As String = ""
-        Dim sTabelaPK As String = "", sPK As String = ""
+        Dim sInc As String = "", sFP As String = ""
+        Dim sAlt As String = "", sAP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -34,7 +34,7 @@ Partial Module Pack1
         ' On Oracle both tablespace names are required for the USING INDEX TABLESPACE and
         ' TABLESPACE clauses. The dialog is shown modally and sets gfTSStatus.
         If (mClasseBD = 1) And (gsTSDADOS = "" Or gsTSINDEX = "") Then
-            sNomeTabela = "Solicitação Tablespaces"
+            sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             ' When the dialog is cancelled, nothing is created and the message is returned
             ' instead.
@@ -43,14 +43,14 @@ Partial Module Pack1
                 GoTo Sair_
             End If
         End If
-        ' sCamposTXT1, sPK and sCamposTXT2 are filled here and used by ALTER steps, so no step may
+        ' sInc, sAP and sFP are filled here and used by ALTER steps, so no step may
         ' come before this call.
-        Call InicializaVariaveis(sTabelaPK, sCamposTXT1, sPK, sCamposTXT2)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         'MGA_DEPARA
         If fSeJaExisteTabela("MGA_DEPARA") = False Then
             ' This is set before the SQL is built so that Erro_ can name the step that failed.
-            sNomeTabela = "Criando MGA_DEPARA"
+            sProcesso = "Criando MGA_DEPARA"
             mSQL = "CREATE " & mTableComplemento & " TABLE MGA_DEPARA ("
             ' Each fTpDado result is followed directly by the next column name or by "
             ' CONSTRAINT", so the text it returns must end with its own separator. The third
@@ -81,9 +81,9 @@ Sair_:
         Exit Function
 
 Erro_:
-        ' mSQL and sNomeTabela still hold the failing step, so the message shows both the step and
+        ' mSQL and sProcesso still hold the failing step, so the message shows both the step and
         ' its statement.
-        sMensagem = "(" & CStr(Err.Number) & ")-" & Err.Description & vbCrLf & "Processo: " & sNomeTabela & vbCrLf & mSQL
+        sMensagem = "(" & CStr(Err.Number) & ")-" & Err.Description & vbCrLf & "Processo: " & sProcesso & vbCrLf & mSQL
         ' Yes resumes at the statement after the one that failed. A failed Execute still counts
         ' the step and pops mPilha, so the next step runs.
         If VB6Methods.MsgBox6(sMensagem & "!Continua atualização?", MsgBoxStyle.YesNo, "Confirmação") = MsgBoxResult.Yes Then
@@ -103,14 +103,14 @@ Executa_:
             iStart = CShort(InStr(mSQL, "CREATE " & mTableComplemento & " TABLE"))
             If iStart <> 0 Then
                 iEnd = CShort(InStr(mSQL, "("))
-                sProximaColuna = Trim(Mid(mSQL, iStart + Len("CREATE " & mTableComplemento & " TABLE"), iEnd - iStart - Len("CREATE " & mTableComplemento & " TABLE")))
-                Call sSetPermiteStrNula(sProximaColuna)
+                sNomeTabela = Trim(Mid(mSQL, iStart + Len("CREATE " & mTableComplemento & " TABLE"), iEnd - iStart - Len("CREATE " & mTableComplemento & " TABLE")))
+                Call sSetPermiteStrNula(sNomeTabela)
             End If
         End If
         ' Each step adds 100, so the first step reports 100 and the second 200. CShort holds up to
         ' 327 steps (32,700); the 328th overflows and goes to Erro_.
         iRecFinal = CShort(iRecFinal + 1)
-        iStart = CShort(oProg.CR_SetProgresso(sNomeTabela, CShort(iRecFinal * nTotalAProcessar)))
+        iStart = CShort(oProg.CR_SetProgresso(sProcesso, CShort(iRecFinal * nTotalAProcessar)))
         ' This lets the progress window repaint between statements. Interruption was turned off
         ' above, so the user cannot stop the run from there.
         VB6Methods.DoEvents6()
@@ -133,13 +133,13 @@ Executa_:
 
         Dim mSQL As String = ""
         Dim iStart As Short, iEnd As Short
+        Dim sProcesso As String = ""
         Dim sNomeTabela As String = ""
-        Dim sProximaColuna As String = ""
         Dim sMensagem As String = ""
         Dim iRecFinal As Short
         Dim nTotalAProcessar As Double
-        Dim sCamposTXT1 As String = "", sCamposTXT2 As String = ""
-        Dim sTabelaPK As String = "", sPK As String = ""
+        Dim sInc As String = "", sFP As String = ""
+        Dim sAlt As String = "", sAP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -154,14 +154,14 @@ Executa_:
         oProg.CR_SetProgresso("Verificação", CShort(nTotalAProcessar * 1))
         VB6Methods.DoEvents6()
         If (mClasseBD = 1) And (gsTSDADOS = "" Or gsTSINDEX = "") Then
-            sNomeTabela = "Solicitação Tablespaces"
+            sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 fSvcPack709 = "Tablespaces não informadas!"
                 GoTo Sair_
             End If
         End If
-        Call InicializaVariaveis(sTabelaPK, sCamposTXT1, sPK, sCamposTXT2)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
 
         'Setando nova versão
@@ -174,7 +174,7 @@ Sair_:
         Exit Function
 
 Erro_:
-        sMensagem = "(" & CStr(Err.Number) & ")-" & Err.Description & vbCrLf & "Processo: " & sNomeTabela & vbCrLf & mSQL
+        sMensagem = "(" & CStr(Err.Number) & ")-" & Err.Description & vbCrLf & "Processo: " & sProcesso & vbCrLf & mSQL
         If VB6Methods.MsgBox6(sMensagem & "!Continua atualização?", MsgBoxStyle.YesNo, "Confirmação") = MsgBoxResult.Yes Then
             Resume Next
         End If
@@ -193,13 +193,13 @@ Erro_:
 
         Dim mSQL As String = ""
         Dim iStart As Short, iEnd As Short
+        Dim sProcesso As String = ""
         Dim sNomeTabela As String = ""
-        Dim sProximaColuna As String = ""
         Dim sMensagem As String = ""
         Dim iRecFinal As Short
         Dim nTotalAProcessar As Double
-        Dim sCamposTXT1 As String = "", sCamposTXT2 As String = ""
-        Dim sTabelaPK As String = "", sPK As String = ""
+        Dim sInc As String = "", sFP As String = ""
+        Dim sAlt As String = "", sAP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -214,18 +214,18 @@ Erro_:
         oProg.CR_SetProgresso("Verificação", CShort(nTotalAProcessar * 1))
         VB6Methods.DoEvents6()
         If (mClasseBD = 1) And (gsTSDADOS = "" Or gsTSINDEX = "") Then
-            sNomeTabela = "Solicitação Tablespaces"
+            sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 fSvcPack711 = "Tablespaces não informadas!"
                 GoTo Sair_
             End If
         End If
-        Call InicializaVariaveis(sTabelaPK, sCamposTXT1, sPK, sCamposTXT2)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         'SIS_CONFIG_FDB
         If fSeJaExisteTabela("SIS_CONFIG_FDB") = False Then
-            sNomeTabela = "Criando SIS_CONFIG_FDB"
+            sProcesso = "Criando SIS_CONFIG_FDB"
             mSQL = "CREATE " & mTableComplemento & " TABLE SIS_CONFIG_FDB ("
             mSQL = mSQL & "Codigo " & fTpDado(4, , True)
             mSQL = mSQL & "Server " & fTpDado(10, 30)
@@ -254,7 +254,7 @@ L_1:
         ' This is reached both after SIS_CONFIG_FDB is created and when that table already
         ' existed.
         If fSeJaExisteTabela("DUPLICAT") = False Then
-            sNomeTabela = "Criando DUPLICAT"
+            sProcesso = "Criando DUPLICAT"
             mSQL = "CREATE " & mTableComplemento & " TABLE DUPLICAT ("
             mSQL = mSQL & "ABATIMENTO " & fTpDado(7, , )
             mSQL = mSQL & "AUTDATA " & fTpDado(8, , )
@@ -375,7 +375,7 @@ Sair_:
         Exit Function
 
 Erro_:
-        sMensagem = "(" & CStr(Err.Number) & ")-" & Err.Description & vbCrLf & "Processo: " & sNomeTabela & vbCrLf & mSQL
+        sMensagem = "(" & CStr(Err.Number) & ")-" & Err.Description & vbCrLf & "Processo: " & sProcesso & vbCrLf & mSQL
         If VB6Methods.MsgBox6(sMensagem & "!Continua atualização?", MsgBoxStyle.YesNo, "Confirmação") = MsgBoxResult.Yes Then
             Resume Next
         End If
@@ -389,12 +389,12 @@ Executa_:
             iStart = CShort(InStr(mSQL, "CREATE " & mTableComplemento & " TABLE"))
             If iStart <> 0 Then
                 iEnd = CShort(InStr(mSQL, "("))
-                sProximaColuna = Trim(Mid(mSQL, iStart + Len("CREATE " & mTableComplemento & " TABLE"), iEnd - iStart - Len("CREATE " & mTableComplemento & " TABLE")))
-                Call sSetPermiteStrNula(sProximaColuna)
+                sNomeTabela = Trim(Mid(mSQL, iStart + Len("CREATE " & mTableComplemento & " TABLE"), iEnd - iStart - Len("CREATE " & mTableComplemento & " TABLE")))
+                Call sSetPermiteStrNula(sNomeTabela)
             End If
         End If
         iRecFinal = CShort(iRecFinal + 1)
-        iStart = CShort(oProg.CR_SetProgresso(sNomeTabela, CShort(iRecFinal * nTotalAProcessar)))
+        iStart = CShort(oProg.CR_SetProgresso(sProcesso, CShort(iRecFinal * nTotalAProcessar)))
         VB6Methods.DoEvents6()
         If mPilha.Count = 0 Then Err.Raise(3)
         Select Case mPilha.Pop()
@@ -415,13 +415,13 @@ Executa_:
 
         Dim mSQL As String = ""
         Dim iStart As Short, iEnd As Short
+        Dim sProcesso As String = ""
         Dim sNomeTabela As String = ""
-        Dim sProximaColuna As String = ""
         Dim sMensagem As String = ""
         Dim iRecFinal As Short
         Dim nTotalAProcessar As Double
-        Dim sCamposTXT1 As String = "", sCamposTXT2 As String = ""
-        Dim sTabelaPK As String = "", sPK As String = ""
+        Dim sInc As String = "", sFP As String = ""
+        Dim sAlt As String = "", sAP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -436,23 +436,23 @@ Executa_:
         oProg.CR_SetProgresso("Verificação", CShort(nTotalAProcessar * 1))
         VB6Methods.DoEvents6()
         If (mClasseBD = 1) And (gsTSDADOS = "" Or gsTSINDEX = "") Then
-            sNomeTabela = "Solicitação Tablespaces"
+            sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 fSvcPack714 = "Tablespaces não informadas!"
                 GoTo Sair_
             End If
         End If
-        Call InicializaVariaveis(sTabelaPK, sCamposTXT1, sPK, sCamposTXT2)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         'PESSOA_FISICA
         If fSeJaExisteColuna("PESSOA_FISICA", "pfiCotaPNE") = False Then
-            sNomeTabela = "Alterando PESSOA_FISICA"
-            ' The table name is joined to sCamposTXT1 with no space, so that text must supply its
-            ' own. The column sits between sCamposTXT1 & sPK and sCamposTXT2.
-            mSQL = "ALTER TABLE PESSOA_FISICA" & sCamposTXT1 & sPK
+            sProcesso = "Alterando PESSOA_FISICA"
+            ' The table name is joined to sInc with no space, so that text must supply its
+            ' own. The column sits between sInc & sAP and sFP.
+            mSQL = "ALTER TABLE PESSOA_FISICA" & sInc & sAP
             mSQL = mSQL & "pfiCotaPNE " & fTpDado(3, , , 4)
-            mSQL = mSQL & sCamposTXT2
+            mSQL = mSQL & sFP
             mPilha.Push(1)
             GoTo Executa_
         End If
@@ -467,7 +467,7 @@ Sair_:
         Exit Function
 
 Erro_:
-        sMensagem = "(" & CStr(Err.Number) & ")-" & Err.Description & vbCrLf & "Processo: " & sNomeTabela & vbCrLf & mSQL
+        sMensagem = "(" & CStr(Err.Number) & ")-" & Err.Description & vbCrLf & "Processo: " & sProcesso & vbCrLf & mSQL
         If VB6Methods.MsgBox6(sMensagem & "!Continua atualização?", MsgBoxStyle.YesNo, "Confirmação") = MsgBoxResult.Yes Then
             Resume Next
         End If
@@ -481,12 +481,12 @@ Executa_:
             iStart = CShort(InStr(mSQL, "CREATE " & mTableComplemento & " TABLE"))
             If iStart <> 0 Then
                 iEnd = CShort(InStr(mSQL, "("))
-                sProximaColuna = Trim(Mid(mSQL, iStart + Len("CREATE " & mTableComplemento & " TABLE"), iEnd - iStart - Len("CREATE " & mTableComplemento & " TABLE")))
-                Call sSetPermiteStrNula(sProximaColuna)
+                sNomeTabela = Trim(Mid(mSQL, iStart + Len("CREATE " & mTableComplemento & " TABLE"), iEnd - iStart - Len("CREATE " & mTableComplemento & " TABLE")))
+                Call sSetPermiteStrNula(sNomeTabela)
             End If
         End If
         iRecFinal = CShort(iRecFinal + 1)
-        iStart = CShort(oProg.CR_SetProgresso(sNomeTabela, CShort(iRecFinal * nTotalAProcessar)))
+        iStart = CShort(oProg.CR_SetProgresso(sProcesso, CShort(iRecFinal * nTotalAProcessar)))
         VB6Methods.DoEvents6()
         If mPilha.Count = 0 Then Err.Raise(3)
         Select Case mPilha.Pop()

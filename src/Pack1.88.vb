@@ -22,15 +22,15 @@ Partial Module Pack1
         ' Declaracao de variaveis locais
         Dim sComando As String
         Dim intPos1 As Short, intPos2 As Short
-        Dim sComplemento As String
+        Dim sInc As String
         Dim sTexto As String
         Dim sTextoTabelas As String
         Dim sComTabela As String
-        Dim treta As Short
+        Dim iRetProgresso As Short
         Dim progresso As Double
         Dim contador As Short
         Dim fim As Boolean
-        Dim siTipoEvento As String, siNomeEvento As String
+        Dim sAP As String, sFP As String
 
 
         ' Declaracao para controle de execucao dos comando
@@ -66,7 +66,7 @@ Partial Module Pack1
         ' Inicio criacao - atualizacao
         ' ###########################################################################
 
-        InicializaVariaveis(sTexto, sComplemento, siTipoEvento, siNomeEvento)
+        InicializaVariaveis(sTexto, sInc, sAP, sFP)
 
         '--------------------------------------------------------------
         ' Atualiza TIPO_PESSOA
@@ -76,15 +76,15 @@ Partial Module Pack1
             ' Mostrando tabela sendo atualizada
             sTextoTabelas = "Alterando TIPO_PESSOA"
 
-            ' sComplemento, siTipoEvento and siNomeEvento are set by InicializaVariaveis and wrap
+            ' sInc, sAP and sFP are set by InicializaVariaveis and wrap
             ' the column text, so that call must come before any command is built.
-            sComando = "ALTER TABLE TIPO_PESSOA" & sComplemento & siTipoEvento
+            sComando = "ALTER TABLE TIPO_PESSOA" & sInc & sAP
 
             ' No comma is added between pieces here. Each column relies on the text fTpDado
             ' returns, and the last column of an ALTER takes FinalTabela.
             sComando = sComando & "tppImpCurriculo " & fTpDado(TpCampo.Logico, 0, False, FinalTabela)
             ' Finaliza script sql
-            sComando = sComando & siNomeEvento
+            sComando = sComando & sFP
 
             ' Executa SQL
             scmdStack.Push(1)
@@ -144,9 +144,9 @@ comandosql:
         ' contador times progresso gives 100 after the first command (1 * 100.0). A Short contador
         ' passes 32767 at the 328th command (328 * 100 = 32800), where CShort would overflow.
         If oProg.CR_SetProgresso(sTextoTabelas, CShort(contador * (progresso))) Then
-            treta = 1
+            iRetProgresso = 1
         Else
-            treta = 0
+            iRetProgresso = 0
         End If
 
         DoEvents6()
@@ -182,15 +182,15 @@ comandosql:
         ' Declaracao de variaveis locais
         Dim sComando As String
         Dim intPos1 As Short, intPos2 As Short
-        Dim sComplemento As String
+        Dim sInc As String
         Dim sTexto As String
         Dim sTextoTabelas As String
         Dim sComTabela As String
-        Dim treta As Short
+        Dim iRetProgresso As Short
         Dim progresso As Double
         Dim contador As Short
         Dim fim As Boolean
-        Dim siTipoEvento As String, siNomeEvento As String
+        Dim sAP As String, sFP As String
 
 
         ' Declaracao para controle de execucao dos comando
@@ -223,7 +223,7 @@ comandosql:
         ' Inicio criacao - atualizacao
         ' ###########################################################################
 
-        InicializaVariaveis(sTexto, sComplemento, siTipoEvento, siNomeEvento)
+        InicializaVariaveis(sTexto, sInc, sAP, sFP)
 
         '--------------------------------------------------------------
         ' Criando SINDICATO_PARAM_GERAIS
@@ -303,9 +303,9 @@ comandosql:
         ' Próximo
         contador += 1
         If oProg.CR_SetProgresso(sTextoTabelas, CShort(contador * (progresso))) Then
-            treta = 1
+            iRetProgresso = 1
         Else
-            treta = 0
+            iRetProgresso = 0
         End If
 
         DoEvents6()
@@ -336,15 +336,15 @@ comandosql:
         ' Declaracao de variaveis locais
         Dim sComando As String
         Dim intPos1 As Short, intPos2 As Short
-        Dim sComplemento As String
+        Dim sInc As String
         Dim sTexto As String
         Dim sTextoTabelas As String
         Dim sComTabela As String
-        Dim treta As Short
+        Dim iRetProgresso As Short
         Dim progresso As Double
         Dim contador As Short
         Dim fim As Boolean
-        Dim siTipoEvento As String, siNomeEvento As String
+        Dim sAP As String, sFP As String
 
         ' Barra de progressso
         With oProg
@@ -373,7 +373,7 @@ comandosql:
         ' Inicio criacao - atualizacao
         ' ###########################################################################
 
-        InicializaVariaveis(sTexto, sComplemento, siTipoEvento, siNomeEvento)
+        InicializaVariaveis(sTexto, sInc, sAP, sFP)
 
         ' The string each call returns is kept; a non-empty one ends this pack with that message.
         fSvcPack717 = fSvcPack621()
@@ -417,9 +417,9 @@ comandosql:
         ' Próximo
         contador += 1
         If oProg.CR_SetProgresso(sTextoTabelas, CShort(contador * (progresso))) Then
-            treta = 1
+            iRetProgresso = 1
         Else
-            treta = 0
+            iRetProgresso = 0
         End If
 
         DoEvents6()
@@ -442,15 +442,15 @@ comandosql:
         ' Declaracao de variaveis locais
         Dim sComando As String
         Dim intPos1 As Short, intPos2 As Short
-        Dim sComplemento As String
+        Dim sInc As String
         Dim sTexto As String
         Dim sTextoTabelas As String
         Dim sComTabela As String
-        Dim treta As Short
+        Dim iRetProgresso As Short
         Dim progresso As Double
         Dim contador As Short
         Dim fim As Boolean
-        Dim siTipoEvento As String, siNomeEvento As String
+        Dim sAP As String, sFP As String
 
 
         ' Declaracao para controle de execucao dos comando
@@ -483,7 +483,7 @@ comandosql:
         ' Inicio criacao - atualizacao
         ' ###########################################################################
 
-        InicializaVariaveis(sTexto, sComplemento, siTipoEvento, siNomeEvento)
+        InicializaVariaveis(sTexto, sInc, sAP, sFP)
 
         '--------------------------------------------------------------
         ' Altera  PESSOA_PESS.
@@ -493,7 +493,7 @@ comandosql:
             ' Mostrando tabela sendo atualizada
             sTextoTabelas = "Alterando PESSOA_PESS"
 
-            sComando = "ALTER TABLE PESSOA_PESS" & sComplemento & siTipoEvento
+            sComando = "ALTER TABLE PESSOA_PESS" & sInc & sAP
 
             ' DepoisColuna is used for a column that another follows in the same ALTER. Only the
             ' last one, pesAcessaPontoWeb, takes FinalTabela.
@@ -501,7 +501,7 @@ comandosql:
             sComando = sComando & "pesAcessaPontoWeb " & fTpDado(TpCampo.Logico, 0, False, FinalTabela)
 
             ' Finaliza script sql
-            sComando = sComando & siNomeEvento
+            sComando = sComando & sFP
 
             ' Executa SQL
             scmdStack.Push(1)
@@ -545,9 +545,9 @@ comandosql:
         ' Próximo
         contador += 1
         If oProg.CR_SetProgresso(sTextoTabelas, CShort(contador * (progresso))) Then
-            treta = 1
+            iRetProgresso = 1
         Else
-            treta = 0
+            iRetProgresso = 0
         End If
 
         DoEvents6()
@@ -585,15 +585,15 @@ comandosql:
         ' Declaracao de variaveis locais
         Dim sComando As String
         Dim intPos1 As Short, intPos2 As Short
-        Dim sComplemento As String
+        Dim sInc As String
         Dim sTexto As String
         Dim sTextoTabelas As String
         Dim sComTabela As String
-        Dim treta As Short
+        Dim iRetProgresso As Short
         Dim progresso As Double
         Dim contador As Short
         Dim fim As Boolean
-        Dim siTipoEvento As String, siNomeEvento As String
+        Dim sAP As String, sFP As String
 
 
         ' Declaracao para controle de execucao dos comando
@@ -626,7 +626,7 @@ comandosql:
         ' Inicio criacao - atualizacao
         ' ###########################################################################
 
-        InicializaVariaveis(sTexto, sComplemento, siTipoEvento, siNomeEvento)
+        InicializaVariaveis(sTexto, sInc, sAP, sFP)
 
         '--------------------------------------------------------------
         ' Criando tabela CST_PONTO_MOVEL
@@ -736,9 +736,9 @@ comandosql:
         ' Próximo
         contador += 1
         If oProg.CR_SetProgresso(sTextoTabelas, CShort(contador * (progresso))) Then
-            treta = 1
+            iRetProgresso = 1
         Else
-            treta = 0
+            iRetProgresso = 0
         End If
 
         DoEvents6()

@@ -30,10 +30,10 @@ Partial Module Pack1
         Dim iCont As Short
         Dim dPecent As Double
 
-        Dim sCreate As String = ""
-        Dim sAlter As String = ""
-        Dim sConstraint As String = ""
-        Dim sFecharComando As String = ""
+        Dim sInc As String = ""
+        Dim sAlt As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         ' Stands in for a return address: each step pushes its number before jumping to Exec_sql,
         ' and Exec_sql pops it to know where to go next, since GoTo cannot return.
@@ -61,7 +61,7 @@ Partial Module Pack1
         End If
 
         ' Runs before any statement is built, since the ALTER text appends these fragments.
-        InicializaVariaveis(sAlter, sCreate, sConstraint, sFecharComando)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         If fSeJaExisteTabela("NORREGUL") = False Then
             sTitulo = "Criando NORREGUL"
@@ -85,9 +85,9 @@ Partial Module Pack1
 Trecho1:
             If fSeJaExisteColuna("TREINAM_NR", "tnrDenominacao") Then
                 sTitulo = "Alterando TREINAM_NR"
-                sSQL = "ALTER TABLE TREINAM_NR" & sAlter & sConstraint
+                sSQL = "ALTER TABLE TREINAM_NR" & sAlt & sAP
                 sSQL = sSQL & "tnrDenominacao " & fTpDado(TpCampo.Caracter, 100, False, 2)
-                sSQL = sSQL & sFecharComando
+                sSQL = sSQL & sFP
                 oPilha.Push(2)
             Else
                 GoTo Final
@@ -160,10 +160,10 @@ Exec_sql:
         Dim iCont As Short
         Dim dPecent As Double
 
-        Dim sCreate As String = ""
-        Dim sAlter As String = ""
-        Dim sConstraint As String = ""
-        Dim sFecharComando As String = ""
+        Dim sInc As String = ""
+        Dim sAlt As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         Dim oPilha As New Stack(Of Integer)
 
@@ -186,16 +186,16 @@ Exec_sql:
             End If
         End If
 
-        InicializaVariaveis(sAlter, sCreate, sConstraint, sFecharComando)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         ' Both address columns are added in one ALTER, keyed only on hltEndCobranca. A table that
         ' has hltEndCobranca but lacks hltEndCobranca1 gets nothing.
         If fSeJaExisteColuna("HIST_LOTACAO", "hltEndCobranca") = False Then
             sTitulo = "Alterando HIST_LOTACAO"
-            sSQL = "ALTER TABLE HIST_LOTACAO" & sCreate & sConstraint
+            sSQL = "ALTER TABLE HIST_LOTACAO" & sInc & sAP
             sSQL = sSQL & "hltEndCobranca " & fTpDado(TpCampo.Caracter, 250, False, 3)
             sSQL = sSQL & "hltEndCobranca1 " & fTpDado(TpCampo.Caracter, 250, False, 4)
-            sSQL = sSQL & sFecharComando
+            sSQL = sSQL & sFP
             oPilha.Push(1)
             GoTo Exec_sql
         Else
@@ -256,10 +256,10 @@ Exec_sql:
         Dim iCont As Short
         Dim dPecent As Double
 
-        Dim sCreate As String = ""
-        Dim sAlter As String = ""
-        Dim sConstraint As String = ""
-        Dim sFecharComando As String = ""
+        Dim sInc As String = ""
+        Dim sAlt As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         Dim oPilha As New Stack(Of Integer)
 
@@ -282,13 +282,13 @@ Exec_sql:
             End If
         End If
 
-        InicializaVariaveis(sAlter, sCreate, sConstraint, sFecharComando)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         If fSeJaExisteColuna("CRL_FORMACAO_ESCOLAR", "DtValidada") = False Then
             sTitulo = "Alterando CRL_FORMACAO_ESCOLAR"
-            sSQL = "ALTER TABLE CRL_FORMACAO_ESCOLAR" & sCreate & sConstraint
+            sSQL = "ALTER TABLE CRL_FORMACAO_ESCOLAR" & sInc & sAP
             sSQL = sSQL & "DtValidada " & fTpDado(TpCampo.Inteiro, 0, False, 4)
-            sSQL = sSQL & sFecharComando
+            sSQL = sSQL & sFP
             oPilha.Push(1)
             GoTo Exec_sql
         Else
@@ -349,10 +349,10 @@ Exec_sql:
         Dim iCont As Short
         Dim dPecent As Double
 
-        Dim sCreate As String = ""
-        Dim sAlter As String = ""
-        Dim sConstraint As String = ""
-        Dim sFecharComando As String = ""
+        Dim sInc As String = ""
+        Dim sAlt As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         Dim oPilha As New Stack(Of Integer)
 
@@ -375,7 +375,7 @@ Exec_sql:
             End If
         End If
 
-        InicializaVariaveis(sAlter, sCreate, sConstraint, sFecharComando)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         If fSeJaExisteTabela("PESSOA_BIOMETRIA") = False Then
             sTitulo = "Criando PESSOA_BIOMETRIA"
@@ -472,10 +472,10 @@ Exec_sql:
         Dim iCont As Short
         Dim dPecent As Double
 
-        Dim sCreate As String = ""
-        Dim sAlter As String = ""
-        Dim sConstraint As String = ""
-        Dim sFecharComando As String = ""
+        Dim sInc As String = ""
+        Dim sAlt As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         Dim oPilha As New Stack(Of Integer)
 
@@ -498,7 +498,7 @@ Exec_sql:
             End If
         End If
 
-        InicializaVariaveis(sAlter, sCreate, sConstraint, sFecharComando)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         ' Nothing runs unless this check on PROGRAMACAO_LIC_PREMIO with "*" succeeds. Otherwise
         ' the function returns "" at Final.
@@ -509,9 +509,9 @@ Exec_sql:
             If fSeJaExisteColuna("PROGRAMACAO_LIC_PREMIO", "plpDataPagamento") = False Then
 
                 sTitulo = "Alterando PROGRAMACAO_LIC_PREMIO"
-                sSQL = "ALTER TABLE PROGRAMACAO_LIC_PREMIO" & sCreate & sConstraint
+                sSQL = "ALTER TABLE PROGRAMACAO_LIC_PREMIO" & sInc & sAP
                 sSQL = sSQL & "plpDataPagamento " & fTpDado(TpCampo.Data, 0, False, 4)
-                sSQL = sSQL & sFecharComando
+                sSQL = sSQL & sFP
                 oPilha.Push(1)
                 GoTo Exec_sql
 
@@ -526,9 +526,9 @@ Exec_sql:
 Trecho1:
 
             sTitulo = "Alterando HIST_LIC_PREMIO_GOZO"
-            sSQL = "ALTER TABLE HIST_LIC_PREMIO_GOZO" & sCreate & sConstraint
+            sSQL = "ALTER TABLE HIST_LIC_PREMIO_GOZO" & sInc & sAP
             sSQL = sSQL & "hlgDataPagamento " & fTpDado(TpCampo.Data, 0, False, 4)
-            sSQL = sSQL & sFecharComando
+            sSQL = sSQL & sFP
             oPilha.Push(2)
 
         Else

@@ -16,7 +16,7 @@ Partial Module Pack2
     Dim mvarMensagem As String = ""
     Dim i As Short
     Dim vPercent As Double
-    Dim mvarCompl1 As String = "", mvarCompl2 As String = "", mvarCompl3 As String = "", mvarCompl4 As String = ""
+    Dim mvarInc As String = "", mvarAlt As String = "", mvarAP As String = "", mvarFP As String = ""
 
     With oProg
       .CR_iAtivaGlobal = False
@@ -44,9 +44,9 @@ Partial Module Pack2
       End If
     End If
 
-    ' Fills the fragments placed around a column definition in ALTER statements. Only mvarCompl2,
-    ' mvarCompl3 and mvarCompl4 are used by the steps that follow.
-    Call InicializaVariaveis(mvarCompl2, mvarCompl1, mvarCompl3, mvarCompl4)
+    ' Fills the fragments placed around a column definition in ALTER statements. Only mvarAlt,
+    ' mvarAP and mvarFP are used by the steps that follow.
+    Call InicializaVariaveis(mvarAlt, mvarInc, mvarAP, mvarFP)
 
     ' The existence check keeps the pack rerunnable. An existing table is left as it is, whatever
     ' its columns.
@@ -158,7 +158,7 @@ Atualiza_Versao:
     Dim mvarMensagem As String = ""
     Dim i As Short
     Dim vPercent As Double
-    Dim mvarCompl1 As String = "", mvarCompl2 As String = "", mvarCompl3 As String = "", mvarCompl4 As String = ""
+    Dim mvarInc As String = "", mvarAlt As String = "", mvarAP As String = "", mvarFP As String = ""
 
     With oProg
       .CR_iAtivaGlobal = False
@@ -183,7 +183,7 @@ Atualiza_Versao:
       End If
     End If
 
-    Call InicializaVariaveis(mvarCompl2, mvarCompl1, mvarCompl3, mvarCompl4)
+    Call InicializaVariaveis(mvarAlt, mvarInc, mvarAP, mvarFP)
 
     ' Created only when absent. An existing table keeps its current columns and key.
     If Not fSeJaExisteTabela("BNF_BENEFICIO_RESUMO_DETALHE") Then
@@ -266,7 +266,7 @@ Atualiza_Versao:
     Dim mvarMensagem As String = ""
     Dim i As Short
     Dim vPercent As Double
-    Dim mvarCompl1 As String = "", mvarCompl2 As String = "", mvarCompl3 As String = "", mvarCompl4 As String = ""
+    Dim mvarInc As String = "", mvarAlt As String = "", mvarAP As String = "", mvarFP As String = ""
 
     With oProg
       .CR_iAtivaGlobal = False
@@ -291,7 +291,7 @@ Atualiza_Versao:
       End If
     End If
 
-    Call InicializaVariaveis(mvarCompl2, mvarCompl1, mvarCompl3, mvarCompl4)
+    Call InicializaVariaveis(mvarAlt, mvarInc, mvarAP, mvarFP)
 
     ' Both INDICE_FATOR changes run only when mClasseBD is not 0. For 0, the jump to Proximo2
     ' skips both of them.
@@ -300,9 +300,9 @@ Atualiza_Versao:
       ' and the next column is checked.
       If fSeJaExisteColuna("INDICE_FATOR", "ifaFatorMultiplicacao") Then
         mvarProcAtu = "Alterando INDICE_FATOR"
-        mvarSQL = "ALTER TABLE INDICE_FATOR" & mvarCompl2 & mvarCompl3
+        mvarSQL = "ALTER TABLE INDICE_FATOR" & mvarAlt & mvarAP
         mvarSQL = mvarSQL & "ifaFatorMultiplicacao " & fTpDado(51, 0, False, 2)
-        mvarSQL = mvarSQL & mvarCompl4
+        mvarSQL = mvarSQL & mvarFP
         mSVPackExec_Proc.Push(1)
         GoTo Atualiza_Versao
       End If
@@ -312,9 +312,9 @@ Atualiza_Versao:
 Proximo1:
     If fSeJaExisteColuna("INDICE_FATOR", "ifaFatorDivisao") Then
       mvarProcAtu = "Alterando INDICE_FATOR"
-      mvarSQL = "ALTER TABLE INDICE_FATOR" & mvarCompl2 & mvarCompl3
+      mvarSQL = "ALTER TABLE INDICE_FATOR" & mvarAlt & mvarAP
       mvarSQL = mvarSQL & "ifaFatorDivisao " & fTpDado(51, 0, False, 2)
-      mvarSQL = mvarSQL & mvarCompl4
+      mvarSQL = mvarSQL & mvarFP
       mSVPackExec_Proc.Push(2)
       GoTo Atualiza_Versao
     End If
@@ -374,7 +374,7 @@ Atualiza_Versao:
     Dim mvarMensagem As String = ""
     Dim i As Short
     Dim vPercent As Double
-    Dim mvarCompl1 As String = "", mvarCompl2 As String = "", mvarCompl3 As String = "", mvarCompl4 As String = ""
+    Dim mvarInc As String = "", mvarAlt As String = "", mvarAP As String = "", mvarFP As String = ""
 
     With oProg
       .CR_iAtivaGlobal = False
@@ -399,16 +399,16 @@ Atualiza_Versao:
       End If
     End If
 
-    Call InicializaVariaveis(mvarCompl2, mvarCompl1, mvarCompl3, mvarCompl4)
+    Call InicializaVariaveis(mvarAlt, mvarInc, mvarAP, mvarFP)
 
     ' Same rule as in the INDICE_FATOR pack: mClasseBD 0 skips both column changes, and any other
     ' value changes each column only if it exists.
     If mClasseBD <> 0 Then
       If fSeJaExisteColuna("CST_SODEXHO_VINC_LINHA", "CodOperadora") Then
         mvarProcAtu = "Alterando CST_SODEXHO_VINC_LINHA"
-        mvarSQL = "ALTER TABLE CST_SODEXHO_VINC_LINHA" & mvarCompl2 & mvarCompl3
+        mvarSQL = "ALTER TABLE CST_SODEXHO_VINC_LINHA" & mvarAlt & mvarAP
         mvarSQL = mvarSQL & "CodOperadora " & fTpDado(10, 4, False, 2)
-        mvarSQL = mvarSQL & mvarCompl4
+        mvarSQL = mvarSQL & mvarFP
         mSVPackExec_Proc.Push(1)
         GoTo Atualiza_Versao
       End If
@@ -418,9 +418,9 @@ Atualiza_Versao:
 Proximo1:
     If fSeJaExisteColuna("CST_SODEXHO_VINC_LINHA", "CodLinhaSodex") Then
       mvarProcAtu = "Alterando CST_SODEXHO_VINC_LINHA"
-      mvarSQL = "ALTER TABLE CST_SODEXHO_VINC_LINHA" & mvarCompl2 & mvarCompl3
+      mvarSQL = "ALTER TABLE CST_SODEXHO_VINC_LINHA" & mvarAlt & mvarAP
       mvarSQL = mvarSQL & "CodLinhaSodex " & fTpDado(10, 5, False, 2)
-      mvarSQL = mvarSQL & mvarCompl4
+      mvarSQL = mvarSQL & mvarFP
       mSVPackExec_Proc.Push(2)
       GoTo Atualiza_Versao
     End If
@@ -480,7 +480,7 @@ Atualiza_Versao:
     Dim mvarMensagem As String = ""
     Dim i As Short
     Dim vPercent As Double
-    Dim mvarCompl1 As String = "", mvarCompl2 As String = "", mvarCompl3 As String = "", mvarCompl4 As String = ""
+    Dim mvarInc As String = "", mvarAlt As String = "", mvarAP As String = "", mvarFP As String = ""
 
     With oProg
       .CR_iAtivaGlobal = False
@@ -505,7 +505,7 @@ Atualiza_Versao:
       End If
     End If
 
-    Call InicializaVariaveis(mvarCompl2, mvarCompl1, mvarCompl3, mvarCompl4)
+    Call InicializaVariaveis(mvarAlt, mvarInc, mvarAP, mvarFP)
 
     If fSeJaExisteTabela("PARAMETRO_ESOCIAL_GLOBAL") Then
       If fSeJaExisteColuna("PARAMETRO_ESOCIAL_GLOBAL", "paGloConteudoParam") Then

@@ -17,13 +17,13 @@ Partial Module Pack2
 
         On Error GoTo TrataErro
 
-        Dim sSQL As String = "", sProcesso As String = "", sCliREDE As String = ""
+        Dim sSQL As String = "", sProcesso As String = "", sTabela As String = ""
         Dim iProgCont As Short, dIncProg As Double
         Dim sAux As String = ""
         Dim iPos As Short, iMax As Short
-        Dim sREDEDesc As String = ""
-        Dim sAreaSQL As String = "", sAreaModifica As String = ""
-        Dim sAreaConstraint As String = "", sAntSetProgresso As String = ""
+        Dim sMsgErro As String = ""
+        Dim sInc As String = "", sAlt As String = ""
+        Dim sAP As String = "", sFP As String = ""
 
         ' Interruption is switched off for the progress window. Within this function, the only
         ' stop point is the No answer in TrataErro.
@@ -57,7 +57,7 @@ Partial Module Pack2
         End If
 
         ' Inicializa variaveis
-        InicializaVariaveis(sAreaModifica, sAreaSQL, sAreaConstraint, sAntSetProgresso)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         ' No existence check. On a database that already has SIS_CTRL_ACESSO, this CREATE fails
         ' into TrataErro. LABEL_CRIA_SIS_CTRL_ACESSO creates the table again only when its
@@ -438,15 +438,15 @@ LABEL_CRIA_CES_GRUPO_ATIV_COMPET:
         End If
 
 LABEL_ALTERA_CES_CARGO_ESPECIFICACAO:
-        ' Added columns use sAreaSQL and mode 4 (3 for HABILID) of fTpDado, while changed columns
-        ' use sAreaModifica and mode 2. sAreaSQL, sAreaModifica, sAreaConstraint and
-        ' sAntSetProgresso are the engine fragments filled by InicializaVariaveis, and
-        ' sAntSetProgresso is always appended last.
+        ' Added columns use sInc and mode 4 (3 for HABILID) of fTpDado, while changed columns
+        ' use sAlt and mode 2. sInc, sAlt, sAP and
+        ' sFP are the engine fragments filled by InicializaVariaveis, and
+        ' sFP is always appended last.
         If Not fSeJaExisteColuna("CES_CARGO_ESPECIFICACAO", "GapAceito") Then
             sProcesso = "Alterando CES_CARGO_ESPECIFICACAO"
-            sSQL = "ALTER TABLE CES_CARGO_ESPECIFICACAO" & sAreaSQL & sAreaConstraint
+            sSQL = "ALTER TABLE CES_CARGO_ESPECIFICACAO" & sInc & sAP
             sSQL = sSQL & "GapAceito " & fTpDado(3, 0, False, 4)
-            sSQL = sSQL & sAntSetProgresso
+            sSQL = sSQL & sFP
             sSQL = sSQL
             oPilha.Push(18)
             GoTo LABEL_EXECUTA
@@ -484,11 +484,11 @@ LABEL_ALTERA_HABILID:
         If Not fSeJaExisteColuna("HABILID", "cadOrigem") Then
 
             sProcesso = "Alterando HABILID"
-            sSQL = "ALTER TABLE HABILID" & sAreaSQL & sAreaConstraint
+            sSQL = "ALTER TABLE HABILID" & sInc & sAP
             sSQL = sSQL & "cadOrigem " & fTpDado(3, 0, False, 3)
             sSQL = sSQL & "cadCodGrupoFator " & fTpDado(10, 8, False, 3)
             sSQL = sSQL & "cadDenominacaoGrupo " & fTpDado(10, 70, False, 4)
-            sSQL = sSQL & sAntSetProgresso
+            sSQL = sSQL & sFP
             oPilha.Push(20)
             GoTo LABEL_EXECUTA
         End If
@@ -501,13 +501,13 @@ LABEL_ALTERA_HABILID:
 LABEL_ALTERA_TRPLCAPDET:
         sProcesso = "Alterando TRN_PLANOCAP_DETALHE"
         If mClasseBD = 0 Then
-            sSQL = "ALTER TABLE TRN_PLANOCAP_DETALHE" & sAreaModifica & sAreaConstraint
+            sSQL = "ALTER TABLE TRN_PLANOCAP_DETALHE" & sAlt & sAP
             sSQL = sSQL & "pcdCodHabilConhecimento " & fTpDado(10, 8, False, 2)
-            sSQL = sSQL & sAntSetProgresso
+            sSQL = sSQL & sFP
             oPilha.Push(21)
             GoTo LABEL_EXECUTA
         Else
-            sCliREDE = "TRN_PLANOCAP_DETALHE"
+            sTabela = "TRN_PLANOCAP_DETALHE"
             oPilha.Push(22)
             GoTo LABEL_GRAVA_TEMP
         End If
@@ -517,9 +517,9 @@ LABEL_ALTERA_TRPLCAPDET:
 ' at LABEL_COPIA_TRPLCAPDET.
 LABEL_RECRIA_TRPLCAPDET:
         If (mClasseBD = 1) Then
-            sSQL = "ALTER TABLE TRN_PLANOCAP_DETALHE" & sAreaModifica & sAreaConstraint
+            sSQL = "ALTER TABLE TRN_PLANOCAP_DETALHE" & sAlt & sAP
             sSQL = sSQL & "pcdCodHabilConhecimento " & fTpDado(10, 8, False, 2)
-            sSQL = sSQL & sAntSetProgresso
+            sSQL = sSQL & sFP
             oPilha.Push(23)
             GoTo LABEL_EXECUTA
         Else
@@ -559,22 +559,22 @@ LABEL_COPIA_TRPLCAPDET:
 LABEL_ALTERA_TRPLCAPACOMP:
         sProcesso = "Alterando TRN_PLANOCAP_ACOMP"
         If mClasseBD = 0 Then
-            sSQL = "ALTER TABLE TRN_PLANOCAP_ACOMP" & sAreaModifica & sAreaConstraint
+            sSQL = "ALTER TABLE TRN_PLANOCAP_ACOMP" & sAlt & sAP
             sSQL = sSQL & "pcaCodHabilConhecimento " & fTpDado(10, 8, False, 2)
-            sSQL = sSQL & sAntSetProgresso
+            sSQL = sSQL & sFP
             oPilha.Push(26)
             GoTo LABEL_EXECUTA
         Else
-            sCliREDE = "TRN_PLANOCAP_ACOMP"
+            sTabela = "TRN_PLANOCAP_ACOMP"
             oPilha.Push(27)
             GoTo LABEL_GRAVA_TEMP
         End If
 
 LABEL_RECRIA_TRPLCAPACOMP:
         If (mClasseBD = 1) Then
-            sSQL = "ALTER TABLE TRN_PLANOCAP_ACOMP" & sAreaModifica & sAreaConstraint
+            sSQL = "ALTER TABLE TRN_PLANOCAP_ACOMP" & sAlt & sAP
             sSQL = sSQL & "pcaCodHabilConhecimento " & fTpDado(10, 8, False, 2)
-            sSQL = sSQL & sAntSetProgresso
+            sSQL = sSQL & sFP
             oPilha.Push(28)
             GoTo LABEL_EXECUTA
         Else
@@ -626,22 +626,22 @@ LABEL_COPIA_TRPLCAPACOMP:
 LABEL_ALTERA_TRPLCAPVLR:
         sProcesso = "Alterando TRN_PLANOCAP_VALORES"
         If mClasseBD = 0 Then
-            sSQL = "ALTER TABLE TRN_PLANOCAP_VALORES" & sAreaModifica & sAreaConstraint
+            sSQL = "ALTER TABLE TRN_PLANOCAP_VALORES" & sAlt & sAP
             sSQL = sSQL & "pcvCodHabilConhecimento " & fTpDado(10, 8, False, 2)
-            sSQL = sSQL & sAntSetProgresso
+            sSQL = sSQL & sFP
             oPilha.Push(32)
             GoTo LABEL_EXECUTA
         Else
-            sCliREDE = "TRN_PLANOCAP_VALORES"
+            sTabela = "TRN_PLANOCAP_VALORES"
             oPilha.Push(33)
             GoTo LABEL_GRAVA_TEMP
         End If
 
 LABEL_RECRIA_TRPLCAPVLR:
         If (mClasseBD = 1) Then
-            sSQL = "ALTER TABLE TRN_PLANOCAP_VALORES" & sAreaModifica & sAreaConstraint
+            sSQL = "ALTER TABLE TRN_PLANOCAP_VALORES" & sAlt & sAP
             sSQL = sSQL & "pcvCodHabilConhecimento " & fTpDado(10, 8, False, 2)
-            sSQL = sSQL & sAntSetProgresso
+            sSQL = sSQL & sFP
             oPilha.Push(34)
             GoTo LABEL_EXECUTA
         Else
@@ -677,9 +677,9 @@ LABEL_COPIA_TRPLCAPVLR:
 LABEL_ALTERA_TRCRSHBLTMP1:
         If Not fSeJaExisteColuna("TRN_CURSO_HABILIDADE", "chcNroGrau") Then
             sProcesso = "Alterando TRN_CURSO_HABILIDADE"
-            sSQL = "ALTER TABLE TRN_CURSO_HABILIDADE" & sAreaSQL & sAreaConstraint
+            sSQL = "ALTER TABLE TRN_CURSO_HABILIDADE" & sInc & sAP
             sSQL = sSQL & "chcNroGrau " & fTpDado(3, 0, False, 4)
-            sSQL = sSQL & sAntSetProgresso
+            sSQL = sSQL & sFP
             sSQL = sSQL
             oPilha.Push(37)
             GoTo LABEL_EXECUTA
@@ -688,22 +688,22 @@ LABEL_ALTERA_TRCRSHBLTMP1:
 LABEL_ALTERA_TRCRSHBL:
         sProcesso = "Alterando TRN_CURSO_HABILIDADE"
         If mClasseBD = 0 Then
-            sSQL = "ALTER TABLE TRN_CURSO_HABILIDADE" & sAreaModifica & sAreaConstraint
+            sSQL = "ALTER TABLE TRN_CURSO_HABILIDADE" & sAlt & sAP
             sSQL = sSQL & "chcCodHabilidade " & fTpDado(10, 8, False, 2)
-            sSQL = sSQL & sAntSetProgresso
+            sSQL = sSQL & sFP
             oPilha.Push(38)
             GoTo LABEL_EXECUTA
         Else
-            sCliREDE = "TRN_CURSO_HABILIDADE"
+            sTabela = "TRN_CURSO_HABILIDADE"
             oPilha.Push(39)
             GoTo LABEL_GRAVA_TEMP
         End If
 
 LABEL_RECRIA_TRCRSHBL:
         If (mClasseBD = 1) Then
-            sSQL = "ALTER TABLE TRN_CURSO_HABILIDADE" & sAreaModifica & sAreaConstraint
+            sSQL = "ALTER TABLE TRN_CURSO_HABILIDADE" & sAlt & sAP
             sSQL = sSQL & "chcCodHabilidade " & fTpDado(10, 8, False, 2)
-            sSQL = sSQL & sAntSetProgresso
+            sSQL = sSQL & sFP
             oPilha.Push(40)
             GoTo LABEL_EXECUTA
         Else
@@ -736,9 +736,9 @@ LABEL_COPIA_TRCRSHBL:
 LABEL_ALTERA_TRCRGHBLTMP1:
         If Not fSeJaExisteColuna("TRN_CARGO_HABILIDADE", "tchOrigem") Then
             sProcesso = "Alterando TRN_CARGO_HABILIDADE"
-            sSQL = "ALTER TABLE TRN_CARGO_HABILIDADE" & sAreaSQL & sAreaConstraint
+            sSQL = "ALTER TABLE TRN_CARGO_HABILIDADE" & sInc & sAP
             sSQL = sSQL & "tchOrigem " & fTpDado(3, 0, False, 4)
-            sSQL = sSQL & sAntSetProgresso
+            sSQL = sSQL & sFP
             sSQL = sSQL
             oPilha.Push(43)
             GoTo LABEL_EXECUTA
@@ -747,22 +747,22 @@ LABEL_ALTERA_TRCRGHBLTMP1:
 LABEL_ALTERA_TRCRGHBL:
         sProcesso = "Alterando TRN_CARGO_HABILIDADE"
         If mClasseBD = 0 Then
-            sSQL = "ALTER TABLE TRN_CARGO_HABILIDADE" & sAreaModifica & sAreaConstraint
+            sSQL = "ALTER TABLE TRN_CARGO_HABILIDADE" & sAlt & sAP
             sSQL = sSQL & "tchCodHabilConhecimento " & fTpDado(10, 8, False, 2)
-            sSQL = sSQL & sAntSetProgresso
+            sSQL = sSQL & sFP
             oPilha.Push(44)
             GoTo LABEL_EXECUTA
         Else
-            sCliREDE = "TRN_CARGO_HABILIDADE"
+            sTabela = "TRN_CARGO_HABILIDADE"
             oPilha.Push(45)
             GoTo LABEL_GRAVA_TEMP
         End If
 
 LABEL_RECRIA_TRCRGHBL:
         If (mClasseBD = 1) Then
-            sSQL = "ALTER TABLE TRN_CARGO_HABILIDADE" & sAreaModifica & sAreaConstraint
+            sSQL = "ALTER TABLE TRN_CARGO_HABILIDADE" & sAlt & sAP
             sSQL = sSQL & "tchCodHabilConhecimento " & fTpDado(10, 8, False, 2)
-            sSQL = sSQL & sAntSetProgresso
+            sSQL = sSQL & sFP
             oPilha.Push(46)
             GoTo LABEL_EXECUTA
         Else
@@ -793,22 +793,22 @@ LABEL_COPIA_TRCRGHBL:
 LABEL_ALTERA_TRHISTTRN:
         sProcesso = "Alterando TRN_HIST_TREINAMENTO"
         If mClasseBD = 0 Then
-            sSQL = "ALTER TABLE TRN_HIST_TREINAMENTO" & sAreaModifica & sAreaConstraint
+            sSQL = "ALTER TABLE TRN_HIST_TREINAMENTO" & sAlt & sAP
             sSQL = sSQL & "htrCodHabilConhecim " & fTpDado(10, 8, False, 2)
-            sSQL = sSQL & sAntSetProgresso
+            sSQL = sSQL & sFP
             oPilha.Push(49)
             GoTo LABEL_EXECUTA
         Else
-            sCliREDE = "TRN_HIST_TREINAMENTO"
+            sTabela = "TRN_HIST_TREINAMENTO"
             oPilha.Push(50)
             GoTo LABEL_GRAVA_TEMP
         End If
 
 LABEL_RECRIA_TRHISTTRN:
         If (mClasseBD = 1) Then
-            sSQL = "ALTER TABLE TRN_HIST_TREINAMENTO" & sAreaModifica & sAreaConstraint
+            sSQL = "ALTER TABLE TRN_HIST_TREINAMENTO" & sAlt & sAP
             sSQL = sSQL & "htrCodHabilConhecim " & fTpDado(10, 8, False, 2)
-            sSQL = sSQL & sAntSetProgresso
+            sSQL = sSQL & sFP
             oPilha.Push(51)
             GoTo LABEL_EXECUTA
         Else
@@ -862,22 +862,22 @@ LABEL_COPIA_TRHISTTRN:
 LABEL_ALTERA_TRHSTTRTMP:
         sProcesso = "Alterando TRN_HIST_TREIN_TEMP"
         If mClasseBD = 0 Then
-            sSQL = "ALTER TABLE TRN_HIST_TREIN_TEMP" & sAreaModifica & sAreaConstraint
+            sSQL = "ALTER TABLE TRN_HIST_TREIN_TEMP" & sAlt & sAP
             sSQL = sSQL & "htrCodHabilConhecim " & fTpDado(10, 8, False, 2)
-            sSQL = sSQL & sAntSetProgresso
+            sSQL = sSQL & sFP
             oPilha.Push(55)
             GoTo LABEL_EXECUTA
         Else
-            sCliREDE = "TRN_HIST_TREIN_TEMP"
+            sTabela = "TRN_HIST_TREIN_TEMP"
             oPilha.Push(56)
             GoTo LABEL_GRAVA_TEMP
         End If
 
 LABEL_RECRIA_TRHSTTRTMP:
         If (mClasseBD = 1) Then
-            sSQL = "ALTER TABLE TRN_HIST_TREIN_TEMP" & sAreaModifica & sAreaConstraint
+            sSQL = "ALTER TABLE TRN_HIST_TREIN_TEMP" & sAlt & sAP
             sSQL = sSQL & "htrCodHabilConhecim " & fTpDado(10, 8, False, 2)
-            sSQL = sSQL & sAntSetProgresso
+            sSQL = sSQL & sFP
             oPilha.Push(57)
             GoTo LABEL_EXECUTA
         Else
@@ -918,22 +918,22 @@ LABEL_COPIA_TRHSTTRTMP:
 LABEL_ALTERA_TRTREVTHBL:
         sProcesso = "Alterando TRN_EVENTO_HABILIDADE"
         If mClasseBD = 0 Then
-            sSQL = "ALTER TABLE TRN_EVENTO_HABILIDADE" & sAreaModifica & sAreaConstraint
+            sSQL = "ALTER TABLE TRN_EVENTO_HABILIDADE" & sAlt & sAP
             sSQL = sSQL & "ehpCodHabilConhecimento " & fTpDado(10, 8, False, 2)
-            sSQL = sSQL & sAntSetProgresso
+            sSQL = sSQL & sFP
             oPilha.Push(60)
             GoTo LABEL_EXECUTA
         Else
-            sCliREDE = "TRN_EVENTO_HABILIDADE"
+            sTabela = "TRN_EVENTO_HABILIDADE"
             oPilha.Push(61)
             GoTo LABEL_GRAVA_TEMP
         End If
 
 LABEL_RECRIA_TRTREVTHBL:
         If (mClasseBD = 1) Then
-            sSQL = "ALTER TABLE TRN_EVENTO_HABILIDADE" & sAreaModifica & sAreaConstraint
+            sSQL = "ALTER TABLE TRN_EVENTO_HABILIDADE" & sAlt & sAP
             sSQL = sSQL & "ehpCodHabilConhecimento " & fTpDado(10, 8, False, 2)
-            sSQL = sSQL & sAntSetProgresso
+            sSQL = sSQL & sFP
             oPilha.Push(62)
             GoTo LABEL_EXECUTA
         Else
@@ -1043,9 +1043,9 @@ LABEL_CRIA_CSTTPAGEND:
 LABEL_ALTERA_RESPROCSSEL:
         If Not fSeJaExisteColuna("RES_PROC_SELETIVO", "pslDataLimite") Then
             sProcesso = "Alterando RES_PROC_SELETIVO"
-            sSQL = "ALTER TABLE RES_PROC_SELETIVO" & sAreaSQL & sAreaConstraint
+            sSQL = "ALTER TABLE RES_PROC_SELETIVO" & sInc & sAP
             sSQL = sSQL & "pslDataLimite " & fTpDado(8, 0, False, 4)
-            sSQL = sSQL & sAntSetProgresso
+            sSQL = sSQL & sFP
             sSQL = sSQL
             oPilha.Push(69)
             GoTo LABEL_EXECUTA
@@ -1054,9 +1054,9 @@ LABEL_ALTERA_RESPROCSSEL:
 LABEL_ATUALIZA_CRLHSTPESSPRF:
         If Not fSeJaExisteColuna("CRL_HISTORICO_PESSOA_PERFIL", "CodAvaliador") Then
             sProcesso = "Alterando CRL_HISTORICO_PESSOA_PERFIL"
-            sSQL = "ALTER TABLE CRL_HISTORICO_PESSOA_PERFIL" & sAreaSQL & sAreaConstraint
+            sSQL = "ALTER TABLE CRL_HISTORICO_PESSOA_PERFIL" & sInc & sAP
             sSQL = sSQL & "CodAvaliador " & fTpDado(10, 15, False, 4)
-            sSQL = sSQL & sAntSetProgresso
+            sSQL = sSQL & sFP
             sSQL = sSQL
             oPilha.Push(70)
             GoTo LABEL_EXECUTA
@@ -1065,9 +1065,9 @@ LABEL_ATUALIZA_CRLHSTPESSPRF:
 LABEL_ATUALIZA_CAD_FATOR:
         If Not fSeJaExisteColuna("CAD_FATOR", "Avaliador") Then
             sProcesso = "Alterando CAD_FATOR"
-            sSQL = "ALTER TABLE CAD_FATOR" & sAreaSQL & sAreaConstraint
+            sSQL = "ALTER TABLE CAD_FATOR" & sInc & sAP
             sSQL = sSQL & "Avaliador " & fTpDado(3, 0, False, 4)
-            sSQL = sSQL & sAntSetProgresso
+            sSQL = sSQL & sFP
             oPilha.Push(71)
             GoTo LABEL_EXECUTA
         End If
@@ -1075,9 +1075,9 @@ LABEL_ATUALIZA_CAD_FATOR:
 LABEL_ALTERA_CAD_FATOR_GRAU:
         If Not fSeJaExisteColuna("CAD_FATOR_GRAU", "DescricaoWEB") Then
             sProcesso = "Alterando CAD_FATOR_GRAU"
-            sSQL = "ALTER TABLE CAD_FATOR_GRAU" & sAreaSQL & sAreaConstraint
+            sSQL = "ALTER TABLE CAD_FATOR_GRAU" & sInc & sAP
             sSQL = sSQL & "DescricaoWEB " & fTpDado(10, 254, False, 4)
-            sSQL = sSQL & sAntSetProgresso
+            sSQL = sSQL & sFP
             oPilha.Push(72)
             GoTo LABEL_EXECUTA
         End If
@@ -1895,9 +1895,9 @@ LABEL_ALTERA_PROJETO:
         If Not fSeJaExisteColuna("PROJETO", "prjHabilitado") Then
             sProcesso = "Alterando PROJETO"
             If mClasseBD = 0 Then
-                sSQL = "ALTER TABLE PROJETO" & sAreaModifica & sAreaConstraint
+                sSQL = "ALTER TABLE PROJETO" & sAlt & sAP
                 sSQL = sSQL & "prjCodProjeto " & fTpDado(10, 17, False, 2)
-                sSQL = sSQL & sAntSetProgresso
+                sSQL = sSQL & sFP
                 oPilha.Push(105)
                 GoTo LABEL_EXECUTA
             Else
@@ -1913,22 +1913,22 @@ LABEL_ALTERA_PROJETO:
 ' Reached only through Case 105. LABEL_ALTERA_PROJETO always jumps, so nothing falls through into
 ' this label.
 LABEL_ALTERA_PROJETO_1:
-        sSQL = "ALTER TABLE PROJETO" & sAreaModifica & sAreaConstraint
+        sSQL = "ALTER TABLE PROJETO" & sAlt & sAP
         sSQL = sSQL & "prjDenominacao " & fTpDado(10, 70, False, 2)
-        sSQL = sSQL & sAntSetProgresso
+        sSQL = sSQL & sFP
         oPilha.Push(106)
         GoTo LABEL_EXECUTA
 
 LABEL_ALTERA_PROJETO_2:
-        sSQL = "ALTER TABLE PROJETO" & sAreaSQL & sAreaConstraint
+        sSQL = "ALTER TABLE PROJETO" & sInc & sAP
         sSQL = sSQL & "prjHabilitado " & fTpDado(3, 0, False, 4)
-        sSQL = sSQL & sAntSetProgresso
+        sSQL = sSQL & sFP
         oPilha.Push(107)
         GoTo LABEL_EXECUTA
 
 ' Case 108 continues at LABEL_RECRIA_PROJETO with PROJETO saved in T_PROJETO.
 LABEL_GRAVA_PROJETO:
-        sCliREDE = "PROJETO"
+        sTabela = "PROJETO"
         oPilha.Push(108)
         GoTo LABEL_GRAVA_TEMP
 
@@ -1939,9 +1939,9 @@ LABEL_GRAVA_PROJETO:
 ' SELECT * would not line up.
 LABEL_RECRIA_PROJETO:
         If (mClasseBD = 1) Then
-            sSQL = "ALTER TABLE PROJETO" & sAreaModifica & sAreaConstraint
+            sSQL = "ALTER TABLE PROJETO" & sAlt & sAP
             sSQL = sSQL & "prjCodProjeto " & fTpDado(10, 17, False, 2)
-            sSQL = sSQL & sAntSetProgresso
+            sSQL = sSQL & sFP
             oPilha.Push(109)
             GoTo LABEL_EXECUTA
         Else
@@ -1950,9 +1950,9 @@ LABEL_RECRIA_PROJETO:
 
 ' Reached only through Case 109, after prjCodProjeto has been modified on the emptied table.
 LABEL_RECRIA_PROJETO_1:
-        sSQL = "ALTER TABLE PROJETO" & sAreaModifica & sAreaConstraint
+        sSQL = "ALTER TABLE PROJETO" & sAlt & sAP
         sSQL = sSQL & "prjDenominacao " & fTpDado(10, 70, False, 2)
-        sSQL = sSQL & sAntSetProgresso
+        sSQL = sSQL & sFP
         oPilha.Push(110)
         GoTo LABEL_EXECUTA
 
@@ -1962,9 +1962,9 @@ LABEL_RECRIA_PROJETO_2:
 
 ' Reached only through Case 111, after the rows are back in PROJETO.
 LABEL_RECRIA_PROJETO_3:
-        sSQL = "ALTER TABLE PROJETO" & sAreaSQL & sAreaConstraint
+        sSQL = "ALTER TABLE PROJETO" & sInc & sAP
         sSQL = sSQL & "prjHabilitado " & fTpDado(3, 0, False, 4)
-        sSQL = sSQL & sAntSetProgresso
+        sSQL = sSQL & sFP
         oPilha.Push(112)
         GoTo LABEL_EXECUTA
 
@@ -1992,9 +1992,9 @@ LABEL_COPIA_PROJETO:
         GoTo LABEL_COPIA_DADOS
 
 LABEL_COPIA_PROJETO_1:
-        sSQL = "ALTER TABLE PROJETO" & sAreaSQL & sAreaConstraint
+        sSQL = "ALTER TABLE PROJETO" & sInc & sAP
         sSQL = sSQL & "prjHabilitado " & fTpDado(3, 0, False, 4)
-        sSQL = sSQL & sAntSetProgresso
+        sSQL = sSQL & sFP
         oPilha.Push(115)
         GoTo LABEL_EXECUTA
 
@@ -2218,9 +2218,9 @@ LABEL_ALTERA_RGL_GRUPO_HORARIO_1:
         ' still gets the other.
         If Not fSeJaExisteColuna("RGL_GRUPO_HORARIO", "IndGrpHorPrincipal") Then
             sProcesso = "Alterando RGL_GRUPO_HORARIO"
-            sSQL = "ALTER TABLE RGL_GRUPO_HORARIO" & sAreaSQL & sAreaConstraint
+            sSQL = "ALTER TABLE RGL_GRUPO_HORARIO" & sInc & sAP
             sSQL = sSQL & "IndGrpHorPrincipal " & fTpDado(3, 0, False, 4)
-            sSQL = sSQL & sAntSetProgresso
+            sSQL = sSQL & sFP
             oPilha.Push(125)
             GoTo LABEL_EXECUTA
         End If
@@ -2228,9 +2228,9 @@ LABEL_ALTERA_RGL_GRUPO_HORARIO_1:
 LABEL_ALTERA_RGL_GRUPO_HORARIO_2:
         If Not fSeJaExisteColuna("RGL_GRUPO_HORARIO", "CodGrpHorPrincipal") Then
             sProcesso = "Alterando RGL_GRUPO_HORARIO"
-            sSQL = "ALTER TABLE RGL_GRUPO_HORARIO" & sAreaSQL & sAreaConstraint
+            sSQL = "ALTER TABLE RGL_GRUPO_HORARIO" & sInc & sAP
             sSQL = sSQL & "CodGrpHorPrincipal " & fTpDado(10, 8, False, 4)
-            sSQL = sSQL & sAntSetProgresso
+            sSQL = sSQL & sFP
             oPilha.Push(126)
             GoTo LABEL_EXECUTA
         End If
@@ -2258,9 +2258,9 @@ LABEL_CRIA_GPS_MAPA:
 LABEL_ALTERA_BENEFICIO:
         If Not fSeJaExisteColuna("BENEFICIO", "bnfHabilitado") Then
             sProcesso = "Alterando BENEFICIO"
-            sSQL = "ALTER TABLE BENEFICIO" & sAreaSQL & sAreaConstraint
+            sSQL = "ALTER TABLE BENEFICIO" & sInc & sAP
             sSQL = sSQL & "bnfHabilitado " & fTpDado(3, 0, False, 4)
-            sSQL = sSQL & sAntSetProgresso
+            sSQL = sSQL & sFP
             oPilha.Push(128)
             GoTo LABEL_EXECUTA
         End If
@@ -2268,9 +2268,9 @@ LABEL_ALTERA_BENEFICIO:
 LABEL_ALTERA_CES_CARGO:
         If Not fSeJaExisteColuna("CES_CARGO", "DenomEstrangeira") Then
             sProcesso = "Alterando CES_CARGO"
-            sSQL = "ALTER TABLE CES_CARGO" & sAreaSQL & sAreaConstraint
+            sSQL = "ALTER TABLE CES_CARGO" & sInc & sAP
             sSQL = sSQL & "DenomEstrangeira " & fTpDado(10, 70, False, 4)
-            sSQL = sSQL & sAntSetProgresso
+            sSQL = sSQL & sFP
             sSQL = sSQL
             oPilha.Push(129)
             GoTo LABEL_EXECUTA
@@ -2279,9 +2279,9 @@ LABEL_ALTERA_CES_CARGO:
 LABEL_ALTERA_LINHA:
         If Not fSeJaExisteColuna("LINHA", "linCodEletronico") Then
             sProcesso = "Alterando LINHA"
-            sSQL = "ALTER TABLE LINHA" & sAreaSQL & sAreaConstraint
+            sSQL = "ALTER TABLE LINHA" & sInc & sAP
             sSQL = sSQL & "linCodEletronico " & fTpDado(10, 15, False, 4)
-            sSQL = sSQL & sAntSetProgresso
+            sSQL = sSQL & sFP
             sSQL = sSQL
             oPilha.Push(130)
             GoTo LABEL_EXECUTA
@@ -2382,9 +2382,9 @@ LABEL_CRIA_FONTEREC_2:
 LABEL_ALTERA_PESSOA_CANDIDATO_0:
         If Not fSeJaExisteColuna("PESSOA_CANDIDATO", "pcaFonteRecrutamento") Then
             sProcesso = "Alterando PESSOA_CANDIDATO"
-            sSQL = "ALTER TABLE PESSOA_CANDIDATO" & sAreaSQL & sAreaConstraint
+            sSQL = "ALTER TABLE PESSOA_CANDIDATO" & sInc & sAP
             sSQL = sSQL & "pcaFonteRecrutamento " & fTpDado(10, 10, False, 4)
-            sSQL = sSQL & sAntSetProgresso
+            sSQL = sSQL & sFP
             sSQL = sSQL
             oPilha.Push(138)
             GoTo LABEL_EXECUTA
@@ -2393,9 +2393,9 @@ LABEL_ALTERA_PESSOA_CANDIDATO_0:
 LABEL_ALTERA_PESSOA_CANDIDATO_1:
         If Not fSeJaExisteColuna("PESSOA_CANDIDATO", "pcaObservacao1") Then
             sProcesso = "Alterando PESSOA_CANDIDATO"
-            sSQL = "ALTER TABLE PESSOA_CANDIDATO" & sAreaSQL & sAreaConstraint
+            sSQL = "ALTER TABLE PESSOA_CANDIDATO" & sInc & sAP
             sSQL = sSQL & "pcaObservacao1 " & fTpDado(10, 255, False, 4)
-            sSQL = sSQL & sAntSetProgresso
+            sSQL = sSQL & sFP
             sSQL = sSQL
             oPilha.Push(139)
             GoTo LABEL_EXECUTA
@@ -2404,9 +2404,9 @@ LABEL_ALTERA_PESSOA_CANDIDATO_1:
 LABEL_ALTERA_PESSOA_CANDIDATO_2:
         If Not fSeJaExisteColuna("PESSOA_CANDIDATO", "pcaObservacao2") Then
             sProcesso = "Alterando PESSOA_CANDIDATO"
-            sSQL = "ALTER TABLE PESSOA_CANDIDATO" & sAreaSQL & sAreaConstraint
+            sSQL = "ALTER TABLE PESSOA_CANDIDATO" & sInc & sAP
             sSQL = sSQL & "pcaObservacao2 " & fTpDado(10, 255, False, 4)
-            sSQL = sSQL & sAntSetProgresso
+            sSQL = sSQL & sFP
             sSQL = sSQL
             oPilha.Push(140)
             GoTo LABEL_EXECUTA
@@ -2415,9 +2415,9 @@ LABEL_ALTERA_PESSOA_CANDIDATO_2:
 LABEL_ALTERA_PESSOA_CANDIDATO_3:
         If Not fSeJaExisteColuna("PESSOA_CANDIDATO", "pcaObservacao3") Then
             sProcesso = "Alterando PESSOA_CANDIDATO"
-            sSQL = "ALTER TABLE PESSOA_CANDIDATO" & sAreaSQL & sAreaConstraint
+            sSQL = "ALTER TABLE PESSOA_CANDIDATO" & sInc & sAP
             sSQL = sSQL & "pcaObservacao3 " & fTpDado(10, 255, False, 4)
-            sSQL = sSQL & sAntSetProgresso
+            sSQL = sSQL & sFP
             sSQL = sSQL
             oPilha.Push(141)
             GoTo LABEL_EXECUTA
@@ -2426,9 +2426,9 @@ LABEL_ALTERA_PESSOA_CANDIDATO_3:
 LABEL_ALTERA_PESSOA_FUNC_1:
         If Not fSeJaExisteColuna("PESSOA_FUNC", "pfuObservacao1") Then
             sProcesso = "Alterando PESSOA_FUNC"
-            sSQL = "ALTER TABLE PESSOA_FUNC" & sAreaSQL & sAreaConstraint
+            sSQL = "ALTER TABLE PESSOA_FUNC" & sInc & sAP
             sSQL = sSQL & "pfuObservacao1 " & fTpDado(10, 255, False, 4)
-            sSQL = sSQL & sAntSetProgresso
+            sSQL = sSQL & sFP
             sSQL = sSQL
             oPilha.Push(142)
             GoTo LABEL_EXECUTA
@@ -2437,9 +2437,9 @@ LABEL_ALTERA_PESSOA_FUNC_1:
 LABEL_ALTERA_PESSOA_FUNC_2:
         If Not fSeJaExisteColuna("PESSOA_FUNC", "pfuObservacao2") Then
             sProcesso = "Alterando PESSOA_FUNC"
-            sSQL = "ALTER TABLE PESSOA_FUNC" & sAreaSQL & sAreaConstraint
+            sSQL = "ALTER TABLE PESSOA_FUNC" & sInc & sAP
             sSQL = sSQL & "pfuObservacao2 " & fTpDado(10, 255, False, 4)
-            sSQL = sSQL & sAntSetProgresso
+            sSQL = sSQL & sFP
             sSQL = sSQL
             oPilha.Push(143)
             GoTo LABEL_EXECUTA
@@ -2448,9 +2448,9 @@ LABEL_ALTERA_PESSOA_FUNC_2:
 LABEL_ALTERA_PESSOA_FUNC_3:
         If Not fSeJaExisteColuna("PESSOA_FUNC", "pfuObservacao3") Then
             sProcesso = "Alterando PESSOA_FUNC"
-            sSQL = "ALTER TABLE PESSOA_FUNC" & sAreaSQL & sAreaConstraint
+            sSQL = "ALTER TABLE PESSOA_FUNC" & sInc & sAP
             sSQL = sSQL & "pfuObservacao3 " & fTpDado(10, 255, False, 4)
-            sSQL = sSQL & sAntSetProgresso
+            sSQL = sSQL & sFP
             sSQL = sSQL
             oPilha.Push(144)
             GoTo LABEL_EXECUTA
@@ -2564,14 +2564,14 @@ TrataErro:
         ' sSQL holds the last statement stored in it, which is not always the one that failed. The
         ' DELETE and DROP in LABEL_GRAVA_TEMP and LABEL_COPIA_DADOS are executed without being
         ' stored in sSQL.
-        sREDEDesc = "(" & Err.Number & ")-" & Err.Description & vbNewLine &
+        sMsgErro = "(" & Err.Number & ")-" & Err.Description & vbNewLine &
         "Processo: " & sProcesso & vbNewLine & sSQL
-        If VB6Methods.MsgBox6(sREDEDesc & "!" & "Continua atualização?", MsgBoxStyle.YesNo, "Confirmação") = MsgBoxResult.Yes Then
+        If VB6Methods.MsgBox6(sMsgErro & "!" & "Continua atualização?", MsgBoxStyle.YesNo, "Confirmação") = MsgBoxResult.Yes Then
             ' Continues with the statement after the failing one. After a failed Execute, the
             ' step's id is still popped, and the sequence moves on.
             Resume Next
         Else
-            fSvcPack01 = sREDEDesc
+            fSvcPack01 = sMsgErro
             Resume LABEL_FIM
         End If
 
@@ -2614,20 +2614,20 @@ LABEL_EXECUTA:
         GoTo LABEL_PILHA
 
 ' Puts the rows saved by LABEL_GRAVA_TEMP back into the altered or recreated table, then drops
-' T_<table>. sCliREDE must still name the table saved by the most recent LABEL_GRAVA_TEMP. SELECT
+' T_<table>. sTabela must still name the table saved by the most recent LABEL_GRAVA_TEMP. SELECT
 ' * copies by column position, so the target must have the same columns, in the same order, as the
 ' saved copy. That is why chcNroGrau and tchOrigem are added before their tables are saved, and
 ' prjHabilitado only after PROJETO is copied back.
 LABEL_COPIA_DADOS:
         ' These statements are not passed through AtualizaPostgres and do not advance the progress
         ' counter.
-        sSQL = "INSERT INTO " & sCliREDE & " SELECT * FROM T_" & sCliREDE
+        sSQL = "INSERT INTO " & sTabela & " SELECT * FROM T_" & sTabela
         mHdlADO.Execute(sSQL)
-        mHdlADO.Execute("DROP TABLE T_" & sCliREDE)
+        mHdlADO.Execute("DROP TABLE T_" & sTabela)
         VB6Methods.DoEvents6()
         GoTo LABEL_PILHA
 
-' Saves sCliREDE into T_<table> before its columns change. This is reached only when mClasseBD is
+' Saves sTabela into T_<table> before its columns change. This is reached only when mClasseBD is
 ' not 0, because engine 0 alters these tables in place and never saves them. With mClasseBD = 1
 ' the original table is kept but emptied, so the ALTER ... MODIFY that follows runs on an empty
 ' table. Any other engine drops the original, and the next step creates it again with the new key.
@@ -2637,16 +2637,16 @@ LABEL_GRAVA_TEMP:
             ' CREATE TABLE ... AS SELECT copies the columns and rows but not the primary key or
             ' the indexes. That is why the original, which still has them, is emptied with DELETE
             ' rather than dropped.
-            sSQL = "CREATE " & mTableComplemento & " TABLE T_" & sCliREDE & " AS SELECT * FROM " & sCliREDE
+            sSQL = "CREATE " & mTableComplemento & " TABLE T_" & sTabela & " AS SELECT * FROM " & sTabela
             mHdlADO.Execute(sSQL)
-            mHdlADO.Execute("DELETE FROM " & sCliREDE)
+            mHdlADO.Execute("DELETE FROM " & sTabela)
         Else
             ' SELECT ... INTO creates T_<table> itself and fails if a table with that name already
             ' exists. The original is dropped only after this statement, so its indexes go with it
             ' and must be built again by the recreate path.
-            sSQL = "SELECT * INTO T_" & sCliREDE & " FROM " & sCliREDE
+            sSQL = "SELECT * INTO T_" & sTabela & " FROM " & sTabela
             mHdlADO.Execute(sSQL)
-            mHdlADO.Execute("DROP TABLE " & sCliREDE)
+            mHdlADO.Execute("DROP TABLE " & sTabela)
         End If
         VB6Methods.DoEvents6()
 
