@@ -306,7 +306,7 @@ CONTINUA:
 		
 		iAux1 = iAux1 + 1
 		
-		iErro = CShort(oProg.CR_SetProgresso(sMsgAux1, CShort(iAux1 * dIncremento)))
+		iErro = oProg.CR_SetProgresso(sMsgAux1, CShort(iAux1 * dIncremento))
 		
 		' Lets the form repaint the progress between statements.
 		VB6Methods.DoEvents6()

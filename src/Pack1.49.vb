@@ -166,7 +166,7 @@ Partial Module Pack1
 		End If
 
 		iConta = iConta + 1
-		i = CShort(oProg.CR_SetProgresso(sProcesso, CShort(iConta * iIntervalo)))
+		i = oProg.CR_SetProgresso(sProcesso, CShort(iConta * iIntervalo))
 		DoEvents6()
 
 		' An empty stack means a jump reached SCRIPT without a code. This raises error 3 into
@@ -507,7 +507,7 @@ Partial Module Pack1
 		End If
 
 		iConta = iConta + 1
-		i = CShort(oProg.CR_SetProgresso(sProcesso, CShort(iConta * iIntervalo)))
+		i = oProg.CR_SetProgresso(sProcesso, CShort(iConta * iIntervalo))
 		DoEvents6()
 		' SCRIPT is shared by every step and returns through the pop at RETORNO.
 		GoTo RETORNO

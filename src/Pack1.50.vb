@@ -190,7 +190,7 @@ fim0:
         Exit Function
         '
 NextStep:
-		sErro = "(" & CStr(Err.Number) & ")-" & Err.Description & vbCrLf & "Processo: " & sProcesso & vbCrLf & sSql
+		sErro = "(" & Err.Number & ")-" & Err.Description & vbCrLf & "Processo: " & sProcesso & vbCrLf & sSql
 		If MsgBox6(sErro & "!Continua atualização?", MsgBoxStyle.YesNo, "Confirmação") = MsgBoxResult.Yes Then
 			' Resume Next continues after the failed statement. The return number was pushed
 			' before the jump, so a failed Execute still reaches the pop and returns to the next

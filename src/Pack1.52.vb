@@ -127,7 +127,7 @@ Linha_Final_Depois:
         Exit Function
 
 Linha_Erro:
-        sErro = "(" & CStr(Err.Number) & ")-" & Err.Description & vbCrLf & _
+        sErro = "(" & Err.Number & ")-" & Err.Description & vbCrLf & _
                 "Processo: " & sOperacao & vbCrLf & _
                 I_Sql
         ' Yes resumes after the failing statement, so a failed Execute still reaches the Pop and
@@ -251,7 +251,7 @@ Linha_Final_Depois:
         Exit Function
 
 Linha_Erro:
-        sErro = "(" & CStr(Err.Number) & ")-" & Err.Description & vbCrLf & _
+        sErro = "(" & Err.Number & ")-" & Err.Description & vbCrLf & _
                 "Processo: " & sOperacao & vbCrLf & _
                 I_Sql
         If VB6Methods.MsgBox6(sErro & "!Continua atualização?", vbYesNo, "Confirmação") = MsgBoxResult.Yes Then

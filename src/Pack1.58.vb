@@ -421,7 +421,7 @@ JUMP_OVER1:
         GoTo begin
 JUMP_OVER:
         ' The bar is set to 100 whether or not anything was created.
-        oProg.CR_SetProgresso("Setando Versão", CShort(100))
+        oProg.CR_SetProgresso("Setando Versão", 100)
 
         fSvcPack620 = ""
 EXIT_PROCEDURE:
@@ -573,7 +573,7 @@ JUMP_OVER:
         End If
 
 JUMP_OVER2:
-        oProg.CR_SetProgresso("Setando Versão", CShort(100))
+        oProg.CR_SetProgresso("Setando Versão", 100)
 
         fSvcPack621 = ""
 EXIT_PROCEDURE:

@@ -40,7 +40,7 @@ Partial Module Pack1
 
 		Dim pPasso As Double = 100 / 17
 		Dim pCont As Short = 0
-		oProg.CR_SetProgresso("Verificação", pPasso * CDbl(1))
+		oProg.CR_SetProgresso("Verificação", pPasso * 1)
 		VBLibrary.VB6Methods.DoEvents6()
 
 		' The tablespace clauses are only added when mClasseBD is 1. The prompt is only shown

@@ -90,7 +90,7 @@ Partial Module Pack1
 ' These labels are reached in three ways: from the Else branch when the table already exists, from
 ' the Select after success, and from the error handler through Resume Terminar.
 TerminarX:
-            oProg.CR_SetProgresso("Setando Versão", CShort(100))
+            oProg.CR_SetProgresso("Setando Versão", 100)
             fSvcPack637 = ""
 Terminar:
             oProg.CR_Termina()
@@ -116,7 +116,7 @@ Terminar:
         iContador = iContador + 1
         ' Progress is step count times Percentual. One step gives 100; fSvcPack638 and fSvcPack639,
         ' with five steps each, use 100 / 5 so they also end at 100.
-        iPos = CShort(oProg.CR_SetProgresso(TableName, CShort(iContador * Percentual)))
+        iPos = oProg.CR_SetProgresso(TableName, CShort(iContador * Percentual))
         VB6Methods.DoEvents6()
 
         ' An empty stack means this block was reached without a return code. Raising error 3 sends
@@ -134,7 +134,7 @@ Terminar:
 
 TrataErro:
 
-        slError = "(" & CStr(Err.Number) & ")-" & Err.Description & vbNewLine & "Processo: " & TableName & vbNewLine & mSQLAtualiza
+        slError = "(" & Err.Number & ")-" & Err.Description & vbNewLine & "Processo: " & TableName & vbNewLine & mSQLAtualiza
 
         ' Answering Yes resumes after the failing statement. When Execute fails, the progress
         ' update and the Pop still run, so the failed step is skipped and the next one continues.
@@ -218,7 +218,7 @@ TrataErro:
             stPos.Push(1)
         Else
 TerminarX:
-            oProg.CR_SetProgresso("Setando Versão", CShort(100))
+            oProg.CR_SetProgresso("Setando Versão", 100)
             fSvcPack645 = ""
 Terminar:
             oProg.CR_Termina()
@@ -238,7 +238,7 @@ Terminar:
         End If
 
         iContador = iContador + 1
-        iPos = CShort(oProg.CR_SetProgresso(TableName, CShort(iContador * Percentual)))
+        iPos = oProg.CR_SetProgresso(TableName, CShort(iContador * Percentual))
         VB6Methods.DoEvents6()
 
         If stPos.Count = 0 Then
@@ -254,7 +254,7 @@ Terminar:
 
 TrataErro:
 
-        slError = "(" & CStr(Err.Number) & ")-" & Err.Description & vbNewLine & "Processo: " & TableName & vbNewLine & mSQLAtualiza
+        slError = "(" & Err.Number & ")-" & Err.Description & vbNewLine & "Processo: " & TableName & vbNewLine & mSQLAtualiza
 
         If VB6Methods.MsgBox6(slError & "!Continua atualização?", MsgBoxStyle.YesNo, "Confirmação") = MsgBoxResult.Yes Then
             Resume Next
@@ -379,7 +379,7 @@ Retorno5:
         End If
 
 TerminarX:
-        oProg.CR_SetProgresso("Setando Versão", CShort(100))
+        oProg.CR_SetProgresso("Setando Versão", 100)
         fSvcPack638 = ""
 Terminar:
         oProg.CR_Termina()
@@ -387,7 +387,7 @@ Terminar:
 
 TrataErro:
 
-        slError = "(" & CStr(Err.Number) & ")-" & Err.Description & vbNewLine & "Processo: " & TableName & vbNewLine & mSQLAtualiza
+        slError = "(" & Err.Number & ")-" & Err.Description & vbNewLine & "Processo: " & TableName & vbNewLine & mSQLAtualiza
 
         If VB6Methods.MsgBox6(slError & "!Continua atualização?", MsgBoxStyle.YesNo, "Confirmação") = MsgBoxResult.Yes Then
             Resume Next
@@ -411,7 +411,7 @@ Executa:
         End If
 
         iContador = iContador + 1
-        iPos = CShort(oProg.CR_SetProgresso(TableName, CShort(iContador * Percentual)))
+        iPos = oProg.CR_SetProgresso(TableName, CShort(iContador * Percentual))
         VB6Methods.DoEvents6()
 
         If stPos.Count = 0 Then
@@ -555,7 +555,7 @@ Retorno5:
 ' Reached after the last step or when every check finds its column or table already present. That
 ' case executes nothing and still returns "".
 TerminarX:
-        oProg.CR_SetProgresso("Setando Versão", CShort(100))
+        oProg.CR_SetProgresso("Setando Versão", 100)
         fSvcPack639 = ""
 Terminar:
         oProg.CR_Termina()
@@ -563,7 +563,7 @@ Terminar:
 
 TrataErro:
 
-        slError = "(" & CStr(Err.Number) & ")-" & Err.Description & vbNewLine & "Processo: " & TableName & vbNewLine & mSQLAtualiza
+        slError = "(" & Err.Number & ")-" & Err.Description & vbNewLine & "Processo: " & TableName & vbNewLine & mSQLAtualiza
 
         If VB6Methods.MsgBox6(slError & "!Continua atualização?", MsgBoxStyle.YesNo, "Confirmação") = MsgBoxResult.Yes Then
             Resume Next
@@ -585,7 +585,7 @@ Executa:
         End If
 
         iContador = iContador + 1
-        iPos = CShort(oProg.CR_SetProgresso(TableName, CShort(iContador * Percentual)))
+        iPos = oProg.CR_SetProgresso(TableName, CShort(iContador * Percentual))
         VB6Methods.DoEvents6()
 
         If stPos.Count = 0 Then

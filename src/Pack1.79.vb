@@ -1017,9 +1017,9 @@ Partial Module Pack1
         If mClasseBD = 0 Then
             ' InStr returns 0 when the text is absent. DROP TABLE and CREATE INDEX statements
             ' never match, so only new tables get sSetPermiteStrNula.
-            lPos1 = CShort(InStr(lSQL, "CREATE " & mTableComplemento & " TABLE"))
+            lPos1 = InStr(lSQL, "CREATE " & mTableComplemento & " TABLE")
             If lPos1 Then
-                lPos2 = CShort(InStr(lSQL, "("))
+                lPos2 = InStr(lSQL, "(")
                 ' In a CREATE TABLE statement the first "(" opens the column list, so the text
                 ' before it ends with the table name.
                 lNomeTabela = Trim(Mid$(lSQL, lPos1 + Len("CREATE " & mTableComplemento & " TABLE"), lPos2 - lPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
@@ -1030,7 +1030,7 @@ Partial Module Pack1
         ' Counts only statements that were run, and at most 49 steps can push. The largest value
         ' is 49 * lPercent = 100, which fits the CShort conversion.
         lTotal = lTotal + 1
-        lPos1 = CShort(oProg.CR_SetProgresso(lProcesso, CShort(lTotal * lPercent)))
+        lPos1 = oProg.CR_SetProgresso(lProcesso, CShort(lTotal * lPercent))
         VB6Methods.DoEvents6()
 
         ' Arriving here with an empty stack means a jump reached FunctionA without pushing a

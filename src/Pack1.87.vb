@@ -83,7 +83,7 @@ Sair_:
 Erro_:
         ' mSQL and sProcesso still hold the failing step, so the message shows both the step and
         ' its statement.
-        sMensagem = "(" & CStr(Err.Number) & ")-" & Err.Description & vbCrLf & "Processo: " & sProcesso & vbCrLf & mSQL
+        sMensagem = "(" & Err.Number & ")-" & Err.Description & vbCrLf & "Processo: " & sProcesso & vbCrLf & mSQL
         ' Yes resumes at the statement after the one that failed. A failed Execute still counts
         ' the step and pops mPilha, so the next step runs.
         If VB6Methods.MsgBox6(sMensagem & "!Continua atualização?", MsgBoxStyle.YesNo, "Confirmação") = MsgBoxResult.Yes Then
@@ -100,17 +100,17 @@ Executa_:
         If mClasseBD = 0 Then
             ' Only CREATE TABLE statements match. ALTER steps leave iStart at 0 and skip this
             ' block.
-            iStart = CShort(InStr(mSQL, "CREATE " & mTableComplemento & " TABLE"))
+            iStart = InStr(mSQL, "CREATE " & mTableComplemento & " TABLE")
             If iStart <> 0 Then
-                iEnd = CShort(InStr(mSQL, "("))
+                iEnd = InStr(mSQL, "(")
                 sNomeTabela = Trim(Mid(mSQL, iStart + Len("CREATE " & mTableComplemento & " TABLE"), iEnd - iStart - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(sNomeTabela)
             End If
         End If
         ' Each step adds 100, so the first step reports 100 and the second 200. CShort holds up to
         ' 327 steps (32,700); the 328th overflows and goes to Erro_.
-        iRecFinal = CShort(iRecFinal + 1)
-        iStart = CShort(oProg.CR_SetProgresso(sProcesso, CShort(iRecFinal * nTotalAProcessar)))
+        iRecFinal = iRecFinal + 1
+        iStart = oProg.CR_SetProgresso(sProcesso, CShort(iRecFinal * nTotalAProcessar))
         ' This lets the progress window repaint between statements. Interruption was turned off
         ' above, so the user cannot stop the run from there.
         VB6Methods.DoEvents6()
@@ -174,7 +174,7 @@ Sair_:
         Exit Function
 
 Erro_:
-        sMensagem = "(" & CStr(Err.Number) & ")-" & Err.Description & vbCrLf & "Processo: " & sProcesso & vbCrLf & mSQL
+        sMensagem = "(" & Err.Number & ")-" & Err.Description & vbCrLf & "Processo: " & sProcesso & vbCrLf & mSQL
         If VB6Methods.MsgBox6(sMensagem & "!Continua atualização?", MsgBoxStyle.YesNo, "Confirmação") = MsgBoxResult.Yes Then
             Resume Next
         End If
@@ -375,7 +375,7 @@ Sair_:
         Exit Function
 
 Erro_:
-        sMensagem = "(" & CStr(Err.Number) & ")-" & Err.Description & vbCrLf & "Processo: " & sProcesso & vbCrLf & mSQL
+        sMensagem = "(" & Err.Number & ")-" & Err.Description & vbCrLf & "Processo: " & sProcesso & vbCrLf & mSQL
         If VB6Methods.MsgBox6(sMensagem & "!Continua atualização?", MsgBoxStyle.YesNo, "Confirmação") = MsgBoxResult.Yes Then
             Resume Next
         End If
@@ -386,15 +386,15 @@ Executa_:
         Call AtualizaPostgres(mSQL)
         mHdlADO.Execute(mSQL)
         If mClasseBD = 0 Then
-            iStart = CShort(InStr(mSQL, "CREATE " & mTableComplemento & " TABLE"))
+            iStart = InStr(mSQL, "CREATE " & mTableComplemento & " TABLE")
             If iStart <> 0 Then
-                iEnd = CShort(InStr(mSQL, "("))
+                iEnd = InStr(mSQL, "(")
                 sNomeTabela = Trim(Mid(mSQL, iStart + Len("CREATE " & mTableComplemento & " TABLE"), iEnd - iStart - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(sNomeTabela)
             End If
         End If
-        iRecFinal = CShort(iRecFinal + 1)
-        iStart = CShort(oProg.CR_SetProgresso(sProcesso, CShort(iRecFinal * nTotalAProcessar)))
+        iRecFinal = iRecFinal + 1
+        iStart = oProg.CR_SetProgresso(sProcesso, CShort(iRecFinal * nTotalAProcessar))
         VB6Methods.DoEvents6()
         If mPilha.Count = 0 Then Err.Raise(3)
         Select Case mPilha.Pop()
@@ -467,7 +467,7 @@ Sair_:
         Exit Function
 
 Erro_:
-        sMensagem = "(" & CStr(Err.Number) & ")-" & Err.Description & vbCrLf & "Processo: " & sProcesso & vbCrLf & mSQL
+        sMensagem = "(" & Err.Number & ")-" & Err.Description & vbCrLf & "Processo: " & sProcesso & vbCrLf & mSQL
         If VB6Methods.MsgBox6(sMensagem & "!Continua atualização?", MsgBoxStyle.YesNo, "Confirmação") = MsgBoxResult.Yes Then
             Resume Next
         End If
@@ -478,15 +478,15 @@ Executa_:
         Call AtualizaPostgres(mSQL)
         mHdlADO.Execute(mSQL)
         If mClasseBD = 0 Then
-            iStart = CShort(InStr(mSQL, "CREATE " & mTableComplemento & " TABLE"))
+            iStart = InStr(mSQL, "CREATE " & mTableComplemento & " TABLE")
             If iStart <> 0 Then
-                iEnd = CShort(InStr(mSQL, "("))
+                iEnd = InStr(mSQL, "(")
                 sNomeTabela = Trim(Mid(mSQL, iStart + Len("CREATE " & mTableComplemento & " TABLE"), iEnd - iStart - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(sNomeTabela)
             End If
         End If
-        iRecFinal = CShort(iRecFinal + 1)
-        iStart = CShort(oProg.CR_SetProgresso(sProcesso, CShort(iRecFinal * nTotalAProcessar)))
+        iRecFinal = iRecFinal + 1
+        iStart = oProg.CR_SetProgresso(sProcesso, CShort(iRecFinal * nTotalAProcessar))
         VB6Methods.DoEvents6()
         If mPilha.Count = 0 Then Err.Raise(3)
         Select Case mPilha.Pop()
