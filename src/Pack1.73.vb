@@ -96,10 +96,8 @@ Partial Module Pack1
         'INICIO - MODIFICACOES
         If Not fSeJaExisteColuna("PESSOA_FISICA", "pfiEscaninho") Then
             sTabela = "Alterando PESSOA_FISICA"
-            Dim nCmd_0002 As String
             lngText = "ALTER TABLE PESSOA_FISICA" & sInc & sAP
-            nCmd_0002 = "pfiEscaninho " & fTpDado(eTpDado.eChar, 20, False, 4)
-            lngText = lngText & nCmd_0002 & sFP
+            lngText = lngText & "pfiEscaninho " & fTpDado(eTpDado.eChar, 20, False, 4) & sFP
             ' The number pushed must match a Case in the Select Case after ProximoBloco. That Case
             ' jumps back to Apoio1 so execution carries on after this step.
             lStack.Push(1)
@@ -262,42 +260,20 @@ Apoio1:
         ' table still exists and creation is skipped through Apoio2.
         If Not fSeJaExisteTabela("CST_INTEGCONSIGNADO") Then
             sTabela = "Criando CST_INTEGCONSIGNADO"
-            Dim nCmd_0003 As String
-            Dim nCmd_0004 As String
-            Dim nCmd_0005 As String
-            Dim nCmd_0006 As String
-            Dim nCmd_0007 As String
             ' Column fragments are appended with no separator here, so each fTpDado result must
             ' end with its own separator before the next column or the Constraint clause.
             lngText = "CREATE " & mTableComplemento & " TABLE CST_INTEGCONSIGNADO" & " ("
-            nCmd_0003 = fTpDado(eTpDado.eChar, 6, True, 0)
-            lngText = lngText + "Competencia " & nCmd_0003
-            nCmd_0004 = fTpDado(eTpDado.eNumber, 4, True, 0)
-            lngText = lngText + "Parcela " & nCmd_0004
-            nCmd_0005 = fTpDado(eTpDado.eNumber, 4, True, 0)
-            lngText = lngText + "Folha " & nCmd_0005
-            nCmd_0006 = fTpDado(eTpDado.eNumber, 10, True, 0)
-            lngText = lngText + "CodPessoa " & nCmd_0006
-            nCmd_0007 = fTpDado(eTpDado.eChar, 3, True, 0)
-            lngText = lngText + "CodEmpresa " & nCmd_0007
-            Dim nCmd_0008 As String
-            nCmd_0008 = fTpDado(eTpDado.eChar, 5, True, 0)
-            lngText = lngText + "CodFilial " & nCmd_0008
-            Dim nCmd_0009 As String
-            nCmd_0009 = fTpDado(eTpDado.eChar, 17, False, 0)
-            lngText = lngText + "CodLotacao " & nCmd_0009
-            Dim nCmd_0010 As String
-            nCmd_0010 = fTpDado(eTpDado.eDecimal, 3, False, 0)
-            lngText = lngText + "ParcelaValor " & nCmd_0010
-            Dim nCmd_0011 As String
-            nCmd_0011 = fTpDado(eTpDado.eNumber, 10, False, 0)
-            lngText = lngText + "Estacao " & nCmd_0011
-            Dim nCmd_0012 As String
-            nCmd_0012 = fTpDado(eTpDado.eNumber, 1, False, 0)
-            lngText = lngText + "Aprovado " & nCmd_0012
-            Dim nCmd_0013 As String
-            nCmd_0013 = fTpDado(eTpDado.eChar, 256, False, 0)
-            lngText = lngText + "registro " & nCmd_0013
+            lngText = lngText + "Competencia " & fTpDado(eTpDado.eChar, 6, True, 0)
+            lngText = lngText + "Parcela " & fTpDado(eTpDado.eNumber, 4, True, 0)
+            lngText = lngText + "Folha " & fTpDado(eTpDado.eNumber, 4, True, 0)
+            lngText = lngText + "CodPessoa " & fTpDado(eTpDado.eNumber, 10, True, 0)
+            lngText = lngText + "CodEmpresa " & fTpDado(eTpDado.eChar, 3, True, 0)
+            lngText = lngText + "CodFilial " & fTpDado(eTpDado.eChar, 5, True, 0)
+            lngText = lngText + "CodLotacao " & fTpDado(eTpDado.eChar, 17, False, 0)
+            lngText = lngText + "ParcelaValor " & fTpDado(eTpDado.eDecimal, 3, False, 0)
+            lngText = lngText + "Estacao " & fTpDado(eTpDado.eNumber, 10, False, 0)
+            lngText = lngText + "Aprovado " & fTpDado(eTpDado.eNumber, 1, False, 0)
+            lngText = lngText + "registro " & fTpDado(eTpDado.eChar, 256, False, 0)
             lngText = lngText + "Constraint CSTINTCONSIG "
             ' The key is (Competencia, parcela, CodPessoa). A person can have only one row per
             ' competence and installment, whatever the Folha, company or branch.
@@ -452,55 +428,23 @@ ProximoBloco:
         'INICIO - MODIFICACOES
         If Not fSeJaExisteTabela("CAD_CNES") Then
             sTabela = "Criando CAD_CNES"
-            Dim nCmd_0014 As String
-            Dim nCmd_0015 As String
-            Dim nCmd_0016 As String
-            Dim nCmd_0017 As String
-            Dim nCmd_0018 As String
-            Dim nCmd_0019 As String
-            Dim nCmd_0020 As String
-            Dim nCmd_0021 As String
-            Dim nCmd_0022 As String
-            Dim nCmd_0023 As String
-            Dim nCmd_0024 As String
-            Dim nCmd_0025 As String
-            Dim nCmd_0026 As String
-            Dim nCmd_0027 As String
             lngText = "CREATE " & mTableComplemento & " TABLE CAD_CNES" & " ("
-            nCmd_0014 = fTpDado(eTpDado.eChar, 10, True, 0)
-            lngText = lngText + "codCNES " & nCmd_0014
-            nCmd_0015 = fTpDado(eTpDado.eChar, 80, False, 0)
-            lngText = lngText + "NomeUnidade " & nCmd_0015
-            nCmd_0016 = fTpDado(eTpDado.eChar, 2, False, 0)
-            lngText = lngText + "CodTipoLogradouro " & nCmd_0016
-            nCmd_0017 = fTpDado(eTpDado.eChar, 20, False, 0)
-            lngText = lngText + "TipoLogradouro " & nCmd_0017
-            nCmd_0018 = fTpDado(eTpDado.eChar, 80, False, 0)
-            lngText = lngText + "EndRua " & nCmd_0018
-            nCmd_0019 = fTpDado(eTpDado.eChar, 10, False, 0)
-            lngText = lngText + "EndNumero " & nCmd_0019
-            nCmd_0020 = fTpDado(eTpDado.eChar, 60, False, 0)
-            lngText = lngText + "EndComplem " & nCmd_0020
-            nCmd_0021 = fTpDado(eTpDado.eChar, 60, False, 0)
-            lngText = lngText + "EndBairro " & nCmd_0021
-            nCmd_0022 = fTpDado(eTpDado.eChar, 60, False, 0)
-            lngText = lngText + "EndCidade " & nCmd_0022
-            nCmd_0023 = fTpDado(eTpDado.eChar, 2, False, 0)
-            lngText = lngText + "EndEstado " & nCmd_0023
-            nCmd_0024 = fTpDado(eTpDado.eChar, 8, False, 0)
-            lngText = lngText + "EndCEP " & nCmd_0024
-            nCmd_0025 = fTpDado(eTpDado.eChar, 20, False, 0)
-            lngText = lngText + "Telefone " & nCmd_0025
-            nCmd_0026 = fTpDado(eTpDado.eChar, 10, False, 0)
-            lngText = lngText + "Ramal " & nCmd_0026
-            nCmd_0027 = fTpDado(eTpDado.eChar, 15, False, 0)
-            lngText = lngText + "CodMunIBGE " & nCmd_0027
-            Dim nCmd_0028 As String
-            nCmd_0028 = fTpDado(eTpDado.eChar, 100, False, 0)
-            lngText = lngText + "email " & nCmd_0028
-            Dim nCmd_0029 As String
-            nCmd_0029 = fTpDado(eTpDado.eBoolean, 0, False, 0)
-            lngText = lngText + "Habilitado " & nCmd_0029
+            lngText = lngText + "codCNES " & fTpDado(eTpDado.eChar, 10, True, 0)
+            lngText = lngText + "NomeUnidade " & fTpDado(eTpDado.eChar, 80, False, 0)
+            lngText = lngText + "CodTipoLogradouro " & fTpDado(eTpDado.eChar, 2, False, 0)
+            lngText = lngText + "TipoLogradouro " & fTpDado(eTpDado.eChar, 20, False, 0)
+            lngText = lngText + "EndRua " & fTpDado(eTpDado.eChar, 80, False, 0)
+            lngText = lngText + "EndNumero " & fTpDado(eTpDado.eChar, 10, False, 0)
+            lngText = lngText + "EndComplem " & fTpDado(eTpDado.eChar, 60, False, 0)
+            lngText = lngText + "EndBairro " & fTpDado(eTpDado.eChar, 60, False, 0)
+            lngText = lngText + "EndCidade " & fTpDado(eTpDado.eChar, 60, False, 0)
+            lngText = lngText + "EndEstado " & fTpDado(eTpDado.eChar, 2, False, 0)
+            lngText = lngText + "EndCEP " & fTpDado(eTpDado.eChar, 8, False, 0)
+            lngText = lngText + "Telefone " & fTpDado(eTpDado.eChar, 20, False, 0)
+            lngText = lngText + "Ramal " & fTpDado(eTpDado.eChar, 10, False, 0)
+            lngText = lngText + "CodMunIBGE " & fTpDado(eTpDado.eChar, 15, False, 0)
+            lngText = lngText + "email " & fTpDado(eTpDado.eChar, 100, False, 0)
+            lngText = lngText + "Habilitado " & fTpDado(eTpDado.eBoolean, 0, False, 0)
             lngText = lngText + "Constraint PK_CADCNES "
             ' codCNES alone is the key, so each code can appear only once in the registry.
             lngText = lngText + "Primary Key(codCNES)"
@@ -519,10 +463,8 @@ Apoio1:
         ' that table.
         If Not fSeJaExisteColuna("EXAME_MEDICO_PESSOA", "expESCodCNES") Then
             sTabela = "Alterando EXAME_MEDICO_PESSOA"
-            Dim nCmd_0030 As String
             lngText = "ALTER TABLE EXAME_MEDICO_PESSOA" & sInc & sAP
-            nCmd_0030 = "expESCodCNES " & fTpDado(eTpDado.eChar, 20, False, 4)
-            lngText = lngText & nCmd_0030 & sFP
+            lngText = lngText & "expESCodCNES " & fTpDado(eTpDado.eChar, 20, False, 4) & sFP
             lStack.Push(2)
             GoTo ProximoBloco
         End If
@@ -530,10 +472,8 @@ Apoio2:
 
         If Not fSeJaExisteColuna("SAU_ASO", "asoESprocRealizado") Then
             sTabela = "Alterando SAU_ASO"
-            Dim nCmd_0031 As String
             lngText = "ALTER TABLE SAU_ASO" & sInc & sAP
-            nCmd_0031 = "asoESprocRealizado " & fTpDado(eTpDado.eChar, 10, False, 4)
-            lngText = lngText & nCmd_0031 & sFP
+            lngText = lngText & "asoESprocRealizado " & fTpDado(eTpDado.eChar, 10, False, 4) & sFP
             lStack.Push(3)
             GoTo ProximoBloco
         End If
@@ -541,10 +481,8 @@ Apoio3:
 
         If Not fSeJaExisteColuna("RACACOR", "cadCodRAIS") Then
             sTabela = "Alterando RACACOR"
-            Dim nCmd_0032 As String
             lngText = "ALTER TABLE RACACOR" & sInc & sAP
-            nCmd_0032 = "cadCodRAIS " & fTpDado(eTpDado.eChar, 2, False, 4)
-            lngText = lngText & nCmd_0032 & sFP
+            lngText = lngText & "cadCodRAIS " & fTpDado(eTpDado.eChar, 2, False, 4) & sFP
             lStack.Push(4)
             GoTo ProximoBloco
         End If
@@ -688,79 +626,33 @@ ProximoBloco:
         'INICIO - MODIFICACOES
         If Not fSeJaExisteTabela("HIST_FUNCAO_CONFIANCA") Then
             sTabela = "Criando HIST_FUNCAO_CONFIANCA"
-            Dim nCmd_0033 As String
-            Dim nCmd_0034 As String
-            Dim nCmd_0035 As String
-            Dim nCmd_0036 As String
-            Dim nCmd_0037 As String
-            Dim nCmd_0038 As String
-            Dim nCmd_0039 As String
-            Dim nCmd_0040 As String
-            Dim nCmd_0041 As String
-            Dim nCmd_0042 As String
-            Dim nCmd_0043 As String
-            Dim nCmd_0044 As String
-            Dim nCmd_0045 As String
-            Dim nCmd_0046 As String
-            Dim nCmd_0047 As String
-            Dim nCmd_0048 As String
-            Dim nCmd_0049 As String
-            Dim nCmd_0050 As String
-            Dim nCmd_0051 As String
-            Dim nCmd_0052 As String
-            Dim nCmd_0053 As String
-            Dim nCmd_0054 As String
-            Dim nCmd_0055 As String
             lngText = "CREATE " & mTableComplemento & " TABLE HIST_FUNCAO_CONFIANCA" & " ("
-            nCmd_0033 = fTpDado(eTpDado.eNumber, 0, True, 0)
-            lngText = lngText + "CodPessoaTitular " & nCmd_0033
-            nCmd_0034 = fTpDado(eTpDado.eChar, 3, True, 0)
-            lngText = lngText + "CodEmpresaTit " & nCmd_0034
-            nCmd_0035 = fTpDado(eTpDado.eNumber, 0, True, 0)
-            lngText = lngText + "FilialTit " & nCmd_0035
-            nCmd_0036 = fTpDado(eTpDado.eChar, 8, True, 0)
-            lngText = lngText + "CodTabelaTit " & nCmd_0036
-            nCmd_0037 = fTpDado(eTpDado.eDate, 0, True, 0)
-            lngText = lngText + "DataVigenciaTit " & nCmd_0037
-            nCmd_0038 = fTpDado(eTpDado.eChar, 8, True, 0)
-            lngText = lngText + "CodGratificacaoTit " & nCmd_0038
-            nCmd_0039 = fTpDado(eTpDado.eNumber, 0, True, 0)
-            lngText = lngText + "CodPessoaSubstituto " & nCmd_0039
-            nCmd_0040 = fTpDado(eTpDado.eChar, 3, True, 0)
-            lngText = lngText + "CodEmpresaSub " & nCmd_0040
-            nCmd_0041 = fTpDado(eTpDado.eNumber, 0, True, 0)
-            lngText = lngText + "FilialSub " & nCmd_0041
-            nCmd_0042 = fTpDado(eTpDado.eChar, 8, True, 0)
-            lngText = lngText + "CodTabelaSub " & nCmd_0042
-            nCmd_0043 = fTpDado(eTpDado.eDate, 0, True, 0)
-            lngText = lngText + "DataVigenciaSub " & nCmd_0043
-            nCmd_0044 = fTpDado(eTpDado.eChar, 8, True, 0)
-            lngText = lngText + "CodGratificacaoSub " & nCmd_0044
-            nCmd_0045 = fTpDado(eTpDado.eDate, 0, True, 0)
-            lngText = lngText + "DataDesignacao " & nCmd_0045
-            nCmd_0046 = fTpDado(eTpDado.eChar, 50, False, 0)
-            lngText = lngText + "CodAtoDesignacao " & nCmd_0046
-            nCmd_0047 = fTpDado(eTpDado.eDate, 0, False, 0)
-            lngText = lngText + "DataDispensa " & nCmd_0047
-            nCmd_0048 = fTpDado(eTpDado.eChar, 50, False, 0)
-            lngText = lngText + "CodAtoDispensa " & nCmd_0048
-            nCmd_0049 = fTpDado(eTpDado.eNumber, 0, True, 0)
-            lngText = lngText + "TipoAtrib " & nCmd_0049
-            nCmd_0050 = fTpDado(eTpDado.eNumber, 0, True, 0)
-            lngText = lngText + "TipoSubs " & nCmd_0050
-            nCmd_0051 = fTpDado(eTpDado.eChar, 200, False, 0)
-            lngText = lngText + "OBS " & nCmd_0051
-            nCmd_0052 = fTpDado(eTpDado.eDecimal, 0, False, 0)
-            lngText = lngText + "Valor " & nCmd_0052
-            nCmd_0053 = fTpDado(eTpDado.eDate, 0, True, 0)
-            lngText = lngText + "DataVigenciaInicioSub " & nCmd_0053
-            nCmd_0054 = fTpDado(eTpDado.eDate, 0, False, 0)
-            lngText = lngText + "DataVigenciaFimSub " & nCmd_0054
+            lngText = lngText + "CodPessoaTitular " & fTpDado(eTpDado.eNumber, 0, True, 0)
+            lngText = lngText + "CodEmpresaTit " & fTpDado(eTpDado.eChar, 3, True, 0)
+            lngText = lngText + "FilialTit " & fTpDado(eTpDado.eNumber, 0, True, 0)
+            lngText = lngText + "CodTabelaTit " & fTpDado(eTpDado.eChar, 8, True, 0)
+            lngText = lngText + "DataVigenciaTit " & fTpDado(eTpDado.eDate, 0, True, 0)
+            lngText = lngText + "CodGratificacaoTit " & fTpDado(eTpDado.eChar, 8, True, 0)
+            lngText = lngText + "CodPessoaSubstituto " & fTpDado(eTpDado.eNumber, 0, True, 0)
+            lngText = lngText + "CodEmpresaSub " & fTpDado(eTpDado.eChar, 3, True, 0)
+            lngText = lngText + "FilialSub " & fTpDado(eTpDado.eNumber, 0, True, 0)
+            lngText = lngText + "CodTabelaSub " & fTpDado(eTpDado.eChar, 8, True, 0)
+            lngText = lngText + "DataVigenciaSub " & fTpDado(eTpDado.eDate, 0, True, 0)
+            lngText = lngText + "CodGratificacaoSub " & fTpDado(eTpDado.eChar, 8, True, 0)
+            lngText = lngText + "DataDesignacao " & fTpDado(eTpDado.eDate, 0, True, 0)
+            lngText = lngText + "CodAtoDesignacao " & fTpDado(eTpDado.eChar, 50, False, 0)
+            lngText = lngText + "DataDispensa " & fTpDado(eTpDado.eDate, 0, False, 0)
+            lngText = lngText + "CodAtoDispensa " & fTpDado(eTpDado.eChar, 50, False, 0)
+            lngText = lngText + "TipoAtrib " & fTpDado(eTpDado.eNumber, 0, True, 0)
+            lngText = lngText + "TipoSubs " & fTpDado(eTpDado.eNumber, 0, True, 0)
+            lngText = lngText + "OBS " & fTpDado(eTpDado.eChar, 200, False, 0)
+            lngText = lngText + "Valor " & fTpDado(eTpDado.eDecimal, 0, False, 0)
+            lngText = lngText + "DataVigenciaInicioSub " & fTpDado(eTpDado.eDate, 0, True, 0)
+            lngText = lngText + "DataVigenciaFimSub " & fTpDado(eTpDado.eDate, 0, False, 0)
             lngText = lngText + "Constraint PK_SUBST "
             ' The same holder and holder validity date can take the same substitute more than once
             ' only under a different DataDesignacao.
-            nCmd_0055 = "Primary Key(CodPessoaTitular,DataVigenciaTit,CodPessoaSubstituto,DataDesignacao)"
-            lngText = lngText + nCmd_0055
+            lngText = lngText + "Primary Key(CodPessoaTitular,DataVigenciaTit,CodPessoaSubstituto,DataDesignacao)"
             If mClasseBD = eBancoDeDados.eOracle Then
                 lngText = lngText + " USING INDEX TABLESPACE " + gsTSINDEX
                 lngText = lngText + ") TABLESPACE " + gsTSDADOS
@@ -774,13 +666,11 @@ Apoio1:
 
         If Not fSeJaExisteColuna("CES_CARGO", "ElegivelFuncConf") Then
             sTabela = "Alterando CES_CARGO"
-            Dim nCmd_0056 As String
             lngText = "ALTER TABLE CES_CARGO" & sInc & sAP
             ' The single-column alters in fSvcPack673 and fSvcPack675 pass 4 as the last argument.
             ' This one passes 2, the same value as the final column of the multi-column alters
             ' below.
-            nCmd_0056 = "ElegivelFuncConf " & fTpDado(eTpDado.eBoolean, 0, False, 2)
-            lngText = lngText & nCmd_0056 & sFP
+            lngText = lngText & "ElegivelFuncConf " & fTpDado(eTpDado.eBoolean, 0, False, 2) & sFP
             lStack.Push(2)
             GoTo ProximoBloco
         End If
@@ -790,34 +680,18 @@ Apoio2:
         ' so columns added to this list later will not reach databases that already have it.
         If Not fSeJaExisteColuna("GRATIF_PESSOA", "gpsAtoDesignacao") Then
             sTabela = "Alterando GRATIF_PESSOA"
-            Dim nCmd_0057 As String
-            Dim nCmd_0058 As String
-            Dim nCmd_0059 As String
-            Dim nCmd_0060 As String
-            Dim nCmd_0061 As String
-            Dim nCmd_0062 As String
-            Dim nCmd_0063 As String
-            Dim nCmd_0064 As String
             lngText = "ALTER TABLE GRATIF_PESSOA" & sInc & sAP
             ' Every column except the last passes 3 as the last fTpDado argument, and the last
             ' passes 2 before sFP closes the statement. Keep that split when adding or
             ' reordering columns.
-            nCmd_0057 = "gpsAtoDesignacao " & fTpDado(eTpDado.eChar, 50, False, 3)
-            lngText = lngText & nCmd_0057
-            nCmd_0058 = "gpsAtoDispensa " & fTpDado(eTpDado.eChar, 50, False, 3)
-            lngText = lngText + nCmd_0058
-            nCmd_0059 = "gpsAtoIncorporacao " & fTpDado(eTpDado.eChar, 50, False, 3)
-            lngText = lngText + nCmd_0059
-            nCmd_0060 = "gpsIncorporaFuncao " & fTpDado(eTpDado.eBoolean, 0, False, 3)
-            lngText = lngText + nCmd_0060
-            nCmd_0061 = "gpsDataIniFuncConf " & fTpDado(eTpDado.eDate, 0, False, 3)
-            lngText = lngText + nCmd_0061
-            nCmd_0062 = "gpsDataFimFuncConf " & fTpDado(eTpDado.eDate, 0, False, 3)
-            lngText = lngText + nCmd_0062
-            nCmd_0063 = "gpsDataIncorporacao " & fTpDado(eTpDado.eDate, 0, False, 3)
-            lngText = lngText + nCmd_0063
-            nCmd_0064 = "gpsValorIncorporacao " & fTpDado(eTpDado.eDecimal, 0, False, 2)
-            lngText = lngText & nCmd_0064 & sFP
+            lngText = lngText & "gpsAtoDesignacao " & fTpDado(eTpDado.eChar, 50, False, 3)
+            lngText = lngText + "gpsAtoDispensa " & fTpDado(eTpDado.eChar, 50, False, 3)
+            lngText = lngText + "gpsAtoIncorporacao " & fTpDado(eTpDado.eChar, 50, False, 3)
+            lngText = lngText + "gpsIncorporaFuncao " & fTpDado(eTpDado.eBoolean, 0, False, 3)
+            lngText = lngText + "gpsDataIniFuncConf " & fTpDado(eTpDado.eDate, 0, False, 3)
+            lngText = lngText + "gpsDataFimFuncConf " & fTpDado(eTpDado.eDate, 0, False, 3)
+            lngText = lngText + "gpsDataIncorporacao " & fTpDado(eTpDado.eDate, 0, False, 3)
+            lngText = lngText & "gpsValorIncorporacao " & fTpDado(eTpDado.eDecimal, 0, False, 2) & sFP
             lStack.Push(3)
             GoTo ProximoBloco
         End If
@@ -827,31 +701,15 @@ Apoio3:
         ' columns in this statement.
         If Not fSeJaExisteColuna("RGL_HISTORICO_GRATIFICACAO", "AtoDesignacao") Then
             sTabela = "Alterando RGL_HISTORICO_GRATIFICACAO"
-            Dim nCmd_0065 As String
-            Dim nCmd_0066 As String
-            Dim nCmd_0067 As String
-            Dim nCmd_0068 As String
-            Dim nCmd_0069 As String
-            Dim nCmd_0070 As String
-            Dim nCmd_0071 As String
-            Dim nCmd_0072 As String
             lngText = "ALTER TABLE RGL_HISTORICO_GRATIFICACAO" & sInc & sAP
-            nCmd_0065 = "AtoDesignacao " & fTpDado(eTpDado.eChar, 50, False, 3)
-            lngText = lngText & nCmd_0065
-            nCmd_0066 = "AtoDispensa " & fTpDado(eTpDado.eChar, 50, False, 3)
-            lngText = lngText + nCmd_0066
-            nCmd_0067 = "AtoIncorporacao " & fTpDado(eTpDado.eChar, 50, False, 3)
-            lngText = lngText + nCmd_0067
-            nCmd_0068 = "IncorporaFuncao " & fTpDado(eTpDado.eBoolean, 0, False, 3)
-            lngText = lngText + nCmd_0068
-            nCmd_0069 = "DataIniFuncConf " & fTpDado(eTpDado.eDate, 0, False, 3)
-            lngText = lngText + nCmd_0069
-            nCmd_0070 = "DataFimFuncConf " & fTpDado(eTpDado.eDate, 0, False, 3)
-            lngText = lngText + nCmd_0070
-            nCmd_0071 = "DataIncorporacao " & fTpDado(eTpDado.eDate, 0, False, 3)
-            lngText = lngText + nCmd_0071
-            nCmd_0072 = "ValorIncorporacao " & fTpDado(eTpDado.eDecimal, 0, False, 2)
-            lngText = lngText & nCmd_0072 & sFP
+            lngText = lngText & "AtoDesignacao " & fTpDado(eTpDado.eChar, 50, False, 3)
+            lngText = lngText + "AtoDispensa " & fTpDado(eTpDado.eChar, 50, False, 3)
+            lngText = lngText + "AtoIncorporacao " & fTpDado(eTpDado.eChar, 50, False, 3)
+            lngText = lngText + "IncorporaFuncao " & fTpDado(eTpDado.eBoolean, 0, False, 3)
+            lngText = lngText + "DataIniFuncConf " & fTpDado(eTpDado.eDate, 0, False, 3)
+            lngText = lngText + "DataFimFuncConf " & fTpDado(eTpDado.eDate, 0, False, 3)
+            lngText = lngText + "DataIncorporacao " & fTpDado(eTpDado.eDate, 0, False, 3)
+            lngText = lngText & "ValorIncorporacao " & fTpDado(eTpDado.eDecimal, 0, False, 2) & sFP
             lStack.Push(4)
             GoTo ProximoBloco
         Else
