@@ -19,8 +19,8 @@ Partial Module Pack1
     Function fSvcPack642() As String
         Dim mSql As String, nPosIni As Short, nPosFim As Short, mNomeTabela As String
         Dim mMsgErro As String, mTitulo As String
-        ' Acts as a return address for the shared DMLErro block. Each step pushes its own number,
-        ' jumps to DMLErro, and the number is popped there, so the stack never holds more than one
+        ' Acts as a return address for the shared ExecutaDML block. Each step pushes its own number,
+        ' jumps to ExecutaDML, and the number is popped there, so the stack never holds more than one
         ' entry.
         Dim Pilha As Stack(Of Integer) = New Stack(Of Integer)
         Dim nCarga As Short, nTotal As Double
@@ -122,7 +122,7 @@ Partial Module Pack1
             Pilha.Push(1)
             GoTo DMLExecute
         End If
-MsgTrataErro1:
+Retorno1:
 
         ' Unlike the other steps, this one runs when the column already exists, so it repeats on
         ' every run. It uses mAlt in place of mInc.
@@ -134,7 +134,7 @@ MsgTrataErro1:
             Pilha.Push(2)
             GoTo DMLExecute
         End If
-MsgTrataErro2:
+Retorno2:
 
         ' The fill below runs only on the pass that creates the table. When the table already
         ' exists, the fill is skipped. A run stopped after the CREATE leaves the table empty, and
@@ -159,9 +159,9 @@ MsgTrataErro2:
             Pilha.Push(3)
             GoTo DMLExecute
         Else
-            GoTo MsgTrataErro4
+            GoTo Retorno4
         End If
-MsgTrataErro3:
+Retorno3:
 
         mTitulo = "Atualizando CPA_COMPETENCIA"
 
@@ -189,10 +189,10 @@ MsgTrataErro3:
             Loop
         End If
 
-MsgTrataErro4:
+Retorno4:
 
         ' The reset to 0 below runs only right after the column is added (Case 4 returns to
-        ' MsgTrataErro5). Existing values are never touched on later runs.
+        ' Retorno5). Existing values are never touched on later runs.
         If Not fSeJaExisteColuna("CPA_OCORRENCIA", "Habilitado") Then
             mTitulo = "Alterando CPA_OCORRENCIA"
             mSql = "ALTER TABLE CPA_OCORRENCIA" & mInc & mAP
@@ -201,15 +201,15 @@ MsgTrataErro4:
             Pilha.Push(4)
             GoTo DMLExecute
         Else
-            GoTo MsgTrataErro6
+            GoTo Retorno6
         End If
-MsgTrataErro5:
+Retorno5:
 
         ' Sets every row, with no WHERE clause.
         mSql = "Update CPA_OCORRENCIA set Habilitado = 0"
         mHdlADO.Execute(mSql)
 
-MsgTrataErro6:
+Retorno6:
 
         ' PagoNeg decides for both PagoNeg and PagoPos.
         If Not fSeJaExisteColuna("CPA_BANCO_HORAS", "PagoNeg") Then
@@ -221,7 +221,7 @@ MsgTrataErro6:
             Pilha.Push(5)
             GoTo DMLExecute
         End If
-MsgTrataErro7:
+Retorno7:
 
         If Not fSeJaExisteTabela("CPA_PARAMETRO_SIND") Then
             mTitulo = "Criando CPA_PARAMETRO_SIND"
@@ -241,7 +241,7 @@ MsgTrataErro7:
             Pilha.Push(6)
             GoTo DMLExecute
         End If
-MsgTrataErro8:
+Retorno8:
 
         ' This label is also the target of the drop below, which recreates the table with the full
         ' column list.
@@ -270,7 +270,7 @@ MsgTrataErro8:
             Pilha.Push(7)
             GoTo DMLExecute
         End If
-MsgTrataErro9:
+Retorno9:
 
         ' An older CPA_DIA_PONTE without CompetFim is replaced only when it holds no rows. A table
         ' that has rows is left in its old form.
@@ -281,7 +281,7 @@ MsgTrataErro9:
 
             If RsRelac1.EOF Then
                 mHdlADO.Execute("DROP TABLE CPA_DIA_PONTE")
-                GoTo MsgTrataErro8
+                GoTo Retorno8
             End If
         End If
 
@@ -304,7 +304,7 @@ MsgTrataErro9:
             Pilha.Push(8)
             GoTo DMLExecute
         End If
-MsgTrataErro10:
+Retorno10:
 
         If Not fSeJaExisteColuna("CPA_IMAGEM_PONTO", "Feriado") Then
             mTitulo = "Alterando CPA_IMAGEM_PONTO"
@@ -314,7 +314,7 @@ MsgTrataErro10:
             Pilha.Push(9)
             GoTo DMLExecute
         End If
-MsgTrataErro11:
+Retorno11:
 
         If Not fSeJaExisteColuna("CPA_AFD_TR3", "PontoWEB") Then
             mTitulo = "Alterando CPA_AFD_TR3"
@@ -324,7 +324,7 @@ MsgTrataErro11:
             Pilha.Push(10)
             GoTo DMLExecute
         End If
-MsgTrataErro12:
+Retorno12:
 
         If Not fSeJaExisteTabela("WEB_CPA_AFD_TR3") Then
             mTitulo = "Criando WEB_CPA_AFD_TR3"
@@ -352,7 +352,7 @@ MsgTrataErro12:
             Pilha.Push(11)
             GoTo DMLExecute
         End If
-MsgTrataErro13:
+Retorno13:
 
         If Not fSeJaExisteTabela("WEB_CPA_IMAGEM_PONTO") Then
             mTitulo = "Criando WEB_CPA_IMAGEM_PONTO"
@@ -388,7 +388,7 @@ MsgTrataErro13:
             Pilha.Push(12)
             GoTo DMLExecute
         End If
-MsgTrataErro14:
+Retorno14:
 
 
         ' HCPagoPos decides for all six HC columns added in the same statement.
@@ -405,7 +405,7 @@ MsgTrataErro14:
             Pilha.Push(13)
             GoTo DMLExecute
         End If
-MsgTrataErro15:
+Retorno15:
 
 
         ' These run between steps 13 and 14 without a Pilha entry. Their errors reach PrivErro
@@ -436,7 +436,7 @@ MsgTrataErro15:
             Pilha.Push(14)
             GoTo DMLExecute
         End If
-MsgTrataErro16:
+Retorno16:
 
         ' Pagamento decides for both Pagamento and Desconto.
         If Not fSeJaExisteColuna("CPA_OCORRENCIA_BH", "Pagamento") Then
@@ -448,7 +448,7 @@ MsgTrataErro16:
             Pilha.Push(15)
             GoTo DMLExecute
         End If
-MsgTrataErro17:
+Retorno17:
 
         If Not fSeJaExisteColuna("CPA_OCORRENCIA_BH", "Compensacao") Then
             mTitulo = "Alterando CPA_OCORRENCIA_BH"
@@ -458,7 +458,7 @@ MsgTrataErro17:
             Pilha.Push(16)
             GoTo DMLExecute
         End If
-MsgTrataErro18:
+Retorno18:
 
         If Not fSeJaExisteColuna("CPA_HORARIO", "ValorDSR") Then
             mTitulo = "Alterando CPA_HORARIO"
@@ -468,7 +468,7 @@ MsgTrataErro18:
             Pilha.Push(17)
             GoTo DMLExecute
         End If
-MsgTrataErro19:
+Retorno19:
 
 
         If Not fSeJaExisteColuna("CPA_OCORRENCIA_DSR", "Proporcional") Then
@@ -479,7 +479,7 @@ MsgTrataErro19:
             Pilha.Push(18)
             GoTo DMLExecute
         End If
-MsgTrataErro20:
+Retorno20:
 
         If Not fSeJaExisteTabela("CPA_VALORIZACAO_HORAS") Then
             mTitulo = "Criando CPA_VALORIZACAO_HORAS"
@@ -506,7 +506,7 @@ MsgTrataErro20:
             Pilha.Push(19)
             GoTo DMLExecute
         End If
-MsgTrataErro21:
+Retorno21:
 
         If Not fSeJaExisteColuna("CPA_VALORIZACAO_HORAS", "ValorCent") Then
             mTitulo = "Alterando CPA_VALORIZACAO_HORAS"
@@ -516,7 +516,7 @@ MsgTrataErro21:
             Pilha.Push(20)
             GoTo DMLExecute
         End If
-MsgTrataErro22:
+Retorno22:
 
         If Not fSeJaExisteColuna("CPA_VALORIZACAO_HORAS", "BancoPOSCent") Then
             mTitulo = "Alterando CPA_VALORIZACAO_HORAS"
@@ -529,7 +529,7 @@ MsgTrataErro22:
             Pilha.Push(21)
             GoTo DMLExecute
         End If
-MsgTrataErro23:
+Retorno23:
 
         If Not fSeJaExisteTabela("CPA_VALORIZACAO_HORAS_SALDO") Then
             mTitulo = "Criando CPA_VALORIZACAO_HORAS_SALDO"
@@ -550,7 +550,7 @@ MsgTrataErro23:
             Pilha.Push(22)
             GoTo DMLExecute
         End If
-MsgTrataErro24:
+Retorno24:
 
         If Not fSeJaExisteColuna("CPA_VALORIZACAO_HORAS_SALDO", "SaldoIni") Then
             mTitulo = "Alterando CPA_VALORIZACAO_HORAS_SALDO"
@@ -561,7 +561,7 @@ MsgTrataErro24:
             Pilha.Push(23)
             GoTo DMLExecute
         End If
-MsgTrataErro25:
+Retorno25:
 
         If Not fSeJaExisteColuna("CPA_HORARIO_JORNADA", "Interv1Ini") Then
             mTitulo = "Alterando CPA_HORARIO_JORNADA"
@@ -578,7 +578,7 @@ MsgTrataErro25:
             Pilha.Push(24)
             GoTo DMLExecute
         End If
-MsgTrataErro26:
+Retorno26:
 
         If Not fSeJaExisteColuna("CPA_HORARIO", "IntervaloAdicional") Then
             mTitulo = "Alterando CPA_HORARIO"
@@ -588,7 +588,7 @@ MsgTrataErro26:
             Pilha.Push(25)
             GoTo DMLExecute
         End If
-MsgTrataErro27:
+Retorno27:
 
         If Not fSeJaExisteColuna("CPA_REL_JORNADA", "Aux1") Then
             mTitulo = "Alterando CPA_REL_JORNADA"
@@ -598,7 +598,7 @@ MsgTrataErro27:
             Pilha.Push(26)
             GoTo DMLExecute
         End If
-MsgTrataErro28:
+Retorno28:
 
         If Not fSeJaExisteTabela("CPA_VALORIZACAO_HORAS_COMP") Then
             mTitulo = "Criando CPA_VALORIZACAO_HORAS_COMP"
@@ -621,7 +621,7 @@ MsgTrataErro28:
             Pilha.Push(27)
             GoTo DMLExecute
         End If
-MsgTrataErro29:
+Retorno29:
 
         fSvcPack642 = fSvcPack765()
         If fSvcPack642 <> "" Then GoTo Finaliza
@@ -648,7 +648,7 @@ MsgTrataErro29:
             Pilha.Push(28)
             GoTo DMLExecute
         End If
-MsgTrataErro30:
+Retorno30:
 
         If Not fSeJaExisteColuna("CPA_HORARIO", "DescontaIntervaloTunico") Then
             mTitulo = "Alterando CPA_HORARIO"
@@ -658,7 +658,7 @@ MsgTrataErro30:
             Pilha.Push(29)
             GoTo DMLExecute
         End If
-MsgTrataErro31:
+Retorno31:
 
         If Not fSeJaExisteColuna("CPA_HORARIO_JORNADA", "TUHorasTrab") Then
             mTitulo = "Alterando CPA_HORARIO_JORNADA"
@@ -669,7 +669,7 @@ MsgTrataErro31:
             Pilha.Push(30)
             GoTo DMLExecute
         End If
-MsgTrataErro32:
+Retorno32:
 
         If Not fSeJaExisteTabela("WEB_CPA_JUST") Then
             mTitulo = "Criando WEB_CPA_JUST"
@@ -691,9 +691,9 @@ MsgTrataErro32:
             Pilha.Push(31)
             GoTo DMLExecute
         End If
-MsgTrataErro33:
+Retorno33:
         ' caaCodPessoa is filled only on the pass that adds it (Case 32 returns to
-        ' MsgTrataErro34). When the column exists, the fill is skipped.
+        ' Retorno34). When the column exists, the fill is skipped.
         If Not fSeJaExisteColuna("CPA_AUDITA_ABONO", "caaCodPessoa") Then
             mTitulo = "Alterando CPA_AUDITA_ABONO"
             mSql = "ALTER TABLE CPA_AUDITA_ABONO" & mInc & mAP
@@ -702,9 +702,9 @@ MsgTrataErro33:
             Pilha.Push(32)
             GoTo DMLExecute
         Else
-            GoTo MsgTrataErro35
+            GoTo Retorno35
         End If
-MsgTrataErro34:
+Retorno34:
         mTitulo = "Atualizando CPA_AUDITA_ABONO"
         ' Works per distinct abonado key, so each group of CPA_AUDITA_ABONO rows gets one lookup
         ' and one UPDATE.
@@ -744,7 +744,7 @@ MsgTrataErro34:
             Loop
         End If
 
-MsgTrataErro35:
+Retorno35:
         If Not fSeJaExisteColuna("CPA_PESSOA", "Geolocalizacao") Then
             mTitulo = "Alterando CPA_PESSOA"
             mSql = "ALTER TABLE CPA_PESSOA" & mInc & mAP
@@ -754,7 +754,7 @@ MsgTrataErro35:
             GoTo DMLExecute
         End If
 
-MsgTrataErro36:
+Retorno36:
         If Not fSeJaExisteColuna("CPA_HORARIO", "MudaFlexFixo") Then
             mTitulo = "Alterando CPA_HORARIO"
             mSql = "ALTER TABLE CPA_HORARIO" & mInc & mAP
@@ -764,7 +764,7 @@ MsgTrataErro36:
             GoTo DMLExecute
         End If
 
-MsgTrataErro37:
+Retorno37:
         If Not fSeJaExisteColuna("CPA_AFD_TR3", "CodPessoa") Then
             mTitulo = "Alterando CPA_AFD_TR3"
             mSql = "ALTER TABLE CPA_AFD_TR3" & mInc & mAP
@@ -774,7 +774,7 @@ MsgTrataErro37:
             GoTo DMLExecute
         End If
 
-MsgTrataErro38:
+Retorno38:
         If Not fSeJaExisteTabela("CPA_REL_MARC") Then
             mTitulo = "Criando CPA_REL_MARC"
             mSql = "CREATE " & mTableComplemento & " TABLE CPA_REL_MARC ("
@@ -793,7 +793,7 @@ MsgTrataErro38:
             Pilha.Push(36)
             GoTo DMLExecute
         End If
-MsgTrataErro39:
+Retorno39:
         If Not fSeJaExisteTabela("CPA_OCORRENCIA_EMAIL") Then
             mTitulo = "Criando CPA_OCORRENCIA_EMAIL"
             mSql = "CREATE " & mTableComplemento & " TABLE CPA_OCORRENCIA_EMAIL ("
@@ -814,9 +814,9 @@ MsgTrataErro39:
             Pilha.Push(37)
             GoTo DMLExecute
         End If
-MsgTrataErro40:
+Retorno40:
         ' This is the last step. It has no GoTo because it falls straight into DMLExecute. Case 38
-        ' then ends at MsgTrataErroFim.
+        ' then ends at FimAtualizacao.
         If Not fSeJaExisteColuna("CPA_HORARIO", "HorCargaReduzida") Then
             mTitulo = "Alterando CPA_HORARIO"
             mSql = "ALTER TABLE CPA_HORARIO" & mInc & mAP
@@ -824,15 +824,15 @@ MsgTrataErro40:
             mSql = mSql & mFP
             Pilha.Push(38)
         Else
-            GoTo MsgTrataErroFim
+            GoTo FimAtualizacao
         End If
 
-' Exists so a step can jump past MsgTrataErroFim, Finaliza and PrivErro to DMLErro. The last step
+' Exists so a step can jump past FimAtualizacao, Finaliza and PrivErro to ExecutaDML. The last step
 ' reaches it by falling through.
 DMLExecute:
-        GoTo DMLErro
+        GoTo ExecutaDML
 
-MsgTrataErroFim:
+FimAtualizacao:
         fSvcPack642 = ""
 Finaliza:
         oProg.CR_Termina()
@@ -842,7 +842,7 @@ PrivErro:
         ' The message carries the error, the current step title and the SQL text. mTitulo is not
         ' cleared between steps, so a failure in a fill loop shows that fill's title.
         mMsgErro = "(" & Err.Number & ")-" & Err.Description & vbCrLf & "Processo: " & mTitulo & vbCrLf & mSql
-        ' Yes resumes after the failed statement. A failed Execute in DMLErro still pops Pilha and
+        ' Yes resumes after the failed statement. A failed Execute in ExecutaDML still pops Pilha and
         ' moves to the next step.
         If MsgBox6(mMsgErro & "!Continua atualização?", vbYesNo, "Confirmação") = vbYes Then Resume Next
         fSvcPack642 = mMsgErro
@@ -850,7 +850,7 @@ PrivErro:
         Resume Finaliza
 
 
-DMLErro:
+ExecutaDML:
 
 
         ' Every statement built by the steps passes through AtualizaPostgres before it is
@@ -881,92 +881,92 @@ DMLErro:
         nPosIni = oProg.CR_SetProgresso(mTitulo, CShort(nCarga * nTotal))
         DoEvents6()
 
-        ' Reaching DMLErro without a pushed step number is routed to PrivErro through Err.Raise.
+        ' Reaching ExecutaDML without a pushed step number is routed to PrivErro through Err.Raise.
         If Pilha.Count = 0 Then
             Err.Raise(3)
         End If
 
         ' Case numbers and label numbers do not line up. Each case returns to the label right
         ' after its own step, except that 3, 4 and 32 return into their fill code. 33 goes to
-        ' MsgTrataErro36 because MsgTrataErro35 is entered only by the skip from step 32. A new
+        ' Retorno36 because Retorno35 is entered only by the skip from step 32. A new
         ' step needs a new number, a Push, and a Case here.
         Select Case Pilha.Pop()
             Case 1
-                GoTo MsgTrataErro1
+                GoTo Retorno1
             Case 2
-                GoTo MsgTrataErro2
+                GoTo Retorno2
             Case 3
-                GoTo MsgTrataErro3
+                GoTo Retorno3
             Case 4
-                GoTo MsgTrataErro5
+                GoTo Retorno5
             Case 5
-                GoTo MsgTrataErro7
+                GoTo Retorno7
             Case 6
-                GoTo MsgTrataErro8
+                GoTo Retorno8
             Case 7
-                GoTo MsgTrataErro9
+                GoTo Retorno9
             Case 8
-                GoTo MsgTrataErro10
+                GoTo Retorno10
             Case 9
-                GoTo MsgTrataErro11
+                GoTo Retorno11
             Case 10
-                GoTo MsgTrataErro12
+                GoTo Retorno12
             Case 11
-                GoTo MsgTrataErro13
+                GoTo Retorno13
             Case 12
-                GoTo MsgTrataErro14
+                GoTo Retorno14
             Case 13
-                GoTo MsgTrataErro15
+                GoTo Retorno15
             Case 14
-                GoTo MsgTrataErro16
+                GoTo Retorno16
             Case 15
-                GoTo MsgTrataErro17
+                GoTo Retorno17
             Case 16
-                GoTo MsgTrataErro18
+                GoTo Retorno18
             Case 17
-                GoTo MsgTrataErro19
+                GoTo Retorno19
             Case 18
-                GoTo MsgTrataErro20
+                GoTo Retorno20
             Case 19
-                GoTo MsgTrataErro21
+                GoTo Retorno21
             Case 20
-                GoTo MsgTrataErro22
+                GoTo Retorno22
             Case 21
-                GoTo MsgTrataErro23
+                GoTo Retorno23
             Case 22
-                GoTo MsgTrataErro24
+                GoTo Retorno24
             Case 23
-                GoTo MsgTrataErro25
+                GoTo Retorno25
             Case 24
-                GoTo MsgTrataErro26
+                GoTo Retorno26
             Case 25
-                GoTo MsgTrataErro27
+                GoTo Retorno27
             Case 26
-                GoTo MsgTrataErro28
+                GoTo Retorno28
             Case 27
-                GoTo MsgTrataErro29
+                GoTo Retorno29
             Case 28
-                GoTo MsgTrataErro30
+                GoTo Retorno30
             Case 29
-                GoTo MsgTrataErro31
+                GoTo Retorno31
             Case 30
-                GoTo MsgTrataErro32
+                GoTo Retorno32
             Case 31
-                GoTo MsgTrataErro33
+                GoTo Retorno33
             Case 32
-                GoTo MsgTrataErro34
+                GoTo Retorno34
             Case 33
-                GoTo MsgTrataErro36
+                GoTo Retorno36
             Case 34
-                GoTo MsgTrataErro37
+                GoTo Retorno37
             Case 35
-                GoTo MsgTrataErro38
+                GoTo Retorno38
             Case 36
-                GoTo MsgTrataErro39
+                GoTo Retorno39
             Case 37
-                GoTo MsgTrataErro40
+                GoTo Retorno40
             Case 38
-                GoTo MsgTrataErroFim
+                GoTo FimAtualizacao
         End Select
 
     End Function

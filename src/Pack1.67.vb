@@ -16,7 +16,7 @@ Partial Module Pack1
         Dim sAlt As String
         Dim dPercent As Double
 
-        ' Each step pushes its own number here before jumping to TrataErro, and Continua pops it
+        ' Each step pushes its own number here before jumping to ExecutaSQL, and Continua pops it
         ' to jump back to the matching FimNroPasso label. Every pushed value needs a Case and a
         ' label, or control drops out of the Select with no return value set.
         Dim iPilhaValor As New Stack(Of Integer)
@@ -79,7 +79,7 @@ Partial Module Pack1
             ' A push followed by GoTo works as a subroutine call. The number pushed must match the
             ' label that follows this block.
             iPilhaValor.Push(1)
-            GoTo TrataErro
+            GoTo ExecutaSQL
         End If
 
 FimNroPasso1:
@@ -112,7 +112,7 @@ FimNroPasso1:
                     sSQL = sSQL & ")"
             End Select
             iPilhaValor.Push(2)
-            GoTo TrataErro
+            GoTo ExecutaSQL
         End If
 
 FimNroPasso2:
@@ -124,13 +124,13 @@ FimNroPasso2:
         sSQL = "DELETE FROM CARACTERISTICA_HEADER " & _
         "WHERE cahCodAssunto='ORGCLASS'"
         iPilhaValor.Push(3)
-        GoTo TrataErro
+        GoTo ExecutaSQL
 FimNroPasso3:
         ' The insert has no column list, so it depends on CARACTERISTICA_HEADER having exactly
         ' these four columns in this order.
         sSQL = "INSERT INTO CARACTERISTICA_HEADER VALUES ('ORGCLASS','Órgãos de Classe',1,NULL)"
         iPilhaValor.Push(4)
-        GoTo TrataErro
+        GoTo ExecutaSQL
 FimNroPasso4:
         ' Only the first column is checked. If pfiMobilityJob exists, none of the five columns is
         ' added, so they must be added or removed together.
@@ -146,7 +146,7 @@ FimNroPasso4:
             sSQL = sSQL & "pfiMobilityProgr2 " & fTpDado(8, 0, False, 4)
             sSQL = sSQL & sFP
             iPilhaValor.Push(5)
-            GoTo TrataErro
+            GoTo ExecutaSQL
         End If
 
 FimNroPasso5:
@@ -156,7 +156,7 @@ FimNroPasso5:
             sSQL = sSQL & "pfiMobilityEmailHome " & fTpDado(10, 100, False, 4)
             sSQL = sSQL & sFP
             iPilhaValor.Push(6)
-            GoTo TrataErro
+            GoTo ExecutaSQL
         End If
 
 FimNroPasso6:
@@ -175,14 +175,14 @@ ErrOccur:
         sTexto = "(" & Err.Number & ")-" & Err.Description & vbNewLine & _
                 "Processo: " & cIdent & vbNewLine & _
                 sSQL
-        ' Yes resumes after the failing statement. When Execute fails, the rest of TrataErro still
+        ' Yes resumes after the failing statement. When Execute fails, the rest of ExecutaSQL still
         ' runs, so the step is counted, its number is popped and the update moves on without it.
         If VB6Methods.MsgBox6(sTexto & "!Continua atualização?", MsgBoxStyle.YesNo, "Confirmação") = MsgBoxResult.Yes Then Resume Next
         fSvcPack644 = sTexto
         ' Resuming at FimCarga makes sure the progress window is closed on the No path.
         Resume FimCarga
 
-TrataErro:
+ExecutaSQL:
 
         ' This is called with every statement right before it is executed, whatever engine is in
         ' use.
@@ -210,7 +210,7 @@ Continua:
         ' DoEvents lets the progress window repaint between statements.
         VB6Methods.DoEvents6()
 
-        ' Reaching Continua with nothing pushed means TrataErro was entered without a step.
+        ' Reaching Continua with nothing pushed means ExecutaSQL was entered without a step.
         ' Raising error 3 sends that case to ErrOccur instead of falling through.
         If iPilhaValor.Count = 0 Then Err.Raise(3)
         Select Case iPilhaValor.Pop()
@@ -283,7 +283,7 @@ Continua:
             sSQL = sSQL & sFP
             sSQL = sSQL & ""
             iPilhaValor.Push(1)
-            GoTo TrataErro
+            GoTo ExecutaSQL
         End If
 
 FimNroPasso1:
@@ -306,7 +306,7 @@ FimNroPasso1:
                     sSQL = sSQL & ")"
             End Select
             iPilhaValor.Push(2)
-            GoTo TrataErro
+            GoTo ExecutaSQL
         End If
 
 FimNroPasso2:
@@ -325,7 +325,7 @@ ErrOccur:
         fSvcPack649 = sTexto
         Resume FimCarga
 
-TrataErro:
+ExecutaSQL:
 
         AtualizaPostgres(sSQL)
         Call mHdlADO.Execute(sSQL)
@@ -419,7 +419,7 @@ Continua:
                     sSQL = sSQL & ")"
             End Select
             iPilhaValor.Push(1)
-            GoTo TrataErro
+            GoTo ExecutaSQL
         End If
 
 FimNroPasso1:
@@ -441,7 +441,7 @@ FimNroPasso1:
                     sSQL = sSQL & ")"
             End Select
             iPilhaValor.Push(2)
-            GoTo TrataErro
+            GoTo ExecutaSQL
         End If
 
 FimNroPasso2:
@@ -464,7 +464,7 @@ FimNroPasso2:
                     sSQL = sSQL & ")"
             End Select
             iPilhaValor.Push(3)
-            GoTo TrataErro
+            GoTo ExecutaSQL
         End If
 
 FimNroPasso3:
@@ -486,7 +486,7 @@ FimNroPasso3:
                     sSQL = sSQL & ")"
             End Select
             iPilhaValor.Push(4)
-            GoTo TrataErro
+            GoTo ExecutaSQL
         End If
 
 FimNroPasso4:
@@ -505,7 +505,7 @@ ErrOccur:
         fSvcPack650 = sTexto
         Resume FimCarga
 
-TrataErro:
+ExecutaSQL:
 
         AtualizaPostgres(sSQL)
         Call mHdlADO.Execute(sSQL)

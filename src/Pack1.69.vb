@@ -117,7 +117,7 @@ FimProcesso:
         oProg.CR_SetProgresso("Setando Versão", 100)
         fSvcPack653 = ""
 
-ErrorHandler:
+Finaliza:
         oProg.CR_Termina()
 
         Exit Function
@@ -130,13 +130,13 @@ ERRO:
             mSQL
         ' Resume Next continues at the statement after the failing one. For a failed Execute, that
         ' is the nulls check, so progress still advances and the stack still pops, and the next
-        ' step runs. Answering No returns the message through ErrorHandler, so CR_Termina still
+        ' step runs. Answering No returns the message through Finaliza, so CR_Termina still
         ' runs.
         If VB6Methods.MsgBox6(mMens & "!Continua atualização?", MsgBoxStyle.YesNo, "Confirmação") = MsgBoxResult.Yes Then
             Resume Next
         Else
             fSvcPack653 = mMens
-            Resume ErrorHandler
+            Resume Finaliza
         End If
 
 Update:
@@ -286,7 +286,7 @@ FimProcesso:
         oProg.CR_SetProgresso("Setando Versão", 100)
         fSvcPack654 = ""
 
-ErrorHandler:
+Finaliza:
         oProg.CR_Termina()
 
 
@@ -300,7 +300,7 @@ ERRO:
             Resume Next
         Else
             fSvcPack654 = mMens
-            Resume ErrorHandler
+            Resume Finaliza
         End If
 
 Update:
@@ -404,7 +404,7 @@ FimProcesso:
         oProg.CR_SetProgresso("Setando Versão", 100)
         fSvcPack655 = ""
 
-ErrorHandler:
+Finaliza:
         oProg.CR_Termina()
 
 
@@ -418,7 +418,7 @@ ERRO:
             Resume Next
         Else
             fSvcPack655 = mMens
-            Resume ErrorHandler
+            Resume Finaliza
         End If
 
 Update:
@@ -577,7 +577,7 @@ FimProcesso:
         ' existed.
         fSvcPack656 = ""
 
-ErrorHandler:
+Finaliza:
         oProg.CR_Termina()
 
 
@@ -591,7 +591,7 @@ ERRO:
             Resume Next
         Else
             fSvcPack656 = mMens
-            Resume ErrorHandler
+            Resume Finaliza
         End If
 
 Update:

@@ -251,7 +251,7 @@ Cria_Tabela_CST_INTEGCONSIGNADO:
 			GoTo SQL_Create
 		End If
 		
-Rotina_Erro: 
+Finaliza_Versao: 
 		
 		
 		oProg.CR_SetProgresso("Setando Versão", 100)
@@ -304,7 +304,7 @@ SQL_Create:
 			Case 3
 				GoTo Cria_Tabela_CST_INTEGCONSIGNADO
 			Case 4
-				GoTo Rotina_Erro
+				GoTo Finaliza_Versao
 		End Select
 	End Function
 End Module

@@ -869,12 +869,12 @@ L_00075:
 L_00076:
 
         CRRotinas.oProg.CR_SetProgresso("Setando Versão", 100)
-        ' Success returns an empty string and falls into err_handler2 below, so CR_Termina runs on
+        ' Success returns an empty string and falls into Finaliza below, so CR_Termina runs on
         ' this path too.
         fSvcPack690 = ""
 
 ' Reached by falling through on success and by Resume after a declined error; both paths end here.
-err_handler2:
+Finaliza:
         CRRotinas.oProg.CR_Termina()
         Exit Function
 
@@ -892,9 +892,9 @@ err_handler:
             Resume Next
         End If
         fSvcPack690 = sErro
-        ' Answering No ends the run. Resume clears the error and goes to err_handler2 so
+        ' Answering No ends the run. Resume clears the error and goes to Finaliza so
         ' CR_Termina still runs, and the caller gets the error text instead of an empty string.
-        Resume err_handler2
+        Resume Finaliza
 
 
 ' Shared tail used like a GoSub. Every table block sets sProcesso and sSQL, pushes its own number
