@@ -19,8 +19,8 @@ Partial Module Pack1
 	Public Function fSvcPack669A() As String
 		Dim sSQL As String
 		Dim sTabelaNOVA As String
-		Dim iErro As Short
-		Dim sMsgAux1 As String
+		Dim iPos As Short
+		Dim sProcesso As String
 		Dim iAux As Short
 		Dim iAux1 As Short
 		Dim dIncremento As Double
@@ -38,7 +38,7 @@ Partial Module Pack1
 		
 		sSQL = ""
 		
-		sMsgAux1 = ""
+		sProcesso = ""
 		sMsg = ""
 		sTabelaNOVA = ""
 		
@@ -57,7 +57,7 @@ Partial Module Pack1
 		' Every step runs only when its table or column is missing, so running the pack again
 		' skips changes already applied.
 		If fSeJaExisteTabela("PARAMETRO_ESOCIAL_GLOBAL") = False Then
-			sMsgAux1 = "Criando PARAMETRO_ESOCIAL_GLOBAL"
+			sProcesso = "Criando PARAMETRO_ESOCIAL_GLOBAL"
 			sSQL = "CREATE " & mTableComplemento & " TABLE PARAMETRO_ESOCIAL_GLOBAL ("
 			sSQL = sSQL & "parGloNroSequencial " & fTpDado(mdInt, 0, True)
 			sSQL = sSQL & "parGloNomeParametro " & fTpDado(mdChar, 70, False)
@@ -85,7 +85,7 @@ Partial Module Pack1
 		
 0:
 		If fSeJaExisteColuna("GRAUINST", "cadGrauInstESocial") = False Then
-			sMsgAux1 = ("Alterando GRAUINST")
+			sProcesso = ("Alterando GRAUINST")
 			sSQL = "ALTER TABLE GRAUINST" & sInc & sAP
 			sSQL = sSQL & "cadGrauInstESocial " & fTpDado(mdChar, 2, False, NULO_SEM_VIRGULA)
 			sSQL = sSQL & sFP
@@ -95,7 +95,7 @@ Partial Module Pack1
 		End If
 1:
 		If fSeJaExisteColuna("RACACOR", "cadCodRAIS") = False Then
-			sMsgAux1 = ("Alterando RACACOR")
+			sProcesso = ("Alterando RACACOR")
 			sSQL = "ALTER TABLE RACACOR" & sInc & sAP
 			sSQL = sSQL & "cadCodRAIS " & fTpDado(mdChar, 2, False, NULO_SEM_VIRGULA)
 			sSQL = sSQL & sFP
@@ -104,7 +104,7 @@ Partial Module Pack1
 		End If
 2:
 		If fSeJaExisteTabela("CAD_CNES") = False Then
-			sMsgAux1 = "Criando CAD_CNES"
+			sProcesso = "Criando CAD_CNES"
 			sSQL = "CREATE " & mTableComplemento & " TABLE CAD_CNES ("
 			sSQL = sSQL & "codCNES " & fTpDado(mdChar, 10, True)
 			sSQL = sSQL & "NomeUnidade " & fTpDado(mdChar, 80, False)
@@ -143,7 +143,7 @@ Partial Module Pack1
 		End If
 3:
 		If fSeJaExisteColuna("EXAME_MEDICO_PESSOA", "expESCodCNES") = False Then
-			sMsgAux1 = ("Alterando EXAME_MEDICO_PESSOA")
+			sProcesso = ("Alterando EXAME_MEDICO_PESSOA")
 			sSQL = "ALTER TABLE EXAME_MEDICO_PESSOA" & sInc & sAP
 			sSQL = sSQL & "expESCodCNES " & fTpDado(mdChar, 20, False, NULO_SEM_VIRGULA)
 			sSQL = sSQL & sFP
@@ -152,7 +152,7 @@ Partial Module Pack1
 		End If
 4:
 		If fSeJaExisteColuna("SAU_ASO", "asoESprocRealizado") = False Then
-			sMsgAux1 = ("Alterando SAU_ASO")
+			sProcesso = ("Alterando SAU_ASO")
 			sSQL = "ALTER TABLE SAU_ASO" & sInc & sAP
 			sSQL = sSQL & "asoESprocRealizado " & fTpDado(mdChar, 20, False, NULO_SEM_VIRGULA)
 			sSQL = sSQL & sFP
@@ -161,7 +161,7 @@ Partial Module Pack1
 		End If
 5:
 		If fSeJaExisteColuna("EQUIPAMENTO", "eqiESeficaciaEpi") = False Then
-			sMsgAux1 = ("Alterando EQUIPAMENTO")
+			sProcesso = ("Alterando EQUIPAMENTO")
 			sSQL = "ALTER TABLE EQUIPAMENTO" & sInc & sAP
 			sSQL = sSQL & "eqiESeficaciaEpi " & fTpDado(mdChar, 1, False, NULO_SEM_VIRGULA)
 			sSQL = sSQL & sFP
@@ -170,7 +170,7 @@ Partial Module Pack1
 		End If
 6:
 		If fSeJaExisteColuna("ESO_GPS_COM_PRODUCAO", "tpProc") = False Then
-			sMsgAux1 = ("Alterando ESO_GPS_COM_PRODUCAO")
+			sProcesso = ("Alterando ESO_GPS_COM_PRODUCAO")
 			sSQL = "ALTER TABLE ESO_GPS_COM_PRODUCAO" & sInc & sAP
 			sSQL = sSQL & " tpProc " & fTpDado(mdInt, 0, False, NULO_COM_VIRGULA)
 			sSQL = sSQL & " vrCPSusp " & fTpDado(7, 0, False, NULO_COM_VIRGULA)
@@ -183,7 +183,7 @@ Partial Module Pack1
 7:
 		If fSeJaExisteTabela("ESO_CAD_TRABALHADOR_AVULSO_NP") = False Then
 			
-			sMsgAux1 = "Criando ESO_CAD_TRABALHADOR_AVULSO_NP"
+			sProcesso = "Criando ESO_CAD_TRABALHADOR_AVULSO_NP"
 			
 			sSQL = "CREATE " & mTableComplemento & " TABLE ESO_CAD_TRABALHADOR_AVULSO_NP ("
 			sSQL = sSQL & "CodEmpresa " & fTpDado(mdChar, 3, True)
@@ -216,7 +216,7 @@ Partial Module Pack1
 		End If
 8:
 		If fSeJaExisteColuna("FICHAFINANC_HEADER", "fihESTpAcordo") = False Then
-			sMsgAux1 = ("Alterando FICHAFINANC_HEADER")
+			sProcesso = ("Alterando FICHAFINANC_HEADER")
 			sSQL = "ALTER TABLE FICHAFINANC_HEADER" & sInc & sAP
 			sSQL = sSQL & "fihESTpAcordo " & fTpDado(mdInt, 0, False, NULO_COM_VIRGULA)
 			sSQL = sSQL & "fihESDtAcordo " & fTpDado(mdDta, 0, False, NULO_COM_VIRGULA)
@@ -227,7 +227,7 @@ Partial Module Pack1
 		End If
 9:
 		If fSeJaExisteColuna("FICHAFINANC_HEADER", "fihESMatrESocial") = False Then
-			sMsgAux1 = ("Alterando FICHAFINANC_HEADER")
+			sProcesso = ("Alterando FICHAFINANC_HEADER")
 			sSQL = "ALTER TABLE FICHAFINANC_HEADER" & sInc & sAP
 			sSQL = sSQL & "fihESMatrESocial " & fTpDado(4, 0, False, NULO_COM_VIRGULA)
 			sSQL = sSQL & "fihESMatrESocialAnt " & fTpDado(4, 0, False, NULO_SEM_VIRGULA)
@@ -240,7 +240,7 @@ Partial Module Pack1
 		' that already had fihESTpAcordo but not this column. When step 8 did run, the check here
 		' finds the column and skips.
 		If fSeJaExisteColuna("FICHAFINANC_HEADER", "fihDiaInicVigenciaOrig") = False Then
-			sMsgAux1 = ("Alterando FICHAFINANC_HEADER")
+			sProcesso = ("Alterando FICHAFINANC_HEADER")
 			sSQL = "ALTER TABLE FICHAFINANC_HEADER" & sInc & sAP
 			sSQL = sSQL & "fihDiaInicVigenciaOrig " & fTpDado(mdInt, 0, False, NULO_SEM_VIRGULA)
 			sSQL = sSQL & sFP
@@ -249,7 +249,7 @@ Partial Module Pack1
 		End If
 11:
 		If fSeJaExisteColuna("PESSOA_FIS_FUNC", "pffESMatrESocial") = False Then
-			sMsgAux1 = ("Alterando PESSOA_FIS_FUNC")
+			sProcesso = ("Alterando PESSOA_FIS_FUNC")
 			sSQL = "ALTER TABLE PESSOA_FIS_FUNC" & sInc & sAP
 			sSQL = sSQL & "pffESMatrESocial " & fTpDado(4, 0, False, NULO_SEM_VIRGULA)
 			sSQL = sSQL & sFP
@@ -260,7 +260,7 @@ Partial Module Pack1
 		' This is the last step, so an existing column jumps straight to setting the version
 		' instead of going through CONTINUA.
 		If fSeJaExisteColuna("HIST_MOVIMENTACAO", "hmvESMatrESocial") = False Then
-			sMsgAux1 = ("Alterando HIST_MOVIMENTACAO")
+			sProcesso = ("Alterando HIST_MOVIMENTACAO")
 			sSQL = "ALTER TABLE HIST_MOVIMENTACAO" & sInc & sAP
 			sSQL = sSQL & "hmvESMatrESocial " & fTpDado(4, 0, False, NULO_SEM_VIRGULA)
 			sSQL = sSQL & sFP
@@ -273,7 +273,7 @@ Partial Module Pack1
 		GoTo CONTINUA
 		
 ErrorHandler: 
-		sMsg = "(" & Err.Number & ")-" & Err.Description & vbNewLine & "Processo: " & sMsgAux1 & vbNewLine & sSQL
+		sMsg = "(" & Err.Number & ")-" & Err.Description & vbNewLine & "Processo: " & sProcesso & vbNewLine & sSQL
 		' Resume Next carries on from the statement after the failing one. If Execute fails and
 		' the user answers Yes, that step still counts toward progress and the pop still leads to
 		' the next step.
@@ -294,19 +294,19 @@ CONTINUA:
 		' Only for database class 0, and only for CREATE statements. The new table's name is cut
 		' from the text before the first "(" and trimmed.
 		If mClasseBD = 0 Then
-			iErro = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
+			iPos = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
 			
-			If iErro <> 0 Then
+			If iPos <> 0 Then
 				iAux = InStr(sSQL, "(")
 				
-				sTabelaNOVA = VB.Trim(Mid(sSQL, iErro + Len("CREATE " & mTableComplemento & " TABLE"), iAux - iErro - Len("CREATE " & mTableComplemento & " TABLE")))
+				sTabelaNOVA = VB.Trim(Mid(sSQL, iPos + Len("CREATE " & mTableComplemento & " TABLE"), iAux - iPos - Len("CREATE " & mTableComplemento & " TABLE")))
 				Call sSetPermiteStrNula((sTabelaNOVA))
 			End If
 		End If
 		
 		iAux1 = iAux1 + 1
 		
-		iErro = oProg.CR_SetProgresso(sMsgAux1, CShort(iAux1 * dIncremento))
+		iPos = oProg.CR_SetProgresso(sProcesso, CShort(iAux1 * dIncremento))
 		
 		' Lets the form repaint the progress between statements.
 		VB6Methods.DoEvents6()

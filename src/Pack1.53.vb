@@ -13,7 +13,7 @@ Partial Module Pack1
         On Error GoTo Trata_Erro
 
         Dim vSql As String
-        Dim vTamanho As Short
+        Dim vPosParentese As Short
         Dim vPosicao As Short
         Dim vNomTabela As String = ""
         Dim vInc As String = ""
@@ -483,8 +483,8 @@ PROCESSA_SQL:
             ' sSetPermiteStrNula.
             vPosicao = InStr(vSql, "CREATE " & mTableComplemento & " TABLE")
             If vPosicao <> 0 Then
-                vTamanho = InStr(vSql, "(")
-                vNomTabela = Trim(Mid(vSql, vPosicao + Len("CREATE " & mTableComplemento & " TABLE"), vTamanho - vPosicao - Len("CREATE " & mTableComplemento & " TABLE")))
+                vPosParentese = InStr(vSql, "(")
+                vNomTabela = Trim(Mid(vSql, vPosicao + Len("CREATE " & mTableComplemento & " TABLE"), vPosParentese - vPosicao - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(vNomTabela)
             End If
         End If
@@ -551,7 +551,7 @@ PROCESSA_SQL:
         On Error GoTo Trata_Erro
 
         Dim vSql As String
-        Dim vTamanho As Short
+        Dim vPosParentese As Short
         Dim vPosicao As Short
         Dim vNomTabela As String = ""
         Dim vInc As String = ""
@@ -643,8 +643,8 @@ PROCESSA_SQL:
             ' built above.
             vPosicao = InStr(vSql, "CREATE " & mTableComplemento & " TABLE")
             If vPosicao <> 0 Then
-                vTamanho = InStr(vSql, "(")
-                vNomTabela = Trim(Mid(vSql, vPosicao + Len("CREATE " & mTableComplemento & " TABLE"), vTamanho - vPosicao - Len("CREATE " & mTableComplemento & " TABLE")))
+                vPosParentese = InStr(vSql, "(")
+                vNomTabela = Trim(Mid(vSql, vPosicao + Len("CREATE " & mTableComplemento & " TABLE"), vPosParentese - vPosicao - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(vNomTabela)
             End If
         End If

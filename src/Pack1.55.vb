@@ -14,7 +14,7 @@ Partial Module Pack1
         ' one item.
         Dim iStep As Stack(Of Integer)
         Dim I As Short
-        Dim mRow As Short
+        Dim mPosParentese As Short
         Dim mTable As String
         Dim mSQL As String
         Dim mProcesso As String
@@ -252,8 +252,8 @@ setverssao:
             I = InStr(mSQL, "CREATE " & mTableComplemento & " TABLE")
 
             If I Then
-                mRow = InStr(mSQL, "(")
-                mTable = Trim(Mid(mSQL, I + Len("CREATE " & mTableComplemento & " TABLE"), mRow - I - Len("CREATE " & mTableComplemento & " TABLE")))
+                mPosParentese = InStr(mSQL, "(")
+                mTable = Trim(Mid(mSQL, I + Len("CREATE " & mTableComplemento & " TABLE"), mPosParentese - I - Len("CREATE " & mTableComplemento & " TABLE")))
 
                 sSetPermiteStrNula(mTable)
             End If
@@ -289,7 +289,7 @@ setverssao:
     Public Function fSvcPack614() As String
         Dim iStep As Stack(Of Integer)
         Dim I As Short
-        Dim mRow As Short
+        Dim mPosParentese As Short
         Dim mTable As String
         Dim mSQL As String
         Dim mProcesso As String
@@ -416,8 +416,8 @@ setverssao:
             I = InStr(mSQL, "CREATE " & mTableComplemento & " TABLE")
 
             If I Then
-                mRow = InStr(mSQL, "(")
-                mTable = Trim(Mid(mSQL, I + Len("CREATE " & mTableComplemento & " TABLE"), mRow - I - Len("CREATE " & mTableComplemento & " TABLE")))
+                mPosParentese = InStr(mSQL, "(")
+                mTable = Trim(Mid(mSQL, I + Len("CREATE " & mTableComplemento & " TABLE"), mPosParentese - I - Len("CREATE " & mTableComplemento & " TABLE")))
 
                 sSetPermiteStrNula(mTable)
             End If
@@ -448,7 +448,7 @@ setverssao:
     Public Function fSvcPack615() As String
         Dim iStep As Stack(Of Integer)
         Dim I As Short
-        Dim mRow As Short
+        Dim mPosParentese As Short
         Dim mTable As String
         Dim mSQL As String
         Dim mProcesso As String
@@ -563,8 +563,8 @@ setverssao:
             I = InStr(mSQL, "CREATE " & mTableComplemento & " TABLE")
 
             If I Then
-                mRow = InStr(mSQL, "(")
-                mTable = Trim(Mid(mSQL, I + Len("CREATE " & mTableComplemento & " TABLE"), mRow - I - Len("CREATE " & mTableComplemento & " TABLE")))
+                mPosParentese = InStr(mSQL, "(")
+                mTable = Trim(Mid(mSQL, I + Len("CREATE " & mTableComplemento & " TABLE"), mPosParentese - I - Len("CREATE " & mTableComplemento & " TABLE")))
 
                 sSetPermiteStrNula(mTable)
             End If

@@ -17,7 +17,7 @@ Partial Module Pack1
         On Error GoTo Erro_Padrao
 
         Dim sSql As String = ""
-        Dim iPosic As Short, iOrdem2 As Short
+        Dim iPosic As Short, iPosParentese As Short
         Dim sRotina As String = ""
         Dim sNomeTabela As String = ""
         Dim sText As String = ""
@@ -161,8 +161,8 @@ Prox_Tabela:
             ' sSetPermiteStrNula, and only when mClasseBD is 0.
             iPosic = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If iPosic Then
-                iOrdem2 = InStr(sSql, "(")
-                sNomeTabela = Trim(Mid(sSql, iPosic + Len("CREATE " & mTableComplemento & " TABLE"), iOrdem2 - iPosic - Len("CREATE " & mTableComplemento & " TABLE")))
+                iPosParentese = InStr(sSql, "(")
+                sNomeTabela = Trim(Mid(sSql, iPosic + Len("CREATE " & mTableComplemento & " TABLE"), iPosParentese - iPosic - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(sNomeTabela)
             End If
         End If
@@ -196,7 +196,7 @@ Prox_Tabela:
         On Error GoTo Erro_Padrao
 
         Dim sSql As String = ""
-        Dim iPosic As Short, iOrdem2 As Short
+        Dim iPosic As Short, iPosParentese As Short
         Dim sRotina As String = ""
         Dim sNomeTabela As String = ""
         Dim sText As String = ""
@@ -325,8 +325,8 @@ Prox_Tabela:
         If mClasseBD = 0 Then
             iPosic = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If iPosic Then
-                iOrdem2 = InStr(sSql, "(")
-                sNomeTabela = Trim(Mid(sSql, iPosic + Len("CREATE " & mTableComplemento & " TABLE"), iOrdem2 - iPosic - Len("CREATE " & mTableComplemento & " TABLE")))
+                iPosParentese = InStr(sSql, "(")
+                sNomeTabela = Trim(Mid(sSql, iPosic + Len("CREATE " & mTableComplemento & " TABLE"), iPosParentese - iPosic - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(sNomeTabela)
             End If
         End If
@@ -360,7 +360,7 @@ Prox_Tabela:
         On Error GoTo Erro_Padrao
 
         Dim sSql As String = ""
-        Dim iPosic As Short, iOrdem2 As Short
+        Dim iPosic As Short, iPosParentese As Short
         Dim sRotina As String = ""
         Dim sNomeTabela As String = ""
         Dim sText As String = ""
@@ -559,8 +559,8 @@ Prox_Tabela:
         If mClasseBD = 0 Then
             iPosic = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If iPosic Then
-                iOrdem2 = InStr(sSql, "(")
-                sNomeTabela = Trim(Mid(sSql, iPosic + Len("CREATE " & mTableComplemento & " TABLE"), iOrdem2 - iPosic - Len("CREATE " & mTableComplemento & " TABLE")))
+                iPosParentese = InStr(sSql, "(")
+                sNomeTabela = Trim(Mid(sSql, iPosic + Len("CREATE " & mTableComplemento & " TABLE"), iPosParentese - iPosic - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(sNomeTabela)
             End If
         End If

@@ -18,7 +18,7 @@ Partial Module Pack1
 		' one value and ExecutaSQL pops exactly one, so the stack is empty again between steps.
 		Dim PilhaRetorno As Stack(Of Integer) = New Stack(Of Integer)
 		On Error GoTo TrataErro
-		Dim vResp As Short
+		Dim vPosCreate As Short
 		Dim vSQL As String = ""
 		Dim vInc As String = ""
 		Dim vProcesso As String = ""
@@ -428,10 +428,10 @@ ExecutaSQL:
 		If CRRotinas.mClasseBD = CRRotinas.eClasseBD.ODBC Then
 			' InStr returns the match position or 0, so any nonzero value means this statement was
 			' a CREATE TABLE.
-			vResp = InStr(vSQL, "CREATE " & CRRotinas.mTableComplemento & " TABLE")
-			If vResp Then
+			vPosCreate = InStr(vSQL, "CREATE " & CRRotinas.mTableComplemento & " TABLE")
+			If vPosCreate Then
 				nTableEnd = InStr(vSQL, "(")
-				sTableName = Trim(Mid(vSQL, vResp + Len("CREATE " & CRRotinas.mTableComplemento & " TABLE"), nTableEnd - vResp - Len("CREATE " & CRRotinas.mTableComplemento & " TABLE")))
+				sTableName = Trim(Mid(vSQL, vPosCreate + Len("CREATE " & CRRotinas.mTableComplemento & " TABLE"), nTableEnd - vPosCreate - Len("CREATE " & CRRotinas.mTableComplemento & " TABLE")))
 				CRRotinas.sSetPermiteStrNula(sTableName)
 			End If
 		End If
@@ -441,7 +441,7 @@ ExecutaSQL:
 		' Progress advances by vTotal per executed statement. vTotal splits 100 across the twelve
 		' possible statements, so the value stays within 100. Skipped steps add nothing, so the final count depends
 		' on which tables already existed.
-		vResp = CRRotinas.oProg.CR_SetProgresso(vProcesso, vContador * vTotal)
+		vPosCreate = CRRotinas.oProg.CR_SetProgresso(vProcesso, vContador * vTotal)
 		VB6Methods.DoEvents6()
 
 		' Reaching ExecutaSQL without a pushed step is raised as error 3, "Return without GoSub".

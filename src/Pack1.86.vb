@@ -31,7 +31,7 @@ Partial Module Pack1
         Dim lnPosicao As Short
         Dim lsProcesso As String = ""
         Dim lsMsg As String = ""
-        Dim lnTotal As Short
+        Dim lnPosParentese As Short
         Dim laProcesso As Double
         Dim lnCont As Short
         Dim lsInc As String = ""
@@ -194,8 +194,8 @@ PROX_OBJETIVO:
         If mClasseBD = 0 Then
             lnPosicao = InStr(lsSql, "CREATE " + mTableComplemento + " TABLE")
             If lnPosicao <> 0 Then
-                lnTotal = InStr(lsSql, "(")
-                lsTmp = Trim(Mid(lsSql, lnPosicao + Len("CREATE " + mTableComplemento + " TABLE"), lnTotal - lnPosicao - Len("CREATE " + mTableComplemento + " TABLE")))
+                lnPosParentese = InStr(lsSql, "(")
+                lsTmp = Trim(Mid(lsSql, lnPosicao + Len("CREATE " + mTableComplemento + " TABLE"), lnPosParentese - lnPosicao - Len("CREATE " + mTableComplemento + " TABLE")))
 
                 sSetPermiteStrNula(lsTmp)
             End If
@@ -250,7 +250,7 @@ PROX_OBJETIVO:
         Dim lnPosicao As Short
         Dim lsProcesso As String = ""
         Dim lsMsg As String = ""
-        Dim lnTotal As Short
+        Dim lnPosParentese As Short
         Dim laProcesso As Double
         Dim lnCont As Short
         Dim lsInc As String = ""
@@ -325,8 +325,8 @@ PROX_OBJETIVO:
         If mClasseBD = 0 Then
             lnPosicao = InStr(lsSql, "CREATE " + mTableComplemento + " TABLE")
             If lnPosicao <> 0 Then
-                lnTotal = InStr(lsSql, "(")
-                lsTmp = Trim(Mid(lsSql, lnPosicao + Len("CREATE " + mTableComplemento + " TABLE"), lnTotal - lnPosicao - Len("CREATE " + mTableComplemento + " TABLE")))
+                lnPosParentese = InStr(lsSql, "(")
+                lsTmp = Trim(Mid(lsSql, lnPosicao + Len("CREATE " + mTableComplemento + " TABLE"), lnPosParentese - lnPosicao - Len("CREATE " + mTableComplemento + " TABLE")))
 
                 sSetPermiteStrNula(lsTmp)
             End If
@@ -370,7 +370,7 @@ PROX_OBJETIVO:
         Dim lnPosicao As Short
         Dim lsProcesso As String = ""
         Dim lsMsg As String = ""
-        Dim lnTotal As Short
+        Dim lnPosParentese As Short
         Dim laProcesso As Double
         Dim lnCont As Short
         Dim lsInc As String = ""
@@ -432,8 +432,8 @@ PROX_OBJETIVO:
         If mClasseBD = 0 Then
             lnPosicao = InStr(lsSql, "CREATE " + mTableComplemento + " TABLE")
             If lnPosicao <> 0 Then
-                lnTotal = InStr(lsSql, "(")
-                lsTmp = Trim(Mid(lsSql, lnPosicao + Len("CREATE " + mTableComplemento + " TABLE"), lnTotal - lnPosicao - Len("CREATE " + mTableComplemento + " TABLE")))
+                lnPosParentese = InStr(lsSql, "(")
+                lsTmp = Trim(Mid(lsSql, lnPosicao + Len("CREATE " + mTableComplemento + " TABLE"), lnPosParentese - lnPosicao - Len("CREATE " + mTableComplemento + " TABLE")))
 
                 sSetPermiteStrNula(lsTmp)
             End If
@@ -474,7 +474,7 @@ PROX_OBJETIVO:
         Dim lnPosicao As Short
         Dim lsProcesso As String = ""
         Dim lsMsg As String = ""
-        Dim lnTotal As Short
+        Dim lnPosParentese As Short
         Dim laProcesso As Double
         Dim lnCont As Short
         Dim lsInc As String = ""
@@ -565,8 +565,8 @@ PROX_OBJETIVO:
         If mClasseBD = 0 Then
             lnPosicao = InStr(lsSql, "CREATE " + mTableComplemento + " TABLE")
             If lnPosicao <> 0 Then
-                lnTotal = InStr(lsSql, "(")
-                lsTmp = Trim(Mid(lsSql, lnPosicao + Len("CREATE " + mTableComplemento + " TABLE"), lnTotal - lnPosicao - Len("CREATE " + mTableComplemento + " TABLE")))
+                lnPosParentese = InStr(lsSql, "(")
+                lsTmp = Trim(Mid(lsSql, lnPosicao + Len("CREATE " + mTableComplemento + " TABLE"), lnPosParentese - lnPosicao - Len("CREATE " + mTableComplemento + " TABLE")))
 
                 sSetPermiteStrNula(lsTmp)
             End If
