@@ -1,10 +1,10 @@
 Partial Module Pack2
-    ' Database classes: en_ADODB guards the tablespace clauses (Oracle, 1), en_DB2 the class-4
-    ' DEFAULT form, en_Oracle_DAO the Access-only sSetPermiteStrNula (Access, 0).
+    ' Database classes: en_Oracle guards the tablespace clauses (Oracle, 1), en_Sybase the class-4
+    ' DEFAULT form (Sybase/SAP HANA, 4), en_Access the Access-only sSetPermiteStrNula (Access, 0).
     Private Enum enum_Classe_BD
-        en_Oracle_DAO = 0
-        en_ADODB = 1
-        en_DB2 = 4
+        en_Access = 0
+        en_Oracle = 1
+        en_Sybase = 4
     End Enum
 
     ''' <summary>
@@ -52,10 +52,10 @@ Partial Module Pack2
         ' DoEvents lets the progress window paint before the tablespace dialog or the first
         ' statement takes over the thread.
         VBLibrary.VB6Methods.DoEvents6()
-        ' Only the ADODB class places tables in named tablespaces. Both names have to be known
+        ' Only the Oracle class places tables in named tablespaces. Both names have to be known
         ' before any CREATE is built, because they are pasted straight into the statements. If
         ' either is missing, the user is asked for them in SPTablespace.
-        If mClasseBD = enum_Classe_BD.en_ADODB And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = enum_Classe_BD.en_Oracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             NomeTabela = "Solicitação Tablespaces"
             Call SPTablespace.Show(1, Nothing)
             ' If the tablespace dialog ends without a confirmed choice, the function returns this
@@ -76,10 +76,10 @@ Partial Module Pack2
             ' Push.
             If fSeJaExisteConstraint("WEB_APROVACAO_STATUS", "PK_WAPROVST") Then
                 sSQL = "ALTER TABLE WEB_APROVACAO_STATUS DROP CONSTRAINT PK_WAPROVST"
-                ' On the DB2 and ADODB classes the key is removed with DROP PRIMARY KEY, which
+                ' On the Sybase and Oracle classes the key is removed with DROP PRIMARY KEY, which
                 ' needs no constraint name. The named DROP CONSTRAINT form is kept for every other
                 ' class.
-                If mClasseBD = enum_Classe_BD.en_DB2 Or mClasseBD = enum_Classe_BD.en_ADODB Then
+                If mClasseBD = enum_Classe_BD.en_Sybase Or mClasseBD = enum_Classe_BD.en_Oracle Then
                     sSQL = "ALTER TABLE WEB_APROVACAO_STATUS DROP PRIMARY KEY"
                 End If
                 Pilha.Push(1)
@@ -94,7 +94,7 @@ AlteraAprovacaoStatus:
         sSQL = sSQL & "NroReq " & fTpDado(4, 0, True, 4) & " DEFAULT(0)"
         sSQL = sSQL & TerminoTransacao
         Select Case mClasseBD
-            Case enum_Classe_BD.en_ADODB
+            Case enum_Classe_BD.en_Oracle
                 ' The order of these two Replace calls matters. Take a type text such as "INTEGER
                 ' NOT NULL DEFAULT(0)". The first call gives "INTEGER DEFAULT 0 DEFAULT(0)" and
                 ' the second gives "INTEGER DEFAULT 0 NOT NULL", so the default ends up in front
@@ -102,9 +102,9 @@ AlteraAprovacaoStatus:
                 ' would be turned back into DEFAULT 0.
                 sSQL = Replace(sSQL, "NOT NULL", "DEFAULT 0")
                 sSQL = Replace(sSQL, "DEFAULT(0)", "NOT NULL")
-            ' On DB2 only the parentheses are removed. DEFAULT(0) becomes DEFAULT 0 and any NOT
+            ' On Sybase only the parentheses are removed. DEFAULT(0) becomes DEFAULT 0 and any NOT
             ' NULL stays where fTpDado put it.
-            Case enum_Classe_BD.en_DB2
+            Case enum_Classe_BD.en_Sybase
                 sSQL = Replace(sSQL, "DEFAULT(0)", "DEFAULT 0")
         End Select
         Pilha.Push(2)
@@ -140,11 +140,11 @@ CriaCurso:
             sSQL = sSQL & "curDocAnexo " & fTpDado(10, 250, False, 0)
             sSQL = sSQL & "CONSTRAINT PK_WCRL_CURSO "
             sSQL = sSQL & "PRIMARY KEY(CodPessoa, CodPessoaRequis, NroSequencial)"
-            ' On the ADODB class the primary-key index goes to gsTSINDEX and the table data to
+            ' On the Oracle class the primary-key index goes to gsTSINDEX and the table data to
             ' gsTSDADOS. The closing parenthesis is added after USING INDEX TABLESPACE, so that
             ' clause sits inside the constraint and TABLESPACE follows the column list. Every
             ' CREATE below repeats this pattern.
-            If mClasseBD = enum_Classe_BD.en_ADODB Then
+            If mClasseBD = enum_Classe_BD.en_Oracle Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -302,7 +302,7 @@ AlteraCurso:
             ' The key is dropped before the column is added and then recreated under the same
             ' name, PK_WCRL_CURSO. Its columns stay CodPessoa, CodPessoaRequis and NroSequencial.
             sSQL = "ALTER TABLE WEB_CRL_CURSO DROP CONSTRAINT PK_WCRL_CURSO"
-            If mClasseBD = enum_Classe_BD.en_DB2 Or mClasseBD = enum_Classe_BD.en_ADODB Then
+            If mClasseBD = enum_Classe_BD.en_Sybase Or mClasseBD = enum_Classe_BD.en_Oracle Then
                 sSQL = "ALTER TABLE WEB_CRL_CURSO DROP PRIMARY KEY"
             End If
             Pilha.Push(9)
@@ -319,10 +319,10 @@ StatusCurso:
         sSQL = Replace(sSQL, ",", "")
         sSQL = sSQL & TerminoTransacao
         Select Case mClasseBD
-            Case enum_Classe_BD.en_ADODB
+            Case enum_Classe_BD.en_Oracle
                 sSQL = Replace(sSQL, "NOT NULL", "DEFAULT 0")
                 sSQL = Replace(sSQL, "DEFAULT(0)", "NOT NULL")
-            Case enum_Classe_BD.en_DB2
+            Case enum_Classe_BD.en_Sybase
                 sSQL = Replace(sSQL, "DEFAULT(0)", "DEFAULT 0")
         End Select
         Pilha.Push(10)
@@ -371,7 +371,7 @@ CriaFormacao:
             sSQL = sSQL & "cfeDocAnexo " & fTpDado(10, 250, False, 0)
             sSQL = sSQL & "CONSTRAINT PK_WCRL_FORM_ESC "
             sSQL = sSQL & "PRIMARY KEY(CodPessoa, CodPessoaRequis, NroSequencial)"
-            If mClasseBD = enum_Classe_BD.en_ADODB Then
+            If mClasseBD = enum_Classe_BD.en_Oracle Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -497,7 +497,7 @@ AlteraFormacao:
         If fSeJaExisteColuna("WEB_CRL_FORMACAO_ESCOLAR", "CodPessoaRequis") = False Then
             NomeTabela = "Alterando WEB_CRL_FORMACAO_ESCOLAR"
             sSQL = "ALTER TABLE WEB_CRL_FORMACAO_ESCOLAR DROP CONSTRAINT PK_WCRL_FORM_ESC"
-            If mClasseBD = enum_Classe_BD.en_DB2 Or mClasseBD = enum_Classe_BD.en_ADODB Then
+            If mClasseBD = enum_Classe_BD.en_Sybase Or mClasseBD = enum_Classe_BD.en_Oracle Then
                 sSQL = "ALTER TABLE WEB_CRL_FORMACAO_ESCOLAR DROP PRIMARY KEY"
             End If
             Pilha.Push(17)
@@ -514,10 +514,10 @@ RequisFormacao:
         sSQL = Replace(sSQL, ",", "")
         sSQL = sSQL & TerminoTransacao
         Select Case mClasseBD
-            Case enum_Classe_BD.en_ADODB
+            Case enum_Classe_BD.en_Oracle
                 sSQL = Replace(sSQL, "NOT NULL", "DEFAULT 0")
                 sSQL = Replace(sSQL, "DEFAULT(0)", "NOT NULL")
-            Case enum_Classe_BD.en_DB2
+            Case enum_Classe_BD.en_Sybase
                 sSQL = Replace(sSQL, "DEFAULT(0)", "DEFAULT 0")
         End Select
         Pilha.Push(18)
@@ -551,7 +551,7 @@ CriaIdiomas:
                 sSQL = sSQL & "curDocAnexo " & fTpDado(10, 250, False, 0)
                 sSQL = sSQL & "Constraint PK_WCSTIDIOMAS2 "
                 sSQL = sSQL & "Primary Key(CodPessoa, CodPessoaRequis, NroSequencial)"
-                If mClasseBD = enum_Classe_BD.en_ADODB Then
+                If mClasseBD = enum_Classe_BD.en_Oracle Then
                     sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                     sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
                 Else
@@ -695,7 +695,7 @@ CriaExperiencia:
             sSQL = sSQL & "Observacao5 " & fTpDado(10, 250, False, 0)
             sSQL = sSQL & "CONSTRAINT PK_WCRL_EXPERIENCIA "
             sSQL = sSQL & "PRIMARY KEY(CodPessoa, CodPessoaRequis, NroSequencial)"
-            If mClasseBD = enum_Classe_BD.en_ADODB Then
+            If mClasseBD = enum_Classe_BD.en_Oracle Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -828,7 +828,7 @@ CriaOutraExp:
             sSQL = sSQL & "Status " & fTpDado(3, 0, False, 0)
             sSQL = sSQL & "CONSTRAINT PK_WCRL_OUTR_EXP "
             sSQL = sSQL & "PRIMARY KEY(CodPessoa, CodPessoaRequis, NroSequencial)"
-            If mClasseBD = enum_Classe_BD.en_ADODB Then
+            If mClasseBD = enum_Classe_BD.en_Oracle Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -967,7 +967,7 @@ CriaHistProf:
                 sSQL = sSQL & "Observacao5 " & fTpDado(10, 250, False, 0)
                 sSQL = sSQL & "Constraint PK_WCSTHPROF "
                 sSQL = sSQL & "Primary Key(CodPessoa, NroSequencial, CodPessoaRequis)"
-                If mClasseBD = enum_Classe_BD.en_ADODB Then
+                If mClasseBD = enum_Classe_BD.en_Oracle Then
                     sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                     sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
                 Else
@@ -1104,7 +1104,7 @@ CriaDivulgacoes:
                 sSQL = sSQL & "Descricao5 " & fTpDado(10, 250, False, 0)
                 sSQL = sSQL & "Constraint PK_WCSTDIVULGTEC "
                 sSQL = sSQL & "Primary Key(CodPessoa, NroSequencial, CodPessoaRequis)"
-                If mClasseBD = enum_Classe_BD.en_ADODB Then
+                If mClasseBD = enum_Classe_BD.en_Oracle Then
                     sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                     sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
                 Else
@@ -1212,7 +1212,7 @@ AlteraFerias:
         If fSeJaExisteColuna("WEB_PROGRAMACAO_FERIAS", "prfNroSequencial") = False Then
             NomeTabela = "Alterando WEB_PROGRAMACAO_FERIAS"
             sSQL = "ALTER TABLE WEB_PROGRAMACAO_FERIAS DROP CONSTRAINT PK_WPROGFER"
-            If mClasseBD = enum_Classe_BD.en_DB2 Or mClasseBD = enum_Classe_BD.en_ADODB Then
+            If mClasseBD = enum_Classe_BD.en_Sybase Or mClasseBD = enum_Classe_BD.en_Oracle Then
                 sSQL = "ALTER TABLE WEB_PROGRAMACAO_FERIAS DROP PRIMARY KEY"
             End If
             Pilha.Push(45)
@@ -1223,15 +1223,15 @@ AlteraFerias:
 SequencialFerias:
         sSQL = "ALTER TABLE WEB_PROGRAMACAO_FERIAS" & sManutencao & sCampo
         ' DEFAULT(1) gives every existing vacation row prfNroSequencial 1 when the column is
-        ' added. On ADODB and DB2 it is rewritten by the same Replace pair used for the 0
+        ' added. On Oracle and Sybase it is rewritten by the same Replace pair used for the 0
         ' defaults, with 1 in place of 0.
         sSQL = sSQL & "prfNroSequencial " & fTpDado(3, 0, True, 4) & " DEFAULT(1)"
         sSQL = sSQL & TerminoTransacao
         Select Case mClasseBD
-            Case enum_Classe_BD.en_ADODB
+            Case enum_Classe_BD.en_Oracle
                 sSQL = Replace(sSQL, "NOT NULL", "DEFAULT 1")
                 sSQL = Replace(sSQL, "DEFAULT(1)", "NOT NULL")
-            Case enum_Classe_BD.en_DB2
+            Case enum_Classe_BD.en_Sybase
                 sSQL = Replace(sSQL, "DEFAULT(1)", "DEFAULT 1")
         End Select
         Pilha.Push(46)
@@ -1309,7 +1309,7 @@ HistAprovacao:
             sSQL = sSQL & "NroReq " & fTpDado(4, 0, True, 0)
             sSQL = sSQL & "Constraint PK_HWAPROVST "
             sSQL = sSQL & "Primary Key(NroSolic,Rotina, Nivel, CodPessoaRequis, CodPessoaRequisitado, NroReq)"
-            If mClasseBD = enum_Classe_BD.en_ADODB Then
+            If mClasseBD = enum_Classe_BD.en_Oracle Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1331,7 +1331,7 @@ HistPessoaDado:
             sSQL = sSQL & "Status " & fTpDado(3, 0, False, 0)
             sSQL = sSQL & "Constraint PK_HWEBPESDADO "
             sSQL = sSQL & "Primary Key(NroSolic, CodPessoa)"
-            If mClasseBD = enum_Classe_BD.en_ADODB Then
+            If mClasseBD = enum_Classe_BD.en_Oracle Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1378,7 +1378,7 @@ HistPessoaEndereco:
             sSQL = sSQL & "Status " & fTpDado(3, 0, False, 0)
             sSQL = sSQL & "Constraint PK_HWEBPESEND "
             sSQL = sSQL & "Primary Key(NroSolic, CodPessoa, CodPessoaRequis)"
-            If mClasseBD = enum_Classe_BD.en_ADODB Then
+            If mClasseBD = enum_Classe_BD.en_Oracle Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1401,7 +1401,7 @@ HistPessoaFoto:
             sSQL = sSQL & "Status " & fTpDado(3, 0, False, 0)
             sSQL = sSQL & "Constraint PK_HWPESSFOTO "
             sSQL = sSQL & "Primary Key(NroSolic, CodPessoa, CodPessoaRequis)"
-            If mClasseBD = enum_Classe_BD.en_ADODB Then
+            If mClasseBD = enum_Classe_BD.en_Oracle Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1450,7 +1450,7 @@ HistProgFerias:
             sSQL = sSQL & "Status " & fTpDado(3, 0, False, 0)
             sSQL = sSQL & "Constraint PK_HWPROGFER "
             sSQL = sSQL & "Primary Key(NroSolic, prfCodPessoa, prfCodPessoaRequis, prfInicPerAquisitivo, prfNroPeriodoGozo)"
-            If mClasseBD = enum_Classe_BD.en_ADODB Then
+            If mClasseBD = enum_Classe_BD.en_Oracle Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1494,7 +1494,7 @@ HistRescisao:
             sSQL = sSQL & "Status " & fTpDado(3, 0, False, 0)
             sSQL = sSQL & "Constraint PK_HWSOLICRESC "
             sSQL = sSQL & "Primary Key(NroSolic, NroSolicitacao, CodEmpresa)"
-            If mClasseBD = enum_Classe_BD.en_ADODB Then
+            If mClasseBD = enum_Classe_BD.en_Oracle Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1519,7 +1519,7 @@ HistAltHorario:
             sSQL = sSQL & "sahStatus " & fTpDado(3, 0, False, 0)
             sSQL = sSQL & "Constraint PK_HWSAHOR "
             sSQL = sSQL & "Primary Key(sahNroSolic, sahCodPes, sahCodPessoaRequis, sahCodHorario)"
-            If mClasseBD = enum_Classe_BD.en_ADODB Then
+            If mClasseBD = enum_Classe_BD.en_Oracle Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1550,7 +1550,7 @@ HistAltSalario:
             sSQL = sSQL & "sasStatus " & fTpDado(3, 0, False, 0)
             sSQL = sSQL & "Constraint PK_HWSALTSAL "
             sSQL = sSQL & "Primary Key(sasNroSolic, sasCodRequisitante, sasCodRequisitado)"
-            If mClasseBD = enum_Classe_BD.en_ADODB Then
+            If mClasseBD = enum_Classe_BD.en_Oracle Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1593,7 +1593,7 @@ HistVaga:
             sSQL = sSQL & "Status " & fTpDado(3, 0, False, 0)
             sSQL = sSQL & "Constraint PK_HWQLVAG "
             sSQL = sSQL & "Primary Key(NroSolic, CodEmpresa, NroVaga)"
-            If mClasseBD = enum_Classe_BD.en_ADODB Then
+            If mClasseBD = enum_Classe_BD.en_Oracle Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1641,7 +1641,7 @@ HistReqPessoal:
             sSQL = sSQL & "Status " & fTpDado(3, 0, False, 0)
             sSQL = sSQL & "Constraint PK_HWQLREQP "
             sSQL = sSQL & "Primary Key(NroSolic, CodEmpresa, NroRequisicao)"
-            If mClasseBD = enum_Classe_BD.en_ADODB Then
+            If mClasseBD = enum_Classe_BD.en_Oracle Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1683,7 +1683,7 @@ HistSolicMovimento:
             sSQL = sSQL & "Status " & fTpDado(3, 0, False, 0)
             sSQL = sSQL & "CONSTRAINT PK_HWSOLICMOV "
             sSQL = sSQL & "PRIMARY KEY(NroSolic, CodSolicitante, CodPessoaMov, NroSolicitacao)"
-            If mClasseBD = enum_Classe_BD.en_ADODB Then
+            If mClasseBD = enum_Classe_BD.en_Oracle Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1718,7 +1718,7 @@ HistCurso:
             sSQL = sSQL & "Status " & fTpDado(3, 0, False, 0)
             sSQL = sSQL & "CONSTRAINT PK_HWCRL_CURSO "
             sSQL = sSQL & "PRIMARY KEY(NroSolic, CodPessoa, CodPessoaRequis, NroSequencial)"
-            If mClasseBD = enum_Classe_BD.en_ADODB Then
+            If mClasseBD = enum_Classe_BD.en_Oracle Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1769,7 +1769,7 @@ HistFormacao:
             sSQL = sSQL & "Status " & fTpDado(3, 0, False, 0)
             sSQL = sSQL & "CONSTRAINT PK_HWCRL_FORM_ESC "
             sSQL = sSQL & "PRIMARY KEY(NroSolic, CodPessoa, CodPessoaRequis, NroSequencial)"
-            If mClasseBD = enum_Classe_BD.en_ADODB Then
+            If mClasseBD = enum_Classe_BD.en_Oracle Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1808,7 +1808,7 @@ HistExperiencia:
             sSQL = sSQL & "Status " & fTpDado(3, 0, False, 0)
             sSQL = sSQL & "CONSTRAINT PK_HWCRL_EXPERIENCIA "
             sSQL = sSQL & "PRIMARY KEY(NroSolic, CodPessoa, CodPessoaRequis, NroSequencial)"
-            If mClasseBD = enum_Classe_BD.en_ADODB Then
+            If mClasseBD = enum_Classe_BD.en_Oracle Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1841,7 +1841,7 @@ HistOutraExp:
             sSQL = sSQL & "Status " & fTpDado(3, 0, False, 0)
             sSQL = sSQL & "CONSTRAINT PK_HWCRL_OUTR_EXP "
             sSQL = sSQL & "PRIMARY KEY(NroSolic, CodPessoa, CodPessoaRequis, NroSequencial)"
-            If mClasseBD = enum_Classe_BD.en_ADODB Then
+            If mClasseBD = enum_Classe_BD.en_Oracle Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1873,7 +1873,7 @@ HistDivulgacoes:
                 sSQL = sSQL & "Status " & fTpDado(3, 0, False, 0)
                 sSQL = sSQL & "Constraint PK_HWCSTDIVULGTEC "
                 sSQL = sSQL & "Primary Key(NroSolic, CodPessoa, CodPessoaRequis, NroSequencial)"
-                If mClasseBD = enum_Classe_BD.en_ADODB Then
+                If mClasseBD = enum_Classe_BD.en_Oracle Then
                     sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                     sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
                 Else
@@ -1905,7 +1905,7 @@ HistIdiomas:
                 sSQL = sSQL & "Status " & fTpDado(3, 0, False, 0)
                 sSQL = sSQL & "Constraint PK_HWCSTIDIOMAS "
                 sSQL = sSQL & "Primary Key(NroSolic, CodPessoa, CodPessoaRequis, NroSequencial)"
-                If mClasseBD = enum_Classe_BD.en_ADODB Then
+                If mClasseBD = enum_Classe_BD.en_Oracle Then
                     sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                     sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
                 Else
@@ -1946,7 +1946,7 @@ HistHistProf:
                 sSQL = sSQL & "Status " & fTpDado(3, 0, False, 0)
                 sSQL = sSQL & "Constraint PK_HCSTHPROF "
                 sSQL = sSQL & "Primary Key(NroSolic, CodPessoa, CodPessoaRequis, NroSequencial)"
-                If mClasseBD = enum_Classe_BD.en_ADODB Then
+                If mClasseBD = enum_Classe_BD.en_Oracle Then
                     sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                     sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
                 Else
@@ -1996,8 +1996,8 @@ ExcluiRegistros:
         ' after AtualizaPostgres has been given sSQL, so any change that call makes to sSQL is
         ' what gets executed.
         mHdlADO.Execute(sSQL)
-        'Se for Oracle então
-        If mClasseBD = enum_Classe_BD.en_Oracle_DAO Then
+        'Se for Access então
+        If mClasseBD = enum_Classe_BD.en_Access Then
             '   Verifica se é create
             PosIni = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             ' Only statements that start with the same "CREATE " & mTableComplemento & " TABLE"

@@ -11,7 +11,7 @@ Imports VBLibrary.VB6Methods
 
 Partial Module Pack2
     ' Database class: guards the tablespace prompt and clauses, so it is Oracle (1).
-    Private Const cBaseClassic As Short = 1
+    Private Const cBaseOracle As Short = 1
     ' fTpDado type codes.
     Private Const cTpTexto As Short = 10
     Private Const cTpCodigo As Short = 4
@@ -55,10 +55,10 @@ Partial Module Pack2
         oProg.CR_SetProgresso("Verificação", mPercent * 1)
         DoEvents6()
 
-        ' The classic-base SQL below puts both tablespace names into every CREATE, so both must be
+        ' The Oracle SQL below puts both tablespace names into every CREATE, so both must be
         ' known before any table is built. If the user does not supply them, the function returns
         ' before running any statement.
-        If mClasseBD = cBaseClassic And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = cBaseOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             lsProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1)
             If Not gfTSStatus Then
@@ -94,7 +94,7 @@ Partial Module Pack2
 
             lsSQL = lsSQL & "CONSTRAINT PK_CAD_CLIENTE "  'Chave primária
             lsSQL = lsSQL & "PRIMARY KEY (CodEmpresa, CodCliente) "
-            If mClasseBD = cBaseClassic Then
+            If mClasseBD = cBaseOracle Then
                 lsSQL = lsSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 lsSQL = lsSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -132,7 +132,7 @@ fSvcPack776_CAD_CONTRATO:
 
             lsSQL = lsSQL & "CONSTRAINT PK_CAD_CONTRATO "  'Chave primária
             lsSQL = lsSQL & "PRIMARY KEY (CodEmpresa, CodContrato) "
-            If mClasseBD = cBaseClassic Then
+            If mClasseBD = cBaseOracle Then
                 lsSQL = lsSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 lsSQL = lsSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -168,7 +168,7 @@ fSvcPack776_CAD_PROJETO:
 
             lsSQL = lsSQL & "CONSTRAINT PK_CAD_PROJETO "  'Chave primária
             lsSQL = lsSQL & "PRIMARY KEY (CodEmpresa, CodProjeto) "
-            If mClasseBD = cBaseClassic Then
+            If mClasseBD = cBaseOracle Then
                 lsSQL = lsSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 lsSQL = lsSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -204,7 +204,7 @@ fSvcPack776_CAD_ATIVIDADE:
 
             lsSQL = lsSQL & "CONSTRAINT PK_CAD_ATIVIDADE "  'Chave primária
             lsSQL = lsSQL & "PRIMARY KEY (CodEmpresa, CodAtividade) "
-            If mClasseBD = cBaseClassic Then
+            If mClasseBD = cBaseOracle Then
                 lsSQL = lsSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 lsSQL = lsSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -258,7 +258,7 @@ fSvcPack776_HIST_COLAB:
             ' allows one row per person, competence and client/contract/activity/project
             ' combination.
             lsSQL = lsSQL & "PRIMARY KEY (CodPessoa, Competencia, CodCliente, CodContrato, CodAtividade, CodProjeto) "
-            If mClasseBD = cBaseClassic Then
+            If mClasseBD = cBaseOracle Then
                 lsSQL = lsSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 lsSQL = lsSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -318,7 +318,7 @@ ApagaRATEIO_HIST_COLAB:
 
             lsSQL = lsSQL & "CONSTRAINT PK_HIST_COLAB "  'Chave primária
             lsSQL = lsSQL & "PRIMARY KEY (CodPessoa, Competencia, CodCliente, CodContrato, CodAtividade, CodProjeto) "
-            If mClasseBD = cBaseClassic Then
+            If mClasseBD = cBaseOracle Then
                 lsSQL = lsSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 lsSQL = lsSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -419,7 +419,7 @@ fSvcPack776_RATEIO_CONT:
             ' is in the key instead.
             lsSQL = lsSQL & "PRIMARY KEY (rtlCodEmpresa, rtlNroFilial, rtlCodLotacao, rtlCodPessoa, rtlChaveConcat, "
             lsSQL = lsSQL & "rtlTipoFolhaSecund, rtlDataCompet, rtlDtInicVigencia, rtlCaracFolha, rtlCodigoRubrica) "
-            If mClasseBD = cBaseClassic Then
+            If mClasseBD = cBaseOracle Then
                 lsSQL = lsSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 lsSQL = lsSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -544,7 +544,7 @@ verifica_Erro:
         oProg.CR_SetProgresso("Verificação", mPercent * 1)
         DoEvents6()
 
-        If mClasseBD = cBaseClassic And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = cBaseOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             lsProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1)
             If Not gfTSStatus Then
@@ -687,7 +687,7 @@ verifica_Erro:
         oProg.CR_SetProgresso("Verificação", mPercent * 1)
         DoEvents6()
 
-        If mClasseBD = cBaseClassic And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = cBaseOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             lsProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1)
             If Not gfTSStatus Then

@@ -4,9 +4,9 @@ Option Explicit On
 Imports VBLibrary.VB6Methods
 
 Partial Module Pack2
-    ' Database classes: eSQL guards the Access-only sSetPermiteStrNula, so it is Access (0).
+    ' Database classes: eAccess guards the Access-only sSetPermiteStrNula (Access, 0).
     Private Enum eTipoBanco
-        eSQL = 0
+        eAccess = 0
         eOracle = 1
     End Enum
 
@@ -392,7 +392,7 @@ Final:
 vErro:
         vErrMsg = "(" & Err.Number & ")-" & Err.Description & vbNewLine & "Processo: " & vProcesso & vbNewLine & vSQL
         ' Resume Next continues at the statement after the one that failed. If the CREATE itself
-        ' failed, the SQL Server check, progress and pop below still run, so the remaining tables
+        ' failed, the Access check, progress and pop below still run, so the remaining tables
         ' are still attempted. The table that failed stays missing, and the existence check
         ' creates it on a later run.
         If MsgBox6(vErrMsg & "!Continua atualização?", MsgBoxStyle.YesNo, "Confirmação") = MsgBoxResult.Yes Then
@@ -409,9 +409,9 @@ vExecuta:
         ' execution.
         AtualizaPostgres(vSQL)
         mHdlADO.Execute(vSQL)
-        ' This step only runs on SQL Server. It uses the name of the table just created, which is
+        ' This step only runs on Access. It uses the name of the table just created, which is
         ' taken from the statement itself.
-        If mClasseBD = eTipoBanco.eSQL Then
+        If mClasseBD = eTipoBanco.eAccess Then
             vPosIni = InStr(vSQL, "CREATE " & mTableComplemento & " TABLE")
             If vPosIni > 0 Then
                 vPosFim = InStr(vSQL, "(")

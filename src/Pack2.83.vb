@@ -3,13 +3,13 @@ Option Explicit On
 Imports VBLibrary
 
 Partial Module Pack2
-    ' Database classes, from the HorasDia statements: DB2 is PostgreSQL (3), Informix SAP HANA (4).
+    ' Database classes, from the HorasDia statements (Sybase is the Sybase/SAP HANA class 4).
     Private Enum TipoBD
         Access = 0
         Oracle = 1
         SQLServer = 2
-        DB2 = 3
-        Informix = 4
+        PostgreSQL = 3
+        Sybase = 4
     End Enum
     ' fTpDado type codes.
     Private Enum Tipo
@@ -1027,11 +1027,11 @@ Partial Module Pack2
                         sProcesso = "Alterando " & sTabela
                         sSQL = "ALTER TABLE " & sTabela & " ALTER COLUMN  " & sCampo1 & "  NUMERIC(18,6) NULL"
                         Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress, 100)
-                    Case TipoBD.DB2
+                    Case TipoBD.PostgreSQL
                         sProcesso = "Alterando " & sTabela
                         sSQL = "ALTER TABLE " & sTabela & " ALTER COLUMN  " & sCampo1 & "  TYPE NUMERIC (18,6) "
                         Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress, 100)
-                    Case TipoBD.Informix
+                    Case TipoBD.Sybase
                         sProcesso = "Alterando " & sTabela
                         sSQL = "ALTER TABLE " & sTabela & " ALTER  (" & sCampo1 & "  DECIMAL(18,6))"
                         Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress, 100)
