@@ -13,7 +13,7 @@ Partial Module Pack2
     End Enum
     ' fTpDado type codes.
     Private Enum Tipo
-        numerico8 = 3
+        numerico2 = 3
         numerico4 = 4
         valor = 7
         data = 8
@@ -97,7 +97,7 @@ Partial Module Pack2
             ' Single-column groups pass 2 as the last argument of fTpDado. In multi-column groups
             ' every column but the last passes 3, and the last passes 4. Keep this pattern when
             ' adding, removing or reordering columns.
-            sSQL = sSQL & "rubESindApurIR " & fTpDado(Tipo.numerico8, 0, False, 2)
+            sSQL = sSQL & "rubESindApurIR " & fTpDado(Tipo.numerico2, 0, False, 2)
             sSQL = sSQL & sComandoUpdate
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
@@ -115,7 +115,7 @@ Partial Module Pack2
         If Not fSeJaExisteColuna("ESO_S1200_REMUN_REC_ITENS", "indApurIR") Then
             sProcesso = "Alterando ESO_S1200_REMUN_REC_ITENS"
             sSQL = "ALTER TABLE ESO_S1200_REMUN_REC_ITENS" & sComandoCreate & sComandoInsert
-            sSQL = sSQL & "indApurIR " & fTpDado(Tipo.numerico8, 0, False, 2)
+            sSQL = sSQL & "indApurIR " & fTpDado(Tipo.numerico2, 0, False, 2)
             sSQL = sSQL & sComandoUpdate
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
@@ -124,7 +124,7 @@ Partial Module Pack2
         If Not fSeJaExisteColuna("ESO_S1200_REMUN_REC_ITENS_PA", "indApurIR") Then
             sProcesso = "Alterando ESO_S1200_REMUN_REC_ITENS_PA"
             sSQL = "ALTER TABLE ESO_S1200_REMUN_REC_ITENS_PA" & sComandoCreate & sComandoInsert
-            sSQL = sSQL & "indApurIR " & fTpDado(Tipo.numerico8, 0, False, 2)
+            sSQL = sSQL & "indApurIR " & fTpDado(Tipo.numerico2, 0, False, 2)
             sSQL = sSQL & sComandoUpdate
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
@@ -135,12 +135,12 @@ Partial Module Pack2
             sSQL = "ALTER TABLE ESO_REG_PRELIMINAR" & sComandoCreate & sComandoInsert
             sSQL = sSQL & "matriculaESocial" & " " & fTpDado(Tipo.alfanumerico, 30, False, 3)
             sSQL = sSQL & "codCateg" & " " & fTpDado(Tipo.alfanumerico, 3, False, 3)
-            sSQL = sSQL & "natAtividade" & " " & fTpDado(Tipo.numerico8, 0, False, 3)
+            sSQL = sSQL & "natAtividade" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
             sSQL = sSQL & "codCargo " & fTpDado(Tipo.alfanumerico, 8, False, 3)
             sSQL = sSQL & "CBOCargo " & fTpDado(Tipo.alfanumerico, 10, False, 3)
             sSQL = sSQL & "vlrSalFixo" & " " & fTpDado(Tipo.valor, 0, False, 3)
-            sSQL = sSQL & "unidSalFixo" & " " & fTpDado(Tipo.numerico8, 0, False, 3)
-            sSQL = sSQL & "tpContrato " & fTpDado(Tipo.numerico8, 0, False, 3)
+            sSQL = sSQL & "unidSalFixo" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
+            sSQL = sSQL & "tpContrato " & fTpDado(Tipo.numerico2, 0, False, 3)
             ' dtTermino is last and passes 4. A column added after it must take the 4, and
             ' dtTermino then passes 3.
             sSQL = sSQL & "dtTermino" & " " & fTpDado(Tipo.data, 0, False, 4)
@@ -155,87 +155,87 @@ Partial Module Pack2
                 sProcesso = "Alterando ESO_PROCESSO_ESOCIAL"
                 sSQL = "ALTER TABLE ESO_PROCESSO_ESOCIAL" & sComandoCreate & sComandoInsert
                 sSQL = sSQL & "eprCodSusp1 " & fTpDado(Tipo.alfanumerico, 20, False, 3)
-                sSQL = sSQL & "eprIndDecisao1" & " " & fTpDado(Tipo.numerico8, 0, False, 3)
+                sSQL = sSQL & "eprIndDecisao1" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
                 sSQL = sSQL & "eprDtDecisao1" & " " & fTpDado(Tipo.data, 0, False, 3)
-                sSQL = sSQL & "eprIndDeposito1" & " " & fTpDado(Tipo.numerico8, 0, False, 3)
+                sSQL = sSQL & "eprIndDeposito1" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
                 sSQL = sSQL & "eprCodSusp2 " & fTpDado(Tipo.alfanumerico, 20, False, 3)
-                sSQL = sSQL & "eprIndDecisao2" & " " & fTpDado(Tipo.numerico8, 0, False, 3)
+                sSQL = sSQL & "eprIndDecisao2" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
                 sSQL = sSQL & "eprDtDecisao2" & " " & fTpDado(Tipo.data, 0, False, 3)
-                sSQL = sSQL & "eprIndDeposito2" & " " & fTpDado(Tipo.numerico8, 0, False, 3)
+                sSQL = sSQL & "eprIndDeposito2" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
                 sSQL = sSQL & "eprCodSusp3 " & fTpDado(Tipo.alfanumerico, 20, False, 3)
-                sSQL = sSQL & "eprIndDecisao3" & " " & fTpDado(Tipo.numerico8, 0, False, 3)
+                sSQL = sSQL & "eprIndDecisao3" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
                 sSQL = sSQL & "eprDtDecisao3" & " " & fTpDado(Tipo.data, 0, False, 3)
-                sSQL = sSQL & "eprIndDeposito3" & " " & fTpDado(Tipo.numerico8, 0, False, 3)
+                sSQL = sSQL & "eprIndDeposito3" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
                 sSQL = sSQL & "eprCodSusp4 " & fTpDado(Tipo.alfanumerico, 20, False, 3)
-                sSQL = sSQL & "eprIndDecisao4" & " " & fTpDado(Tipo.numerico8, 0, False, 3)
+                sSQL = sSQL & "eprIndDecisao4" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
                 sSQL = sSQL & "eprDtDecisao4" & " " & fTpDado(Tipo.data, 0, False, 3)
-                sSQL = sSQL & "eprIndDeposito4" & " " & fTpDado(Tipo.numerico8, 0, False, 3)
+                sSQL = sSQL & "eprIndDeposito4" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
                 sSQL = sSQL & "eprCodSusp5 " & fTpDado(Tipo.alfanumerico, 20, False, 3)
-                sSQL = sSQL & "eprIndDecisao5" & " " & fTpDado(Tipo.numerico8, 0, False, 3)
+                sSQL = sSQL & "eprIndDecisao5" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
                 sSQL = sSQL & "eprDtDecisao5" & " " & fTpDado(Tipo.data, 0, False, 3)
-                sSQL = sSQL & "eprIndDeposito5" & " " & fTpDado(Tipo.numerico8, 0, False, 3)
+                sSQL = sSQL & "eprIndDeposito5" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
                 sSQL = sSQL & "eprCodSusp6 " & fTpDado(Tipo.alfanumerico, 20, False, 3)
-                sSQL = sSQL & "eprIndDecisao6" & " " & fTpDado(Tipo.numerico8, 0, False, 3)
+                sSQL = sSQL & "eprIndDecisao6" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
                 sSQL = sSQL & "eprDtDecisao6" & " " & fTpDado(Tipo.data, 0, False, 3)
-                sSQL = sSQL & "eprIndDeposito6" & " " & fTpDado(Tipo.numerico8, 0, False, 3)
+                sSQL = sSQL & "eprIndDeposito6" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
                 sSQL = sSQL & "eprCodSusp7 " & fTpDado(Tipo.alfanumerico, 20, False, 3)
-                sSQL = sSQL & "eprIndDecisao7" & " " & fTpDado(Tipo.numerico8, 0, False, 3)
+                sSQL = sSQL & "eprIndDecisao7" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
                 sSQL = sSQL & "eprDtDecisao7" & " " & fTpDado(Tipo.data, 0, False, 3)
-                sSQL = sSQL & "eprIndDeposito7" & " " & fTpDado(Tipo.numerico8, 0, False, 3)
+                sSQL = sSQL & "eprIndDeposito7" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
                 sSQL = sSQL & "eprCodSusp8 " & fTpDado(Tipo.alfanumerico, 20, False, 3)
-                sSQL = sSQL & "eprIndDecisao8" & " " & fTpDado(Tipo.numerico8, 0, False, 3)
+                sSQL = sSQL & "eprIndDecisao8" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
                 sSQL = sSQL & "eprDtDecisao8" & " " & fTpDado(Tipo.data, 0, False, 3)
-                sSQL = sSQL & "eprIndDeposito8" & " " & fTpDado(Tipo.numerico8, 0, False, 3)
+                sSQL = sSQL & "eprIndDeposito8" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
                 sSQL = sSQL & "eprCodSusp9 " & fTpDado(Tipo.alfanumerico, 20, False, 3)
-                sSQL = sSQL & "eprIndDecisao9" & " " & fTpDado(Tipo.numerico8, 0, False, 3)
+                sSQL = sSQL & "eprIndDecisao9" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
                 sSQL = sSQL & "eprDtDecisao9" & " " & fTpDado(Tipo.data, 0, False, 3)
-                sSQL = sSQL & "eprIndDeposito9" & " " & fTpDado(Tipo.numerico8, 0, False, 3)
+                sSQL = sSQL & "eprIndDeposito9" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
                 sSQL = sSQL & "eprCodSusp10 " & fTpDado(Tipo.alfanumerico, 20, False, 3)
-                sSQL = sSQL & "eprIndDecisao10" & " " & fTpDado(Tipo.numerico8, 0, False, 3)
+                sSQL = sSQL & "eprIndDecisao10" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
                 sSQL = sSQL & "eprDtDecisao10" & " " & fTpDado(Tipo.data, 0, False, 3)
-                sSQL = sSQL & "eprIndDeposito10" & " " & fTpDado(Tipo.numerico8, 0, False, 3)
+                sSQL = sSQL & "eprIndDeposito10" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
                 sSQL = sSQL & "eprCodSusp11 " & fTpDado(Tipo.alfanumerico, 20, False, 3)
-                sSQL = sSQL & "eprIndDecisao11" & " " & fTpDado(Tipo.numerico8, 0, False, 3)
+                sSQL = sSQL & "eprIndDecisao11" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
                 sSQL = sSQL & "eprDtDecisao11" & " " & fTpDado(Tipo.data, 0, False, 3)
-                sSQL = sSQL & "eprIndDeposito11" & " " & fTpDado(Tipo.numerico8, 0, False, 3)
+                sSQL = sSQL & "eprIndDeposito11" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
                 sSQL = sSQL & "eprCodSusp12 " & fTpDado(Tipo.alfanumerico, 20, False, 3)
-                sSQL = sSQL & "eprIndDecisao12" & " " & fTpDado(Tipo.numerico8, 0, False, 3)
+                sSQL = sSQL & "eprIndDecisao12" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
                 sSQL = sSQL & "eprDtDecisao12" & " " & fTpDado(Tipo.data, 0, False, 3)
-                sSQL = sSQL & "eprIndDeposito12" & " " & fTpDado(Tipo.numerico8, 0, False, 3)
+                sSQL = sSQL & "eprIndDeposito12" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
                 sSQL = sSQL & "eprCodSusp13 " & fTpDado(Tipo.alfanumerico, 20, False, 3)
-                sSQL = sSQL & "eprIndDecisao13" & " " & fTpDado(Tipo.numerico8, 0, False, 3)
+                sSQL = sSQL & "eprIndDecisao13" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
                 sSQL = sSQL & "eprDtDecisao13" & " " & fTpDado(Tipo.data, 0, False, 3)
-                sSQL = sSQL & "eprIndDeposito13" & " " & fTpDado(Tipo.numerico8, 0, False, 3)
+                sSQL = sSQL & "eprIndDeposito13" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
                 sSQL = sSQL & "eprCodSusp14 " & fTpDado(Tipo.alfanumerico, 20, False, 3)
-                sSQL = sSQL & "eprIndDecisao14" & " " & fTpDado(Tipo.numerico8, 0, False, 3)
+                sSQL = sSQL & "eprIndDecisao14" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
                 sSQL = sSQL & "eprDtDecisao14" & " " & fTpDado(Tipo.data, 0, False, 3)
-                sSQL = sSQL & "eprIndDeposito14" & " " & fTpDado(Tipo.numerico8, 0, False, 3)
+                sSQL = sSQL & "eprIndDeposito14" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
                 sSQL = sSQL & "eprCodSusp15 " & fTpDado(Tipo.alfanumerico, 20, False, 3)
-                sSQL = sSQL & "eprIndDecisao15" & " " & fTpDado(Tipo.numerico8, 0, False, 3)
+                sSQL = sSQL & "eprIndDecisao15" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
                 sSQL = sSQL & "eprDtDecisao15" & " " & fTpDado(Tipo.data, 0, False, 3)
-                sSQL = sSQL & "eprIndDeposito15" & " " & fTpDado(Tipo.numerico8, 0, False, 3)
+                sSQL = sSQL & "eprIndDeposito15" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
                 sSQL = sSQL & "eprCodSusp16 " & fTpDado(Tipo.alfanumerico, 20, False, 3)
-                sSQL = sSQL & "eprIndDecisao16" & " " & fTpDado(Tipo.numerico8, 0, False, 3)
+                sSQL = sSQL & "eprIndDecisao16" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
                 sSQL = sSQL & "eprDtDecisao16" & " " & fTpDado(Tipo.data, 0, False, 3)
-                sSQL = sSQL & "eprIndDeposito16" & " " & fTpDado(Tipo.numerico8, 0, False, 3)
+                sSQL = sSQL & "eprIndDeposito16" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
                 sSQL = sSQL & "eprCodSusp17 " & fTpDado(Tipo.alfanumerico, 20, False, 3)
-                sSQL = sSQL & "eprIndDecisao17" & " " & fTpDado(Tipo.numerico8, 0, False, 3)
+                sSQL = sSQL & "eprIndDecisao17" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
                 sSQL = sSQL & "eprDtDecisao17" & " " & fTpDado(Tipo.data, 0, False, 3)
-                sSQL = sSQL & "eprIndDeposito17" & " " & fTpDado(Tipo.numerico8, 0, False, 3)
+                sSQL = sSQL & "eprIndDeposito17" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
                 sSQL = sSQL & "eprCodSusp18 " & fTpDado(Tipo.alfanumerico, 20, False, 3)
-                sSQL = sSQL & "eprIndDecisao18" & " " & fTpDado(Tipo.numerico8, 0, False, 3)
+                sSQL = sSQL & "eprIndDecisao18" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
                 sSQL = sSQL & "eprDtDecisao18" & " " & fTpDado(Tipo.data, 0, False, 3)
-                sSQL = sSQL & "eprIndDeposito18" & " " & fTpDado(Tipo.numerico8, 0, False, 3)
+                sSQL = sSQL & "eprIndDeposito18" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
                 sSQL = sSQL & "eprCodSusp19 " & fTpDado(Tipo.alfanumerico, 20, False, 3)
-                sSQL = sSQL & "eprIndDecisao19" & " " & fTpDado(Tipo.numerico8, 0, False, 3)
+                sSQL = sSQL & "eprIndDecisao19" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
                 sSQL = sSQL & "eprDtDecisao19" & " " & fTpDado(Tipo.data, 0, False, 3)
-                sSQL = sSQL & "eprIndDeposito19" & " " & fTpDado(Tipo.numerico8, 0, False, 3)
+                sSQL = sSQL & "eprIndDeposito19" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
                 sSQL = sSQL & "eprCodSusp20 " & fTpDado(Tipo.alfanumerico, 20, False, 3)
-                sSQL = sSQL & "eprIndDecisao20" & " " & fTpDado(Tipo.numerico8, 0, False, 3)
+                sSQL = sSQL & "eprIndDecisao20" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
                 sSQL = sSQL & "eprDtDecisao20" & " " & fTpDado(Tipo.data, 0, False, 3)
                 ' There are 20 numbered sets of four columns, and only eprIndDeposito20 passes 4.
                 ' A 21st set must take over that 4 on its own last column.
-                sSQL = sSQL & "eprIndDeposito20" & " " & fTpDado(Tipo.numerico8, 0, False, 4)
+                sSQL = sSQL & "eprIndDeposito20" & " " & fTpDado(Tipo.numerico2, 0, False, 4)
                 sSQL = sSQL & sComandoUpdate
                 Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
             End If
@@ -249,84 +249,84 @@ Partial Module Pack2
                 sSQL = sSQL & "CodSusp1 " & fTpDado(Tipo.alfanumerico, 20, False, 3)
                 sSQL = sSQL & "IndSusp1" & " " & fTpDado(Tipo.alfanumerico, 5, False, 3)
                 sSQL = sSQL & "DtDecisao1" & " " & fTpDado(Tipo.data, 0, False, 3)
-                sSQL = sSQL & "IndDeposito1" & " " & fTpDado(Tipo.numerico8, 0, False, 3)
+                sSQL = sSQL & "IndDeposito1" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
                 sSQL = sSQL & "CodSusp2 " & fTpDado(Tipo.alfanumerico, 20, False, 3)
                 sSQL = sSQL & "IndSusp2" & " " & fTpDado(Tipo.alfanumerico, 5, False, 3)
                 sSQL = sSQL & "DtDecisao2" & " " & fTpDado(Tipo.data, 0, False, 3)
-                sSQL = sSQL & "IndDeposito2" & " " & fTpDado(Tipo.numerico8, 0, False, 3)
+                sSQL = sSQL & "IndDeposito2" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
                 sSQL = sSQL & "CodSusp3 " & fTpDado(Tipo.alfanumerico, 20, False, 3)
                 sSQL = sSQL & "IndSusp3" & " " & fTpDado(Tipo.alfanumerico, 5, False, 3)
                 sSQL = sSQL & "DtDecisao3" & " " & fTpDado(Tipo.data, 0, False, 3)
-                sSQL = sSQL & "IndDeposito3" & " " & fTpDado(Tipo.numerico8, 0, False, 3)
+                sSQL = sSQL & "IndDeposito3" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
                 sSQL = sSQL & "CodSusp4 " & fTpDado(Tipo.alfanumerico, 20, False, 3)
                 sSQL = sSQL & "IndSusp4" & " " & fTpDado(Tipo.alfanumerico, 5, False, 3)
                 sSQL = sSQL & "DtDecisao4" & " " & fTpDado(Tipo.data, 0, False, 3)
-                sSQL = sSQL & "IndDeposito4" & " " & fTpDado(Tipo.numerico8, 0, False, 3)
+                sSQL = sSQL & "IndDeposito4" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
                 sSQL = sSQL & "CodSusp5 " & fTpDado(Tipo.alfanumerico, 20, False, 3)
                 sSQL = sSQL & "IndSusp5" & " " & fTpDado(Tipo.alfanumerico, 5, False, 3)
                 sSQL = sSQL & "DtDecisao5" & " " & fTpDado(Tipo.data, 0, False, 3)
-                sSQL = sSQL & "IndDeposito5" & " " & fTpDado(Tipo.numerico8, 0, False, 3)
+                sSQL = sSQL & "IndDeposito5" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
                 sSQL = sSQL & "CodSusp6 " & fTpDado(Tipo.alfanumerico, 20, False, 3)
                 sSQL = sSQL & "IndSusp6" & " " & fTpDado(Tipo.alfanumerico, 5, False, 3)
                 sSQL = sSQL & "DtDecisao6" & " " & fTpDado(Tipo.data, 0, False, 3)
-                sSQL = sSQL & "IndDeposito6" & " " & fTpDado(Tipo.numerico8, 0, False, 3)
+                sSQL = sSQL & "IndDeposito6" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
                 sSQL = sSQL & "CodSusp7 " & fTpDado(Tipo.alfanumerico, 20, False, 3)
                 sSQL = sSQL & "IndSusp7" & " " & fTpDado(Tipo.alfanumerico, 5, False, 3)
                 sSQL = sSQL & "DtDecisao7" & " " & fTpDado(Tipo.data, 0, False, 3)
-                sSQL = sSQL & "IndDeposito7" & " " & fTpDado(Tipo.numerico8, 0, False, 3)
+                sSQL = sSQL & "IndDeposito7" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
                 sSQL = sSQL & "CodSusp8 " & fTpDado(Tipo.alfanumerico, 20, False, 3)
                 sSQL = sSQL & "IndSusp8" & " " & fTpDado(Tipo.alfanumerico, 5, False, 3)
                 sSQL = sSQL & "DtDecisao8" & " " & fTpDado(Tipo.data, 0, False, 3)
-                sSQL = sSQL & "IndDeposito8" & " " & fTpDado(Tipo.numerico8, 0, False, 3)
+                sSQL = sSQL & "IndDeposito8" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
                 sSQL = sSQL & "CodSusp9 " & fTpDado(Tipo.alfanumerico, 20, False, 3)
                 sSQL = sSQL & "IndSusp9" & " " & fTpDado(Tipo.alfanumerico, 5, False, 3)
                 sSQL = sSQL & "DtDecisao9" & " " & fTpDado(Tipo.data, 0, False, 3)
-                sSQL = sSQL & "IndDeposito9" & " " & fTpDado(Tipo.numerico8, 0, False, 3)
+                sSQL = sSQL & "IndDeposito9" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
                 sSQL = sSQL & "CodSusp10 " & fTpDado(Tipo.alfanumerico, 20, False, 3)
                 sSQL = sSQL & "IndSusp10" & " " & fTpDado(Tipo.alfanumerico, 5, False, 3)
                 sSQL = sSQL & "DtDecisao10" & " " & fTpDado(Tipo.data, 0, False, 3)
-                sSQL = sSQL & "IndDeposito10" & " " & fTpDado(Tipo.numerico8, 0, False, 3)
+                sSQL = sSQL & "IndDeposito10" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
                 sSQL = sSQL & "CodSusp11 " & fTpDado(Tipo.alfanumerico, 20, False, 3)
                 sSQL = sSQL & "IndSusp11" & " " & fTpDado(Tipo.alfanumerico, 5, False, 3)
                 sSQL = sSQL & "DtDecisao11" & " " & fTpDado(Tipo.data, 0, False, 3)
-                sSQL = sSQL & "IndDeposito11" & " " & fTpDado(Tipo.numerico8, 0, False, 3)
+                sSQL = sSQL & "IndDeposito11" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
                 sSQL = sSQL & "CodSusp12 " & fTpDado(Tipo.alfanumerico, 20, False, 3)
                 sSQL = sSQL & "IndSusp12" & " " & fTpDado(Tipo.alfanumerico, 5, False, 3)
                 sSQL = sSQL & "DtDecisao12" & " " & fTpDado(Tipo.data, 0, False, 3)
-                sSQL = sSQL & "IndDeposito12" & " " & fTpDado(Tipo.numerico8, 0, False, 3)
+                sSQL = sSQL & "IndDeposito12" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
                 sSQL = sSQL & "CodSusp13 " & fTpDado(Tipo.alfanumerico, 20, False, 3)
                 sSQL = sSQL & "IndSusp13" & " " & fTpDado(Tipo.alfanumerico, 5, False, 3)
                 sSQL = sSQL & "DtDecisao13" & " " & fTpDado(Tipo.data, 0, False, 3)
-                sSQL = sSQL & "IndDeposito13" & " " & fTpDado(Tipo.numerico8, 0, False, 3)
+                sSQL = sSQL & "IndDeposito13" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
                 sSQL = sSQL & "CodSusp14 " & fTpDado(Tipo.alfanumerico, 20, False, 3)
                 sSQL = sSQL & "IndSusp14" & " " & fTpDado(Tipo.alfanumerico, 5, False, 3)
                 sSQL = sSQL & "DtDecisao14" & " " & fTpDado(Tipo.data, 0, False, 3)
-                sSQL = sSQL & "IndDeposito14" & " " & fTpDado(Tipo.numerico8, 0, False, 3)
+                sSQL = sSQL & "IndDeposito14" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
                 sSQL = sSQL & "CodSusp15 " & fTpDado(Tipo.alfanumerico, 20, False, 3)
                 sSQL = sSQL & "IndSusp15" & " " & fTpDado(Tipo.alfanumerico, 5, False, 3)
                 sSQL = sSQL & "DtDecisao15" & " " & fTpDado(Tipo.data, 0, False, 3)
-                sSQL = sSQL & "IndDeposito15" & " " & fTpDado(Tipo.numerico8, 0, False, 3)
+                sSQL = sSQL & "IndDeposito15" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
                 sSQL = sSQL & "CodSusp16 " & fTpDado(Tipo.alfanumerico, 20, False, 3)
                 sSQL = sSQL & "IndSusp16" & " " & fTpDado(Tipo.alfanumerico, 5, False, 3)
                 sSQL = sSQL & "DtDecisao16" & " " & fTpDado(Tipo.data, 0, False, 3)
-                sSQL = sSQL & "IndDeposito16" & " " & fTpDado(Tipo.numerico8, 0, False, 3)
+                sSQL = sSQL & "IndDeposito16" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
                 sSQL = sSQL & "CodSusp17 " & fTpDado(Tipo.alfanumerico, 20, False, 3)
                 sSQL = sSQL & "IndSusp17" & " " & fTpDado(Tipo.alfanumerico, 5, False, 3)
                 sSQL = sSQL & "DtDecisao17" & " " & fTpDado(Tipo.data, 0, False, 3)
-                sSQL = sSQL & "IndDeposito17" & " " & fTpDado(Tipo.numerico8, 0, False, 3)
+                sSQL = sSQL & "IndDeposito17" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
                 sSQL = sSQL & "CodSusp18 " & fTpDado(Tipo.alfanumerico, 20, False, 3)
                 sSQL = sSQL & "IndSusp18" & " " & fTpDado(Tipo.alfanumerico, 5, False, 3)
                 sSQL = sSQL & "DtDecisao18" & " " & fTpDado(Tipo.data, 0, False, 3)
-                sSQL = sSQL & "IndDeposito18" & " " & fTpDado(Tipo.numerico8, 0, False, 3)
+                sSQL = sSQL & "IndDeposito18" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
                 sSQL = sSQL & "CodSusp19 " & fTpDado(Tipo.alfanumerico, 20, False, 3)
                 sSQL = sSQL & "IndSusp19" & " " & fTpDado(Tipo.alfanumerico, 5, False, 3)
                 sSQL = sSQL & "DtDecisao19" & " " & fTpDado(Tipo.data, 0, False, 3)
-                sSQL = sSQL & "IndDeposito19" & " " & fTpDado(Tipo.numerico8, 0, False, 3)
+                sSQL = sSQL & "IndDeposito19" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
                 sSQL = sSQL & "CodSusp20 " & fTpDado(Tipo.alfanumerico, 20, False, 3)
                 sSQL = sSQL & "IndSusp20" & " " & fTpDado(Tipo.alfanumerico, 5, False, 3)
                 sSQL = sSQL & "DtDecisao20" & " " & fTpDado(Tipo.data, 0, False, 3)
                 ' As in ESO_PROCESSO_ESOCIAL, only the last column of the twentieth set passes 4.
-                sSQL = sSQL & "IndDeposito20" & " " & fTpDado(Tipo.numerico8, 0, False, 4)
+                sSQL = sSQL & "IndDeposito20" & " " & fTpDado(Tipo.numerico2, 0, False, 4)
                 sSQL = sSQL & sComandoUpdate
                 Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
             End If
@@ -338,8 +338,8 @@ Partial Module Pack2
             sProcesso = "Alterando HIST_AFASTAMENTO"
             sSQL = "ALTER TABLE HIST_AFASTAMENTO" & sComandoCreate & sComandoInsert
             sSQL = sSQL & "hafESMEcnpjMandElet " & fTpDado(Tipo.alfanumerico, 20, False, 3)
-            sSQL = sSQL & "hafESMEindRemunCargo" & " " & fTpDado(Tipo.numerico8, 0, False, 3)
-            sSQL = sSQL & "hafESCessaoRespRemun" & " " & fTpDado(Tipo.numerico8, 0, False, 4)
+            sSQL = sSQL & "hafESMEindRemunCargo" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
+            sSQL = sSQL & "hafESCessaoRespRemun" & " " & fTpDado(Tipo.numerico2, 0, False, 4)
             sSQL = sSQL & sComandoUpdate
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
@@ -396,9 +396,9 @@ Partial Module Pack2
         If Not fSeJaExisteColuna("ESO_COND_AMB_TRAB_ATIV", "localAmbiente") Then
             sProcesso = "Alterando ESO_COND_AMB_TRAB_ATIV"
             sSQL = "ALTER TABLE ESO_COND_AMB_TRAB_ATIV" & sComandoCreate & sComandoInsert
-            sSQL = sSQL & "localAmbiente" & " " & fTpDado(Tipo.numerico8, 0, False, 3)
+            sSQL = sSQL & "localAmbiente" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
             sSQL = sSQL & "dscSetor " & fTpDado(Tipo.alfanumerico, 99, False, 3)
-            sSQL = sSQL & "tpInsc" & " " & fTpDado(Tipo.numerico8, 0, False, 3)
+            sSQL = sSQL & "tpInsc" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
             sSQL = sSQL & "nrInsc" & " " & fTpDado(Tipo.alfanumerico, 20, False, 4)
             sSQL = sSQL & sComandoUpdate
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
@@ -418,7 +418,7 @@ Partial Module Pack2
         If Not fSeJaExisteColuna("ESO_S2299_REMUN_REC_ITENS", "indApurIR") Then
             sProcesso = "Alterando ESO_S2299_REMUN_REC_ITENS"
             sSQL = "ALTER TABLE ESO_S2299_REMUN_REC_ITENS" & sComandoCreate & sComandoInsert
-            sSQL = sSQL & "indApurIR " & fTpDado(Tipo.numerico8, 0, False, 2)
+            sSQL = sSQL & "indApurIR " & fTpDado(Tipo.numerico2, 0, False, 2)
             sSQL = sSQL & sComandoUpdate
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
@@ -427,7 +427,7 @@ Partial Module Pack2
         If Not fSeJaExisteColuna("ESO_S2299_REMUN_REC_ITENS_PA", "indApurIR") Then
             sProcesso = "Alterando ESO_S2299_REMUN_REC_ITENS_PA"
             sSQL = "ALTER TABLE ESO_S2299_REMUN_REC_ITENS_PA" & sComandoCreate & sComandoInsert
-            sSQL = sSQL & "indApurIR " & fTpDado(Tipo.numerico8, 0, False, 2)
+            sSQL = sSQL & "indApurIR " & fTpDado(Tipo.numerico2, 0, False, 2)
             sSQL = sSQL & sComandoUpdate
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
@@ -460,7 +460,7 @@ Partial Module Pack2
             sSQL = sSQL & "matricAnt" & " " & fTpDado(Tipo.alfanumerico, 50, False, 3)
             sSQL = sSQL & "dtAdm" & " " & fTpDado(Tipo.data, 0, False, 3)
             sSQL = sSQL & "obsInfoCompl " & fTpDado(Tipo.alfanumerico, 255, False, 3)
-            sSQL = sSQL & "tpInscAnt" & " " & fTpDado(Tipo.numerico8, 0, False, 4)
+            sSQL = sSQL & "tpInscAnt" & " " & fTpDado(Tipo.numerico2, 0, False, 4)
             sSQL = sSQL & sComandoUpdate
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
@@ -469,7 +469,7 @@ Partial Module Pack2
         If Not fSeJaExisteColuna("ESO_S1202_RMRPPS_REC_ITENS", "indApurIR") Then
             sProcesso = "Alterando ESO_S1202_RMRPPS_REC_ITENS"
             sSQL = "ALTER TABLE ESO_S1202_RMRPPS_REC_ITENS" & sComandoCreate & sComandoInsert
-            sSQL = sSQL & "indApurIR " & fTpDado(Tipo.numerico8, 0, False, 2)
+            sSQL = sSQL & "indApurIR " & fTpDado(Tipo.numerico2, 0, False, 2)
             sSQL = sSQL & sComandoUpdate
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
@@ -478,7 +478,7 @@ Partial Module Pack2
         If Not fSeJaExisteColuna("ESO_S1202_RMRPPS_REC_ITENS_PA", "indApurIR") Then
             sProcesso = "Alterando ESO_S1202_RMRPPS_REC_ITENS_PA"
             sSQL = "ALTER TABLE ESO_S1202_RMRPPS_REC_ITENS_PA" & sComandoCreate & sComandoInsert
-            sSQL = sSQL & "indApurIR " & fTpDado(Tipo.numerico8, 0, False, 2)
+            sSQL = sSQL & "indApurIR " & fTpDado(Tipo.numerico2, 0, False, 2)
             sSQL = sSQL & sComandoUpdate
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
@@ -498,7 +498,7 @@ Partial Module Pack2
         If Not fSeJaExisteColuna("ESO_S1207_BEN_PREV_REC_ITENS", "indApurIR") Then
             sProcesso = "Alterando ESO_S1207_BEN_PREV_REC_ITENS"
             sSQL = "ALTER TABLE ESO_S1207_BEN_PREV_REC_ITENS" & sComandoCreate & sComandoInsert
-            sSQL = sSQL & "indApurIR " & fTpDado(Tipo.numerico8, 0, False, 2)
+            sSQL = sSQL & "indApurIR " & fTpDado(Tipo.numerico2, 0, False, 2)
             sSQL = sSQL & sComandoUpdate
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
@@ -507,7 +507,7 @@ Partial Module Pack2
         If Not fSeJaExisteColuna("ESO_S1207_BEN_PREV_REC_ITENS_P", "indApurIR") Then
             sProcesso = "Alterando ESO_S1207_BEN_PREV_REC_ITENS_P"
             sSQL = "ALTER TABLE ESO_S1207_BEN_PREV_REC_ITENS_P" & sComandoCreate & sComandoInsert
-            sSQL = sSQL & "indApurIR " & fTpDado(Tipo.numerico8, 0, False, 2)
+            sSQL = sSQL & "indApurIR " & fTpDado(Tipo.numerico2, 0, False, 2)
             sSQL = sSQL & sComandoUpdate
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
@@ -516,7 +516,7 @@ Partial Module Pack2
         If Not fSeJaExisteColuna("ESO_S2399_REMUN_REC_ITENS", "indApurIR") Then
             sProcesso = "Alterando ESO_S2399_REMUN_REC_ITENS"
             sSQL = "ALTER TABLE ESO_S2399_REMUN_REC_ITENS" & sComandoCreate & sComandoInsert
-            sSQL = sSQL & "indApurIR " & fTpDado(Tipo.numerico8, 0, False, 2)
+            sSQL = sSQL & "indApurIR " & fTpDado(Tipo.numerico2, 0, False, 2)
             sSQL = sSQL & sComandoUpdate
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
@@ -554,24 +554,24 @@ Partial Module Pack2
             sSQL = sSQL & "HoraGeracao " & fTpDado(Tipo.alfanumerico, 8, True, 0)
             sSQL = sSQL & "CodEmpresa " & fTpDado(Tipo.alfanumerico, 3, True, 0)
             sSQL = sSQL & "Competencia " & fTpDado(Tipo.numerico4, 0, True, 0)
-            sSQL = sSQL & "NroFilial " & fTpDado(Tipo.numerico8, 0, False, 0)
+            sSQL = sSQL & "NroFilial " & fTpDado(Tipo.numerico2, 0, False, 0)
             sSQL = sSQL & "cpfTrab " & fTpDado(Tipo.alfanumerico, 20, False, 0)
             sSQL = sSQL & "nisTrab " & fTpDado(Tipo.alfanumerico, 20, False, 0)
             sSQL = sSQL & "CodPessoa " & fTpDado(Tipo.numerico4, 0, False, 0)
             sSQL = sSQL & "chvIdentificacao " & fTpDado(Tipo.alfanumerico, 50, True, 0)
             sSQL = sSQL & "matricula " & fTpDado(Tipo.alfanumerico, 30, False, 0)
-            sSQL = sSQL & "ESTipoCategoria " & fTpDado(Tipo.numerico8, 0, False, 0)
-            sSQL = sSQL & "ESTipoVinculo " & fTpDado(Tipo.numerico8, 0, False, 0)
+            sSQL = sSQL & "ESTipoCategoria " & fTpDado(Tipo.numerico2, 0, False, 0)
+            sSQL = sSQL & "ESTipoVinculo " & fTpDado(Tipo.numerico2, 0, False, 0)
             sSQL = sSQL & "IndExportacao " & fTpDado(Tipo.alfanumerico, 1, False, 0)
             sSQL = sSQL & "Exportado " & fTpDado(Tipo.alfanumerico, 1, False, 0)
             sSQL = sSQL & "Evento " & fTpDado(Tipo.alfanumerico, 6, False, 0)
             sSQL = sSQL & "idEvento " & fTpDado(Tipo.alfanumerico, 50, False, 0)
-            sSQL = sSQL & "indRetificacao " & fTpDado(Tipo.numerico8, 0, False, 0)
+            sSQL = sSQL & "indRetificacao " & fTpDado(Tipo.numerico2, 0, False, 0)
             sSQL = sSQL & "nrRecibo " & fTpDado(Tipo.alfanumerico, 50, False, 0)
-            sSQL = sSQL & "tpAmb " & fTpDado(Tipo.numerico8, 0, False, 0)
-            sSQL = sSQL & "procEmi " & fTpDado(Tipo.numerico8, 0, False, 0)
+            sSQL = sSQL & "tpAmb " & fTpDado(Tipo.numerico2, 0, False, 0)
+            sSQL = sSQL & "procEmi " & fTpDado(Tipo.numerico2, 0, False, 0)
             sSQL = sSQL & "verProc " & fTpDado(Tipo.alfanumerico, 20, False, 0)
-            sSQL = sSQL & "tpInscricao " & fTpDado(Tipo.numerico8, 0, False, 0)
+            sSQL = sSQL & "tpInscricao " & fTpDado(Tipo.numerico2, 0, False, 0)
             sSQL = sSQL & "nrInscricao " & fTpDado(Tipo.alfanumerico, 20, False, 0)
             sSQL = sSQL & "nomeTrab " & fTpDado(Tipo.alfanumerico, 80, False, 0)
             sSQL = sSQL & "cpfBenef " & fTpDado(Tipo.alfanumerico, 20, False, 0)
@@ -633,7 +633,7 @@ Partial Module Pack2
             sSQL = "ALTER TABLE ESO_S5002_IRRF" & sComandoCreate & sComandoInsert
             sSQL = sSQL & "perRef " & fTpDado(Tipo.alfanumerico, 7, False, 3)
             sSQL = sSQL & "ideDmDev " & fTpDado(Tipo.alfanumerico, 50, False, 3)
-            sSQL = sSQL & "tpPgto " & fTpDado(Tipo.numerico8, 0, False, 3)
+            sSQL = sSQL & "tpPgto " & fTpDado(Tipo.numerico2, 0, False, 3)
             sSQL = sSQL & "dtPgto " & fTpDado(Tipo.data, 0, False, 4)
             sSQL = sSQL & sComandoUpdate
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
@@ -645,16 +645,16 @@ Partial Module Pack2
             sSQL = "ALTER TABLE ESO_S5003_FGTS_TRAB" & sComandoCreate & sComandoInsert
             sSQL = sSQL & "codLotacaoEstab " & fTpDado(Tipo.alfanumerico, 50, False, 3)
             sSQL = sSQL & "LotacEstabTpLotacao " & fTpDado(Tipo.alfanumerico, 2, False, 3)
-            sSQL = sSQL & "LotacEstabTpInsc " & fTpDado(Tipo.numerico8, 0, False, 3)
+            sSQL = sSQL & "LotacEstabTpInsc " & fTpDado(Tipo.numerico2, 0, False, 3)
             sSQL = sSQL & "LotacEstabNrInsc " & fTpDado(Tipo.alfanumerico, 20, False, 3)
-            sSQL = sSQL & "tpRegTrab " & fTpDado(Tipo.numerico8, 0, False, 3)
+            sSQL = sSQL & "tpRegTrab " & fTpDado(Tipo.numerico2, 0, False, 3)
             sSQL = sSQL & "remunSuc " & fTpDado(Tipo.alfanumerico, 1, False, 3)
-            sSQL = sSQL & "sucVincTpInscAnt " & fTpDado(Tipo.numerico8, 0, False, 3)
+            sSQL = sSQL & "sucVincTpInscAnt " & fTpDado(Tipo.numerico2, 0, False, 3)
             sSQL = sSQL & "sucVincCnpjEmpregAnt " & fTpDado(Tipo.alfanumerico, 20, False, 3)
             sSQL = sSQL & "sucVincMatricAnt " & fTpDado(Tipo.alfanumerico, 50, False, 3)
             sSQL = sSQL & "sucVincDtAdm " & fTpDado(Tipo.data, 0, False, 3)
             sSQL = sSQL & "DSindCategOrig " & fTpDado(Tipo.alfanumerico, 3, False, 3)
-            sSQL = sSQL & "DSindTpInsc " & fTpDado(Tipo.numerico8, 0, False, 3)
+            sSQL = sSQL & "DSindTpInsc " & fTpDado(Tipo.numerico2, 0, False, 3)
             sSQL = sSQL & "DSindNrInsc " & fTpDado(Tipo.alfanumerico, 20, False, 3)
             sSQL = sSQL & "DSindDtAdmOrig " & fTpDado(Tipo.data, 0, False, 3)
             sSQL = sSQL & "DSindMatricOrig " & fTpDado(Tipo.alfanumerico, 50, False, 3)
@@ -662,9 +662,9 @@ Partial Module Pack2
             sSQL = sSQL & "TrCedCnpjCedent " & fTpDado(Tipo.alfanumerico, 20, False, 3)
             sSQL = sSQL & "TrCedMatricCed " & fTpDado(Tipo.alfanumerico, 50, False, 3)
             sSQL = sSQL & "TrCedDtAdmCed " & fTpDado(Tipo.data, 0, False, 3)
-            sSQL = sSQL & "indIncid " & fTpDado(Tipo.numerico8, 0, False, 3)
+            sSQL = sSQL & "indIncid " & fTpDado(Tipo.numerico2, 0, False, 3)
             sSQL = sSQL & "nrProc " & fTpDado(Tipo.alfanumerico, 50, False, 3)
-            sSQL = sSQL & "indIncidE " & fTpDado(Tipo.numerico8, 0, False, 3)
+            sSQL = sSQL & "indIncidE " & fTpDado(Tipo.numerico2, 0, False, 3)
             sSQL = sSQL & "nrProcE " & fTpDado(Tipo.alfanumerico, 50, False, 3)
             sSQL = sSQL & "nrProcJud " & fTpDado(Tipo.alfanumerico, 50, False, 4)
             sSQL = sSQL & sComandoUpdate
@@ -675,14 +675,14 @@ Partial Module Pack2
         If Not fSeJaExisteColuna("ESO_S5013_FGTS_CONTR", "EstabTpInsc") Then
             sProcesso = "Alterando ESO_S5013_FGTS_CONTR"
             sSQL = "ALTER TABLE ESO_S5013_FGTS_CONTR" & sComandoCreate & sComandoInsert
-            sSQL = sSQL & "EstabTpInsc " & fTpDado(Tipo.numerico8, 5, False, 3)
+            sSQL = sSQL & "EstabTpInsc " & fTpDado(Tipo.numerico2, 5, False, 3)
             sSQL = sSQL & "EstabNrInsc " & fTpDado(Tipo.alfanumerico, 20, False, 3)
             sSQL = sSQL & "EstabCodLotacao " & fTpDado(Tipo.alfanumerico, 50, False, 3)
             sSQL = sSQL & "EstabTpLotacao " & fTpDado(Tipo.alfanumerico, 2, False, 3)
-            sSQL = sSQL & "EstabCodLotacTpInsc " & fTpDado(Tipo.numerico8, 0, False, 3)
+            sSQL = sSQL & "EstabCodLotacTpInsc " & fTpDado(Tipo.numerico2, 0, False, 3)
             sSQL = sSQL & "EstabCodLotacNrInsc " & fTpDado(Tipo.alfanumerico, 20, False, 3)
-            sSQL = sSQL & "IndIncid " & fTpDado(Tipo.numerico8, 0, False, 3)
-            sSQL = sSQL & "IndIncidE " & fTpDado(Tipo.numerico8, 5, False, 4)
+            sSQL = sSQL & "IndIncid " & fTpDado(Tipo.numerico2, 0, False, 3)
+            sSQL = sSQL & "IndIncidE " & fTpDado(Tipo.numerico2, 5, False, 4)
             sSQL = sSQL & sComandoUpdate
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
@@ -702,7 +702,7 @@ Partial Module Pack2
         If Not fSeJaExisteColuna("ESO_CAD_TRABALHADOR", "tmpResid") Then
             sProcesso = "Alterando ESO_CAD_TRABALHADOR"
             sSQL = "ALTER TABLE ESO_CAD_TRABALHADOR" & sComandoCreate & sComandoInsert
-            sSQL = sSQL & "tmpResid" & " " & fTpDado(Tipo.numerico8, 0, False, 3)
+            sSQL = sSQL & "tmpResid" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
             sSQL = sSQL & "nmCargo " & fTpDado(Tipo.alfanumerico, 100, False, 3)
             sSQL = sSQL & "CBOCargo " & fTpDado(Tipo.alfanumerico, 10, False, 3)
             sSQL = sSQL & "nmFuncao " & fTpDado(Tipo.alfanumerico, 100, False, 3)
@@ -727,7 +727,7 @@ Partial Module Pack2
         If Not fSeJaExisteColuna("PESSOA_FISICA", "pfiESEstrTmpResid") Then
             sProcesso = "Alterando PESSOA_FISICA"
             sSQL = "ALTER TABLE PESSOA_FISICA" & sComandoCreate & sComandoInsert
-            sSQL = sSQL & "pfiESEstrTmpResid" & " " & fTpDado(Tipo.numerico8, 0, False, 2)
+            sSQL = sSQL & "pfiESEstrTmpResid" & " " & fTpDado(Tipo.numerico2, 0, False, 2)
             sSQL = sSQL & sComandoUpdate
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
@@ -736,7 +736,7 @@ Partial Module Pack2
         If Not fSeJaExisteColuna("RGL_HORARIO", "ESHorNoturno") Then
             sProcesso = "Alterando RGL_HORARIO"
             sSQL = "ALTER TABLE RGL_HORARIO" & sComandoCreate & sComandoInsert
-            sSQL = sSQL & "ESHorNoturno" & " " & fTpDado(Tipo.numerico8, 0, False, 2)
+            sSQL = sSQL & "ESHorNoturno" & " " & fTpDado(Tipo.numerico2, 0, False, 2)
             sSQL = sSQL & sComandoUpdate
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
@@ -745,7 +745,7 @@ Partial Module Pack2
         If Not fSeJaExisteColuna("ESO_CAD_TRABALHADOR", "tpInscOrigemTSVDS") Then
             sProcesso = "Alterando ESO_CAD_TRABALHADOR"
             sSQL = "ALTER TABLE ESO_CAD_TRABALHADOR" & sComandoCreate & sComandoInsert
-            sSQL = sSQL & "tpInscOrigemTSVDS" & " " & fTpDado(Tipo.numerico8, 0, False, 2)
+            sSQL = sSQL & "tpInscOrigemTSVDS" & " " & fTpDado(Tipo.numerico2, 0, False, 2)
             sSQL = sSQL & sComandoUpdate
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
@@ -772,7 +772,7 @@ Partial Module Pack2
         If Not fSeJaExisteColuna("ESO_S1200_REMUN", "indGuia") Then
             sProcesso = "Alterando ESO_S1200_REMUN"
             sSQL = "ALTER TABLE ESO_S1200_REMUN" & sComandoCreate & sComandoInsert
-            sSQL = sSQL & "indGuia " & fTpDado(Tipo.numerico8, 0, False, 2)
+            sSQL = sSQL & "indGuia " & fTpDado(Tipo.numerico2, 0, False, 2)
             sSQL = sSQL & sComandoUpdate
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
@@ -781,7 +781,7 @@ Partial Module Pack2
         If Not fSeJaExisteColuna("ESO_S1210_PAGTO_REND_TRAB", "indGuia") Then
             sProcesso = "Alterando ESO_S1210_PAGTO_REND_TRAB"
             sSQL = "ALTER TABLE ESO_S1210_PAGTO_REND_TRAB" & sComandoCreate & sComandoInsert
-            sSQL = sSQL & "indGuia " & fTpDado(Tipo.numerico8, 0, False, 2)
+            sSQL = sSQL & "indGuia " & fTpDado(Tipo.numerico2, 0, False, 2)
             sSQL = sSQL & sComandoUpdate
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
@@ -790,7 +790,7 @@ Partial Module Pack2
         If Not fSeJaExisteColuna("ESO_S1260_MENSAL_COM_PRODUCAO", "indGuia") Then
             sProcesso = "Alterando ESO_S1260_MENSAL_COM_PRODUCAO"
             sSQL = "ALTER TABLE ESO_S1260_MENSAL_COM_PRODUCAO" & sComandoCreate & sComandoInsert
-            sSQL = sSQL & "indGuia " & fTpDado(Tipo.numerico8, 0, False, 2)
+            sSQL = sSQL & "indGuia " & fTpDado(Tipo.numerico2, 0, False, 2)
             sSQL = sSQL & sComandoUpdate
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
@@ -799,7 +799,7 @@ Partial Module Pack2
         If Not fSeJaExisteColuna("ESO_S1270_CAD_TRAB_AVUL_NP", "indGuia") Then
             sProcesso = "Alterando ESO_S1270_CAD_TRAB_AVUL_NP"
             sSQL = "ALTER TABLE ESO_S1270_CAD_TRAB_AVUL_NP" & sComandoCreate & sComandoInsert
-            sSQL = sSQL & "indGuia " & fTpDado(Tipo.numerico8, 0, False, 2)
+            sSQL = sSQL & "indGuia " & fTpDado(Tipo.numerico2, 0, False, 2)
             sSQL = sSQL & sComandoUpdate
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
@@ -808,7 +808,7 @@ Partial Module Pack2
         If Not fSeJaExisteColuna("ESO_S1280_INFO_COMPL_PERIODIC", "indGuia") Then
             sProcesso = "Alterando ESO_S1280_INFO_COMPL_PERIODIC"
             sSQL = "ALTER TABLE ESO_S1280_INFO_COMPL_PERIODIC" & sComandoCreate & sComandoInsert
-            sSQL = sSQL & "indGuia " & fTpDado(Tipo.numerico8, 0, False, 2)
+            sSQL = sSQL & "indGuia " & fTpDado(Tipo.numerico2, 0, False, 2)
             sSQL = sSQL & sComandoUpdate
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
@@ -817,7 +817,7 @@ Partial Module Pack2
         If Not fSeJaExisteColuna("ESO_S1298_REABERTURA_EVENTO", "indGuia") Then
             sProcesso = "Alterando ESO_S1298_REABERTURA_EVENTO"
             sSQL = "ALTER TABLE ESO_S1298_REABERTURA_EVENTO" & sComandoCreate & sComandoInsert
-            sSQL = sSQL & "indGuia " & fTpDado(Tipo.numerico8, 0, False, 2)
+            sSQL = sSQL & "indGuia " & fTpDado(Tipo.numerico2, 0, False, 2)
             sSQL = sSQL & sComandoUpdate
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
@@ -826,7 +826,7 @@ Partial Module Pack2
         If Not fSeJaExisteColuna("ESO_S1299_FECHAMENTO_EVENTO", "indGuia") Then
             sProcesso = "Alterando ESO_S1299_FECHAMENTO_EVENTO"
             sSQL = "ALTER TABLE ESO_S1299_FECHAMENTO_EVENTO" & sComandoCreate & sComandoInsert
-            sSQL = sSQL & "indGuia " & fTpDado(Tipo.numerico8, 0, False, 2)
+            sSQL = sSQL & "indGuia " & fTpDado(Tipo.numerico2, 0, False, 2)
             sSQL = sSQL & sComandoUpdate
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
@@ -835,7 +835,7 @@ Partial Module Pack2
         If Not fSeJaExisteColuna("ESO_S2299_REMUN", "indGuia") Then
             sProcesso = "Alterando ESO_S2299_REMUN"
             sSQL = "ALTER TABLE ESO_S2299_REMUN" & sComandoCreate & sComandoInsert
-            sSQL = sSQL & "indGuia " & fTpDado(Tipo.numerico8, 0, False, 2)
+            sSQL = sSQL & "indGuia " & fTpDado(Tipo.numerico2, 0, False, 2)
             sSQL = sSQL & sComandoUpdate
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
@@ -844,7 +844,7 @@ Partial Module Pack2
         If Not fSeJaExisteColuna("ESO_S2399_REMUN", "indGuia") Then
             sProcesso = "Alterando ESO_S2399_REMUN"
             sSQL = "ALTER TABLE ESO_S2399_REMUN" & sComandoCreate & sComandoInsert
-            sSQL = sSQL & "indGuia " & fTpDado(Tipo.numerico8, 0, False, 2)
+            sSQL = sSQL & "indGuia " & fTpDado(Tipo.numerico2, 0, False, 2)
             sSQL = sSQL & sComandoUpdate
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
@@ -853,7 +853,7 @@ Partial Module Pack2
         If Not fSeJaExisteColuna("CAD_BENEF_PREVIDENCIA", "cbpIndSitBenef") Then
             sProcesso = "Alterando CAD_BENEF_PREVIDENCIA"
             sSQL = "ALTER TABLE CAD_BENEF_PREVIDENCIA" & sComandoCreate & sComandoInsert
-            sSQL = sSQL & "cbpIndSitBenef " & fTpDado(Tipo.numerico8, 0, False, 3)
+            sSQL = sSQL & "cbpIndSitBenef " & fTpDado(Tipo.numerico2, 0, False, 3)
             sSQL = sSQL & "cbpDtPublic" & " " & fTpDado(Tipo.data, 0, False, 3)
             sSQL = sSQL & "cbpSACnpjOrgaoAnt" & " " & fTpDado(Tipo.alfanumerico, 20, False, 3)
             sSQL = sSQL & "cbpSANrBeneficioAnt" & " " & fTpDado(Tipo.alfanumerico, 50, False, 3)
@@ -873,7 +873,7 @@ Partial Module Pack2
         If Not fSeJaExisteColuna("ESO_S2410_BENEF_PREVID", "IndSitBenef") Then
             sProcesso = "Alterando ESO_S2410_BENEF_PREVID"
             sSQL = "ALTER TABLE ESO_S2410_BENEF_PREVID" & sComandoCreate & sComandoInsert
-            sSQL = sSQL & "IndSitBenef " & fTpDado(Tipo.numerico8, 0, False, 3)
+            sSQL = sSQL & "IndSitBenef " & fTpDado(Tipo.numerico2, 0, False, 3)
             sSQL = sSQL & "DtPublic" & " " & fTpDado(Tipo.data, 0, False, 3)
             sSQL = sSQL & "SACnpjOrgaoAnt" & " " & fTpDado(Tipo.alfanumerico, 20, False, 3)
             sSQL = sSQL & "SANrBeneficioAnt" & " " & fTpDado(Tipo.alfanumerico, 50, False, 3)
@@ -905,14 +905,14 @@ Partial Module Pack2
             sSQL = sSQL & "infinsstpAcConv" & " " & fTpDado(Tipo.alfanumerico, 2, False, 3)
             sSQL = sSQL & "infinssdsc" & " " & fTpDado(Tipo.alfanumerico, 255, False, 3)
             sSQL = sSQL & "infinssremumSuc" & " " & fTpDado(Tipo.alfanumerico, 1, False, 3)
-            sSQL = sSQL & "SUVAtpInsc" & " " & fTpDado(Tipo.numerico8, 0, False, 3)
+            sSQL = sSQL & "SUVAtpInsc" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
             sSQL = sSQL & "SUVAnrInsc" & " " & fTpDado(Tipo.alfanumerico, 20, False, 3)
             sSQL = sSQL & "SUVAmatricAnt" & " " & fTpDado(Tipo.alfanumerico, 50, False, 3)
             sSQL = sSQL & "SUVAdtAdm" & " " & fTpDado(Tipo.data, 0, False, 3)
             sSQL = sSQL & "listaDiasTrabInterm" & " " & fTpDado(Tipo.alfanumerico, 250, False, 3)
             sSQL = sSQL & "codCBO" & " " & fTpDado(Tipo.alfanumerico, 10, False, 3)
-            sSQL = sSQL & "natAtividade" & " " & fTpDado(Tipo.numerico8, 0, False, 3)
-            sSQL = sSQL & "qtdDiasTrab" & " " & fTpDado(Tipo.numerico8, 0, False, 4)
+            sSQL = sSQL & "natAtividade" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
+            sSQL = sSQL & "qtdDiasTrab" & " " & fTpDado(Tipo.numerico2, 0, False, 4)
             sSQL = sSQL & sComandoUpdate
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
@@ -921,7 +921,7 @@ Partial Module Pack2
         If Not fSeJaExisteColuna("ESO_S5003_FGTS_TRAB", "indApuracao") Then
             sProcesso = "Alterando ESO_S5003_FGTS_TRAB"
             sSQL = "ALTER TABLE ESO_S5003_FGTS_TRAB" & sComandoCreate & sComandoInsert
-            sSQL = sSQL & "indApuracao " & fTpDado(Tipo.numerico8, 0, False, 3)
+            sSQL = sSQL & "indApuracao " & fTpDado(Tipo.numerico2, 0, False, 3)
             sSQL = sSQL & "codCategOrigem" & " " & fTpDado(Tipo.alfanumerico, 30, False, 3)
             sSQL = sSQL & "codRubr" & " " & fTpDado(Tipo.alfanumerico, 30, False, 3)
             sSQL = sSQL & "ideTabRubr" & " " & fTpDado(Tipo.alfanumerico, 8, False, 3)
@@ -937,7 +937,7 @@ Partial Module Pack2
         If Not fSeJaExisteColuna("ESO_S5013_FGTS_CONTR", "indApuracao") Then
             sProcesso = "Alterando ESO_S5013_FGTS_CONTR"
             sSQL = "ALTER TABLE ESO_S5013_FGTS_CONTR" & sComandoCreate & sComandoInsert
-            sSQL = sSQL & "indApuracao " & fTpDado(Tipo.numerico8, 0, False, 2)
+            sSQL = sSQL & "indApuracao " & fTpDado(Tipo.numerico2, 0, False, 2)
             sSQL = sSQL & sComandoUpdate
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
@@ -956,7 +956,7 @@ Partial Module Pack2
         If Not fSeJaExisteColuna("ESO_S1020_TAB_LOTACAO", "aliqRat") Then
             sProcesso = "Alterando ESO_S1020_TAB_LOTACAO"
             sSQL = "ALTER TABLE ESO_S1020_TAB_LOTACAO" & sComandoCreate & sComandoInsert
-            sSQL = sSQL & "aliqRat " & fTpDado(Tipo.numerico8, 0, False, 3)
+            sSQL = sSQL & "aliqRat " & fTpDado(Tipo.numerico2, 0, False, 3)
             sSQL = sSQL & "fap " & fTpDado(Tipo.valor, 0, False, 4)
             sSQL = sSQL & sComandoUpdate
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)

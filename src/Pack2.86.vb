@@ -2,7 +2,7 @@ Imports VBLibrary.VB6Methods
 
 Partial Module Pack2
     ' fTpDado type codes.
-    Private Const DATA_INTEGER As Short = 8
+    Private Const DATE_DATE As Short = 8
     Private Const FLOAT_NUMBER As Short = 7
     Private Const INTEGER_INTEGER As Short = 3
     Private Const LONG_INTEGER As Short = 4
@@ -448,9 +448,9 @@ PreparaUpdate:
                 vSQL &= "eeeID " & fTpDado(LONG_INTEGER, 0, True)
                 vSQL &= "eeecodEmp " & fTpDado(STRING_, 3, True)
                 vSQL &= "eeeNroFil " & fTpDado(INTEGER_INTEGER, 0, True)
-                vSQL &= "eeedtInc " & fTpDado(DATA_INTEGER, 0, True)
-                vSQL &= "eeedtEnvio " & fTpDado(DATA_INTEGER, 0)
-                vSQL &= "eeedtRecebido " & fTpDado(DATA_INTEGER, 0)
+                vSQL &= "eeedtInc " & fTpDado(DATE_DATE, 0, True)
+                vSQL &= "eeedtEnvio " & fTpDado(DATE_DATE, 0)
+                vSQL &= "eeedtRecebido " & fTpDado(DATE_DATE, 0)
                 vSQL &= "eeeOrigem " & fTpDado(STRING_, 15)
                 vSQL &= "eeeSmtp " & fTpDado(STRING_, 250)
                 vSQL &= "eeeSmtpPass " & fTpDado(STRING_, 70)
