@@ -120,9 +120,9 @@ InicializaVersao:
 
         mHdlADO.Execute(sSql)
 
-        'Faz o tratamento para Tabelas PosgreSQL
+        'Faz o tratamento para Tabelas Access
 
-        'PostgreSql
+        'Access
         If mClasseBD = 0 Then
             'Pesquisa a palavra Create Table
             nPos = InStr(sSql, "CREATE " + mTableComplemento + " TABLE")
@@ -254,9 +254,9 @@ InicializaVersao:
 
         mHdlADO.Execute(sSql)
 
-        'Faz o tratamento para Tabelas PosgreSQL
+        'Faz o tratamento para Tabelas Access
 
-        'PostgreSql
+        'Access
         If mClasseBD = 0 Then
             'Pesquisa a palavra Create Table
             nPos = InStr(sSql, "CREATE " + mTableComplemento + " TABLE")
@@ -390,9 +390,9 @@ InicializaVersao:
 
         mHdlADO.Execute(sSql)
 
-        'Faz o tratamento para Tabelas PosgreSQL
+        'Faz o tratamento para Tabelas Access
 
-        'PostgreSql
+        'Access
         If mClasseBD = 0 Then
             'Pesquisa a palavra Create Table
             nPos = InStr(sSql, "CREATE " + mTableComplemento + " TABLE")
@@ -520,9 +520,9 @@ InicializaVersao:
 
         mHdlADO.Execute(sSql)
 
-        'Faz o tratamento para Tabelas PosgreSQL
+        'Faz o tratamento para Tabelas Access
 
-        'PostgreSql
+        'Access
         If mClasseBD = 0 Then
             'Pesquisa a palavra Create Table
             nPos = InStr(sSql, "CREATE " + mTableComplemento + " TABLE")

@@ -109,11 +109,11 @@ TrataErro:
             Resume Final1
         End If
 
-        '=== Execução do comando declarado tanto para Postgres quanto o SQL Server
+        '=== Execução do comando declarado tanto para Access quanto o SQL Server
 ExecutaSQL:
         ' AtualizaPostgres receives the command before the SQL Server text is appended.
         AtualizaPostgres(ssql)
-        If mClasseBD = 0 Then 'Postgres
+        If mClasseBD = 0 Then 'Access
         ElseIf mClasseBD = 1 Then 'Oracle
         Else
             If mClasseBD = 2 Then
@@ -127,8 +127,8 @@ ExecutaSQL:
         End If
         mHdlADO.Execute(ssql)
 
-        If mClasseBD = 0 Then 'Se for Postgres e comando DDL
-            ' Only a CREATE TABLE command gets the NOT NULL handling. On Postgres the inserts in
+        If mClasseBD = 0 Then 'Se for Access e comando DDL
+            ' Only a CREATE TABLE command gets the NOT NULL handling. On Access the inserts in
             ' fSvcPack734 skip this block.
             iPos1 = InStr(ssql, "CREATE " & mTableComplemento & " TABLE")
             If iPos1 > 0 Then 'Seta SET NOT NULL
@@ -617,15 +617,15 @@ TrataErro:
             Resume Final1
         End If
 
-        '=== Execução do comando declarado tanto para Postgres quanto o SQL Server
+        '=== Execução do comando declarado tanto para Access quanto o SQL Server
 ExecutaSQL:
         AtualizaPostgres(ssql)
 
         mHdlADO.Execute(ssql)
 
-        ' Only a CREATE TABLE command gets the NOT NULL handling. On Postgres the inserts skip
+        ' Only a CREATE TABLE command gets the NOT NULL handling. On Access the inserts skip
         ' this block.
-        If mClasseBD = 0 Then 'Se for Postgres e comando DDL
+        If mClasseBD = 0 Then 'Se for Access e comando DDL
             iPos1 = InStr(ssql, "CREATE " & mTableComplemento & " TABLE")
             If iPos1 > 0 Then 'Seta SET NOT NULL
                 iPos2 = InStr(ssql, "(")

@@ -115,10 +115,10 @@ Executa_Atualizacao:
 
         mHdlADO.Execute(sCmdSQL)
 
-        'Acerto para PostGres
+        'Acerto para Access
         If mClasseBD = 0 Then
 
-            ' The Postgres adjustment applies only to CREATE TABLE statements. It passes the table
+            ' The Access adjustment applies only to CREATE TABLE statements. It passes the table
             ' name found between the prefix and the first "(" to sSetPermiteStrNula.
             i = InStr(sCmdSQL, "CREATE " & mTableComplemento & " TABLE")
 
@@ -230,7 +230,7 @@ Executa_Atualizacao:
 
         mHdlADO.Execute(sCmdSQL)
 
-        'Acerto para PostGres
+        'Acerto para Access
         If mClasseBD = 0 Then
 
             i = InStr(sCmdSQL, "CREATE " & mTableComplemento & " TABLE")
@@ -333,7 +333,7 @@ Executa_Atualizacao:
 
         mHdlADO.Execute(sCmdSQL)
 
-        'Acerto para PostGres
+        'Acerto para Access
         If mClasseBD = 0 Then
 
             i = InStr(sCmdSQL, "CREATE " & mTableComplemento & " TABLE")
@@ -440,7 +440,7 @@ Executa_Atualizacao:
 
         mHdlADO.Execute(sCmdSQL)
 
-        'Acerto para PostGres
+        'Acerto para Access
         If mClasseBD = 0 Then
 
             i = InStr(sCmdSQL, "CREATE " & mTableComplemento & " TABLE")
@@ -533,7 +533,7 @@ Executa_Atualizacao:
 
         mHdlADO.Execute(sCmdSQL)
 
-        'Acerto para PostGres
+        'Acerto para Access
         If mClasseBD = 0 Then
 
             i = InStr(sCmdSQL, "CREATE " & mTableComplemento & " TABLE")

@@ -421,10 +421,10 @@ Monta_SQL:
         '----------------------------------------------------------------------
         Call AtualizaPostgres(mSQL)
         mHdlADO.Execute(mSQL)
-        ' Only CREATE TABLE statements on PostgreSQL pass the new table name to
+        ' Only CREATE TABLE statements on Access pass the new table name to
         ' sSetPermiteStrNula. ALTER, DROP and CREATE INDEX statements are not matched here.
         If mClasseBD = 0 Then
-            'PostgreSQL...
+            'Access...
             NumErro = InStr(mSQL, "CREATE " & mTableComplemento & " TABLE")
             ' NumErro is reused here as the position of the CREATE text; 0 means not found.
             If NumErro Then

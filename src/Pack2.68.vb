@@ -36,7 +36,7 @@ Partial Module Pack2
 		' failing statement when Execute raises.
 		Dim mSQL As String = ""
 
-		' Used only in the PostgreSQL branch of ExecutarSQL, to cut the new table's name out of a
+		' Used only in the Access branch of ExecutarSQL, to cut the new table's name out of a
 		' CREATE TABLE statement.
 		Dim mPos1, mPos2 As Short
 		Dim mNomeTabela As String = ""
@@ -1690,7 +1690,7 @@ SaidaPack2:
 		Exit Function
 
 ' Resume Next restarts at the statement after the failing one. For a failed mHdlADO.Execute in
-' ExecutarSQL, that means the PostgreSQL block and then the Pop, so the pushed step number still
+' ExecutarSQL, that means the Access block and then the Pop, so the pushed step number still
 ' leads to the next label and the pack moves on. Any code added between Execute and the Pop also
 ' runs after a failure.
 TrataErro:
@@ -1716,7 +1716,7 @@ ExecutarSQL:
 		AtualizaPostgres(mSQL)
 		mHdlADO.Execute(mSQL)
 
-		' Adicionar no tratamento para PostgreSql
+		' Adicionar no tratamento para Access
 		If mClasseBD = 0 Then
 			' Only statements with the exact CREATE prefix built above match. ALTER, DROP, CREATE
 			' INDEX, DELETE and INSERT pass by. InStr returns 0 when the prefix is absent, and If

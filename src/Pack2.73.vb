@@ -199,7 +199,7 @@ Continua_3:
                 sTableName = Trim(Mid(sSqlTmp, iPos1 + Len("CREATE " & mTableComplemento & " TABLE"), iPos2 - iPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
                 'Para alter creat pode incluir restricao de campo com valor NULO?
                 'Caso Sim, verificar se a tabela esta sendo criada ou Alterada
-                'O valor da variavel e usada para alter table, somente no PostgreSQL
+                'O valor da variavel e usada para alter table, somente no Access
                 sSetPermiteStrNula(sTableName)
             End If
         End If
@@ -335,7 +335,7 @@ Continua_2:
                 sTableName = Trim(Mid(sSqlTmp, iPos1 + Len("CREATE " & mTableComplemento & " TABLE"), iPos2 - iPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
                 'Para alter creat pode incluir restricao de campo com valor NULO?
                 'Caso Sim, verificar se a tabela esta sendo criada ou Alterada
-                'O valor da variavel e usada para alter table, somente no PostgreSQL
+                'O valor da variavel e usada para alter table, somente no Access
                 sSetPermiteStrNula(sTableName)
             End If
         End If
@@ -476,7 +476,7 @@ Continua_3:
                 sTableName = Trim(Mid(sSqlTmp, iPos1 + Len("CREATE " & mTableComplemento & " TABLE"), iPos2 - iPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
                 'Para alter creat pode incluir restricao de campo com valor NULO?
                 'Caso Sim, verificar se a tabela esta sendo criada ou Alterada
-                'O valor da variavel e usada para alter table, somente no PostgreSQL
+                'O valor da variavel e usada para alter table, somente no Access
                 sSetPermiteStrNula(sTableName)
             End If
         End If
@@ -617,7 +617,7 @@ Continua_2:
                 sTableName = Trim(Mid(sSqlTmp, iPos1 + Len("CREATE " & mTableComplemento & " TABLE"), iPos2 - iPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
                 'Para alter creat pode incluir restricao de campo com valor NULO?
                 'Caso Sim, verificar se a tabela esta sendo criada ou Alterada
-                'O valor da variavel e usada para alter table, somente no PostgreSQL
+                'O valor da variavel e usada para alter table, somente no Access
                 sSetPermiteStrNula(sTableName)
             End If
         End If

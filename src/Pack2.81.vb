@@ -567,7 +567,7 @@ ExecutaSql:     '###############################################################
             Else
                 sSql = sSql & ")"
             End If
-            ' This CREATE statement is what triggers the PostgreSQL branch in ExecutaSql.
+            ' This CREATE statement is what triggers the Access branch in ExecutaSql.
             Pilha.Push(1) : GoTo ExecutaSql
         End If
 Passo_1:
