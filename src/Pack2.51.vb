@@ -20,7 +20,7 @@ Partial Module Pack2
 		' VB.NET has no GoSub, so this stack stands in for it. Each step pushes its number before
 		' jumping to ExecutaComandosSQL, and the Select Case there pops it to jump back to the
 		' label after that step. A new step needs a new number, label and Case.
-		Dim mCrt As Stack(Of Int32) = New Stack(Of Int32)
+		Dim mPilhaRetorno As Stack(Of Int32) = New Stack(Of Int32)
 		On Error GoTo ErrorHandler
 		
 		Dim S As String = ""
@@ -94,7 +94,7 @@ Partial Module Pack2
             Else
                 mTabela = mTabela & ")"
             End If
-            mCrt.Push(1)
+            mPilhaRetorno.Push(1)
             GoTo ExecutaComandosSQL
         End If
 40: 
@@ -107,7 +107,7 @@ Partial Module Pack2
 			mTabela = mTabela & "finVlrReembAnoAnt " & fTpDado(7, 0, False, 3)
 			mTabela = mTabela & "finVlrCoParticipacao " & fTpDado(7, 0, False, 4)
 			mTabela = mTabela & mPKCreate
-            mCrt.Push(2)
+            mPilhaRetorno.Push(2)
             GoTo ExecutaComandosSQL
         End If
 50: 
@@ -151,7 +151,7 @@ Partial Module Pack2
 			Else
 				mTabela = mTabela & ")"
 			End If
-            mCrt.Push(3)
+            mPilhaRetorno.Push(3)
             GoTo ExecutaComandosSQL
         End If
 60: 
@@ -160,7 +160,7 @@ Partial Module Pack2
 			mTabela = "ALTER TABLE DIRF_RRA" & mModelo & mReplace
 			mTabela = mTabela & "drfVrPgAdv " & fTpDado(7, 0, False, 4)
 			mTabela = mTabela & mPKCreate
-            mCrt.Push(4)
+            mPilhaRetorno.Push(4)
             GoTo ExecutaComandosSQL
         End If
 70: 
@@ -173,7 +173,7 @@ Partial Module Pack2
 			mTabela = "ALTER TABLE DIRF_OCORR" & mSQLComplemento & mReplace
 			mTabela = mTabela & "dfoOcorrencia " & fTpDado(10, 100, False, 2)
 			mTabela = mTabela & mPKCreate
-            mCrt.Push(5)
+            mPilhaRetorno.Push(5)
         Else
             GoTo Finalizacao
         End If
@@ -206,10 +206,10 @@ ExecutaComandosSQL:
 		
 		' An empty stack means ExecutaComandosSQL was entered without a pushed step. Error 3 is
 		' the VB "Return without GoSub" number, matching the GoSub emulation.
-		If mCrt.Count = 0 Then
+		If mPilhaRetorno.Count = 0 Then
 			Err.Raise(3)
 		End If
-		Select Case mCrt.Pop()
+		Select Case mPilhaRetorno.Pop()
 			Case 1
 				GoTo 40
 			Case 2
@@ -248,7 +248,7 @@ Termina:
 	''' but a single step.
 	''' </summary>
 	Public Function fSvcPack745() As String
-		Dim mCrt As Stack(Of Int32) = New Stack(Of Int32)
+		Dim mPilhaRetorno As Stack(Of Int32) = New Stack(Of Int32)
 		On Error GoTo ErrorHandler
 		
 		Dim S As String = ""
@@ -304,7 +304,7 @@ Termina:
 			Else
 				mTabela = mTabela & ")"
 			End If
-            mCrt.Push(1)
+            mPilhaRetorno.Push(1)
             GoTo ExecutaComandosSQL
         End If
 20: 
@@ -331,10 +331,10 @@ ExecutaComandosSQL:
         n = oProg.CR_SetProgresso(mTitulo, CShort(mAtualiza * mPercAtualiza))
         DoEvents6()
 
-        If mCrt.Count = 0 Then
+        If mPilhaRetorno.Count = 0 Then
             Err.Raise(3)
         End If
-        Select Case mCrt.Pop()
+        Select Case mPilhaRetorno.Pop()
             Case 1
                 GoTo 20
         End Select
@@ -356,7 +356,7 @@ Termina:
     ''' on its own, so a rerun adds only the columns still missing.
     ''' </summary>
     Public Function fSvcPack746() As String
-        Dim mCrt As Stack(Of Int32) = New Stack(Of Int32)
+        Dim mPilhaRetorno As Stack(Of Int32) = New Stack(Of Int32)
         On Error GoTo ErrorHandler
 
         Dim S As String = ""
@@ -401,7 +401,7 @@ Termina:
             mTabela = "ALTER TABLE WEB_PESSOA_ENDERECO" & mModelo & mReplace
             mTabela = mTabela & "wpeDocAnexo " & fTpDado(10, 250, False, 2)
             mTabela = mTabela & mPKCreate
-            mCrt.Push(1)
+            mPilhaRetorno.Push(1)
             GoTo ExecutaComandosSQL
         End If
 20:
@@ -410,7 +410,7 @@ Termina:
             mTabela = "ALTER TABLE WEB_PESSOA_DADO" & mModelo & mReplace
             mTabela = mTabela & "wpdDocAnexo " & fTpDado(10, 250, False, 2)
             mTabela = mTabela & mPKCreate
-            mCrt.Push(2)
+            mPilhaRetorno.Push(2)
             GoTo ExecutaComandosSQL
         End If
 40:
@@ -419,7 +419,7 @@ Termina:
             mTabela = "ALTER TABLE CRL_FORMACAO_ESCOLAR" & mModelo & mReplace
             mTabela = mTabela & "cfeDocAnexo " & fTpDado(10, 250, False, 2)
             mTabela = mTabela & mPKCreate
-            mCrt.Push(3)
+            mPilhaRetorno.Push(3)
             GoTo ExecutaComandosSQL
         End If
 50:
@@ -430,7 +430,7 @@ Termina:
             mTabela = "ALTER TABLE CRL_CURSO" & mModelo & mReplace
             mTabela = mTabela & "curDocAnexo " & fTpDado(10, 250, False, 2)
             mTabela = mTabela & mPKCreate
-            mCrt.Push(4)
+            mPilhaRetorno.Push(4)
         Else
             GoTo Finalizacao
         End If
@@ -454,10 +454,10 @@ ExecutaComandosSQL:
         n = oProg.CR_SetProgresso(mTitulo, CShort(mAtualiza * mPercAtualiza))
         DoEvents6()
 
-        If mCrt.Count = 0 Then
+        If mPilhaRetorno.Count = 0 Then
             Err.Raise(3)
         End If
-        Select Case mCrt.Pop()
+        Select Case mPilhaRetorno.Pop()
             Case 1
                 GoTo 20
             Case 2
@@ -484,7 +484,7 @@ Termina:
 	''' Upgrade step 747 adds three date columns to DEPENDENTE in a single ALTER.
 	''' </summary>
 	Public Function fSvcPack747() As String
-		Dim mCrt As Stack(Of Int32) = New Stack(Of Int32)
+		Dim mPilhaRetorno As Stack(Of Int32) = New Stack(Of Int32)
 		On Error GoTo ErrorHandler
 		
 		Dim S As String = ""
@@ -533,7 +533,7 @@ Termina:
 			mTabela = mTabela & "depDtTutela " & fTpDado(8, 0, False, 3)
 			mTabela = mTabela & "depDtAdocao " & fTpDado(8, 0, False, 4)
 			mTabela = mTabela & mPKCreate
-            mCrt.Push(1)
+            mPilhaRetorno.Push(1)
             GoTo ExecutaComandosSQL
         End If
 20: 
@@ -559,10 +559,10 @@ ExecutaComandosSQL:
         n = oProg.CR_SetProgresso(mTitulo, CShort(mAtualiza * mPercAtualiza))
         DoEvents6()
 
-        If mCrt.Count = 0 Then
+        If mPilhaRetorno.Count = 0 Then
             Err.Raise(3)
         End If
-        Select Case mCrt.Pop()
+        Select Case mPilhaRetorno.Pop()
             Case 1
                 GoTo 20
         End Select

@@ -27,8 +27,8 @@ Partial Module Pack2
         Dim sReturn As String
         ' Continuation codes for Monta_SQL. Every step pushes exactly one code before its GoTo
         ' Monta_SQL, so the stack never holds more than one item.
-        Dim fim As Stack(Of Integer)
-        fim = New Stack(Of Integer)
+        Dim mPilhaRetorno As Stack(Of Integer)
+        mPilhaRetorno = New Stack(Of Integer)
         ' This handler covers every statement below, including the existence checks and the final
         ' dependant-type update.
         On Error GoTo ErrFim
@@ -83,7 +83,7 @@ Partial Module Pack2
             mSQL = "ALTER TABLE ESO_CAD_TRABALHADOR" & mCampos & mEspacCpo
             mSQL = mSQL & "cadIni " & fTpDado(10, 1, False, 2)   'Texto - 01 caracteres
             mSQL = mSQL & mValores
-            fim.Push(1)
+            mPilhaRetorno.Push(1)
             GoTo Monta_SQL
         End If
 20:
@@ -124,7 +124,7 @@ Partial Module Pack2
             Else
                 mSQL = mSQL & ")"
             End If
-            fim.Push(2)
+            mPilhaRetorno.Push(2)
             GoTo Monta_SQL
         Else
             ' When the table already exists, this skips the IDX_S1295 step at 30.
@@ -135,7 +135,7 @@ Partial Module Pack2
         mSQL = "CREATE INDEX IDX_S1295 ON ESO_S1295_SOL_TOT_PAG(IdEvento)"
         ' The secondary index on IdEvento also goes to the index tablespace on Oracle.
         If mClasseBD = 1 Then mSQL = mSQL & " TABLESPACE " & gsTSINDEX
-        fim.Push(3)
+        mPilhaRetorno.Push(3)
         GoTo Monta_SQL
         '---------------------------------------------------------------------------
         '2) Adiciona Tabela ESO_TEMP_GRUPO1
@@ -160,7 +160,7 @@ Partial Module Pack2
             Else
                 mSQL = mSQL & ")"
             End If
-            fim.Push(4)
+            mPilhaRetorno.Push(4)
             GoTo Monta_SQL
         End If
 50:
@@ -176,7 +176,7 @@ Partial Module Pack2
                 mSQL = mSQL & "dtAdm " & fTpDado(8, 0, False, 3)   'Data
                 mSQL = mSQL & "obsInfoCompl " & fTpDado(10, 255, False, 4)   'Texto - 255 caracteres
                 mSQL = mSQL & mValores
-                fim.Push(5)
+                mPilhaRetorno.Push(5)
                 GoTo Monta_SQL
             End If
         End If
@@ -188,7 +188,7 @@ Partial Module Pack2
                 mSQL = "ALTER TABLE ESO_S1200_REMUN_REC_PLSAUOPDP" & mCampos & mEspacCpo
                 mSQL = mSQL & "tpDep " & fTpDado(10, 2, False, 4)   'Texto - 02 caracteres
                 mSQL = mSQL & mValores
-                fim.Push(6)
+                mPilhaRetorno.Push(6)
                 GoTo Monta_SQL
             End If
         End If
@@ -200,7 +200,7 @@ Partial Module Pack2
                 mSQL = "ALTER TABLE ESO_S1202_RMRPPS_REC_PLSAUOPDP" & mCampos & mEspacCpo
                 mSQL = mSQL & "tpDep " & fTpDado(10, 2, False, 4)   'Texto - 02 caracteres
                 mSQL = mSQL & mValores
-                fim.Push(7)
+                mPilhaRetorno.Push(7)
                 GoTo Monta_SQL
             End If
         End If
@@ -213,7 +213,7 @@ Partial Module Pack2
                 mSQL = mSQL & "compAcConv " & fTpDado(10, 7, False, 3)   'Texto - 07 caracteres
                 mSQL = mSQL & "remunSuc " & fTpDado(10, 1, False, 4)   'Texto - 01 caracteres
                 mSQL = mSQL & mValores
-                fim.Push(8)
+                mPilhaRetorno.Push(8)
                 GoTo Monta_SQL
             End If
         End If
@@ -225,7 +225,7 @@ Partial Module Pack2
             mSQL = mSQL & "fihEScompAcConv " & fTpDado(10, 7, False, 3)   'Texto - 07 caracteres
             mSQL = mSQL & "fihESremunSuc " & fTpDado(3, 0, False, 4)   'Short =  2 caracteres
             mSQL = mSQL & mValores
-            fim.Push(9)
+            mPilhaRetorno.Push(9)
             GoTo Monta_SQL
         End If
 91:
@@ -236,7 +236,7 @@ Partial Module Pack2
             mSQL = mSQL & "pclEScompAcConv " & fTpDado(10, 7, False, 3)   'Texto - 07 caracteres
             mSQL = mSQL & "pclESremunSuc " & fTpDado(3, 0, False, 4)   'Short =  2 caracteres
             mSQL = mSQL & mValores
-            fim.Push(10)
+            mPilhaRetorno.Push(10)
             GoTo Monta_SQL
         End If
 100:
@@ -244,7 +244,7 @@ Partial Module Pack2
             ' The table is always dropped if present and then recreated at 110, so any rows it
             ' held are lost on every run.
             mSQL = "DROP TABLE ESO_AFAST_TEMPORARIO"
-            fim.Push(11)
+            mPilhaRetorno.Push(11)
             GoTo Monta_SQL
         End If
 110:
@@ -317,7 +317,7 @@ Partial Module Pack2
             Else
                 mSQL = mSQL & ")"
             End If
-            fim.Push(12)
+            mPilhaRetorno.Push(12)
             GoTo Monta_SQL
         Else
             ' When the table already exists, this skips the IDX_S2230 step at 120. If the drop at
@@ -328,7 +328,7 @@ Partial Module Pack2
         mProcesso = "Criando Indice ID de ESO_AFAST_TEMPORARIO"
         mSQL = "CREATE INDEX IDX_S2230 ON ESO_AFAST_TEMPORARIO(IdEvento)"
         If mClasseBD = 1 Then mSQL = mSQL & " TABLESPACE " & gsTSINDEX
-        fim.Push(13)
+        mPilhaRetorno.Push(13)
         GoTo Monta_SQL
 130:
         If fSeJaExisteTabela("ESO_CAD_TRABALHADOR") Then
@@ -338,7 +338,7 @@ Partial Module Pack2
                 mSQL = "ALTER TABLE ESO_CAD_TRABALHADOR" & mCampos & mEspacCpo
                 mSQL = mSQL & "clauAsseg " & fTpDado(10, 1, False, 4)   'Texto - 01 caracteres
                 mSQL = mSQL & mValores
-                fim.Push(14)
+                mPilhaRetorno.Push(14)
                 GoTo Monta_SQL
             End If
         End If
@@ -350,7 +350,7 @@ Partial Module Pack2
                 mSQL = "ALTER TABLE ESO_S2299_REMUN_REC_PLSAUOPDP" & mCampos & mEspacCpo
                 mSQL = mSQL & "tpDep " & fTpDado(10, 2, False, 4)   'Texto - 02 caracteres
                 mSQL = mSQL & mValores
-                fim.Push(15)
+                mPilhaRetorno.Push(15)
                 GoTo Monta_SQL
             End If
         End If
@@ -362,7 +362,7 @@ Partial Module Pack2
                 mSQL = "ALTER TABLE ESO_S2299_REMUN_REC_PA" & mCampos & mEspacCpo
                 mSQL = mSQL & "compAcConv " & fTpDado(10, 7, False, 4)   'Texto - 07 caracteres
                 mSQL = mSQL & mValores
-                fim.Push(16)
+                mPilhaRetorno.Push(16)
                 GoTo Monta_SQL
             End If
         End If
@@ -374,7 +374,7 @@ Partial Module Pack2
                 mSQL = "ALTER TABLE ESO_S2399_REMUN_REC_PLSAUOPDP" & mCampos & mEspacCpo
                 mSQL = mSQL & "tpDep " & fTpDado(10, 2, False, 4)   'Texto - 02 caracteres
                 mSQL = mSQL & mValores
-                fim.Push(17)
+                mPilhaRetorno.Push(17)
                 GoTo Monta_SQL
             End If
         End If
@@ -440,12 +440,12 @@ Monta_SQL:
         DoEvents6()
         ' A jump to Monta_SQL without a pushed code has nowhere to return to, so it is raised as
         ' an error and goes to ErrFim.
-        If fim.Count = 0 Then Err.Raise(3)
+        If mPilhaRetorno.Count = 0 Then Err.Raise(3)
 
         ' Each code sends control to the label right after the step that pushed it. So 2 goes to
         ' 30 and 12 goes to 120, and an index is only created straight after its table has just
         ' been created.
-        Select Case fim.Pop
+        Select Case mPilhaRetorno.Pop
             Case 1
                 GoTo 20
             Case 2

@@ -6,7 +6,7 @@ Partial Module Pack2
         'Essa rotina efetua alterações/inclusões no dicionário através de instruções 
         'SQL, sem interferir em dados das tabelas do Sistema, use para o bloco de manutenção 
         'do dicionário. Não há retorno de registros.
-        Dim objParentESCPack As New Stack(Of Integer)
+        Dim PilhaRetorno As New Stack(Of Integer)
         On Error GoTo trata_erro
 
         Dim sSql As String = ""
@@ -71,7 +71,7 @@ Partial Module Pack2
             End If
             ' Push the return number before every GoTo ExecutaSql. ExecutaSql uses that number to
             ' jump back to the matching label.
-            objParentESCPack.Push(1)
+            PilhaRetorno.Push(1)
             GoTo ExecutaSql
         End If
 Retorno1:
@@ -83,7 +83,7 @@ Retorno1:
             sSql = "ALTER TABLE CAGED_APOIO" & sParams & sSql4
             sSql = sSql & "cgaParte2 " & fTpDado(10, 250, False, 2)
             sSql = sSql & sSql5
-            objParentESCPack.Push(2)
+            PilhaRetorno.Push(2)
             GoTo ExecutaSql
         End If
 Retorno2:
@@ -137,13 +137,13 @@ ExecutaSql:
         DoEvents6()
         ' Reaching this point with no pushed return number raises error 3, which goes to
         ' trata_erro like any other failure.
-        If objParentESCPack.Count = 0 Then
+        If PilhaRetorno.Count = 0 Then
             ' emulando a gosub para o EndFunction
             Err.Raise(3)
         End If
         ' Pops the number pushed before the GoTo, emulating a GoSub return. Each Case must match
         ' the Push value used at its call site.
-        Select Case objParentESCPack.Pop()
+        Select Case PilhaRetorno.Pop()
             Case 1
                 GoTo Retorno1
             Case 2
@@ -157,7 +157,7 @@ ExecutaSql:
         'Essa rotina efetua alterações/inclusões no dicionário através de instruções 
         'SQL, sem interferir em dados das tabelas do Sistema, use para o bloco de manutenção 
         'do dicionário. Não há retorno de registros.
-        Dim objParentESCPack As New Stack(Of Integer)
+        Dim PilhaRetorno As New Stack(Of Integer)
         On Error GoTo trata_erro
 
         Dim sSql As String = ""
@@ -204,7 +204,7 @@ ExecutaSql:
             sSql = "ALTER TABLE ESO_S1050_TAB_HORARIO" & sParams & sSql4
             sSql = sSql & "idEvento " & fTpDado(10, 50, False, 2)
             sSql = sSql & sSql5
-            objParentESCPack.Push(1)
+            PilhaRetorno.Push(1)
             GoTo ExecutaSql
         End If
 Retorno1:
@@ -245,11 +245,11 @@ ExecutaSql:
         iVersao = iVersao + 1
         lPos = oProg.CR_SetProgresso(sCol, iVersao * fAtu7)
         DoEvents6()
-        If objParentESCPack.Count = 0 Then
+        If PilhaRetorno.Count = 0 Then
             ' emulando a gosub para o EndFunction
             Err.Raise(3)
         End If
-        Select Case objParentESCPack.Pop()
+        Select Case PilhaRetorno.Pop()
             Case 1
                 GoTo Retorno1
         End Select
@@ -258,7 +258,7 @@ ExecutaSql:
 
 
     Public Function fSvcPack765() As String
-        Dim objParentESCPack As New Stack(Of Integer)
+        Dim PilhaRetorno As New Stack(Of Integer)
         On Error GoTo trata_erro
 
         Dim sSql As String = ""
@@ -323,7 +323,7 @@ ExecutaSql:
             Else
                 sSql = sSql & ")"
             End If
-            objParentESCPack.Push(1)
+            PilhaRetorno.Push(1)
             GoTo ExecutaSql
 ' This point is reached only right after the table was created, so the union history is imported
 ' once and not again on a later run.
@@ -372,7 +372,7 @@ Retorno1:
                 sSql = sSql & "Sindicato " & fTpDado(10, 3, False, 3)
                 sSql = sSql & "TpPessoa " & fTpDado(10, 2, False, 4)
                 sSql = sSql & sSql5
-                objParentESCPack.Push(2)
+                PilhaRetorno.Push(2)
                 GoTo ExecutaSql
             End If
 Retorno2:
@@ -384,7 +384,7 @@ Retorno2:
                 sSql = "ALTER TABLE CPA_IMAGEM_PONTO" & sTabDefault & sSql4
                 sSql = sSql & "Sindicato " & fTpDado(10, 3, False, 2)
                 sSql = sSql & sSql5
-                objParentESCPack.Push(3)
+                PilhaRetorno.Push(3)
                 GoTo ExecutaSql
             End If
         End If
@@ -481,11 +481,11 @@ ExecutaSql:
         iVersao = iVersao + 1
         lPos = oProg.CR_SetProgresso(sCol, iVersao * fAtu7)
         DoEvents6()
-        If objParentESCPack.Count = 0 Then
+        If PilhaRetorno.Count = 0 Then
             ' emulando a gosub para o EndFunction
             Err.Raise(3)
         End If
-        Select Case objParentESCPack.Pop()
+        Select Case PilhaRetorno.Pop()
             Case 1
                 GoTo Retorno1
             Case 2

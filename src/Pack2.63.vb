@@ -9,7 +9,7 @@ Partial Module Pack2
 	Function fSvcPack770() As String
 		' Pack 770 - AS Eventos
 		
-		Dim vErro As New Stack(Of Integer)
+		Dim vPilhaRetorno As New Stack(Of Integer)
 		On Error GoTo Trata_Erro
 		
 		Dim lSQL As String = ""
@@ -73,7 +73,7 @@ Partial Module Pack2
 			
 			
 			' Return code 1 brings Chama_SQL back to Corrige.
-			vErro.Push(1)
+			vPilhaRetorno.Push(1)
 			GoTo Chama_SQL
 		End If
 		
@@ -99,7 +99,7 @@ Trata_Erro:
 		fSvcPack770 = lErro
 		Resume Fechar
 		
-' Shared step reached by GoTo. It runs lSQL, counts progress, then pops vErro to jump back to the
+' Shared step reached by GoTo. It runs lSQL, counts progress, then pops vPilhaRetorno to jump back to the
 ' caller's label. Every GoTo here must first push a code that the Select Case below handles.
 Chama_SQL: 
 		AtualizaPostgres(lSQL)
@@ -123,10 +123,10 @@ Chama_SQL:
 		
 		' An empty stack means no return point was pushed, so error 3 sends control to Trata_Erro
 		' instead of falling through to the end of the function.
-		If vErro.Count = 0 Then
+		If vPilhaRetorno.Count = 0 Then
 			Err.Raise(3)
 		End If
-		Select Case vErro.Pop
+		Select Case vPilhaRetorno.Pop
 			Case 1 'Criando ESO_TEMP_GRUPO1
 				GoTo Corrige
 		End Select
@@ -136,7 +136,7 @@ Chama_SQL:
 	Function fSvcPack771() As String
 		' Pack 771 - Horario Variável
 		
-		Dim vErro As New Stack(Of Integer)
+		Dim vPilhaRetorno As New Stack(Of Integer)
 		On Error GoTo Trata_Erro
 		
 		Dim lSQL As String = ""
@@ -183,7 +183,7 @@ Chama_SQL:
 		If fSeJaExisteTabela("RGL_HORARIO_DIA_VARIAVEL") Then
 			lTitulo = "Removendo RGL_HORARIO_DIA_VARIAVEL"
 			lSQL = "DROP TABLE RGL_HORARIO_DIA_VARIAVEL"
-			vErro.Push(1)
+			vPilhaRetorno.Push(1)
 			GoTo Chama_SQL
 		End If
 Corrige: 
@@ -258,7 +258,7 @@ Corrige:
 			End If
 			
 			' Return code 2 sends Chama_SQL on to Concluir once the table is created.
-			vErro.Push(2)
+			vPilhaRetorno.Push(2)
 		Else
 			GoTo Concluir
 		End If
@@ -294,10 +294,10 @@ Chama_SQL:
 		lInStr = CShort(oProg.CR_SetProgresso(lTitulo, iCont * vPerc))
 		VB6Methods.DoEvents6()
 		
-		If vErro.Count = 0 Then
+		If vPilhaRetorno.Count = 0 Then
 			Err.Raise(3)
 		End If
-		Select Case vErro.Pop
+		Select Case vPilhaRetorno.Pop
 			Case 1 'DROP TABLE RGL_HORARIO_DIA_VARIAVEL
 				GoTo Corrige
 			Case 2 'CRIA TABELA RGL_HORARIO_DIA_VARIAVEL

@@ -15,7 +15,7 @@ Partial Module Pack2
         ' Holds the label to jump back to after the shared execute block at label 3. This stands
         ' in for GoSub/Return: push a step number, GoTo the block, and the block pops it to decide
         ' where to go next.
-        Dim vParar As New Stack(Of Integer)
+        Dim vPilhaRetorno As New Stack(Of Integer)
         On Error GoTo Trata_Erro
 
         Dim sSQL As String = ""
@@ -69,7 +69,7 @@ Partial Module Pack2
             sSQL = sSQL & "savObservacao6 " & fTpDado(eTipoDado.Caracter, 250, False, 3)
             sSQL = sSQL & "savObservacao7 " & fTpDado(eTipoDado.Caracter, 250, False, 4)
             sSQL = sSQL & vsTableComentarioFim
-            vParar.Push(1)
+            vPilhaRetorno.Push(1)
             GoTo 3
         End If
 1:
@@ -111,13 +111,13 @@ Trata_Erro:
         DoEvents6()
         ' Reaching the execute block with nothing pushed raises error 3, the same number VB uses
         ' for Return without GoSub.
-        If vParar.Count = 0 Then
+        If vPilhaRetorno.Count = 0 Then
             Err().Raise(3)
         End If
 
         ' Each pushed value must have a matching Case. A value with no Case falls out of the
         ' Select and ends the function without setting a return value.
-        Select Case vParar.Pop()
+        Select Case vPilhaRetorno.Pop()
             Case 1
                 GoTo 1
             Case Else
@@ -129,7 +129,7 @@ Trata_Erro:
     ''' In every case it then runs fSvcPack792.
     ''' </summary>
     Public Function fSvcPack793() As String
-        Dim vParar As New Stack(Of Integer)
+        Dim vPilhaRetorno As New Stack(Of Integer)
         On Error GoTo Trata_Erro
 
         Dim sSQL As String = ""
@@ -176,7 +176,7 @@ Trata_Erro:
             sSQL = sSQL & vsTableComentarioFim
             ' Each step pushes the label of the next step. Pushing 8 after nrContr7 leads to label
             ' 8 once all columns are done.
-            vParar.Push(1)
+            vPilhaRetorno.Push(1)
             GoTo 10
         Else
             GoTo 8
@@ -185,43 +185,43 @@ Trata_Erro:
         sSQL = "ALTER TABLE ESO_S2299_REMUN" & vsTableComentario & vsConstraintPosic
         sSQL = sSQL & "nrContr1 " & fTpDado(eTipoDado.Caracter, 60, False, 2)
         sSQL = sSQL & vsTableComentarioFim
-        vParar.Push(2)
+        vPilhaRetorno.Push(2)
         GoTo 10
 2:
         sSQL = "ALTER TABLE ESO_S2299_REMUN" & vsTableComentario & vsConstraintPosic
         sSQL = sSQL & "nrContr2 " & fTpDado(eTipoDado.Caracter, 60, False, 2)
         sSQL = sSQL & vsTableComentarioFim
-        vParar.Push(3)
+        vPilhaRetorno.Push(3)
         GoTo 10
 3:
         sSQL = "ALTER TABLE ESO_S2299_REMUN" & vsTableComentario & vsConstraintPosic
         sSQL = sSQL & "nrContr3 " & fTpDado(eTipoDado.Caracter, 60, False, 2)
         sSQL = sSQL & vsTableComentarioFim
-        vParar.Push(4)
+        vPilhaRetorno.Push(4)
         GoTo 10
 4:
         sSQL = "ALTER TABLE ESO_S2299_REMUN" & vsTableComentario & vsConstraintPosic
         sSQL = sSQL & "nrContr4 " & fTpDado(eTipoDado.Caracter, 60, False, 2)
         sSQL = sSQL & vsTableComentarioFim
-        vParar.Push(5)
+        vPilhaRetorno.Push(5)
         GoTo 10
 5:
         sSQL = "ALTER TABLE ESO_S2299_REMUN" & vsTableComentario & vsConstraintPosic
         sSQL = sSQL & "nrContr5 " & fTpDado(eTipoDado.Caracter, 60, False, 2)
         sSQL = sSQL & vsTableComentarioFim
-        vParar.Push(6)
+        vPilhaRetorno.Push(6)
         GoTo 10
 6:
         sSQL = "ALTER TABLE ESO_S2299_REMUN" & vsTableComentario & vsConstraintPosic
         sSQL = sSQL & "nrContr6 " & fTpDado(eTipoDado.Caracter, 60, False, 2)
         sSQL = sSQL & vsTableComentarioFim
-        vParar.Push(7)
+        vPilhaRetorno.Push(7)
         GoTo 10
 7:
         sSQL = "ALTER TABLE ESO_S2299_REMUN" & vsTableComentario & vsConstraintPosic
         sSQL = sSQL & "nrContr7 " & fTpDado(eTipoDado.Caracter, 60, False, 2)
         sSQL = sSQL & vsTableComentarioFim
-        vParar.Push(8)
+        vPilhaRetorno.Push(8)
         GoTo 10
 
 8:
@@ -257,11 +257,11 @@ Trata_Erro:
         viPos = oProg.CR_SetProgresso(vsFuncao, viRecord * viAuxNum)
         DoEvents6()
 
-        If vParar.Count = 0 Then
+        If vPilhaRetorno.Count = 0 Then
             Err().Raise(3)
         End If
 
-        Select Case vParar.Pop()
+        Select Case vPilhaRetorno.Pop()
             Case 1
                 GoTo 1
             Case 2
@@ -287,7 +287,7 @@ Trata_Erro:
     ''' Sets pffESMatrESocial to 0 for one person record, identified by pffCodPessoa.
     ''' </summary>
     Public Function fSvcPack794() As String
-        Dim vParar As New Stack(Of Integer)
+        Dim vPilhaRetorno As New Stack(Of Integer)
         On Error GoTo Trata_Erro
 
         Dim sSQL As String = ""
@@ -327,7 +327,7 @@ Trata_Erro:
         ' with the same value.
         sSQL = "UPDATE PESSOA_FIS_FUNC set pffESMatrESocial = 0"
         sSQL = sSQL & " WHERE pffCodPessoa = 3904"
-        vParar.Push(1)
+        vPilhaRetorno.Push(1)
         GoTo 3
 1:
         fSvcPack794 = ""
@@ -357,11 +357,11 @@ Trata_Erro:
         viPos = oProg.CR_SetProgresso(vsFuncao, viRecord * viAuxNum)
         DoEvents6()
 
-        If vParar.Count = 0 Then
+        If vPilhaRetorno.Count = 0 Then
             Err().Raise(3)
         End If
 
-        Select Case vParar.Pop()
+        Select Case vPilhaRetorno.Pop()
             Case 1
                 GoTo 1
             Case Else
@@ -373,7 +373,7 @@ Trata_Erro:
     ''' the table is absent.
     ''' </summary>
     Public Function fSvcPack795() As String
-        Dim vParar As New Stack(Of Integer)
+        Dim vPilhaRetorno As New Stack(Of Integer)
         On Error GoTo Trata_Erro
 
         Dim sSQL As String = ""
@@ -431,7 +431,7 @@ Trata_Erro:
             Else
                 sSQL = sSQL & ")"
             End If
-            vParar.Push(1)
+            vPilhaRetorno.Push(1)
             GoTo 3
         End If
 1:
@@ -462,11 +462,11 @@ Trata_Erro:
         viPos = oProg.CR_SetProgresso(vsFuncao, viRecord * viAuxNum)
         DoEvents6()
 
-        If vParar.Count = 0 Then
+        If vPilhaRetorno.Count = 0 Then
             Err().Raise(3)
         End If
 
-        Select Case vParar.Pop()
+        Select Case vPilhaRetorno.Pop()
             Case 1
                 GoTo 1
             Case Else
@@ -479,7 +479,7 @@ Trata_Erro:
     ''' the other steps.
     ''' </summary>
     Public Function fSvcPack797() As String
-        Dim vParar As New Stack(Of Integer)
+        Dim vPilhaRetorno As New Stack(Of Integer)
         On Error GoTo Trata_Erro
 
         Dim sSQL As String = ""
@@ -521,22 +521,22 @@ Trata_Erro:
         sSQL = "Delete from GSE_CARGO"
         ' Here the pushed value is one less than the label to resume at. Pushing 1 resumes at
         ' label 2, and pushing 4 reaches label 5, which ends the function.
-        vParar.Push(1)
+        vPilhaRetorno.Push(1)
         GoTo 7
 
 2:      vsFuncao = "Excluindo GSE_CARGO_VINC"
         sSQL = "Delete from GSE_CARGO_VINC"
-        vParar.Push(2)
+        vPilhaRetorno.Push(2)
         GoTo 7
 
 3:      vsFuncao = "Excluindo GSE_LOTACAO"
         sSQL = "Delete from GSE_LOTACAO"
-        vParar.Push(3)
+        vPilhaRetorno.Push(3)
         GoTo 7
 
 4:      vsFuncao = "Excluindo GSE_LOTACAO_VINC"
         sSQL = "Delete from GSE_LOTACAO_VINC"
-        vParar.Push(4)
+        vPilhaRetorno.Push(4)
         GoTo 7
 5:
 
@@ -568,11 +568,11 @@ Trata_Erro:
         viPos = oProg.CR_SetProgresso(vsFuncao, viRecord * viAuxNum)
         DoEvents6()
 
-        If vParar.Count = 0 Then
+        If vPilhaRetorno.Count = 0 Then
             Err().Raise(3)
         End If
 
-        Select Case vParar.Pop()
+        Select Case vPilhaRetorno.Pop()
             Case 1
                 GoTo 2
             Case 2

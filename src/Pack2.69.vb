@@ -12,7 +12,7 @@ Partial Module Pack2
         ' Each step pushes its own number before jumping to NoResume, which runs sSQL and then
         ' pops that number to pick the label of the next step. The stack therefore holds at most
         ' one entry at a time.
-        Dim nComandoSQL As Stack(Of Integer) = New Stack(Of Integer)
+        Dim PilhaRetorno As Stack(Of Integer) = New Stack(Of Integer)
         On Error GoTo TrataErro
         Dim sSQL As String = ""
         Dim iInicio As Short
@@ -63,7 +63,7 @@ Partial Module Pack2
             sSQL = sSQL & "fihESMatrESocialTx " & fTpDado(10, 50, False, 3)
             sSQL = sSQL & "fihESMatrESocialAntTx " & fTpDado(10, 50, False, 4)
             sSQL = sSQL & sTitulo
-            nComandoSQL.Push(1)
+            PilhaRetorno.Push(1)
             GoTo NoResume
         End If
 
@@ -73,7 +73,7 @@ Label0:
             sSQL = "ALTER TABLE HIST_MOVIMENTACAO" & sTabela & sBanco
             sSQL = sSQL & "hmvESMatrESocialTx " & fTpDado(10, 50, False, 4)
             sSQL = sSQL & sTitulo
-            nComandoSQL.Push(2)
+            PilhaRetorno.Push(2)
             GoTo NoResume
         End If
 
@@ -85,7 +85,7 @@ Label1:
             sSQL = "ALTER TABLE LOTE_INFO_ADM" & sVersao & sBanco
             sSQL = sSQL & "liaESMatriculaAnteriorTx " & fTpDado(10, 50, False, 2)
             sSQL = sSQL & sTitulo
-            nComandoSQL.Push(3)
+            PilhaRetorno.Push(3)
             GoTo NoResume
         End If
 
@@ -95,7 +95,7 @@ Label2:
             sSQL = "ALTER TABLE LOTE_INFO_ADM" & sVersao & sBanco
             sSQL = sSQL & "liaESMatriculaCedenteTx " & fTpDado(10, 50, False, 2)
             sSQL = sSQL & sTitulo
-            nComandoSQL.Push(4)
+            PilhaRetorno.Push(4)
             GoTo NoResume
         End If
 
@@ -105,7 +105,7 @@ Label3:
             sSQL = "ALTER TABLE LOTE_INFO_ADM" & sVersao & sBanco
             sSQL = sSQL & "liaESMSMatricOrigemTx " & fTpDado(10, 50, False, 2)
             sSQL = sSQL & sTitulo
-            nComandoSQL.Push(5)
+            PilhaRetorno.Push(5)
             GoTo NoResume
         End If
 
@@ -115,7 +115,7 @@ Label4:
             sSQL = "ALTER TABLE LOTE_INFO_ADM" & sVersao & sBanco
             sSQL = sSQL & "liaESmatricTrabSubstituidoTx " & fTpDado(10, 50, False, 2)
             sSQL = sSQL & sTitulo
-            nComandoSQL.Push(6)
+            PilhaRetorno.Push(6)
             GoTo NoResume
         End If
 
@@ -125,7 +125,7 @@ Label5:
             sSQL = "ALTER TABLE PESSOA_FIS_FUNC" & sVersao & sBanco
             sSQL = sSQL & "pffESMatriculaAnteriorTx " & fTpDado(10, 50, False, 2)
             sSQL = sSQL & sTitulo
-            nComandoSQL.Push(7)
+            PilhaRetorno.Push(7)
             GoTo NoResume
         End If
 
@@ -135,7 +135,7 @@ Label6:
             sSQL = "ALTER TABLE PESSOA_FIS_FUNC" & sVersao & sBanco
             sSQL = sSQL & "pffESMatriculaCedenteTx " & fTpDado(10, 50, False, 2)
             sSQL = sSQL & sTitulo
-            nComandoSQL.Push(8)
+            PilhaRetorno.Push(8)
             GoTo NoResume
         End If
 
@@ -145,7 +145,7 @@ Label7:
             sSQL = "ALTER TABLE PESSOA_FIS_FUNC" & sVersao & sBanco
             sSQL = sSQL & "pffESMSMatricOrigemTx " & fTpDado(10, 50, False, 2)
             sSQL = sSQL & sTitulo
-            nComandoSQL.Push(9)
+            PilhaRetorno.Push(9)
             GoTo NoResume
         End If
 
@@ -155,7 +155,7 @@ Label8:
             sSQL = "ALTER TABLE PESSOA_FIS_FUNC" & sVersao & sBanco
             sSQL = sSQL & "pffESmatricTrabSubstituidoTx " & fTpDado(10, 50, False, 2)
             sSQL = sSQL & sTitulo
-            nComandoSQL.Push(10)
+            PilhaRetorno.Push(10)
             GoTo NoResume
         End If
 
@@ -165,7 +165,7 @@ Label9:
             sSQL = "ALTER TABLE PESSOA_FIS_FUNC" & sTabela & sBanco
             sSQL = sSQL & "pffESMatrESocialTx " & fTpDado(10, 50, False, 4)
             sSQL = sSQL & sTitulo
-            nComandoSQL.Push(11)
+            PilhaRetorno.Push(11)
             GoTo NoResume
         End If
 
@@ -173,7 +173,7 @@ Label10:
         ' Deleting first keeps a single control row for version '7770' and service 799, so a rerun
         ' replaces its date instead of duplicating it.
         sSQL = "DELETE FROM SIS_CONTROLE_SERVICO WHERE Versao = '7770' AND NroServico = 799"
-        nComandoSQL.Push(12)
+        PilhaRetorno.Push(12)
         GoTo NoResume
 
 Label11:
@@ -184,7 +184,7 @@ Label11:
         sSQL = sSQL & ",799"
         sSQL = sSQL & "," & oLib.CR_fFormatDataEdit(VB6Methods.Format6(Today, "dd/mm/yyyy", 0, 0), mClasseBD, "")
         sSQL = sSQL & ")"
-        nComandoSQL.Push(13)
+        PilhaRetorno.Push(13)
         GoTo NoResume
 
 Label13:
@@ -229,8 +229,8 @@ NoResume:
         VB6Methods.DoEvents6()
 
         ' An empty stack raises error 3, which goes to TrataErro.
-        If nComandoSQL.Count = 0 Then Err.Raise(3)
-        Select Case nComandoSQL.Pop
+        If PilhaRetorno.Count = 0 Then Err.Raise(3)
+        Select Case PilhaRetorno.Pop
             Case 1
                 GoTo Label0
             Case 2

@@ -38,7 +38,7 @@ Partial Module Pack2
         ' empty, and it never holds more than one entry. The number pushed must match the suffix
         ' of the label the step resumes at, and each such number needs a Case in the dispatch at
         ' the end.
-        Dim s803Array As New Stack(Of Integer)
+        Dim PilhaRetorno As New Stack(Of Integer)
 		
 		' iTam and iPos are used only inside TrataExecSQL. iTam also receives the return value of
 		' CR_SetProgresso there.
@@ -122,7 +122,7 @@ Partial Module Pack2
             sSQL = sSQL & sSQLAux3
             ' The resume label is the same place the If falls through to when the column already
             ' exists, so the next check is reached either way.
-            s803Array.Push(1)
+            PilhaRetorno.Push(1)
             GoTo TrataExecSQL
         End If
 TrataAlter1:
@@ -137,7 +137,7 @@ TrataAlter1:
             sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
             sSQL = sSQL & "rubESNroProcessoINSS " & fTpDado(TPCHAR, 50, False, 2)
             sSQL = sSQL & sSQLAux3
-            s803Array.Push(2)
+            PilhaRetorno.Push(2)
             GoTo TrataExecSQL
         Else
             ' PulaAlter2 sits at the same place as TrataAlter47, right after the last statement of
@@ -151,271 +151,271 @@ TrataAlter2:
         sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
         sSQL = sSQL & "rubESNroProcesso1INSS " & fTpDado(TPCHAR, 50, False, 2)
         sSQL = sSQL & sSQLAux3
-        s803Array.Push(3)
+        PilhaRetorno.Push(3)
         GoTo TrataExecSQL
 TrataAlter3:
         sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
         sSQL = sSQL & "rubESNroProcesso2INSS " & fTpDado(TPCHAR, 50, False, 2)
         sSQL = sSQL & sSQLAux3
-        s803Array.Push(4)
+        PilhaRetorno.Push(4)
         GoTo TrataExecSQL
 TrataAlter4:
         sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
         sSQL = sSQL & "rubESNroProcesso3INSS " & fTpDado(TPCHAR, 50, False, 2)
         sSQL = sSQL & sSQLAux3
-        s803Array.Push(5)
+        PilhaRetorno.Push(5)
         GoTo TrataExecSQL
 TrataAlter5:
         sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
         sSQL = sSQL & "rubESNroProcesso4INSS " & fTpDado(TPCHAR, 50, False, 2)
         sSQL = sSQL & sSQLAux3
-        s803Array.Push(6)
+        PilhaRetorno.Push(6)
         GoTo TrataExecSQL
 TrataAlter6:
         sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
         sSQL = sSQL & "rubESNroProcesso5INSS " & fTpDado(TPCHAR, 50, False, 2)
         sSQL = sSQL & sSQLAux3
-        s803Array.Push(7)
+        PilhaRetorno.Push(7)
         GoTo TrataExecSQL
 TrataAlter7:
         sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
         sSQL = sSQL & "rubESNroProcesso6INSS " & fTpDado(TPCHAR, 50, False, 2)
         sSQL = sSQL & sSQLAux3
-        s803Array.Push(8)
+        PilhaRetorno.Push(8)
         GoTo TrataExecSQL
 TrataAlter8:
         sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
         sSQL = sSQL & "rubESNroProcesso7INSS " & fTpDado(TPCHAR, 50, False, 2)
         sSQL = sSQL & sSQLAux3
-        s803Array.Push(9)
+        PilhaRetorno.Push(9)
         GoTo TrataExecSQL
 TrataAlter9:
         sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
         sSQL = sSQL & "rubESNroProcesso8INSS " & fTpDado(TPCHAR, 50, False, 2)
         sSQL = sSQL & sSQLAux3
-        s803Array.Push(10)
+        PilhaRetorno.Push(10)
         GoTo TrataExecSQL
 TrataAlter10:
         sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
         sSQL = sSQL & "rubESNroProcesso9INSS " & fTpDado(TPCHAR, 50, False, 2)
         sSQL = sSQL & sSQLAux3
-        s803Array.Push(11)
+        PilhaRetorno.Push(11)
         GoTo TrataExecSQL
 TrataAlter11:
         sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
         sSQL = sSQL & "rubESNroProcesso10INSS " & fTpDado(TPCHAR, 50, False, 2)
         sSQL = sSQL & sSQLAux3
-        s803Array.Push(12)
+        PilhaRetorno.Push(12)
         GoTo TrataExecSQL
 TrataAlter12:
         sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
         sSQL = sSQL & "rubESNroProcesso11INSS " & fTpDado(TPCHAR, 50, False, 2)
         sSQL = sSQL & sSQLAux3
-        s803Array.Push(13)
+        PilhaRetorno.Push(13)
         GoTo TrataExecSQL
 TrataAlter13:
         sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
         sSQL = sSQL & "rubESNroProcesso12INSS " & fTpDado(TPCHAR, 50, False, 2)
         sSQL = sSQL & sSQLAux3
-        s803Array.Push(14)
+        PilhaRetorno.Push(14)
         GoTo TrataExecSQL
 TrataAlter14:
         sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
         sSQL = sSQL & "rubESNroProcesso13INSS " & fTpDado(TPCHAR, 50, False, 2)
         sSQL = sSQL & sSQLAux3
-        s803Array.Push(15)
+        PilhaRetorno.Push(15)
         GoTo TrataExecSQL
 TrataAlter15:
         sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
         sSQL = sSQL & "rubESNroProcesso14INSS " & fTpDado(TPCHAR, 50, False, 2)
         sSQL = sSQL & sSQLAux3
-        s803Array.Push(16)
+        PilhaRetorno.Push(16)
         GoTo TrataExecSQL
 TrataAlter16:
         sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
         sSQL = sSQL & "rubESNroProcesso15INSS " & fTpDado(TPCHAR, 50, False, 2)
         sSQL = sSQL & sSQLAux3
-        s803Array.Push(17)
+        PilhaRetorno.Push(17)
         GoTo TrataExecSQL
 TrataAlter17:
         sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
         sSQL = sSQL & "rubESNroProcessoIRRF " & fTpDado(TPCHAR, 50, False, 2)
         sSQL = sSQL & sSQLAux3
-        s803Array.Push(18)
+        PilhaRetorno.Push(18)
         GoTo TrataExecSQL
 TrataAlter18:
         sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
         sSQL = sSQL & "rubESNroProcesso1IRRF " & fTpDado(TPCHAR, 50, False, 2)
         sSQL = sSQL & sSQLAux3
-        s803Array.Push(19)
+        PilhaRetorno.Push(19)
         GoTo TrataExecSQL
 TrataAlter19:
         sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
         sSQL = sSQL & "rubESNroProcesso2IRRF " & fTpDado(TPCHAR, 50, False, 2)
         sSQL = sSQL & sSQLAux3
-        s803Array.Push(20)
+        PilhaRetorno.Push(20)
         GoTo TrataExecSQL
 TrataAlter20:
         sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
         sSQL = sSQL & "rubESNroProcesso3IRRF " & fTpDado(TPCHAR, 50, False, 2)
         sSQL = sSQL & sSQLAux3
-        s803Array.Push(21)
+        PilhaRetorno.Push(21)
         GoTo TrataExecSQL
 TrataAlter21:
         sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
         sSQL = sSQL & "rubESNroProcesso4IRRF " & fTpDado(TPCHAR, 50, False, 2)
         sSQL = sSQL & sSQLAux3
-        s803Array.Push(22)
+        PilhaRetorno.Push(22)
         GoTo TrataExecSQL
 TrataAlter22:
         sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
         sSQL = sSQL & "rubESNroProcesso5IRRF " & fTpDado(TPCHAR, 50, False, 2)
         sSQL = sSQL & sSQLAux3
-        s803Array.Push(23)
+        PilhaRetorno.Push(23)
         GoTo TrataExecSQL
 TrataAlter23:
         sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
         sSQL = sSQL & "rubESNroProcesso6IRRF " & fTpDado(TPCHAR, 50, False, 2)
         sSQL = sSQL & sSQLAux3
-        s803Array.Push(24)
+        PilhaRetorno.Push(24)
         GoTo TrataExecSQL
 TrataAlter24:
         sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
         sSQL = sSQL & "rubESNroProcesso7IRRF " & fTpDado(TPCHAR, 50, False, 2)
         sSQL = sSQL & sSQLAux3
-        s803Array.Push(25)
+        PilhaRetorno.Push(25)
         GoTo TrataExecSQL
 TrataAlter25:
         sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
         sSQL = sSQL & "rubESNroProcesso8IRRF " & fTpDado(TPCHAR, 50, False, 2)
         sSQL = sSQL & sSQLAux3
-        s803Array.Push(26)
+        PilhaRetorno.Push(26)
         GoTo TrataExecSQL
 TrataAlter26:
         sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
         sSQL = sSQL & "rubESNroProcesso9IRRF " & fTpDado(TPCHAR, 50, False, 2)
         sSQL = sSQL & sSQLAux3
-        s803Array.Push(27)
+        PilhaRetorno.Push(27)
         GoTo TrataExecSQL
 TrataAlter27:
         sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
         sSQL = sSQL & "rubESNroProcessoFGTS " & fTpDado(TPCHAR, 50, False, 2)
         sSQL = sSQL & sSQLAux3
-        s803Array.Push(28)
+        PilhaRetorno.Push(28)
         GoTo TrataExecSQL
 TrataAlter28:
         sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
         sSQL = sSQL & "rubESNroProcesso1FGTS " & fTpDado(TPCHAR, 50, False, 2)
         sSQL = sSQL & sSQLAux3
-        s803Array.Push(29)
+        PilhaRetorno.Push(29)
         GoTo TrataExecSQL
 TrataAlter29:
         sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
         sSQL = sSQL & "rubESNroProcesso2FGTS " & fTpDado(TPCHAR, 50, False, 2)
         sSQL = sSQL & sSQLAux3
-        s803Array.Push(30)
+        PilhaRetorno.Push(30)
         GoTo TrataExecSQL
 TrataAlter30:
         sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
         sSQL = sSQL & "rubESNroProcesso3FGTS " & fTpDado(TPCHAR, 50, False, 2)
         sSQL = sSQL & sSQLAux3
-        s803Array.Push(31)
+        PilhaRetorno.Push(31)
         GoTo TrataExecSQL
 TrataAlter31:
         sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
         sSQL = sSQL & "rubESNroProcesso4FGTS " & fTpDado(TPCHAR, 50, False, 2)
         sSQL = sSQL & sSQLAux3
-        s803Array.Push(32)
+        PilhaRetorno.Push(32)
         GoTo TrataExecSQL
 TrataAlter32:
         sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
         sSQL = sSQL & "rubESNroProcesso5FGTS " & fTpDado(TPCHAR, 50, False, 2)
         sSQL = sSQL & sSQLAux3
-        s803Array.Push(33)
+        PilhaRetorno.Push(33)
         GoTo TrataExecSQL
 TrataAlter33:
         sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
         sSQL = sSQL & "rubESNroProcesso6FGTS " & fTpDado(TPCHAR, 50, False, 2)
         sSQL = sSQL & sSQLAux3
-        s803Array.Push(34)
+        PilhaRetorno.Push(34)
         GoTo TrataExecSQL
 TrataAlter34:
         sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
         sSQL = sSQL & "rubESNroProcesso7FGTS " & fTpDado(TPCHAR, 50, False, 2)
         sSQL = sSQL & sSQLAux3
-        s803Array.Push(35)
+        PilhaRetorno.Push(35)
         GoTo TrataExecSQL
 TrataAlter35:
         sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
         sSQL = sSQL & "rubESNroProcesso8FGTS " & fTpDado(TPCHAR, 50, False, 2)
         sSQL = sSQL & sSQLAux3
-        s803Array.Push(36)
+        PilhaRetorno.Push(36)
         GoTo TrataExecSQL
 TrataAlter36:
         sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
         sSQL = sSQL & "rubESNroProcesso9FGTS " & fTpDado(TPCHAR, 50, False, 2)
         sSQL = sSQL & sSQLAux3
-        s803Array.Push(37)
+        PilhaRetorno.Push(37)
         GoTo TrataExecSQL
 TrataAlter37:
         sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
         sSQL = sSQL & "rubESNroProcessoSIND " & fTpDado(TPCHAR, 50, False, 2)
         sSQL = sSQL & sSQLAux3
-        s803Array.Push(38)
+        PilhaRetorno.Push(38)
         GoTo TrataExecSQL
 TrataAlter38:
         sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
         sSQL = sSQL & "rubESNroProcesso1SIND " & fTpDado(TPCHAR, 50, False, 2)
         sSQL = sSQL & sSQLAux3
-        s803Array.Push(39)
+        PilhaRetorno.Push(39)
         GoTo TrataExecSQL
 TrataAlter39:
         sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
         sSQL = sSQL & "rubESNroProcesso2SIND " & fTpDado(TPCHAR, 50, False, 2)
         sSQL = sSQL & sSQLAux3
-        s803Array.Push(40)
+        PilhaRetorno.Push(40)
         GoTo TrataExecSQL
 TrataAlter40:
         sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
         sSQL = sSQL & "rubESNroProcesso3SIND " & fTpDado(TPCHAR, 50, False, 2)
         sSQL = sSQL & sSQLAux3
-        s803Array.Push(41)
+        PilhaRetorno.Push(41)
         GoTo TrataExecSQL
 TrataAlter41:
         sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
         sSQL = sSQL & "rubESNroProcesso4SIND " & fTpDado(TPCHAR, 50, False, 2)
         sSQL = sSQL & sSQLAux3
-        s803Array.Push(42)
+        PilhaRetorno.Push(42)
         GoTo TrataExecSQL
 TrataAlter42:
         sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
         sSQL = sSQL & "rubESNroProcesso5SIND " & fTpDado(TPCHAR, 50, False, 2)
         sSQL = sSQL & sSQLAux3
-        s803Array.Push(43)
+        PilhaRetorno.Push(43)
         GoTo TrataExecSQL
 TrataAlter43:
         sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
         sSQL = sSQL & "rubESNroProcesso6SIND " & fTpDado(TPCHAR, 50, False, 2)
         sSQL = sSQL & sSQLAux3
-        s803Array.Push(44)
+        PilhaRetorno.Push(44)
         GoTo TrataExecSQL
 TrataAlter44:
         sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
         sSQL = sSQL & "rubESNroProcesso7SIND " & fTpDado(TPCHAR, 50, False, 2)
         sSQL = sSQL & sSQLAux3
-        s803Array.Push(45)
+        PilhaRetorno.Push(45)
         GoTo TrataExecSQL
 TrataAlter45:
         sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
         sSQL = sSQL & "rubESNroProcesso8SIND " & fTpDado(TPCHAR, 50, False, 2)
         sSQL = sSQL & sSQLAux3
-        s803Array.Push(46)
+        PilhaRetorno.Push(46)
         GoTo TrataExecSQL
 TrataAlter46:
         sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
         sSQL = sSQL & "rubESNroProcesso9SIND " & fTpDado(TPCHAR, 50, False, 2)
         sSQL = sSQL & sSQLAux3
-        s803Array.Push(47)
+        PilhaRetorno.Push(47)
         GoTo TrataExecSQL
 ' This point is reached both after the run of statements and directly when rubESNroProcesso15INSS
 ' is missing.
@@ -431,7 +431,7 @@ TrataAlter47:
             sSQL = sSQL & "rubESCPRPProc " & fTpDado(TPSMALLINT, 0, False, 3)
             sSQL = sSQL & "rubEStetoRemun " & fTpDado(TPSMALLINT, 0, False, 4)
             sSQL = sSQL & sSQLAux3
-            s803Array.Push(48)
+            PilhaRetorno.Push(48)
             GoTo TrataExecSQL
         End If
 TrataAlter48:
@@ -472,7 +472,7 @@ TrataAlter48:
             sSQL = sSQL & "rubESNroProcesso9RPPS " & fTpDado(TPCHAR, 50, False, 3)
             sSQL = sSQL & "rubESExtDecProcesso9RPPS " & fTpDado(TPSMALLINT, 0, False, 4)
             sSQL = sSQL & sSQLAux3
-            s803Array.Push(49)
+            PilhaRetorno.Push(49)
             GoTo TrataExecSQL
         End If
 TrataAlter49:
@@ -483,7 +483,7 @@ TrataAlter49:
             sSQL = "ALTER TABLE CES_CARGO" & sSQLAux2 & sSQLAux4
             sSQL = sSQL & "CodCarreira " & fTpDado(TPCHAR, 8, False, 2)
             sSQL = sSQL & sSQLAux3
-            s803Array.Push(50)
+            PilhaRetorno.Push(50)
             GoTo TrataExecSQL
         End If
 TrataAlter50:
@@ -508,7 +508,7 @@ TrataAlter50:
             sSQL = sSQL & "pffESDtCtrParcRem " & fTpDado(TPDATE, 0, False, 3)
             sSQL = sSQL & "pffESIdTetoRegGeral " & fTpDado(TPSMALLINT, 0, False, 4)
             sSQL = sSQL & sSQLAux3
-            s803Array.Push(51)
+            PilhaRetorno.Push(51)
             GoTo TrataExecSQL
         End If
 TrataAlter51:
@@ -520,7 +520,7 @@ TrataAlter51:
             sSQL = sSQL & "hafESIndCessao " & fTpDado(TPSMALLINT, 0, False, 3)
             sSQL = sSQL & "hafESDescrSitExerc " & fTpDado(TPCHAR, 255, False, 4)
             sSQL = sSQL & sSQLAux3
-            s803Array.Push(52)
+            PilhaRetorno.Push(52)
             GoTo TrataExecSQL
         End If
 TrataAlter52:
@@ -533,7 +533,7 @@ TrataAlter52:
             sSQL = "ALTER TABLE PESSOA_FIS_FUNC" & sSQLAux2 & sSQLAux4
             sSQL = sSQL & "pffESIdRemCrgCedente " & fTpDado(TPSMALLINT, 0, False, 2)
             sSQL = sSQL & sSQLAux3
-            s803Array.Push(53)
+            PilhaRetorno.Push(53)
             GoTo TrataExecSQL
         End If
 TrataAlter53:
@@ -545,7 +545,7 @@ TrataAlter53:
             sSQL = sSQL & "pfiESIncFisMen " & fTpDado(TPSMALLINT, 0, False, 3)
             sSQL = sSQL & "pfiESDtIncFisMen " & fTpDado(TPDATE, 0, False, 4)
             sSQL = sSQL & sSQLAux3
-            s803Array.Push(54)
+            PilhaRetorno.Push(54)
             GoTo TrataExecSQL
         End If
 TrataAlter54:
@@ -558,7 +558,7 @@ TrataAlter54:
             ' show the name of the previous step.
             If Not fSeJaExisteColuna("CAD_BENEF_PREVIDENCIA", "cbpMatrESocial") Then
                 sSQL = "DROP TABLE CAD_BENEF_PREVIDENCIA"
-                s803Array.Push(55)
+                PilhaRetorno.Push(55)
                 GoTo TrataExecSQL
             End If
         End If
@@ -610,7 +610,7 @@ TrataCreate55:
             Else
                 sSQL = sSQL & ")"
             End If
-            s803Array.Push(56)
+            PilhaRetorno.Push(56)
             GoTo TrataExecSQL
         End If
 TrataCreate56:
@@ -620,7 +620,7 @@ TrataCreate56:
         If fSeJaExisteTabela("ESO_S1202_RMRPPS_REC_PLSAUOP") Then
             sProcesso = "Removendo ESO_S1202_RMRPPS_REC_PLSAUOP"
             sSQL = "DROP TABLE ESO_S1202_RMRPPS_REC_PLSAUOP"
-            s803Array.Push(57)
+            PilhaRetorno.Push(57)
             GoTo TrataExecSQL
         End If
 TrataCreate57:
@@ -629,7 +629,7 @@ TrataCreate57:
         If fSeJaExisteTabela("ESO_S1202_RMRPPS_REC_PLSAUOPDP") Then
             sProcesso = "Removendo ESO_S1202_RMRPPS_REC_PLSAUOPDP"
             sSQL = "DROP TABLE ESO_S1202_RMRPPS_REC_PLSAUOPDP"
-            s803Array.Push(58)
+            PilhaRetorno.Push(58)
             GoTo TrataExecSQL
         End If
 TrataCreate58:
@@ -639,7 +639,7 @@ TrataCreate58:
             ' rows, and the next step rebuilds it. sProcesso is not set here either.
             If Not fSeJaExisteColuna("ESO_S1202_RMRPPS_REC_PA", "dtAcConv") Then
                 sSQL = "DROP TABLE ESO_S1202_RMRPPS_REC_PA"
-                s803Array.Push(59)
+                PilhaRetorno.Push(59)
                 GoTo TrataExecSQL
             End If
         End If
@@ -686,7 +686,7 @@ TrataCreate59:
             ' This step resumes at TrataCreate60, which builds the index. The Else jumps past that
             ' index, so IX1_S1202RRECPA is created only in the run that creates the table. A table
             ' that already exists never gets the index from here.
-            s803Array.Push(60)
+            PilhaRetorno.Push(60)
             GoTo TrataExecSQL
         Else
             GoTo TrataCreate61
@@ -702,7 +702,7 @@ TrataCreate60:
             sSQL = sSQL & " TABLESPACE " & gsTSINDEX
         End If
 
-        s803Array.Push(61)
+        PilhaRetorno.Push(61)
         GoTo TrataExecSQL
 TrataCreate61:
 
@@ -731,7 +731,7 @@ TrataCreate61:
                 sSQL = sSQL & ")"
             End If
 
-            s803Array.Push(62)
+            PilhaRetorno.Push(62)
             GoTo TrataExecSQL
 
         End If
@@ -744,7 +744,7 @@ TrataCreate62:
             sSQL = "ALTER TABLE ESO_S1207_BEN_PREV_REC" & sSQLAux1 & sSQLAux4
             sSQL = sSQL & "tpBenef " & fTpDado(TPCHAR, 10, False, 2)
             sSQL = sSQL & sSQLAux3
-            s803Array.Push(63)
+            PilhaRetorno.Push(63)
             GoTo TrataExecSQL
         End If
 TrataCreate63:
@@ -754,7 +754,7 @@ TrataCreate63:
         If fSeJaExisteTabela("ESO_S1207_BEN_PREV_REC_ITENS") Then
             If Not fSeJaExisteColuna("ESO_S1207_BEN_PREV_REC_ITENS", "qtdRubr") Then
                 sSQL = "DROP TABLE ESO_S1207_BEN_PREV_REC_ITENS"
-                s803Array.Push(64)
+                PilhaRetorno.Push(64)
                 GoTo TrataExecSQL
             End If
         End If
@@ -793,7 +793,7 @@ TrataCreate64:
             Else
                 sSQL = sSQL & ")"
             End If
-            s803Array.Push(65)
+            PilhaRetorno.Push(65)
             GoTo TrataExecSQL
         End If
 
@@ -837,7 +837,7 @@ TrataCreate65:
             End If
             ' As with ESO_S1202_RMRPPS_REC_PA, IX1_S1207RRECPA is built only right after a fresh
             ' CREATE.
-            s803Array.Push(66)
+            PilhaRetorno.Push(66)
             GoTo TrataExecSQL
         Else
             GoTo TrataCreate67
@@ -852,7 +852,7 @@ TrataCreate66:
             sSQL = sSQL & " TABLESPACE " & gsTSINDEX
         End If
 
-        s803Array.Push(67)
+        PilhaRetorno.Push(67)
         GoTo TrataExecSQL
 TrataCreate67:
 
@@ -890,7 +890,7 @@ TrataCreate67:
             Else
                 sSQL = sSQL & ")"
             End If
-            s803Array.Push(68)
+            PilhaRetorno.Push(68)
             GoTo TrataExecSQL
         End If
 
@@ -956,7 +956,7 @@ TrataCreate68:
 
             ' Like the other index steps, IDX_S2231 runs only when the table was created in this
             ' run. The Else jumps past it.
-            s803Array.Push(69)
+            PilhaRetorno.Push(69)
             GoTo TrataExecSQL
         Else
             GoTo TrataCreate70
@@ -970,7 +970,7 @@ TrataCreate69:
             sSQL = sSQL & " TABLESPACE " & gsTSINDEX
         End If
 
-        s803Array.Push(70)
+        PilhaRetorno.Push(70)
         GoTo TrataExecSQL
 TrataCreate70:
 
@@ -1053,7 +1053,7 @@ TrataCreate70:
             End If
 
             ' IDX_CADBNF is built only together with the table.
-            s803Array.Push(71)
+            PilhaRetorno.Push(71)
             GoTo TrataExecSQL
         Else
             GoTo TrataCreate72
@@ -1066,7 +1066,7 @@ TrataCreate71:
             sSQL = sSQL & " TABLESPACE " & gsTSINDEX
         End If
 
-        s803Array.Push(72)
+        PilhaRetorno.Push(72)
         GoTo TrataExecSQL
 TrataCreate72:
 
@@ -1108,7 +1108,7 @@ TrataCreate72:
                 sSQL = sSQL & ")"
             End If
 
-            s803Array.Push(73)
+            PilhaRetorno.Push(73)
             GoTo TrataExecSQL
 
         End If
@@ -1119,7 +1119,7 @@ TrataCreate73:
         If fSeJaExisteTabela("ESO_S2400_BENEF_PREVID") Then
             sProcesso = "Removendo ESO_S2400_BENEF_PREVID"
             sSQL = "DROP TABLE ESO_S2400_BENEF_PREVID"
-            s803Array.Push(74)
+            PilhaRetorno.Push(74)
             GoTo TrataExecSQL
         End If
 
@@ -1188,7 +1188,7 @@ TrataCreate74:
             End If
             ' IDX_S2410 is built only when this CREATE runs. The same holds for IDX_S2416 and
             ' IDX_S2420 below.
-            s803Array.Push(75)
+            PilhaRetorno.Push(75)
             GoTo TrataExecSQL
         Else
             GoTo TrataCreate76
@@ -1201,7 +1201,7 @@ TrataCreate75:
             sSQL = sSQL & " TABLESPACE " & gsTSINDEX
         End If
 
-        s803Array.Push(76)
+        PilhaRetorno.Push(76)
         GoTo TrataExecSQL
 TrataCreate76:
 
@@ -1258,7 +1258,7 @@ TrataCreate76:
             Else
                 sSQL = sSQL & ")"
             End If
-            s803Array.Push(77)
+            PilhaRetorno.Push(77)
             GoTo TrataExecSQL
         Else
             GoTo TrataCreate78
@@ -1271,7 +1271,7 @@ TrataCreate77:
             sSQL = sSQL & " TABLESPACE " & gsTSINDEX
         End If
 
-        s803Array.Push(78)
+        PilhaRetorno.Push(78)
         GoTo TrataExecSQL
 TrataCreate78:
 
@@ -1320,7 +1320,7 @@ TrataCreate78:
             Else
                 sSQL = sSQL & ")"
             End If
-            s803Array.Push(79)
+            PilhaRetorno.Push(79)
             GoTo TrataExecSQL
         Else
             GoTo TrataCreate80
@@ -1333,7 +1333,7 @@ TrataCreate79:
             sSQL = sSQL & " TABLESPACE " & gsTSINDEX
         End If
 
-        s803Array.Push(80)
+        PilhaRetorno.Push(80)
         GoTo TrataExecSQL
 TrataCreate80:
 
@@ -1393,7 +1393,7 @@ TrataCreate80:
             sSQL = sSQL & "nrProcessoCPRP16 " & fTpDado(TPCHAR, 50, False, 3)
             sSQL = sSQL & "extDecisaoCPRP16 " & fTpDado(TPSMALLINT, 0, False, 4)
             sSQL = sSQL & sSQLAux3
-            s803Array.Push(81)
+            PilhaRetorno.Push(81)
             GoTo TrataExecSQL
         End If
 TrataCreate81:
@@ -1404,7 +1404,7 @@ TrataCreate81:
             sSQL = "ALTER TABLE ESO_S1030_TAB_CARGO" & sSQLAux2 & sSQLAux4
             sSQL = sSQL & "codCarreira " & fTpDado(TPCHAR, 30, False, 2)
             sSQL = sSQL & sSQLAux3
-            s803Array.Push(82)
+            PilhaRetorno.Push(82)
             GoTo TrataExecSQL
         End If
 TrataCreate82:
@@ -1413,7 +1413,7 @@ TrataCreate82:
         ' '7770' and service 803 instead of adding a second one. The DELETE runs even when no row
         ' exists.
         sSQL = "DELETE FROM SIS_CONTROLE_SERVICO WHERE Versao = '7770' AND NroServico = 803"
-        s803Array.Push(83)
+        PilhaRetorno.Push(83)
         GoTo TrataExecSQL
 
 TrataDelete83:
@@ -1430,7 +1430,7 @@ TrataDelete83:
         ' CR_fFormatDataEdit, which builds the literal placed in the statement.
         sSQL = sSQL & "," & oLib.CR_fFormatDataEdit(Format6(Today, "dd/mm/yyyy", 0, 0), mClasseBD, "")
         sSQL = sSQL & ")"
-        s803Array.Push(84)
+        PilhaRetorno.Push(84)
         GoTo TrataExecSQL
 TrataInsert84:
 
@@ -1489,13 +1489,13 @@ TrataExecSQL:
 
         ' An empty stack means a step jumped here without pushing its resume number. Error 3
         ' routes that to TrataErro like a failed statement.
-        If s803Array.Count = 0 Then
+        If PilhaRetorno.Count = 0 Then
             Err.Raise(3)
         End If
 
         ' Pop removes the only entry and leaves the stack empty for the next step. Each number
         ' maps to the label right after the step that pushed it.
-        Select Case s803Array.Pop
+        Select Case PilhaRetorno.Pop
             Case 1
                 GoTo TrataAlter1
             Case 2

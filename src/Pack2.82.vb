@@ -7,10 +7,10 @@ Partial Module Pack2
     ''' error.
     ''' </summary>
     Public Function fSvcPack845() As String
-        ' U takes the place of GoSub. Each caller pushes a code for where to continue, jumps to
+        ' PilhaRetorno takes the place of GoSub. Each caller pushes a code for where to continue, jumps to
         ' Executa_SQL, and the pop there sends control back. Every GoTo Executa_SQL needs a push
         ' first, or the pop raises error 3.
-        Dim U As New Stack(Of Integer)
+        Dim PilhaRetorno As New Stack(Of Integer)
         On Error GoTo Trata_Erro
         Dim vSQL As String = ""
         Dim sBanco As String = ""
@@ -62,7 +62,7 @@ Partial Module Pack2
             vSQL = "ALTER TABLE RGL_GRUPO_HORARIO" & sCriterio2 & sCriterio4
             vSQL = vSQL & "Habilitado " & fTpDado(3, 0, False, 4)
             vSQL = vSQL & sCriterio5
-            U.Push(1)
+            PilhaRetorno.Push(1)
             GoTo Executa_SQL
         End If
 
@@ -71,7 +71,7 @@ Partial Module Pack2
 Atualiza_Servico:
         'Apagar registros inseridos por engano nesta versao de fix
         vSQL = "DELETE FROM SIS_CONTROLE_SERVICO WHERE Versao = '7770' AND NroServico = 845"
-        U.Push(2)
+        PilhaRetorno.Push(2)
         GoTo Executa_SQL
 
 Proximo_Servico:
@@ -84,7 +84,7 @@ Proximo_Servico:
         ' mClasseBD, so the literal suits the connected database.
         vSQL = vSQL & "," & oLib.CR_fFormatDataEdit(VB6Methods.Format6(Today, "dd/mm/yyyy", 0, 0), mClasseBD, "")
         vSQL = vSQL & ")"
-        U.Push(3)
+        PilhaRetorno.Push(3)
         GoTo Executa_SQL
 
 StatusAtualização:
@@ -128,10 +128,10 @@ Executa_SQL:
         VB6Methods.DoEvents6()
         ' An empty stack means Executa_SQL was reached with no return code pushed. Error 3 then
         ' goes through Trata_Erro like any failed statement.
-        If U.Count = 0 Then Err.Raise(3)
+        If PilhaRetorno.Count = 0 Then Err.Raise(3)
         ' Code 1 resumes at Atualiza_Servico, 2 at Proximo_Servico and 3 at StatusAtualização. A
         ' new step needs its own code here and a push before its jump.
-        Select Case U.Pop()
+        Select Case PilhaRetorno.Pop()
             Case 1 : GoTo Atualiza_Servico
             Case 2 : GoTo Proximo_Servico
             Case 3 : GoTo StatusAtualização
@@ -144,7 +144,7 @@ Executa_SQL:
     Public Function fSvcPack846() As String
         'create Table WEB_PESSOA_ESTCIVIL
         'create Table HIST_WEB_PESSOA_ESTCIVIL
-        Dim U As New Stack(Of Integer)
+        Dim PilhaRetorno As New Stack(Of Integer)
         On Error GoTo Trata_Erro
         Dim vSQL As String = ""
         Dim sBanco As String = ""
@@ -264,7 +264,7 @@ Trata_Erro:
     ''' </summary>
     Public Function fSvcPack847() As String
         'Consolidação
-        Dim U As New Stack(Of Integer)
+        Dim PilhaRetorno As New Stack(Of Integer)
         On Error GoTo Trata_Erro
         Dim vSQL As String = ""
         Dim sBanco As String = ""
@@ -360,7 +360,7 @@ Trata_Erro:
     ''' </summary>
     Public Function fSvcPack848() As String
         'ALTER TABLE SIS_USUARIO
-        Dim U As New Stack(Of Integer)
+        Dim PilhaRetorno As New Stack(Of Integer)
         On Error GoTo Trata_Erro
         Dim vSQL As String = ""
         Dim sBanco As String = ""
@@ -444,7 +444,7 @@ Trata_Erro:
     ''' </summary>
     Public Function fSvcPack849() As String
         'ALTER TABLE BANCO_CONTA_DEBITO
-        Dim U As New Stack(Of Integer)
+        Dim PilhaRetorno As New Stack(Of Integer)
         On Error GoTo Trata_Erro
         Dim vSQL As String = ""
         Dim sBanco As String = ""
@@ -489,7 +489,7 @@ Trata_Erro:
             vSQL = "ALTER TABLE BANCO_CONTA_DEBITO" & sCriterio2 & sCriterio4
             vSQL = vSQL & "NroConvenioFornecedor " & fTpDado(10, 20, False, 4)
             vSQL = vSQL & sCriterio5
-            U.Push(1)
+            PilhaRetorno.Push(1)
             GoTo Executa_SQL
         End If
 
@@ -498,7 +498,7 @@ Trata_Erro:
 Atualiza_Servico:
         'Apagar registros inseridos por engano nesta versao de fix
         vSQL = "DELETE FROM SIS_CONTROLE_SERVICO WHERE Versao = '7770' AND NroServico = 849"
-        U.Push(2)
+        PilhaRetorno.Push(2)
         GoTo Executa_SQL
 
 Proximo_Servico:
@@ -509,7 +509,7 @@ Proximo_Servico:
         vSQL = vSQL & "," & 849
         vSQL = vSQL & "," & oLib.CR_fFormatDataEdit(VB6Methods.Format6(Today, "dd/mm/yyyy", 0, 0), mClasseBD, "")
         vSQL = vSQL & ")"
-        U.Push(3)
+        PilhaRetorno.Push(3)
         GoTo Executa_SQL
 
 StatusAtualização:
@@ -546,8 +546,8 @@ Executa_SQL:
         iRet = iRet + 1
         iPos1 = oProg.CR_SetProgresso(sBanco, iRet * vNroVersao)
         VB6Methods.DoEvents6()
-        If U.Count = 0 Then Err.Raise(3)
-        Select Case U.Pop()
+        If PilhaRetorno.Count = 0 Then Err.Raise(3)
+        Select Case PilhaRetorno.Pop()
             Case 1 : GoTo Atualiza_Servico
             Case 2 : GoTo Proximo_Servico
             Case 3 : GoTo StatusAtualização
@@ -557,7 +557,7 @@ Executa_SQL:
     ''' Adds StepFixo to CES_TABSAL_HEADER, sets it to 1 on the existing rows and records step 850.
     ''' </summary>
     Public Function fSvcPack850() As String
-        Dim U As New Stack(Of Integer)
+        Dim PilhaRetorno As New Stack(Of Integer)
         On Error GoTo Trata_Erro
         Dim vSQL As String = ""
         Dim sBanco As String = ""
