@@ -21,8 +21,8 @@ Partial Module Pack2
         Dim ProgressoAutomatico As Short
         Dim nPosCREATE, nPosPARENTESE As Short
         Dim strTABELA As String
-        Dim wTSDADOS As String
-        Dim wComplementNULL, wComplemento, wPKConstraint As String
+        Dim wAlt As String
+        Dim wAP, wInc, wFP As String
 
         On Error GoTo TrataErro
 
@@ -30,10 +30,10 @@ Partial Module Pack2
         Resp = ""
         strTABELA = ""
         xTituloScript = ""
-        wComplemento = ""
-        wTSDADOS = ""
-        wComplementNULL = ""
-        wPKConstraint = ""
+        wInc = ""
+        wAlt = ""
+        wAP = ""
+        wFP = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -61,7 +61,7 @@ Partial Module Pack2
             End If
         End If
 
-        InicializaVariaveis(wTSDADOS, wComplemento, wComplementNULL, wPKConstraint)
+        InicializaVariaveis(wAlt, wInc, wAP, wFP)
 
         fSvcPack29 = fSvcPack637()
 
@@ -74,10 +74,10 @@ Partial Module Pack2
         ' and the initial UPDATE are skipped, so stored flag values are left untouched.
         If Not fSeJaExisteColuna("CES_CARGO", "ElegivelAvalCompet") Then
             Resp = "Alterando CES_CARGO"
-            xSQL = "ALTER TABLE CES_CARGO" & wComplemento & wComplementNULL
+            xSQL = "ALTER TABLE CES_CARGO" & wInc & wAP
             xSQL = xSQL & "ElegivelAvalCompet " & fTpDado(3, 0, False, 3)
             xSQL = xSQL & "ElegivelAvalMetas " & fTpDado(3, 0, False, 4)
-            xSQL = xSQL & wPKConstraint
+            xSQL = xSQL & wFP
             ' UpdatePostgres works as a subroutine. Push the code of the label to return to before
             ' jumping, and the Select at its end pops it. Every GoTo UpdatePostgres needs exactly
             ' one Push first.
@@ -199,8 +199,8 @@ UpdatePostgres:
         Dim ProgressoAutomatico As Short
         Dim nPosCREATE, nPosPARENTESE As Short
         Dim strTABELA As String
-        Dim wTSDADOS As String
-        Dim wComplementNULL, wComplemento, wPKConstraint As String
+        Dim wAlt As String
+        Dim wAP, wInc, wFP As String
 
         On Error GoTo TrataErro
 
@@ -208,10 +208,10 @@ UpdatePostgres:
         Resp = ""
         strTABELA = ""
         xTituloScript = ""
-        wComplemento = ""
-        wTSDADOS = ""
-        wComplementNULL = ""
-        wPKConstraint = ""
+        wInc = ""
+        wAlt = ""
+        wAP = ""
+        wFP = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -237,7 +237,7 @@ UpdatePostgres:
             End If
         End If
 
-        InicializaVariaveis(wTSDADOS, wComplemento, wComplementNULL, wPKConstraint)
+        InicializaVariaveis(wAlt, wInc, wAP, wFP)
 
         fSvcPack30 = fSvcPack793()
         If fSvcPack30 <> "" Then GoTo FimDeTudo
@@ -320,8 +320,8 @@ UpdatePostgres:
         Dim ProgressoAutomatico As Short
         Dim nPosCREATE, nPosPARENTESE As Short
         Dim strTABELA As String
-        Dim wTSDADOS As String
-        Dim wComplementNULL, wComplemento, wPKConstraint As String
+        Dim wAlt As String
+        Dim wAP, wInc, wFP As String
 
         On Error GoTo TrataErro
 
@@ -329,10 +329,10 @@ UpdatePostgres:
         Resp = ""
         strTABELA = ""
         xTituloScript = ""
-        wComplemento = ""
-        wTSDADOS = ""
-        wComplementNULL = ""
-        wPKConstraint = ""
+        wInc = ""
+        wAlt = ""
+        wAP = ""
+        wFP = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -358,7 +358,7 @@ UpdatePostgres:
             End If
         End If
 
-        InicializaVariaveis(wTSDADOS, wComplemento, wComplementNULL, wPKConstraint)
+        InicializaVariaveis(wAlt, wInc, wAP, wFP)
 
         fSvcPack31 = fSvcPack754()
         If fSvcPack31 <> "" Then GoTo FimDeTudo

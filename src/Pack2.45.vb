@@ -29,10 +29,10 @@ Partial Module Pack2
         Dim sNomeTable        As String = ""
         Dim nPos              As Short
         Dim nPosPar           As Short
-        Dim sResposta         As String = ""
-        Dim sVersao           As String = ""
-        Dim sCampos           As String = ""
-        Dim sVlrDat           As String = ""
+        Dim sAlt         As String = ""
+        Dim sInc           As String = ""
+        Dim sAP           As String = ""
+        Dim sFP           As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -61,7 +61,7 @@ Partial Module Pack2
             End If
         End If
 
-        Call InicializaVariaveis(sResposta, sVersao, sCampos, sVlrDat)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         sAux = fSvcPack799()
         If sAux <> "" Then
@@ -172,10 +172,10 @@ RetornaGoSub:
         Dim sNomeTable        As String = ""
         Dim nPos              As Short
         Dim nPosPar           As Short
-        Dim sResposta         As String = ""
-        Dim sVersao           As String = ""
-        Dim sCampos           As String = ""
-        Dim sVlrDat           As String = ""
+        Dim sAlt         As String = ""
+        Dim sInc           As String = ""
+        Dim sAP           As String = ""
+        Dim sFP           As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -203,7 +203,7 @@ RetornaGoSub:
             End If
         End If
 
-        Call InicializaVariaveis(sResposta, sVersao, sCampos, sVlrDat)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         fSvcPack33 = fSvcPack798()
         If fSvcPack33 <> "" Then GoTo NoAction
@@ -301,10 +301,10 @@ RetornaGoSub:
         Dim sNomeTable        As String = ""
         Dim nPos              As Short
         Dim nPosPar           As Short
-        Dim sResposta         As String = ""
-        Dim sVersao           As String = ""
-        Dim sCampos           As String = ""
-        Dim sVlrDat           As String = ""
+        Dim sAlt         As String = ""
+        Dim sInc           As String = ""
+        Dim sAP           As String = ""
+        Dim sFP           As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -330,7 +330,7 @@ RetornaGoSub:
             End If
         End If
 
-        Call InicializaVariaveis(sResposta, sVersao, sCampos, sVlrDat)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         ' The packs run in the order listed. The first one that returns error text stops the
         ' update, and that text is returned without writing the version row below.
@@ -439,10 +439,10 @@ RetornaGoSub:
         Dim sNomeTable        As String = ""
         Dim nPos              As Short
         Dim nPosPar           As Short
-        Dim sResposta         As String = ""
-        Dim sVersao           As String = ""
-        Dim sCampos           As String = ""
-        Dim sVlrDat           As String = ""
+        Dim sAlt         As String = ""
+        Dim sInc           As String = ""
+        Dim sAP           As String = ""
+        Dim sFP           As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -468,7 +468,7 @@ RetornaGoSub:
             End If
         End If
 
-        Call InicializaVariaveis(sResposta, sVersao, sCampos, sVlrDat)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         ' A message returned by pack 808 ends this update without writing the version row below.
         fSvcPack35 = fSvcPack808()

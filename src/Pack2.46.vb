@@ -21,10 +21,10 @@ Partial Module Pack2
     Dim stTabelaStringNula As String = ""
     Dim PosI As Short, PosF As Short
     Dim stErrMsg As String = ""
-    Dim stTrunc As String = ""
-    Dim stAspasSimples As String = ""
-    Dim stConcat As String = ""
-    Dim stDataType As String = ""
+    Dim stInc As String = ""
+    Dim stAlt As String = ""
+    Dim stAP As String = ""
+    Dim stFP As String = ""
 
 
     With oProg
@@ -55,7 +55,7 @@ Partial Module Pack2
 
     End If
     'Pegando valores de tipos de dados, funções de conversão e concatenação
-    InicializaVariaveis(stAspasSimples, stTrunc, stConcat, stDataType)
+    InicializaVariaveis(stAlt, stInc, stAP, stFP)
 
     ' The sub-steps run in this order. After an error, choosing Yes moves on to the next call, so
     ' later sub-steps can run after an earlier one failed.
@@ -154,10 +154,10 @@ RetornaGoSub:
     Dim stTabelaStringNula As String = ""
     Dim PosI As Short, PosF As Short
     Dim stErrMsg As String = ""
-    Dim stTrunc As String = ""
-    Dim stAspasSimples As String = ""
-    Dim stConcat As String = ""
-    Dim stDataType As String = ""
+    Dim stInc As String = ""
+    Dim stAlt As String = ""
+    Dim stAP As String = ""
+    Dim stFP As String = ""
 
 
     With oProg
@@ -184,7 +184,7 @@ RetornaGoSub:
 
     End If
     'Pegando valores de tipos de dados, funções de conversão e concatenação
-    InicializaVariaveis(stAspasSimples, stTrunc, stConcat, stDataType)
+    InicializaVariaveis(stAlt, stInc, stAP, stFP)
 
     fSvcPack37 = fSvcPack822()
     If fSvcPack37 = "" Then fSvcPack37 = fSvcPack823()
@@ -266,10 +266,10 @@ RetornaGoSub:
     Dim stTabelaStringNula As String = ""
     Dim PosI As Short, PosF As Short
     Dim stErrMsg As String = ""
-    Dim stTrunc As String = ""
-    Dim stAspasSimples As String = ""
-    Dim stConcat As String = ""
-    Dim stDataType As String = ""
+    Dim stInc As String = ""
+    Dim stAlt As String = ""
+    Dim stAP As String = ""
+    Dim stFP As String = ""
 
 
     With oProg
@@ -296,7 +296,7 @@ RetornaGoSub:
 
     End If
     'Pegando valores de tipos de dados, funções de conversão e concatenação
-    InicializaVariaveis(stAspasSimples, stTrunc, stConcat, stDataType)
+    InicializaVariaveis(stAlt, stInc, stAP, stFP)
 
     ' fSvcPack825 also runs in fSvcPack37, so it runs again here when both packs are applied.
     fSvcPack38 = fSvcPack825()
@@ -380,10 +380,10 @@ RetornaGoSub:
     Dim stTabelaStringNula As String = ""
     Dim PosI As Short, PosF As Short
     Dim stErrMsg As String = ""
-    Dim stTrunc As String = ""
-    Dim stAspasSimples As String = ""
-    Dim stConcat As String = ""
-    Dim stDataType As String = ""
+    Dim stInc As String = ""
+    Dim stAlt As String = ""
+    Dim stAP As String = ""
+    Dim stFP As String = ""
 
 
     With oProg
@@ -410,7 +410,7 @@ RetornaGoSub:
 
     End If
     'Pegando valores de tipos de dados, funções de conversão e concatenação
-    InicializaVariaveis(stAspasSimples, stTrunc, stConcat, stDataType)
+    InicializaVariaveis(stAlt, stInc, stAP, stFP)
 
     ' The sub-steps run 871, then 872, then 851, not in numeric order.
     fSvcPack39 = fSvcPack871()

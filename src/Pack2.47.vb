@@ -16,10 +16,10 @@ Partial Module Pack2
         Dim lsProcessoErr As String
         Dim liPos As Short
         Dim liInc As Double
-        Dim lsSQLTodosCampos1 As String = ""
-        Dim lsSQLTodosCampos2 As String = ""
-        Dim lsSQLTodosCampos4 As String = ""
-        Dim lsSQLTodosCampos5 As String = ""
+        Dim lsAlt As String = ""
+        Dim lsInc As String = ""
+        Dim lsAP As String = ""
+        Dim lsFP As String = ""
         Dim liUltimaLeitura As Short
         Const miSvcPack As String = "24"
         ' Works as a hand-made return address. Each step pushes its own number before jumping to
@@ -62,15 +62,15 @@ Partial Module Pack2
 
 SVCPACK:
         'Feitas em 1 tabela por vez para verificar onde deu problema
-        Call InicializaVariaveis(lsSQLTodosCampos1, lsSQLTodosCampos2, lsSQLTodosCampos4, lsSQLTodosCampos5)
+        Call InicializaVariaveis(lsAlt, lsInc, lsAP, lsFP)
         ' This check is the other way round: the step runs only when the column already exists, so
-        ' it uses lsSQLTodosCampos1 instead of lsSQLTodosCampos2. Steps 9, 14, 18, 19 and 25
+        ' it uses lsAlt instead of lsInc. Steps 9, 14, 18, 19 and 25
         ' follow the same pattern.
         If fSeJaExisteColuna("HIST_ACIDTRAB_DOENCA_OCUP", "hacESNrInscricaoRgCat") Then
             lsProcesso = "Alterando HIST_ACIDTRAB_DOENCA_OCUP"
-            lsSQL = "ALTER TABLE HIST_ACIDTRAB_DOENCA_OCUP" & lsSQLTodosCampos1 & lsSQLTodosCampos4
+            lsSQL = "ALTER TABLE HIST_ACIDTRAB_DOENCA_OCUP" & lsAlt & lsAP
             lsSQL = lsSQL & "hacESNrInscricaoRgCat " & fTpDado(10, 20, False, 2)
-            lsSQL = lsSQL & lsSQLTodosCampos5
+            lsSQL = lsSQL & lsFP
             ' The push must come before the jump, or PROXIMO finds an empty stack.
             mlGo.Push(1)
             GoTo GRAVA
@@ -78,28 +78,28 @@ SVCPACK:
 PASSO2:
         If Not (fSeJaExisteColuna("SAU_CONVOCACAO", "scnCodCNES")) Then
             lsProcesso = "Alterando SAU_CONVOCACAO"
-            lsSQL = "ALTER TABLE SAU_CONVOCACAO" & lsSQLTodosCampos2 & lsSQLTodosCampos4
+            lsSQL = "ALTER TABLE SAU_CONVOCACAO" & lsInc & lsAP
             lsSQL = lsSQL & "scnCodCNES " & fTpDado(10, 10, False, 4)
-            lsSQL = lsSQL & lsSQLTodosCampos5
+            lsSQL = lsSQL & lsFP
             mlGo.Push(2)
             GoTo GRAVA
         End If
 PASSO3:
         If Not (fSeJaExisteColuna("SINDICATO", "sinEstabilDirSindic")) Then
             lsProcesso = "Alterando SINDICATO"
-            lsSQL = "ALTER TABLE SINDICATO" & lsSQLTodosCampos2 & lsSQLTodosCampos4
+            lsSQL = "ALTER TABLE SINDICATO" & lsInc & lsAP
             lsSQL = lsSQL & "sinEstabilDirSindic " & fTpDado(3, 0, False, 4)
-            lsSQL = lsSQL & lsSQLTodosCampos5
+            lsSQL = lsSQL & lsFP
             mlGo.Push(3)
             GoTo GRAVA
         End If
 PASSO4:
         If Not (fSeJaExisteColuna("RGL_HISTORICO_DISCIPLINAR", "hdcObservacao1")) Then
             lsProcesso = "Alterando RGL_HISTORICO_DISCIPLINAR"
-            lsSQL = "ALTER TABLE RGL_HISTORICO_DISCIPLINAR" & lsSQLTodosCampos2 & lsSQLTodosCampos4
+            lsSQL = "ALTER TABLE RGL_HISTORICO_DISCIPLINAR" & lsInc & lsAP
             lsSQL = lsSQL & "hdcObservacao1 " & fTpDado(10, 250, False, 3)
             lsSQL = lsSQL & "hdcObservacao2 " & fTpDado(10, 250, False, 4)
-            lsSQL = lsSQL & lsSQLTodosCampos5
+            lsSQL = lsSQL & lsFP
             mlGo.Push(4)
             GoTo GRAVA
         End If
@@ -126,64 +126,64 @@ PASSO5:
 PASSO6:
         If Not (fSeJaExisteColuna("PESSOA_FISICA", "pfiCotaPNP")) Then
             lsProcesso = "Alterando PESSOA_FISICA"
-            lsSQL = "ALTER TABLE PESSOA_FISICA" & lsSQLTodosCampos2 & lsSQLTodosCampos4
+            lsSQL = "ALTER TABLE PESSOA_FISICA" & lsInc & lsAP
             lsSQL = lsSQL & "pfiCotaPNP " & fTpDado(3, 0, False, 4)
-            lsSQL = lsSQL & lsSQLTodosCampos5
+            lsSQL = lsSQL & lsFP
             mlGo.Push(6)
             GoTo GRAVA
         End If
 PASSO7:
         If Not (fSeJaExisteColuna("LOTACAO", "lotCodlotacaoMega")) Then
             lsProcesso = "Alterando LOTACAO"
-            lsSQL = "ALTER TABLE LOTACAO" & lsSQLTodosCampos2 & lsSQLTodosCampos4
+            lsSQL = "ALTER TABLE LOTACAO" & lsInc & lsAP
             lsSQL = lsSQL & "lotCodlotacaoMega " & fTpDado(10, 17, False, 2)
-            lsSQL = lsSQL & lsSQLTodosCampos5
+            lsSQL = lsSQL & lsFP
             mlGo.Push(7)
             GoTo GRAVA
         End If
 PASSO8:
         If Not (fSeJaExisteColuna("CENTRO_CUSTO", "ccuCodCentroCustoMega")) Then
             lsProcesso = "Alterando CENTRO_CUSTO"
-            lsSQL = "ALTER TABLE CENTRO_CUSTO" & lsSQLTodosCampos2 & lsSQLTodosCampos4
+            lsSQL = "ALTER TABLE CENTRO_CUSTO" & lsInc & lsAP
             lsSQL = lsSQL & "ccuCodCentroCustoMega " & fTpDado(10, 17, False, 2)
-            lsSQL = lsSQL & lsSQLTodosCampos5
+            lsSQL = lsSQL & lsFP
             mlGo.Push(8)
             GoTo GRAVA
         End If
 PASSO9:
         If fSeJaExisteColuna("MOVIMENTO", "movReserva") Then
             lsProcesso = "Alterando MOVIMENTO"
-            lsSQL = "ALTER TABLE MOVIMENTO" & lsSQLTodosCampos1 & lsSQLTodosCampos4
+            lsSQL = "ALTER TABLE MOVIMENTO" & lsAlt & lsAP
             lsSQL = lsSQL & "movReserva " & fTpDado(10, 100, False, 2)
-            lsSQL = lsSQL & lsSQLTodosCampos5
+            lsSQL = lsSQL & lsFP
             mlGo.Push(9)
             GoTo GRAVA
         End If
 PASSO10:
         If Not (fSeJaExisteColuna("HIST_AFASTAMENTO", "hafCidPendInd")) Then
             lsProcesso = "Alterando HIST_AFASTAMENTO"
-            lsSQL = "ALTER TABLE HIST_AFASTAMENTO" & lsSQLTodosCampos2 & lsSQLTodosCampos4
+            lsSQL = "ALTER TABLE HIST_AFASTAMENTO" & lsInc & lsAP
             lsSQL = lsSQL & "hafCidPendInd " & fTpDado(3, 0, False, 3)
             lsSQL = lsSQL & "hafCidPendData " & fTpDado(8, 0, False, 4)
-            lsSQL = lsSQL & lsSQLTodosCampos5
+            lsSQL = lsSQL & lsFP
             mlGo.Push(10)
             GoTo GRAVA
         End If
 PASSO11:
         If Not (fSeJaExisteColuna("PESSOA_FISICA", "pfiCotaPNE")) Then
             lsProcesso = "Alterando PESSOA_FISICA"
-            lsSQL = "ALTER TABLE PESSOA_FISICA" & lsSQLTodosCampos2 & lsSQLTodosCampos4
+            lsSQL = "ALTER TABLE PESSOA_FISICA" & lsInc & lsAP
             lsSQL = lsSQL & "pfiCotaPNE " & fTpDado(3, 0, False, 4)
-            lsSQL = lsSQL & lsSQLTodosCampos5
+            lsSQL = lsSQL & lsFP
             mlGo.Push(11)
             GoTo GRAVA
         End If
 PASSO12:
         If Not (fSeJaExisteColuna("TIPO_PESSOA", "tppImpCurriculo")) Then
             lsProcesso = "Alterando TIPO_PESSOA"
-            lsSQL = "ALTER TABLE TIPO_PESSOA" & lsSQLTodosCampos2 & lsSQLTodosCampos4
+            lsSQL = "ALTER TABLE TIPO_PESSOA" & lsInc & lsAP
             lsSQL = lsSQL & "tppImpCurriculo " & fTpDado(3, 0, False, 4)
-            lsSQL = lsSQL & lsSQLTodosCampos5
+            lsSQL = lsSQL & lsFP
             mlGo.Push(12)
             GoTo GRAVA
         End If
@@ -208,73 +208,73 @@ PASSO13:
 PASSO14:
         If fSeJaExisteColuna("TREINAM_NR", "tnrDenominacao") Then
             lsProcesso = "Alterando TREINAM_NR"
-            lsSQL = "ALTER TABLE TREINAM_NR" & lsSQLTodosCampos1 & lsSQLTodosCampos4
+            lsSQL = "ALTER TABLE TREINAM_NR" & lsAlt & lsAP
             lsSQL = lsSQL & "tnrDenominacao " & fTpDado(10, 100, False, 2)
-            lsSQL = lsSQL & lsSQLTodosCampos5
+            lsSQL = lsSQL & lsFP
             mlGo.Push(14)
             GoTo GRAVA
         End If
 PASSO15:
         If Not (fSeJaExisteColuna("HIST_LOTACAO", "hltEndCobranca")) Then
             lsProcesso = "Alterando HIST_LOTACAO"
-            lsSQL = "ALTER TABLE HIST_LOTACAO" & lsSQLTodosCampos2 & lsSQLTodosCampos4
+            lsSQL = "ALTER TABLE HIST_LOTACAO" & lsInc & lsAP
             lsSQL = lsSQL & "hltEndCobranca " & fTpDado(10, 250, False, 3)
             lsSQL = lsSQL & "hltEndCobranca1 " & fTpDado(10, 250, False, 4)
-            lsSQL = lsSQL & lsSQLTodosCampos5
+            lsSQL = lsSQL & lsFP
             mlGo.Push(15)
             GoTo GRAVA
         End If
 PASSO16:
         If Not (fSeJaExisteColuna("EXAME_MEDICO", "exmHabilitado")) Then
             lsProcesso = "Alterando EXAME_MEDICO"
-            lsSQL = "ALTER TABLE EXAME_MEDICO" & lsSQLTodosCampos2 & lsSQLTodosCampos4
+            lsSQL = "ALTER TABLE EXAME_MEDICO" & lsInc & lsAP
             lsSQL = lsSQL & "exmHabilitado " & fTpDado(3, 0, False, 2)
-            lsSQL = lsSQL & lsSQLTodosCampos5
+            lsSQL = lsSQL & lsFP
             mlGo.Push(16)
             GoTo GRAVA
         End If
 PASSO17:
         If Not (fSeJaExisteColuna("SAU_CAD_RISCO", "srsHabilitado")) Then
             lsProcesso = "Alterando SAU_CAD_RISCO"
-            lsSQL = "ALTER TABLE SAU_CAD_RISCO" & lsSQLTodosCampos2 & lsSQLTodosCampos4
+            lsSQL = "ALTER TABLE SAU_CAD_RISCO" & lsInc & lsAP
             lsSQL = lsSQL & "srsHabilitado " & fTpDado(3, 0, False, 2)
-            lsSQL = lsSQL & lsSQLTodosCampos5
+            lsSQL = lsSQL & lsFP
             mlGo.Push(17)
             GoTo GRAVA
         End If
 PASSO18:
         If fSeJaExisteColuna("EXAME_MEDICO", "exmDenominacao") Then
             lsProcesso = "Alterando EXAME_MEDICO"
-            lsSQL = "ALTER TABLE EXAME_MEDICO" & lsSQLTodosCampos1 & lsSQLTodosCampos4
+            lsSQL = "ALTER TABLE EXAME_MEDICO" & lsAlt & lsAP
             lsSQL = lsSQL & "exmDenominacao " & fTpDado(10, 100, False, 2)
-            lsSQL = lsSQL & lsSQLTodosCampos5
+            lsSQL = lsSQL & lsFP
             mlGo.Push(18)
             GoTo GRAVA
         End If
 PASSO19:
         If fSeJaExisteColuna("MOVIMENTO", "movIdentProces") Then
             lsProcesso = "Alterando MOVIMENTO"
-            lsSQL = "ALTER TABLE MOVIMENTO" & lsSQLTodosCampos1 & lsSQLTodosCampos4
+            lsSQL = "ALTER TABLE MOVIMENTO" & lsAlt & lsAP
             lsSQL = lsSQL & "movIdentProces " & fTpDado(10, 50, False, 2)
-            lsSQL = lsSQL & lsSQLTodosCampos5
+            lsSQL = lsSQL & lsFP
             mlGo.Push(19)
             GoTo GRAVA
         End If
 PASSO20:
         If Not (fSeJaExisteColuna("SAU_CONSULTA", "cslAtestado")) Then
             lsProcesso = "Alterando SAU_CONSULTA"
-            lsSQL = "ALTER TABLE SAU_CONSULTA" & lsSQLTodosCampos2 & lsSQLTodosCampos4
+            lsSQL = "ALTER TABLE SAU_CONSULTA" & lsInc & lsAP
             lsSQL = lsSQL & "cslAtestado " & fTpDado(3, 0, False, 4)
-            lsSQL = lsSQL & lsSQLTodosCampos5
+            lsSQL = lsSQL & lsFP
             mlGo.Push(20)
             GoTo GRAVA
         End If
 PASSO21:
         If Not (fSeJaExisteColuna("HIST_AFASTAMENTO", "hafNroProtocolo")) Then
             lsProcesso = "Alterando HIST_AFASTAMENTO"
-            lsSQL = "ALTER TABLE HIST_AFASTAMENTO" & lsSQLTodosCampos2 & lsSQLTodosCampos4
+            lsSQL = "ALTER TABLE HIST_AFASTAMENTO" & lsInc & lsAP
             lsSQL = lsSQL & "hafNroProtocolo " & fTpDado(10, 50, False, 4)
-            lsSQL = lsSQL & lsSQLTodosCampos5
+            lsSQL = lsSQL & lsFP
             mlGo.Push(21)
             GoTo GRAVA
         End If
@@ -314,19 +314,19 @@ PASSO23:
 PASSO24:
         If Not (fSeJaExisteColuna("ESTRUT_CAMPO_USUARIO", "ecuObservacao1")) Then
             lsProcesso = "Alterando ESTRUT_CAMPO_USUARIO"
-            lsSQL = "ALTER TABLE ESTRUT_CAMPO_USUARIO" & lsSQLTodosCampos2 & lsSQLTodosCampos4
+            lsSQL = "ALTER TABLE ESTRUT_CAMPO_USUARIO" & lsInc & lsAP
             lsSQL = lsSQL & "ecuObservacao1 " & fTpDado(10, 250, False, 3)
             lsSQL = lsSQL & "ecuObservacao2 " & fTpDado(10, 250, False, 4)
-            lsSQL = lsSQL & lsSQLTodosCampos5
+            lsSQL = lsSQL & lsFP
             mlGo.Push(24)
             GoTo GRAVA
         End If
 PASSO25:
         If fSeJaExisteColuna("MOVIM_LOTE", "mvlDenomLote") Then
             lsProcesso = "Alterando MOVIM_LOTE"
-            lsSQL = "ALTER TABLE MOVIM_LOTE" & lsSQLTodosCampos1 & lsSQLTodosCampos4
+            lsSQL = "ALTER TABLE MOVIM_LOTE" & lsAlt & lsAP
             lsSQL = lsSQL & "mvlDenomLote " & fTpDado(10, 80, False, 2)
-            lsSQL = lsSQL & lsSQLTodosCampos5
+            lsSQL = lsSQL & lsFP
             mlGo.Push(25)
             GoTo GRAVA
         End If

@@ -179,32 +179,32 @@ Executa_Atualizacao:
         '--------------------------------------------------------
 
         'Variáveis para controle de GRANT, Primary Key, Foreign Key e Validations
-        Dim sNULO As String = ""
-        Dim sFK As String = ""
-        Dim sGRANTSeq As String = ""
-        Dim sGRANTSinon As String = ""
+        Dim sAlt As String = ""
+        Dim sInc As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
-        InicializaVariaveis(sNULO, sFK, sGRANTSeq, sGRANTSinon)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
 Processo_001:
         ' If the column already exists, control falls into step 2, so each table is checked on its
         ' own.
         If Not fSeJaExisteColuna("SOLIC_ALTERACAO_SALARIO", "sasCodMotivo") Then
             sSessao = "Alterando SOLIC_ALTERACAO_SALARIO"
-            ' sFK and sGRANTSeq sit between the table name and the column definition, and
-            ' sGRANTSinon follows it. The final ALTER text therefore depends on what
+            ' sInc and sAP sit between the table name and the column definition, and
+            ' sFP follows it. The final ALTER text therefore depends on what
             ' InicializaVariaveis puts in them.
-            sCmdSQL = "ALTER TABLE SOLIC_ALTERACAO_SALARIO" & sFK & sGRANTSeq
+            sCmdSQL = "ALTER TABLE SOLIC_ALTERACAO_SALARIO" & sInc & sAP
             sCmdSQL = sCmdSQL & "sasCodMotivo " & fTpDado(10, 2, False, 2)
-            sCmdSQL = sCmdSQL & sGRANTSinon
+            sCmdSQL = sCmdSQL & sFP
             GoSubStack.Push(1) : GoTo ROT_WHILE
         End If
 Processo_002:
         If Not fSeJaExisteColuna("WEB_SOLIC_ALTERACAO_SALARIO", "sasCodMotivo") Then
             sSessao = "Alterando WEB_SOLIC_ALTERACAO_SALARIO"
-            sCmdSQL = "ALTER TABLE WEB_SOLIC_ALTERACAO_SALARIO" & sFK & sGRANTSeq
+            sCmdSQL = "ALTER TABLE WEB_SOLIC_ALTERACAO_SALARIO" & sInc & sAP
             sCmdSQL = sCmdSQL & "sasCodMotivo " & fTpDado(10, 2, False, 2)
-            sCmdSQL = sCmdSQL & sGRANTSinon
+            sCmdSQL = sCmdSQL & sFP
             GoSubStack.Push(2) : GoTo ROT_WHILE
         Else : GoTo Processo_Final
         End If
@@ -287,12 +287,12 @@ Executa_Atualizacao:
             If gfTSStatus = False Then : fSvcPack740 = "Tablespaces não informadas!" : oProg.CR_Termina() : Exit Function : End If
         End If
 
-        Dim sNULO As String = ""
-        Dim sFK As String = ""
-        Dim sGRANTSeq As String = ""
-        Dim sGRANTSinon As String = ""
+        Dim sAlt As String = ""
+        Dim sInc As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
-        InicializaVariaveis(sNULO, sFK, sGRANTSeq, sGRANTSinon)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
 Processo_001:
         ' Later steps insert (wmcCodEmp, wmcCodMenu, wmcExibe) rows, one per company and menu,
@@ -387,12 +387,12 @@ Executa_Atualizacao:
         '--------------------------------------------------------
 
         'Variáveis para controle de GRANT, Primary Key, Foreign Key e Validations
-        Dim sNULO As String = ""
-        Dim sFK As String = ""
-        Dim sGRANTSeq As String = ""
-        Dim sGRANTSinon As String = ""
+        Dim sAlt As String = ""
+        Dim sInc As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
-        InicializaVariaveis(sNULO, sFK, sGRANTSeq, sGRANTSinon)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
 Processo_001:
         ' If the table already exists, control falls straight into Processo_Final without
@@ -495,19 +495,19 @@ Executa_Atualizacao:
         '--------------------------------------------------------
 
         'Variáveis para controle de GRANT, Primary Key, Foreign Key e Validations
-        Dim sNULO As String = ""
-        Dim sFK As String = ""
-        Dim sGRANTSeq As String = ""
-        Dim sGRANTSinon As String = ""
+        Dim sAlt As String = ""
+        Dim sInc As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
-        InicializaVariaveis(sNULO, sFK, sGRANTSeq, sGRANTSinon)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
 Processo_001:
         If Not fSeJaExisteColuna("HIST_LOTACAO", "hltObservacaoDocumento1") Then
             sSessao = "Alterando HIST_LOTACAO"
-            sCmdSQL = "ALTER TABLE HIST_LOTACAO" & sFK & sGRANTSeq
+            sCmdSQL = "ALTER TABLE HIST_LOTACAO" & sInc & sAP
             sCmdSQL = sCmdSQL & "hltObservacaoDocumento1 " & fTpDado(10, 250, False, 4)
-            sCmdSQL = sCmdSQL & sGRANTSinon
+            sCmdSQL = sCmdSQL & sFP
             ' This jumps directly to the executor without passing through ROT_WHILE. The effect is
             ' the same, since ROT_WHILE only forwards there.
             GoSubStack.Push(1) : GoTo Executa_Atualizacao

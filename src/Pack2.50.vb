@@ -14,10 +14,10 @@ Partial Module Pack2
         Dim mSQL As String
         Dim mNroPeso As Short
         Dim mPercPeso As Double
-        Dim mTpDadoBool As String = ""
-        Dim mTextoCabec As String = ""
-        Dim mTextoCompl As String = ""
-        Dim mTextoRodp As String = ""
+        Dim mAlt As String = ""
+        Dim mInc As String = ""
+        Dim mAP As String = ""
+        Dim mFP As String = ""
         ' Holds the code Pulo uses to find its way back. Every push is followed by a pop before
         ' the next push, so on the normal path it never holds more than one entry.
         Dim mStack As New Stack(Of Integer)
@@ -47,9 +47,9 @@ Partial Module Pack2
             Call SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then fSvcPack743 = "Tablespaces não informadas!" : GoTo Fim
         End If
-        ' The ALTER steps wrap their columns in mTextoCabec, mTextoCompl and mTextoRodp. These get
+        ' The ALTER steps wrap their columns in mInc, mAP and mFP. These get
         ' their values only through this call, so it must run before the first ALTER.
-        Call InicializaVariaveis(mTpDadoBool, mTextoCabec, mTextoCompl, mTextoRodp)
+        Call InicializaVariaveis(mAlt, mInc, mAP, mFP)
 
         ' Every step first checks that its table or column is missing. A rerun, or a Yes after a
         ' failure, therefore only builds what is still absent.
@@ -156,9 +156,9 @@ JmpWebCompetItemAdd_PesoItem:
         ' tables built before the column existed.
         If Not fSeJaExisteColuna("WEB_ADC_COMPETENCIA_ITEM", "PesoItem") Then
             mTitulo = "Alterando WEB_ADC_COMPETENCIA_ITEM"
-            mSQL = "ALTER TABLE WEB_ADC_COMPETENCIA_ITEM" & mTextoCabec & mTextoCompl
+            mSQL = "ALTER TABLE WEB_ADC_COMPETENCIA_ITEM" & mInc & mAP
             mSQL = mSQL & "PesoItem " & fTpDado(7, , False, 4)
-            mSQL = mSQL & mTextoRodp
+            mSQL = mSQL & mFP
             mStack.Push(4)
             GoTo Pulo
         End If
@@ -481,10 +481,10 @@ JmpAdcCompetAdd_ExibePortal:
         ' fails into TrataErro.
         If Not fSeJaExisteColuna("ADC_COMPETENCIA", "ExibePortal") Then
             mTitulo = "Alterando ADC_COMPETENCIA"
-            mSQL = "ALTER TABLE ADC_COMPETENCIA" & mTextoCabec & mTextoCompl
+            mSQL = "ALTER TABLE ADC_COMPETENCIA" & mInc & mAP
             mSQL = mSQL & "CodPessoaVinculada " & fTpDado(4, , False, 3)
             mSQL = mSQL & "ExibePortal " & fTpDado(3, , False, 4)
-            mSQL = mSQL & mTextoRodp
+            mSQL = mSQL & mFP
             mStack.Push(33)
             GoTo Pulo
         End If

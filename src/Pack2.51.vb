@@ -31,10 +31,10 @@ Partial Module Pack2
 		Dim TextoErro As String = ""
 		Dim mAtualiza As Short
 		Dim mPercAtualiza As Double
-		Dim mModelo As String = ""
-		Dim mReplace As String = ""
-		Dim mPKCreate As String = ""
-		Dim mSQLComplemento As String = ""
+		Dim mInc As String = ""
+		Dim mAP As String = ""
+		Dim mFP As String = ""
+		Dim mAlt As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -61,9 +61,9 @@ Partial Module Pack2
 			End If
 		End If
 
-		' Fills the ALTER fragments used below: mModelo or mSQLComplemento follow the table name,
-		' mReplace comes next, and mPKCreate closes the statement.
-		Call InicializaVariaveis(mSQLComplemento, mModelo, mReplace, mPKCreate)
+		' Fills the ALTER fragments used below: mInc or mAlt follow the table name,
+		' mAP comes next, and mFP closes the statement.
+		Call InicializaVariaveis(mAlt, mInc, mAP, mFP)
 
         If Not fSeJaExisteTabela("FICHAFINANC_DETALHE_BENEF_CORE") Then
             mTitulo = "Criando FICHAFINANC_DETALHE_BENEF_CORE"
@@ -102,11 +102,11 @@ Partial Module Pack2
 		' exists, whatever the state of the other two columns.
 		If Not fSeJaExisteColuna("FICHAFINANC_DETALHE_BENEF", "finVlrReembAnoAtu") Then
 			mTitulo = "Alterando FICHAFINANC_DETALHE_BENEF"
-			mTabela = "ALTER TABLE FICHAFINANC_DETALHE_BENEF" & mModelo & mReplace
+			mTabela = "ALTER TABLE FICHAFINANC_DETALHE_BENEF" & mInc & mAP
 			mTabela = mTabela & "finVlrReembAnoAtu " & fTpDado(7, 0, False, 3)
 			mTabela = mTabela & "finVlrReembAnoAnt " & fTpDado(7, 0, False, 3)
 			mTabela = mTabela & "finVlrCoParticipacao " & fTpDado(7, 0, False, 4)
-			mTabela = mTabela & mPKCreate
+			mTabela = mTabela & mFP
             mPilhaRetorno.Push(2)
             GoTo ExecutaComandosSQL
         End If
@@ -157,22 +157,22 @@ Partial Module Pack2
 60: 
 		If Not fSeJaExisteColuna("DIRF_RRA", "drfVrPgAdv") Then
 			mTitulo = "Alterando DIRF_RRA"
-			mTabela = "ALTER TABLE DIRF_RRA" & mModelo & mReplace
+			mTabela = "ALTER TABLE DIRF_RRA" & mInc & mAP
 			mTabela = mTabela & "drfVrPgAdv " & fTpDado(7, 0, False, 4)
-			mTabela = mTabela & mPKCreate
+			mTabela = mTabela & mFP
             mPilhaRetorno.Push(4)
             GoTo ExecutaComandosSQL
         End If
 70: 
 		' Unlike the other steps, this one runs when the column already exists and uses
-		' mSQLComplemento instead of mModelo, so it acts on the existing column and repeats on
+		' mAlt instead of mInc, so it acts on the existing column and repeats on
 		' every run. As the last step it falls straight into ExecutaComandosSQL without a GoTo;
 		' otherwise the upgrade ends.
 		If fSeJaExisteColuna("DIRF_OCORR", "dfoOcorrencia") Then
 			mTitulo = "Alterando DIRF_OCORR"
-			mTabela = "ALTER TABLE DIRF_OCORR" & mSQLComplemento & mReplace
+			mTabela = "ALTER TABLE DIRF_OCORR" & mAlt & mAP
 			mTabela = mTabela & "dfoOcorrencia " & fTpDado(10, 100, False, 2)
-			mTabela = mTabela & mPKCreate
+			mTabela = mTabela & mFP
             mPilhaRetorno.Push(5)
         Else
             GoTo Finalizacao
@@ -259,10 +259,10 @@ Termina:
 		Dim TextoErro As String = ""
 		Dim mAtualiza As Short
 		Dim mPercAtualiza As Double
-		Dim mModelo As String = ""
-		Dim mReplace As String = ""
-		Dim mPKCreate As String = ""
-		Dim mSQLComplemento As String = ""
+		Dim mInc As String = ""
+		Dim mAP As String = ""
+		Dim mFP As String = ""
+		Dim mAlt As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -286,7 +286,7 @@ Termina:
 			End If
 		End If
 
-		Call InicializaVariaveis(mSQLComplemento, mModelo, mReplace, mPKCreate)
+		Call InicializaVariaveis(mAlt, mInc, mAP, mFP)
 
 		' The title is set before the check, so it is also the one shown if the existence check
 		' raises an error.
@@ -367,10 +367,10 @@ Termina:
         Dim TextoErro As String = ""
         Dim mAtualiza As Short
         Dim mPercAtualiza As Double
-        Dim mModelo As String = ""
-        Dim mReplace As String = ""
-        Dim mPKCreate As String = ""
-        Dim mSQLComplemento As String = ""
+        Dim mInc As String = ""
+        Dim mAP As String = ""
+        Dim mFP As String = ""
+        Dim mAlt As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -394,31 +394,31 @@ Termina:
             End If
         End If
 
-        Call InicializaVariaveis(mSQLComplemento, mModelo, mReplace, mPKCreate)
+        Call InicializaVariaveis(mAlt, mInc, mAP, mFP)
 
         If Not fSeJaExisteColuna("WEB_PESSOA_ENDERECO", "wpeDocAnexo") Then
             mTitulo = "Alterando WEB_PESSOA_ENDERECO"
-            mTabela = "ALTER TABLE WEB_PESSOA_ENDERECO" & mModelo & mReplace
+            mTabela = "ALTER TABLE WEB_PESSOA_ENDERECO" & mInc & mAP
             mTabela = mTabela & "wpeDocAnexo " & fTpDado(10, 250, False, 2)
-            mTabela = mTabela & mPKCreate
+            mTabela = mTabela & mFP
             mPilhaRetorno.Push(1)
             GoTo ExecutaComandosSQL
         End If
 20:
         If Not fSeJaExisteColuna("WEB_PESSOA_DADO", "wpdDocAnexo") Then
             mTitulo = "Alterando WEB_PESSOA_DADO"
-            mTabela = "ALTER TABLE WEB_PESSOA_DADO" & mModelo & mReplace
+            mTabela = "ALTER TABLE WEB_PESSOA_DADO" & mInc & mAP
             mTabela = mTabela & "wpdDocAnexo " & fTpDado(10, 250, False, 2)
-            mTabela = mTabela & mPKCreate
+            mTabela = mTabela & mFP
             mPilhaRetorno.Push(2)
             GoTo ExecutaComandosSQL
         End If
 40:
         If Not fSeJaExisteColuna("CRL_FORMACAO_ESCOLAR", "cfeDocAnexo") Then
             mTitulo = "Alterando CRL_FORMACAO_ESCOLAR"
-            mTabela = "ALTER TABLE CRL_FORMACAO_ESCOLAR" & mModelo & mReplace
+            mTabela = "ALTER TABLE CRL_FORMACAO_ESCOLAR" & mInc & mAP
             mTabela = mTabela & "cfeDocAnexo " & fTpDado(10, 250, False, 2)
-            mTabela = mTabela & mPKCreate
+            mTabela = mTabela & mFP
             mPilhaRetorno.Push(3)
             GoTo ExecutaComandosSQL
         End If
@@ -427,9 +427,9 @@ Termina:
         ' GoTo; otherwise the upgrade ends.
         If Not fSeJaExisteColuna("CRL_CURSO", "curDocAnexo") Then
             mTitulo = "Alterando CRL_CURSO"
-            mTabela = "ALTER TABLE CRL_CURSO" & mModelo & mReplace
+            mTabela = "ALTER TABLE CRL_CURSO" & mInc & mAP
             mTabela = mTabela & "curDocAnexo " & fTpDado(10, 250, False, 2)
-            mTabela = mTabela & mPKCreate
+            mTabela = mTabela & mFP
             mPilhaRetorno.Push(4)
         Else
             GoTo Finalizacao
@@ -495,10 +495,10 @@ Termina:
 		Dim TextoErro As String = ""
 		Dim mAtualiza As Short
 		Dim mPercAtualiza As Double
-		Dim mModelo As String = ""
-		Dim mReplace As String = ""
-		Dim mPKCreate As String = ""
-		Dim mSQLComplemento As String = ""
+		Dim mInc As String = ""
+		Dim mAP As String = ""
+		Dim mFP As String = ""
+		Dim mAlt As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -522,17 +522,17 @@ Termina:
 			End If
 		End If
 
-		Call InicializaVariaveis(mSQLComplemento, mModelo, mReplace, mPKCreate)
+		Call InicializaVariaveis(mAlt, mInc, mAP, mFP)
 
 		' Only depDtCasamento is checked; when it exists, depDtTutela and depDtAdocao are assumed
 		' present too.
 		If Not fSeJaExisteColuna("DEPENDENTE", "depDtCasamento") Then
 			mTitulo = "Alterando DEPENDENTE"
-			mTabela = "ALTER TABLE DEPENDENTE" & mModelo & mReplace
+			mTabela = "ALTER TABLE DEPENDENTE" & mInc & mAP
 			mTabela = mTabela & "depDtCasamento " & fTpDado(8, 0, False, 3)
 			mTabela = mTabela & "depDtTutela " & fTpDado(8, 0, False, 3)
 			mTabela = mTabela & "depDtAdocao " & fTpDado(8, 0, False, 4)
-			mTabela = mTabela & mPKCreate
+			mTabela = mTabela & mFP
             mPilhaRetorno.Push(1)
             GoTo ExecutaComandosSQL
         End If

@@ -15,7 +15,7 @@ Partial Module Pack2
         Dim vTabela As String = ""
         Dim vCampo As String = "", vMsgErro As String = ""
         Dim vIndice As Int16, vCont As Double
-        Dim vCmpContemCPF = "", vCmpNewPosicao = "", vCmpOldPosicao = "", vCmpFim = ""
+        Dim vAlt = "", vFP = "", vInc = "", vAP = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -45,7 +45,7 @@ Partial Module Pack2
         End If
 
         '*** Inicializa Variaveis
-        Call InicializaVariaveis(vCmpContemCPF, vCmpOldPosicao, vCmpFim, vCmpNewPosicao)
+        Call InicializaVariaveis(vAlt, vInc, vAP, vFP)
 
         If fSeJaExisteTabela("BNF_IMP_ESTRUT") = False Then
             '       Criando tabela
@@ -74,21 +74,21 @@ vAltTab:
         If fSeJaExisteColuna("BNF_IMP_ESTRUT", "bieNroPosicao") = False Then
 
             vCampo = "Alterando BNF_IMP_ESTRUT"
-            vSql = "ALTER TABLE BNF_IMP_ESTRUT" & vCmpOldPosicao & vCmpFim
+            vSql = "ALTER TABLE BNF_IMP_ESTRUT" & vInc & vAP
             vSql = vSql & "bieNroPosicao " & fTpDado(3, 0, False, 4)
-            vSql = vSql & vCmpNewPosicao
+            vSql = vSql & vFP
             vAcao.Push(2)
             GoTo ExecutaSQL
         End If
 vAltTab1:
         ' Unlike the neighbouring steps, this one runs only when the column already exists. It
-        ' builds the statement from vCmpContemCPF instead of vCmpOldPosicao.
+        ' builds the statement from vAlt instead of vInc.
         If fSeJaExisteColuna("FICHAFINANC_DETALHE_BENEF", "finCodigoIdentificacao") Then
 
             vCampo = "Alterando FICHAFINANC_DETALHE_BENEF"
-            vSql = "ALTER TABLE FICHAFINANC_DETALHE_BENEF" & vCmpContemCPF & vCmpFim
+            vSql = "ALTER TABLE FICHAFINANC_DETALHE_BENEF" & vAlt & vAP
             vSql = vSql & "finCodigoIdentificacao " & fTpDado(10, 100, False, 2)
-            vSql = vSql & vCmpNewPosicao
+            vSql = vSql & vFP
             vAcao.Push(3)
             GoTo ExecutaSQL
         End If
@@ -96,9 +96,9 @@ vAltTab2:
         If fSeJaExisteColuna("FICHAFINANC_DETALHE_BENEF_CORE", "finCodigoIdentificacao") = False Then
 
             vCampo = "Alterando FICHAFINANC_DETALHE_BENEF_CORE"
-            vSql = "ALTER TABLE FICHAFINANC_DETALHE_BENEF_CORE " & vCmpOldPosicao & vCmpFim
+            vSql = "ALTER TABLE FICHAFINANC_DETALHE_BENEF_CORE " & vInc & vAP
             vSql = vSql & "finCodigoIdentificacao " & fTpDado(10, 100, False, 4)
-            vSql = vSql & vCmpNewPosicao
+            vSql = vSql & vFP
             vAcao.Push(4)
             GoTo ExecutaSQL
         End If
@@ -403,7 +403,7 @@ TrataErro:
         Dim vTabela As String = ""
         Dim vCampo As String = "", vMsgErro As String = ""
         Dim vIndice As Int16, vCont As Double
-        Dim vCmpContemCPF = "", vCmpNewPosicao = "", vCmpOldPosicao = "", vCmpFim = ""
+        Dim vAlt = "", vFP = "", vInc = "", vAP = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -428,16 +428,16 @@ TrataErro:
         End If
 
         '*** Inicializa Variaveis
-        Call InicializaVariaveis(vCmpContemCPF, vCmpOldPosicao, vCmpFim, vCmpNewPosicao)
+        Call InicializaVariaveis(vAlt, vInc, vAP, vFP)
 
 
-        ' Runs only when the column already exists, and uses the vCmpContemCPF prefix. The next
-        ' step uses vCmpOldPosicao for columns that are missing.
+        ' Runs only when the column already exists, and uses the vAlt prefix. The next
+        ' step uses vInc for columns that are missing.
         If fSeJaExisteColuna("SAU_EXAME_AUDIOMETRICO", "seaMeatoscopia") Then
             vCampo = "Alterando SAU_EXAME_AUDIOMETRICO"
-            vSql = "ALTER TABLE SAU_EXAME_AUDIOMETRICO" & vCmpContemCPF & vCmpFim
+            vSql = "ALTER TABLE SAU_EXAME_AUDIOMETRICO" & vAlt & vAP
             vSql = vSql & "seaMeatoscopia " & fTpDado(10, 250, False, 2)
-            vSql = vSql & vCmpNewPosicao
+            vSql = vSql & vFP
 
             vAcao.Push(1)
             GoTo ExecutaSQL
@@ -448,12 +448,12 @@ vAltTab:
             ' All four new columns go into one ALTER statement. If it fails and the user
             ' continues, none of them is counted as added, and the check above will retry them on
             ' the next run.
-            vSql = "ALTER TABLE SAU_EXAME_AUDIOMETRICO" & vCmpOldPosicao & vCmpFim
+            vSql = "ALTER TABLE SAU_EXAME_AUDIOMETRICO" & vInc & vAP
             vSql = vSql & "seaMeatoscopia1 " & fTpDado(10, 250, False, 3)
             vSql = vSql & "seaDadosAdicionais1 " & fTpDado(10, 250, False, 3)
             vSql = vSql & "seaDadosAdicionais2 " & fTpDado(10, 250, False, 3)
             vSql = vSql & "seaDadosAdicionais3 " & fTpDado(10, 250, False, 4)
-            vSql = vSql & vCmpNewPosicao
+            vSql = vSql & vFP
 
             vAcao.Push(2)
             GoTo ExecutaSQL
@@ -481,13 +481,13 @@ vAltTab1:
             GoTo ExecutaSQL
         End If
 vAltTab2:
-        ' Runs only when the column already exists, and uses the same vCmpContemCPF prefix as the
+        ' Runs only when the column already exists, and uses the same vAlt prefix as the
         ' first step of this function.
         If fSeJaExisteColuna("INTEXAUD", "cadDenominacao") Then
             vCampo = "Alterando INTEXAUD"
-            vSql = "ALTER TABLE INTEXAUD" & vCmpContemCPF & vCmpFim
+            vSql = "ALTER TABLE INTEXAUD" & vAlt & vAP
             vSql = vSql & "cadDenominacao " & fTpDado(10, 250, False, 2)
-            vSql = vSql & vCmpNewPosicao
+            vSql = vSql & vFP
             vAcao.Push(4)
             GoTo ExecutaSQL
         End If
@@ -554,7 +554,7 @@ ExecutaSQL:
         Dim vTabela As String = ""
         Dim vCampo As String = "", vMsgErro As String = ""
         Dim vIndice As Int16, vCont As Double
-        Dim vCmpContemCPF = "", vCmpNewPosicao = "", vCmpOldPosicao = "", vCmpFim = ""
+        Dim vAlt = "", vFP = "", vInc = "", vAP = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -579,7 +579,7 @@ ExecutaSQL:
         End If
 
         '*** Inicializa Variaveis
-        Call InicializaVariaveis(vCmpContemCPF, vCmpOldPosicao, vCmpFim, vCmpNewPosicao)
+        Call InicializaVariaveis(vAlt, vInc, vAP, vFP)
         If fSeJaExisteTabela("MAPA_CUSTOALT") = False Then
             vCampo = "Criando MAPA_CUSTOALT"
             vSql = "CREATE " & mTableComplemento & " TABLE MAPA_CUSTOALT ("

@@ -18,10 +18,10 @@ Partial Module Pack2
         Dim mPKConstraint As String = ""
         Dim mContador As Short
         Dim mPercProg As Double
-        Dim mVarIsNull As String = ""
-        Dim mVarWhere As String = ""
-        Dim mVarLenNull As String = ""
-        Dim mVarDateNull As String = ""
+        Dim mInc As String = ""
+        Dim mAlt As String = ""
+        Dim mAP As String = ""
+        Dim mFP As String = ""
 
         ' Every failure, including a failed statement in ExecutaSQL, lands in TrataErro, where the
         ' user chooses to continue or abort.
@@ -64,7 +64,7 @@ Partial Module Pack2
             End If
         End If
 
-        Call InicializaVariaveis(mVarWhere, mVarIsNull, mVarLenNull, mVarDateNull)
+        Call InicializaVariaveis(mAlt, mInc, mAP, mFP)
 
         ' The table is created only when missing. An existing copy is kept as it is, and execution
         ' falls through to the S5001 drop check.

@@ -20,10 +20,10 @@ Partial Module Pack2
     Dim mErro As String = ""
     Dim mContProc As Short
     Dim mRegsProc As Double
-    Dim mParte1 As String = ""
-    Dim mAspasCampo As String = ""
-    Dim mParte2 As String = ""
-    Dim mParte3 As String = ""
+    Dim mInc As String = ""
+    Dim mAlt As String = ""
+    Dim mAP As String = ""
+    Dim mFP As String = ""
 
     With oProg
       .CR_iAtivaGlobal = False
@@ -49,7 +49,7 @@ Partial Module Pack2
       End If
     End If
 
-    InicializaVariaveis(mAspasCampo, mParte1, mParte2, mParte3)
+    InicializaVariaveis(mAlt, mInc, mAP, mFP)
 
     '    ----------------------------------
     '    Atualiza tabela
@@ -252,10 +252,10 @@ ExecutaCmd:
     Dim mErro As String = ""
     Dim mContProc As Short
     Dim mRegsProc As Double
-    Dim mParte1 As String = ""
-    Dim mAspasCampo As String = ""
-    Dim mParte2 As String = ""
-    Dim mParte3 As String = ""
+    Dim mInc As String = ""
+    Dim mAlt As String = ""
+    Dim mAP As String = ""
+    Dim mFP As String = ""
 
     With oProg
       .CR_iAtivaGlobal = False
@@ -278,9 +278,9 @@ ExecutaCmd:
       End If
     End If
 
-    ' mParte1, mParte2 and mParte3 are filled here. The ALTER TABLE steps below wrap their column
+    ' mInc, mAP and mFP are filled here. The ALTER TABLE steps below wrap their column
     ' definitions in them.
-    InicializaVariaveis(mAspasCampo, mParte1, mParte2, mParte3)
+    InicializaVariaveis(mAlt, mInc, mAP, mFP)
 
     '-----------------------------------------------
     '   Rotinas
@@ -304,9 +304,9 @@ ExecutaCmd:
     End If
 AlteraPLP:
     mProcesso = "Alterando PROGRAMACAO_LIC_PREMIO"
-    mCmd = "ALTER TABLE PROGRAMACAO_LIC_PREMIO" + mParte1 + mParte2
+    mCmd = "ALTER TABLE PROGRAMACAO_LIC_PREMIO" + mInc + mAP
     mCmd = mCmd + " plpNroSeq " + fTpDado(3, 0, False, 4)
-    mCmd = mCmd + mParte3
+    mCmd = mCmd + mFP
     mControleGoTo.Push(2)
     GoTo ExecutaCmd
 
@@ -340,9 +340,9 @@ AlteraHLPG:
     End If
 
 AlteraHLPG2:
-    mCmd = "ALTER TABLE HIST_LIC_PREMIO_GOZO" + mParte1 + mParte2
+    mCmd = "ALTER TABLE HIST_LIC_PREMIO_GOZO" + mInc + mAP
     mCmd = mCmd + " hlgNroSeq " + fTpDado(3, 0, False, 4)
-    mCmd = mCmd + mParte3
+    mCmd = mCmd + mFP
     mControleGoTo.Push(6)
     GoTo ExecutaCmd
 AlteraHLPG3:
@@ -445,10 +445,10 @@ ExecutaCmd:
     Dim mErro As String = ""
     Dim mContProc As Short
     Dim mRegsProc As Double
-    Dim mParte1 As String = ""
-    Dim mAspasCampo As String = ""
-    Dim mParte2 As String = ""
-    Dim mParte3 As String = ""
+    Dim mInc As String = ""
+    Dim mAlt As String = ""
+    Dim mAP As String = ""
+    Dim mFP As String = ""
 
     With oProg
       .CR_iAtivaGlobal = False
@@ -471,9 +471,9 @@ ExecutaCmd:
       End If
     End If
 
-    ' mParte1, mParte2 and mParte3 are filled here and wrap the column definition of the ALTER
+    ' mInc, mAP and mFP are filled here and wrap the column definition of the ALTER
     ' TABLE below.
-    InicializaVariaveis(mAspasCampo, mParte1, mParte2, mParte3)
+    InicializaVariaveis(mAlt, mInc, mAP, mFP)
 
     '-----------------------------------------------
     '   Rotinas
@@ -487,9 +487,9 @@ ExecutaCmd:
     If Not fSeJaExisteColuna("BNF_BENEFICIO_PLANO", "bnpUsaValorAdicional") Then
       ' If the column already exists, flow drops straight into CriaTemp. Otherwise code 1 returns
       ' there after the ALTER.
-      mCmd = "ALTER TABLE BNF_BENEFICIO_PLANO" + mParte1 + mParte2
+      mCmd = "ALTER TABLE BNF_BENEFICIO_PLANO" + mInc + mAP
       mCmd = mCmd + "bnpUsaValorAdicional " + fTpDado(3, 0, False, 4)
-      mCmd = mCmd + mParte3
+      mCmd = mCmd + mFP
       mControleGoTo.Push(1)
       GoTo ExecutaCmd
     End If
@@ -601,10 +601,10 @@ ExecutaCmd:
     Dim mErro As String = ""
     Dim mContProc As Short
     Dim mRegsProc As Double
-    Dim mParte1 As String = ""
-    Dim mAspasCampo As String = ""
-    Dim mParte2 As String = ""
-    Dim mParte3 As String = ""
+    Dim mInc As String = ""
+    Dim mAlt As String = ""
+    Dim mAP As String = ""
+    Dim mFP As String = ""
 
     With oProg
       .CR_iAtivaGlobal = False
@@ -627,7 +627,7 @@ ExecutaCmd:
       End If
     End If
 
-    InicializaVariaveis(mAspasCampo, mParte1, mParte2, mParte3)
+    InicializaVariaveis(mAlt, mInc, mAP, mFP)
 
     '-----------------------------------------------
     '   Rotinas

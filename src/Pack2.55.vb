@@ -21,10 +21,10 @@ Partial Module Pack2
         Dim sErro As String = ""
         Dim contProc As Short
         Dim fator As Double
-        Dim cSela As String = ""
-        Dim cSelaGrid As String = ""
-        Dim cDelGrid As String = ""
-        Dim cDiretorio As String = ""
+        Dim sInc As String = ""
+        Dim sAlt As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
 
         With oProg
@@ -56,7 +56,7 @@ Partial Module Pack2
 
         '------------------------------
         'inicializa
-        Call InicializaVariaveis(cSelaGrid, cSela, cDelGrid, cDiretorio)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         'SAU_SESMT_QIII
         If Not (fSeJaExisteTabela("SAU_SESMT_QIII")) Then
@@ -265,10 +265,10 @@ PROXIMO_PASSO:
         Dim sErro As String = ""
         Dim contProc As Short
         Dim fator As Double
-        Dim cSela As String = ""
-        Dim cSelaGrid As String = ""
-        Dim cDelGrid As String = ""
-        Dim cDiretorio As String = ""
+        Dim sInc As String = ""
+        Dim sAlt As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
 
         With oProg
@@ -296,7 +296,7 @@ PROXIMO_PASSO:
 
         '------------------------------
         'inicializa
-        Call InicializaVariaveis(cSelaGrid, cSela, cDelGrid, cDiretorio)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         'CST_SAU_HIST_REL
         If Not (fSeJaExisteTabela("CST_SAU_HIST_REL")) Then
@@ -421,10 +421,10 @@ PROXIMO_PASSO:
         Dim sErro As String = ""
         Dim contProc As Short
         Dim fator As Double
-        Dim cSela As String = ""
-        Dim cSelaGrid As String = ""
-        Dim cDelGrid As String = ""
-        Dim cDiretorio As String = ""
+        Dim sInc As String = ""
+        Dim sAlt As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
 
         With oProg
@@ -450,7 +450,7 @@ PROXIMO_PASSO:
 
         '------------------------------
         'inicializa
-        Call InicializaVariaveis(cSelaGrid, cSela, cDelGrid, cDiretorio)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         '000001 20/06/07
         'SAU_CONSIST_MAPA_RISCO

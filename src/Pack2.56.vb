@@ -18,10 +18,10 @@ Partial Module Pack2
         Dim mMsg As String = ""
         Dim mTabela As String = ""
 
-        Dim mCampos As String = ""
-        Dim mValores As String = ""
-        Dim mEspacCpo As String = ""
-        Dim mEspacVlr As String = ""
+        Dim mInc As String = ""
+        Dim mFP As String = ""
+        Dim mAP As String = ""
+        Dim mAlt As String = ""
         Dim k As Double
         Dim pp As Short
         Dim sReturn As String
@@ -64,9 +64,9 @@ Partial Module Pack2
             End If
         End If
 
-        ' Fills mCampos, mEspacCpo and mValores, which every ALTER statement below uses to wrap
+        ' Fills mInc, mAP and mFP, which every ALTER statement below uses to wrap
         ' its column list. They must be set before label 10.
-        InicializaVariaveis(mEspacVlr, mCampos, mEspacCpo, mValores)
+        InicializaVariaveis(mAlt, mInc, mAP, mFP)
         'Acrescentar
         'Separador de campos = cCRLF
         'Separador de Valores = cCRLF
@@ -80,9 +80,9 @@ Partial Module Pack2
         If Not fSeJaExisteColuna("ESO_CAD_TRABALHADOR", "cadIni") Then
             'Alterando tabela...
             mProcesso = "Alterando ESO_CAD_TRABALHADOR"
-            mSQL = "ALTER TABLE ESO_CAD_TRABALHADOR" & mCampos & mEspacCpo
+            mSQL = "ALTER TABLE ESO_CAD_TRABALHADOR" & mInc & mAP
             mSQL = mSQL & "cadIni " & fTpDado(10, 1, False, 2)   'Texto - 01 caracteres
-            mSQL = mSQL & mValores
+            mSQL = mSQL & mFP
             mPilhaRetorno.Push(1)
             GoTo Monta_SQL
         End If
@@ -170,12 +170,12 @@ Partial Module Pack2
             If Not fSeJaExisteColuna("ESO_S1200_REMUN", "cnpjEmpregAnt") Then
                 'Alterando tabela...
                 mProcesso = "Alterando ESO_S1200_REMUN"
-                mSQL = "ALTER TABLE ESO_S1200_REMUN" & mCampos & mEspacCpo
+                mSQL = "ALTER TABLE ESO_S1200_REMUN" & mInc & mAP
                 mSQL = mSQL & "cnpjEmpregAnt " & fTpDado(10, 20, False, 3)   'Texto - 20 caracteres
                 mSQL = mSQL & "matricAnt " & fTpDado(10, 50, False, 3)   'Texto - 50 caracteres
                 mSQL = mSQL & "dtAdm " & fTpDado(8, 0, False, 3)   'Data
                 mSQL = mSQL & "obsInfoCompl " & fTpDado(10, 255, False, 4)   'Texto - 255 caracteres
-                mSQL = mSQL & mValores
+                mSQL = mSQL & mFP
                 mPilhaRetorno.Push(5)
                 GoTo Monta_SQL
             End If
@@ -185,9 +185,9 @@ Partial Module Pack2
             If Not fSeJaExisteColuna("ESO_S1200_REMUN_REC_PLSAUOPDP", "tpDep") Then
                 'Alterando tabela...
                 mProcesso = "Alterando ESO_S1200_REMUN_REC_PLSAUOPDP"
-                mSQL = "ALTER TABLE ESO_S1200_REMUN_REC_PLSAUOPDP" & mCampos & mEspacCpo
+                mSQL = "ALTER TABLE ESO_S1200_REMUN_REC_PLSAUOPDP" & mInc & mAP
                 mSQL = mSQL & "tpDep " & fTpDado(10, 2, False, 4)   'Texto - 02 caracteres
-                mSQL = mSQL & mValores
+                mSQL = mSQL & mFP
                 mPilhaRetorno.Push(6)
                 GoTo Monta_SQL
             End If
@@ -197,9 +197,9 @@ Partial Module Pack2
             If Not fSeJaExisteColuna("ESO_S1202_RMRPPS_REC_PLSAUOPDP", "tpDep") Then
                 'Alterando tabela...
                 mProcesso = "Alterando ESO_S1202_RMRPPS_REC_PLSAUOPDP"
-                mSQL = "ALTER TABLE ESO_S1202_RMRPPS_REC_PLSAUOPDP" & mCampos & mEspacCpo
+                mSQL = "ALTER TABLE ESO_S1202_RMRPPS_REC_PLSAUOPDP" & mInc & mAP
                 mSQL = mSQL & "tpDep " & fTpDado(10, 2, False, 4)   'Texto - 02 caracteres
-                mSQL = mSQL & mValores
+                mSQL = mSQL & mFP
                 mPilhaRetorno.Push(7)
                 GoTo Monta_SQL
             End If
@@ -209,10 +209,10 @@ Partial Module Pack2
             If Not fSeJaExisteColuna("ESO_S1200_REMUN_REC_PA", "compAcConv") Then
                 'Alterando tabela...
                 mProcesso = "Alterando ESO_S1200_REMUN_REC_PA"
-                mSQL = "ALTER TABLE ESO_S1200_REMUN_REC_PA" & mCampos & mEspacCpo
+                mSQL = "ALTER TABLE ESO_S1200_REMUN_REC_PA" & mInc & mAP
                 mSQL = mSQL & "compAcConv " & fTpDado(10, 7, False, 3)   'Texto - 07 caracteres
                 mSQL = mSQL & "remunSuc " & fTpDado(10, 1, False, 4)   'Texto - 01 caracteres
-                mSQL = mSQL & mValores
+                mSQL = mSQL & mFP
                 mPilhaRetorno.Push(8)
                 GoTo Monta_SQL
             End If
@@ -221,10 +221,10 @@ Partial Module Pack2
         If Not fSeJaExisteColuna("FICHAFINANC_HEADER", "fihEScompAcConv") Then
             'Alterando tabela...
             mProcesso = "Alterando FICHAFINANC_HEADER"
-            mSQL = "ALTER TABLE FICHAFINANC_HEADER" & mCampos & mEspacCpo
+            mSQL = "ALTER TABLE FICHAFINANC_HEADER" & mInc & mAP
             mSQL = mSQL & "fihEScompAcConv " & fTpDado(10, 7, False, 3)   'Texto - 07 caracteres
             mSQL = mSQL & "fihESremunSuc " & fTpDado(3, 0, False, 4)   'Short =  2 caracteres
-            mSQL = mSQL & mValores
+            mSQL = mSQL & mFP
             mPilhaRetorno.Push(9)
             GoTo Monta_SQL
         End If
@@ -232,10 +232,10 @@ Partial Module Pack2
         If Not fSeJaExisteColuna("PARAMCALC", "pclEScompAcConv") Then
             'Alterando tabela...
             mProcesso = "Alterando PARAMCALC"
-            mSQL = "ALTER TABLE PARAMCALC" & mCampos & mEspacCpo
+            mSQL = "ALTER TABLE PARAMCALC" & mInc & mAP
             mSQL = mSQL & "pclEScompAcConv " & fTpDado(10, 7, False, 3)   'Texto - 07 caracteres
             mSQL = mSQL & "pclESremunSuc " & fTpDado(3, 0, False, 4)   'Short =  2 caracteres
-            mSQL = mSQL & mValores
+            mSQL = mSQL & mFP
             mPilhaRetorno.Push(10)
             GoTo Monta_SQL
         End If
@@ -335,9 +335,9 @@ Partial Module Pack2
             If Not fSeJaExisteColuna("ESO_CAD_TRABALHADOR", "clauAsseg") Then
                 'Alterando tabela...
                 mProcesso = "Alterando ESO_CAD_TRABALHADOR"
-                mSQL = "ALTER TABLE ESO_CAD_TRABALHADOR" & mCampos & mEspacCpo
+                mSQL = "ALTER TABLE ESO_CAD_TRABALHADOR" & mInc & mAP
                 mSQL = mSQL & "clauAsseg " & fTpDado(10, 1, False, 4)   'Texto - 01 caracteres
-                mSQL = mSQL & mValores
+                mSQL = mSQL & mFP
                 mPilhaRetorno.Push(14)
                 GoTo Monta_SQL
             End If
@@ -347,9 +347,9 @@ Partial Module Pack2
             If Not fSeJaExisteColuna("ESO_S2299_REMUN_REC_PLSAUOPDP", "tpDep") Then
                 'Alterando tabela...
                 mProcesso = "Alterando ESO_S2299_REMUN_REC_PLSAUOPDP"
-                mSQL = "ALTER TABLE ESO_S2299_REMUN_REC_PLSAUOPDP" & mCampos & mEspacCpo
+                mSQL = "ALTER TABLE ESO_S2299_REMUN_REC_PLSAUOPDP" & mInc & mAP
                 mSQL = mSQL & "tpDep " & fTpDado(10, 2, False, 4)   'Texto - 02 caracteres
-                mSQL = mSQL & mValores
+                mSQL = mSQL & mFP
                 mPilhaRetorno.Push(15)
                 GoTo Monta_SQL
             End If
@@ -359,9 +359,9 @@ Partial Module Pack2
             If Not fSeJaExisteColuna("ESO_S2299_REMUN_REC_PA", "compAcConv") Then
                 'Alterando tabela...
                 mProcesso = "Alterando ESO_S2299_REMUN_REC_PA"
-                mSQL = "ALTER TABLE ESO_S2299_REMUN_REC_PA" & mCampos & mEspacCpo
+                mSQL = "ALTER TABLE ESO_S2299_REMUN_REC_PA" & mInc & mAP
                 mSQL = mSQL & "compAcConv " & fTpDado(10, 7, False, 4)   'Texto - 07 caracteres
-                mSQL = mSQL & mValores
+                mSQL = mSQL & mFP
                 mPilhaRetorno.Push(16)
                 GoTo Monta_SQL
             End If
@@ -371,9 +371,9 @@ Partial Module Pack2
             If Not fSeJaExisteColuna("ESO_S2399_REMUN_REC_PLSAUOPDP", "tpDep") Then
                 'Alterando tabela...
                 mProcesso = "Alterando ESO_S2399_REMUN_REC_PLSAUOPDP"
-                mSQL = "ALTER TABLE ESO_S2399_REMUN_REC_PLSAUOPDP" & mCampos & mEspacCpo
+                mSQL = "ALTER TABLE ESO_S2399_REMUN_REC_PLSAUOPDP" & mInc & mAP
                 mSQL = mSQL & "tpDep " & fTpDado(10, 2, False, 4)   'Texto - 02 caracteres
-                mSQL = mSQL & mValores
+                mSQL = mSQL & mFP
                 mPilhaRetorno.Push(17)
                 GoTo Monta_SQL
             End If

@@ -27,10 +27,10 @@ Partial Module Pack2
         Dim iPasso As Short
         Dim dPasso As Double
 
-        Dim sDefault As String = ""
-        Dim sNull As String = ""
-        Dim sPK As String = ""
-        Dim sVazio As String = ""
+        Dim sAlt As String = ""
+        Dim sInc As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -57,7 +57,7 @@ Partial Module Pack2
             End If
         End If
 
-        InicializaVariaveis(sDefault, sNull, sPK, sVazio)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         fSvcPack775 = fSvcPack766()
         If fSvcPack775 <> "" Then GoTo Finaliza
@@ -66,9 +66,9 @@ Partial Module Pack2
         ' table exists before altering it.
         If fSeJaExisteColuna("ESO_CAD_TRABALHADOR", "cadIni") = False Then
             vProcesso = "Alterando ESO_CAD_TRABALHADOR"
-            sSql = "ALTER TABLE ESO_CAD_TRABALHADOR" & sNull & sPK
+            sSql = "ALTER TABLE ESO_CAD_TRABALHADOR" & sInc & sAP
             sSql = sSql & "cadIni " & fTpDado(10, 1, False, 2)
-            sSql = sSql & sVazio
+            sSql = sSql & sFP
             ' Every GoTo ExecutaSql must push a number that has a matching Case below. A new step
             ' needs a new label, a new number and a new Case.
             stm.Push(1) : GoTo ExecutaSql
@@ -146,12 +146,12 @@ LabResume4:
             ' columns in this ALTER are assumed to exist too and are not added.
             If fSeJaExisteColuna("ESO_S1200_REMUN", "cnpjEmpregAnt") = False Then
                 vProcesso = "Alterando ESO_S1200_REMUN"
-                sSql = "ALTER TABLE ESO_S1200_REMUN" & sNull & sPK
+                sSql = "ALTER TABLE ESO_S1200_REMUN" & sInc & sAP
                 sSql = sSql & "cnpjEmpregAnt " & fTpDado(10, 20, False, 3)
                 sSql = sSql & "matricAnt " & fTpDado(10, 50, False, 3)
                 sSql = sSql & "dtAdm " & fTpDado(8, 0, False, 3)
                 sSql = sSql & "obsInfoCompl " & fTpDado(10, 255, False, 4)
-                sSql = sSql & sVazio
+                sSql = sSql & sFP
                 stm.Push(5) : GoTo ExecutaSql
             End If
         End If
@@ -159,9 +159,9 @@ LabResume5:
         If fSeJaExisteTabela("ESO_S1200_REMUN_REC_PLSAUOPDP") Then
             If fSeJaExisteColuna("ESO_S1200_REMUN_REC_PLSAUOPDP", "tpDep") = False Then
                 vProcesso = "Alterando ESO_S1200_REMUN_REC_PLSAUOPDP"
-                sSql = "ALTER TABLE ESO_S1200_REMUN_REC_PLSAUOPDP" & sNull & sPK
+                sSql = "ALTER TABLE ESO_S1200_REMUN_REC_PLSAUOPDP" & sInc & sAP
                 sSql = sSql & "tpDep " & fTpDado(10, 2, False, 4)
-                sSql = sSql & sVazio
+                sSql = sSql & sFP
                 stm.Push(6) : GoTo ExecutaSql
             End If
         End If
@@ -169,9 +169,9 @@ LabResume6:
         If fSeJaExisteTabela("ESO_S1202_RMRPPS_REC_PLSAUOPDP") Then
             If fSeJaExisteColuna("ESO_S1202_RMRPPS_REC_PLSAUOPDP", "tpDep") = False Then
                 vProcesso = "Alterando ESO_S1202_RMRPPS_REC_PLSAUOPDP"
-                sSql = "ALTER TABLE ESO_S1202_RMRPPS_REC_PLSAUOPDP" & sNull & sPK
+                sSql = "ALTER TABLE ESO_S1202_RMRPPS_REC_PLSAUOPDP" & sInc & sAP
                 sSql = sSql & "tpDep " & fTpDado(10, 2, False, 4)
-                sSql = sSql & sVazio
+                sSql = sSql & sFP
                 stm.Push(7) : GoTo ExecutaSql
             End If
         End If
@@ -179,29 +179,29 @@ LabResume7:
         If fSeJaExisteTabela("ESO_S1200_REMUN_REC_PA") Then
             If fSeJaExisteColuna("ESO_S1200_REMUN_REC_PA", "compAcConv") = False Then
                 vProcesso = "Alterando ESO_S1200_REMUN_REC_PA"
-                sSql = "ALTER TABLE ESO_S1200_REMUN_REC_PA" & sNull & sPK
+                sSql = "ALTER TABLE ESO_S1200_REMUN_REC_PA" & sInc & sAP
                 sSql = sSql & "compAcConv " & fTpDado(10, 7, False, 3)
                 sSql = sSql & "remunSuc " & fTpDado(10, 1, False, 4)
-                sSql = sSql & sVazio
+                sSql = sSql & sFP
                 stm.Push(8) : GoTo ExecutaSql
             End If
         End If
 LabResume8:
         If fSeJaExisteColuna("FICHAFINANC_HEADER", "fihEScompAcConv") = False Then
             vProcesso = "Alterando FICHAFINANC_HEADER"
-            sSql = "ALTER TABLE FICHAFINANC_HEADER" & sNull & sPK
+            sSql = "ALTER TABLE FICHAFINANC_HEADER" & sInc & sAP
             sSql = sSql & "fihEScompAcConv " & fTpDado(10, 7, False, 3)
             sSql = sSql & "fihESremunSuc " & fTpDado(3, 0, False, 4)
-            sSql = sSql & sVazio
+            sSql = sSql & sFP
             stm.Push(9) : GoTo ExecutaSql
         End If
 LabResume9:
         If fSeJaExisteColuna("PARAMCALC", "pclEScompAcConv") = False Then
             vProcesso = "Alterando PARAMCALC"
-            sSql = "ALTER TABLE PARAMCALC" & sNull & sPK
+            sSql = "ALTER TABLE PARAMCALC" & sInc & sAP
             sSql = sSql & "pclEScompAcConv " & fTpDado(10, 7, False, 3)
             sSql = sSql & "pclESremunSuc " & fTpDado(3, 0, False, 4)
-            sSql = sSql & sVazio
+            sSql = sSql & sFP
             stm.Push(10) : GoTo ExecutaSql
         End If
 LabResume10:
@@ -293,9 +293,9 @@ LabResume13:
         If fSeJaExisteTabela("ESO_CAD_TRABALHADOR") Then
             If fSeJaExisteColuna("ESO_CAD_TRABALHADOR", "clauAsseg") = False Then
                 vProcesso = "Alterando ESO_CAD_TRABALHADOR"
-                sSql = "ALTER TABLE ESO_CAD_TRABALHADOR" & sNull & sPK
+                sSql = "ALTER TABLE ESO_CAD_TRABALHADOR" & sInc & sAP
                 sSql = sSql & "clauAsseg " & fTpDado(10, 1, False, 4)
-                sSql = sSql & sVazio
+                sSql = sSql & sFP
                 stm.Push(14) : GoTo ExecutaSql
             End If
         End If
@@ -303,9 +303,9 @@ LabResume14:
         If fSeJaExisteTabela("ESO_S2299_REMUN_REC_PLSAUOPDP") Then
             If fSeJaExisteColuna("ESO_S2299_REMUN_REC_PLSAUOPDP", "tpDep") = False Then
                 vProcesso = "Alterando ESO_S2299_REMUN_REC_PLSAUOPDP"
-                sSql = "ALTER TABLE ESO_S2299_REMUN_REC_PLSAUOPDP" & sNull & sPK
+                sSql = "ALTER TABLE ESO_S2299_REMUN_REC_PLSAUOPDP" & sInc & sAP
                 sSql = sSql & "tpDep " & fTpDado(10, 2, False, 4)
-                sSql = sSql & sVazio
+                sSql = sSql & sFP
                 stm.Push(15) : GoTo ExecutaSql
             End If
         End If
@@ -313,9 +313,9 @@ LabResume15:
         If fSeJaExisteTabela("ESO_S2299_REMUN_REC_PA") Then
             If fSeJaExisteColuna("ESO_S2299_REMUN_REC_PA", "compAcConv") = False Then
                 vProcesso = "Alterando ESO_S2299_REMUN_REC_PA"
-                sSql = "ALTER TABLE ESO_S2299_REMUN_REC_PA" & sNull & sPK
+                sSql = "ALTER TABLE ESO_S2299_REMUN_REC_PA" & sInc & sAP
                 sSql = sSql & "compAcConv " & fTpDado(10, 7, False, 4)
-                sSql = sSql & sVazio
+                sSql = sSql & sFP
                 stm.Push(16) : GoTo ExecutaSql
             End If
         End If
@@ -323,9 +323,9 @@ LabResume16:
         If fSeJaExisteTabela("ESO_S2399_REMUN_REC_PLSAUOPDP") Then
             If fSeJaExisteColuna("ESO_S2399_REMUN_REC_PLSAUOPDP", "tpDep") = False Then
                 vProcesso = "Alterando ESO_S2399_REMUN_REC_PLSAUOPDP"
-                sSql = "ALTER TABLE ESO_S2399_REMUN_REC_PLSAUOPDP" & sNull & sPK
+                sSql = "ALTER TABLE ESO_S2399_REMUN_REC_PLSAUOPDP" & sInc & sAP
                 sSql = sSql & "tpDep " & fTpDado(10, 2, False, 4)
-                sSql = sSql & sVazio
+                sSql = sSql & sFP
                 stm.Push(17) : GoTo ExecutaSql
             End If
         End If

@@ -22,10 +22,10 @@ Partial Module Pack2
         Dim Indice As Short
         Dim Vl_Perc As Double
         '--------------------------------------
-        Dim sVirgula As String = ""
-        Dim sAlterTabColuna As String = ""
-        Dim sAlterTabColNula As String = ""
-        Dim sAlterTabOpcao2 As String = ""
+        Dim sAlt As String = ""
+        Dim sInc As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         With CRRotinas.oProg
             .CR_iAtivaGlobal = False
@@ -54,14 +54,14 @@ Partial Module Pack2
         End If
 
         ' Must run before the first ALTER, which concatenates these four strings.
-        InicializaVariaveis(sVirgula, sAlterTabColuna, sAlterTabColNula, sAlterTabOpcao2)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         If fSeJaExisteTabela("ESO_S1200_REMUN_REC") Then
             ' Only codConv0 is checked. It stands for all ten columns, so a group that was added
             ' only in part would not be completed here.
             If fSeJaExisteColuna("ESO_S1200_REMUN_REC", "codConv0") = False Then
                 sProcesso = "Alterando ESO_S1200_REMUN_REC"
-                sSQL = "ALTER TABLE ESO_S1200_REMUN_REC" & sAlterTabColuna & sAlterTabColNula
+                sSQL = "ALTER TABLE ESO_S1200_REMUN_REC" & sInc & sAP
                 sSQL = sSQL & "codConv0 " & fTpDado(10, 30, False, 3)
                 sSQL = sSQL & "codConv1 " & fTpDado(10, 30, False, 3)
                 sSQL = sSQL & "codConv2 " & fTpDado(10, 30, False, 3)
@@ -74,7 +74,7 @@ Partial Module Pack2
                 ' In each ALTER list the last column passes 4 and the ones before it pass 3.
                 ' Moving or adding a column must keep the 4 on the final one.
                 sSQL = sSQL & "codConv9 " & fTpDado(10, 30, False, 4)
-                sSQL = sSQL & sAlterTabOpcao2
+                sSQL = sSQL & sFP
                 stack.Push(1)
                 GoTo COMANDO
             End If
@@ -209,9 +209,9 @@ FIM_4:
         'Alterar tabela ESO_CAD_TRABALHADOR
         If fSeJaExisteColuna("ESO_CAD_TRABALHADOR", "descSalVariavel") Then
             sProcesso = "Alterando ESO_CAD_TRABALHADOR"
-            sSQL = "ALTER TABLE ESO_CAD_TRABALHADOR" & sVirgula & sAlterTabColNula
+            sSQL = "ALTER TABLE ESO_CAD_TRABALHADOR" & sAlt & sAP
             sSQL = sSQL & "descSalVariavel " & fTpDado(10, 255, False, 2)
-            sSQL = sSQL & sAlterTabOpcao2
+            sSQL = sSQL & sFP
             stack.Push(5)
             GoTo COMANDO
         End If
@@ -224,12 +224,12 @@ FIM_5:
             ' keyed on obsContrTrab4.
             If fSeJaExisteColuna("ESO_CAD_TRABALHADOR", "obsContrTrab0") = False Then
                 sProcesso = "Alterando ESO_CAD_TRABALHADOR"
-                sSQL = "ALTER TABLE ESO_CAD_TRABALHADOR" & sAlterTabColuna & sAlterTabColNula
+                sSQL = "ALTER TABLE ESO_CAD_TRABALHADOR" & sInc & sAP
                 sSQL = sSQL & "obsContrTrab0 " & fTpDado(10, 255, False, 3)
                 sSQL = sSQL & "obsContrTrab1 " & fTpDado(10, 255, False, 3)
                 sSQL = sSQL & "obsContrTrab2 " & fTpDado(10, 255, False, 3)
                 sSQL = sSQL & "obsContrTrab3 " & fTpDado(10, 255, False, 4)
-                sSQL = sSQL & sAlterTabOpcao2
+                sSQL = sSQL & sFP
                 stack.Push(6)
                 GoTo COMANDO
             End If
@@ -241,11 +241,11 @@ FIM_6:
         If fSeJaExisteTabela("ESO_CAD_TRABALHADOR") Then
             If fSeJaExisteColuna("ESO_CAD_TRABALHADOR", "cpfSubstituidoDom") = False Then
                 sProcesso = "Alterando ESO_CAD_TRABALHADOR"
-                sSQL = "ALTER TABLE ESO_CAD_TRABALHADOR" & sAlterTabColuna & sAlterTabColNula
+                sSQL = "ALTER TABLE ESO_CAD_TRABALHADOR" & sInc & sAP
                 sSQL = sSQL & "cpfSubstituidoDom " & fTpDado(10, 20, False, 3)
                 sSQL = sSQL & "matricAntDom " & fTpDado(10, 50, False, 3)
                 sSQL = sSQL & "dtTransfDom " & fTpDado(8, 0, False, 4)
-                sSQL = sSQL & sAlterTabOpcao2
+                sSQL = sSQL & sFP
                 stack.Push(7)
                 GoTo COMANDO
             End If
@@ -257,10 +257,10 @@ FIM_7:
         If fSeJaExisteTabela("ESO_S2299_REMUN") Then
             If fSeJaExisteColuna("ESO_S2299_REMUN", "cpfSubstitutoTransf") = False Then
                 sProcesso = "Alterando ESO_S2299_REMUN"
-                sSQL = "ALTER TABLE ESO_S2299_REMUN" & sAlterTabColuna & sAlterTabColNula
+                sSQL = "ALTER TABLE ESO_S2299_REMUN" & sInc & sAP
                 sSQL = sSQL & "cpfSubstitutoTransf " & fTpDado(10, 20, False, 3)
                 sSQL = sSQL & "dtNasctoTransf " & fTpDado(8, 0, False, 4)
-                sSQL = sSQL & sAlterTabOpcao2
+                sSQL = sSQL & sFP
                 stack.Push(8)
                 GoTo COMANDO
             End If
@@ -271,11 +271,11 @@ FIM_8:
         'Alterar tabela SELECAO_RESCISAO
         If fSeJaExisteColuna("SELECAO_RESCISAO", "rscConsIdConsig") = False Then
             sProcesso = "Alterando SELECAO_RESCISAO"
-            sSQL = "ALTER TABLE SELECAO_RESCISAO" & sAlterTabColuna & sAlterTabColNula
+            sSQL = "ALTER TABLE SELECAO_RESCISAO" & sInc & sAP
             sSQL = sSQL & "rscConsIdConsig " & fTpDado(10, 1, False, 3)
             sSQL = sSQL & "rscConsInsConsig " & fTpDado(10, 15, False, 3)
             sSQL = sSQL & "rscConsNrContr " & fTpDado(10, 30, False, 4)
-            sSQL = sSQL & sAlterTabOpcao2
+            sSQL = sSQL & sFP
             stack.Push(9)
             GoTo COMANDO
         End If
@@ -286,11 +286,11 @@ FIM_9:
         If fSeJaExisteTabela("ESO_S2299_REMUN") Then
             If fSeJaExisteColuna("ESO_S2299_REMUN", "idConsig") = False Then
                 sProcesso = "Alterando ESO_S2299_REMUN"
-                sSQL = "ALTER TABLE ESO_S2299_REMUN" & sAlterTabColuna & sAlterTabColNula
+                sSQL = "ALTER TABLE ESO_S2299_REMUN" & sInc & sAP
                 sSQL = sSQL & "idConsig " & fTpDado(10, 1, False, 3)
                 sSQL = sSQL & "insConsig " & fTpDado(10, 10, False, 3)
                 sSQL = sSQL & "nrContr " & fTpDado(10, 20, False, 4)
-                sSQL = sSQL & sAlterTabOpcao2
+                sSQL = sSQL & sFP
                 stack.Push(10)
                 GoTo COMANDO
             End If
@@ -302,7 +302,7 @@ FIM_10:
         If fSeJaExisteTabela("ESO_S2299_REMUN_REC") Then
             If fSeJaExisteColuna("ESO_S2299_REMUN_REC", "codConv0") = False Then
                 sProcesso = "Alterando ESO_S2299_REMUN_REC"
-                sSQL = "ALTER TABLE ESO_S2299_REMUN_REC" & sAlterTabColuna & sAlterTabColNula
+                sSQL = "ALTER TABLE ESO_S2299_REMUN_REC" & sInc & sAP
                 sSQL = sSQL & "codConv0 " & fTpDado(10, 30, False, 3)
                 sSQL = sSQL & "codConv1 " & fTpDado(10, 30, False, 3)
                 sSQL = sSQL & "codConv2 " & fTpDado(10, 30, False, 3)
@@ -313,7 +313,7 @@ FIM_10:
                 sSQL = sSQL & "codConv7 " & fTpDado(10, 30, False, 3)
                 sSQL = sSQL & "codConv8 " & fTpDado(10, 30, False, 3)
                 sSQL = sSQL & "codConv9 " & fTpDado(10, 30, False, 4)
-                sSQL = sSQL & sAlterTabOpcao2
+                sSQL = sSQL & sFP
                 stack.Push(11)
                 GoTo COMANDO
             End If
@@ -325,9 +325,9 @@ FIM_11:
         If fSeJaExisteTabela("ESO_CAD_TRABALHADOR") Then
             If fSeJaExisteColuna("ESO_CAD_TRABALHADOR", "mtvAlter") = False Then
                 sProcesso = "Alterando ESO_CAD_TRABALHADOR"
-                sSQL = "ALTER TABLE ESO_CAD_TRABALHADOR" & sAlterTabColuna & sAlterTabColNula
+                sSQL = "ALTER TABLE ESO_CAD_TRABALHADOR" & sInc & sAP
                 sSQL = sSQL & "mtvAlter " & fTpDado(3, 0, False, 4)
-                sSQL = sSQL & sAlterTabOpcao2
+                sSQL = sSQL & sFP
                 stack.Push(12)
                 GoTo COMANDO
             End If
@@ -339,7 +339,7 @@ FIM_12:
         If fSeJaExisteTabela("ESO_CAD_TRABALHADOR") Then
             If fSeJaExisteColuna("ESO_CAD_TRABALHADOR", "obsContrTrab4") = False Then
                 sProcesso = "Alterando ESO_CAD_TRABALHADOR"
-                sSQL = "ALTER TABLE ESO_CAD_TRABALHADOR" & sAlterTabColuna & sAlterTabColNula
+                sSQL = "ALTER TABLE ESO_CAD_TRABALHADOR" & sInc & sAP
                 sSQL = sSQL & "obsContrTrab4 " & fTpDado(10, 255, False, 3)
                 sSQL = sSQL & "obsContrTrab5 " & fTpDado(10, 255, False, 3)
                 sSQL = sSQL & "obsContrTrab6 " & fTpDado(10, 255, False, 3)
@@ -357,7 +357,7 @@ FIM_12:
                 sSQL = sSQL & "obsContrTrab18 " & fTpDado(10, 255, False, 3)
                 sSQL = sSQL & "obsContrTrab19 " & fTpDado(10, 255, False, 3)
                 sSQL = sSQL & "obsContrTrab20 " & fTpDado(10, 255, False, 4)
-                sSQL = sSQL & sAlterTabOpcao2
+                sSQL = sSQL & sFP
                 stack.Push(13)
                 GoTo COMANDO
             End If

@@ -10,18 +10,18 @@ Partial Module Pack2
         On Error GoTo trata_erro
 
         Dim sSql As String = ""
-        Dim sParams As String = ""
+        Dim sAlt As String = ""
         Dim sTblNova As String = ""
         Dim lPos As Short
         Dim lPosAux As Short
-        Dim sTabDefault As String = ""
+        Dim sInc As String = ""
         Dim sCol As String = ""
 
         Dim iVersao As Short
         Dim fAtu7 As Double
         Dim sSql3 As String = ""
-        Dim sSql4 As String = ""
-        Dim sSql5 As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -44,7 +44,7 @@ Partial Module Pack2
             End If
         End If
         'Inicializar as Variaveis de Controle
-        InicializaVariaveis(sParams, sTabDefault, sSql4, sSql5)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         If (fSeJaExisteTabela("RGL_HIST_EXM_CAGED") = False) Then
             'tabela
@@ -80,9 +80,9 @@ Retorno1:
         ' of adding it.
         If (fSeJaExisteColuna("CAGED_APOIO", "cgaParte2")) Then
             sCol = "Alterando CAGED_APOIO"
-            sSql = "ALTER TABLE CAGED_APOIO" & sParams & sSql4
+            sSql = "ALTER TABLE CAGED_APOIO" & sAlt & sAP
             sSql = sSql & "cgaParte2 " & fTpDado(10, 250, False, 2)
-            sSql = sSql & sSql5
+            sSql = sSql & sFP
             PilhaRetorno.Push(2)
             GoTo ExecutaSql
         End If
@@ -161,18 +161,18 @@ ExecutaSql:
         On Error GoTo trata_erro
 
         Dim sSql As String = ""
-        Dim sParams As String = ""
+        Dim sAlt As String = ""
         Dim sTblNova As String = ""
         Dim lPos As Short
         Dim lPosAux As Short
-        Dim sTabDefault As String = ""
+        Dim sInc As String = ""
         Dim sCol As String = ""
 
         Dim iVersao As Short
         Dim fAtu7 As Double
         Dim sSql3 As String = ""
-        Dim sSql4 As String = ""
-        Dim sSql5 As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -195,15 +195,15 @@ ExecutaSql:
             End If
         End If
         'Inicializar as Variaveis de Controle
-        InicializaVariaveis(sParams, sTabDefault, sSql4, sSql5)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         ' Runs only when idEvento already exists, so this changes the column's definition instead
         ' of adding it.
         If (fSeJaExisteColuna("ESO_S1050_TAB_HORARIO", "idEvento")) Then
             sCol = "Alterando ESO_S1050_TAB_HORARIO"
-            sSql = "ALTER TABLE ESO_S1050_TAB_HORARIO" & sParams & sSql4
+            sSql = "ALTER TABLE ESO_S1050_TAB_HORARIO" & sAlt & sAP
             sSql = sSql & "idEvento " & fTpDado(10, 50, False, 2)
-            sSql = sSql & sSql5
+            sSql = sSql & sFP
             PilhaRetorno.Push(1)
             GoTo ExecutaSql
         End If
@@ -262,18 +262,18 @@ ExecutaSql:
         On Error GoTo trata_erro
 
         Dim sSql As String = ""
-        Dim sParams As String = ""
+        Dim sAlt As String = ""
         Dim sTblNova As String = ""
         Dim lPos As Short
         Dim lPosAux As Short
-        Dim sTabDefault As String = ""
+        Dim sInc As String = ""
         Dim sCol As String = ""
 
         Dim iVersao As Short
         Dim fAtu7 As Double
         Dim sSql3 As String = ""
-        Dim sSql4 As String = ""
-        Dim sSql5 As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         Dim lAtualizado As Boolean
         Dim oRs As ADODB.Recordset
@@ -300,7 +300,7 @@ ExecutaSql:
             End If
         End If
         'Inicializar as Variaveis de Controle
-        InicializaVariaveis(sParams, sTabDefault, sSql4, sSql5)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         If (fSeJaExisteTabela("RGL_HISTORICO_SINDICATO") = False) Then
             sCol = "Criando RGL_HISTORICO_SINDICATO"
@@ -368,10 +368,10 @@ Retorno1:
                 ' once and later runs keep the values.
                 lAtualizado = True
                 sCol = "Alterando CPA_OCORRENCIA_PONTO"
-                sSql = "ALTER TABLE CPA_OCORRENCIA_PONTO" & sTabDefault & sSql4
+                sSql = "ALTER TABLE CPA_OCORRENCIA_PONTO" & sInc & sAP
                 sSql = sSql & "Sindicato " & fTpDado(10, 3, False, 3)
                 sSql = sSql & "TpPessoa " & fTpDado(10, 2, False, 4)
-                sSql = sSql & sSql5
+                sSql = sSql & sFP
                 PilhaRetorno.Push(2)
                 GoTo ExecutaSql
             End If
@@ -381,9 +381,9 @@ Retorno2:
 
                 lAtualizado = True
                 sCol = "Alterando CPA_IMAGEM_PONTO"
-                sSql = "ALTER TABLE CPA_IMAGEM_PONTO" & sTabDefault & sSql4
+                sSql = "ALTER TABLE CPA_IMAGEM_PONTO" & sInc & sAP
                 sSql = sSql & "Sindicato " & fTpDado(10, 3, False, 2)
-                sSql = sSql & sSql5
+                sSql = sSql & sFP
                 PilhaRetorno.Push(3)
                 GoTo ExecutaSql
             End If

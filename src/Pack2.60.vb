@@ -24,10 +24,10 @@ Partial Module Pack2
         Dim iProcessoAtual As Short
 
         Dim dProgFator As Double
-        Dim sCampoNULL As String = ""
-        Dim sPula_Linha As String = ""
-        Dim sPula_Linha_Aspas As String = ""
-        Dim sPula_Grupo_Aspas As String = ""
+        Dim sInc As String = ""
+        Dim sAlt As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         Dim rsTmp As Recordset
 
@@ -56,7 +56,7 @@ Partial Module Pack2
             End If
         End If
 
-       InicializaVariaveis(sPula_Linha, sCampoNULL, sPula_Linha_Aspas, sPula_Grupo_Aspas)  'Zera variáveis
+       InicializaVariaveis(sAlt, sInc, sAP, sFP)  'Zera variáveis
 
         If fSeJaExisteColuna("CPA_OCORRENCIA_PONTO", "Sindicato") Then
 
@@ -170,10 +170,10 @@ TrataErro:
         Dim iProcessoAtual As Short
 
         Dim dProgFator As Double
-        Dim sCampoNULL As String = ""
-        Dim sPula_Linha As String = ""
-        Dim sPula_Linha_Aspas As String = ""
-        Dim sPula_Grupo_Aspas As String = ""
+        Dim sInc As String = ""
+        Dim sAlt As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -198,16 +198,16 @@ TrataErro:
             End If
         End If
 
-       InicializaVariaveis(sPula_Linha, sCampoNULL, sPula_Linha_Aspas, sPula_Grupo_Aspas) 'Zera variáveis
+       InicializaVariaveis(sAlt, sInc, sAP, sFP) 'Zera variáveis
 
         ' Each step runs only if the table exists and the column does not. Running this again
         ' skips what is already applied.
         If fSeJaExisteTabela("ESO_S1200_REMUN") Then
             If Not (fSeJaExisteColuna("ESO_S1200_REMUN", "UltEvtCompet")) Then
                 sTabela = "Alterando ESO_S1200_REMUN"
-                sSQL = "ALTER TABLE ESO_S1200_REMUN" & sCampoNULL & sPula_Linha_Aspas
+                sSQL = "ALTER TABLE ESO_S1200_REMUN" & sInc & sAP
                 sSQL = sSQL & "UltEvtCompet " & fTpDado(3, 0, False, 4)
-                sSQL = sSQL & sPula_Grupo_Aspas
+                sSQL = sSQL & sFP
                 ' The pushed number says where to carry on after Continua runs the statement. Each
                 ' step pushes one number and Continua pops it, so the stack never holds more than
                 ' one entry.
@@ -220,9 +220,9 @@ ESO_S1202_RMRPPS:
         If fSeJaExisteTabela("ESO_S1202_RMRPPS") Then
             If Not (fSeJaExisteColuna("ESO_S1202_RMRPPS", "UltEvtCompet")) Then
                 sTabela = "Alterando ESO_S1202_RMRPPS"
-                sSQL = "ALTER TABLE ESO_S1202_RMRPPS" & sCampoNULL & sPula_Linha_Aspas
+                sSQL = "ALTER TABLE ESO_S1202_RMRPPS" & sInc & sAP
                 sSQL = sSQL & "UltEvtCompet " & fTpDado(3, 0, False, 4)
-                sSQL = sSQL & sPula_Grupo_Aspas
+                sSQL = sSQL & sFP
                 pilhaRetorno.Push(2)
                 GoTo Continua
             End If
@@ -232,9 +232,9 @@ ESO_S1207_BEN_PREV:
         If fSeJaExisteTabela("ESO_S1207_BEN_PREV") Then
             If Not (fSeJaExisteColuna("ESO_S1207_BEN_PREV", "UltEvtCompet")) Then
                 sTabela = "Alterando ESO_S1207_BEN_PREV"
-                sSQL = "ALTER TABLE ESO_S1207_BEN_PREV" & sCampoNULL & sPula_Linha_Aspas
+                sSQL = "ALTER TABLE ESO_S1207_BEN_PREV" & sInc & sAP
                 sSQL = sSQL & "UltEvtCompet " & fTpDado(3, 0, False, 4)
-                sSQL = sSQL & sPula_Grupo_Aspas
+                sSQL = sSQL & sFP
                 pilhaRetorno.Push(3)
                 GoTo Continua
             End If
@@ -244,9 +244,9 @@ ESO_S1210_PAGTO_REND_TRAB:
         If fSeJaExisteTabela("ESO_S1210_PAGTO_REND_TRAB") Then
             If Not (fSeJaExisteColuna("ESO_S1210_PAGTO_REND_TRAB", "UltEvtCompet")) Then
                 sTabela = "Alterando ESO_S1210_PAGTO_REND_TRAB"
-                sSQL = "ALTER TABLE ESO_S1210_PAGTO_REND_TRAB" & sCampoNULL & sPula_Linha_Aspas
+                sSQL = "ALTER TABLE ESO_S1210_PAGTO_REND_TRAB" & sInc & sAP
                 sSQL = sSQL & "UltEvtCompet " & fTpDado(3, 0, False, 4)
-                sSQL = sSQL & sPula_Grupo_Aspas
+                sSQL = sSQL & sFP
                 pilhaRetorno.Push(4)
                 GoTo Continua
             End If
@@ -256,9 +256,9 @@ ESO_S1250_MENSAL_AQS_PRODUCAO:
         If fSeJaExisteTabela("ESO_S1250_MENSAL_AQS_PRODUCAO") Then
             If Not (fSeJaExisteColuna("ESO_S1250_MENSAL_AQS_PRODUCAO", "UltEvtCompet")) Then
                 sTabela = "Alterando ESO_S1250_MENSAL_AQS_PRODUCAO"
-                sSQL = "ALTER TABLE ESO_S1250_MENSAL_AQS_PRODUCAO" & sCampoNULL & sPula_Linha_Aspas
+                sSQL = "ALTER TABLE ESO_S1250_MENSAL_AQS_PRODUCAO" & sInc & sAP
                 sSQL = sSQL & "UltEvtCompet " & fTpDado(3, 0, False, 4)
-                sSQL = sSQL & sPula_Grupo_Aspas
+                sSQL = sSQL & sFP
                 pilhaRetorno.Push(5)
                 GoTo Continua
             End If
@@ -269,9 +269,9 @@ ESO_S1260_MENSAL_COM_PRODUCAO:
             If Not (fSeJaExisteColuna("ESO_S1260_MENSAL_COM_PRODUCAO", "UltEvtCompet")) Then
                 sTabela = "Alterando ESO_S1260_MENSAL_COM_PRODUCAO"
                 sSQL = "ALTER TABLE ESO_S1260_MENSAL_COM_PRODUCAO" &
-                    sCampoNULL & sPula_Linha_Aspas
+                    sInc & sAP
                 sSQL = sSQL & "UltEvtCompet " & fTpDado(3, 0, False, 4)
-                sSQL = sSQL & sPula_Grupo_Aspas
+                sSQL = sSQL & sFP
                 pilhaRetorno.Push(6)
                 GoTo Continua
             End If
@@ -281,9 +281,9 @@ ESO_S1270_CAD_TRAB_AVUL_NP:
         If fSeJaExisteTabela("ESO_S1270_CAD_TRAB_AVUL_NP") Then
             If Not (fSeJaExisteColuna("ESO_S1270_CAD_TRAB_AVUL_NP", "UltEvtCompet")) Then
                 sTabela = "Alterando ESO_S1270_CAD_TRAB_AVUL_NP"
-                sSQL = "ALTER TABLE ESO_S1270_CAD_TRAB_AVUL_NP" & sCampoNULL & sPula_Linha_Aspas
+                sSQL = "ALTER TABLE ESO_S1270_CAD_TRAB_AVUL_NP" & sInc & sAP
                 sSQL = sSQL & "UltEvtCompet " & fTpDado(3, 0, False, 4)
-                sSQL = sSQL & sPula_Grupo_Aspas
+                sSQL = sSQL & sFP
                 pilhaRetorno.Push(7)
                 GoTo Continua
             End If
@@ -293,9 +293,9 @@ ESO_S1280_INFO_COMPL_PERIODIC:
         If fSeJaExisteTabela("ESO_S1280_INFO_COMPL_PERIODIC") Then
             If Not (fSeJaExisteColuna("ESO_S1280_INFO_COMPL_PERIODIC", "UltEvtCompet")) Then
                 sTabela = "Alterando ESO_S1280_INFO_COMPL_PERIODIC"
-                sSQL = "ALTER TABLE ESO_S1280_INFO_COMPL_PERIODIC" & sCampoNULL & sPula_Linha_Aspas
+                sSQL = "ALTER TABLE ESO_S1280_INFO_COMPL_PERIODIC" & sInc & sAP
                 sSQL = sSQL & "UltEvtCompet " & fTpDado(3, 0, False, 4)
-                sSQL = sSQL & sPula_Grupo_Aspas
+                sSQL = sSQL & sFP
                 pilhaRetorno.Push(8)
                 GoTo Continua
             End If
@@ -305,9 +305,9 @@ ESO_S2299_REMUN:
         If fSeJaExisteTabela("ESO_S2299_REMUN") Then
             If Not (fSeJaExisteColuna("ESO_S2299_REMUN", "UltEvtCompet")) Then
                 sTabela = "Alterando ESO_S2299_REMUN"
-                sSQL = "ALTER TABLE ESO_S2299_REMUN" & sCampoNULL & sPula_Linha_Aspas
+                sSQL = "ALTER TABLE ESO_S2299_REMUN" & sInc & sAP
                 sSQL = sSQL & "UltEvtCompet " & fTpDado(3, 0, False, 4)
-                sSQL = sSQL & sPula_Grupo_Aspas
+                sSQL = sSQL & sFP
                 pilhaRetorno.Push(9)
                 GoTo Continua
             End If
@@ -317,9 +317,9 @@ ESO_S2399_REMUN:
         If fSeJaExisteTabela("ESO_S2399_REMUN") Then
             If Not (fSeJaExisteColuna("ESO_S2399_REMUN", "UltEvtCompet")) Then
                 sTabela = "Alterando ESO_S2399_REMUN"
-                sSQL = "ALTER TABLE ESO_S2399_REMUN" & sCampoNULL & sPula_Linha_Aspas
+                sSQL = "ALTER TABLE ESO_S2399_REMUN" & sInc & sAP
                 sSQL = sSQL & "UltEvtCompet " & fTpDado(3, 0, False, 4)
-                sSQL = sSQL & sPula_Grupo_Aspas
+                sSQL = sSQL & sFP
                 pilhaRetorno.Push(10)
                 GoTo Continua
             End If
@@ -329,9 +329,9 @@ ESO_CERTIFICADO_DIGITAL:
         If fSeJaExisteTabela("ESO_CERTIFICADO_DIGITAL") Then
             If Not (fSeJaExisteColuna("ESO_CERTIFICADO_DIGITAL", "ChaveCript")) Then
                 sTabela = "Alterando ESO_CERTIFICADO_DIGITAL"
-                sSQL = "ALTER TABLE ESO_CERTIFICADO_DIGITAL" & sCampoNULL & sPula_Linha_Aspas
+                sSQL = "ALTER TABLE ESO_CERTIFICADO_DIGITAL" & sInc & sAP
                 sSQL = sSQL & "ChaveCript " & fTpDado(10, 250, False, 4)
-                sSQL = sSQL & sPula_Grupo_Aspas
+                sSQL = sSQL & sFP
                 pilhaRetorno.Push(11)
                 GoTo Continua
             End If

@@ -50,15 +50,15 @@ Partial Module Pack2
 
 
         Dim sLogErro As String = ""
-        Dim sVariavel1 As String = ""
-        Dim sVariavel2 As String = ""
-        Dim sVariavel3 As String = ""
-        Dim sVariavel4 As String = ""
+        Dim sInc As String = ""
+        Dim sAlt As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
         Dim sTipoLogradDetalheAssunto As String = ""
         Dim sMunicipio_Nro_Cod As String = ""
         Dim sCodEstado As String = ""
 
-        InicializaVariaveis(sVariavel2, sVariavel1, sVariavel3, sVariavel4)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         'Update Tipo Logradouro e cod municipio
         'Recupera pessoatodas com matricula ativa e endereco nao nulo e campo Tp logradouro nulo
@@ -352,10 +352,10 @@ TrataErro:
         Dim iPos1, iPos2 As Int16
         Dim sBackupNomeTab As String = ""
         Dim sLogErro As String = ""
-        Dim sVariavel1 As String = ""
-        Dim sVariavel2 As String = ""
-        Dim sVariavel3 As String = ""
-        Dim sVariavel4 As String = ""
+        Dim sInc As String = ""
+        Dim sAlt As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -383,7 +383,7 @@ TrataErro:
 
         End If
 
-        InicializaVariaveis(sVariavel2, sVariavel1, sVariavel3, sVariavel4)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         ' The table is created only when it does not exist yet, so the update can be run again.
         If Not fSeJaExisteTabela("CST_TITULO_FORNECEDOR") Then

@@ -24,12 +24,12 @@ Partial Module Pack2
         Dim hRSPessoas1 As ADODB.Recordset
         Dim hRSPessoas As ADODB.Recordset
         Dim hRSData As ADODB.Recordset
-        Dim sManutencao As String
-        Dim sCampo As String
+        Dim sInc As String
+        Dim sAP As String
         Dim StatusProgresso As Double
         Dim StatusIncremento As Integer
-        Dim InicioTransacao As String
-        Dim TerminoTransacao As String
+        Dim sAlt As String
+        Dim sFP As String
         ' Pilha works as a return address for the shared ExcluiRegistros block. Every Push is
         ' followed at once by a jump to that block, and the block pops once. So between statements
         ' the stack holds at most one number, and nothing here ever nests deeper than that.
@@ -45,9 +45,9 @@ Partial Module Pack2
         ' the value passed is 500.
         StatusProgresso = 100
         StatusIncremento = 0
-        ' sManutencao, sCampo and TerminoTransacao are used by every ADD COLUMN statement below
+        ' sInc, sAP and sFP are used by every ADD COLUMN statement below
         ' and are not assigned anywhere else in this function.
-        Call InicializaVariaveis(InicioTransacao, sManutencao, sCampo, TerminoTransacao)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
         Call oProg.CR_SetProgresso("Verificação", StatusProgresso * 1)
         ' DoEvents lets the progress window paint before the tablespace dialog or the first
         ' statement takes over the thread.
@@ -90,9 +90,9 @@ Partial Module Pack2
         End If
 AlteraAprovacaoStatus:
         NomeTabela = "Alterando WEB_APROVACAO_STATUS"
-        sSQL = "ALTER TABLE WEB_APROVACAO_STATUS" & sManutencao & sCampo
+        sSQL = "ALTER TABLE WEB_APROVACAO_STATUS" & sInc & sAP
         sSQL = sSQL & "NroReq " & fTpDado(4, 0, True, 4) & " DEFAULT(0)"
-        sSQL = sSQL & TerminoTransacao
+        sSQL = sSQL & sFP
         Select Case mClasseBD
             Case enum_Classe_BD.en_Oracle
                 ' The order of these two Replace calls matters. Take a type text such as "INTEGER
@@ -311,13 +311,13 @@ AlteraCurso:
             GoTo CriaFormacao
         End If
 StatusCurso:
-        sSQL = "ALTER TABLE WEB_CRL_CURSO " & sManutencao & sCampo
+        sSQL = "ALTER TABLE WEB_CRL_CURSO " & sInc & sAP
         sSQL = sSQL & " Status " & fTpDado(3, 0, False, 0) & " DEFAULT(0)"
         ' The column definitions in this file are joined with no separator of their own, so the
         ' separator comes from fTpDado. For a single-column ALTER, every comma in the statement is
         ' removed. This suits only a column whose type text carries no comma of its own.
         sSQL = Replace(sSQL, ",", "")
-        sSQL = sSQL & TerminoTransacao
+        sSQL = sSQL & sFP
         Select Case mClasseBD
             Case enum_Classe_BD.en_Oracle
                 sSQL = Replace(sSQL, "NOT NULL", "DEFAULT 0")
@@ -506,13 +506,13 @@ AlteraFormacao:
             GoTo CriaIdiomas
         End If
 RequisFormacao:
-        sSQL = "ALTER TABLE WEB_CRL_FORMACAO_ESCOLAR " & sManutencao & sCampo
+        sSQL = "ALTER TABLE WEB_CRL_FORMACAO_ESCOLAR " & sInc & sAP
         ' The column is added with DEFAULT(0), which the per-database replaces below rewrite as in
         ' the other ADD COLUMN steps. Existing rows get CodPessoaRequis 0 before the new key that
         ' includes it is built.
         sSQL = sSQL & " CodPessoaRequis " & fTpDado(4, 0, True, 0) & " DEFAULT(0)"
         sSQL = Replace(sSQL, ",", "")
-        sSQL = sSQL & TerminoTransacao
+        sSQL = sSQL & sFP
         Select Case mClasseBD
             Case enum_Classe_BD.en_Oracle
                 sSQL = Replace(sSQL, "NOT NULL", "DEFAULT 0")
@@ -1221,12 +1221,12 @@ AlteraFerias:
             GoTo HistAprovacao
         End If
 SequencialFerias:
-        sSQL = "ALTER TABLE WEB_PROGRAMACAO_FERIAS" & sManutencao & sCampo
+        sSQL = "ALTER TABLE WEB_PROGRAMACAO_FERIAS" & sInc & sAP
         ' DEFAULT(1) gives every existing vacation row prfNroSequencial 1 when the column is
         ' added. On Oracle and Sybase it is rewritten by the same Replace pair used for the 0
         ' defaults, with 1 in place of 0.
         sSQL = sSQL & "prfNroSequencial " & fTpDado(3, 0, True, 4) & " DEFAULT(1)"
-        sSQL = sSQL & TerminoTransacao
+        sSQL = sSQL & sFP
         Select Case mClasseBD
             Case enum_Classe_BD.en_Oracle
                 sSQL = Replace(sSQL, "NOT NULL", "DEFAULT 1")

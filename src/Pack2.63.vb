@@ -20,10 +20,10 @@ Partial Module Pack2
 		Dim lErro As String = ""
 		Dim iCont As Short
 		Dim vPerc As Double
-		Dim lAuxSQL As String = ""
-		Dim xNomeTabelaNova As String = ""
-		Dim xDROPAddKey As String = ""
-		Dim xFlagAllocate As String = ""
+		Dim lInc As String = ""
+		Dim lAlt As String = ""
+		Dim lAP As String = ""
+		Dim lFP As String = ""
 		
 		With oProg
 			.CR_iAtivaGlobal = False
@@ -33,7 +33,7 @@ Partial Module Pack2
 		End With
 		vPerc = 100
 		iCont = 0
-		InicializaVariaveis(xNomeTabelaNova, lAuxSQL, xDROPAddKey, xFlagAllocate)
+		InicializaVariaveis(lAlt, lInc, lAP, lFP)
 		
 		'************** SEMPRE O MESMO PROCESSO ************************
 		oProg.CR_SetProgresso("Verificação", vPerc * 1) 'Se passar por aqui ok.
@@ -147,10 +147,10 @@ Chama_SQL:
 		Dim lErro As String = ""
 		Dim iCont As Short
 		Dim vPerc As Double
-		Dim lAuxSQL As String = ""
-		Dim xNomeTabelaNova As String = ""
-		Dim xDROPAddKey As String = ""
-		Dim xFlagAllocate As String = ""
+		Dim lInc As String = ""
+		Dim lAlt As String = ""
+		Dim lAP As String = ""
+		Dim lFP As String = ""
 		
 		With oProg
 			.CR_iAtivaGlobal = False
@@ -160,7 +160,7 @@ Chama_SQL:
 		End With
 		vPerc = 100 / 2
 		iCont = 0
-		InicializaVariaveis(xNomeTabelaNova, lAuxSQL, xDROPAddKey, xFlagAllocate)
+		InicializaVariaveis(lAlt, lInc, lAP, lFP)
 		
 		'************** SEMPRE O MESMO PROCESSO ************************
 		

@@ -40,7 +40,7 @@ Partial Module Pack2
 
         lsSQL = ""
 
-        Dim lsTable As String : Dim lsInitBra As String : Dim lsEndBra As String : Dim lsDefaultValue As String
+        Dim lsTable As String : Dim lsInc As String : Dim lsFP As String : Dim lsAP As String
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -69,7 +69,7 @@ Partial Module Pack2
         End If
 
         '------------------------------------------------------------------------------------------
-        InicializaVariaveis(lsTable, lsInitBra, lsDefaultValue, lsEndBra)
+        InicializaVariaveis(lsTable, lsInc, lsAP, lsFP)
 
         ' If the table already exists, the block is skipped and control falls into the next label,
         ' so a rerun only creates the tables still missing.
@@ -529,7 +529,7 @@ verifica_Erro:
 
         lsSQL = ""
 
-        Dim lsTable As String : Dim lsInitBra As String : Dim lsEndBra As String : Dim lsDefaultValue As String
+        Dim lsTable As String : Dim lsInc As String : Dim lsFP As String : Dim lsAP As String
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -554,7 +554,7 @@ verifica_Erro:
             End If
         End If
 
-        InicializaVariaveis(lsTable, lsInitBra, lsDefaultValue, lsEndBra)
+        InicializaVariaveis(lsTable, lsInc, lsAP, lsFP)
 
         ' These run before this pack's own steps. A message one of them returns ends this pack.
         fSvcPack777 = fSvcPack775()
@@ -566,7 +566,7 @@ verifica_Erro:
             ' holding only some of them would make the ALTER fail.
             If Not fSeJaExisteColuna("RAIS", "raiVincAprGrav") Then
                 lsProcesso = "Alterando RAIS"
-                lsSQL = "ALTER TABLE RAIS" & lsInitBra & lsDefaultValue
+                lsSQL = "ALTER TABLE RAIS" & lsInc & lsAP
 
                 'Vinculo de Aprendizagem Patrocínio Grave e Gratuito
                 lsSQL = lsSQL & "raiVincAprGrav " & fTpDado(cTpTexto, 1, fNuloPerm, 3)
@@ -577,7 +577,7 @@ verifica_Erro:
                 'Trabalho intermitente
                 lsSQL = lsSQL & "raiIdTrabInterm " & fTpDado(cTpTexto, 1, fNuloPerm, 4)
 
-                lsSQL = lsSQL & lsEndBra
+                lsSQL = lsSQL & lsFP
 
                 Tabelas.Push(1)
 
@@ -590,10 +590,10 @@ fSvcPack777C:
         '-----------------------------------------------------------------------------------------
         If Not fSeJaExisteColuna("GRATIF_PESSOA", "gpsDtFimVigencia") Then
             lsProcesso = "Alterando GRATIF_PESSOA"
-            lsSQL = "ALTER TABLE GRATIF_PESSOA" & lsInitBra & lsDefaultValue
+            lsSQL = "ALTER TABLE GRATIF_PESSOA" & lsInc & lsAP
             'Final da Vigência
             lsSQL = lsSQL & "gpsDtFimVigencia " & fTpDado(cTpData, , fNuloPerm, 2)
-            lsSQL = lsSQL & lsEndBra
+            lsSQL = lsSQL & lsFP
             ' There is no GoTo here. The block falls into fSvcPack777F below.
             Tabelas.Push(2)
         Else
@@ -672,7 +672,7 @@ verifica_Erro:
 
         lsSQL = ""
 
-        Dim lsTable As String : Dim lsInitBra As String : Dim lsEndBra As String : Dim lsDefaultValue As String
+        Dim lsTable As String : Dim lsInc As String : Dim lsFP As String : Dim lsAP As String
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -697,13 +697,13 @@ verifica_Erro:
             End If
         End If
 
-        InicializaVariaveis(lsTable, lsInitBra, lsDefaultValue, lsEndBra)
+        InicializaVariaveis(lsTable, lsInc, lsAP, lsFP)
 
         '-----------------------------------------------------------------------------------------
         If Not fSeJaExisteColuna("SIS_CONFIG_B1", "SLDServer") Then
 
             lsProcesso = "Alterando SIS_CONFIG_B1"
-            lsSQL = "ALTER TABLE SIS_CONFIG_B1" & lsInitBra & lsDefaultValue
+            lsSQL = "ALTER TABLE SIS_CONFIG_B1" & lsInc & lsAP
 
             'Servidor de licenças, porta
             lsSQL = lsSQL & "LicenseServerPort " & fTpDado(cTpTexto, 30, fNuloPerm, 3)
@@ -714,7 +714,7 @@ verifica_Erro:
             'Servidor do SLD, porta
             lsSQL = lsSQL & "SLDServerPort " & fTpDado(cTpTexto, 30, fNuloPerm, 4)
 
-            lsSQL = lsSQL & lsEndBra
+            lsSQL = lsSQL & lsFP
 
             Tabelas.Push(1)
 

@@ -23,10 +23,10 @@ Partial Module Pack2
         Dim mConfirmacao As String = ""
         Dim mProgPercent As Double
         Dim mProgCount As Short
-        Dim mCreateTable As String = ""
-        Dim mCreateField As String = ""
-        Dim mCreateOpen As String = ""
-        Dim mCreateClose As String = ""
+        Dim mAlt As String = ""
+        Dim mInc As String = ""
+        Dim mAP As String = ""
+        Dim mFP As String = ""
 
         'Inicializa os comandos que serão executados
         With oProg
@@ -52,7 +52,7 @@ Partial Module Pack2
             End If
         End If
 
-        InicializaVariaveis(mCreateTable, mCreateField, mCreateOpen, mCreateClose)
+        InicializaVariaveis(mAlt, mInc, mAP, mFP)
 
         ' The existence check lets the pack run again without failing on a column that was already
         ' added.
@@ -60,9 +60,9 @@ Partial Module Pack2
 
             mProcesso = "Alterando WEB_SOLIC_ALTERACAO_HORARIO"
 
-            mComando = "ALTER TABLE WEB_SOLIC_ALTERACAO_HORARIO" & mCreateField & mCreateOpen
+            mComando = "ALTER TABLE WEB_SOLIC_ALTERACAO_HORARIO" & mInc & mAP
             mComando = mComando & "sahDataRetorno " & fTpDado(8, 0, 0, 4)
-            mComando = mComando & mCreateClose
+            mComando = mComando & mFP
 
             mPassos.Push(1)
             GoTo Proximo
@@ -134,10 +134,10 @@ Proximo:
         Dim mConfirmacao As String = ""
         Dim mProgPercent As Double
         Dim mProgCount As Short
-        Dim mCreateTable As String = ""
-        Dim mCreateField As String = ""
-        Dim mCreateOpen As String = ""
-        Dim mCreateClose As String = ""
+        Dim mAlt As String = ""
+        Dim mInc As String = ""
+        Dim mAP As String = ""
+        Dim mFP As String = ""
 
         'Inicializa os comandos que serão executados
         With oProg
@@ -161,7 +161,7 @@ Proximo:
             End If
         End If
 
-        InicializaVariaveis(mCreateTable, mCreateField, mCreateOpen, mCreateClose)
+        InicializaVariaveis(mAlt, mInc, mAP, mFP)
 
         ' Only the first column is checked. Both are added in one ALTER, so its presence stands
         ' for the pair.
@@ -169,10 +169,10 @@ Proximo:
 
             mProcesso = "Alterando PESSOA_FIS_FUNC"
 
-            mComando = "ALTER TABLE PESSOA_FIS_FUNC" & mCreateField & mCreateOpen
+            mComando = "ALTER TABLE PESSOA_FIS_FUNC" & mInc & mAP
             mComando = mComando & "pffESTpRegTrabCedente " & fTpDado(3, 0, 0, 3)
             mComando = mComando & "pffESTpRegPrevCedente " & fTpDado(3, 0, 0, 4)
-            mComando = mComando & mCreateClose
+            mComando = mComando & mFP
 
             mPassos.Push(1)
             GoTo Proximo

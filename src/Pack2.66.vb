@@ -16,10 +16,10 @@ Partial Module Pack2
 		Dim sErro As String = ""
 		Dim sMsgErro As String = ""
 
-		Dim Inst As String = ""
-		Dim Vlr As String = ""
-		Dim Fld As String = ""
-		Dim CampoTexto As String = ""
+		Dim sInc As String = ""
+		Dim sAlt As String = ""
+		Dim sAP As String = ""
+		Dim sFP As String = ""
 
 		Dim iCancelado As Short
 		Dim dPercent As Double
@@ -57,7 +57,7 @@ Partial Module Pack2
 
 		' The ALTER TABLE statements below are built from these four fragments, so they must be
 		' filled before the first ALTER.
-		InicializaVariaveis(Vlr, Inst, Fld, CampoTexto)
+		InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
 
 		'#####################################################################################################################################################
@@ -69,10 +69,10 @@ Partial Module Pack2
 
 		If Not fSeJaExisteColuna("CES_CARGO", "ElegivelAvalCompet") Then
 			sTabela = "Alterando CES_CARGO"
-			sSql = "ALTER TABLE CES_CARGO" & Inst & Fld
+			sSql = "ALTER TABLE CES_CARGO" & sInc & sAP
 			sSql = sSql & "ElegivelAvalCompet " & fTpDado(3, 0, False, 3)
 			sSql = sSql & "ElegivelAvalMetas " & fTpDado(3, 0, False, 4)
-			sSql = sSql & CampoTexto
+			sSql = sSql & sFP
 
 			Executa(sSql, sErro, iCancelado, sTabela, dPercent, 0)
 
@@ -342,9 +342,9 @@ Partial Module Pack2
 
 		If Not fSeJaExisteColuna("ADC_COMPETENCIA_ITEM", "Desativada") Then
 			sTabela = "Atualizando ADC_COMPETENCIA_ITEM"
-			sSql = "ALTER TABLE ADC_COMPETENCIA_ITEM " & Inst & Fld
+			sSql = "ALTER TABLE ADC_COMPETENCIA_ITEM " & sInc & sAP
 			sSql = sSql & "Desativada " & fTpDado(3, 0, False, 4)
-			sSql = sSql & CampoTexto
+			sSql = sSql & sFP
 
 			Executa(sSql, sErro, iCancelado, sTabela, dPercent, 0)
 
@@ -355,9 +355,9 @@ Partial Module Pack2
 		'' Verificando o campo DataCriacao
 		If Not fSeJaExisteColuna("ADC_COMPETENCIA_ITEM", "DataCriacao") Then
 			sTabela = "Atualizando ADC_COMPETENCIA_ITEM"
-			sSql = "ALTER TABLE ADC_COMPETENCIA_ITEM " & Inst & Fld
+			sSql = "ALTER TABLE ADC_COMPETENCIA_ITEM " & sInc & sAP
 			sSql = sSql & "DataCriacao " & fTpDado(8, 0, False, 4)
-			sSql = sSql & CampoTexto
+			sSql = sSql & sFP
 
 			Executa(sSql, sErro, iCancelado, sTabela, dPercent, 0)
 
@@ -372,10 +372,10 @@ Partial Module Pack2
 		'' Verificando a coluna   PercentAting
 		If Not fSeJaExisteColuna("ADC_FICHA_TAB", "PercentAting") Then
 			sTabela = "Atualizando ADC_FICHA_TAB"
-			sSql = "ALTER TABLE ADC_FICHA_TAB " & Inst & Fld
+			sSql = "ALTER TABLE ADC_FICHA_TAB " & sInc & sAP
 			sSql = sSql & "PercentAting " & fTpDado(7, 0, False, 3)
 			sSql = sSql & "PercentAtingConsensual " & fTpDado(7, 0, False, 4)
-			sSql = sSql & CampoTexto
+			sSql = sSql & sFP
 
 			Executa(sSql, sErro, iCancelado, sTabela, dPercent, 0)
 
@@ -390,9 +390,9 @@ Partial Module Pack2
 		'' Verificando a coluna   Justificativa
 		If Not fSeJaExisteColuna("ADC_FICHA_TAB", "Justificativa") Then
 			sTabela = "Atualizando ADC_FICHA_TAB"
-			sSql = "ALTER TABLE ADC_FICHA_TAB " & Inst & Fld
+			sSql = "ALTER TABLE ADC_FICHA_TAB " & sInc & sAP
 			sSql = sSql & "Justificativa " & fTpDado(10, 250, False, 4)
-			sSql = sSql & CampoTexto
+			sSql = sSql & sFP
 
 			Executa(sSql, sErro, iCancelado, sTabela, dPercent, 0)
 
@@ -404,14 +404,14 @@ Partial Module Pack2
 		'' Alterando conteúdo do Campo CodConceitoSel e CodConceitoSelConsensual
 		If fSeJaExisteColuna("ADC_FICHA_TAB", "CodConceitoSel") Then
 			sTabela = "Alterando ADC_FICHA_TAB"
-			sSql = "ALTER TABLE ADC_FICHA_TAB" & Vlr & Fld
+			sSql = "ALTER TABLE ADC_FICHA_TAB" & sAlt & sAP
 			sSql = sSql & "CodConceitoSel " & fTpDado(4, 0, False, 2)
-			sSql = sSql & CampoTexto
+			sSql = sSql & sFP
 			Executa(sSql, sErro, iCancelado, sTabela, dPercent, 0)
 
-			sSql = "ALTER TABLE ADC_FICHA_TAB" & Vlr & Fld
+			sSql = "ALTER TABLE ADC_FICHA_TAB" & sAlt & sAP
 			sSql = sSql & "CodConceitoSelConsensual " & fTpDado(4, 0, False, 2)
-			sSql = sSql & CampoTexto
+			sSql = sSql & sFP
 			Executa(sSql, sErro, iCancelado, sTabela, dPercent, 0)
 		End If
 
@@ -487,9 +487,9 @@ Partial Module Pack2
 		'#####################################################################################################################################################
 		If Not fSeJaExisteColuna("ADC_TIPO_FICHAS", "NotificaAvaliador") Then
 			sTabela = "Alterando ADC_TIPO_FICHAS"
-			sSql = "ALTER TABLE ADC_TIPO_FICHAS" & Inst & Fld
+			sSql = "ALTER TABLE ADC_TIPO_FICHAS" & sInc & sAP
 			sSql = sSql & "NotificaAvaliador " & fTpDado(3, 0, False, 4)
-			sSql = sSql & CampoTexto
+			sSql = sSql & sFP
 			Executa(sSql, sErro, iCancelado, sTabela, dPercent, 0)
 
 			sSql = "UPDATE ADC_TIPO_FICHAS Set NotificaAvaliador = 0"
@@ -499,9 +499,9 @@ Partial Module Pack2
 
 		If Not fSeJaExisteColuna("WEB_ADC_COMPETENCIA_ITEM", "PesoItem") Then
 			sTabela = "Alterando WEB_ADC_COMPETENCIA_ITEM"
-			sSql = "ALTER TABLE WEB_ADC_COMPETENCIA_ITEM" & Inst & Fld
+			sSql = "ALTER TABLE WEB_ADC_COMPETENCIA_ITEM" & sInc & sAP
 			sSql = sSql & "PesoItem " & fTpDado(7, 0, False, 4)
-			sSql = sSql & CampoTexto
+			sSql = sSql & sFP
 			Executa(sSql, sErro, iCancelado, sTabela, dPercent, 0)
 		End If
 
@@ -546,11 +546,11 @@ Partial Module Pack2
 
 				Executa(sSql, sErro, iCancelado, sTabela, dPercent, 0)
 
-				sSql = "ALTER TABLE WEB_PROGRAMACAO_FERIAS" & Inst & Fld
+				sSql = "ALTER TABLE WEB_PROGRAMACAO_FERIAS" & sInc & sAP
 				' The new column is required and defaults to 1, so existing vacation rows get
 				' sequence 1 and fit the new key.
 				sSql = sSql & "prfNroSequencial " & fTpDado(3, 0, True, 4) & " DEFAULT(1)"
-				sSql = sSql & CampoTexto
+				sSql = sSql & sFP
 
 				Select Case mClasseBD
 

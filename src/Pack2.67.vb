@@ -25,10 +25,10 @@ Partial Module Pack2
         Dim vsReturn As String = ""
         Dim viRecord As Int16
         Dim viAuxNum As Double
-        Dim vsContraint As String = ""
-        Dim vsTableComentario As String = ""
-        Dim vsTableComentarioFim As String = ""
-        Dim vsConstraintPosic As String = ""
+        Dim vsInc As String = ""
+        Dim vsAlt As String = ""
+        Dim vsFP As String = ""
+        Dim vsAP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -54,13 +54,13 @@ Partial Module Pack2
         End If
         ' The four fragment strings passed here are the ones spliced into the ALTER statements
         ' below, so they must be set before any SQL is built.
-        InicializaVariaveis(vsTableComentario, vsContraint, vsConstraintPosic, vsTableComentarioFim)
+        InicializaVariaveis(vsAlt, vsInc, vsAP, vsFP)
 
         ' Only savObservacao1 is checked. All seven columns go out in one statement, so a table
         ' that already has only some of them is not handled separately.
         If Not fSeJaExisteColuna("SAU_AVALIACAO", "savObservacao1") Then
             vsFuncao = "Alterando SAU_AVALIACAO"
-            sSQL = "ALTER TABLE SAU_AVALIACAO" & vsContraint & vsConstraintPosic
+            sSQL = "ALTER TABLE SAU_AVALIACAO" & vsInc & vsAP
             sSQL = sSQL & "savObservacao1 " & fTpDado(eTipoDado.Caracter, 250, False, 3)
             sSQL = sSQL & "savObservacao2 " & fTpDado(eTipoDado.Caracter, 250, False, 3)
             sSQL = sSQL & "savObservacao3 " & fTpDado(eTipoDado.Caracter, 250, False, 3)
@@ -68,7 +68,7 @@ Partial Module Pack2
             sSQL = sSQL & "savObservacao5 " & fTpDado(eTipoDado.Caracter, 250, False, 3)
             sSQL = sSQL & "savObservacao6 " & fTpDado(eTipoDado.Caracter, 250, False, 3)
             sSQL = sSQL & "savObservacao7 " & fTpDado(eTipoDado.Caracter, 250, False, 4)
-            sSQL = sSQL & vsTableComentarioFim
+            sSQL = sSQL & vsFP
             vPilhaRetorno.Push(1)
             GoTo 3
         End If
@@ -139,10 +139,10 @@ Trata_Erro:
         Dim vsReturn As String = ""
         Dim viRecord As Int16
         Dim viAuxNum As Double
-        Dim vsContraint As String = ""
-        Dim vsTableComentario As String = ""
-        Dim vsTableComentarioFim As String = ""
-        Dim vsConstraintPosic As String = ""
+        Dim vsInc As String = ""
+        Dim vsAlt As String = ""
+        Dim vsFP As String = ""
+        Dim vsAP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -164,16 +164,16 @@ Trata_Erro:
                 Exit Function
             End If
         End If
-        InicializaVariaveis(vsTableComentario, vsContraint, vsConstraintPosic, vsTableComentarioFim)
+        InicializaVariaveis(vsAlt, vsInc, vsAP, vsFP)
         ' Runs only when insConsig7 already exists. Otherwise no column is added, and the flow
         ' goes straight to label 8.
         If fSeJaExisteColuna("ESO_S2299_REMUN", "insConsig7") Then
             ' vsFuncao is set once here, so every nrContr step reports this same text in progress
             ' and in error messages.
             vsFuncao = "Alterando ESO_S2299_REMUN"
-            sSQL = "ALTER TABLE ESO_S2299_REMUN" & vsTableComentario & vsConstraintPosic
+            sSQL = "ALTER TABLE ESO_S2299_REMUN" & vsAlt & vsAP
             sSQL = sSQL & "nrContr0 " & fTpDado(eTipoDado.Caracter, 60, False, 2)
-            sSQL = sSQL & vsTableComentarioFim
+            sSQL = sSQL & vsFP
             ' Each step pushes the label of the next step. Pushing 8 after nrContr7 leads to label
             ' 8 once all columns are done.
             vPilhaRetorno.Push(1)
@@ -182,45 +182,45 @@ Trata_Erro:
             GoTo 8
         End If
 1:
-        sSQL = "ALTER TABLE ESO_S2299_REMUN" & vsTableComentario & vsConstraintPosic
+        sSQL = "ALTER TABLE ESO_S2299_REMUN" & vsAlt & vsAP
         sSQL = sSQL & "nrContr1 " & fTpDado(eTipoDado.Caracter, 60, False, 2)
-        sSQL = sSQL & vsTableComentarioFim
+        sSQL = sSQL & vsFP
         vPilhaRetorno.Push(2)
         GoTo 10
 2:
-        sSQL = "ALTER TABLE ESO_S2299_REMUN" & vsTableComentario & vsConstraintPosic
+        sSQL = "ALTER TABLE ESO_S2299_REMUN" & vsAlt & vsAP
         sSQL = sSQL & "nrContr2 " & fTpDado(eTipoDado.Caracter, 60, False, 2)
-        sSQL = sSQL & vsTableComentarioFim
+        sSQL = sSQL & vsFP
         vPilhaRetorno.Push(3)
         GoTo 10
 3:
-        sSQL = "ALTER TABLE ESO_S2299_REMUN" & vsTableComentario & vsConstraintPosic
+        sSQL = "ALTER TABLE ESO_S2299_REMUN" & vsAlt & vsAP
         sSQL = sSQL & "nrContr3 " & fTpDado(eTipoDado.Caracter, 60, False, 2)
-        sSQL = sSQL & vsTableComentarioFim
+        sSQL = sSQL & vsFP
         vPilhaRetorno.Push(4)
         GoTo 10
 4:
-        sSQL = "ALTER TABLE ESO_S2299_REMUN" & vsTableComentario & vsConstraintPosic
+        sSQL = "ALTER TABLE ESO_S2299_REMUN" & vsAlt & vsAP
         sSQL = sSQL & "nrContr4 " & fTpDado(eTipoDado.Caracter, 60, False, 2)
-        sSQL = sSQL & vsTableComentarioFim
+        sSQL = sSQL & vsFP
         vPilhaRetorno.Push(5)
         GoTo 10
 5:
-        sSQL = "ALTER TABLE ESO_S2299_REMUN" & vsTableComentario & vsConstraintPosic
+        sSQL = "ALTER TABLE ESO_S2299_REMUN" & vsAlt & vsAP
         sSQL = sSQL & "nrContr5 " & fTpDado(eTipoDado.Caracter, 60, False, 2)
-        sSQL = sSQL & vsTableComentarioFim
+        sSQL = sSQL & vsFP
         vPilhaRetorno.Push(6)
         GoTo 10
 6:
-        sSQL = "ALTER TABLE ESO_S2299_REMUN" & vsTableComentario & vsConstraintPosic
+        sSQL = "ALTER TABLE ESO_S2299_REMUN" & vsAlt & vsAP
         sSQL = sSQL & "nrContr6 " & fTpDado(eTipoDado.Caracter, 60, False, 2)
-        sSQL = sSQL & vsTableComentarioFim
+        sSQL = sSQL & vsFP
         vPilhaRetorno.Push(7)
         GoTo 10
 7:
-        sSQL = "ALTER TABLE ESO_S2299_REMUN" & vsTableComentario & vsConstraintPosic
+        sSQL = "ALTER TABLE ESO_S2299_REMUN" & vsAlt & vsAP
         sSQL = sSQL & "nrContr7 " & fTpDado(eTipoDado.Caracter, 60, False, 2)
-        sSQL = sSQL & vsTableComentarioFim
+        sSQL = sSQL & vsFP
         vPilhaRetorno.Push(8)
         GoTo 10
 
@@ -297,10 +297,10 @@ Trata_Erro:
         Dim vsReturn As String = ""
         Dim viRecord As Int16
         Dim viAuxNum As Double
-        Dim vsContraint As String = ""
-        Dim vsTableComentario As String = ""
-        Dim vsTableComentarioFim As String = ""
-        Dim vsConstraintPosic As String = ""
+        Dim vsInc As String = ""
+        Dim vsAlt As String = ""
+        Dim vsFP As String = ""
+        Dim vsAP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -322,7 +322,7 @@ Trata_Erro:
                 Exit Function
             End If
         End If
-        InicializaVariaveis(vsTableComentario, vsContraint, vsConstraintPosic, vsTableComentarioFim)
+        InicializaVariaveis(vsAlt, vsInc, vsAP, vsFP)
         ' There is no existence check, so this runs on every call. Repeating it leaves the row
         ' with the same value.
         sSQL = "UPDATE PESSOA_FIS_FUNC set pffESMatrESocial = 0"
@@ -383,10 +383,10 @@ Trata_Erro:
         Dim vsReturn As String = ""
         Dim viRecord As Int16
         Dim viAuxNum As Double
-        Dim vsContraint As String = ""
-        Dim vsTableComentario As String = ""
-        Dim vsTableComentarioFim As String = ""
-        Dim vsConstraintPosic As String = ""
+        Dim vsInc As String = ""
+        Dim vsAlt As String = ""
+        Dim vsFP As String = ""
+        Dim vsAP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -408,7 +408,7 @@ Trata_Erro:
                 Exit Function
             End If
         End If
-        InicializaVariaveis(vsTableComentario, vsContraint, vsConstraintPosic, vsTableComentarioFim)
+        InicializaVariaveis(vsAlt, vsInc, vsAP, vsFP)
 
         'GHE_LOTACAO_CARGO
         If Not fSeJaExisteTabela("GHE_LOTACAO_CARGO") Then
@@ -489,10 +489,10 @@ Trata_Erro:
         Dim vsReturn As String = ""
         Dim viRecord As Int16
         Dim viAuxNum As Double
-        Dim vsContraint As String = ""
-        Dim vsTableComentario As String = ""
-        Dim vsTableComentarioFim As String = ""
-        Dim vsConstraintPosic As String = ""
+        Dim vsInc As String = ""
+        Dim vsAlt As String = ""
+        Dim vsFP As String = ""
+        Dim vsAP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -514,7 +514,7 @@ Trata_Erro:
                 Exit Function
             End If
         End If
-        InicializaVariaveis(vsTableComentario, vsContraint, vsConstraintPosic, vsTableComentarioFim)
+        InicializaVariaveis(vsAlt, vsInc, vsAP, vsFP)
 
         ' No WHERE clause and no existence check: every call removes all rows from each table.
         vsFuncao = "Excluindo GSE_CARGO"

@@ -44,10 +44,10 @@ Partial Module Pack2
 		' These four pieces are passed to InicializaVariaveis before any ALTER runs. After that
 		' they are spliced around the column list of every ALTER below, so that call must stay
 		' ahead of the first ALTER.
-		Dim mPalavraModify As String = ""
-		Dim mPalavraModifyAlter As String = ""
-		Dim mPalavraColumn As String = ""
-		Dim mCamposSaudeOcup As String = ""
+		Dim mAlt As String = ""
+		Dim mInc As String = ""
+		Dim mAP As String = ""
+		Dim mFP As String = ""
 
 		' Inicializar variaveis de tela utilizadas no processamento
 		oProg.CR_iAtivaGlobal = False
@@ -89,10 +89,10 @@ Partial Module Pack2
 		' Declarando variaveis utilizadas nos campos
 		' Acrescentados para Saúde Ocupacional 2018
 		'----------------------------------------------
-		Call InicializaVariaveis(mPalavraModify, _
-		mPalavraModifyAlter, _
-		mPalavraColumn, _
-		mCamposSaudeOcup _
+		Call InicializaVariaveis(mAlt, _
+		mInc, _
+		mAP, _
+		mFP _
 		)
 
 		' Criar nova tabela PROCDIAG
@@ -249,7 +249,7 @@ ID_INDEX_5:
 			' follows the same 3-then-4 pattern, so moving a column into last place means swapping
 			' those values.
 			mTextoEtapa = "Alterando SAU_LOT_CARGO_RISCO"
-			mSQL = "ALTER TABLE SAU_LOT_CARGO_RISCO" & mPalavraModifyAlter & mPalavraColumn
+			mSQL = "ALTER TABLE SAU_LOT_CARGO_RISCO" & mInc & mAP
 			mSQL = mSQL & "slrGerDescrAmbiente5 " & fTpDado(ServerString, 250, False, 3)
 			mSQL = mSQL & "slrGerDescrAmbiente6 " & fTpDado(ServerString, 250, False, 3)
 			mSQL = mSQL & "slrGerDescrAmbiente7 " & fTpDado(ServerString, 250, False, 3)
@@ -270,8 +270,8 @@ ID_INDEX_5:
 			mSQL = mSQL & "slrGerDescrAmbiente22 " & fTpDado(ServerString, 250, False, 3)
 			mSQL = mSQL & "slrGerDescrAmbiente23 " & fTpDado(ServerString, 250, False, 3)
 			mSQL = mSQL & "slrGerDescrAmbiente24 " & fTpDado(ServerString, 250, False, 4)
-			' Every ALTER ends with mCamposSaudeOcup, after the last column.
-			mSQL = mSQL & mCamposSaudeOcup
+			' Every ALTER ends with mFP, after the last column.
+			mSQL = mSQL & mFP
 			mPilhaRetorno.Push(7)
 			GoTo ExecutarSQL
 		End If
@@ -365,7 +365,7 @@ ID_INDEX_9:
 			' The guard checks emrDescrAmbiente5 only, but the same statement also adds
 			' emrDescrAmbiente4. The two are created together or not at all.
 			mTextoEtapa = "Alterando ESO_SAU_LOT_CARGO_RISCO"
-			mSQL = "ALTER TABLE ESO_SAU_LOT_CARGO_RISCO" & mPalavraModifyAlter & mPalavraColumn
+			mSQL = "ALTER TABLE ESO_SAU_LOT_CARGO_RISCO" & mInc & mAP
 			mSQL = mSQL & "emrDescrAmbiente4 " & fTpDado(ServerString, 250, False, 3)
 			mSQL = mSQL & "emrDescrAmbiente5 " & fTpDado(ServerString, 250, False, 3)
 			mSQL = mSQL & "emrDescrAmbiente6 " & fTpDado(ServerString, 250, False, 3)
@@ -386,7 +386,7 @@ ID_INDEX_9:
 			mSQL = mSQL & "emrDescrAmbiente21 " & fTpDado(ServerString, 250, False, 3)
 			mSQL = mSQL & "emrDescrAmbiente22 " & fTpDado(ServerString, 250, False, 3)
 			mSQL = mSQL & "emrDescrAmbiente23 " & fTpDado(ServerString, 250, False, 4)
-			mSQL = mSQL & mCamposSaudeOcup
+			mSQL = mSQL & mFP
 			mPilhaRetorno.Push(11)
 			GoTo ExecutarSQL
 		End If
@@ -498,24 +498,24 @@ ID_INDEX_13:
 			mTextoEtapa = "Alterando HIST_ACIDTRAB_DOENCA_OCUP"
 			' All three columns hinge on hacTpESInscLocal. hacCodESAmbLocal, the last one, passes
 			' 4.
-			mSQL = "ALTER TABLE HIST_ACIDTRAB_DOENCA_OCUP" & mPalavraModifyAlter & mPalavraColumn
+			mSQL = "ALTER TABLE HIST_ACIDTRAB_DOENCA_OCUP" & mInc & mAP
 			mSQL = mSQL & "hacTpESInscLocal " & fTpDado(ServerInt16, 0, False, 3)
 			mSQL = mSQL & "hacNrESInscLocal " & fTpDado(ServerString, 20, False, 3)
 			mSQL = mSQL & "hacCodESAmbLocal " & fTpDado(ServerString, 50, False, 4)
-			mSQL = mSQL & mCamposSaudeOcup
+			mSQL = mSQL & mFP
 			mPilhaRetorno.Push(15)
 			GoTo ExecutarSQL
 		End If
 ID_INDEX_14:
 
 		' Unlike the add steps, this one runs whenever hacEspLocAcid already exists, so it repeats
-		' on every run of the pack. It uses mPalavraModify instead of mPalavraModifyAlter to
+		' on every run of the pack. It uses mAlt instead of mInc to
 		' restate the existing column as 255 characters.
 		If fSeJaExisteColuna("HIST_ACIDTRAB_DOENCA_OCUP", "hacEspLocAcid") Then
 			mTextoEtapa = "Alterando HIST_ACIDTRAB_DOENCA_OCUP"
-			mSQL = "ALTER TABLE HIST_ACIDTRAB_DOENCA_OCUP" & mPalavraModify & mPalavraColumn
+			mSQL = "ALTER TABLE HIST_ACIDTRAB_DOENCA_OCUP" & mAlt & mAP
 			mSQL = mSQL & "hacEspLocAcid " & fTpDado(ServerString, 255, False, 2)
-			mSQL = mSQL & mCamposSaudeOcup
+			mSQL = mSQL & mFP
 			mPilhaRetorno.Push(16)
 			GoTo ExecutarSQL
 		End If
@@ -527,10 +527,10 @@ ID_INDEX_15:
 		If Not fSeJaExisteColuna("RGL_HIST_EXM_CAGED", "rheCodSeqlExame") Then
 			mTextoEtapa = "Alterando RGL_HIST_EXM_CAGED"
 			' Both columns hinge on rheCodSeqlExame.
-			mSQL = "ALTER TABLE RGL_HIST_EXM_CAGED" & mPalavraModifyAlter & mPalavraColumn
+			mSQL = "ALTER TABLE RGL_HIST_EXM_CAGED" & mInc & mAP
 			mSQL = mSQL & "rheCodSeqlExame " & fTpDado(ServerString, 20, False, 3)
 			mSQL = mSQL & "rheNmMedico " & fTpDado(ServerString, 70, False, 4)
-			mSQL = mSQL & mCamposSaudeOcup
+			mSQL = mSQL & mFP
 			mPilhaRetorno.Push(17)
 			GoTo ExecutarSQL
 		End If
@@ -669,11 +669,11 @@ ID_INDEX_19:
 		'------------------------------------------------------------------------------------------------
 		If Not fSeJaExisteColuna("EXAME_MEDICO_PESSOA", "expObsProcMedTerap1") Then
 			mTextoEtapa = "Alterando EXAME_MEDICO_PESSOA"
-			mSQL = "ALTER TABLE EXAME_MEDICO_PESSOA" & mPalavraModifyAlter & mPalavraColumn
+			mSQL = "ALTER TABLE EXAME_MEDICO_PESSOA" & mInc & mAP
 			mSQL = mSQL & "expObsProcMedTerap1 " & fTpDado(ServerString, 250, False, 3)
 			mSQL = mSQL & "expObsProcMedTerap2 " & fTpDado(ServerString, 250, False, 3)
 			mSQL = mSQL & "expObsProcMedTerap3 " & fTpDado(ServerString, 250, False, 4)
-			mSQL = mSQL & mCamposSaudeOcup
+			mSQL = mSQL & mFP
 			mSQL = mSQL
 			mPilhaRetorno.Push(21)
 			GoTo ExecutarSQL
@@ -685,11 +685,11 @@ ID_INDEX_20:
 		'------------------------------------------------------------------------------------------------
 		If Not fSeJaExisteColuna("SAU_MEDICO", "smdNIS") Then
 			mTextoEtapa = "Alterando SAU_MEDICO"
-			mSQL = "ALTER TABLE SAU_MEDICO" & mPalavraModifyAlter & mPalavraColumn
+			mSQL = "ALTER TABLE SAU_MEDICO" & mInc & mAP
 			' This single added column passes 2 as the fourth argument, where the other
 			' single-column adds pass 4.
 			mSQL = mSQL & "smdNIS " & fTpDado(ServerString, 255, False, 2)
-			mSQL = mSQL & mCamposSaudeOcup
+			mSQL = mSQL & mFP
 			mSQL = mSQL
 			mPilhaRetorno.Push(22)
 			GoTo ExecutarSQL
@@ -854,10 +854,10 @@ ID_INDEX_26:
 		If Not fSeJaExisteColuna("SAU_CAD_RISCO", "srsTpAval") Then
 			' Both columns hinge on srsTpAval.
 			mTextoEtapa = "Alterando SAU_CAD_RISCO"
-			mSQL = "ALTER TABLE SAU_CAD_RISCO" & mPalavraModifyAlter & mPalavraColumn
+			mSQL = "ALTER TABLE SAU_CAD_RISCO" & mInc & mAP
 			mSQL = mSQL & "srsTpAval " & fTpDado(ServerInt16, 0, False, 3)
 			mSQL = mSQL & "srsUnMed " & fTpDado(ServerInt16, 0, False, 4)
-			mSQL = mSQL & mCamposSaudeOcup
+			mSQL = mSQL & mFP
 			mPilhaRetorno.Push(28)
 			GoTo ExecutarSQL
 		End If
@@ -870,9 +870,9 @@ ID_INDEX_27:
 			' From here on, each single-column add has its own existence check. A table that
 			' already has some of these columns only gets the missing ones.
 			mTextoEtapa = "Alterando SAU_LOT_CARGO_RISCO"
-			mSQL = "ALTER TABLE SAU_LOT_CARGO_RISCO" & mPalavraModifyAlter & mPalavraColumn
+			mSQL = "ALTER TABLE SAU_LOT_CARGO_RISCO" & mInc & mAP
 			mSQL = mSQL & "slrGerIntensConcentrVlr " & fTpDado(ServerInt16, 0, False, 4)
-			mSQL = mSQL & mCamposSaudeOcup
+			mSQL = mSQL & mFP
 			mPilhaRetorno.Push(29)
 			GoTo ExecutarSQL
 		End If
@@ -883,9 +883,9 @@ ID_INDEX_28:
 		'-----------------------------------------------------------------------
 		If Not fSeJaExisteColuna("SAU_LOT_CARGO_RISCO", "slrHierarquiaMedProtColetiva") Then
 			mTextoEtapa = "Alterando SAU_LOT_CARGO_RISCO"
-			mSQL = "ALTER TABLE SAU_LOT_CARGO_RISCO" & mPalavraModifyAlter & mPalavraColumn
+			mSQL = "ALTER TABLE SAU_LOT_CARGO_RISCO" & mInc & mAP
 			mSQL = mSQL & "slrHierarquiaMedProtColetiva " & fTpDado(ServerInt16, 0, False, 4)
-			mSQL = mSQL & mCamposSaudeOcup
+			mSQL = mSQL & mFP
 			mPilhaRetorno.Push(30)
 			GoTo ExecutarSQL
 		End If
@@ -896,9 +896,9 @@ ID_INDEX_29:
 		'-----------------------------------------------------------------------
 		If Not fSeJaExisteColuna("SAU_LOT_CARGO_RISCO_PESS", "slrGerIntensConcentrVlr") Then
 			mTextoEtapa = "Alterando SAU_LOT_CARGO_RISCO_PESS"
-			mSQL = "ALTER TABLE SAU_LOT_CARGO_RISCO_PESS" & mPalavraModifyAlter & mPalavraColumn
+			mSQL = "ALTER TABLE SAU_LOT_CARGO_RISCO_PESS" & mInc & mAP
 			mSQL = mSQL & "slrGerIntensConcentrVlr " & fTpDado(ServerInt16, 0, False, 4)
-			mSQL = mSQL & mCamposSaudeOcup
+			mSQL = mSQL & mFP
 			mPilhaRetorno.Push(31)
 			GoTo ExecutarSQL
 		End If
@@ -909,9 +909,9 @@ ID_INDEX_30:
 		'-----------------------------------------------------------------------
 		If Not fSeJaExisteColuna("SAU_LOT_CARGO_RISCO_EQUIP", "sreESReqEPIManutencao") Then
 			mTextoEtapa = "Alterando SAU_LOT_CARGO_RISCO_EQUIP"
-			mSQL = "ALTER TABLE SAU_LOT_CARGO_RISCO_EQUIP" & mPalavraModifyAlter & mPalavraColumn
+			mSQL = "ALTER TABLE SAU_LOT_CARGO_RISCO_EQUIP" & mInc & mAP
 			mSQL = mSQL & "sreESReqEPIManutencao " & fTpDado(ServerInt16, 0, False, 4)
-			mSQL = mSQL & mCamposSaudeOcup
+			mSQL = mSQL & mFP
 			mPilhaRetorno.Push(32)
 			GoTo ExecutarSQL
 		End If
@@ -922,9 +922,9 @@ ID_INDEX_31:
 		'-----------------------------------------------------------------------
 		If Not fSeJaExisteColuna("SAU_LOT_CARGO_RISCO_EQUIP_PESS", "sreESReqEPIManutencao") Then
 			mTextoEtapa = "Alterando SAU_LOT_CARGO_RISCO_EQUIP_PESS"
-			mSQL = "ALTER TABLE SAU_LOT_CARGO_RISCO_EQUIP_PESS" & mPalavraModifyAlter & mPalavraColumn
+			mSQL = "ALTER TABLE SAU_LOT_CARGO_RISCO_EQUIP_PESS" & mInc & mAP
 			mSQL = mSQL & "sreESReqEPIManutencao " & fTpDado(ServerInt16, 0, False, 4)
-			mSQL = mSQL & mCamposSaudeOcup
+			mSQL = mSQL & mFP
 			mPilhaRetorno.Push(33)
 			GoTo ExecutarSQL
 		End If
@@ -935,9 +935,9 @@ ID_INDEX_32:
 		'-----------------------------------------------------------------------
 		If Not fSeJaExisteColuna("ESO_SAU_LOT_CARGO_RISCO_EPI", "emeESReqEPIManutencao") Then
 			mTextoEtapa = "Alterando ESO_SAU_LOT_CARGO_RISCO_EPI"
-			mSQL = "ALTER TABLE ESO_SAU_LOT_CARGO_RISCO_EPI" & mPalavraModifyAlter & mPalavraColumn
+			mSQL = "ALTER TABLE ESO_SAU_LOT_CARGO_RISCO_EPI" & mInc & mAP
 			mSQL = mSQL & "emeESReqEPIManutencao " & fTpDado(ServerInt16, 0, False, 4)
-			mSQL = mSQL & mCamposSaudeOcup
+			mSQL = mSQL & mFP
 			mPilhaRetorno.Push(34)
 			GoTo ExecutarSQL
 		End If
@@ -948,9 +948,9 @@ ID_INDEX_33:
 		'-----------------------------------------------------------------------
 		If Not fSeJaExisteColuna("ESO_SAU_LOT_CARGO_RISCO", "emrIntConcVlr") Then
 			mTextoEtapa = "Alterando ESO_SAU_LOT_CARGO_RISCO"
-			mSQL = "ALTER TABLE ESO_SAU_LOT_CARGO_RISCO" & mPalavraModifyAlter & mPalavraColumn
+			mSQL = "ALTER TABLE ESO_SAU_LOT_CARGO_RISCO" & mInc & mAP
 			mSQL = mSQL & "emrIntConcVlr " & fTpDado(ServerInt16, 0, False, 4)
-			mSQL = mSQL & mCamposSaudeOcup
+			mSQL = mSQL & mFP
 			mPilhaRetorno.Push(35)
 			GoTo ExecutarSQL
 		End If
@@ -961,9 +961,9 @@ ID_INDEX_34:
 		'-----------------------------------------------------------------------
 		If Not fSeJaExisteColuna("ESO_SAU_LOT_CARGO_RISCO", "emrHierarquiaMedProtColetiva") Then
 			mTextoEtapa = "Alterando ESO_SAU_LOT_CARGO_RISCO"
-			mSQL = "ALTER TABLE ESO_SAU_LOT_CARGO_RISCO" & mPalavraModifyAlter & mPalavraColumn
+			mSQL = "ALTER TABLE ESO_SAU_LOT_CARGO_RISCO" & mInc & mAP
 			mSQL = mSQL & "emrHierarquiaMedProtColetiva " & fTpDado(ServerInt16, 0, False, 4)
-			mSQL = mSQL & mCamposSaudeOcup
+			mSQL = mSQL & mFP
 			mPilhaRetorno.Push(36)
 			GoTo ExecutarSQL
 		End If
@@ -973,11 +973,11 @@ ID_INDEX_35:
 		If Not fSeJaExisteColuna("ESO_SAU_LOT_CARGO_RISCO", "emrinsalubridade") Then
 			' The three columns hinge on emrinsalubridade. emraposentEsp is last and passes 4.
 			mTextoEtapa = "Alterando ESO_SAU_LOT_CARGO_RISCO"
-			mSQL = "ALTER TABLE ESO_SAU_LOT_CARGO_RISCO" & mPalavraModifyAlter & mPalavraColumn
+			mSQL = "ALTER TABLE ESO_SAU_LOT_CARGO_RISCO" & mInc & mAP
 			mSQL = mSQL & "emrinsalubridade " & fTpDado(ServerInt16, 0, False, 3)
 			mSQL = mSQL & "emrpericulosidade " & fTpDado(ServerInt16, 0, False, 3)
 			mSQL = mSQL & "emraposentEsp " & fTpDado(ServerInt16, 0, False, 4)
-			mSQL = mSQL & mCamposSaudeOcup
+			mSQL = mSQL & mFP
 			mPilhaRetorno.Push(37)
 			GoTo ExecutarSQL
 		End If
@@ -1074,12 +1074,12 @@ ID_INDEX_39:
 		If Not fSeJaExisteColuna("SAU_PERFIL_PROF_RESP", "scrTpProfis") Then
 			' All four columns hinge on scrTpProfis.
 			mTextoEtapa = "Alterando SAU_PERFIL_PROF_RESP"
-			mSQL = "ALTER TABLE SAU_PERFIL_PROF_RESP" & mPalavraModifyAlter & mPalavraColumn
+			mSQL = "ALTER TABLE SAU_PERFIL_PROF_RESP" & mInc & mAP
 			mSQL = mSQL & "scrTpProfis " & fTpDado(ServerInt16, 0, False, 3)
 			mSQL = mSQL & "scrdscOC " & fTpDado(ServerString, 50, False, 3)
 			mSQL = mSQL & "scrCPF " & fTpDado(ServerString, 20, False, 3)
 			mSQL = mSQL & "scrHabilitado " & fTpDado(ServerInt16, 0, False, 4)
-			mSQL = mSQL & mCamposSaudeOcup
+			mSQL = mSQL & mFP
 			mPilhaRetorno.Push(41)
 			GoTo ExecutarSQL
 		End If
@@ -1090,9 +1090,9 @@ ID_INDEX_40:
 		'-----------------------------------------------------------------------
 		If Not fSeJaExisteColuna("TRN_DADO_INSTRUTOR", "ddiCodCBO") Then
 			mTextoEtapa = "Alterando TRN_DADO_INSTRUTOR"
-			mSQL = "ALTER TABLE TRN_DADO_INSTRUTOR" & mPalavraModifyAlter & mPalavraColumn
+			mSQL = "ALTER TABLE TRN_DADO_INSTRUTOR" & mInc & mAP
 			mSQL = mSQL & "ddiCodCBO " & fTpDado(ServerString, 10, False, 4)
-			mSQL = mSQL & mCamposSaudeOcup
+			mSQL = mSQL & mFP
 			mPilhaRetorno.Push(42)
 			GoTo ExecutarSQL
 		End If
@@ -1103,9 +1103,9 @@ ID_INDEX_41:
 		'-----------------------------------------------------------------------
 		If Not fSeJaExisteColuna("TRN_INSTRUTOR", "itrformProf") Then
 			mTextoEtapa = "Alterando TRN_INSTRUTOR"
-			mSQL = "ALTER TABLE TRN_INSTRUTOR" & mPalavraModifyAlter & mPalavraColumn
+			mSQL = "ALTER TABLE TRN_INSTRUTOR" & mInc & mAP
 			mSQL = mSQL & "itrformProf " & fTpDado(ServerString, 255, False, 4)
-			mSQL = mSQL & mCamposSaudeOcup
+			mSQL = mSQL & mFP
 			mPilhaRetorno.Push(43)
 			GoTo ExecutarSQL
 		End If
@@ -1119,7 +1119,7 @@ ID_INDEX_42:
 			' runs does Case 44 lead into the copy loop. The Else skips the copy, so a column that
 			' already exists is never refilled.
 			mTextoEtapa = "Alterando TREINAM_NR"
-			mSQL = "ALTER TABLE TREINAM_NR" & mPalavraModifyAlter & mPalavraColumn
+			mSQL = "ALTER TABLE TREINAM_NR" & mInc & mAP
 			mSQL = mSQL & "tnrcodTreiCap " & fTpDado(ServerString, 10, False, 3)
 			mSQL = mSQL & "tnrCargaHorariaDec " & fTpDado(ServerDecimal, 0, False, 3)
 			mSQL = mSQL & "tnrmodTreiCap " & fTpDado(ServerInt16, 0, False, 3)
@@ -1127,7 +1127,7 @@ ID_INDEX_42:
 			mSQL = mSQL & "tnrObservacao1 " & fTpDado(ServerString, 250, False, 3)
 			mSQL = mSQL & "tnrObservacao2 " & fTpDado(ServerString, 250, False, 3)
 			mSQL = mSQL & "tnrObservacao3 " & fTpDado(ServerString, 250, False, 4)
-			mSQL = mSQL & mCamposSaudeOcup
+			mSQL = mSQL & mFP
 			mPilhaRetorno.Push(44)
 			GoTo ExecutarSQL
 		Else
@@ -1166,14 +1166,14 @@ ID_INDEX_44:
 		'-----------------------------------------------------------------------
 		If Not fSeJaExisteColuna("TREINAM_NR", "tnrCodInstrutor1") Then
 			mTextoEtapa = "Alterando TREINAM_NR"
-			mSQL = "ALTER TABLE TREINAM_NR" & mPalavraModifyAlter & mPalavraColumn
+			mSQL = "ALTER TABLE TREINAM_NR" & mInc & mAP
 			' All five instructor columns hinge on tnrCodInstrutor1.
 			mSQL = mSQL & "tnrCodInstrutor1 " & fTpDado(ServerString, 8, False, 3)
 			mSQL = mSQL & "tnrCodInstrutor2 " & fTpDado(ServerString, 8, False, 3)
 			mSQL = mSQL & "tnrCodInstrutor3 " & fTpDado(ServerString, 8, False, 3)
 			mSQL = mSQL & "tnrCodInstrutor4 " & fTpDado(ServerString, 8, False, 3)
 			mSQL = mSQL & "tnrCodInstrutor5 " & fTpDado(ServerString, 8, False, 4)
-			mSQL = mSQL & mCamposSaudeOcup
+			mSQL = mSQL & mFP
 			mPilhaRetorno.Push(45)
 			GoTo ExecutarSQL
 		End If
@@ -1186,14 +1186,14 @@ ID_INDEX_45:
 			mTextoEtapa = "Alterando CRL_CURSO"
 			' Guarded by codTreiCap. The instructor columns are checked separately in the next
 			' step.
-			mSQL = "ALTER TABLE CRL_CURSO" & mPalavraModifyAlter & mPalavraColumn
+			mSQL = "ALTER TABLE CRL_CURSO" & mInc & mAP
 			mSQL = mSQL & "codTreiCap " & fTpDado(ServerString, 10, False, 3)
 			mSQL = mSQL & "modTreiCap " & fTpDado(ServerInt16, 0, False, 3)
 			mSQL = mSQL & "tpTreiCap " & fTpDado(ServerInt16, 0, False, 3)
 			mSQL = mSQL & "Observacao1 " & fTpDado(ServerString, 250, False, 3)
 			mSQL = mSQL & "Observacao2 " & fTpDado(ServerString, 250, False, 3)
 			mSQL = mSQL & "Observacao3 " & fTpDado(ServerString, 250, False, 4)
-			mSQL = mSQL & mCamposSaudeOcup
+			mSQL = mSQL & mFP
 			mPilhaRetorno.Push(46)
 			GoTo ExecutarSQL
 		End If
@@ -1204,13 +1204,13 @@ ID_INDEX_46:
 		'-----------------------------------------------------------------------
 		If Not fSeJaExisteColuna("CRL_CURSO", "CodInstrutor1") Then
 			mTextoEtapa = "Alterando CRL_CURSO"
-			mSQL = "ALTER TABLE CRL_CURSO" & mPalavraModifyAlter & mPalavraColumn
+			mSQL = "ALTER TABLE CRL_CURSO" & mInc & mAP
 			mSQL = mSQL & "CodInstrutor1 " & fTpDado(ServerString, 8, False, 3)
 			mSQL = mSQL & "CodInstrutor2 " & fTpDado(ServerString, 8, False, 3)
 			mSQL = mSQL & "CodInstrutor3 " & fTpDado(ServerString, 8, False, 3)
 			mSQL = mSQL & "CodInstrutor4 " & fTpDado(ServerString, 8, False, 3)
 			mSQL = mSQL & "CodInstrutor5 " & fTpDado(ServerString, 8, False, 4)
-			mSQL = mSQL & mCamposSaudeOcup
+			mSQL = mSQL & mFP
 			mPilhaRetorno.Push(47)
 			GoTo ExecutarSQL
 		End If
@@ -1221,12 +1221,12 @@ ID_INDEX_47:
 		'-----------------------------------------------------------------------
 		If Not fSeJaExisteColuna("TRN_CURSO", "crscodTreiCap") Then
 			mTextoEtapa = "Alterando TRN_CURSO"
-			mSQL = "ALTER TABLE TRN_CURSO" & mPalavraModifyAlter & mPalavraColumn
+			mSQL = "ALTER TABLE TRN_CURSO" & mInc & mAP
 			' All three columns hinge on crscodTreiCap.
 			mSQL = mSQL & "crscodTreiCap " & fTpDado(ServerString, 10, False, 3)
 			mSQL = mSQL & "crsmodTreiCap " & fTpDado(ServerInt16, 0, False, 3)
 			mSQL = mSQL & "crstpTreiCap " & fTpDado(ServerInt16, 0, False, 4)
-			mSQL = mSQL & mCamposSaudeOcup
+			mSQL = mSQL & mFP
 			mPilhaRetorno.Push(48)
 			GoTo ExecutarSQL
 		End If

@@ -22,10 +22,10 @@ Partial Module Pack2
         Dim sCmd As String = ""
         Dim iPercent As Short
         Dim iValor As Double
-        Dim sTabela As String = ""
-        Dim sVersao As String = ""
-        Dim sBanco As String = ""
-        Dim sTitulo As String = ""
+        Dim sInc As String = ""
+        Dim sAlt As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -53,16 +53,16 @@ Partial Module Pack2
             End If
         End If
 
-        Call InicializaVariaveis(sVersao, sTabela, sBanco, sTitulo)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         ' Steps that test with Not add a column only when it is missing, so running the pack again
         ' skips them. This step adds two columns in one statement.
         If Not fSeJaExisteColuna("FICHAFINANC_HEADER", "fihESMatrESocialTx") Then
             sStr = "Alterando FICHAFINANC_HEADER"
-            sSQL = "ALTER TABLE FICHAFINANC_HEADER" & sTabela & sBanco
+            sSQL = "ALTER TABLE FICHAFINANC_HEADER" & sInc & sAP
             sSQL = sSQL & "fihESMatrESocialTx " & fTpDado(10, 50, False, 3)
             sSQL = sSQL & "fihESMatrESocialAntTx " & fTpDado(10, 50, False, 4)
-            sSQL = sSQL & sTitulo
+            sSQL = sSQL & sFP
             PilhaRetorno.Push(1)
             GoTo NoResume
         End If
@@ -70,21 +70,21 @@ Partial Module Pack2
 Label0:
         If Not fSeJaExisteColuna("HIST_MOVIMENTACAO", "hmvESMatrESocialTx") Then
             sStr = "Alterando HIST_MOVIMENTACAO"
-            sSQL = "ALTER TABLE HIST_MOVIMENTACAO" & sTabela & sBanco
+            sSQL = "ALTER TABLE HIST_MOVIMENTACAO" & sInc & sAP
             sSQL = sSQL & "hmvESMatrESocialTx " & fTpDado(10, 50, False, 4)
-            sSQL = sSQL & sTitulo
+            sSQL = sSQL & sFP
             PilhaRetorno.Push(2)
             GoTo NoResume
         End If
 
 Label1:
-        ' These steps run only when the column already exists. They build on sVersao rather than
-        ' sTabela.
+        ' These steps run only when the column already exists. They build on sAlt rather than
+        ' sInc.
         If fSeJaExisteColuna("LOTE_INFO_ADM", "liaESMatriculaAnteriorTx") Then
             sStr = "Alterando LOTE_INFO_ADM"
-            sSQL = "ALTER TABLE LOTE_INFO_ADM" & sVersao & sBanco
+            sSQL = "ALTER TABLE LOTE_INFO_ADM" & sAlt & sAP
             sSQL = sSQL & "liaESMatriculaAnteriorTx " & fTpDado(10, 50, False, 2)
-            sSQL = sSQL & sTitulo
+            sSQL = sSQL & sFP
             PilhaRetorno.Push(3)
             GoTo NoResume
         End If
@@ -92,9 +92,9 @@ Label1:
 Label2:
         If fSeJaExisteColuna("LOTE_INFO_ADM", "liaESMatriculaCedenteTx") Then
             sStr = "Alterando LOTE_INFO_ADM"
-            sSQL = "ALTER TABLE LOTE_INFO_ADM" & sVersao & sBanco
+            sSQL = "ALTER TABLE LOTE_INFO_ADM" & sAlt & sAP
             sSQL = sSQL & "liaESMatriculaCedenteTx " & fTpDado(10, 50, False, 2)
-            sSQL = sSQL & sTitulo
+            sSQL = sSQL & sFP
             PilhaRetorno.Push(4)
             GoTo NoResume
         End If
@@ -102,9 +102,9 @@ Label2:
 Label3:
         If fSeJaExisteColuna("LOTE_INFO_ADM", "liaESMSMatricOrigemTx") Then
             sStr = "Alterando LOTE_INFO_ADM"
-            sSQL = "ALTER TABLE LOTE_INFO_ADM" & sVersao & sBanco
+            sSQL = "ALTER TABLE LOTE_INFO_ADM" & sAlt & sAP
             sSQL = sSQL & "liaESMSMatricOrigemTx " & fTpDado(10, 50, False, 2)
-            sSQL = sSQL & sTitulo
+            sSQL = sSQL & sFP
             PilhaRetorno.Push(5)
             GoTo NoResume
         End If
@@ -112,9 +112,9 @@ Label3:
 Label4:
         If fSeJaExisteColuna("LOTE_INFO_ADM", "liaESmatricTrabSubstituidoTx") Then
             sStr = "Alterando LOTE_INFO_ADM"
-            sSQL = "ALTER TABLE LOTE_INFO_ADM" & sVersao & sBanco
+            sSQL = "ALTER TABLE LOTE_INFO_ADM" & sAlt & sAP
             sSQL = sSQL & "liaESmatricTrabSubstituidoTx " & fTpDado(10, 50, False, 2)
-            sSQL = sSQL & sTitulo
+            sSQL = sSQL & sFP
             PilhaRetorno.Push(6)
             GoTo NoResume
         End If
@@ -122,9 +122,9 @@ Label4:
 Label5:
         If fSeJaExisteColuna("PESSOA_FIS_FUNC", "pffESMatriculaAnteriorTx") Then
             sStr = "Alterando PESSOA_FIS_FUNC"
-            sSQL = "ALTER TABLE PESSOA_FIS_FUNC" & sVersao & sBanco
+            sSQL = "ALTER TABLE PESSOA_FIS_FUNC" & sAlt & sAP
             sSQL = sSQL & "pffESMatriculaAnteriorTx " & fTpDado(10, 50, False, 2)
-            sSQL = sSQL & sTitulo
+            sSQL = sSQL & sFP
             PilhaRetorno.Push(7)
             GoTo NoResume
         End If
@@ -132,9 +132,9 @@ Label5:
 Label6:
         If fSeJaExisteColuna("PESSOA_FIS_FUNC", "pffESMatriculaCedenteTx") Then
             sStr = "Alterando PESSOA_FIS_FUNC"
-            sSQL = "ALTER TABLE PESSOA_FIS_FUNC" & sVersao & sBanco
+            sSQL = "ALTER TABLE PESSOA_FIS_FUNC" & sAlt & sAP
             sSQL = sSQL & "pffESMatriculaCedenteTx " & fTpDado(10, 50, False, 2)
-            sSQL = sSQL & sTitulo
+            sSQL = sSQL & sFP
             PilhaRetorno.Push(8)
             GoTo NoResume
         End If
@@ -142,9 +142,9 @@ Label6:
 Label7:
         If fSeJaExisteColuna("PESSOA_FIS_FUNC", "pffESMSMatricOrigemTx") Then
             sStr = "Alterando PESSOA_FIS_FUNC"
-            sSQL = "ALTER TABLE PESSOA_FIS_FUNC" & sVersao & sBanco
+            sSQL = "ALTER TABLE PESSOA_FIS_FUNC" & sAlt & sAP
             sSQL = sSQL & "pffESMSMatricOrigemTx " & fTpDado(10, 50, False, 2)
-            sSQL = sSQL & sTitulo
+            sSQL = sSQL & sFP
             PilhaRetorno.Push(9)
             GoTo NoResume
         End If
@@ -152,9 +152,9 @@ Label7:
 Label8:
         If fSeJaExisteColuna("PESSOA_FIS_FUNC", "pffESmatricTrabSubstituidoTx") Then
             sStr = "Alterando PESSOA_FIS_FUNC"
-            sSQL = "ALTER TABLE PESSOA_FIS_FUNC" & sVersao & sBanco
+            sSQL = "ALTER TABLE PESSOA_FIS_FUNC" & sAlt & sAP
             sSQL = sSQL & "pffESmatricTrabSubstituidoTx " & fTpDado(10, 50, False, 2)
-            sSQL = sSQL & sTitulo
+            sSQL = sSQL & sFP
             PilhaRetorno.Push(10)
             GoTo NoResume
         End If
@@ -162,9 +162,9 @@ Label8:
 Label9:
         If Not fSeJaExisteColuna("PESSOA_FIS_FUNC", "pffESMatrESocialTx") Then
             sStr = "Alterando PESSOA_FIS_FUNC"
-            sSQL = "ALTER TABLE PESSOA_FIS_FUNC" & sTabela & sBanco
+            sSQL = "ALTER TABLE PESSOA_FIS_FUNC" & sInc & sAP
             sSQL = sSQL & "pffESMatrESocialTx " & fTpDado(10, 50, False, 4)
-            sSQL = sSQL & sTitulo
+            sSQL = sSQL & sFP
             PilhaRetorno.Push(11)
             GoTo NoResume
         End If

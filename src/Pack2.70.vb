@@ -26,10 +26,10 @@ Partial Module Pack2
 		' and the control row, which run again every time.
 		Dim sSQL As String
 		Dim sSQLOracle As String
-		Dim sSQLAux1 As String
-		Dim sSQLAux2 As String
-		Dim sSQLAux3 As String
-		Dim sSQLAux4 As String
+		Dim sAlt As String
+		Dim sInc As String
+		Dim sFP As String
+		Dim sAP As String
 		Dim sProcesso As String
         Dim sErro As String
 
@@ -57,10 +57,10 @@ Partial Module Pack2
 		
 		sSQL = ""
 		sSQLOracle = ""
-		sSQLAux1 = ""
-		sSQLAux2 = ""
-		sSQLAux3 = ""
-		sSQLAux4 = ""
+		sAlt = ""
+		sInc = ""
+		sFP = ""
+		sAP = ""
         sErro = ""
 		sProcesso = ""
 		
@@ -100,17 +100,17 @@ Partial Module Pack2
 
         ' This fills the fragments used by every ALTER below. The arguments go in the order Aux1,
         ' Aux2, Aux4, Aux3, and each variable receives whatever is passed at its position. In this
-        ' function sSQLAux2 is used only where the column is still missing, and sSQLAux1 only
-        ' where the column already exists. Every ALTER then appends sSQLAux4, the column list and
-        ' sSQLAux3.
-        InicializaVariaveis(sSQLAux1, sSQLAux2, sSQLAux4, sSQLAux3)
+        ' function sInc is used only where the column is still missing, and sAlt only
+        ' where the column already exists. Every ALTER then appends sAP, the column list and
+        ' sFP.
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         ' Only indUGRPPS is checked. The five columns go in one statement, so they are treated as
         ' present or absent together.
         If Not fSeJaExisteColuna("ESO_S1000_TAB_EMPREGADOR", "indUGRPPS") Then
             sProcesso = "Alterando ESO_S1000_TAB_EMPREGADOR"
 
-            sSQL = "ALTER TABLE ESO_S1000_TAB_EMPREGADOR" & sSQLAux2 & sSQLAux4
+            sSQL = "ALTER TABLE ESO_S1000_TAB_EMPREGADOR" & sInc & sAP
             ' In every ALTER column list, the last fTpDado argument is 3 for each column except
             ' the last and 4 for the last. A single column uses 2, and columns inside CREATE TABLE
             ' use 0. Keep this pattern when adding, removing or reordering columns.
@@ -119,7 +119,7 @@ Partial Module Pack2
             sSQL = sSQL & "poderOP " & fTpDado(TPSMALLINT, 0, False, 3)
             sSQL = sSQL & "vrTetoRem " & fTpDado(TPDOUBLE, 0, False, 3)
             sSQL = sSQL & "prevComp " & fTpDado(TPCHAR, 1, False, 4)
-            sSQL = sSQL & sSQLAux3
+            sSQL = sSQL & sFP
             ' The resume label is the same place the If falls through to when the column already
             ' exists, so the next check is reached either way.
             PilhaRetorno.Push(1)
@@ -134,9 +134,9 @@ TrataAlter1:
             ' When it is missing, none of them runs. The statements are not checked one by one, so
             ' every run of the pack issues all 46 again while this column exists.
             sProcesso = "Alterando RUBRICA_ESOCIAL_PROCESSOS"
-            sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
+            sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sAlt & sAP
             sSQL = sSQL & "rubESNroProcessoINSS " & fTpDado(TPCHAR, 50, False, 2)
-            sSQL = sSQL & sSQLAux3
+            sSQL = sSQL & sFP
             PilhaRetorno.Push(2)
             GoTo TrataExecSQL
         Else
@@ -148,273 +148,273 @@ TrataAlter2:
         ' Each label from TrataAlter2 to TrataAlter46 holds one statement of the run and pushes
         ' the number of the label that follows it. A new statement in this run needs its own
         ' label, a push number not used anywhere else, and a matching Case.
-        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
+        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sAlt & sAP
         sSQL = sSQL & "rubESNroProcesso1INSS " & fTpDado(TPCHAR, 50, False, 2)
-        sSQL = sSQL & sSQLAux3
+        sSQL = sSQL & sFP
         PilhaRetorno.Push(3)
         GoTo TrataExecSQL
 TrataAlter3:
-        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
+        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sAlt & sAP
         sSQL = sSQL & "rubESNroProcesso2INSS " & fTpDado(TPCHAR, 50, False, 2)
-        sSQL = sSQL & sSQLAux3
+        sSQL = sSQL & sFP
         PilhaRetorno.Push(4)
         GoTo TrataExecSQL
 TrataAlter4:
-        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
+        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sAlt & sAP
         sSQL = sSQL & "rubESNroProcesso3INSS " & fTpDado(TPCHAR, 50, False, 2)
-        sSQL = sSQL & sSQLAux3
+        sSQL = sSQL & sFP
         PilhaRetorno.Push(5)
         GoTo TrataExecSQL
 TrataAlter5:
-        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
+        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sAlt & sAP
         sSQL = sSQL & "rubESNroProcesso4INSS " & fTpDado(TPCHAR, 50, False, 2)
-        sSQL = sSQL & sSQLAux3
+        sSQL = sSQL & sFP
         PilhaRetorno.Push(6)
         GoTo TrataExecSQL
 TrataAlter6:
-        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
+        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sAlt & sAP
         sSQL = sSQL & "rubESNroProcesso5INSS " & fTpDado(TPCHAR, 50, False, 2)
-        sSQL = sSQL & sSQLAux3
+        sSQL = sSQL & sFP
         PilhaRetorno.Push(7)
         GoTo TrataExecSQL
 TrataAlter7:
-        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
+        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sAlt & sAP
         sSQL = sSQL & "rubESNroProcesso6INSS " & fTpDado(TPCHAR, 50, False, 2)
-        sSQL = sSQL & sSQLAux3
+        sSQL = sSQL & sFP
         PilhaRetorno.Push(8)
         GoTo TrataExecSQL
 TrataAlter8:
-        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
+        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sAlt & sAP
         sSQL = sSQL & "rubESNroProcesso7INSS " & fTpDado(TPCHAR, 50, False, 2)
-        sSQL = sSQL & sSQLAux3
+        sSQL = sSQL & sFP
         PilhaRetorno.Push(9)
         GoTo TrataExecSQL
 TrataAlter9:
-        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
+        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sAlt & sAP
         sSQL = sSQL & "rubESNroProcesso8INSS " & fTpDado(TPCHAR, 50, False, 2)
-        sSQL = sSQL & sSQLAux3
+        sSQL = sSQL & sFP
         PilhaRetorno.Push(10)
         GoTo TrataExecSQL
 TrataAlter10:
-        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
+        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sAlt & sAP
         sSQL = sSQL & "rubESNroProcesso9INSS " & fTpDado(TPCHAR, 50, False, 2)
-        sSQL = sSQL & sSQLAux3
+        sSQL = sSQL & sFP
         PilhaRetorno.Push(11)
         GoTo TrataExecSQL
 TrataAlter11:
-        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
+        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sAlt & sAP
         sSQL = sSQL & "rubESNroProcesso10INSS " & fTpDado(TPCHAR, 50, False, 2)
-        sSQL = sSQL & sSQLAux3
+        sSQL = sSQL & sFP
         PilhaRetorno.Push(12)
         GoTo TrataExecSQL
 TrataAlter12:
-        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
+        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sAlt & sAP
         sSQL = sSQL & "rubESNroProcesso11INSS " & fTpDado(TPCHAR, 50, False, 2)
-        sSQL = sSQL & sSQLAux3
+        sSQL = sSQL & sFP
         PilhaRetorno.Push(13)
         GoTo TrataExecSQL
 TrataAlter13:
-        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
+        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sAlt & sAP
         sSQL = sSQL & "rubESNroProcesso12INSS " & fTpDado(TPCHAR, 50, False, 2)
-        sSQL = sSQL & sSQLAux3
+        sSQL = sSQL & sFP
         PilhaRetorno.Push(14)
         GoTo TrataExecSQL
 TrataAlter14:
-        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
+        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sAlt & sAP
         sSQL = sSQL & "rubESNroProcesso13INSS " & fTpDado(TPCHAR, 50, False, 2)
-        sSQL = sSQL & sSQLAux3
+        sSQL = sSQL & sFP
         PilhaRetorno.Push(15)
         GoTo TrataExecSQL
 TrataAlter15:
-        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
+        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sAlt & sAP
         sSQL = sSQL & "rubESNroProcesso14INSS " & fTpDado(TPCHAR, 50, False, 2)
-        sSQL = sSQL & sSQLAux3
+        sSQL = sSQL & sFP
         PilhaRetorno.Push(16)
         GoTo TrataExecSQL
 TrataAlter16:
-        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
+        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sAlt & sAP
         sSQL = sSQL & "rubESNroProcesso15INSS " & fTpDado(TPCHAR, 50, False, 2)
-        sSQL = sSQL & sSQLAux3
+        sSQL = sSQL & sFP
         PilhaRetorno.Push(17)
         GoTo TrataExecSQL
 TrataAlter17:
-        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
+        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sAlt & sAP
         sSQL = sSQL & "rubESNroProcessoIRRF " & fTpDado(TPCHAR, 50, False, 2)
-        sSQL = sSQL & sSQLAux3
+        sSQL = sSQL & sFP
         PilhaRetorno.Push(18)
         GoTo TrataExecSQL
 TrataAlter18:
-        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
+        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sAlt & sAP
         sSQL = sSQL & "rubESNroProcesso1IRRF " & fTpDado(TPCHAR, 50, False, 2)
-        sSQL = sSQL & sSQLAux3
+        sSQL = sSQL & sFP
         PilhaRetorno.Push(19)
         GoTo TrataExecSQL
 TrataAlter19:
-        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
+        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sAlt & sAP
         sSQL = sSQL & "rubESNroProcesso2IRRF " & fTpDado(TPCHAR, 50, False, 2)
-        sSQL = sSQL & sSQLAux3
+        sSQL = sSQL & sFP
         PilhaRetorno.Push(20)
         GoTo TrataExecSQL
 TrataAlter20:
-        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
+        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sAlt & sAP
         sSQL = sSQL & "rubESNroProcesso3IRRF " & fTpDado(TPCHAR, 50, False, 2)
-        sSQL = sSQL & sSQLAux3
+        sSQL = sSQL & sFP
         PilhaRetorno.Push(21)
         GoTo TrataExecSQL
 TrataAlter21:
-        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
+        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sAlt & sAP
         sSQL = sSQL & "rubESNroProcesso4IRRF " & fTpDado(TPCHAR, 50, False, 2)
-        sSQL = sSQL & sSQLAux3
+        sSQL = sSQL & sFP
         PilhaRetorno.Push(22)
         GoTo TrataExecSQL
 TrataAlter22:
-        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
+        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sAlt & sAP
         sSQL = sSQL & "rubESNroProcesso5IRRF " & fTpDado(TPCHAR, 50, False, 2)
-        sSQL = sSQL & sSQLAux3
+        sSQL = sSQL & sFP
         PilhaRetorno.Push(23)
         GoTo TrataExecSQL
 TrataAlter23:
-        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
+        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sAlt & sAP
         sSQL = sSQL & "rubESNroProcesso6IRRF " & fTpDado(TPCHAR, 50, False, 2)
-        sSQL = sSQL & sSQLAux3
+        sSQL = sSQL & sFP
         PilhaRetorno.Push(24)
         GoTo TrataExecSQL
 TrataAlter24:
-        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
+        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sAlt & sAP
         sSQL = sSQL & "rubESNroProcesso7IRRF " & fTpDado(TPCHAR, 50, False, 2)
-        sSQL = sSQL & sSQLAux3
+        sSQL = sSQL & sFP
         PilhaRetorno.Push(25)
         GoTo TrataExecSQL
 TrataAlter25:
-        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
+        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sAlt & sAP
         sSQL = sSQL & "rubESNroProcesso8IRRF " & fTpDado(TPCHAR, 50, False, 2)
-        sSQL = sSQL & sSQLAux3
+        sSQL = sSQL & sFP
         PilhaRetorno.Push(26)
         GoTo TrataExecSQL
 TrataAlter26:
-        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
+        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sAlt & sAP
         sSQL = sSQL & "rubESNroProcesso9IRRF " & fTpDado(TPCHAR, 50, False, 2)
-        sSQL = sSQL & sSQLAux3
+        sSQL = sSQL & sFP
         PilhaRetorno.Push(27)
         GoTo TrataExecSQL
 TrataAlter27:
-        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
+        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sAlt & sAP
         sSQL = sSQL & "rubESNroProcessoFGTS " & fTpDado(TPCHAR, 50, False, 2)
-        sSQL = sSQL & sSQLAux3
+        sSQL = sSQL & sFP
         PilhaRetorno.Push(28)
         GoTo TrataExecSQL
 TrataAlter28:
-        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
+        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sAlt & sAP
         sSQL = sSQL & "rubESNroProcesso1FGTS " & fTpDado(TPCHAR, 50, False, 2)
-        sSQL = sSQL & sSQLAux3
+        sSQL = sSQL & sFP
         PilhaRetorno.Push(29)
         GoTo TrataExecSQL
 TrataAlter29:
-        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
+        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sAlt & sAP
         sSQL = sSQL & "rubESNroProcesso2FGTS " & fTpDado(TPCHAR, 50, False, 2)
-        sSQL = sSQL & sSQLAux3
+        sSQL = sSQL & sFP
         PilhaRetorno.Push(30)
         GoTo TrataExecSQL
 TrataAlter30:
-        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
+        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sAlt & sAP
         sSQL = sSQL & "rubESNroProcesso3FGTS " & fTpDado(TPCHAR, 50, False, 2)
-        sSQL = sSQL & sSQLAux3
+        sSQL = sSQL & sFP
         PilhaRetorno.Push(31)
         GoTo TrataExecSQL
 TrataAlter31:
-        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
+        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sAlt & sAP
         sSQL = sSQL & "rubESNroProcesso4FGTS " & fTpDado(TPCHAR, 50, False, 2)
-        sSQL = sSQL & sSQLAux3
+        sSQL = sSQL & sFP
         PilhaRetorno.Push(32)
         GoTo TrataExecSQL
 TrataAlter32:
-        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
+        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sAlt & sAP
         sSQL = sSQL & "rubESNroProcesso5FGTS " & fTpDado(TPCHAR, 50, False, 2)
-        sSQL = sSQL & sSQLAux3
+        sSQL = sSQL & sFP
         PilhaRetorno.Push(33)
         GoTo TrataExecSQL
 TrataAlter33:
-        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
+        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sAlt & sAP
         sSQL = sSQL & "rubESNroProcesso6FGTS " & fTpDado(TPCHAR, 50, False, 2)
-        sSQL = sSQL & sSQLAux3
+        sSQL = sSQL & sFP
         PilhaRetorno.Push(34)
         GoTo TrataExecSQL
 TrataAlter34:
-        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
+        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sAlt & sAP
         sSQL = sSQL & "rubESNroProcesso7FGTS " & fTpDado(TPCHAR, 50, False, 2)
-        sSQL = sSQL & sSQLAux3
+        sSQL = sSQL & sFP
         PilhaRetorno.Push(35)
         GoTo TrataExecSQL
 TrataAlter35:
-        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
+        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sAlt & sAP
         sSQL = sSQL & "rubESNroProcesso8FGTS " & fTpDado(TPCHAR, 50, False, 2)
-        sSQL = sSQL & sSQLAux3
+        sSQL = sSQL & sFP
         PilhaRetorno.Push(36)
         GoTo TrataExecSQL
 TrataAlter36:
-        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
+        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sAlt & sAP
         sSQL = sSQL & "rubESNroProcesso9FGTS " & fTpDado(TPCHAR, 50, False, 2)
-        sSQL = sSQL & sSQLAux3
+        sSQL = sSQL & sFP
         PilhaRetorno.Push(37)
         GoTo TrataExecSQL
 TrataAlter37:
-        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
+        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sAlt & sAP
         sSQL = sSQL & "rubESNroProcessoSIND " & fTpDado(TPCHAR, 50, False, 2)
-        sSQL = sSQL & sSQLAux3
+        sSQL = sSQL & sFP
         PilhaRetorno.Push(38)
         GoTo TrataExecSQL
 TrataAlter38:
-        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
+        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sAlt & sAP
         sSQL = sSQL & "rubESNroProcesso1SIND " & fTpDado(TPCHAR, 50, False, 2)
-        sSQL = sSQL & sSQLAux3
+        sSQL = sSQL & sFP
         PilhaRetorno.Push(39)
         GoTo TrataExecSQL
 TrataAlter39:
-        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
+        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sAlt & sAP
         sSQL = sSQL & "rubESNroProcesso2SIND " & fTpDado(TPCHAR, 50, False, 2)
-        sSQL = sSQL & sSQLAux3
+        sSQL = sSQL & sFP
         PilhaRetorno.Push(40)
         GoTo TrataExecSQL
 TrataAlter40:
-        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
+        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sAlt & sAP
         sSQL = sSQL & "rubESNroProcesso3SIND " & fTpDado(TPCHAR, 50, False, 2)
-        sSQL = sSQL & sSQLAux3
+        sSQL = sSQL & sFP
         PilhaRetorno.Push(41)
         GoTo TrataExecSQL
 TrataAlter41:
-        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
+        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sAlt & sAP
         sSQL = sSQL & "rubESNroProcesso4SIND " & fTpDado(TPCHAR, 50, False, 2)
-        sSQL = sSQL & sSQLAux3
+        sSQL = sSQL & sFP
         PilhaRetorno.Push(42)
         GoTo TrataExecSQL
 TrataAlter42:
-        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
+        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sAlt & sAP
         sSQL = sSQL & "rubESNroProcesso5SIND " & fTpDado(TPCHAR, 50, False, 2)
-        sSQL = sSQL & sSQLAux3
+        sSQL = sSQL & sFP
         PilhaRetorno.Push(43)
         GoTo TrataExecSQL
 TrataAlter43:
-        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
+        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sAlt & sAP
         sSQL = sSQL & "rubESNroProcesso6SIND " & fTpDado(TPCHAR, 50, False, 2)
-        sSQL = sSQL & sSQLAux3
+        sSQL = sSQL & sFP
         PilhaRetorno.Push(44)
         GoTo TrataExecSQL
 TrataAlter44:
-        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
+        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sAlt & sAP
         sSQL = sSQL & "rubESNroProcesso7SIND " & fTpDado(TPCHAR, 50, False, 2)
-        sSQL = sSQL & sSQLAux3
+        sSQL = sSQL & sFP
         PilhaRetorno.Push(45)
         GoTo TrataExecSQL
 TrataAlter45:
-        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
+        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sAlt & sAP
         sSQL = sSQL & "rubESNroProcesso8SIND " & fTpDado(TPCHAR, 50, False, 2)
-        sSQL = sSQL & sSQLAux3
+        sSQL = sSQL & sFP
         PilhaRetorno.Push(46)
         GoTo TrataExecSQL
 TrataAlter46:
-        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux1 & sSQLAux4
+        sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sAlt & sAP
         sSQL = sSQL & "rubESNroProcesso9SIND " & fTpDado(TPCHAR, 50, False, 2)
-        sSQL = sSQL & sSQLAux3
+        sSQL = sSQL & sFP
         PilhaRetorno.Push(47)
         GoTo TrataExecSQL
 ' This point is reached both after the run of statements and directly when rubESNroProcesso15INSS
@@ -426,11 +426,11 @@ TrataAlter47:
         If Not fSeJaExisteColuna("RUBRICA", "rubESCPRP") Then
             sProcesso = "Alterando RUBRICA"
 
-            sSQL = "ALTER TABLE RUBRICA" & sSQLAux2 & sSQLAux4
+            sSQL = "ALTER TABLE RUBRICA" & sInc & sAP
             sSQL = sSQL & "rubESCPRP " & fTpDado(TPSMALLINT, 0, False, 3)
             sSQL = sSQL & "rubESCPRPProc " & fTpDado(TPSMALLINT, 0, False, 3)
             sSQL = sSQL & "rubEStetoRemun " & fTpDado(TPSMALLINT, 0, False, 4)
-            sSQL = sSQL & sSQLAux3
+            sSQL = sSQL & sFP
             PilhaRetorno.Push(48)
             GoTo TrataExecSQL
         End If
@@ -440,7 +440,7 @@ TrataAlter48:
         If Not fSeJaExisteColuna("RUBRICA_ESOCIAL_PROCESSOS", "rubESTipoProcessoRPPS") Then
             sProcesso = "Alterando RUBRICA_ESOCIAL_PROCESSOS"
 
-            sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSQLAux2 & sSQLAux4
+            sSQL = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sInc & sAP
             sSQL = sSQL & "rubESTipoProcessoRPPS " & fTpDado(TPSMALLINT, 0, False, 3)
             sSQL = sSQL & "rubESNroProcessoRPPS " & fTpDado(TPCHAR, 50, False, 3)
             sSQL = sSQL & "rubESExtDecProcessoRPPS " & fTpDado(TPSMALLINT, 0, False, 3)
@@ -471,7 +471,7 @@ TrataAlter48:
             sSQL = sSQL & "rubESTipoProcesso9RPPS " & fTpDado(TPSMALLINT, 0, False, 3)
             sSQL = sSQL & "rubESNroProcesso9RPPS " & fTpDado(TPCHAR, 50, False, 3)
             sSQL = sSQL & "rubESExtDecProcesso9RPPS " & fTpDado(TPSMALLINT, 0, False, 4)
-            sSQL = sSQL & sSQLAux3
+            sSQL = sSQL & sFP
             PilhaRetorno.Push(49)
             GoTo TrataExecSQL
         End If
@@ -480,9 +480,9 @@ TrataAlter49:
         If Not fSeJaExisteColuna("CES_CARGO", "CodCarreira") Then
             sProcesso = "Alterando CES_CARGO"
 
-            sSQL = "ALTER TABLE CES_CARGO" & sSQLAux2 & sSQLAux4
+            sSQL = "ALTER TABLE CES_CARGO" & sInc & sAP
             sSQL = sSQL & "CodCarreira " & fTpDado(TPCHAR, 8, False, 2)
-            sSQL = sSQL & sSQLAux3
+            sSQL = sSQL & sFP
             PilhaRetorno.Push(50)
             GoTo TrataExecSQL
         End If
@@ -493,7 +493,7 @@ TrataAlter50:
         If Not fSeJaExisteColuna("PESSOA_FIS_FUNC", "pffESProcJudSPIRRF") Then
             sProcesso = "Alterando PESSOA_FIS_FUNC"
 
-            sSQL = "ALTER TABLE PESSOA_FIS_FUNC" & sSQLAux2 & sSQLAux4
+            sSQL = "ALTER TABLE PESSOA_FIS_FUNC" & sInc & sAP
             sSQL = sSQL & "pffESProcJudSPIRRF " & fTpDado(TPSMALLINT, 0, False, 3)
             sSQL = sSQL & "pffESProcJudSPIRRFNro " & fTpDado(TPCHAR, 50, False, 3)
             sSQL = sSQL & "pffESProcJudSPRPPS " & fTpDado(TPSMALLINT, 0, False, 3)
@@ -507,7 +507,7 @@ TrataAlter50:
             sSQL = sSQL & "pffESIdCtrParcRem " & fTpDado(TPSMALLINT, 0, False, 3)
             sSQL = sSQL & "pffESDtCtrParcRem " & fTpDado(TPDATE, 0, False, 3)
             sSQL = sSQL & "pffESIdTetoRegGeral " & fTpDado(TPSMALLINT, 0, False, 4)
-            sSQL = sSQL & sSQLAux3
+            sSQL = sSQL & sFP
             PilhaRetorno.Push(51)
             GoTo TrataExecSQL
         End If
@@ -516,10 +516,10 @@ TrataAlter51:
         If Not fSeJaExisteColuna("HIST_AFASTAMENTO", "hafESIndCessao") Then
             sProcesso = "Alterando HIST_AFASTAMENTO"
 
-            sSQL = "ALTER TABLE HIST_AFASTAMENTO" & sSQLAux2 & sSQLAux4
+            sSQL = "ALTER TABLE HIST_AFASTAMENTO" & sInc & sAP
             sSQL = sSQL & "hafESIndCessao " & fTpDado(TPSMALLINT, 0, False, 3)
             sSQL = sSQL & "hafESDescrSitExerc " & fTpDado(TPCHAR, 255, False, 4)
-            sSQL = sSQL & sSQLAux3
+            sSQL = sSQL & sFP
             PilhaRetorno.Push(52)
             GoTo TrataExecSQL
         End If
@@ -530,9 +530,9 @@ TrataAlter52:
         If Not fSeJaExisteColuna("PESSOA_FIS_FUNC", "pffESIdRemCrgCedente") Then
             sProcesso = "Alterando PESSOA_FIS_FUNC"
 
-            sSQL = "ALTER TABLE PESSOA_FIS_FUNC" & sSQLAux2 & sSQLAux4
+            sSQL = "ALTER TABLE PESSOA_FIS_FUNC" & sInc & sAP
             sSQL = sSQL & "pffESIdRemCrgCedente " & fTpDado(TPSMALLINT, 0, False, 2)
-            sSQL = sSQL & sSQLAux3
+            sSQL = sSQL & sFP
             PilhaRetorno.Push(53)
             GoTo TrataExecSQL
         End If
@@ -541,10 +541,10 @@ TrataAlter53:
         If Not fSeJaExisteColuna("PESSOA_FISICA", "pfiESIncFisMen") Then
             sProcesso = "Alterando PESSOA_FISICA"
 
-            sSQL = "ALTER TABLE PESSOA_FISICA" & sSQLAux2 & sSQLAux4
+            sSQL = "ALTER TABLE PESSOA_FISICA" & sInc & sAP
             sSQL = sSQL & "pfiESIncFisMen " & fTpDado(TPSMALLINT, 0, False, 3)
             sSQL = sSQL & "pfiESDtIncFisMen " & fTpDado(TPDATE, 0, False, 4)
-            sSQL = sSQL & sSQLAux3
+            sSQL = sSQL & sFP
             PilhaRetorno.Push(54)
             GoTo TrataExecSQL
         End If
@@ -738,12 +738,12 @@ TrataCreate61:
 TrataCreate62:
 
         ' This runs whenever tpBenef exists, so every run of the pack issues this statement again.
-        ' Like the other statements on existing columns, it uses sSQLAux1.
+        ' Like the other statements on existing columns, it uses sAlt.
         If fSeJaExisteColuna("ESO_S1207_BEN_PREV_REC", "tpBenef") Then
             sProcesso = "Alterando ESO_S1207_BEN_PREV_REC"
-            sSQL = "ALTER TABLE ESO_S1207_BEN_PREV_REC" & sSQLAux1 & sSQLAux4
+            sSQL = "ALTER TABLE ESO_S1207_BEN_PREV_REC" & sAlt & sAP
             sSQL = sSQL & "tpBenef " & fTpDado(TPCHAR, 10, False, 2)
-            sSQL = sSQL & sSQLAux3
+            sSQL = sSQL & sFP
             PilhaRetorno.Push(63)
             GoTo TrataExecSQL
         End If
@@ -1341,7 +1341,7 @@ TrataCreate80:
         ' present or absent together.
         If Not fSeJaExisteColuna("ESO_S1010_TAB_RUBRICA", "extDecisaoCPRP16") Then
             sProcesso = "Alterando ESO_S1010_TAB_RUBRICA"
-            sSQL = "ALTER TABLE ESO_S1010_TAB_RUBRICA" & sSQLAux2 & sSQLAux4
+            sSQL = "ALTER TABLE ESO_S1010_TAB_RUBRICA" & sInc & sAP
             sSQL = sSQL & "codIncCPRP " & fTpDado(TPCHAR, 2, False, 3)
             sSQL = sSQL & "tetoRemun " & fTpDado(TPCHAR, 1, False, 3)
             sSQL = sSQL & "tpProcessoCPRP1 " & fTpDado(TPCHAR, 1, False, 3)
@@ -1392,7 +1392,7 @@ TrataCreate80:
             sSQL = sSQL & "tpProcessoCPRP16 " & fTpDado(TPCHAR, 1, False, 3)
             sSQL = sSQL & "nrProcessoCPRP16 " & fTpDado(TPCHAR, 50, False, 3)
             sSQL = sSQL & "extDecisaoCPRP16 " & fTpDado(TPSMALLINT, 0, False, 4)
-            sSQL = sSQL & sSQLAux3
+            sSQL = sSQL & sFP
             PilhaRetorno.Push(81)
             GoTo TrataExecSQL
         End If
@@ -1401,9 +1401,9 @@ TrataCreate81:
         ' In this table codCarreira is 30 characters, while CES_CARGO.CodCarreira above is 8.
         If Not fSeJaExisteColuna("ESO_S1030_TAB_CARGO", "codCarreira") Then
             sProcesso = "Alterando ESO_S1030_TAB_CARGO"
-            sSQL = "ALTER TABLE ESO_S1030_TAB_CARGO" & sSQLAux2 & sSQLAux4
+            sSQL = "ALTER TABLE ESO_S1030_TAB_CARGO" & sInc & sAP
             sSQL = sSQL & "codCarreira " & fTpDado(TPCHAR, 30, False, 2)
-            sSQL = sSQL & sSQLAux3
+            sSQL = sSQL & sFP
             PilhaRetorno.Push(82)
             GoTo TrataExecSQL
         End If

@@ -21,10 +21,10 @@ Partial Module Pack2
         Dim mMsgErro As String = ""
         Dim miProg As Short
         Dim mr1 As Double
-        Dim mTituloStd As String = ""
-        Dim mAlterStd As String = ""
-        Dim mInicioAlter As String = ""
-        Dim mFimAlter As String = ""
+        Dim mInc As String = ""
+        Dim mFP As String = ""
+        Dim mAlt As String = ""
+        Dim mAP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -55,7 +55,7 @@ Partial Module Pack2
             End If
         End If
 
-        InicializaVariaveis(mInicioAlter, mTituloStd, mFimAlter, mAlterStd)
+        InicializaVariaveis(mAlt, mInc, mAP, mFP)
 
         ' A SIS_LIC_CONT without slcNroLicenca is dropped, so the check at Retorno1 finds no table
         ' and recreates it with the column. DROP TABLE discards the rows it held.
@@ -205,10 +205,10 @@ ExecutaSQL:
         Dim mMsgErro As String = ""
         Dim miProg As Short
         Dim mr1 As Double
-        Dim mTituloStd As String = ""
-        Dim mAlterStd As String = ""
-        Dim mInicioAlter As String = ""
-        Dim mFimAlter As String = ""
+        Dim mInc As String = ""
+        Dim mFP As String = ""
+        Dim mAlt As String = ""
+        Dim mAP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -234,17 +234,17 @@ ExecutaSQL:
             End If
         End If
 
-        ' Sets mInicioAlter, mTituloStd, mFimAlter and mAlterStd, which every ALTER below is built
+        ' Sets mAlt, mInc, mAP and mFP, which every ALTER below is built
         ' from, so it has to run first.
-        InicializaVariaveis(mInicioAlter, mTituloStd, mFimAlter, mAlterStd)
+        InicializaVariaveis(mAlt, mInc, mAP, mFP)
 
         ' Runs whenever the column exists. Its current size is not checked, so the ALTER is issued
         ' on every run of this update. A missing column is left alone.
         If fSeJaExisteColuna("ESO_CAD_TRABALHADOR", "codJornadaDiaVarTFix") Then
             mTabela = "Alterando ESO_CAD_TRABALHADOR"
-            mSQL = "ALTER TABLE ESO_CAD_TRABALHADOR" & mInicioAlter & mFimAlter
+            mSQL = "ALTER TABLE ESO_CAD_TRABALHADOR" & mAlt & mAP
             mSQL = mSQL & "codJornadaDiaVarTFix " & fTpDado(10, 250, False, 2)
-            mSQL = mSQL & mAlterStd
+            mSQL = mSQL & mFP
 
             mRetorno.Push(1)
             GoTo ExecutaSQL
@@ -312,10 +312,10 @@ ExecutaSQL:
         Dim mMsgErro As String = ""
         Dim miProg As Short
         Dim mr1 As Double
-        Dim mTituloStd As String = ""
-        Dim mAlterStd As String = ""
-        Dim mInicioAlter As String = ""
-        Dim mFimAlter As String = ""
+        Dim mInc As String = ""
+        Dim mFP As String = ""
+        Dim mAlt As String = ""
+        Dim mAP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -341,13 +341,13 @@ ExecutaSQL:
             End If
         End If
 
-        InicializaVariaveis(mInicioAlter, mTituloStd, mFimAlter, mAlterStd)
+        InicializaVariaveis(mAlt, mInc, mAP, mFP)
 
         If fSeJaExisteColuna("ESO_S1010_TAB_RUBRICA", "ChaveAlteracao") Then
             mTabela = "Alterando ESO_S1010_TAB_RUBRICA"
-            mSQL = "ALTER TABLE ESO_S1010_TAB_RUBRICA" & mInicioAlter & mFimAlter
+            mSQL = "ALTER TABLE ESO_S1010_TAB_RUBRICA" & mAlt & mAP
             mSQL = mSQL & "ChaveAlteracao " & fTpDado(10, 250, False, 2)
-            mSQL = mSQL & mAlterStd
+            mSQL = mSQL & mFP
 
             mRetorno.Push(1)
             GoTo ExecutaSQL
@@ -357,9 +357,9 @@ Retorno1:
         ' This is the same alter as in fSvcPack785, so running both updates issues it twice.
         If fSeJaExisteColuna("ESO_CAD_TRABALHADOR", "codJornadaDiaVarTFix") Then
             mTabela = "Alterando ESO_CAD_TRABALHADOR"
-            mSQL = "ALTER TABLE ESO_CAD_TRABALHADOR" & mInicioAlter & mFimAlter
+            mSQL = "ALTER TABLE ESO_CAD_TRABALHADOR" & mAlt & mAP
             mSQL = mSQL & "codJornadaDiaVarTFix " & fTpDado(10, 250, False, 2)
-            mSQL = mSQL & mAlterStd
+            mSQL = mSQL & mFP
 
             mRetorno.Push(2)
             GoTo ExecutaSQL
@@ -368,11 +368,11 @@ Retorno1:
 Retorno2:
         If fSeJaExisteColuna("ESO_CAD_TRABALHADOR", "tpRegTrabCedente") = False Then
             mTabela = "Alterando ESO_CAD_TRABALHADOR"
-            ' Adding a column uses mTituloStd as the prefix, whereas redefining an existing one
-            ' uses mInicioAlter.
-            mSQL = "ALTER TABLE ESO_CAD_TRABALHADOR" & mTituloStd & mFimAlter
+            ' Adding a column uses mInc as the prefix, whereas redefining an existing one
+            ' uses mAlt.
+            mSQL = "ALTER TABLE ESO_CAD_TRABALHADOR" & mInc & mAP
             mSQL = mSQL & "tpRegTrabCedente " & fTpDado(3, 0, False, 2)
-            mSQL = mSQL & mAlterStd
+            mSQL = mSQL & mFP
 
             mRetorno.Push(3)
             GoTo ExecutaSQL
@@ -381,9 +381,9 @@ Retorno2:
 Retorno3:
         If fSeJaExisteColuna("ESO_CAD_TRABALHADOR", "tpRegPrevCedente") = False Then
             mTabela = "Alterando ESO_CAD_TRABALHADOR"
-            mSQL = "ALTER TABLE ESO_CAD_TRABALHADOR" & mTituloStd & mFimAlter
+            mSQL = "ALTER TABLE ESO_CAD_TRABALHADOR" & mInc & mAP
             mSQL = mSQL & "tpRegPrevCedente " & fTpDado(3, 0, False, 2)
-            mSQL = mSQL & mAlterStd
+            mSQL = mSQL & mFP
 
             mRetorno.Push(4)
             GoTo ExecutaSQL
@@ -392,9 +392,9 @@ Retorno3:
 Retorno4:
         If fSeJaExisteColuna("ESO_CAD_TRABALHADOR", "DtEf") = False Then
             mTabela = "Alterando ESO_CAD_TRABALHADOR"
-            mSQL = "ALTER TABLE ESO_CAD_TRABALHADOR" & mTituloStd & mFimAlter
+            mSQL = "ALTER TABLE ESO_CAD_TRABALHADOR" & mInc & mAP
             mSQL = mSQL & "DtEf " & fTpDado(8, 0, False, 2)
-            mSQL = mSQL & mAlterStd
+            mSQL = mSQL & mFP
 
             mRetorno.Push(5)
             GoTo ExecutaSQL
@@ -403,9 +403,9 @@ Retorno4:
 Retorno5:
         If fSeJaExisteColuna("ESO_CAD_TRABALHADOR", "DscAlt") = False Then
             mTabela = "Alterando ESO_CAD_TRABALHADOR"
-            mSQL = "ALTER TABLE ESO_CAD_TRABALHADOR" & mTituloStd & mFimAlter
+            mSQL = "ALTER TABLE ESO_CAD_TRABALHADOR" & mInc & mAP
             mSQL = mSQL & "DscAlt " & fTpDado(10, 150, False, 2)
-            mSQL = mSQL & mAlterStd
+            mSQL = mSQL & mFP
 
             mRetorno.Push(6)
             GoTo ExecutaSQL
@@ -416,12 +416,12 @@ Retorno6:
         ' exists, JustProrr2 to JustProrr4 are not added here even when missing.
         If fSeJaExisteColuna("ESO_CAD_TRABALHADOR", "JustProrr1") = False Then
             mTabela = "Alterando ESO_CAD_TRABALHADOR"
-            mSQL = "ALTER TABLE ESO_CAD_TRABALHADOR" & mTituloStd & mFimAlter
+            mSQL = "ALTER TABLE ESO_CAD_TRABALHADOR" & mInc & mAP
             mSQL = mSQL & "JustProrr1 " & fTpDado(10, 250, False, 3)
             mSQL = mSQL & "JustProrr2 " & fTpDado(10, 250, False, 3)
             mSQL = mSQL & "JustProrr3 " & fTpDado(10, 250, False, 3)
             mSQL = mSQL & "JustProrr4 " & fTpDado(10, 249, False, 4)
-            mSQL = mSQL & mAlterStd
+            mSQL = mSQL & mFP
 
             mRetorno.Push(7)
             GoTo ExecutaSQL
@@ -430,9 +430,9 @@ Retorno6:
 Retorno7:
         If fSeJaExisteColuna("ESO_CAD_TRABALHADOR", "mtvAlter") = False Then
             mTabela = "Alterando ESO_CAD_TRABALHADOR"
-            mSQL = "ALTER TABLE ESO_CAD_TRABALHADOR" & mTituloStd & mFimAlter
+            mSQL = "ALTER TABLE ESO_CAD_TRABALHADOR" & mInc & mAP
             mSQL = mSQL & "mtvAlter " & fTpDado(3, 0, False, 2)
-            mSQL = mSQL & mAlterStd
+            mSQL = mSQL & mFP
 
             mRetorno.Push(8)
             GoTo ExecutaSQL

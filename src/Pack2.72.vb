@@ -21,9 +21,9 @@ Partial Module Pack2
         On Error GoTo Erro_Atualiza_SvcPack787
 
         Dim nPosicao2 As Short
-        Dim ProcessoEmExecucao As String = "", BD_TabelaTmp As String = "", NomeTabela As String = ""
+        Dim ProcessoEmExecucao As String = "", sAP As String = "", NomeTabela As String = ""
         Dim nPos As Short, Sql As String = "", Msg As String = ""
-        Dim BD_TabelaOriginal As String = "", BD_Trans As String = "", BD_SetPermissaoDrop As String = ""
+        Dim sAlt As String = "", sInc As String = "", sFP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -54,15 +54,15 @@ Partial Module Pack2
         End If
 
         '@195 - c
-        InicializaVariaveis(BD_TabelaOriginal, BD_Trans, BD_TabelaTmp, BD_SetPermissaoDrop)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         ' Each block is keyed on its first column only. If that column already exists, none of the
         ' block's columns are added, which makes a rerun skip the block.
         If Not fSeJaExisteColuna("ESO_S1070_TAB_PROCESSO", "observacao") Then
             ProcessoEmExecucao = "Alterando ESO_S1070_TAB_PROCESSO"
-            Sql = "ALTER TABLE ESO_S1070_TAB_PROCESSO" & BD_Trans & BD_TabelaTmp
+            Sql = "ALTER TABLE ESO_S1070_TAB_PROCESSO" & sInc & sAP
             Sql = Sql & "observacao " & fTpDado(10, 255, False, 2)
-            Sql = Sql & BD_SetPermissaoDrop
+            Sql = Sql & sFP
             ' The pushed number tells the executor which label to resume at once the statement has
             ' run.
             vProx.Push(1)
@@ -71,23 +71,23 @@ Partial Module Pack2
 Prox787_1:
         If Not fSeJaExisteColuna("ESO_S1200_REMUN_REC", "infComplCodCBO") Then
             ProcessoEmExecucao = "Alterando ESO_S1200_REMUN_REC"
-            Sql = "ALTER TABLE ESO_S1200_REMUN_REC" & BD_Trans & BD_TabelaTmp
+            Sql = "ALTER TABLE ESO_S1200_REMUN_REC" & sInc & sAP
             ' The last argument to fTpDado follows a fixed pattern: 2 for a lone column, 3 for a
             ' column followed by another, and 4 for the last of several. A new column must keep
             ' that pattern.
             Sql = Sql & "infComplCodCBO " & fTpDado(10, 10, False, 3)
             Sql = Sql & "infComplNatAtividade " & fTpDado(3, 0, False, 3)
             Sql = Sql & "infComplQtdDiasTrab " & fTpDado(3, 0, False, 4)
-            Sql = Sql & BD_SetPermissaoDrop
+            Sql = Sql & sFP
             vProx.Push(2)
             GoTo proximaAlteracao787
         End If
 Prox787_2:
         If Not fSeJaExisteColuna("ESO_S1200_REMUN", "infQtdDiasTrabInterm") Then
             ProcessoEmExecucao = "Alterando ESO_S1200_REMUN"
-            Sql = "ALTER TABLE ESO_S1200_REMUN" & BD_Trans & BD_TabelaTmp
+            Sql = "ALTER TABLE ESO_S1200_REMUN" & sInc & sAP
             Sql = Sql & "infQtdDiasTrabInterm " & fTpDado(3, 0, False, 2)
-            Sql = Sql & BD_SetPermissaoDrop
+            Sql = Sql & sFP
             vProx.Push(3)
             GoTo proximaAlteracao787
         End If
@@ -97,7 +97,7 @@ Prox787_3:
         If fSeJaExisteTabela("ESO_S1200_REMUN_REC_ITENS") Then
             If Not fSeJaExisteColuna("ESO_S1200_REMUN_REC_ITENS", "codCateg") Then
                 ProcessoEmExecucao = "Alterando ESO_S1200_REMUN_REC_ITENS"
-                Sql = "ALTER TABLE ESO_S1200_REMUN_REC_ITENS" & BD_Trans & BD_TabelaTmp
+                Sql = "ALTER TABLE ESO_S1200_REMUN_REC_ITENS" & sInc & sAP
                 Sql = Sql & "codCateg " & fTpDado(10, 3, False, 3)
                 Sql = Sql & "indSimples " & fTpDado(3, 0, False, 3)
                 Sql = Sql & "grauExp " & fTpDado(3, 0, False, 3)
@@ -111,7 +111,7 @@ Prox787_3:
                 Sql = Sql & "codConv7 " & fTpDado(10, 30, False, 3)
                 Sql = Sql & "codConv8 " & fTpDado(10, 30, False, 3)
                 Sql = Sql & "codConv9 " & fTpDado(10, 30, False, 4)
-                Sql = Sql & BD_SetPermissaoDrop
+                Sql = Sql & sFP
                 vProx.Push(4)
                 GoTo proximaAlteracao787
             End If
@@ -120,7 +120,7 @@ Prox787_4:
         If fSeJaExisteTabela("ESO_S1200_REMUN_REC_ITENS_PA") Then
             If Not fSeJaExisteColuna("ESO_S1200_REMUN_REC_ITENS_PA", "codCateg") Then
                 ProcessoEmExecucao = "Alterando ESO_S1200_REMUN_REC_ITENS_PA"
-                Sql = "ALTER TABLE ESO_S1200_REMUN_REC_ITENS_PA" & BD_Trans & BD_TabelaTmp
+                Sql = "ALTER TABLE ESO_S1200_REMUN_REC_ITENS_PA" & sInc & sAP
                 Sql = Sql & "codCateg " & fTpDado(10, 3, False, 3)
                 Sql = Sql & "indSimples " & fTpDado(3, 0, False, 3)
                 Sql = Sql & "grauExp " & fTpDado(3, 0, False, 3)
@@ -134,7 +134,7 @@ Prox787_4:
                 Sql = Sql & "codConv7 " & fTpDado(10, 30, False, 3)
                 Sql = Sql & "codConv8 " & fTpDado(10, 30, False, 3)
                 Sql = Sql & "codConv9 " & fTpDado(10, 30, False, 4)
-                Sql = Sql & BD_SetPermissaoDrop
+                Sql = Sql & sFP
                 vProx.Push(5)
                 GoTo proximaAlteracao787
             End If
@@ -142,18 +142,18 @@ Prox787_4:
 Prox787_5:
         If Not fSeJaExisteColuna("ESO_S2260_CONVTRABINTERM", "dtPrevPgto") Then
             ProcessoEmExecucao = "Alterando ESO_S2260_CONVTRABINTERM"
-            Sql = "ALTER TABLE ESO_S2260_CONVTRABINTERM" & BD_Trans & BD_TabelaTmp
+            Sql = "ALTER TABLE ESO_S2260_CONVTRABINTERM" & sInc & sAP
             Sql = Sql & "dtPrevPgto " & fTpDado(8, 0, False, 2)
-            Sql = Sql & BD_SetPermissaoDrop
+            Sql = Sql & sFP
             vProx.Push(6)
             GoTo proximaAlteracao787
         End If
 Prox787_6:
         If Not fSeJaExisteColuna("RGL_HIST_CONV_INTERM", "dtPrevPgto") Then
             ProcessoEmExecucao = "Alterando RGL_HIST_CONV_INTERM"
-            Sql = "ALTER TABLE RGL_HIST_CONV_INTERM" & BD_Trans & BD_TabelaTmp
+            Sql = "ALTER TABLE RGL_HIST_CONV_INTERM" & sInc & sAP
             Sql = Sql & "dtPrevPgto " & fTpDado(8, 0, False, 2)
-            Sql = Sql & BD_SetPermissaoDrop
+            Sql = Sql & sFP
             vProx.Push(7)
             GoTo proximaAlteracao787
         End If
@@ -162,7 +162,7 @@ Prox787_7:
         ' either can run without the other.
         If Not fSeJaExisteColuna("ESO_S2299_REMUN", "infQtdDiasTrabInterm") Then
             ProcessoEmExecucao = "Alterando ESO_S2299_REMUN"
-            Sql = "ALTER TABLE ESO_S2299_REMUN" & BD_Trans & BD_TabelaTmp
+            Sql = "ALTER TABLE ESO_S2299_REMUN" & sInc & sAP
             Sql = Sql & "infQtdDiasTrabInterm " & fTpDado(3, 0, False, 3)
             Sql = Sql & "Observacao0 " & fTpDado(10, 250, False, 3)
             Sql = Sql & "Observacao1 " & fTpDado(10, 250, False, 3)
@@ -174,14 +174,14 @@ Prox787_7:
             Sql = Sql & "Observacao7 " & fTpDado(10, 250, False, 3)
             Sql = Sql & "Observacao8 " & fTpDado(10, 250, False, 3)
             Sql = Sql & "Observacao9 " & fTpDado(10, 250, False, 4)
-            Sql = Sql & BD_SetPermissaoDrop
+            Sql = Sql & sFP
             vProx.Push(8)
             GoTo proximaAlteracao787
         End If
 Prox787_8:
         If Not fSeJaExisteColuna("ESO_S2299_REMUN", "insConsig0") Then
             ProcessoEmExecucao = "Alterando ESO_S2299_REMUN"
-            Sql = "ALTER TABLE ESO_S2299_REMUN" & BD_Trans & BD_TabelaTmp
+            Sql = "ALTER TABLE ESO_S2299_REMUN" & sInc & sAP
             Sql = Sql & "insConsig0 " & fTpDado(10, 10, False, 3)
             Sql = Sql & "nrContr0 " & fTpDado(10, 60, False, 3)
             Sql = Sql & "insConsig1 " & fTpDado(10, 10, False, 3)
@@ -198,7 +198,7 @@ Prox787_8:
             Sql = Sql & "nrContr6 " & fTpDado(10, 60, False, 3)
             Sql = Sql & "insConsig7 " & fTpDado(10, 10, False, 3)
             Sql = Sql & "nrContr7 " & fTpDado(10, 60, False, 4)
-            Sql = Sql & BD_SetPermissaoDrop
+            Sql = Sql & sFP
             vProx.Push(9)
             GoTo proximaAlteracao787
         End If
@@ -206,11 +206,11 @@ Prox787_9:
         If fSeJaExisteTabela("ESO_S2299_REMUN_REC_ITENS") Then
             If Not fSeJaExisteColuna("ESO_S2299_REMUN_REC_ITENS", "codCateg") Then
                 ProcessoEmExecucao = "Alterando ESO_S2299_REMUN_REC_ITENS"
-                Sql = "ALTER TABLE ESO_S2299_REMUN_REC_ITENS" & BD_Trans & BD_TabelaTmp
+                Sql = "ALTER TABLE ESO_S2299_REMUN_REC_ITENS" & sInc & sAP
                 Sql = Sql & "codCateg " & fTpDado(10, 3, False, 3)
                 Sql = Sql & "indSimples " & fTpDado(3, 0, False, 3)
                 Sql = Sql & "grauExp " & fTpDado(3, 0, False, 4)
-                Sql = Sql & BD_SetPermissaoDrop
+                Sql = Sql & sFP
                 vProx.Push(10)
                 GoTo proximaAlteracao787
             End If
@@ -219,11 +219,11 @@ Prox787_10:
         If fSeJaExisteTabela("ESO_S2299_REMUN_REC_ITENS_PA") Then
             If Not fSeJaExisteColuna("ESO_S2299_REMUN_REC_ITENS_PA", "codCateg") Then
                 ProcessoEmExecucao = "Alterando ESO_S2299_REMUN_REC_ITENS_PA"
-                Sql = "ALTER TABLE ESO_S2299_REMUN_REC_ITENS_PA" & BD_Trans & BD_TabelaTmp
+                Sql = "ALTER TABLE ESO_S2299_REMUN_REC_ITENS_PA" & sInc & sAP
                 Sql = Sql & "codCateg " & fTpDado(10, 3, False, 3)
                 Sql = Sql & "indSimples " & fTpDado(3, 0, False, 3)
                 Sql = Sql & "grauExp " & fTpDado(3, 0, False, 4)
-                Sql = Sql & BD_SetPermissaoDrop
+                Sql = Sql & sFP
                 vProx.Push(11)
                 GoTo proximaAlteracao787
             End If
@@ -231,16 +231,16 @@ Prox787_10:
 Prox787_11:
         If Not fSeJaExisteColuna("ESO_S2299_REMUN_REC", "ProcCSnrProcJud") Then
             ProcessoEmExecucao = "Alterando ESO_S2299_REMUN_REC"
-            Sql = "ALTER TABLE ESO_S2299_REMUN_REC" & BD_Trans & BD_TabelaTmp
+            Sql = "ALTER TABLE ESO_S2299_REMUN_REC" & sInc & sAP
             Sql = Sql & "procCSnrProcJud " & fTpDado(10, 50, False, 2)
-            Sql = Sql & BD_SetPermissaoDrop
+            Sql = Sql & sFP
             vProx.Push(12)
             GoTo proximaAlteracao787
         End If
 Prox787_12:
         If Not fSeJaExisteColuna("SELECAO_RESCISAO", "rscConsIdConsig1") Then
             ProcessoEmExecucao = "Alterando SELECAO_RESCISAO"
-            Sql = "ALTER TABLE SELECAO_RESCISAO" & BD_Trans & BD_TabelaTmp
+            Sql = "ALTER TABLE SELECAO_RESCISAO" & sInc & sAP
             Sql = Sql & "rscConsIdConsig1 " & fTpDado(10, 1, False, 3)
             Sql = Sql & "rscConsInsConsig1 " & fTpDado(10, 15, False, 3)
             Sql = Sql & "rscConsNrContr1 " & fTpDado(10, 60, False, 3)
@@ -256,18 +256,18 @@ Prox787_12:
             Sql = Sql & "rscConsIdConsig5 " & fTpDado(10, 1, False, 3)
             Sql = Sql & "rscConsInsConsig5 " & fTpDado(10, 15, False, 3)
             Sql = Sql & "rscConsNrContr5 " & fTpDado(10, 60, False, 4)
-            Sql = Sql & BD_SetPermissaoDrop
+            Sql = Sql & sFP
             vProx.Push(13)
             GoTo proximaAlteracao787
         End If
 Prox787_13:
-        ' The last two blocks run only when the column already exists. They use BD_TabelaOriginal
-        ' instead of BD_Trans to redefine it rather than add it.
+        ' The last two blocks run only when the column already exists. They use sAlt
+        ' instead of sInc to redefine it rather than add it.
         If fSeJaExisteColuna("SELECAO_RESCISAO", "rscConsNrContr") Then
             ProcessoEmExecucao = "Alterando SELECAO_RESCISAO"
-            Sql = "ALTER TABLE SELECAO_RESCISAO" & BD_TabelaOriginal & BD_TabelaTmp
+            Sql = "ALTER TABLE SELECAO_RESCISAO" & sAlt & sAP
             Sql = Sql & "rscConsNrContr " & fTpDado(10, 60, False, 2)
-            Sql = Sql & BD_SetPermissaoDrop
+            Sql = Sql & sFP
             vProx.Push(14)
             GoTo proximaAlteracao787
         End If
@@ -276,9 +276,9 @@ Prox787_14:
         ' leads to L_787.
         If fSeJaExisteColuna("CAD_CNES", "codCnesAlt") Then
             ProcessoEmExecucao = "Alterando CAD_CNES"
-            Sql = "ALTER TABLE CAD_CNES" & BD_TabelaOriginal & BD_TabelaTmp
+            Sql = "ALTER TABLE CAD_CNES" & sAlt & sAP
             Sql = Sql & "codCnesAlt " & fTpDado(10, 10, False, 2)
-            Sql = Sql & BD_SetPermissaoDrop
+            Sql = Sql & sFP
             vProx.Push(15)
         Else
             ' When the column is absent, nothing is executed and the step moves on to the

@@ -12,10 +12,10 @@ Partial Module Pack2
         Dim sTSTratada As String
         Dim iPasso As Short
         Dim dPasso As Double
-        Dim sSaveColumn As String = ""
-        Dim sSaveData As String = ""
-        Dim sSaveFrom As String = ""
-        Dim sSaveSuffix As String = ""
+        Dim sInc As String = ""
+        Dim sAlt As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         On Error GoTo Fim
 
@@ -52,7 +52,7 @@ Partial Module Pack2
         End If
 
         ' Inicializa Variaveis de formatacao de SQLs...
-        InicializaVariaveis(sSaveData, sSaveColumn, sSaveFrom, sSaveSuffix)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         ' Only the first new column is checked. If it exists, all eighteen columns of the group
         ' are skipped, so a table holding part of the group is not completed here.
@@ -60,7 +60,7 @@ Partial Module Pack2
 
             sSqlCmd = "Alterando RUBRICA_ESOCIAL_PROCESSOS"
 
-            sSqlTmp = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sSaveColumn & sSaveFrom
+            sSqlTmp = "ALTER TABLE RUBRICA_ESOCIAL_PROCESSOS" & sInc & sAP
             sSqlTmp = sSqlTmp & "rubESTipoProcesso10INSS " & fTpDado(3, 0, False, 3)
             sSqlTmp = sSqlTmp & "rubESNroProcesso10INSS " & fTpDado(10, 20, False, 3)
             sSqlTmp = sSqlTmp & "rubESExtDecProcesso10INSS " & fTpDado(3, 0, False, 3)
@@ -87,7 +87,7 @@ Partial Module Pack2
             ' A column appended after this one must take the 4, and this one goes back to 3.
             sSqlTmp = sSqlTmp & "rubESExtDecProcesso15INSS " & fTpDado(3, 0, False, 4)
 
-            sSqlTmp = sSqlTmp & sSaveSuffix
+            sSqlTmp = sSqlTmp & sFP
 
             PilhaStatus.Push(1)
             GoTo Continua_3
@@ -100,7 +100,7 @@ Continua_1:
 
             sSqlCmd = "Alterando ESO_S1010_TAB_RUBRICA"
 
-            sSqlTmp = "ALTER TABLE ESO_S1010_TAB_RUBRICA" & sSaveColumn & sSaveFrom
+            sSqlTmp = "ALTER TABLE ESO_S1010_TAB_RUBRICA" & sInc & sAP
 
             sSqlTmp = sSqlTmp & "tpProcessoCP8 " & fTpDado(10, 1, False, 3)
             sSqlTmp = sSqlTmp & "nrProcessoCP8 " & fTpDado(10, 50, False, 3)
@@ -148,7 +148,7 @@ Continua_1:
             ' As above, the last column alone passes 4. Keep it last or move the 4 with it.
             sSqlTmp = sSqlTmp & "extDecisaoCP16 " & fTpDado(3, 0, False, 4)
 
-            sSqlTmp = sSqlTmp & sSaveSuffix
+            sSqlTmp = sSqlTmp & sFP
 
             PilhaStatus.Push(2)
 
@@ -236,10 +236,10 @@ Continua_3:
         Dim sTSTratada As String
         Dim iPasso As Short
         Dim dPasso As Double
-        Dim sSaveColumn As String = ""
-        Dim sSaveData As String = ""
-        Dim sSaveFrom As String = ""
-        Dim sSaveSuffix As String = ""
+        Dim sInc As String = ""
+        Dim sAlt As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         On Error GoTo Fim
 
@@ -274,7 +274,7 @@ Continua_3:
         End If
 
         ' Inicializa Variaveis de formatacao de SQLs...
-        InicializaVariaveis(sSaveData, sSaveColumn, sSaveFrom, sSaveSuffix)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         If fSeJaExisteTabela("CST_ITAU_VINC_FOLHA") = False Then
             sSqlCmd = "Criando CST_ITAU_VINC_FOLHA"
@@ -364,10 +364,10 @@ Continua_2:
         Dim sTSTratada As String
         Dim iPasso As Short
         Dim dPasso As Double
-        Dim sSaveColumn As String = ""
-        Dim sSaveData As String = ""
-        Dim sSaveFrom As String = ""
-        Dim sSaveSuffix As String = ""
+        Dim sInc As String = ""
+        Dim sAlt As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         On Error GoTo Fim
 
@@ -402,7 +402,7 @@ Continua_2:
         End If
 
         ' Inicializa Variaveis de formatacao de SQLs...
-        InicializaVariaveis(sSaveData, sSaveColumn, sSaveFrom, sSaveSuffix)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         ' Each column of this update is checked on its own, so either one can be added while the
         ' other already exists.
@@ -410,10 +410,10 @@ Continua_2:
 
             sSqlCmd = "Alterando TRN_EVENTO"
 
-            sSqlTmp = "ALTER TABLE TRN_EVENTO" & sSaveColumn & sSaveFrom
+            sSqlTmp = "ALTER TABLE TRN_EVENTO" & sInc & sAP
             sSqlTmp = sSqlTmp & "eveDataVencimento " & fTpDado(8, 0, False, 2)
 
-            sSqlTmp = sSqlTmp & sSaveSuffix
+            sSqlTmp = sSqlTmp & sFP
 
             PilhaStatus.Push(1)
             ' Pushing 1 makes the pop come back to Continua_1, so the second check still runs
@@ -431,10 +431,10 @@ Continua_1:
 
             sSqlCmd = "Alterando TRN_CURSO"
 
-            sSqlTmp = "ALTER TABLE TRN_CURSO" & sSaveColumn & sSaveFrom
+            sSqlTmp = "ALTER TABLE TRN_CURSO" & sInc & sAP
             sSqlTmp = sSqlTmp & "crsPeriodicidadeVencimento " & fTpDado(3, 0, False, 2)
 
-            sSqlTmp = sSqlTmp & sSaveSuffix
+            sSqlTmp = sSqlTmp & sFP
 
             ' Pushing 2 makes the pop end the update at Continua_2 once this ALTER has run.
             PilhaStatus.Push(2)
@@ -510,10 +510,10 @@ Continua_3:
         Dim sTSTratada As String
         Dim iPasso As Short
         Dim dPasso As Double
-        Dim sSaveColumn As String = ""
-        Dim sSaveData As String = ""
-        Dim sSaveFrom As String = ""
-        Dim sSaveSuffix As String = ""
+        Dim sInc As String = ""
+        Dim sAlt As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         On Error GoTo Fim
 
@@ -548,7 +548,7 @@ Continua_3:
         End If
 
         ' Inicializa Variaveis de formatacao de SQLs...
-        InicializaVariaveis(sSaveData, sSaveColumn, sSaveFrom, sSaveSuffix)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         ' Only the table's existence is checked. A table already present with other columns is
         ' left as it is.

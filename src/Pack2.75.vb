@@ -169,10 +169,10 @@ Trata_Erro:
         oADOConnAux = mHdlADO
 
         Dim sCreate As String
-        Dim sCampos As String
-        Dim sCampos2 As String
-        Dim sValores As String
-        Dim sComplFim As String
+        Dim sInc As String
+        Dim sFP As String
+        Dim sAlt As String
+        Dim sAP As String
         '--------------------------------------------------------------------------
         '                ATRIBUI VALORES INICIAIS A VARIAVEIS
 
@@ -195,7 +195,7 @@ Trata_Erro:
                 Exit Function
             End If
         End If
-        Call InicializaVariaveis(sValores, sCampos, sComplFim, sCampos2)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         '09/05/2019
         '/*  PESSOA_FUNC-campo novo */
@@ -204,9 +204,9 @@ Trata_Erro:
         ' If the column already exists, both the ALTER and the copy are skipped.
         If fSeJaExisteColuna("PESSOA_FUNC", "pfuCodPessoaSupervAux") = False Then
             sProcessoAux = "Alterando PESSOA_FUNC"
-            sSQL = "ALTER TABLE PESSOA_FUNC" & sCampos & sComplFim
+            sSQL = "ALTER TABLE PESSOA_FUNC" & sInc & sAP
             sSQL = sSQL & "pfuCodPessoaSupervAux " & fTpDado(4, 0, False, 2)
-            sSQL = sSQL & sCampos2
+            sSQL = sSQL & sFP
             PilhaProcesso.Push(1)
             GoTo LABEL_ALTER_FIM
         Else
@@ -300,10 +300,10 @@ LABEL_ERRO_SQWL:
         oADOConnAux = mHdlADO
 
         Dim sCreate As String
-        Dim sCampos As String
-        Dim sCampos2 As String
-        Dim sValores As String
-        Dim sComplFim As String
+        Dim sInc As String
+        Dim sFP As String
+        Dim sAlt As String
+        Dim sAP As String
         '--------------------------------------------------------------------------
         '                ATRIBUI VALORES INICIAIS A VARIAVEIS
 
@@ -326,7 +326,7 @@ LABEL_ERRO_SQWL:
                 Exit Function
             End If
         End If
-        Call InicializaVariaveis(sValores, sCampos, sComplFim, sCampos2)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         sSP = "SOLICITACAO_DEPEND"
         ' SOLICITACAO_DEPEND is required, and without it nothing is changed. The other two tables
@@ -335,9 +335,9 @@ LABEL_ERRO_SQWL:
 
         If fSeJaExisteColuna(sSP, "CpfDep") = False Then
             sProcessoAux = "Alterando " & sSP
-            sSQL = "ALTER TABLE " & sSP & sCampos & sComplFim
+            sSQL = "ALTER TABLE " & sSP & sInc & sAP
             sSQL = sSQL & "CpfDep " & fTpDado(10, 14, False, 4)
-            sSQL = sSQL & sCampos2
+            sSQL = sSQL & sFP
             PilhaProcesso.Push(1)
             GoTo LABEL_ALTER_FIM
         End If
@@ -347,9 +347,9 @@ LABEL_ALTER_1:
         If fSeJaExisteTabela(sSP) = True Then
             If fSeJaExisteColuna(sSP, "CpfDep") = False Then
                 sProcessoAux = "Alterando " & sSP
-                sSQL = "ALTER TABLE " & sSP & sCampos & sComplFim
+                sSQL = "ALTER TABLE " & sSP & sInc & sAP
                 sSQL = sSQL & "CpfDep " & fTpDado(10, 14, False, 4)
-                sSQL = sSQL & sCampos2
+                sSQL = sSQL & sFP
                 PilhaProcesso.Push(2)
                 GoTo LABEL_ALTER_FIM
             End If
@@ -360,9 +360,9 @@ LABEL_ALTER_2:
         If fSeJaExisteTabela(sSP) = True Then
             If fSeJaExisteColuna(sSP, "CpfDep") = False Then
                 sProcessoAux = "Alterando " & sSP
-                sSQL = "ALTER TABLE " & sSP & sCampos & sComplFim
+                sSQL = "ALTER TABLE " & sSP & sInc & sAP
                 sSQL = sSQL & "CpfDep " & fTpDado(10, 14, False, 4)
-                sSQL = sSQL & sCampos2
+                sSQL = sSQL & sFP
                 PilhaProcesso.Push(3)
                 GoTo LABEL_ALTER_FIM
             End If

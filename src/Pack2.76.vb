@@ -21,10 +21,10 @@ Dim nroProgresso As Short
 Dim vTabelaAtuando As String = ""
 Dim j As Short, n As Short
 Dim oaux As String = ""
-Dim OracleColumnName As String = ""
-Dim OracleDefaultName As String = ""
-Dim OracleDefaultOldValue As String = ""
-Dim OracleDefaultNewValue As String = ""
+Dim sInc As String = ""
+Dim sAlt As String = ""
+Dim sAP As String = ""
+Dim sFP As String = ""
 
     With CRRotinas.oProg
         .CR_iAtivaGlobal = False
@@ -56,7 +56,7 @@ Dim OracleDefaultNewValue As String = ""
         End If
     End If
     
-    CRRotinas.InicializaVariaveis(OracleDefaultName, OracleColumnName, OracleDefaultOldValue, OracleDefaultNewValue)
+    CRRotinas.InicializaVariaveis(sAlt, sInc, sAP, sFP)
     
     ' Each table is created only when it is missing, so running this update again skips the tables
     ' that already exist.

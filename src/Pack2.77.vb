@@ -26,10 +26,10 @@ Partial Module Pack2
         Dim sMsgErro As String = ""
         Dim nCtdLoopQueue As Integer
         Dim nPercent As Double
-        Dim sChvGeracao As String = ""
-        Dim sChvIdent As String = ""
-        Dim sChvAval As String = ""
-        Dim sChvComp As String = ""
+        Dim sInc As String = ""
+        Dim sAlt As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
         Dim xRsBd As ADODB.Recordset
         Dim sChvID As String
         Dim xRsBd2 As ADODB.Recordset
@@ -66,7 +66,7 @@ Partial Module Pack2
             End If
         End If
 
-        InicializaVariaveis(sChvIdent, sChvGeracao, sChvAval, sChvComp)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         '============================================================================
         ' Correção pacotes anteriores

@@ -27,10 +27,10 @@ Partial Module Pack2
         Dim sNomeTabela As String = ""
         Dim sStatus As String = ""
         Dim sErrDes As String = ""
-        Dim sCriar As String = ""
-        Dim sInserir As String = ""
-        Dim sAlterar As String = ""
-        Dim sExcluir As String = ""
+        Dim sAlt As String = ""
+        Dim sInc As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -51,7 +51,7 @@ Partial Module Pack2
             If Not gfTSStatus Then CRRotinas.oProg.CR_Termina() : Return "Tablespaces não informadas!"
         End If
 
-        Call InicializaVariaveis(sCriar, sInserir, sAlterar, sExcluir)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         ' Criar novas tabelas...
 
@@ -233,10 +233,10 @@ AlteraTabela:
         Dim sStatus As String = ""
         Dim sOperacao As String = ""
         Dim sErrDes As String = ""
-        Dim sCriar As String = ""
-        Dim sInserir As String = ""
-        Dim sAlterar As String = ""
-        Dim sExcluir As String = ""
+        Dim sInc As String = ""
+        Dim sAP As String = ""
+        Dim sAlt As String = ""
+        Dim sFP As String = ""
 
 
         With oProg
@@ -256,7 +256,7 @@ AlteraTabela:
             If Not gfTSStatus Then CRRotinas.oProg.CR_Termina() : Return "Tablespaces não informadas!"
         End If
 
-        Call InicializaVariaveis(sAlterar, sCriar, sInserir, sExcluir)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         ' Criar novas tabelas...
 
@@ -550,10 +550,10 @@ ExecutaSQL:
         Dim sErrDes As String = ""
         Dim cmpReaderSQL As New System.Collections.Generic.Stack(Of Integer)
         Dim iTamAtual As Short
-        Dim sCriar As String = ""
-        Dim sInserir As String = ""
-        Dim sAlterar As String = ""
-        Dim sExcluir As String = ""
+        Dim sInc As String = ""
+        Dim sAP As String = ""
+        Dim sAlt As String = ""
+        Dim sFP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -571,7 +571,7 @@ ExecutaSQL:
             If Not gfTSStatus Then CRRotinas.oProg.CR_Termina() : Return "Tablespaces não informadas!"
         End If
 
-        Call InicializaVariaveis(sAlterar, sCriar, sInserir, sExcluir)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         sOperacao = "Setando Versão"
         sSQL = "DELETE FROM SIS_CONTROLE_SERVICO WHERE Versao = '7770' AND NroServico = 828"
@@ -626,10 +626,10 @@ ExecutaSQL:
         Dim sErrDes As String = ""
         Dim cmpReaderSQL As New System.Collections.Generic.Stack(Of Integer)
         Dim iTamAtual As Short
-        Dim sCriar As String = ""
-        Dim sInserir As String = ""
-        Dim sAlterar As String = ""
-        Dim sExcluir As String = ""
+        Dim sInc As String = ""
+        Dim sAP As String = ""
+        Dim sAlt As String = ""
+        Dim sFP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -647,7 +647,7 @@ ExecutaSQL:
             If Not gfTSStatus Then CRRotinas.oProg.CR_Termina() : Return "Tablespaces não informadas!"
         End If
 
-        Call InicializaVariaveis(sAlterar, sCriar, sInserir, sExcluir)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         sOperacao = "Setando Versão"
         sSQL = "DELETE FROM SIS_CONTROLE_SERVICO WHERE Versao = '7770' AND NroServico = 829"
@@ -702,10 +702,10 @@ ExecutaSQL:
         Dim sErrDes As String = ""
         Dim cmpReaderSQL As New System.Collections.Generic.Stack(Of Integer)
         Dim iTamAtual As Short
-        Dim sCriar As String = ""
-        Dim sInserir As String = ""
-        Dim sAlterar As String = ""
-        Dim sExcluir As String = ""
+        Dim sInc As String = ""
+        Dim sAP As String = ""
+        Dim sAlt As String = ""
+        Dim sFP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -723,7 +723,7 @@ ExecutaSQL:
             If Not gfTSStatus Then CRRotinas.oProg.CR_Termina() : Return "Tablespaces não informadas!"
         End If
 
-        Call InicializaVariaveis(sAlterar, sCriar, sInserir, sExcluir)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         sOperacao = "Setando Versão"
         sSQL = "DELETE FROM SIS_CONTROLE_SERVICO WHERE Versao = '7770' AND NroServico = 830"

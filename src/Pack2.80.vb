@@ -35,10 +35,10 @@ Partial Module Pack2
 		Dim RsTemp2 As Recordset
 		Dim iRetorno As Short
 		Dim iNroReg As Double
-		Dim sTipoIntegridade As String = ""
-		Dim sEngineBD As String = ""
-		Dim sTableComplemento As String = ""
-		Dim sCharSet As String = ""
+		Dim sAlt As String = ""
+		Dim sInc As String = ""
+		Dim sAP As String = ""
+		Dim sFP As String = ""
 		Dim sTabela As String = ""
 		Dim Tabela_Created As Boolean
 
@@ -63,7 +63,7 @@ Partial Module Pack2
 				Exit Function
 			End If
 		End If
-		InicializaVariaveis(sTipoIntegridade, sEngineBD, sTableComplemento, sCharSet)
+		InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
 
 		Tabela_Created = False
@@ -306,10 +306,10 @@ ErrorHandler:
 		Dim sTabela As String = ""
 		Dim iTamString, iPos As Short
 		Dim sReferencia As String = ""
-		Dim sTipoIntegridade As String = ""
-		Dim sEngineBD As String = ""
-		Dim sTableComplemento As String = ""
-		Dim sCharSet As String = ""
+		Dim sAlt As String = ""
+		Dim sInc As String = ""
+		Dim sAP As String = ""
+		Dim sFP As String = ""
 
 		With oProg
 			.CR_iAtivaGlobal = False
@@ -330,7 +330,7 @@ ErrorHandler:
 				Exit Function
 			End If
 		End If
-		InicializaVariaveis(sTipoIntegridade, sEngineBD, sTableComplemento, sCharSet)
+		InicializaVariaveis(sAlt, sInc, sAP, sFP)
 		' cabeçalho
 		If Not fSeJaExisteTabela("SAU_CUP_ACAO") Then
 			sProcesso = "Criando SAU_CUP_ACAO"

@@ -34,10 +34,10 @@ Partial Module Pack2
         Dim nSeqErrNe As Short
         Dim sMsg As String = ""
 
-        Dim sTab As String = ""
-        Dim sTlg As String = ""
-        Dim sDct As String = ""
-        Dim sSeq As String = ""
+        Dim sAlt As String = ""
+        Dim sInc As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         Dim iVezes As Double
 
@@ -66,21 +66,21 @@ Partial Module Pack2
             End If
         End If
 
-        '### Zerando as variaveis sTab, sTlg, sDct e sSeq #####################################################################################################
-        InicializaVariaveis(sTab, sTlg, sDct, sSeq)
+        '### Zerando as variaveis sAlt, sInc, sAP e sFP #####################################################################################################
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         ' Only the first new column is checked, and all four are added in one ALTER. Either all of
         ' them exist or none do, and a rerun skips the block.
         If Not fSeJaExisteColuna("PESSOA_CANDIDATO", "pcaPossuiTelefone") Then
             sProcesso = "Alterando PESSOA_CANDIDATO"
 
-            sSql = "ALTER TABLE " & "PESSOA_CANDIDATO" & sTlg & sDct
+            sSql = "ALTER TABLE " & "PESSOA_CANDIDATO" & sInc & sAP
             ' Every column but the last passes 3 as the last argument to fTpDado. The last column
-            ' passes 4 and is followed by sSeq. Keep that shape when adding columns.
+            ' passes 4 and is followed by sFP. Keep that shape when adding columns.
             sSql = sSql & "pcaPossuiTelefone " & fTpDado(eTipoCampo.Inteiro, 0, False, 3) ' -------------------------------------------- Possui Telefone
             sSql = sSql & "pcaPossuiComputador " & fTpDado(eTipoCampo.Inteiro, 0, False, 3) ' ------------------------------------------ Possui Computador
             sSql = sSql & "pcaPossuiOutro " & fTpDado(eTipoCampo.Inteiro, 0, False, 3) '-------------------------------------------------- Possui Outro
-            sSql = sSql & "pcaTxPossuiOutro " & fTpDado(eTipoCampo.Texto, 250, False, 4) & sSeq ' ------------------------Texto que descreve a infra outro
+            sSql = sSql & "pcaTxPossuiOutro " & fTpDado(eTipoCampo.Texto, 250, False, 4) & sFP ' ------------------------Texto que descreve a infra outro
 
             sSql = sSql
             ' Each step pushes the number of the label to return to and jumps to ExecutaSql, which
@@ -187,10 +187,10 @@ ExecutaSql:     '###############################################################
         Dim nSeqErrNe As Short
         Dim sMsg As String = ""
 
-        Dim sTab As String = ""
-        Dim sTlg As String = ""
-        Dim sDct As String = ""
-        Dim sSeq As String = ""
+        Dim sAlt As String = ""
+        Dim sInc As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         Dim iVezes As Double
 
@@ -217,8 +217,8 @@ ExecutaSql:     '###############################################################
             End If
         End If
 
-        '### Zerando as variaveis sTab, sTlg, sDct e sSeq #####################################################################################################
-        InicializaVariaveis(sTab, sTlg, sDct, sSeq)
+        '### Zerando as variaveis sAlt, sInc, sAP e sFP #####################################################################################################
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         ' Empty-code items are removed from the web table and then from ADC_COMPETENCIA_ITEM. This
         ' must run before the orphan delete below, so that competences emptied here are caught by
@@ -238,12 +238,12 @@ Passo_2:        '---------------------------------------------------------------
         sSql = sSql & " where coditem is null)"
         Pilha.Push(3) : GoTo ExecutaSql
 Passo_3:        '------------------------------------------------------------------------------------------------------------------
-        ' A single new column, so it passes 4 to fTpDado and is followed by sSeq.
+        ' A single new column, so it passes 4 to fTpDado and is followed by sFP.
         If Not fSeJaExisteColuna("ADC_COMPETENCIA", "Edicao") Then
 
             sProcesso = "Alterando ADC_COMPETENCIA"
-            sSql = "ALTER TABLE " & "ADC_COMPETENCIA" & sTlg & sDct
-            sSql = sSql & "Edicao " & fTpDado(eTipoCampo.Texto, 10, False, 4) & sSeq
+            sSql = "ALTER TABLE " & "ADC_COMPETENCIA" & sInc & sAP
+            sSql = sSql & "Edicao " & fTpDado(eTipoCampo.Texto, 10, False, 4) & sFP
             sSql = sSql
             Pilha.Push(4) : GoTo ExecutaSql
 
@@ -335,10 +335,10 @@ ExecutaSql:     '###############################################################
         Dim nSeqErrNe As Short
         Dim sMsg As String = ""
 
-        Dim sTab As String = ""
-        Dim sTlg As String = ""
-        Dim sDct As String = ""
-        Dim sSeq As String = ""
+        Dim sAlt As String = ""
+        Dim sInc As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         Dim iVezes As Double
 
@@ -365,18 +365,18 @@ ExecutaSql:     '###############################################################
             End If
         End If
 
-        '### Zerando as variaveis sTab, sTlg, sDct e sSeq #####################################################################################################
-        InicializaVariaveis(sTab, sTlg, sDct, sSeq)
+        '### Zerando as variaveis sAlt, sInc, sAP e sFP #####################################################################################################
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         ' PESSOA_PESS is altered without checking that the table exists, unlike the two web tables
         ' below. A missing table goes to the error prompt.
         If Not fSeJaExisteColuna("PESSOA_PESS", "pesCEmergNome") Then
             sProcesso = "Alterando PESSOA_PESS"
 
-            sSql = "ALTER TABLE " & "PESSOA_PESS" & sTlg & sDct
+            sSql = "ALTER TABLE " & "PESSOA_PESS" & sInc & sAP
             sSql = sSql & "pesCEmergNome " & fTpDado(eTipoCampo.Texto, 70, False, 3)
             sSql = sSql & "pesCEmergGrauParent " & fTpDado(eTipoCampo.Texto, 70, False, 3)
-            sSql = sSql & "pesCEmergTelefone " & fTpDado(eTipoCampo.Texto, 20, False, 4) & sSeq
+            sSql = sSql & "pesCEmergTelefone " & fTpDado(eTipoCampo.Texto, 20, False, 4) & sFP
 
             sSql = sSql
             Pilha.Push(1) : GoTo ExecutaSql
@@ -390,10 +390,10 @@ Passo_1:        '---------------------------------------------------------------
             If Not fSeJaExisteColuna("WEB_PESSOA_ENDERECO", "wpeCEmergNome") Then
                 sProcesso = "Alterando WEB_PESSOA_ENDERECO"
 
-                sSql = "ALTER TABLE " & "WEB_PESSOA_ENDERECO" & sTlg & sDct
+                sSql = "ALTER TABLE " & "WEB_PESSOA_ENDERECO" & sInc & sAP
                 sSql = sSql & "wpeCEmergNome " & fTpDado(eTipoCampo.Texto, 70, False, 3)
                 sSql = sSql & "wpeCEmergGrauParent " & fTpDado(eTipoCampo.Texto, 70, False, 3)
-                sSql = sSql & "wpeCEmergTelefone " & fTpDado(eTipoCampo.Texto, 20, False, 4) & sSeq
+                sSql = sSql & "wpeCEmergTelefone " & fTpDado(eTipoCampo.Texto, 20, False, 4) & sFP
 
                 Pilha.Push(2) : GoTo ExecutaSql
             End If
@@ -406,10 +406,10 @@ Passo_2:        '---------------------------------------------------------------
             If Not fSeJaExisteColuna("HIST_WEB_PESSOA_ENDERECO", "wpeCEmergNome") Then
                 sProcesso = "Alterando HIST_WEB_PESSOA_ENDERECO"
 
-                sSql = "ALTER TABLE " & "HIST_WEB_PESSOA_ENDERECO" & sTlg & sDct
+                sSql = "ALTER TABLE " & "HIST_WEB_PESSOA_ENDERECO" & sInc & sAP
                 sSql = sSql & "wpeCEmergNome " & fTpDado(eTipoCampo.Texto, 70, False, 3)
                 sSql = sSql & "wpeCEmergGrauParent " & fTpDado(eTipoCampo.Texto, 70, False, 3)
-                sSql = sSql & "wpeCEmergTelefone " & fTpDado(eTipoCampo.Texto, 20, False, 4) & sSeq
+                sSql = sSql & "wpeCEmergTelefone " & fTpDado(eTipoCampo.Texto, 20, False, 4) & sFP
 
                 Pilha.Push(3) : GoTo ExecutaSql
             End If
@@ -502,10 +502,10 @@ ExecutaSql:     '###############################################################
         Dim nSeqErrNe As Short
         Dim sMsg As String = ""
 
-        Dim sTab As String = ""
-        Dim sTlg As String = ""
-        Dim sDct As String = ""
-        Dim sSeq As String = ""
+        Dim sAlt As String = ""
+        Dim sInc As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         Dim iVezes As Double
 
@@ -532,8 +532,8 @@ ExecutaSql:     '###############################################################
             End If
         End If
 
-        '### Zerando as variaveis sTab, sTlg, sDct e sSeq #####################################################################################################
-        InicializaVariaveis(sTab, sTlg, sDct, sSeq)
+        '### Zerando as variaveis sAlt, sInc, sAP e sFP #####################################################################################################
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
 
         ' Only the table's existence is checked. An existing table is left as it is, whatever its

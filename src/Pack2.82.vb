@@ -45,23 +45,23 @@ Partial Module Pack2
             End If
         End If
 
-        Dim sCriterio2 As String = ""
-        Dim sCriterio3 As String = ""
-        Dim sCriterio4 As String = ""
-        Dim sCriterio5 As String = ""
+        Dim sInc As String = ""
+        Dim sAlt As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
-        ' Fills the sCriterio strings by reference. ALTER TABLE puts sCriterio2 and sCriterio4
-        ' between the table name and the column, and sCriterio5 after the column.
-        InicializaVariaveis(sCriterio3, sCriterio2, sCriterio4, sCriterio5)
+        ' Fills sAlt, sInc, sAP and sFP by reference. ALTER TABLE puts sInc and sAP
+        ' between the table name and the column, and sFP after the column.
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         'ALTER TABLE RGL_GRUPO_HORARIO
         If Not fSeJaExisteColuna("RGL_GRUPO_HORARIO", "Habilitado") Then
             ' sBanco names the current action in the progress window and in the error text built
             ' by Trata_Erro.
             sBanco = "Alterando RGL_GRUPO_HORARIO"
-            vSQL = "ALTER TABLE RGL_GRUPO_HORARIO" & sCriterio2 & sCriterio4
+            vSQL = "ALTER TABLE RGL_GRUPO_HORARIO" & sInc & sAP
             vSQL = vSQL & "Habilitado " & fTpDado(3, 0, False, 4)
-            vSQL = vSQL & sCriterio5
+            vSQL = vSQL & sFP
             PilhaRetorno.Push(1)
             GoTo Executa_SQL
         End If
@@ -173,12 +173,12 @@ Executa_SQL:
             End If
         End If
 
-        Dim sCriterio2 As String = ""
-        Dim sCriterio3 As String = ""
-        Dim sCriterio4 As String = ""
-        Dim sCriterio5 As String = ""
+        Dim sInc As String = ""
+        Dim sAlt As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
-        InicializaVariaveis(sCriterio3, sCriterio2, sCriterio4, sCriterio5)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         ' Each table is created only if it is missing, so running the step again changes nothing
         ' but its record.
@@ -293,12 +293,12 @@ Trata_Erro:
             End If
         End If
 
-        Dim sCriterio2 As String = ""
-        Dim sCriterio3 As String = ""
-        Dim sCriterio4 As String = ""
-        Dim sCriterio5 As String = ""
+        Dim sInc As String = ""
+        Dim sAlt As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
-        InicializaVariaveis(sCriterio3, sCriterio2, sCriterio4, sCriterio5)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
 
         ' Runs the earlier steps in this order. Each one shows its own progress, asks on its own
@@ -389,19 +389,19 @@ Trata_Erro:
             End If
         End If
 
-        Dim sCriterio2 As String = ""
-        Dim sCriterio3 As String = ""
-        Dim sCriterio4 As String = ""
-        Dim sCriterio5 As String = ""
+        Dim sInc As String = ""
+        Dim sAlt As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
-        InicializaVariaveis(sCriterio3, sCriterio2, sCriterio4, sCriterio5)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         'ALTER TABLE SIS_USUARIO
         If Not fSeJaExisteColuna("SIS_USUARIO", "AdmAtualizacoes") Then
             sBanco = "Alterando SIS_USUARIO"
-            vSQL = "ALTER TABLE SIS_USUARIO" & sCriterio2 & sCriterio4
+            vSQL = "ALTER TABLE SIS_USUARIO" & sInc & sAP
             vSQL = vSQL & "AdmAtualizacoes " & fTpDado(3, 0, False, 4)
-            vSQL = vSQL & sCriterio5
+            vSQL = vSQL & sFP
             Executa(vSQL, sErro, iRet, sBanco, vNroVersao, 0)
         End If
 
@@ -476,19 +476,19 @@ Trata_Erro:
             End If
         End If
 
-        Dim sCriterio2 As String = ""
-        Dim sCriterio3 As String = ""
-        Dim sCriterio4 As String = ""
-        Dim sCriterio5 As String = ""
+        Dim sInc As String = ""
+        Dim sAlt As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
-        InicializaVariaveis(sCriterio3, sCriterio2, sCriterio4, sCriterio5)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         'ALTER TABLE BANCO_CONTA_DEBITO
         If Not fSeJaExisteColuna("BANCO_CONTA_DEBITO", "NroConvenioFornecedor") Then
             sBanco = "Alterando BANCO_CONTA_DEBITO"
-            vSQL = "ALTER TABLE BANCO_CONTA_DEBITO" & sCriterio2 & sCriterio4
+            vSQL = "ALTER TABLE BANCO_CONTA_DEBITO" & sInc & sAP
             vSQL = vSQL & "NroConvenioFornecedor " & fTpDado(10, 20, False, 4)
-            vSQL = vSQL & sCriterio5
+            vSQL = vSQL & sFP
             PilhaRetorno.Push(1)
             GoTo Executa_SQL
         End If
@@ -586,18 +586,18 @@ Executa_SQL:
             End If
         End If
 
-        Dim sCriterio2 As String = ""
-        Dim sCriterio3 As String = ""
-        Dim sCriterio4 As String = ""
-        Dim sCriterio5 As String = ""
+        Dim sInc As String = ""
+        Dim sAlt As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
-        InicializaVariaveis(sCriterio3, sCriterio2, sCriterio4, sCriterio5)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         If Not fSeJaExisteColuna("CES_TABSAL_HEADER", "StepFixo") Then
             sBanco = "Alterando CES_TABSAL_HEADER"
-            vSQL = "ALTER TABLE CES_TABSAL_HEADER" & sCriterio2 & sCriterio4
+            vSQL = "ALTER TABLE CES_TABSAL_HEADER" & sInc & sAP
             vSQL = vSQL & "StepFixo " & fTpDado(3, 0, False, 4)
-            vSQL = vSQL & sCriterio5
+            vSQL = vSQL & sFP
             Executa(vSQL, sErro, iRet, sBanco, vNroVersao, 0)
             ' The UPDATE runs only right after the column is added, so rows changed later are not
             ' reset to 1 when the step runs again.

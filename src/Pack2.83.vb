@@ -43,10 +43,10 @@ Partial Module Pack2
 
         Dim sErroTitulo As String = ""
 
-        Dim sComandoAlter As String = ""
-        Dim sComandoCreate As String = ""
-        Dim sComandoInsert As String = ""
-        Dim sComandoUpdate As String = ""
+        Dim sAlt As String = ""
+        Dim sInc As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
         Dim dProgress As Double
 
         ' Used in the window title, which reads "Atualização #851", and in the INSERT into
@@ -88,51 +88,51 @@ Partial Module Pack2
 
         ' Every ALTER below is built from these four strings, so this call must come before the
         ' first block.
-        InicializaVariaveis(sComandoAlter, sComandoCreate, sComandoInsert, sComandoUpdate)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         'RUBRICA
         If Not fSeJaExisteColuna("RUBRICA", "rubESindApurIR") Then
             sProcesso = "Alterando RUBRICA"
-            sSQL = "ALTER TABLE RUBRICA" & sComandoCreate & sComandoInsert
+            sSQL = "ALTER TABLE RUBRICA" & sInc & sAP
             ' Single-column groups pass 2 as the last argument of fTpDado. In multi-column groups
             ' every column but the last passes 3, and the last passes 4. Keep this pattern when
             ' adding, removing or reordering columns.
             sSQL = sSQL & "rubESindApurIR " & fTpDado(Tipo.numerico2, 0, False, 2)
-            sSQL = sSQL & sComandoUpdate
+            sSQL = sSQL & sFP
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
 
         ' ESO_S1200_REMUN 
         If Not fSeJaExisteColuna("ESO_S1200_REMUN", "listaDiasTrabInterm") Then
             sProcesso = "Alterando ESO_S1200_REMUN"
-            sSQL = "ALTER TABLE ESO_S1200_REMUN" & sComandoCreate & sComandoInsert
+            sSQL = "ALTER TABLE ESO_S1200_REMUN" & sInc & sAP
             sSQL = sSQL & "listaDiasTrabInterm " & fTpDado(Tipo.alfanumerico, 250, False, 2)
-            sSQL = sSQL & sComandoUpdate
+            sSQL = sSQL & sFP
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
 
         ' ESO_S1200_REMUN_REC_ITENS
         If Not fSeJaExisteColuna("ESO_S1200_REMUN_REC_ITENS", "indApurIR") Then
             sProcesso = "Alterando ESO_S1200_REMUN_REC_ITENS"
-            sSQL = "ALTER TABLE ESO_S1200_REMUN_REC_ITENS" & sComandoCreate & sComandoInsert
+            sSQL = "ALTER TABLE ESO_S1200_REMUN_REC_ITENS" & sInc & sAP
             sSQL = sSQL & "indApurIR " & fTpDado(Tipo.numerico2, 0, False, 2)
-            sSQL = sSQL & sComandoUpdate
+            sSQL = sSQL & sFP
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
 
         ' ESO_S1200_REMUN_REC_ITENS_PA
         If Not fSeJaExisteColuna("ESO_S1200_REMUN_REC_ITENS_PA", "indApurIR") Then
             sProcesso = "Alterando ESO_S1200_REMUN_REC_ITENS_PA"
-            sSQL = "ALTER TABLE ESO_S1200_REMUN_REC_ITENS_PA" & sComandoCreate & sComandoInsert
+            sSQL = "ALTER TABLE ESO_S1200_REMUN_REC_ITENS_PA" & sInc & sAP
             sSQL = sSQL & "indApurIR " & fTpDado(Tipo.numerico2, 0, False, 2)
-            sSQL = sSQL & sComandoUpdate
+            sSQL = sSQL & sFP
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
 
         'ESO_REG_PRELIMINAR
         If Not fSeJaExisteColuna("ESO_REG_PRELIMINAR", "matriculaESocial") Then
             sProcesso = "Alterando ESO_REG_PRELIMINAR"
-            sSQL = "ALTER TABLE ESO_REG_PRELIMINAR" & sComandoCreate & sComandoInsert
+            sSQL = "ALTER TABLE ESO_REG_PRELIMINAR" & sInc & sAP
             sSQL = sSQL & "matriculaESocial" & " " & fTpDado(Tipo.alfanumerico, 30, False, 3)
             sSQL = sSQL & "codCateg" & " " & fTpDado(Tipo.alfanumerico, 3, False, 3)
             sSQL = sSQL & "natAtividade" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
@@ -144,7 +144,7 @@ Partial Module Pack2
             ' dtTermino is last and passes 4. A column added after it must take the 4, and
             ' dtTermino then passes 3.
             sSQL = sSQL & "dtTermino" & " " & fTpDado(Tipo.data, 0, False, 4)
-            sSQL = sSQL & sComandoUpdate
+            sSQL = sSQL & sFP
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
 
         End If
@@ -153,7 +153,7 @@ Partial Module Pack2
         If fSeJaExisteTabela("ESO_PROCESSO_ESOCIAL") Then
             If Not fSeJaExisteColuna("ESO_PROCESSO_ESOCIAL", "eprCodSusp1") Then
                 sProcesso = "Alterando ESO_PROCESSO_ESOCIAL"
-                sSQL = "ALTER TABLE ESO_PROCESSO_ESOCIAL" & sComandoCreate & sComandoInsert
+                sSQL = "ALTER TABLE ESO_PROCESSO_ESOCIAL" & sInc & sAP
                 sSQL = sSQL & "eprCodSusp1 " & fTpDado(Tipo.alfanumerico, 20, False, 3)
                 sSQL = sSQL & "eprIndDecisao1" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
                 sSQL = sSQL & "eprDtDecisao1" & " " & fTpDado(Tipo.data, 0, False, 3)
@@ -236,7 +236,7 @@ Partial Module Pack2
                 ' There are 20 numbered sets of four columns, and only eprIndDeposito20 passes 4.
                 ' A 21st set must take over that 4 on its own last column.
                 sSQL = sSQL & "eprIndDeposito20" & " " & fTpDado(Tipo.numerico2, 0, False, 4)
-                sSQL = sSQL & sComandoUpdate
+                sSQL = sSQL & sFP
                 Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
             End If
         End If
@@ -245,7 +245,7 @@ Partial Module Pack2
         If fSeJaExisteTabela("ESO_S1070_TAB_PROCESSO") Then
             If Not fSeJaExisteColuna("ESO_S1070_TAB_PROCESSO", "CodSusp1") Then
                 sProcesso = "Alterando ESO_S1070_TAB_PROCESSO"
-                sSQL = "ALTER TABLE ESO_S1070_TAB_PROCESSO" & sComandoCreate & sComandoInsert
+                sSQL = "ALTER TABLE ESO_S1070_TAB_PROCESSO" & sInc & sAP
                 sSQL = sSQL & "CodSusp1 " & fTpDado(Tipo.alfanumerico, 20, False, 3)
                 sSQL = sSQL & "IndSusp1" & " " & fTpDado(Tipo.alfanumerico, 5, False, 3)
                 sSQL = sSQL & "DtDecisao1" & " " & fTpDado(Tipo.data, 0, False, 3)
@@ -327,7 +327,7 @@ Partial Module Pack2
                 sSQL = sSQL & "DtDecisao20" & " " & fTpDado(Tipo.data, 0, False, 3)
                 ' As in ESO_PROCESSO_ESOCIAL, only the last column of the twentieth set passes 4.
                 sSQL = sSQL & "IndDeposito20" & " " & fTpDado(Tipo.numerico2, 0, False, 4)
-                sSQL = sSQL & sComandoUpdate
+                sSQL = sSQL & sFP
                 Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
             End If
         End If
@@ -336,21 +336,21 @@ Partial Module Pack2
         'HIST_AFASTAMENTO
         If Not fSeJaExisteColuna("HIST_AFASTAMENTO", "hafESMEcnpjMandElet") Then
             sProcesso = "Alterando HIST_AFASTAMENTO"
-            sSQL = "ALTER TABLE HIST_AFASTAMENTO" & sComandoCreate & sComandoInsert
+            sSQL = "ALTER TABLE HIST_AFASTAMENTO" & sInc & sAP
             sSQL = sSQL & "hafESMEcnpjMandElet " & fTpDado(Tipo.alfanumerico, 20, False, 3)
             sSQL = sSQL & "hafESMEindRemunCargo" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
             sSQL = sSQL & "hafESCessaoRespRemun" & " " & fTpDado(Tipo.numerico2, 0, False, 4)
-            sSQL = sSQL & sComandoUpdate
+            sSQL = sSQL & sFP
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
 
         'ESO_AFAST_TEMPORARIO
         If Not fSeJaExisteColuna("ESO_AFAST_TEMPORARIO", "perAqsDtInicio") Then
             sProcesso = "Alterando ESO_AFAST_TEMPORARIO"
-            sSQL = "ALTER TABLE ESO_AFAST_TEMPORARIO" & sComandoCreate & sComandoInsert
+            sSQL = "ALTER TABLE ESO_AFAST_TEMPORARIO" & sInc & sAP
             sSQL = sSQL & "perAqsDtInicio " & fTpDado(Tipo.data, 0, False, 3)
             sSQL = sSQL & "perAqsDtFim" & " " & fTpDado(Tipo.data, 0, False, 4)
-            sSQL = sSQL & sComandoUpdate
+            sSQL = sSQL & sFP
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
 
@@ -358,102 +358,102 @@ Partial Module Pack2
         ' already have perAqsDtInicio still get these two columns.
         If Not fSeJaExisteColuna("ESO_AFAST_TEMPORARIO", "MEcnpjMandElet") Then
             sProcesso = "Alterando ESO_AFAST_TEMPORARIO"
-            sSQL = "ALTER TABLE ESO_AFAST_TEMPORARIO" & sComandoCreate & sComandoInsert
+            sSQL = "ALTER TABLE ESO_AFAST_TEMPORARIO" & sInc & sAP
             sSQL = sSQL & "MEcnpjMandElet " & fTpDado(Tipo.alfanumerico, 20, False, 3)
             sSQL = sSQL & "MEindRemunCargo" & " " & fTpDado(Tipo.alfanumerico, 1, False, 4)
-            sSQL = sSQL & sComandoUpdate
+            sSQL = sSQL & sFP
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
 
         'ESO_AFAST_CESSAO
         If Not fSeJaExisteColuna("ESO_AFAST_CESSAO", "CessaoRespRemun") Then
             sProcesso = "Alterando ESO_AFAST_CESSAO"
-            sSQL = "ALTER TABLE ESO_AFAST_CESSAO" & sComandoCreate & sComandoInsert
+            sSQL = "ALTER TABLE ESO_AFAST_CESSAO" & sInc & sAP
             sSQL = sSQL & "CessaoRespRemun " & fTpDado(Tipo.alfanumerico, 20, False, 2)
-            sSQL = sSQL & sComandoUpdate
+            sSQL = sSQL & sFP
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
 
         'ESO_SAU_LOT_CARGO_RISCO_EPI
         If fSeJaExisteColuna("ESO_SAU_LOT_CARGO_RISCO_EPI", "emeNroCA") Then
             sProcesso = "Alterando ESO_SAU_LOT_CARGO_RISCO_EPI"
-            sSQL = "ALTER TABLE ESO_SAU_LOT_CARGO_RISCO_EPI" & sComandoAlter & sComandoInsert
+            sSQL = "ALTER TABLE ESO_SAU_LOT_CARGO_RISCO_EPI" & sAlt & sAP
             sSQL = sSQL & "emeNroCA " & fTpDado(Tipo.alfanumerico, 255, False, 2)
-            sSQL = sSQL & sComandoUpdate
+            sSQL = sSQL & sFP
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
 
         'ESO_COND_AMB_TRAB_EPI
         If fSeJaExisteColuna("ESO_COND_AMB_TRAB_EPI", "caEPI") Then
             sProcesso = "Alterando ESO_COND_AMB_TRAB_EPI"
-            sSQL = "ALTER TABLE ESO_COND_AMB_TRAB_EPI" & sComandoAlter & sComandoInsert
+            sSQL = "ALTER TABLE ESO_COND_AMB_TRAB_EPI" & sAlt & sAP
             sSQL = sSQL & "caEPI " & fTpDado(Tipo.alfanumerico, 255, False, 2)
-            sSQL = sSQL & sComandoUpdate
+            sSQL = sSQL & sFP
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
 
         'ESO_COND_AMB_TRAB_ATIV
         If Not fSeJaExisteColuna("ESO_COND_AMB_TRAB_ATIV", "localAmbiente") Then
             sProcesso = "Alterando ESO_COND_AMB_TRAB_ATIV"
-            sSQL = "ALTER TABLE ESO_COND_AMB_TRAB_ATIV" & sComandoCreate & sComandoInsert
+            sSQL = "ALTER TABLE ESO_COND_AMB_TRAB_ATIV" & sInc & sAP
             sSQL = sSQL & "localAmbiente" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
             sSQL = sSQL & "dscSetor " & fTpDado(Tipo.alfanumerico, 99, False, 3)
             sSQL = sSQL & "tpInsc" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
             sSQL = sSQL & "nrInsc" & " " & fTpDado(Tipo.alfanumerico, 20, False, 4)
-            sSQL = sSQL & sComandoUpdate
+            sSQL = sSQL & sFP
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
 
         'ESO_REINTEGRACAO
         If Not fSeJaExisteColuna("ESO_REINTEGRACAO", "codMotAfast") Then
             sProcesso = "Alterando ESO_REINTEGRACAO"
-            sSQL = "ALTER TABLE ESO_REINTEGRACAO" & sComandoCreate & sComandoInsert
+            sSQL = "ALTER TABLE ESO_REINTEGRACAO" & sInc & sAP
             sSQL = sSQL & "codMotAfast" & " " & fTpDado(Tipo.alfanumerico, 2, False, 3)
             sSQL = sSQL & "dtIniAfast" & " " & fTpDado(Tipo.data, 0, False, 4)
-            sSQL = sSQL & sComandoUpdate
+            sSQL = sSQL & sFP
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
 
         ' ESO_S2299_REMUN_REC_ITENS
         If Not fSeJaExisteColuna("ESO_S2299_REMUN_REC_ITENS", "indApurIR") Then
             sProcesso = "Alterando ESO_S2299_REMUN_REC_ITENS"
-            sSQL = "ALTER TABLE ESO_S2299_REMUN_REC_ITENS" & sComandoCreate & sComandoInsert
+            sSQL = "ALTER TABLE ESO_S2299_REMUN_REC_ITENS" & sInc & sAP
             sSQL = sSQL & "indApurIR " & fTpDado(Tipo.numerico2, 0, False, 2)
-            sSQL = sSQL & sComandoUpdate
+            sSQL = sSQL & sFP
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
 
         ' ESO_S2299_REMUN_REC_ITENS_PA
         If Not fSeJaExisteColuna("ESO_S2299_REMUN_REC_ITENS_PA", "indApurIR") Then
             sProcesso = "Alterando ESO_S2299_REMUN_REC_ITENS_PA"
-            sSQL = "ALTER TABLE ESO_S2299_REMUN_REC_ITENS_PA" & sComandoCreate & sComandoInsert
+            sSQL = "ALTER TABLE ESO_S2299_REMUN_REC_ITENS_PA" & sInc & sAP
             sSQL = sSQL & "indApurIR " & fTpDado(Tipo.numerico2, 0, False, 2)
-            sSQL = sSQL & sComandoUpdate
+            sSQL = sSQL & sFP
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
 
         ' ESO_S2299_REMUN
         If Not fSeJaExisteColuna("ESO_S2299_REMUN", "listaDiasTrabInterm") Then
             sProcesso = "Alterando ESO_S2299_REMUN"
-            sSQL = "ALTER TABLE ESO_S2299_REMUN" & sComandoCreate & sComandoInsert
+            sSQL = "ALTER TABLE ESO_S2299_REMUN" & sInc & sAP
             sSQL = sSQL & "listaDiasTrabInterm " & fTpDado(Tipo.alfanumerico, 250, False, 2)
-            sSQL = sSQL & sComandoUpdate
+            sSQL = sSQL & sFP
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
 
         ' ESO_S2299_REMUN
         If Not fSeJaExisteColuna("ESO_S2299_REMUN", "dtAvisoPrevio") Then
             sProcesso = "Alterando ESO_S2299_REMUN"
-            sSQL = "ALTER TABLE ESO_S2299_REMUN" & sComandoCreate & sComandoInsert
+            sSQL = "ALTER TABLE ESO_S2299_REMUN" & sInc & sAP
             sSQL = sSQL & "dtAvisoPrevio " & fTpDado(Tipo.data, 0, False, 2)
-            sSQL = sSQL & sComandoUpdate
+            sSQL = sSQL & sFP
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
 
         'ESO_S1202_RMRPPS
         If Not fSeJaExisteColuna("ESO_S1202_RMRPPS", "infComplNmTrab") Then
             sProcesso = "Alterando ESO_S1202_RMRPPS"
-            sSQL = "ALTER TABLE ESO_S1202_RMRPPS" & sComandoCreate & sComandoInsert
+            sSQL = "ALTER TABLE ESO_S1202_RMRPPS" & sInc & sAP
             sSQL = sSQL & "infComplNmTrab " & fTpDado(Tipo.alfanumerico, 80, False, 3)
             sSQL = sSQL & "infComplDtNascto" & " " & fTpDado(Tipo.data, 0, False, 3)
             sSQL = sSQL & "cnpjEmpregAnt" & " " & fTpDado(Tipo.alfanumerico, 20, False, 3)
@@ -461,25 +461,25 @@ Partial Module Pack2
             sSQL = sSQL & "dtAdm" & " " & fTpDado(Tipo.data, 0, False, 3)
             sSQL = sSQL & "obsInfoCompl " & fTpDado(Tipo.alfanumerico, 255, False, 3)
             sSQL = sSQL & "tpInscAnt" & " " & fTpDado(Tipo.numerico2, 0, False, 4)
-            sSQL = sSQL & sComandoUpdate
+            sSQL = sSQL & sFP
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
 
         ' ESO_S1202_RMRPPS_REC_ITENS
         If Not fSeJaExisteColuna("ESO_S1202_RMRPPS_REC_ITENS", "indApurIR") Then
             sProcesso = "Alterando ESO_S1202_RMRPPS_REC_ITENS"
-            sSQL = "ALTER TABLE ESO_S1202_RMRPPS_REC_ITENS" & sComandoCreate & sComandoInsert
+            sSQL = "ALTER TABLE ESO_S1202_RMRPPS_REC_ITENS" & sInc & sAP
             sSQL = sSQL & "indApurIR " & fTpDado(Tipo.numerico2, 0, False, 2)
-            sSQL = sSQL & sComandoUpdate
+            sSQL = sSQL & sFP
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
 
         ' ESO_S1202_RMRPPS_REC_ITENS_PA
         If Not fSeJaExisteColuna("ESO_S1202_RMRPPS_REC_ITENS_PA", "indApurIR") Then
             sProcesso = "Alterando ESO_S1202_RMRPPS_REC_ITENS_PA"
-            sSQL = "ALTER TABLE ESO_S1202_RMRPPS_REC_ITENS_PA" & sComandoCreate & sComandoInsert
+            sSQL = "ALTER TABLE ESO_S1202_RMRPPS_REC_ITENS_PA" & sInc & sAP
             sSQL = sSQL & "indApurIR " & fTpDado(Tipo.numerico2, 0, False, 2)
-            sSQL = sSQL & sComandoUpdate
+            sSQL = sSQL & sFP
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
 
@@ -487,9 +487,9 @@ Partial Module Pack2
         If fSeJaExisteTabela("ESO_S1202_RMRPPS_REC_PA") Then
             If Not fSeJaExisteColuna("ESO_S1202_RMRPPS_REC_PA", "remunSuc") Then
                 sProcesso = "Alterando ESO_S1202_RMRPPS_REC_PA"
-                sSQL = "ALTER TABLE ESO_S1202_RMRPPS_REC_PA" & sComandoCreate & sComandoInsert
+                sSQL = "ALTER TABLE ESO_S1202_RMRPPS_REC_PA" & sInc & sAP
                 sSQL = sSQL & "remunSuc " & fTpDado(Tipo.alfanumerico, 1, False, 2)
-                sSQL = sSQL & sComandoUpdate
+                sSQL = sSQL & sFP
                 Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
             End If
         End If
@@ -497,49 +497,49 @@ Partial Module Pack2
         ' ESO_S1207_BEN_PREV_REC_ITENS
         If Not fSeJaExisteColuna("ESO_S1207_BEN_PREV_REC_ITENS", "indApurIR") Then
             sProcesso = "Alterando ESO_S1207_BEN_PREV_REC_ITENS"
-            sSQL = "ALTER TABLE ESO_S1207_BEN_PREV_REC_ITENS" & sComandoCreate & sComandoInsert
+            sSQL = "ALTER TABLE ESO_S1207_BEN_PREV_REC_ITENS" & sInc & sAP
             sSQL = sSQL & "indApurIR " & fTpDado(Tipo.numerico2, 0, False, 2)
-            sSQL = sSQL & sComandoUpdate
+            sSQL = sSQL & sFP
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
 
         ' ESO_S1207_BEN_PREV_REC_ITENS_P
         If Not fSeJaExisteColuna("ESO_S1207_BEN_PREV_REC_ITENS_P", "indApurIR") Then
             sProcesso = "Alterando ESO_S1207_BEN_PREV_REC_ITENS_P"
-            sSQL = "ALTER TABLE ESO_S1207_BEN_PREV_REC_ITENS_P" & sComandoCreate & sComandoInsert
+            sSQL = "ALTER TABLE ESO_S1207_BEN_PREV_REC_ITENS_P" & sInc & sAP
             sSQL = sSQL & "indApurIR " & fTpDado(Tipo.numerico2, 0, False, 2)
-            sSQL = sSQL & sComandoUpdate
+            sSQL = sSQL & sFP
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
 
         ' ESO_S2399_REMUN_REC_ITENS
         If Not fSeJaExisteColuna("ESO_S2399_REMUN_REC_ITENS", "indApurIR") Then
             sProcesso = "Alterando ESO_S2399_REMUN_REC_ITENS"
-            sSQL = "ALTER TABLE ESO_S2399_REMUN_REC_ITENS" & sComandoCreate & sComandoInsert
+            sSQL = "ALTER TABLE ESO_S2399_REMUN_REC_ITENS" & sInc & sAP
             sSQL = sSQL & "indApurIR " & fTpDado(Tipo.numerico2, 0, False, 2)
-            sSQL = sSQL & sComandoUpdate
+            sSQL = sSQL & sFP
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
 
         'CAD_BENEF_PREVIDENCIA
         If Not fSeJaExisteColuna("CAD_BENEF_PREVIDENCIA", "cbpDtTermBenefIn") Then
             sProcesso = "Alterando CAD_BENEF_PREVIDENCIA"
-            sSQL = "ALTER TABLE CAD_BENEF_PREVIDENCIA" & sComandoCreate & sComandoInsert
+            sSQL = "ALTER TABLE CAD_BENEF_PREVIDENCIA" & sInc & sAP
             sSQL = sSQL & "cbpDtTermBenefIn " & fTpDado(Tipo.data, 0, False, 3)
             sSQL = sSQL & "cbpMtvTermBenefIn" & " " & fTpDado(Tipo.alfanumerico, 2, False, 3)
             sSQL = sSQL & "cbpDtEfetivReativ" & " " & fTpDado(Tipo.data, 0, False, 3)
             sSQL = sSQL & "cbpDtEfeitoReativ" & " " & fTpDado(Tipo.data, 0, False, 4)
-            sSQL = sSQL & sComandoUpdate
+            sSQL = sSQL & sFP
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
 
         ' ESO_S2410_BENEF_PREVID
         If Not fSeJaExisteColuna("ESO_S2410_BENEF_PREVID", "dtTermBeneficio") Then
             sProcesso = "Alterando ESO_S2410_BENEF_PREVID"
-            sSQL = "ALTER TABLE ESO_S2410_BENEF_PREVID" & sComandoCreate & sComandoInsert
+            sSQL = "ALTER TABLE ESO_S2410_BENEF_PREVID" & sInc & sAP
             sSQL = sSQL & "dtTermBeneficio " & fTpDado(Tipo.data, 0, False, 3)
             sSQL = sSQL & "mtvBeneficio" & " " & fTpDado(Tipo.alfanumerico, 2, False, 4)
-            sSQL = sSQL & sComandoUpdate
+            sSQL = sSQL & sFP
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
 
@@ -630,19 +630,19 @@ Partial Module Pack2
         'ESO_S5002_IRRF
         If Not fSeJaExisteColuna("ESO_S5002_IRRF", "perRef") Then
             sProcesso = "Alterando ESO_S5002_IRRF"
-            sSQL = "ALTER TABLE ESO_S5002_IRRF" & sComandoCreate & sComandoInsert
+            sSQL = "ALTER TABLE ESO_S5002_IRRF" & sInc & sAP
             sSQL = sSQL & "perRef " & fTpDado(Tipo.alfanumerico, 7, False, 3)
             sSQL = sSQL & "ideDmDev " & fTpDado(Tipo.alfanumerico, 50, False, 3)
             sSQL = sSQL & "tpPgto " & fTpDado(Tipo.numerico2, 0, False, 3)
             sSQL = sSQL & "dtPgto " & fTpDado(Tipo.data, 0, False, 4)
-            sSQL = sSQL & sComandoUpdate
+            sSQL = sSQL & sFP
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
 
         'ESO_S5003_FGTS_TRAB
         If Not fSeJaExisteColuna("ESO_S5003_FGTS_TRAB", "codLotacaoEstab") Then
             sProcesso = "Alterando ESO_S5003_FGTS_TRAB"
-            sSQL = "ALTER TABLE ESO_S5003_FGTS_TRAB" & sComandoCreate & sComandoInsert
+            sSQL = "ALTER TABLE ESO_S5003_FGTS_TRAB" & sInc & sAP
             sSQL = sSQL & "codLotacaoEstab " & fTpDado(Tipo.alfanumerico, 50, False, 3)
             sSQL = sSQL & "LotacEstabTpLotacao " & fTpDado(Tipo.alfanumerico, 2, False, 3)
             sSQL = sSQL & "LotacEstabTpInsc " & fTpDado(Tipo.numerico2, 0, False, 3)
@@ -667,14 +667,14 @@ Partial Module Pack2
             sSQL = sSQL & "indIncidE " & fTpDado(Tipo.numerico2, 0, False, 3)
             sSQL = sSQL & "nrProcE " & fTpDado(Tipo.alfanumerico, 50, False, 3)
             sSQL = sSQL & "nrProcJud " & fTpDado(Tipo.alfanumerico, 50, False, 4)
-            sSQL = sSQL & sComandoUpdate
+            sSQL = sSQL & sFP
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
 
         'ESO_S5013_FGTS_CONTR
         If Not fSeJaExisteColuna("ESO_S5013_FGTS_CONTR", "EstabTpInsc") Then
             sProcesso = "Alterando ESO_S5013_FGTS_CONTR"
-            sSQL = "ALTER TABLE ESO_S5013_FGTS_CONTR" & sComandoCreate & sComandoInsert
+            sSQL = "ALTER TABLE ESO_S5013_FGTS_CONTR" & sInc & sAP
             sSQL = sSQL & "EstabTpInsc " & fTpDado(Tipo.numerico2, 5, False, 3)
             sSQL = sSQL & "EstabNrInsc " & fTpDado(Tipo.alfanumerico, 20, False, 3)
             sSQL = sSQL & "EstabCodLotacao " & fTpDado(Tipo.alfanumerico, 50, False, 3)
@@ -683,25 +683,25 @@ Partial Module Pack2
             sSQL = sSQL & "EstabCodLotacNrInsc " & fTpDado(Tipo.alfanumerico, 20, False, 3)
             sSQL = sSQL & "IndIncid " & fTpDado(Tipo.numerico2, 0, False, 3)
             sSQL = sSQL & "IndIncidE " & fTpDado(Tipo.numerico2, 5, False, 4)
-            sSQL = sSQL & sComandoUpdate
+            sSQL = sSQL & sFP
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
 
         'PESSOA_FIS_FUNC
         If Not fSeJaExisteColuna("PESSOA_FIS_FUNC", "pffESdescSalVariavel1") Then
             sProcesso = "Alterando PESSOA_FIS_FUNC"
-            sSQL = "ALTER TABLE PESSOA_FIS_FUNC" & sComandoCreate & sComandoInsert
+            sSQL = "ALTER TABLE PESSOA_FIS_FUNC" & sInc & sAP
             sSQL = sSQL & "pffESdescSalVariavel1 " & fTpDado(Tipo.alfanumerico, 255, False, 3)
             sSQL = sSQL & "pffESdescSalVariavel2" & " " & fTpDado(Tipo.alfanumerico, 255, False, 3)
             sSQL = sSQL & "pffESdescSalVariavel3" & " " & fTpDado(Tipo.alfanumerico, 255, False, 4)
-            sSQL = sSQL & sComandoUpdate
+            sSQL = sSQL & sFP
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
 
         'ESO_CAD_TRABALHADOR
         If Not fSeJaExisteColuna("ESO_CAD_TRABALHADOR", "tmpResid") Then
             sProcesso = "Alterando ESO_CAD_TRABALHADOR"
-            sSQL = "ALTER TABLE ESO_CAD_TRABALHADOR" & sComandoCreate & sComandoInsert
+            sSQL = "ALTER TABLE ESO_CAD_TRABALHADOR" & sInc & sAP
             sSQL = sSQL & "tmpResid" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
             sSQL = sSQL & "nmCargo " & fTpDado(Tipo.alfanumerico, 100, False, 3)
             sSQL = sSQL & "CBOCargo " & fTpDado(Tipo.alfanumerico, 10, False, 3)
@@ -719,140 +719,140 @@ Partial Module Pack2
             sSQL = sSQL & "dscJorn4" & " " & fTpDado(Tipo.alfanumerico, 255, False, 3)
             sSQL = sSQL & "codTreiCap1" & " " & fTpDado(Tipo.alfanumerico, 255, False, 3)
             sSQL = sSQL & "codTreiCap2" & " " & fTpDado(Tipo.alfanumerico, 255, False, 4)
-            sSQL = sSQL & sComandoUpdate
+            sSQL = sSQL & sFP
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
 
         'PESSOA_FISICA
         If Not fSeJaExisteColuna("PESSOA_FISICA", "pfiESEstrTmpResid") Then
             sProcesso = "Alterando PESSOA_FISICA"
-            sSQL = "ALTER TABLE PESSOA_FISICA" & sComandoCreate & sComandoInsert
+            sSQL = "ALTER TABLE PESSOA_FISICA" & sInc & sAP
             sSQL = sSQL & "pfiESEstrTmpResid" & " " & fTpDado(Tipo.numerico2, 0, False, 2)
-            sSQL = sSQL & sComandoUpdate
+            sSQL = sSQL & sFP
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
 
         'RGL_HORARIO
         If Not fSeJaExisteColuna("RGL_HORARIO", "ESHorNoturno") Then
             sProcesso = "Alterando RGL_HORARIO"
-            sSQL = "ALTER TABLE RGL_HORARIO" & sComandoCreate & sComandoInsert
+            sSQL = "ALTER TABLE RGL_HORARIO" & sInc & sAP
             sSQL = sSQL & "ESHorNoturno" & " " & fTpDado(Tipo.numerico2, 0, False, 2)
-            sSQL = sSQL & sComandoUpdate
+            sSQL = sSQL & sFP
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
 
         'ESO_CAD_TRABALHADOR
         If Not fSeJaExisteColuna("ESO_CAD_TRABALHADOR", "tpInscOrigemTSVDS") Then
             sProcesso = "Alterando ESO_CAD_TRABALHADOR"
-            sSQL = "ALTER TABLE ESO_CAD_TRABALHADOR" & sComandoCreate & sComandoInsert
+            sSQL = "ALTER TABLE ESO_CAD_TRABALHADOR" & sInc & sAP
             sSQL = sSQL & "tpInscOrigemTSVDS" & " " & fTpDado(Tipo.numerico2, 0, False, 2)
-            sSQL = sSQL & sComandoUpdate
+            sSQL = sSQL & sFP
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
 
         'PESSOA_FIS_FUNC
         If fSeJaExisteColuna("PESSOA_FIS_FUNC", "pffESESAreaAtuacao") Then
             sProcesso = "Alterando PESSOA_FIS_FUNC"
-            sSQL = "ALTER TABLE PESSOA_FIS_FUNC" & sComandoAlter & sComandoInsert
+            sSQL = "ALTER TABLE PESSOA_FIS_FUNC" & sAlt & sAP
             sSQL = sSQL & "pffESESAreaAtuacao " & fTpDado(Tipo.alfanumerico, 255, False, 2)
-            sSQL = sSQL & sComandoUpdate
+            sSQL = sSQL & sFP
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
 
         'ESO_CAD_TRABALHADOR
         If fSeJaExisteColuna("ESO_CAD_TRABALHADOR", "areaAtuacaoTSVES") Then
             sProcesso = "Alterando ESO_CAD_TRABALHADOR"
-            sSQL = "ALTER TABLE ESO_CAD_TRABALHADOR" & sComandoAlter & sComandoInsert
+            sSQL = "ALTER TABLE ESO_CAD_TRABALHADOR" & sAlt & sAP
             sSQL = sSQL & "areaAtuacaoTSVES " & fTpDado(Tipo.alfanumerico, 255, False, 2)
-            sSQL = sSQL & sComandoUpdate
+            sSQL = sSQL & sFP
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
 
         ' ESO_S1200_REMUN
         If Not fSeJaExisteColuna("ESO_S1200_REMUN", "indGuia") Then
             sProcesso = "Alterando ESO_S1200_REMUN"
-            sSQL = "ALTER TABLE ESO_S1200_REMUN" & sComandoCreate & sComandoInsert
+            sSQL = "ALTER TABLE ESO_S1200_REMUN" & sInc & sAP
             sSQL = sSQL & "indGuia " & fTpDado(Tipo.numerico2, 0, False, 2)
-            sSQL = sSQL & sComandoUpdate
+            sSQL = sSQL & sFP
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
 
         ' ESO_S1210_PAGTO_REND_TRAB
         If Not fSeJaExisteColuna("ESO_S1210_PAGTO_REND_TRAB", "indGuia") Then
             sProcesso = "Alterando ESO_S1210_PAGTO_REND_TRAB"
-            sSQL = "ALTER TABLE ESO_S1210_PAGTO_REND_TRAB" & sComandoCreate & sComandoInsert
+            sSQL = "ALTER TABLE ESO_S1210_PAGTO_REND_TRAB" & sInc & sAP
             sSQL = sSQL & "indGuia " & fTpDado(Tipo.numerico2, 0, False, 2)
-            sSQL = sSQL & sComandoUpdate
+            sSQL = sSQL & sFP
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
 
         ' ESO_S1260_MENSAL_COM_PRODUCAO
         If Not fSeJaExisteColuna("ESO_S1260_MENSAL_COM_PRODUCAO", "indGuia") Then
             sProcesso = "Alterando ESO_S1260_MENSAL_COM_PRODUCAO"
-            sSQL = "ALTER TABLE ESO_S1260_MENSAL_COM_PRODUCAO" & sComandoCreate & sComandoInsert
+            sSQL = "ALTER TABLE ESO_S1260_MENSAL_COM_PRODUCAO" & sInc & sAP
             sSQL = sSQL & "indGuia " & fTpDado(Tipo.numerico2, 0, False, 2)
-            sSQL = sSQL & sComandoUpdate
+            sSQL = sSQL & sFP
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
 
         ' ESO_S1270_CAD_TRAB_AVUL_NP
         If Not fSeJaExisteColuna("ESO_S1270_CAD_TRAB_AVUL_NP", "indGuia") Then
             sProcesso = "Alterando ESO_S1270_CAD_TRAB_AVUL_NP"
-            sSQL = "ALTER TABLE ESO_S1270_CAD_TRAB_AVUL_NP" & sComandoCreate & sComandoInsert
+            sSQL = "ALTER TABLE ESO_S1270_CAD_TRAB_AVUL_NP" & sInc & sAP
             sSQL = sSQL & "indGuia " & fTpDado(Tipo.numerico2, 0, False, 2)
-            sSQL = sSQL & sComandoUpdate
+            sSQL = sSQL & sFP
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
 
         ' ESO_S1280_INFO_COMPL_PERIODIC
         If Not fSeJaExisteColuna("ESO_S1280_INFO_COMPL_PERIODIC", "indGuia") Then
             sProcesso = "Alterando ESO_S1280_INFO_COMPL_PERIODIC"
-            sSQL = "ALTER TABLE ESO_S1280_INFO_COMPL_PERIODIC" & sComandoCreate & sComandoInsert
+            sSQL = "ALTER TABLE ESO_S1280_INFO_COMPL_PERIODIC" & sInc & sAP
             sSQL = sSQL & "indGuia " & fTpDado(Tipo.numerico2, 0, False, 2)
-            sSQL = sSQL & sComandoUpdate
+            sSQL = sSQL & sFP
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
 
         ' ESO_S1298_REABERTURA_EVENTO
         If Not fSeJaExisteColuna("ESO_S1298_REABERTURA_EVENTO", "indGuia") Then
             sProcesso = "Alterando ESO_S1298_REABERTURA_EVENTO"
-            sSQL = "ALTER TABLE ESO_S1298_REABERTURA_EVENTO" & sComandoCreate & sComandoInsert
+            sSQL = "ALTER TABLE ESO_S1298_REABERTURA_EVENTO" & sInc & sAP
             sSQL = sSQL & "indGuia " & fTpDado(Tipo.numerico2, 0, False, 2)
-            sSQL = sSQL & sComandoUpdate
+            sSQL = sSQL & sFP
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
 
         ' ESO_S1299_FECHAMENTO_EVENTO
         If Not fSeJaExisteColuna("ESO_S1299_FECHAMENTO_EVENTO", "indGuia") Then
             sProcesso = "Alterando ESO_S1299_FECHAMENTO_EVENTO"
-            sSQL = "ALTER TABLE ESO_S1299_FECHAMENTO_EVENTO" & sComandoCreate & sComandoInsert
+            sSQL = "ALTER TABLE ESO_S1299_FECHAMENTO_EVENTO" & sInc & sAP
             sSQL = sSQL & "indGuia " & fTpDado(Tipo.numerico2, 0, False, 2)
-            sSQL = sSQL & sComandoUpdate
+            sSQL = sSQL & sFP
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
 
         ' ESO_S2299_REMUN
         If Not fSeJaExisteColuna("ESO_S2299_REMUN", "indGuia") Then
             sProcesso = "Alterando ESO_S2299_REMUN"
-            sSQL = "ALTER TABLE ESO_S2299_REMUN" & sComandoCreate & sComandoInsert
+            sSQL = "ALTER TABLE ESO_S2299_REMUN" & sInc & sAP
             sSQL = sSQL & "indGuia " & fTpDado(Tipo.numerico2, 0, False, 2)
-            sSQL = sSQL & sComandoUpdate
+            sSQL = sSQL & sFP
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
 
         ' ESO_S2399_REMUN
         If Not fSeJaExisteColuna("ESO_S2399_REMUN", "indGuia") Then
             sProcesso = "Alterando ESO_S2399_REMUN"
-            sSQL = "ALTER TABLE ESO_S2399_REMUN" & sComandoCreate & sComandoInsert
+            sSQL = "ALTER TABLE ESO_S2399_REMUN" & sInc & sAP
             sSQL = sSQL & "indGuia " & fTpDado(Tipo.numerico2, 0, False, 2)
-            sSQL = sSQL & sComandoUpdate
+            sSQL = sSQL & sFP
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
 
         'CAD_BENEF_PREVIDENCIA
         If Not fSeJaExisteColuna("CAD_BENEF_PREVIDENCIA", "cbpIndSitBenef") Then
             sProcesso = "Alterando CAD_BENEF_PREVIDENCIA"
-            sSQL = "ALTER TABLE CAD_BENEF_PREVIDENCIA" & sComandoCreate & sComandoInsert
+            sSQL = "ALTER TABLE CAD_BENEF_PREVIDENCIA" & sInc & sAP
             sSQL = sSQL & "cbpIndSitBenef " & fTpDado(Tipo.numerico2, 0, False, 3)
             sSQL = sSQL & "cbpDtPublic" & " " & fTpDado(Tipo.data, 0, False, 3)
             sSQL = sSQL & "cbpSACnpjOrgaoAnt" & " " & fTpDado(Tipo.alfanumerico, 20, False, 3)
@@ -865,14 +865,14 @@ Partial Module Pack2
             sSQL = sSQL & "cbpMDObservacao" & " " & fTpDado(Tipo.alfanumerico, 255, False, 3)
             sSQL = sSQL & "cbpSUCnpjOrgaoSuc" & " " & fTpDado(Tipo.alfanumerico, 20, False, 3)
             sSQL = sSQL & "cbpSUNovoCpf" & " " & fTpDado(Tipo.alfanumerico, 20, False, 4)
-            sSQL = sSQL & sComandoUpdate
+            sSQL = sSQL & sFP
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
 
         ' ESO_S2410_BENEF_PREVID
         If Not fSeJaExisteColuna("ESO_S2410_BENEF_PREVID", "IndSitBenef") Then
             sProcesso = "Alterando ESO_S2410_BENEF_PREVID"
-            sSQL = "ALTER TABLE ESO_S2410_BENEF_PREVID" & sComandoCreate & sComandoInsert
+            sSQL = "ALTER TABLE ESO_S2410_BENEF_PREVID" & sInc & sAP
             sSQL = sSQL & "IndSitBenef " & fTpDado(Tipo.numerico2, 0, False, 3)
             sSQL = sSQL & "DtPublic" & " " & fTpDado(Tipo.data, 0, False, 3)
             sSQL = sSQL & "SACnpjOrgaoAnt" & " " & fTpDado(Tipo.alfanumerico, 20, False, 3)
@@ -883,24 +883,24 @@ Partial Module Pack2
             sSQL = sSQL & "MDNrBeneficioAnt" & " " & fTpDado(Tipo.alfanumerico, 50, False, 3)
             sSQL = sSQL & "MDDtAltCpf" & " " & fTpDado(Tipo.data, 0, False, 3)
             sSQL = sSQL & "MDObservacao" & " " & fTpDado(Tipo.alfanumerico, 255, False, 4)
-            sSQL = sSQL & sComandoUpdate
+            sSQL = sSQL & sFP
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
 
         ' ESO_S2420_BENEF_PREVID
         If Not fSeJaExisteColuna("ESO_S2420_BENEF_PREVID", "SUCnpjOrgaoSuc") Then
             sProcesso = "Alterando ESO_S2420_BENEF_PREVID"
-            sSQL = "ALTER TABLE ESO_S2420_BENEF_PREVID" & sComandoCreate & sComandoInsert
+            sSQL = "ALTER TABLE ESO_S2420_BENEF_PREVID" & sInc & sAP
             sSQL = sSQL & "SUCnpjOrgaoSuc " & fTpDado(Tipo.alfanumerico, 20, False, 3)
             sSQL = sSQL & "SUNovoCpf" & " " & fTpDado(Tipo.alfanumerico, 20, False, 4)
-            sSQL = sSQL & sComandoUpdate
+            sSQL = sSQL & sFP
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
 
         'ESO_S5001_BASETRAB
         If Not fSeJaExisteColuna("ESO_S5001_BASETRAB", "infinssdtAcConv") Then
             sProcesso = "Alterando ESO_S5001_BASETRAB"
-            sSQL = "ALTER TABLE ESO_S5001_BASETRAB" & sComandoCreate & sComandoInsert
+            sSQL = "ALTER TABLE ESO_S5001_BASETRAB" & sInc & sAP
             sSQL = sSQL & "infinssdtAcConv" & " " & fTpDado(Tipo.data, 0, False, 3)
             sSQL = sSQL & "infinsstpAcConv" & " " & fTpDado(Tipo.alfanumerico, 2, False, 3)
             sSQL = sSQL & "infinssdsc" & " " & fTpDado(Tipo.alfanumerico, 255, False, 3)
@@ -913,14 +913,14 @@ Partial Module Pack2
             sSQL = sSQL & "codCBO" & " " & fTpDado(Tipo.alfanumerico, 10, False, 3)
             sSQL = sSQL & "natAtividade" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
             sSQL = sSQL & "qtdDiasTrab" & " " & fTpDado(Tipo.numerico2, 0, False, 4)
-            sSQL = sSQL & sComandoUpdate
+            sSQL = sSQL & sFP
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
 
         ' ESO_S5003_FGTS_TRAB
         If Not fSeJaExisteColuna("ESO_S5003_FGTS_TRAB", "indApuracao") Then
             sProcesso = "Alterando ESO_S5003_FGTS_TRAB"
-            sSQL = "ALTER TABLE ESO_S5003_FGTS_TRAB" & sComandoCreate & sComandoInsert
+            sSQL = "ALTER TABLE ESO_S5003_FGTS_TRAB" & sInc & sAP
             sSQL = sSQL & "indApuracao " & fTpDado(Tipo.numerico2, 0, False, 3)
             sSQL = sSQL & "codCategOrigem" & " " & fTpDado(Tipo.alfanumerico, 30, False, 3)
             sSQL = sSQL & "codRubr" & " " & fTpDado(Tipo.alfanumerico, 30, False, 3)
@@ -929,16 +929,16 @@ Partial Module Pack2
             sSQL = sSQL & "codRubrPA" & " " & fTpDado(Tipo.alfanumerico, 30, False, 3)
             sSQL = sSQL & "ideTabRubrPA" & " " & fTpDado(Tipo.alfanumerico, 8, False, 3)
             sSQL = sSQL & "vrRubrPA" & " " & fTpDado(Tipo.valor, 0, False, 4)
-            sSQL = sSQL & sComandoUpdate
+            sSQL = sSQL & sFP
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
 
         ' ESO_S5013_FGTS_CONTR
         If Not fSeJaExisteColuna("ESO_S5013_FGTS_CONTR", "indApuracao") Then
             sProcesso = "Alterando ESO_S5013_FGTS_CONTR"
-            sSQL = "ALTER TABLE ESO_S5013_FGTS_CONTR" & sComandoCreate & sComandoInsert
+            sSQL = "ALTER TABLE ESO_S5013_FGTS_CONTR" & sInc & sAP
             sSQL = sSQL & "indApuracao " & fTpDado(Tipo.numerico2, 0, False, 2)
-            sSQL = sSQL & sComandoUpdate
+            sSQL = sSQL & sFP
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
 
@@ -946,37 +946,37 @@ Partial Module Pack2
         ' ESTAGAT.
         If fSeJaExisteColuna("ESTAGAT", "cadDenominacao") Then
             sProcesso = "Alterando ESTAGAT"
-            sSQL = "ALTER TABLE ESTAGAT" & sComandoAlter & sComandoInsert
+            sSQL = "ALTER TABLE ESTAGAT" & sAlt & sAP
             sSQL = sSQL & "cadDenominacao " & fTpDado(Tipo.alfanumerico, 100, False, 2)
-            sSQL = sSQL & sComandoUpdate
+            sSQL = sSQL & sFP
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
 
         ' ESO_S1020_TAB_LOTACAO
         If Not fSeJaExisteColuna("ESO_S1020_TAB_LOTACAO", "aliqRat") Then
             sProcesso = "Alterando ESO_S1020_TAB_LOTACAO"
-            sSQL = "ALTER TABLE ESO_S1020_TAB_LOTACAO" & sComandoCreate & sComandoInsert
+            sSQL = "ALTER TABLE ESO_S1020_TAB_LOTACAO" & sInc & sAP
             sSQL = sSQL & "aliqRat " & fTpDado(Tipo.numerico2, 0, False, 3)
             sSQL = sSQL & "fap " & fTpDado(Tipo.valor, 0, False, 4)
-            sSQL = sSQL & sComandoUpdate
+            sSQL = sSQL & sFP
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
 
         ' ESO_S5003_FGTS_TRAB
         If Not fSeJaExisteColuna("ESO_S5003_FGTS_TRAB", "tpAcConv") Then
             sProcesso = "Alterando ESO_S5003_FGTS_TRAB"
-            sSQL = "ALTER TABLE ESO_S5003_FGTS_TRAB" & sComandoCreate & sComandoInsert
+            sSQL = "ALTER TABLE ESO_S5003_FGTS_TRAB" & sInc & sAP
             sSQL = sSQL & "tpAcConv " & fTpDado(Tipo.alfanumerico, 1, False, 2)
-            sSQL = sSQL & sComandoUpdate
+            sSQL = sSQL & sFP
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
 
         ' ESO_S5013_FGTS_CONTR
         If Not fSeJaExisteColuna("ESO_S5013_FGTS_CONTR", "tpAcConv") Then
             sProcesso = "Alterando ESO_S5013_FGTS_CONTR"
-            sSQL = "ALTER TABLE ESO_S5013_FGTS_CONTR" & sComandoCreate & sComandoInsert
+            sSQL = "ALTER TABLE ESO_S5013_FGTS_CONTR" & sInc & sAP
             sSQL = sSQL & "tpAcConv " & fTpDado(Tipo.alfanumerico, 1, False, 2)
-            sSQL = sSQL & sComandoUpdate
+            sSQL = sSQL & sFP
             Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
         End If
 

@@ -19,10 +19,10 @@ Partial Module Pack2
 		Dim nConta As Short
 		Dim sErro As String = ""
 		Dim sMsg As String = ""
-		Dim sComplemento As String = ""
-		Dim sComplStr1 As String = ""
-		Dim sComplStr2 As String = ""
-		Dim sComplStr3 As String = ""
+		Dim sAlt As String = ""
+		Dim sInc As String = ""
+		Dim sAP As String = ""
+		Dim sFP As String = ""
 		' One share per statement this step runs itself: the delete and the insert of its control row.
 		Dim nProgress As Double
 		
@@ -58,9 +58,9 @@ Partial Module Pack2
 			End If
 		End If
 		
-		' Fills sComplStr1..3, which open and close the column list of each ALTER TABLE. It must
+		' Fills sInc, sAP and sFP, which open and close the column list of each ALTER TABLE. It must
 		' run before any ALTER statement is built.
-		Call InicializaVariaveis(sComplemento, sComplStr1, sComplStr2, sComplStr3)
+		Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 		
 		' A message returned by one of these steps ends this step, and 852 is not recorded; only
 		' fSvcPack761 is not checked, as its message says the menu tables are not there yet. Their
@@ -130,10 +130,10 @@ TrataErro:
 		Dim nConta As Short
 		Dim sErro As String = ""
 		Dim sMsg As String = ""
-		Dim sComplemento As String = ""
-		Dim sComplStr1 As String = ""
-		Dim sComplStr2 As String = ""
-		Dim sComplStr3 As String = ""
+		Dim sAlt As String = ""
+		Dim sInc As String = ""
+		Dim sAP As String = ""
+		Dim sFP As String = ""
 		Dim nProgress As Double
 		
 		With oProg
@@ -163,7 +163,7 @@ TrataErro:
 			End If
 		End If
 		
-		Call InicializaVariaveis(sComplemento, sComplStr1, sComplStr2, sComplStr3)
+		Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 		
 		If Not fSeJaExisteTabela("DASH_GRAF_FAVORITO") Then
 			sProcesso = "Criando DASH_GRAF_FAVORITO"
@@ -295,10 +295,10 @@ TrataErro:
 		Dim nConta As Short
 		Dim sErro As String = ""
 		Dim sMsg As String = ""
-		Dim sComplemento As String = ""
-		Dim sComplStr1 As String = ""
-		Dim sComplStr2 As String = ""
-		Dim sComplStr3 As String = ""
+		Dim sAlt As String = ""
+		Dim sInc As String = ""
+		Dim sAP As String = ""
+		Dim sFP As String = ""
 		Dim nProgress As Double
 		
 		Dim nContaRegistro As Short
@@ -331,7 +331,7 @@ TrataErro:
 			End If
 		End If
 		
-		Call InicializaVariaveis(sComplemento, sComplStr1, sComplStr2, sComplStr3)
+		Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 		
 		'Criando Estrutura
 		sTabela = ""
@@ -350,22 +350,22 @@ TrataErro:
 			' present too, because all five are added in one statement.
 			If Not fSeJaExisteColuna(sTabela, "TipoContrato") Then
 				sProcesso = "Alterando " & sTabela
-				sSql = "ALTER TABLE " & sTabela & sComplStr1 & sComplStr2
+				sSql = "ALTER TABLE " & sTabela & sInc & sAP
 				sSql = sSql & "TipoContrato " & fTpDado(10, 2, False, 3)
 				sSql = sSql & "MotivoContrato " & fTpDado(10, 2, False, 3)
 				sSql = sSql & "CodRecebimento " & fTpDado(10, 1, False, 3)
 				sSql = sSql & "CodBancoPagamento " & fTpDado(10, 8, False, 3)
 				sSql = sSql & "DataAdmissao " & fTpDado(8, 0, False, 4)
-				sSql = sSql & sComplStr3
+				sSql = sSql & sFP
 				Call Executa(sSql, sErro, nConta, sProcesso, nProgress, 0)
 			End If
 		Next 
 		
 		If Not fSeJaExisteColuna("RES_PROC_SELETIVO", "pslRequisitos") Then
 			sProcesso = "Alterando RES_PROC_SELETIVO"
-			sSql = "ALTER TABLE RES_PROC_SELETIVO" & sComplStr1 & sComplStr2
+			sSql = "ALTER TABLE RES_PROC_SELETIVO" & sInc & sAP
 			sSql = sSql & "pslRequisitos " & fTpDado(10, 250, False, 4)
-			sSql = sSql & sComplStr3
+			sSql = sSql & sFP
 			sSql = sSql
 			Call Executa(sSql, sErro, nConta, sProcesso, nProgress, 0)
 		End If
@@ -420,10 +420,10 @@ TrataErro:
 		Dim nConta As Short
 		Dim sErro As String = ""
 		Dim sMsg As String = ""
-		Dim sComplemento As String = ""
-		Dim sComplStr1 As String = ""
-		Dim sComplStr2 As String = ""
-		Dim sComplStr3 As String = ""
+		Dim sAlt As String = ""
+		Dim sInc As String = ""
+		Dim sAP As String = ""
+		Dim sFP As String = ""
 		Dim nProgress As Double
 		
 		Dim nContaRegistro As Short
@@ -456,7 +456,7 @@ TrataErro:
 			End If
 		End If
 		
-		Call InicializaVariaveis(sComplemento, sComplStr1, sComplStr2, sComplStr3)
+		Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 		
 		'Criando Estrutura
 		sTabela = ""
@@ -472,7 +472,7 @@ TrataErro:
 			' TipoOperacao from this step, even if TipoOperacao is missing.
 			If Not fSeJaExisteColuna(sTabela, "PendenteAprovGestor") Then
 				sProcesso = "Alterando " & sTabela
-				sSql = "ALTER TABLE " & sTabela & sComplStr1 & sComplStr2
+				sSql = "ALTER TABLE " & sTabela & sInc & sAP
 				If nContaRegistro = 1 Then
 					' TipoOperacao is added only to WEB_CPA_AFD_TR3, and only when absent. This
 					' keeps the combined ALTER from failing on a column that already exists.
@@ -481,7 +481,7 @@ TrataErro:
 					End If
 				End If
 				sSql = sSql & "PendenteAprovGestor " & fTpDado(3, 0, False, 4)
-				sSql = sSql & sComplStr3
+				sSql = sSql & sFP
 				Call Executa(sSql, sErro, nConta, sProcesso, nProgress, 0)
 			End If
 		Next 
@@ -573,10 +573,10 @@ TrataErro:
 		Dim nConta As Short
 		Dim sErro As String = ""
 		Dim sMsg As String = ""
-		Dim sComplemento As String = ""
-		Dim sComplStr1 As String = ""
-		Dim sComplStr2 As String = ""
-		Dim sComplStr3 As String = ""
+		Dim sAlt As String = ""
+		Dim sInc As String = ""
+		Dim sAP As String = ""
+		Dim sFP As String = ""
 		Dim nProgress As Double
 		
 		With oProg
@@ -606,14 +606,14 @@ TrataErro:
 			End If
 		End If
 		
-		Call InicializaVariaveis(sComplemento, sComplStr1, sComplStr2, sComplStr3)
+		Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 		
 		' Criando estrutura
 		If Not fSeJaExisteColuna("SAU_PERFIL_PROF_RESP", "scrdscOC") Then
 			sProcesso = "Alterando SAU_PERFIL_PROF_RESP"
-			sSql = "ALTER TABLE SAU_PERFIL_PROF_RESP" & sComplStr1 & sComplStr2
+			sSql = "ALTER TABLE SAU_PERFIL_PROF_RESP" & sInc & sAP
 			sSql = sSql & "scrdscOC " & fTpDado(10, 50, False, 4)
-			sSql = sSql & sComplStr3
+			sSql = sSql & sFP
 			Call Executa(sSql, sErro, nConta, sProcesso, nProgress, 0)
 		End If
 		

@@ -19,11 +19,11 @@ Partial Module Pack2
         Dim vTeste As String
         Dim vProgresso As Double
 
-        Dim vNomeTabela As String
-        Dim vObs As String
-        Dim vObs2 As String
+        Dim vAlt As String
+        Dim vInc As String
+        Dim vAP As String
 
-        Dim vMotivoCad As String
+        Dim vFP As String
 
         ' Interruption is turned off, so the user cannot stop the step midway. The only exits are
         ' the early return and the error prompt.
@@ -57,7 +57,7 @@ Partial Module Pack2
 
         ' Fills the fragments appended around the column definitions in each ALTER below. It must
         ' run before the first ALTER is built.
-        Call InicializaVariaveis(vNomeTabela, vObs, vObs2, vMotivoCad)
+        Call InicializaVariaveis(vAlt, vInc, vAP, vFP)
 
         '********************************************************************************************
         '************************ NOVAS COLUNAS DE TABELAS EXISTENTES *******************************
@@ -67,11 +67,11 @@ Partial Module Pack2
             vFase = "Alterando PESSOA_PESS"
 
             vCmd = "ALTER TABLE PESSOA_PESS"
-            vCmd = vCmd & vObs
-            vCmd = vCmd & vObs2
+            vCmd = vCmd & vInc
+            vCmd = vCmd & vAP
             vCmd = vCmd & "pesAdminTrabConosco "
             vCmd = vCmd & fTpDado(3, 0, False, 4)
-            vCmd = vCmd & vMotivoCad
+            vCmd = vCmd & vFP
 
             Call Executa(vCmd, vTeste, vErro, vFase, vProgresso, 0)
         End If
@@ -92,8 +92,8 @@ Partial Module Pack2
             vFase = "Alterando CST_IDIOMAS"
 
             vCmd = "ALTER TABLE CST_IDIOMAS"
-            vCmd = vCmd & vObs
-            vCmd = vCmd & vObs2
+            vCmd = vCmd & vInc
+            vCmd = vCmd & vAP
             vCmd = vCmd & "NivelEntende "
             vCmd = vCmd & fTpDado(10, 8, False, 3)
             vCmd = vCmd & "NivelLe "
@@ -104,7 +104,7 @@ Partial Module Pack2
             ' The last column passes a different final argument to fTpDado than the three before
             ' it. Keep that pattern if a column is added or reordered.
             vCmd = vCmd & fTpDado(10, 8, False, 4)
-            vCmd = vCmd & vMotivoCad
+            vCmd = vCmd & vFP
 
             Call Executa(vCmd, vTeste, vErro, vFase, vProgresso, 0)
         End If
@@ -113,8 +113,8 @@ Partial Module Pack2
             vFase = "Alterando WEB_CST_IDIOMAS"
 
             vCmd = "ALTER TABLE WEB_CST_IDIOMAS"
-            vCmd = vCmd & vObs
-            vCmd = vCmd & vObs2
+            vCmd = vCmd & vInc
+            vCmd = vCmd & vAP
             vCmd = vCmd & "NivelEntende "
             vCmd = vCmd & fTpDado(10, 8, False, 3)
             vCmd = vCmd & "NivelLe "
@@ -123,7 +123,7 @@ Partial Module Pack2
             vCmd = vCmd & fTpDado(10, 8, False, 3)
             vCmd = vCmd & "NivelFala "
             vCmd = vCmd & fTpDado(10, 8, False, 4)
-            vCmd = vCmd & vMotivoCad
+            vCmd = vCmd & vFP
 
             Call Executa(vCmd, vTeste, vErro, vFase, vProgresso, 0)
         End If
@@ -132,8 +132,8 @@ Partial Module Pack2
             vFase = "Alterando HIST_WEB_CST_IDIOMAS"
 
             vCmd = "ALTER TABLE HIST_WEB_CST_IDIOMAS"
-            vCmd = vCmd & vObs
-            vCmd = vCmd & vObs2
+            vCmd = vCmd & vInc
+            vCmd = vCmd & vAP
             vCmd = vCmd & "NivelEntende "
             vCmd = vCmd & fTpDado(10, 8, False, 3)
             vCmd = vCmd & "NivelLe "
@@ -142,7 +142,7 @@ Partial Module Pack2
             vCmd = vCmd & fTpDado(10, 8, False, 3)
             vCmd = vCmd & "NivelFala "
             vCmd = vCmd & fTpDado(10, 8, False, 4)
-            vCmd = vCmd & vMotivoCad
+            vCmd = vCmd & vFP
 
             Call Executa(vCmd, vTeste, vErro, vFase, vProgresso, 0)
         End If
@@ -372,11 +372,11 @@ Trata_Erro:
         Dim vTeste As String
         Dim vProgresso As Double
 
-        Dim vNomeTabela As String
-        Dim vObs As String
-        Dim vObs2 As String
+        Dim vAlt As String
+        Dim vInc As String
+        Dim vAP As String
 
-        Dim vMotivoCad As String
+        Dim vFP As String
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -406,7 +406,7 @@ Trata_Erro:
 
         End If
 
-        Call InicializaVariaveis(vNomeTabela, vObs, vObs2, vMotivoCad)
+        Call InicializaVariaveis(vAlt, vInc, vAP, vFP)
 
         '********************************************************************************************
         '************************ NOVAS TABELAS **********************

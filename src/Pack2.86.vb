@@ -16,10 +16,10 @@ Partial Module Pack2
         Dim InxPrc As Short
         Dim vMsgFor As String = ""
         Dim mMsgErro As String = ""
-        Dim mCamposTabela As String = ""
-        Dim mValoresCampos As String = ""
-        Dim mMsgInicial As String = ""
-        Dim mTotalLinha As String = ""
+        Dim mAlt As String = ""
+        Dim mInc As String = ""
+        Dim mAP As String = ""
+        Dim mFP As String = ""
 
         'FIM DA VARIAVEL DE TRABALHO
 
@@ -53,7 +53,7 @@ Partial Module Pack2
         End If
 
         'INICIALIZAR  VARIAVEL
-        InicializaVariaveis(mCamposTabela, mValoresCampos, mMsgInicial, mTotalLinha)
+        InicializaVariaveis(mAlt, mInc, mAP, mFP)
 
         'INICIO DAS CRIACOES/ALTERACOES DE TABELA
 
@@ -307,10 +307,10 @@ TrataErro:
         Dim vMsgFor As String = ""
         Dim mMsgErro As String = ""
         Dim vEtapa As String = ""
-        Dim mCamposTabela As String = ""
-        Dim mValoresCampos As String = ""
-        Dim mMsgInicial As String = ""
-        Dim mTotalLinha As String = ""
+        Dim mAlt As String = ""
+        Dim mInc As String = ""
+        Dim mAP As String = ""
+        Dim mFP As String = ""
         Dim vResVersao As String
         Dim vDataVersaoAtual As Date
 
@@ -344,7 +344,7 @@ TrataErro:
         End If
 
         'INICIALIZAR  VARIAVEL
-        InicializaVariaveis(mCamposTabela, mValoresCampos, mMsgInicial, mTotalLinha)
+        InicializaVariaveis(mAlt, mInc, mAP, mFP)
 
         'INICIO DAS CRIACOES/ALTERACOES DE TABELA
         Dim SeQQuer As ADODB.Recordset

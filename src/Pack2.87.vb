@@ -13,7 +13,7 @@ Partial Module Pack2
         Dim mPassoProc As String = ""
         Dim mCompl As Short
         Dim mTabela As String = ""
-        Dim mCabCrie As String = "", mLstCrie As String = "", mCabUpd As String = "", mLstUpd As String = ""
+        Dim mAP As String = "", mAlt As String = "", mFP As String = "", mInc As String = ""
         Dim mRsTmp As ADODB.Recordset
         Dim mAdoError As String = ""
 
@@ -46,7 +46,7 @@ Partial Module Pack2
             End If
         End If
 
-        InicializaVariaveis(mLstCrie, mLstUpd, mCabCrie, mCabUpd)
+        InicializaVariaveis(mAlt, mInc, mAP, mFP)
 
         '' Alterações na estrutura
 

@@ -19,10 +19,10 @@ Partial Module Pack2
         Dim mIntContSeq As Short = 0
         Dim mLinha As String = ""
         Dim mErro As String = ""
-        Dim SQLAux As String = ""
-        Dim mCampoDesc As String = ""
-        Dim mCampoValor As String = ""
-        Dim mCampoFK As String = ""
+        Dim mFP As String = ""
+        Dim mAlt As String = ""
+        Dim mInc As String = ""
+        Dim mAP As String = ""
         'inicialização do processo
         oProg.CR_iAtivaGlobal = False
         oProg.CR_iPermiteInterromper = False
@@ -50,9 +50,9 @@ Partial Module Pack2
             End If
         End If
 
-        ' The ALTER statements below put mCampoValor, mCampoFK and SQLAux around the new column,
+        ' The ALTER statements below put mInc, mAP and mFP around the new column,
         ' so this call must stay before them.
-        InicializaVariaveis(mCampoDesc, mCampoValor, mCampoFK, SQLAux)
+        InicializaVariaveis(mAlt, mInc, mAP, mFP)
 
         ' An existing table is left exactly as it is. Its columns are not compared with the
         ' definition below, so later column additions need their own fSeJaExisteColuna step.
@@ -375,9 +375,9 @@ Partial Module Pack2
         ' block.
         If fSeJaExisteColuna("PONTOMAIS_COLABORADOR", "pm_colValorSalario") = False Then
             mMsg = "Alterando PONTOMAIS_COLABORADOR"
-            mSQL = "ALTER TABLE PONTOMAIS_COLABORADOR" & mCampoValor & mCampoFK
+            mSQL = "ALTER TABLE PONTOMAIS_COLABORADOR" & mInc & mAP
             mSQL = mSQL & "pm_colValorSalario " & fTpDado(7, 0, False, 4)
-            mSQL = mSQL & SQLAux
+            mSQL = mSQL & mFP
             Call Executa(mSQL, mLinha, mIntContSeq, mMsg, mPercentual, 0)
         End If
 
@@ -417,9 +417,9 @@ Partial Module Pack2
         ' table and an existing one.
         If fSeJaExisteColuna("PONTOMAIS_AUSENCIA", "pm_asIgnoraRegistro") = False Then
             mMsg = "Alterando PONTOMAIS_AUSENCIA"
-            mSQL = "ALTER TABLE PONTOMAIS_AUSENCIA" & mCampoValor & mCampoFK
+            mSQL = "ALTER TABLE PONTOMAIS_AUSENCIA" & mInc & mAP
             mSQL = mSQL & "pm_asIgnoraRegistro " & fTpDado(3, 0, False, 4)
-            mSQL = mSQL & SQLAux
+            mSQL = mSQL & mFP
             Call Executa(mSQL, mLinha, mIntContSeq, mMsg, mPercentual, 0)
         End If
 

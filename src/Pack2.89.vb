@@ -22,10 +22,10 @@ Partial Module Pack2
         Dim xPercent As Double
         Dim gErro As String = ""
         Dim gTexto As String = ""
-        Dim aConstr As String = ""
-        Dim aConstrName As String = ""
-        Dim aConstrOpen As String = ""
-        Dim aConstrClose As String = ""
+        Dim sAlt As String = ""
+        Dim sInc As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -51,7 +51,7 @@ Partial Module Pack2
             End If
         End If
 
-        Call InicializaVariaveis(aConstr, aConstrName, aConstrOpen, aConstrClose)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         ' The existence check lets this step run again without error. The header row is only
         ' rewritten when the table is created here.
@@ -139,10 +139,10 @@ TrataErro:
         Dim xPercent As Double
         Dim gErro As String = ""
         Dim gTexto As String = ""
-        Dim aConstr As String = ""
-        Dim aConstrName As String = ""
-        Dim aConstrOpen As String = ""
-        Dim aConstrClose As String = ""
+        Dim sAlt As String = ""
+        Dim sInc As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -166,7 +166,7 @@ TrataErro:
             End If
         End If
 
-        Call InicializaVariaveis(aConstr, aConstrName, aConstrOpen, aConstrClose)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         ' Runs before the tables are created. A message it returns ends this step.
         fSvcPack864 = fSvcPack870()
@@ -345,10 +345,10 @@ TrataErro:
         Dim xPercent As Double
         Dim gTexto As String = ""
         Dim sAux As String = ""
-        Dim aConstr As String = ""
-        Dim aConstrName As String = ""
-        Dim aConstrOpen As String = ""
-        Dim aConstrClose As String = ""
+        Dim sAlt As String = ""
+        Dim sInc As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -372,7 +372,7 @@ TrataErro:
             End If
         End If
 
-        Call InicializaVariaveis(aConstr, aConstrName, aConstrOpen, aConstrClose)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         ' Only pcaObjetivo1 is checked. If it exists none of the four columns are added; if it is
         ' missing, all four go in one ALTER.
@@ -380,12 +380,12 @@ TrataErro:
 
             mvarTitulo = "Alterando PESSOA_CANDIDATO"
             ' The add-column wording comes from InicializaVariaveis, which must run before this.
-            sSql = "ALTER TABLE PESSOA_CANDIDATO" & aConstrName & aConstrOpen
+            sSql = "ALTER TABLE PESSOA_CANDIDATO" & sInc & sAP
             sSql = sSql & "pcaObjetivo1 " & fTpDado(10, 250, False, 3)
             sSql = sSql & "pcaObjetivo2 " & fTpDado(10, 250, False, 3)
             sSql = sSql & "pcaObjetivo3 " & fTpDado(10, 250, False, 3)
             sSql = sSql & "pcaObjetivo4 " & fTpDado(10, 250, False, 4)
-            sSql = sSql & aConstrClose
+            sSql = sSql & sFP
             '==>Foi adicionado finalização da cláusula
             sSql = sSql
             GoSubStack.Push(1)

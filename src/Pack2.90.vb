@@ -15,10 +15,10 @@ Partial Module Pack2
         Rem - Alinha SQl
         Dim mErro As Short
         Dim mMsgErro As String = ""
-        Dim mTitulo1 As String = ""
-        Dim mCmdSqlInic As String = ""
-        Dim mCmdSqlFim As String = ""
-        Dim mUltimoCMD As String = ""
+        Dim mAlt As String = ""
+        Dim mInc As String = ""
+        Dim mFP As String = ""
+        Dim mAP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -53,7 +53,7 @@ Partial Module Pack2
 
         ' Fills the ALTER TABLE prefix and suffix fragments for the current database class. It
         ' must run before any ALTER text is built, or the statements start with empty fragments.
-        InicializaVariaveis(mTitulo1, mCmdSqlInic, mUltimoCMD, mCmdSqlFim)
+        InicializaVariaveis(mAlt, mInc, mAP, mFP)
 
         ' Every change is guarded by an existence check so the pack can run again on a database
         ' that already has it.
@@ -91,14 +91,14 @@ Partial Module Pack2
             ' so the first stands for the whole set.
             If fSeJaExisteColuna("HIST_WEB_PESSOA_ENDERECO", "ObservacaoAprov1") = False Then
                 mProcesso = "Alterando HIST_WEB_PESSOA_ENDERECO"
-                mTextoSQL = "ALTER TABLE HIST_WEB_PESSOA_ENDERECO" & mCmdSqlInic & mUltimoCMD
+                mTextoSQL = "ALTER TABLE HIST_WEB_PESSOA_ENDERECO" & mInc & mAP
                 ' Every column except the last in a list passes 3 as the fourth argument, and the
                 ' last passes 4. Keep that pattern when adding or reordering columns.
                 mTextoSQL &= "ObservacaoAprov1 " & fTpDado(eTipoDado.Caracter, 250, False, 3)
                 mTextoSQL &= "ObservacaoAprov2 " & fTpDado(eTipoDado.Caracter, 250, False, 3)
                 mTextoSQL &= "ObservacaoAprov3 " & fTpDado(eTipoDado.Caracter, 250, False, 3)
                 mTextoSQL &= "ObservacaoAprov4 " & fTpDado(eTipoDado.Caracter, 250, False, 4)
-                mTextoSQL &= mCmdSqlFim
+                mTextoSQL &= mFP
                 Executa(mTextoSQL, mMsgErro, mErro, mProcesso, mPercentual)
             End If
         End If
@@ -107,12 +107,12 @@ Partial Module Pack2
 
             If fSeJaExisteColuna("HIST_WEB_PESSOA_FOTO1", "ObservacaoAprov1") = False Then
                 mProcesso = "Alterando HIST_WEB_PESSOA_FOTO1"
-                mTextoSQL = "ALTER TABLE HIST_WEB_PESSOA_FOTO1" & mCmdSqlInic & mUltimoCMD
+                mTextoSQL = "ALTER TABLE HIST_WEB_PESSOA_FOTO1" & mInc & mAP
                 mTextoSQL &= "ObservacaoAprov1 " & fTpDado(eTipoDado.Caracter, 250, False, 3)
                 mTextoSQL &= "ObservacaoAprov2 " & fTpDado(eTipoDado.Caracter, 250, False, 3)
                 mTextoSQL &= "ObservacaoAprov3 " & fTpDado(eTipoDado.Caracter, 250, False, 3)
                 mTextoSQL &= "ObservacaoAprov4 " & fTpDado(eTipoDado.Caracter, 250, False, 4)
-                mTextoSQL &= mCmdSqlFim
+                mTextoSQL &= mFP
                 Executa(mTextoSQL, mMsgErro, mErro, mProcesso, mPercentual)
             End If
         End If
@@ -120,12 +120,12 @@ Partial Module Pack2
 
             If fSeJaExisteColuna("HIST_WEB_CRL_FORMACAO_ESCOLAR", "ObservacaoAprov1") = False Then
                 mProcesso = "Alterando HIST_WEB_CRL_FORMACAO_ESCOLAR"
-                mTextoSQL = "ALTER TABLE HIST_WEB_CRL_FORMACAO_ESCOLAR" & mCmdSqlInic & mUltimoCMD
+                mTextoSQL = "ALTER TABLE HIST_WEB_CRL_FORMACAO_ESCOLAR" & mInc & mAP
                 mTextoSQL &= "ObservacaoAprov1 " & fTpDado(eTipoDado.Caracter, 250, False, 3)
                 mTextoSQL &= "ObservacaoAprov2 " & fTpDado(eTipoDado.Caracter, 250, False, 3)
                 mTextoSQL &= "ObservacaoAprov3 " & fTpDado(eTipoDado.Caracter, 250, False, 3)
                 mTextoSQL &= "ObservacaoAprov4 " & fTpDado(eTipoDado.Caracter, 250, False, 4)
-                mTextoSQL &= mCmdSqlFim
+                mTextoSQL &= mFP
                 Executa(mTextoSQL, mMsgErro, mErro, mProcesso, mPercentual)
             End If
         End If
@@ -133,12 +133,12 @@ Partial Module Pack2
 
             If fSeJaExisteColuna("HIST_WEB_CRL_EXPERIENCIA", "ObservacaoAprov1") = False Then
                 mProcesso = "Alterando HIST_WEB_CRL_EXPERIENCIA"
-                mTextoSQL = "ALTER TABLE HIST_WEB_CRL_EXPERIENCIA" & mCmdSqlInic & mUltimoCMD
+                mTextoSQL = "ALTER TABLE HIST_WEB_CRL_EXPERIENCIA" & mInc & mAP
                 mTextoSQL &= "ObservacaoAprov1 " & fTpDado(eTipoDado.Caracter, 250, False, 3)
                 mTextoSQL &= "ObservacaoAprov2 " & fTpDado(eTipoDado.Caracter, 250, False, 3)
                 mTextoSQL &= "ObservacaoAprov3 " & fTpDado(eTipoDado.Caracter, 250, False, 3)
                 mTextoSQL &= "ObservacaoAprov4 " & fTpDado(eTipoDado.Caracter, 250, False, 4)
-                mTextoSQL &= mCmdSqlFim
+                mTextoSQL &= mFP
                 Executa(mTextoSQL, mMsgErro, mErro, mProcesso, mPercentual)
             End If
         End If
@@ -146,12 +146,12 @@ Partial Module Pack2
 
             If fSeJaExisteColuna("HIST_WEB_CRL_OUTRA_EXPERIENCIA", "ObservacaoAprov1") = False Then
                 mProcesso = "Alterando HIST_WEB_CRL_OUTRA_EXPERIENCIA"
-                mTextoSQL = "ALTER TABLE HIST_WEB_CRL_OUTRA_EXPERIENCIA" & mCmdSqlInic & mUltimoCMD
+                mTextoSQL = "ALTER TABLE HIST_WEB_CRL_OUTRA_EXPERIENCIA" & mInc & mAP
                 mTextoSQL &= "ObservacaoAprov1 " & fTpDado(eTipoDado.Caracter, 250, False, 3)
                 mTextoSQL &= "ObservacaoAprov2 " & fTpDado(eTipoDado.Caracter, 250, False, 3)
                 mTextoSQL &= "ObservacaoAprov3 " & fTpDado(eTipoDado.Caracter, 250, False, 3)
                 mTextoSQL &= "ObservacaoAprov4 " & fTpDado(eTipoDado.Caracter, 250, False, 4)
-                mTextoSQL &= mCmdSqlFim
+                mTextoSQL &= mFP
                 Executa(mTextoSQL, mMsgErro, mErro, mProcesso, mPercentual)
             End If
         End If
@@ -159,12 +159,12 @@ Partial Module Pack2
 
             If fSeJaExisteColuna("HIST_WEB_PROGRAMACAO_FERIAS", "ObservacaoAprov1") = False Then
                 mProcesso = "Alterando HIST_WEB_PROGRAMACAO_FERIAS"
-                mTextoSQL = "ALTER TABLE HIST_WEB_PROGRAMACAO_FERIAS" & mCmdSqlInic & mUltimoCMD
+                mTextoSQL = "ALTER TABLE HIST_WEB_PROGRAMACAO_FERIAS" & mInc & mAP
                 mTextoSQL &= "ObservacaoAprov1 " & fTpDado(eTipoDado.Caracter, 250, False, 3)
                 mTextoSQL &= "ObservacaoAprov2 " & fTpDado(eTipoDado.Caracter, 250, False, 3)
                 mTextoSQL &= "ObservacaoAprov3 " & fTpDado(eTipoDado.Caracter, 250, False, 3)
                 mTextoSQL &= "ObservacaoAprov4 " & fTpDado(eTipoDado.Caracter, 250, False, 4)
-                mTextoSQL &= mCmdSqlFim
+                mTextoSQL &= mFP
                 Executa(mTextoSQL, mMsgErro, mErro, mProcesso, mPercentual)
             End If
         End If
@@ -172,12 +172,12 @@ Partial Module Pack2
 
             If fSeJaExisteColuna("HIST_WEB_CES_QL_VAGA", "ObservacaoAprov1") = False Then
                 mProcesso = "Alterando HIST_WEB_CES_QL_VAGA"
-                mTextoSQL = "ALTER TABLE HIST_WEB_CES_QL_VAGA" & mCmdSqlInic & mUltimoCMD
+                mTextoSQL = "ALTER TABLE HIST_WEB_CES_QL_VAGA" & mInc & mAP
                 mTextoSQL &= "ObservacaoAprov1 " & fTpDado(eTipoDado.Caracter, 250, False, 3)
                 mTextoSQL &= "ObservacaoAprov2 " & fTpDado(eTipoDado.Caracter, 250, False, 3)
                 mTextoSQL &= "ObservacaoAprov3 " & fTpDado(eTipoDado.Caracter, 250, False, 3)
                 mTextoSQL &= "ObservacaoAprov4 " & fTpDado(eTipoDado.Caracter, 250, False, 4)
-                mTextoSQL &= mCmdSqlFim
+                mTextoSQL &= mFP
                 Executa(mTextoSQL, mMsgErro, mErro, mProcesso, mPercentual)
             End If
         End If
@@ -185,12 +185,12 @@ Partial Module Pack2
 
             If fSeJaExisteColuna("HIST_WEB_SOLIC_ALT_SALARIO", "ObservacaoAprov1") = False Then
                 mProcesso = "Alterando HIST_WEB_SOLIC_ALT_SALARIO"
-                mTextoSQL = "ALTER TABLE HIST_WEB_SOLIC_ALT_SALARIO" & mCmdSqlInic & mUltimoCMD
+                mTextoSQL = "ALTER TABLE HIST_WEB_SOLIC_ALT_SALARIO" & mInc & mAP
                 mTextoSQL &= "ObservacaoAprov1 " & fTpDado(eTipoDado.Caracter, 250, False, 3)
                 mTextoSQL &= "ObservacaoAprov2 " & fTpDado(eTipoDado.Caracter, 250, False, 3)
                 mTextoSQL &= "ObservacaoAprov3 " & fTpDado(eTipoDado.Caracter, 250, False, 3)
                 mTextoSQL &= "ObservacaoAprov4 " & fTpDado(eTipoDado.Caracter, 250, False, 4)
-                mTextoSQL &= mCmdSqlFim
+                mTextoSQL &= mFP
                 Executa(mTextoSQL, mMsgErro, mErro, mProcesso, mPercentual)
             End If
         End If
@@ -198,12 +198,12 @@ Partial Module Pack2
 
             If fSeJaExisteColuna("HIST_WEB_SOLIC_ALT_HORARIO", "ObservacaoAprov1") = False Then
                 mProcesso = "Alterando HIST_WEB_SOLIC_ALT_HORARIO"
-                mTextoSQL = "ALTER TABLE HIST_WEB_SOLIC_ALT_HORARIO" & mCmdSqlInic & mUltimoCMD
+                mTextoSQL = "ALTER TABLE HIST_WEB_SOLIC_ALT_HORARIO" & mInc & mAP
                 mTextoSQL &= "ObservacaoAprov1 " & fTpDado(eTipoDado.Caracter, 250, False, 3)
                 mTextoSQL &= "ObservacaoAprov2 " & fTpDado(eTipoDado.Caracter, 250, False, 3)
                 mTextoSQL &= "ObservacaoAprov3 " & fTpDado(eTipoDado.Caracter, 250, False, 3)
                 mTextoSQL &= "ObservacaoAprov4 " & fTpDado(eTipoDado.Caracter, 250, False, 4)
-                mTextoSQL &= mCmdSqlFim
+                mTextoSQL &= mFP
                 Executa(mTextoSQL, mMsgErro, mErro, mProcesso, mPercentual)
             End If
         End If
@@ -211,12 +211,12 @@ Partial Module Pack2
 
             If fSeJaExisteColuna("HIST_WEB_REM_SOLIC_ADTO13", "ObservacaoAprov1") = False Then
                 mProcesso = "Alterando HIST_WEB_REM_SOLIC_ADTO13"
-                mTextoSQL = "ALTER TABLE HIST_WEB_REM_SOLIC_ADTO13" & mCmdSqlInic & mUltimoCMD
+                mTextoSQL = "ALTER TABLE HIST_WEB_REM_SOLIC_ADTO13" & mInc & mAP
                 mTextoSQL &= "ObservacaoAprov1 " & fTpDado(eTipoDado.Caracter, 250, False, 3)
                 mTextoSQL &= "ObservacaoAprov2 " & fTpDado(eTipoDado.Caracter, 250, False, 3)
                 mTextoSQL &= "ObservacaoAprov3 " & fTpDado(eTipoDado.Caracter, 250, False, 3)
                 mTextoSQL &= "ObservacaoAprov4 " & fTpDado(eTipoDado.Caracter, 250, False, 4)
-                mTextoSQL &= mCmdSqlFim
+                mTextoSQL &= mFP
                 Executa(mTextoSQL, mMsgErro, mErro, mProcesso, mPercentual)
             End If
         End If
@@ -224,12 +224,12 @@ Partial Module Pack2
 
             If fSeJaExisteColuna("HIST_WEB_PESSOA_ESTCIVIL", "ObservacaoAprov1") = False Then
                 mProcesso = "Alterando HIST_WEB_PESSOA_ESTCIVIL"
-                mTextoSQL = "ALTER TABLE HIST_WEB_PESSOA_ESTCIVIL" & mCmdSqlInic & mUltimoCMD
+                mTextoSQL = "ALTER TABLE HIST_WEB_PESSOA_ESTCIVIL" & mInc & mAP
                 mTextoSQL &= "ObservacaoAprov1 " & fTpDado(eTipoDado.Caracter, 250, False, 3)
                 mTextoSQL &= "ObservacaoAprov2 " & fTpDado(eTipoDado.Caracter, 250, False, 3)
                 mTextoSQL &= "ObservacaoAprov3 " & fTpDado(eTipoDado.Caracter, 250, False, 3)
                 mTextoSQL &= "ObservacaoAprov4 " & fTpDado(eTipoDado.Caracter, 250, False, 4)
-                mTextoSQL &= mCmdSqlFim
+                mTextoSQL &= mFP
                 Executa(mTextoSQL, mMsgErro, mErro, mProcesso, mPercentual)
             End If
         End If
@@ -237,12 +237,12 @@ Partial Module Pack2
 
             If fSeJaExisteColuna("HIST_WEB_SOLIC_BENEF", "ObservacaoAprov1") = False Then
                 mProcesso = "Alterando HIST_WEB_SOLIC_BENEF"
-                mTextoSQL = "ALTER TABLE HIST_WEB_SOLIC_BENEF" & mCmdSqlInic & mUltimoCMD
+                mTextoSQL = "ALTER TABLE HIST_WEB_SOLIC_BENEF" & mInc & mAP
                 mTextoSQL &= "ObservacaoAprov1 " & fTpDado(eTipoDado.Caracter, 250, False, 3)
                 mTextoSQL &= "ObservacaoAprov2 " & fTpDado(eTipoDado.Caracter, 250, False, 3)
                 mTextoSQL &= "ObservacaoAprov3 " & fTpDado(eTipoDado.Caracter, 250, False, 3)
                 mTextoSQL &= "ObservacaoAprov4 " & fTpDado(eTipoDado.Caracter, 250, False, 4)
-                mTextoSQL &= mCmdSqlFim
+                mTextoSQL &= mFP
                 Executa(mTextoSQL, mMsgErro, mErro, mProcesso, mPercentual)
             End If
         End If
@@ -250,12 +250,12 @@ Partial Module Pack2
 
             If fSeJaExisteColuna("HIST_WEB_CPA_IMAGEM_PONTO", "ObservacaoAprov1") = False Then
                 mProcesso = "Alterando HIST_WEB_CPA_IMAGEM_PONTO"
-                mTextoSQL = "ALTER TABLE HIST_WEB_CPA_IMAGEM_PONTO" & mCmdSqlInic & mUltimoCMD
+                mTextoSQL = "ALTER TABLE HIST_WEB_CPA_IMAGEM_PONTO" & mInc & mAP
                 mTextoSQL &= "ObservacaoAprov1 " & fTpDado(eTipoDado.Caracter, 250, False, 3)
                 mTextoSQL &= "ObservacaoAprov2 " & fTpDado(eTipoDado.Caracter, 250, False, 3)
                 mTextoSQL &= "ObservacaoAprov3 " & fTpDado(eTipoDado.Caracter, 250, False, 3)
                 mTextoSQL &= "ObservacaoAprov4 " & fTpDado(eTipoDado.Caracter, 250, False, 4)
-                mTextoSQL &= mCmdSqlFim
+                mTextoSQL &= mFP
                 Executa(mTextoSQL, mMsgErro, mErro, mProcesso, mPercentual)
             End If
         End If
@@ -263,12 +263,12 @@ Partial Module Pack2
 
             If fSeJaExisteColuna("HIST_WEB_CST_IDIOMAS", "ObservacaoAprov1") = False Then
                 mProcesso = "Alterando HIST_WEB_CST_IDIOMAS"
-                mTextoSQL = "ALTER TABLE HIST_WEB_CST_IDIOMAS" & mCmdSqlInic & mUltimoCMD
+                mTextoSQL = "ALTER TABLE HIST_WEB_CST_IDIOMAS" & mInc & mAP
                 mTextoSQL &= "ObservacaoAprov1 " & fTpDado(eTipoDado.Caracter, 250, False, 3)
                 mTextoSQL &= "ObservacaoAprov2 " & fTpDado(eTipoDado.Caracter, 250, False, 3)
                 mTextoSQL &= "ObservacaoAprov3 " & fTpDado(eTipoDado.Caracter, 250, False, 3)
                 mTextoSQL &= "ObservacaoAprov4 " & fTpDado(eTipoDado.Caracter, 250, False, 4)
-                mTextoSQL &= mCmdSqlFim
+                mTextoSQL &= mFP
                 Executa(mTextoSQL, mMsgErro, mErro, mProcesso, mPercentual)
             End If
         End If
@@ -334,10 +334,10 @@ ProcedimentoSaida:
         Rem - Alinha SQl
         Dim mErro As Short
         Dim mMsgErro As String = ""
-        Dim mTitulo1 As String = ""
-        Dim mCmdSqlInic As String = ""
-        Dim mCmdSqlFim As String = ""
-        Dim mUltimoCMD As String = ""
+        Dim mAlt As String = ""
+        Dim mInc As String = ""
+        Dim mFP As String = ""
+        Dim mAP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -361,16 +361,16 @@ ProcedimentoSaida:
             End If
         End If
 
-        InicializaVariaveis(mTitulo1, mCmdSqlInic, mUltimoCMD, mCmdSqlFim)
+        InicializaVariaveis(mAlt, mInc, mAP, mFP)
 
         ' Unlike the HIST_WEB tables, ADC_PARAM is not checked for existence before altering, so
         ' it is expected to be present.
         If fSeJaExisteColuna("ADC_PARAM", "TipoMetas") = False Then
             mProcesso = "Alterando ADC_PARAM"
-            mTextoSQL = "ALTER TABLE ADC_PARAM" & mCmdSqlInic & mUltimoCMD
+            mTextoSQL = "ALTER TABLE ADC_PARAM" & mInc & mAP
             ' A single column is also the last one, so it passes 4.
             mTextoSQL &= "TipoMetas " & fTpDado(eTipoDado.Numerico, 0, False, 4)
-            mTextoSQL &= mCmdSqlFim
+            mTextoSQL &= mFP
             Executa(mTextoSQL, mMsgErro, mErro, mProcesso, mPercentual)
         End If
 
@@ -420,10 +420,10 @@ ProcedimentoSaida:
         Rem - Alinha SQl
         Dim mErro As Short
         Dim mMsgErro As String = ""
-        Dim mTitulo1 As String = ""
-        Dim mCmdSqlInic As String = ""
-        Dim mCmdSqlFim As String = ""
-        Dim mUltimoCMD As String = ""
+        Dim mAlt As String = ""
+        Dim mInc As String = ""
+        Dim mFP As String = ""
+        Dim mAP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -447,7 +447,7 @@ ProcedimentoSaida:
             End If
         End If
 
-        InicializaVariaveis(mTitulo1, mCmdSqlInic, mUltimoCMD, mCmdSqlFim)
+        InicializaVariaveis(mAlt, mInc, mAP, mFP)
 
         If fSeJaExisteTabela("PROJETO_TIME") = False Then
             mProcesso = "Criando PROJETO_TIME"
@@ -528,10 +528,10 @@ ProcedimentoSaida:
         Rem - Alinha SQl
         Dim mErro As Short
         Dim mMsgErro As String = ""
-        Dim mTitulo1 As String = ""
-        Dim mCmdSqlInic As String = ""
-        Dim mCmdSqlFim As String = ""
-        Dim mUltimoCMD As String = ""
+        Dim mAlt As String = ""
+        Dim mInc As String = ""
+        Dim mFP As String = ""
+        Dim mAP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -555,15 +555,15 @@ ProcedimentoSaida:
             End If
         End If
 
-        InicializaVariaveis(mTitulo1, mCmdSqlInic, mUltimoCMD, mCmdSqlFim)
+        InicializaVariaveis(mAlt, mInc, mAP, mFP)
 
         ' The existence of SelMatriculas01 stands for both columns, since they are added together.
         If fSeJaExisteColuna("REM_CONTROLE_CALCULO", "SelMatriculas01") = False Then
             mProcesso = "Alterando REM_CONTROLE_CALCULO"
-            mTextoSQL = "ALTER TABLE REM_CONTROLE_CALCULO" & mCmdSqlInic & mUltimoCMD
+            mTextoSQL = "ALTER TABLE REM_CONTROLE_CALCULO" & mInc & mAP
             mTextoSQL &= "SelMatriculas01 " & fTpDado(eTipoDado.Caracter, 250, False, 3)
             mTextoSQL &= "SelMatriculas02 " & fTpDado(eTipoDado.Caracter, 250, False, 4)
-            mTextoSQL &= mCmdSqlFim
+            mTextoSQL &= mFP
             Executa(mTextoSQL, mMsgErro, mErro, mProcesso, mPercentual)
         End If
 

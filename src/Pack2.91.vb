@@ -16,10 +16,10 @@ Partial Module Pack2
         Dim sProcesso As String
         Dim nFase As Double
         Dim nStatus As Short
-        Dim sTablespaceDados As String
-        Dim sTablespaceIndex As String
-        Dim sInTable As String
-        Dim sInValues As String
+        Dim sAlt As String
+        Dim sInc As String
+        Dim sAP As String
+        Dim sFP As String
 
         ' Any failing statement below jumps to Upgrade_Error, where the operator chooses whether
         ' to skip it and continue or to abort.
@@ -29,10 +29,10 @@ Partial Module Pack2
         sAuxiliar = ""
         sProcesso = ""
         sMensagem = ""
-        sTablespaceDados = ""
-        sTablespaceIndex = ""
-        sInTable = ""
-        sInValues = ""
+        sAlt = ""
+        sInc = ""
+        sAP = ""
+        sFP = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -63,7 +63,7 @@ Partial Module Pack2
 
         ' Must run before any ALTER statement is built, because those statements splice in the
         ' four strings passed here.
-        InicializaVariaveis(sTablespaceDados, sTablespaceIndex, sInTable, sInValues)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         ' Each change is guarded by an existence check, so running the step again only repeats the
         ' control-row refresh.
@@ -83,13 +83,13 @@ Partial Module Pack2
         If fSeJaExisteColuna("PESSOA_PESS", "pesEmailPessoal") = False Then
             sProcesso = "Alterando PESSOA_PESS"
             sSQL = "ALTER TABLE PESSOA_PESS"
-            ' An ALTER is assembled as table name, sTablespaceIndex, sInTable, the column list,
-            ' then sInValues. The order must stay as written.
-            sSQL = sSQL & sTablespaceIndex & sInTable
+            ' An ALTER is assembled as table name, sInc, sAP, the column list,
+            ' then sFP. The order must stay as written.
+            sSQL = sSQL & sInc & sAP
             ' In the ALTER lists the last argument is 4 on the final column and 3 on every column
             ' before it.
             sSQL = sSQL & "pesEmailPessoal " & fTpDado(10, 70, False, 4)
-            sSQL = sSQL & sInValues
+            sSQL = sSQL & sFP
             Executa(sSQL, sAuxiliar, nStatus, sProcesso, nFase, 0)
         End If
 
@@ -144,10 +144,10 @@ Upgrade_Error:
         Dim sProcesso As String
         Dim nFase As Double
         Dim nStatus As Short
-        Dim sTablespaceDados As String
-        Dim sTablespaceIndex As String
-        Dim sInTable As String
-        Dim sInValues As String
+        Dim sAlt As String
+        Dim sInc As String
+        Dim sAP As String
+        Dim sFP As String
 
         On Error GoTo Upgrade_Error
 
@@ -155,10 +155,10 @@ Upgrade_Error:
         sAuxiliar = ""
         sProcesso = ""
         sMensagem = ""
-        sTablespaceDados = ""
-        sTablespaceIndex = ""
-        sInTable = ""
-        sInValues = ""
+        sAlt = ""
+        sInc = ""
+        sAP = ""
+        sFP = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -181,18 +181,18 @@ Upgrade_Error:
             End If
         End If
 
-        InicializaVariaveis(sTablespaceDados, sTablespaceIndex, sInTable, sInValues)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         ' Only ccoTerceiro is checked. If ccoTipoLancamento already exists without it, the whole
         ' ALTER fails and goes to the error prompt.
         If fSeJaExisteColuna("CONTA_CONTABIL", "ccoTerceiro") = False Then
             sProcesso = "Alterando CONTA_CONTABIL"
             sSQL = "ALTER TABLE CONTA_CONTABIL"
-            sSQL = sSQL & sTablespaceIndex & sInTable
+            sSQL = sSQL & sInc & sAP
             ' Uses 3 here because another column follows, and 4 on the last one.
             sSQL = sSQL & "ccoTerceiro " & fTpDado(10, 20, False, 3)
             sSQL = sSQL & "ccoTipoLancamento " & fTpDado(10, 20, False, 4)
-            sSQL = sSQL & sInValues
+            sSQL = sSQL & sFP
             Executa(sSQL, sAuxiliar, nStatus, sProcesso, nFase, 0)
         End If
 
@@ -232,10 +232,10 @@ Upgrade_Error:
         Dim sProcesso As String
         Dim nFase As Double
         Dim nStatus As Short
-        Dim sTablespaceDados As String
-        Dim sTablespaceIndex As String
-        Dim sInTable As String
-        Dim sInValues As String
+        Dim sAlt As String
+        Dim sInc As String
+        Dim sAP As String
+        Dim sFP As String
 
         On Error GoTo Upgrade_Error
 
@@ -243,10 +243,10 @@ Upgrade_Error:
         sAuxiliar = ""
         sProcesso = ""
         sMensagem = ""
-        sTablespaceDados = ""
-        sTablespaceIndex = ""
-        sInTable = ""
-        sInValues = ""
+        sAlt = ""
+        sInc = ""
+        sAP = ""
+        sFP = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -269,7 +269,7 @@ Upgrade_Error:
             End If
         End If
 
-        InicializaVariaveis(sTablespaceDados, sTablespaceIndex, sInTable, sInValues)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         ' When the table is absent the column is skipped without error, and the step is still
         ' recorded.
@@ -277,9 +277,9 @@ Upgrade_Error:
             If fSeJaExisteColuna("REM_SOLICITACAO_RESCISAO", "CodSolicitante") = False Then
                 sProcesso = "Alterando REM_SOLICITACAO_RESCISAO"
                 sSQL = "ALTER TABLE REM_SOLICITACAO_RESCISAO"
-                sSQL = sSQL & sTablespaceIndex & sInTable
+                sSQL = sSQL & sInc & sAP
                 sSQL = sSQL & "CodSolicitante " & fTpDado(4, 0, False, 4)
-                sSQL = sSQL & sInValues
+                sSQL = sSQL & sFP
                 Executa(sSQL, sAuxiliar, nStatus, sProcesso, nFase, 0)
             End If
         End If
@@ -321,10 +321,10 @@ Upgrade_Error:
         Dim sProcesso As String
         Dim nFase As Double
         Dim nStatus As Short
-        Dim sTablespaceDados As String
-        Dim sTablespaceIndex As String
-        Dim sInTable As String
-        Dim sInValues As String
+        Dim sAlt As String
+        Dim sInc As String
+        Dim sAP As String
+        Dim sFP As String
 
         On Error GoTo Upgrade_Error
 
@@ -332,10 +332,10 @@ Upgrade_Error:
         sAuxiliar = ""
         sProcesso = ""
         sMensagem = ""
-        sTablespaceDados = ""
-        sTablespaceIndex = ""
-        sInTable = ""
-        sInValues = ""
+        sAlt = ""
+        sInc = ""
+        sAP = ""
+        sFP = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -358,21 +358,21 @@ Upgrade_Error:
             End If
         End If
 
-        InicializaVariaveis(sTablespaceDados, sTablespaceIndex, sInTable, sInValues)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         ' TipoGrafico stands for all five columns. They are added together, so a partial set makes
         ' the ALTER fail.
         If fSeJaExisteColuna("ADC_GRUPO_TENDENCIA_AVALIACAO", "TipoGrafico") = False Then
             sProcesso = "Alterando ADC_GRUPO_TENDENCIA_AVALIACAO"
             sSQL = "ALTER TABLE ADC_GRUPO_TENDENCIA_AVALIACAO"
-            sSQL = sSQL & sTablespaceIndex & sInTable
+            sSQL = sSQL & sInc & sAP
             sSQL = sSQL & "TipoGrafico " & fTpDado(3, 0, False, 3)
             sSQL = sSQL & "MetricaQ1 " & fTpDado(7, 0, False, 3)
             sSQL = sSQL & "MetricaQ2 " & fTpDado(7, 0, False, 3)
             sSQL = sSQL & "MetricaQ3 " & fTpDado(7, 0, False, 3)
             ' MetricaQ4 is last, so it takes 4 while the four before it take 3.
             sSQL = sSQL & "MetricaQ4 " & fTpDado(7, 0, False, 4)
-            sSQL = sSQL & sInValues
+            sSQL = sSQL & sFP
             Executa(sSQL, sAuxiliar, nStatus, sProcesso, nFase, 0)
         End If
 
@@ -412,10 +412,10 @@ Upgrade_Error:
         Dim sProcesso As String
         Dim nFase As Double
         Dim nStatus As Short
-        Dim sTablespaceDados As String
-        Dim sTablespaceIndex As String
-        Dim sInTable As String
-        Dim sInValues As String
+        Dim sAlt As String
+        Dim sInc As String
+        Dim sAP As String
+        Dim sFP As String
 
         On Error GoTo Upgrade_Error
 
@@ -423,10 +423,10 @@ Upgrade_Error:
         sAuxiliar = ""
         sProcesso = ""
         sMensagem = ""
-        sTablespaceDados = ""
-        sTablespaceIndex = ""
-        sInTable = ""
-        sInValues = ""
+        sAlt = ""
+        sInc = ""
+        sAP = ""
+        sFP = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -449,7 +449,7 @@ Upgrade_Error:
             End If
         End If
 
-        InicializaVariaveis(sTablespaceDados, sTablespaceIndex, sInTable, sInValues)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         If fSeJaExisteTabela("ATAB_TESTE") = False Then
             sProcesso = "Criando ATAB_TESTE"
@@ -480,18 +480,18 @@ Upgrade_Error:
         If fSeJaExisteColuna("ATAB_TESTE", "Reserva") = False Then
             sProcesso = "Alterando ATAB_TESTE"
             sSQL = "ALTER TABLE ATAB_TESTE"
-            sSQL = sSQL & sTablespaceIndex & sInTable
+            sSQL = sSQL & sInc & sAP
             sSQL = sSQL & "Reserva " & fTpDado(10, 20, False, 4)
-            sSQL = sSQL & sInValues
+            sSQL = sSQL & sFP
             Executa(sSQL, sAuxiliar, nStatus, sProcesso, nFase, 0)
         End If
 
         If fSeJaExisteColuna("ATAB_TESTE", "Reserva") = False Then
             sProcesso = "Alterando ATAB_TESTE"
             sSQL = "ALTER TABLE ATAB_TESTE"
-            sSQL = sSQL & sTablespaceDados & sInTable
+            sSQL = sSQL & sAlt & sAP
             sSQL = sSQL & "Reserva " & fTpDado(10, 30, False, 2)
-            sSQL = sSQL & sInValues
+            sSQL = sSQL & sFP
             Executa(sSQL, sAuxiliar, nStatus, sProcesso, nFase, 0)
         End If
 
@@ -533,10 +533,10 @@ Upgrade_Error:
         Dim sProcesso As String
         Dim nFase As Double
         Dim nStatus As Short
-        Dim sTablespaceDados As String
-        Dim sTablespaceIndex As String
-        Dim sInTable As String
-        Dim sInValues As String
+        Dim sAlt As String
+        Dim sInc As String
+        Dim sAP As String
+        Dim sFP As String
 
         On Error GoTo Upgrade_Error
 
@@ -544,10 +544,10 @@ Upgrade_Error:
         sAuxiliar = ""
         sProcesso = ""
         sMensagem = ""
-        sTablespaceDados = ""
-        sTablespaceIndex = ""
-        sInTable = ""
-        sInValues = ""
+        sAlt = ""
+        sInc = ""
+        sAP = ""
+        sFP = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -570,7 +570,7 @@ Upgrade_Error:
             End If
         End If
 
-        InicializaVariaveis(sTablespaceDados, sTablespaceIndex, sInTable, sInValues)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         If fSeJaExisteTabela("EML_EMAIL_ASSINATURA") = False Then
             sProcesso = "Criando EML_EMAIL_ASSINATURA"
@@ -598,18 +598,18 @@ Upgrade_Error:
         If fSeJaExisteColuna("EML_CADASTRO_EMAIL", "CodAssinatura") = False Then
             sProcesso = "Alterando EML_CADASTRO_EMAIL"
             sSQL = "ALTER TABLE EML_CADASTRO_EMAIL"
-            sSQL = sSQL & sTablespaceIndex & sInTable
+            sSQL = sSQL & sInc & sAP
             sSQL = sSQL & "CodAssinatura " & fTpDado(4, 0, False, 4)
-            sSQL = sSQL & sInValues
+            sSQL = sSQL & sFP
             Executa(sSQL, sAuxiliar, nStatus, sProcesso, nFase, 0)
         End If
 
         If fSeJaExisteColuna("EML_EMAIL_ENVIO", "eeeCodAssinatura") = False Then
             sProcesso = "Alterando EML_EMAIL_ENVIO"
             sSQL = "ALTER TABLE EML_EMAIL_ENVIO"
-            sSQL = sSQL & sTablespaceIndex & sInTable
+            sSQL = sSQL & sInc & sAP
             sSQL = sSQL & "eeeCodAssinatura " & fTpDado(4, 0, False, 4)
-            sSQL = sSQL & sInValues
+            sSQL = sSQL & sFP
             Executa(sSQL, sAuxiliar, nStatus, sProcesso, nFase, 0)
         End If
 
@@ -617,9 +617,9 @@ Upgrade_Error:
         If fSeJaExisteColuna("HIST_EML_EMAIL_ENVIO", "eeeCodAssinatura") = False Then
             sProcesso = "Alterando HIST_EML_EMAIL_ENVIO"
             sSQL = "ALTER TABLE HIST_EML_EMAIL_ENVIO"
-            sSQL = sSQL & sTablespaceIndex & sInTable
+            sSQL = sSQL & sInc & sAP
             sSQL = sSQL & "eeeCodAssinatura " & fTpDado(4, 0, False, 4)
-            sSQL = sSQL & sInValues
+            sSQL = sSQL & sFP
             Executa(sSQL, sAuxiliar, nStatus, sProcesso, nFase, 0)
         End If
 
@@ -659,10 +659,10 @@ Upgrade_Error:
         Dim sProcesso As String
         Dim nFase As Double
         Dim nStatus As Short
-        Dim sTablespaceDados As String
-        Dim sTablespaceIndex As String
-        Dim sInTable As String
-        Dim sInValues As String
+        Dim sAlt As String
+        Dim sInc As String
+        Dim sAP As String
+        Dim sFP As String
 
         On Error GoTo Upgrade_Error
 
@@ -670,10 +670,10 @@ Upgrade_Error:
         sAuxiliar = ""
         sProcesso = ""
         sMensagem = ""
-        sTablespaceDados = ""
-        sTablespaceIndex = ""
-        sInTable = ""
-        sInValues = ""
+        sAlt = ""
+        sInc = ""
+        sAP = ""
+        sFP = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -696,14 +696,14 @@ Upgrade_Error:
             End If
         End If
 
-        InicializaVariaveis(sTablespaceDados, sTablespaceIndex, sInTable, sInValues)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         If fSeJaExisteColuna("HIST_WEB_CES_QL_VAGA", "Observacao3") = False Then
             sProcesso = "Alterando HIST_WEB_CES_QL_VAGA"
             sSQL = "ALTER TABLE HIST_WEB_CES_QL_VAGA"
-            sSQL = sSQL & sTablespaceIndex & sInTable
+            sSQL = sSQL & sInc & sAP
             sSQL = sSQL & "Observacao3 " & fTpDado(10, 250, False, 4)
-            sSQL = sSQL & sInValues
+            sSQL = sSQL & sFP
             Executa(sSQL, sAuxiliar, nStatus, sProcesso, nFase, 0)
         End If
 

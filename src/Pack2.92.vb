@@ -14,10 +14,10 @@ Partial Module Pack2
         Dim mErro As String = ""
         Dim mPercent As Double
 
-        Dim mAddCol As String = ""
-        Dim mAddComa As String = ""
-        Dim mAddValue As String = ""
-        Dim AddCampo As String = ""
+        Dim mInc As String = ""
+        Dim mAP As String = ""
+        Dim mFP As String = ""
+        Dim mAlt As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -43,9 +43,9 @@ Partial Module Pack2
             End If
         End If
 
-        ' The ALTER TABLE statements below are assembled from the values this leaves in mAddCol,
-        ' mAddComa and mAddValue, so it must run before them.
-        InicializaVariaveis(AddCampo, mAddCol, mAddComa, mAddValue)
+        ' The ALTER TABLE statements below are assembled from the values this leaves in mInc,
+        ' mAP and mFP, so it must run before them.
+        InicializaVariaveis(mAlt, mInc, mAP, mFP)
 
         'Criar tabela CPA_PROC_PENDENTE
 
@@ -79,9 +79,9 @@ Partial Module Pack2
 
         If Not fSeJaExisteColuna("CPA_IMAGEM_PONTO", "Editada") Then
             mAux = "Alterando CPA_IMAGEM_PONTO"
-            mSQL = "ALTER TABLE CPA_IMAGEM_PONTO" & mAddCol & mAddComa
+            mSQL = "ALTER TABLE CPA_IMAGEM_PONTO" & mInc & mAP
             mSQL = mSQL & "Editada " & fTpDado(3, 0, False, 2)
-            mSQL = mSQL & mAddValue
+            mSQL = mSQL & mFP
             Executa(mSQL, sMSGERRO, mRet, mAux, mPercent, 0)
         End If
 
@@ -135,10 +135,10 @@ TrataErro:
         Dim mErro As String = ""
         Dim mPercent As Double
 
-        Dim mAddCol As String = ""
-        Dim mAddComa As String = ""
-        Dim mAddValue As String = ""
-        Dim AddCampo As String = ""
+        Dim mInc As String = ""
+        Dim mAP As String = ""
+        Dim mFP As String = ""
+        Dim mAlt As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -161,15 +161,15 @@ TrataErro:
             End If
         End If
 
-        InicializaVariaveis(AddCampo, mAddCol, mAddComa, mAddValue)
+        InicializaVariaveis(mAlt, mInc, mAP, mFP)
 
         'Criar campo PescaminAdminDASH
 
         If Not fSeJaExisteColuna("PESSOA_PESS", "pesAdminDASH") Then
             mAux = "Alterando PESSOA_PESS"
-            mSQL = "ALTER TABLE PESSOA_PESS" & mAddCol & mAddComa
+            mSQL = "ALTER TABLE PESSOA_PESS" & mInc & mAP
             mSQL = mSQL & "pesAdminDASH " & fTpDado(3, 0, False, 2)
-            mSQL = mSQL & mAddValue
+            mSQL = mSQL & mFP
             Executa(mSQL, sMSGERRO, mRet, mAux, mPercent, 0)
         End If
 
@@ -217,10 +217,10 @@ TrataErro:
         Dim mErro As String = ""
         Dim mPercent As Double
 
-        Dim mAddCol As String = ""
-        Dim mAddComa As String = ""
-        Dim mAddValue As String = ""
-        Dim AddCampo As String = ""
+        Dim mInc As String = ""
+        Dim mAP As String = ""
+        Dim mFP As String = ""
+        Dim mAlt As String = ""
         Dim msCST As String
 
         Dim mHdlRecEMP As ADODB.Recordset
@@ -246,7 +246,7 @@ TrataErro:
             End If
         End If
 
-        InicializaVariaveis(AddCampo, mAddCol, mAddComa, mAddValue)
+        InicializaVariaveis(mAlt, mInc, mAP, mFP)
 
         ' The earlier packs run first and their return values are dropped. Each shows its own
         ' error dialog and records its own number, so this pack goes on however they end. Because
@@ -368,10 +368,10 @@ TrataErro:
         Dim mErro As String = ""
         Dim mPercent As Double
 
-        Dim mAddCol As String = ""
-        Dim mAddComa As String = ""
-        Dim mAddValue As String = ""
-        Dim AddCampo As String = ""
+        Dim mInc As String = ""
+        Dim mAP As String = ""
+        Dim mFP As String = ""
+        Dim mAlt As String = ""
         Dim msCST As String
 
         Dim mHdlRecEMP As ADODB.Recordset
@@ -397,7 +397,7 @@ TrataErro:
             End If
         End If
 
-        InicializaVariaveis(AddCampo, mAddCol, mAddComa, mAddValue)
+        InicializaVariaveis(mAlt, mInc, mAP, mFP)
 
         ' These packs run first and their return values are dropped, so a stopped pack does not
         ' stop this one. fSvcPack880 also calls this function, so each step must tolerate a second

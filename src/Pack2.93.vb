@@ -28,10 +28,10 @@ Partial Module Pack2
 
 		Dim gIXProg As Integer
 		Dim gTxProg As Double
-		Dim gCodEmpresaIN As String = ""
-		Dim gCodEmpProInd As String = ""
-		Dim gDataIniAponta As String = ""
-		Dim gDataFimAponta As String = ""
+		Dim sInc As String = ""
+		Dim sAlt As String = ""
+		Dim sAP As String = ""
+		Dim sFP As String = ""
 		Dim sNomeTabela As String = ""
 		Dim iNumTabelas As Integer
 		Dim sTipoAmbiente As String
@@ -71,7 +71,7 @@ Partial Module Pack2
 
 		End If
 
-		InicializaVariaveis(gCodEmpProInd, gCodEmpresaIN, gDataIniAponta, gDataFimAponta)
+		InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
 		'Monta o comando SQL
 		For iNumTabelas = 1 To 43
