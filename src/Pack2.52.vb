@@ -13,8 +13,8 @@ Partial Module Pack2
         Dim vSql As String = ""
         Dim vPosIni As Int16, vPosFim As Int16
         Dim vTabela As String = ""
-        Dim vCampo As String = "", vMsgErro As String = ""
-        Dim vIndice As Int16, vCont As Double
+        Dim vProcesso As String = "", vMsgErro As String = ""
+        Dim vIndice As Int16, vPerc As Double
         Dim vAlt = "", vFP = "", vInc = "", vAP = ""
 
         With oProg
@@ -25,18 +25,18 @@ Partial Module Pack2
             .CR_iTituloJanela = "Atualização 751"
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
-        vCont = 100 / 4
+        vPerc = 100 / 4
         vIndice = 0
 
         '   Inicializacao da Barra de Progresso
-        Call oProg.CR_SetProgresso("Verificação", vCont * 1)
+        Call oProg.CR_SetProgresso("Verificação", vPerc * 1)
         ' Lets the progress window repaint before the first database call blocks the thread.
         Call VBLibrary.VB6Methods.DoEvents6()
 
         If mClasseBD = 1 Then
             If (gsTSDADOS = "" Or gsTSINDEX = "") Then
                 '       Pede para o usario escolher a Tablespace Default para tabelas e indices
-                vCampo = "Solicitação Tablespaces"
+                vProcesso = "Solicitação Tablespaces"
                 SPTablespace.Show(1, Nothing)
                 ' Without both tablespaces the TABLESPACE clauses built below would be incomplete.
                 ' The update stops here and returns this message.
@@ -49,7 +49,7 @@ Partial Module Pack2
 
         If fSeJaExisteTabela("BNF_IMP_ESTRUT") = False Then
             '       Criando tabela
-            vCampo = "Criando BNF_IMP_ESTRUT"
+            vProcesso = "Criando BNF_IMP_ESTRUT"
             vSql = "CREATE " & mTableComplemento & " TABLE BNF_IMP_ESTRUT ("
             vSql = vSql & "bieNroCampo " & fTpDado(3, 0, True, 0)
             vSql = vSql & "bieNomeCampo " & fTpDado(10, 50, False, 0)
@@ -73,7 +73,7 @@ Partial Module Pack2
 vAltTab:
         If fSeJaExisteColuna("BNF_IMP_ESTRUT", "bieNroPosicao") = False Then
 
-            vCampo = "Alterando BNF_IMP_ESTRUT"
+            vProcesso = "Alterando BNF_IMP_ESTRUT"
             vSql = "ALTER TABLE BNF_IMP_ESTRUT" & vInc & vAP
             vSql = vSql & "bieNroPosicao " & fTpDado(3, 0, False, 4)
             vSql = vSql & vFP
@@ -85,7 +85,7 @@ vAltTab1:
         ' builds the statement from vAlt instead of vInc.
         If fSeJaExisteColuna("FICHAFINANC_DETALHE_BENEF", "finCodigoIdentificacao") Then
 
-            vCampo = "Alterando FICHAFINANC_DETALHE_BENEF"
+            vProcesso = "Alterando FICHAFINANC_DETALHE_BENEF"
             vSql = "ALTER TABLE FICHAFINANC_DETALHE_BENEF" & vAlt & vAP
             vSql = vSql & "finCodigoIdentificacao " & fTpDado(10, 100, False, 2)
             vSql = vSql & vFP
@@ -95,7 +95,7 @@ vAltTab1:
 vAltTab2:
         If fSeJaExisteColuna("FICHAFINANC_DETALHE_BENEF_CORE", "finCodigoIdentificacao") = False Then
 
-            vCampo = "Alterando FICHAFINANC_DETALHE_BENEF_CORE"
+            vProcesso = "Alterando FICHAFINANC_DETALHE_BENEF_CORE"
             vSql = "ALTER TABLE FICHAFINANC_DETALHE_BENEF_CORE " & vInc & vAP
             vSql = vSql & "finCodigoIdentificacao " & fTpDado(10, 100, False, 4)
             vSql = vSql & vFP
@@ -118,7 +118,7 @@ Saida:
         Exit Function
 
 TrataErro:
-        vMsgErro = "(" & Err.Number & ")-" & Err.Description & vbCrLf & "Processo: " & vCampo & vbCrLf & vSql
+        vMsgErro = "(" & Err.Number & ")-" & Err.Description & vbCrLf & "Processo: " & vProcesso & vbCrLf & vSql
         If VBLibrary.VB6Methods.MsgBox6(vMsgErro & "!" & "Continua atualização?", MsgBoxStyle.YesNo, "Confirmação") = MsgBoxResult.Yes Then
             ' Resume Next continues after the failing statement. A failed Execute in ExecutaSQL
             ' therefore still advances the progress bar and pops its return point, so that step is
@@ -147,9 +147,9 @@ ExecutaSQL:
             End If
         End If
         vIndice = vIndice + 1
-        ' Progress grows by vCont (100 / 4) per executed statement. For example, after the third
+        ' Progress grows by vPerc (100 / 4) per executed statement. For example, after the third
         ' statement it is set to 75, following the initial 25 for "Verificação".
-        vPosIni = oProg.CR_SetProgresso(vCampo, vIndice * vCont)
+        vPosIni = oProg.CR_SetProgresso(vProcesso, vIndice * vPerc)
         Call VBLibrary.VB6Methods.DoEvents6()
 
         ' Every jump to ExecutaSQL follows exactly one Push, so one entry is expected here. An
@@ -177,9 +177,9 @@ ExecutaSQL:
         Dim vAcao As New Stack(Of Integer)
         On Error GoTo TrataErro
         Dim vSql As String = ""
-        Dim vCampo As String = "", vMsgErro As String = ""
+        Dim vProcesso As String = "", vTabAux As String = ""
         Dim vMsgTrataErro As String = ""
-        Dim vIndice As Int16, vCont As Double
+        Dim vIndice As Int16, vPerc As Double
         Dim vTabelaName = ""
         Dim vRs As ADODB.Recordset, v As Int16
 
@@ -189,17 +189,17 @@ ExecutaSQL:
             .CR_iTituloJanela = "Atualização 748"
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
-        vCont = 100
+        vPerc = 100
         vIndice = 0
 
         '   Inicializacao da Barra de Progresso
-        Call oProg.CR_SetProgresso("Verificação", vCont * 1)
+        Call oProg.CR_SetProgresso("Verificação", vPerc * 1)
         Call VBLibrary.VB6Methods.DoEvents6()
 
         If mClasseBD = 1 Then
             If (gsTSDADOS = "" Or gsTSINDEX = "") Then
                 '       Pede para o usario escolher a Tablespace Default para tabelas e indices
-                vCampo = "Solicitação Tablespaces"
+                vProcesso = "Solicitação Tablespaces"
                 SPTablespace.Show(1, Nothing)
                 If gfTSStatus = False Then Call oProg.CR_Termina() : fSvcPack748 = "Tablespaces não informadas!" : Exit Function
             End If
@@ -219,10 +219,10 @@ ExecutaSQL:
         ' Deleting first means a rerun replaces the menu row instead of inserting a second one
         ' with the same code.
         vSql = "delete from " & vTabelaName & " where wmpcodmenu = 10002;"
-        Executa(vSql, vMsgErro, vIndice, vCampo, vCont, 300)
+        Executa(vSql, vTabAux, vIndice, vProcesso, vPerc, 300)
 
         vSql = "insert into " & vTabelaName & "(wmpcodmenu, wmpNome) values(10002,'Editar Minhas Metas') ;"
-        Executa(vSql, vMsgErro, vIndice, vCampo, vCont, 300)
+        Executa(vSql, vTabAux, vIndice, vProcesso, vPerc, 300)
 
         '*** Empresas 
         vTabelaName = "WEB_MENU_PORTAL_CONFIG"
@@ -251,13 +251,13 @@ ExecutaSQL:
             ' Old config rows for this menu are removed before reinserting, so each company ends
             ' with a single row for it after a rerun.
             vSql = "delete from " & vTabelaName & " where wmcCodMenu = 10002;"
-            Executa(vSql, vMsgErro, vIndice, vCampo, vCont, 300)
+            Executa(vSql, vTabAux, vIndice, vProcesso, vPerc, 300)
 
             For Each vEmpresa In vEmpresas
                 ' Single quotes in the company code are doubled so the value stays one SQL string
                 ' literal.
                 vSql = "INSERT INTO " & vTabelaName & "(wmcCodEmp,wmcCodMenu,wmcExibe) VALUES('" & Replace(CStr(vEmpresa), "'", "''") & "', 10002, 1)"
-                Executa(vSql, vMsgErro, vIndice, vCampo, vCont, 300)
+                Executa(vSql, vTabAux, vIndice, vProcesso, vPerc, 300)
             Next
         End If
 
@@ -274,7 +274,7 @@ Saida:
         Exit Function
 
 TrataErro:
-        vMsgTrataErro = "(" & Err.Number & ")-" & Err.Description & vbCrLf & "Processo: " & vCampo & vbCrLf & vSql
+        vMsgTrataErro = "(" & Err.Number & ")-" & Err.Description & vbCrLf & "Processo: " & vProcesso & vbCrLf & vSql
         If VBLibrary.VB6Methods.MsgBox6(vMsgTrataErro & "!" & "Continua atualização?", MsgBoxStyle.YesNo, "Confirmação") = MsgBoxResult.Yes Then
             Resume Next
         End If
@@ -292,9 +292,9 @@ TrataErro:
         Dim vAcao As New Stack(Of Integer)
         On Error GoTo TrataErro
         Dim vSql As String = ""
-        Dim vCampo As String = "", vMsgErro As String = ""
+        Dim vProcesso As String = "", vTabAux As String = ""
         Dim vMsgTrataErro As String = ""
-        Dim vIndice As Int16, vCont As Double
+        Dim vIndice As Int16, vPerc As Double
         Dim vTabelaName = ""
         Dim vRs As ADODB.Recordset, v As Int16
 
@@ -304,17 +304,17 @@ TrataErro:
             .CR_iTituloJanela = "Atualização 761"
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
-        vCont = 100
+        vPerc = 100
         vIndice = 0
 
         '   Inicializacao da Barra de Progresso
-        Call oProg.CR_SetProgresso("Verificação", vCont * 1)
+        Call oProg.CR_SetProgresso("Verificação", vPerc * 1)
         Call VBLibrary.VB6Methods.DoEvents6()
 
         If mClasseBD = 1 Then
             If (gsTSDADOS = "" Or gsTSINDEX = "") Then
                 '       Pede para o usario escolher a Tablespace Default para tabelas e indices
-                vCampo = "Solicitação Tablespaces"
+                vProcesso = "Solicitação Tablespaces"
                 SPTablespace.Show(1, Nothing)
                 If gfTSStatus = False Then Call oProg.CR_Termina() : fSvcPack761 = "Tablespaces não informadas!" : Exit Function
             End If
@@ -331,10 +331,10 @@ TrataErro:
 
         ' Delete before insert keeps the update repeatable without duplicating menu 10003.
         vSql = "delete from " & vTabelaName & " where wmpcodmenu = 10003;"
-        Executa(vSql, vMsgErro, vIndice, vCampo, vCont, 300)
+        Executa(vSql, vTabAux, vIndice, vProcesso, vPerc, 300)
 
         vSql = "insert into " & vTabelaName & "(wmpcodmenu, wmpNome) values(10003,'Controle de Metas da Equipe') ;"
-        Executa(vSql, vMsgErro, vIndice, vCampo, vCont, 300)
+        Executa(vSql, vTabAux, vIndice, vProcesso, vPerc, 300)
 
         '*** Empresas 
         vTabelaName = "WEB_MENU_PORTAL_CONFIG"
@@ -359,11 +359,11 @@ TrataErro:
             vSql = ""
             ' Clears this menu's rows for all companies before adding one row per company.
             vSql = "delete from " & vTabelaName & " where wmcCodMenu = 10003;"
-            Executa(vSql, vMsgErro, vIndice, vCampo, vCont, 300)
+            Executa(vSql, vTabAux, vIndice, vProcesso, vPerc, 300)
 
             For Each vEmpresa In vEmpresas
                 vSql = "INSERT INTO " & vTabelaName & "(wmcCodEmp,wmcCodMenu,wmcExibe) VALUES('" & Replace(CStr(vEmpresa), "'", "''") & "', 10003, 2)"
-                Executa(vSql, vMsgErro, vIndice, vCampo, vCont, 300)
+                Executa(vSql, vTabAux, vIndice, vProcesso, vPerc, 300)
             Next
         End If
 
@@ -380,7 +380,7 @@ Saida:
         Exit Function
 
 TrataErro:
-        vMsgTrataErro = "(" & Err.Number & ")-" & Err.Description & vbCrLf & "Processo: " & vCampo & vbCrLf & vSql
+        vMsgTrataErro = "(" & Err.Number & ")-" & Err.Description & vbCrLf & "Processo: " & vProcesso & vbCrLf & vSql
         If VBLibrary.VB6Methods.MsgBox6(vMsgTrataErro & "!" & "Continua atualização?", MsgBoxStyle.YesNo, "Confirmação") = MsgBoxResult.Yes Then
             Resume Next
         End If
@@ -401,8 +401,8 @@ TrataErro:
         Dim vSql As String = ""
         Dim vPosIni As Int16, vPosFim As Int16
         Dim vTabela As String = ""
-        Dim vCampo As String = "", vMsgErro As String = ""
-        Dim vIndice As Int16, vCont As Double
+        Dim vProcesso As String = "", vMsgErro As String = ""
+        Dim vIndice As Int16, vPerc As Double
         Dim vAlt = "", vFP = "", vInc = "", vAP = ""
 
         With oProg
@@ -411,17 +411,17 @@ TrataErro:
             .CR_iTituloJanela = "Atualização 752"
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
-        vCont = 100 / 4
+        vPerc = 100 / 4
         vIndice = 0
 
         '   Inicializacao da Barra de Progresso
-        Call oProg.CR_SetProgresso("Verificação", vCont * 1)
+        Call oProg.CR_SetProgresso("Verificação", vPerc * 1)
         Call VBLibrary.VB6Methods.DoEvents6()
 
         If mClasseBD = 1 Then
             If (gsTSDADOS = "" Or gsTSINDEX = "") Then
                 '       Pede para o usario escolher a Tablespace Default para tabelas e indices
-                vCampo = "Solicitação Tablespaces"
+                vProcesso = "Solicitação Tablespaces"
                 SPTablespace.Show(1, Nothing)
                 If gfTSStatus = False Then Call oProg.CR_Termina() : fSvcPack752 = "Tablespaces não informadas!" : Exit Function
             End If
@@ -434,7 +434,7 @@ TrataErro:
         ' Runs only when the column already exists, and uses the vAlt prefix. The next
         ' step uses vInc for columns that are missing.
         If fSeJaExisteColuna("SAU_EXAME_AUDIOMETRICO", "seaMeatoscopia") Then
-            vCampo = "Alterando SAU_EXAME_AUDIOMETRICO"
+            vProcesso = "Alterando SAU_EXAME_AUDIOMETRICO"
             vSql = "ALTER TABLE SAU_EXAME_AUDIOMETRICO" & vAlt & vAP
             vSql = vSql & "seaMeatoscopia " & fTpDado(10, 250, False, 2)
             vSql = vSql & vFP
@@ -444,7 +444,7 @@ TrataErro:
         End If
 vAltTab:
         If Not fSeJaExisteColuna("SAU_EXAME_AUDIOMETRICO", "seaMeatoscopia1") Then
-            vCampo = "Alterando SAU_EXAME_AUDIOMETRICO"
+            vProcesso = "Alterando SAU_EXAME_AUDIOMETRICO"
             ' All four new columns go into one ALTER statement. If it fails and the user
             ' continues, none of them is counted as added, and the check above will retry them on
             ' the next run.
@@ -463,7 +463,7 @@ vAltTab1:
         ' Creation is decided by a column check, not by fSeJaExisteTabela as in the other CREATE
         ' steps.
         If Not fSeJaExisteColuna("MEATOTOS", "cadCodDetAssunto") Then
-            vCampo = "Criando MEATOTOS"
+            vProcesso = "Criando MEATOTOS"
             vSql = "CREATE " & mTableComplemento & " TABLE MEATOTOS ("
             vSql = vSql & "cadCodDetAssunto " & fTpDado(10, 10, True, 0)
             vSql = vSql & "cadDenominacao " & fTpDado(10, 250, False, 0)
@@ -484,7 +484,7 @@ vAltTab2:
         ' Runs only when the column already exists, and uses the same vAlt prefix as the
         ' first step of this function.
         If fSeJaExisteColuna("INTEXAUD", "cadDenominacao") Then
-            vCampo = "Alterando INTEXAUD"
+            vProcesso = "Alterando INTEXAUD"
             vSql = "ALTER TABLE INTEXAUD" & vAlt & vAP
             vSql = vSql & "cadDenominacao " & fTpDado(10, 250, False, 2)
             vSql = vSql & vFP
@@ -504,7 +504,7 @@ Saida:
         Exit Function
 
 TrataErro:
-        vMsgErro = "(" & Err.Number & ")-" & Err.Description & vbCrLf & "Processo: " & vCampo & vbCrLf & vSql
+        vMsgErro = "(" & Err.Number & ")-" & Err.Description & vbCrLf & "Processo: " & vProcesso & vbCrLf & vSql
         If VBLibrary.VB6Methods.MsgBox6(vMsgErro & "!" & "Continua atualização?", MsgBoxStyle.YesNo, "Confirmação") = MsgBoxResult.Yes Then
             Resume Next
         End If
@@ -524,7 +524,7 @@ ExecutaSQL:
             End If
         End If
         vIndice = vIndice + 1
-        vPosIni = oProg.CR_SetProgresso(vCampo, vIndice * vCont)
+        vPosIni = oProg.CR_SetProgresso(vProcesso, vIndice * vPerc)
         Call VBLibrary.VB6Methods.DoEvents6()
 
         If vAcao.Count = 0 Then Err.Raise(3)
@@ -552,8 +552,8 @@ ExecutaSQL:
         Dim vSql As String = ""
         Dim vPosIni As Int16, vPosFim As Int16
         Dim vTabela As String = ""
-        Dim vCampo As String = "", vMsgErro As String = ""
-        Dim vIndice As Int16, vCont As Double
+        Dim vProcesso As String = "", vMsgErro As String = ""
+        Dim vIndice As Int16, vPerc As Double
         Dim vAlt = "", vFP = "", vInc = "", vAP = ""
 
         With oProg
@@ -562,17 +562,17 @@ ExecutaSQL:
             .CR_iTituloJanela = "Atualização 753"
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
-        vCont = 100
+        vPerc = 100
         vIndice = 0
 
         '   Inicializacao da Barra de Progresso
-        Call oProg.CR_SetProgresso("Verificação", vCont * 1)
+        Call oProg.CR_SetProgresso("Verificação", vPerc * 1)
         Call VBLibrary.VB6Methods.DoEvents6()
 
         If mClasseBD = 1 Then
             If (gsTSDADOS = "" Or gsTSINDEX = "") Then
                 '       Pede para o usario escolher a Tablespace Default para tabelas e indices
-                vCampo = "Solicitação Tablespaces"
+                vProcesso = "Solicitação Tablespaces"
                 SPTablespace.Show(1, Nothing)
                 If gfTSStatus = False Then Call oProg.CR_Termina() : fSvcPack753 = "Tablespaces não informadas!" : Exit Function
             End If
@@ -581,7 +581,7 @@ ExecutaSQL:
         '*** Inicializa Variaveis
         Call InicializaVariaveis(vAlt, vInc, vAP, vFP)
         If fSeJaExisteTabela("MAPA_CUSTOALT") = False Then
-            vCampo = "Criando MAPA_CUSTOALT"
+            vProcesso = "Criando MAPA_CUSTOALT"
             vSql = "CREATE " & mTableComplemento & " TABLE MAPA_CUSTOALT ("
             vSql = vSql & "mapCodEmpresa " & fTpDado(10, 3, True, 0)
             vSql = vSql & "mapCodlotacao " & fTpDado(10, 17, True, 0)
@@ -615,7 +615,7 @@ Saida:
         Exit Function
 
 TrataErro:
-        vMsgErro = "(" & Err.Number & ")-" & Err.Description & vbCrLf & "Processo: " & vCampo & vbCrLf & vSql
+        vMsgErro = "(" & Err.Number & ")-" & Err.Description & vbCrLf & "Processo: " & vProcesso & vbCrLf & vSql
         If VBLibrary.VB6Methods.MsgBox6(vMsgErro & "!" & "Continua atualização?", MsgBoxStyle.YesNo, "Confirmação") = MsgBoxResult.Yes Then
             Resume Next
         End If
@@ -635,7 +635,7 @@ ExecutaSQL:
             End If
         End If
         vIndice = vIndice + 1
-        vPosIni = oProg.CR_SetProgresso(vCampo, vIndice * vCont)
+        vPosIni = oProg.CR_SetProgresso(vProcesso, vIndice * vPerc)
         Call VBLibrary.VB6Methods.DoEvents6()
 
         ' This function has only one return point, so the only expected value is 1.

@@ -13,7 +13,7 @@ Partial Module Pack2
 
 		Dim sSql As String = ""
 		Dim sTabela As String = ""
-		Dim sErro As String = ""
+		Dim sTabAux As String = ""
 		Dim sMsgErro As String = ""
 
 		Dim sInc As String = ""
@@ -21,7 +21,7 @@ Partial Module Pack2
 		Dim sAP As String = ""
 		Dim sFP As String = ""
 
-		Dim iCancelado As Short
+		Dim iCont As Short
 		Dim dPercent As Double
 
 
@@ -38,7 +38,7 @@ Partial Module Pack2
 		'======================================================
 
 		dPercent = 100
-		iCancelado = False
+		iCont = False
 
 		oProg.CR_SetProgresso("Verificação", dPercent)
 		DoEvents6()
@@ -74,13 +74,13 @@ Partial Module Pack2
 			sSql = sSql & "ElegivelAvalMetas " & fTpDado(3, 0, False, 4)
 			sSql = sSql & sFP
 
-			Executa(sSql, sErro, iCancelado, sTabela, dPercent, 0)
+			Executa(sSql, sTabAux, iCont, sTabela, dPercent, 0)
 
 			' Except under CST0004, existing positions are marked eligible for both evaluations.
 			If fRetornaCst() <> "CST0004" Then
 				sSql = "UPDATE CES_CARGO SET ElegivelAvalCompet = 1, ElegivelAvalMetas = 1"
 
-				Executa(sSql, sErro, iCancelado, sTabela, dPercent, 0)
+				Executa(sSql, sTabAux, iCont, sTabela, dPercent, 0)
 			End If
 		End If
 
@@ -134,7 +134,7 @@ Partial Module Pack2
 				sSql = sSql & ")"
 			End If
 
-			Executa(sSql, sErro, iCancelado, sTabela, dPercent, 0)
+			Executa(sSql, sTabAux, iCont, sTabela, dPercent, 0)
 
 			'' selecionando as fichas de metas
 			If fRetornaCst() <> "CST0004" Then
@@ -233,7 +233,7 @@ Partial Module Pack2
 							sSql = sSql & ", 0"
 							sSql = sSql & ")"
 
-							Executa(sSql, sErro, iCancelado, sTabela, dPercent, 0)
+							Executa(sSql, sTabAux, iCont, sTabela, dPercent, 0)
 						End If
 					Next
 					oRs.MoveNext()
@@ -245,7 +245,7 @@ Partial Module Pack2
 			' TipoAvaliacao. This ties the delete to the same single pass as the column drops.
 			If fRetornaCst() = "CST0004" And fSeJaExisteColuna("ADC_PARAM", "TipoAvaliacao") Then
 				sSql = "DELETE FROM ADC_FICHA_TAB"
-				Executa(sSql, sErro, iCancelado, sTabela, dPercent, 0)
+				Executa(sSql, sTabAux, iCont, sTabela, dPercent, 0)
 			End If
 
 			' The copied columns are dropped only after the copy above. While TipoAvaliacao is
@@ -256,84 +256,84 @@ Partial Module Pack2
 				' on (CodEmpresa, Edicao) at the end of this block.
 				If mClasseBD = 4 Or mClasseBD = 1 Then
 					sSql = "ALTER TABLE ADC_PARAM DROP PRIMARY KEY"
-					Executa(sSql, sErro, iCancelado, sTabela, dPercent, 0)
+					Executa(sSql, sTabAux, iCont, sTabela, dPercent, 0)
 				End If
 
 				sSql = "ALTER TABLE ADC_PARAM DROP COLUMN TipoAvaliacao"
-				Executa(sSql, sErro, iCancelado, sTabela, dPercent, 0)
+				Executa(sSql, sTabAux, iCont, sTabela, dPercent, 0)
 
 				sSql = "ALTER TABLE ADC_PARAM DROP COLUMN PermiteIndividual"
-				Executa(sSql, sErro, iCancelado, sTabela, dPercent, 0)
+				Executa(sSql, sTabAux, iCont, sTabela, dPercent, 0)
 
 				sSql = "ALTER TABLE ADC_PARAM DROP COLUMN UsaConsensual"
-				Executa(sSql, sErro, iCancelado, sTabela, dPercent, 0)
+				Executa(sSql, sTabAux, iCont, sTabela, dPercent, 0)
 
 				sSql = "ALTER TABLE ADC_PARAM DROP COLUMN TipoPeso"
-				Executa(sSql, sErro, iCancelado, sTabela, dPercent, 0)
+				Executa(sSql, sTabAux, iCont, sTabela, dPercent, 0)
 
 				sSql = "ALTER TABLE ADC_PARAM DROP COLUMN DataIniInclusao"
-				Executa(sSql, sErro, iCancelado, sTabela, dPercent, 0)
+				Executa(sSql, sTabAux, iCont, sTabela, dPercent, 0)
 
 				sSql = "ALTER TABLE ADC_PARAM DROP COLUMN DataFimInclusao"
-				Executa(sSql, sErro, iCancelado, sTabela, dPercent, 0)
+				Executa(sSql, sTabAux, iCont, sTabela, dPercent, 0)
 
 				sSql = "ALTER TABLE ADC_PARAM DROP COLUMN DataIniRevisao"
-				Executa(sSql, sErro, iCancelado, sTabela, dPercent, 0)
+				Executa(sSql, sTabAux, iCont, sTabela, dPercent, 0)
 
 				sSql = "ALTER TABLE ADC_PARAM DROP COLUMN DataFimRevisao"
-				Executa(sSql, sErro, iCancelado, sTabela, dPercent, 0)
+				Executa(sSql, sTabAux, iCont, sTabela, dPercent, 0)
 
 				sSql = "ALTER TABLE ADC_PARAM DROP COLUMN DataIniTabulacao"
-				Executa(sSql, sErro, iCancelado, sTabela, dPercent, 0)
+				Executa(sSql, sTabAux, iCont, sTabela, dPercent, 0)
 
 				sSql = "ALTER TABLE ADC_PARAM DROP COLUMN DataFimTabulacao"
-				Executa(sSql, sErro, iCancelado, sTabela, dPercent, 0)
+				Executa(sSql, sTabAux, iCont, sTabela, dPercent, 0)
 
 				sSql = "ALTER TABLE ADC_PARAM DROP COLUMN PermiteAlterarResposta"
-				Executa(sSql, sErro, iCancelado, sTabela, dPercent, 0)
+				Executa(sSql, sTabAux, iCont, sTabela, dPercent, 0)
 
 				sSql = "ALTER TABLE ADC_PARAM DROP COLUMN PermiteAvaliacaoExtra"
-				Executa(sSql, sErro, iCancelado, sTabela, dPercent, 0)
+				Executa(sSql, sTabAux, iCont, sTabela, dPercent, 0)
 
 				sSql = "ALTER TABLE ADC_PARAM DROP COLUMN TextoAbertura01"
-				Executa(sSql, sErro, iCancelado, sTabela, dPercent, 0)
+				Executa(sSql, sTabAux, iCont, sTabela, dPercent, 0)
 
 				sSql = "ALTER TABLE ADC_PARAM DROP COLUMN TextoAbertura02"
-				Executa(sSql, sErro, iCancelado, sTabela, dPercent, 0)
+				Executa(sSql, sTabAux, iCont, sTabela, dPercent, 0)
 
 				sSql = "ALTER TABLE ADC_PARAM DROP COLUMN TextoFim01"
-				Executa(sSql, sErro, iCancelado, sTabela, dPercent, 0)
+				Executa(sSql, sTabAux, iCont, sTabela, dPercent, 0)
 
 				sSql = "ALTER TABLE ADC_PARAM DROP COLUMN TextoFim02"
-				Executa(sSql, sErro, iCancelado, sTabela, dPercent, 0)
+				Executa(sSql, sTabAux, iCont, sTabela, dPercent, 0)
 
 				sSql = "ALTER TABLE ADC_PARAM DROP COLUMN Q1"
-				Executa(sSql, sErro, iCancelado, sTabela, dPercent, 0)
+				Executa(sSql, sTabAux, iCont, sTabela, dPercent, 0)
 
 				sSql = "ALTER TABLE ADC_PARAM DROP COLUMN Q2"
-				Executa(sSql, sErro, iCancelado, sTabela, dPercent, 0)
+				Executa(sSql, sTabAux, iCont, sTabela, dPercent, 0)
 
 				sSql = "ALTER TABLE ADC_PARAM DROP COLUMN Q3"
-				Executa(sSql, sErro, iCancelado, sTabela, dPercent, 0)
+				Executa(sSql, sTabAux, iCont, sTabela, dPercent, 0)
 
 				sSql = "ALTER TABLE ADC_PARAM DROP COLUMN Q4"
-				Executa(sSql, sErro, iCancelado, sTabela, dPercent, 0)
+				Executa(sSql, sTabAux, iCont, sTabela, dPercent, 0)
 
 				sSql = "ALTER TABLE ADC_PARAM DROP COLUMN QtdMinMetas"
-				Executa(sSql, sErro, iCancelado, sTabela, dPercent, 0)
+				Executa(sSql, sTabAux, iCont, sTabela, dPercent, 0)
 
 				sSql = "ALTER TABLE ADC_PARAM DROP COLUMN QtdMaxMetas"
-				Executa(sSql, sErro, iCancelado, sTabela, dPercent, 0)
+				Executa(sSql, sTabAux, iCont, sTabela, dPercent, 0)
 
 				sSql = "ALTER TABLE ADC_PARAM DROP COLUMN TempoMinAdmissao"
-				Executa(sSql, sErro, iCancelado, sTabela, dPercent, 0)
+				Executa(sSql, sTabAux, iCont, sTabela, dPercent, 0)
 
 				If mClasseBD = 4 Or mClasseBD = 1 Then
 					' If ADC_PARAM still has more than one row per CodEmpresa and Edicao, adding
 					' this key fails and the error prompt is shown.
 					sSql = "ALTER TABLE ADC_PARAM ADD CONSTRAINT "
 					sSql = sSql & "PK_ADCPARAM1 PRIMARY KEY (CodEmpresa, Edicao)"
-					Executa(sSql, sErro, iCancelado, sTabela, dPercent, 0)
+					Executa(sSql, sTabAux, iCont, sTabela, dPercent, 0)
 				End If
 			End If
 		End If
@@ -346,10 +346,10 @@ Partial Module Pack2
 			sSql = sSql & "Desativada " & fTpDado(3, 0, False, 4)
 			sSql = sSql & sFP
 
-			Executa(sSql, sErro, iCancelado, sTabela, dPercent, 0)
+			Executa(sSql, sTabAux, iCont, sTabela, dPercent, 0)
 
 			sSql = "UPDATE ADC_COMPETENCIA_ITEM Set Desativada = 0"
-			Executa(sSql, sErro, iCancelado, sTabela, dPercent, 0)
+			Executa(sSql, sTabAux, iCont, sTabela, dPercent, 0)
 		End If
 
 		'' Verificando o campo DataCriacao
@@ -359,11 +359,11 @@ Partial Module Pack2
 			sSql = sSql & "DataCriacao " & fTpDado(8, 0, False, 4)
 			sSql = sSql & sFP
 
-			Executa(sSql, sErro, iCancelado, sTabela, dPercent, 0)
+			Executa(sSql, sTabAux, iCont, sTabela, dPercent, 0)
 
 			' Existing items get the upgrade moment as their creation date.
 			sSql = "UPDATE ADC_COMPETENCIA_ITEM Set DataCriacao = " & oLib.CR_fFormatDataEdit(Now(), mClasseBD, "")
-			Executa(sSql, sErro, iCancelado, sTabela, dPercent, 0)
+			Executa(sSql, sTabAux, iCont, sTabela, dPercent, 0)
 		End If
 
 		'#####################################################################################################################################################
@@ -377,13 +377,13 @@ Partial Module Pack2
 			sSql = sSql & "PercentAtingConsensual " & fTpDado(7, 0, False, 4)
 			sSql = sSql & sFP
 
-			Executa(sSql, sErro, iCancelado, sTabela, dPercent, 0)
+			Executa(sSql, sTabAux, iCont, sTabela, dPercent, 0)
 
 			sSql = "UPDATE ADC_FICHA_TAB Set PercentAting = 0"
-			Executa(sSql, sErro, iCancelado, sTabela, dPercent, 0)
+			Executa(sSql, sTabAux, iCont, sTabela, dPercent, 0)
 
 			sSql = "UPDATE ADC_FICHA_TAB Set PercentAtingConsensual = 0"
-			Executa(sSql, sErro, iCancelado, sTabela, dPercent, 0)
+			Executa(sSql, sTabAux, iCont, sTabela, dPercent, 0)
 		End If
 
 		'' ADC_FICHA_TAB
@@ -394,10 +394,10 @@ Partial Module Pack2
 			sSql = sSql & "Justificativa " & fTpDado(10, 250, False, 4)
 			sSql = sSql & sFP
 
-			Executa(sSql, sErro, iCancelado, sTabela, dPercent, 0)
+			Executa(sSql, sTabAux, iCont, sTabela, dPercent, 0)
 
 			sSql = "UPDATE ADC_FICHA_TAB Set Justificativa = ''"
-			Executa(sSql, sErro, iCancelado, sTabela, dPercent, 0)
+			Executa(sSql, sTabAux, iCont, sTabela, dPercent, 0)
 		End If
 
 		'' ADC_FICHA_TAB
@@ -407,12 +407,12 @@ Partial Module Pack2
 			sSql = "ALTER TABLE ADC_FICHA_TAB" & sAlt & sAP
 			sSql = sSql & "CodConceitoSel " & fTpDado(4, 0, False, 2)
 			sSql = sSql & sFP
-			Executa(sSql, sErro, iCancelado, sTabela, dPercent, 0)
+			Executa(sSql, sTabAux, iCont, sTabela, dPercent, 0)
 
 			sSql = "ALTER TABLE ADC_FICHA_TAB" & sAlt & sAP
 			sSql = sSql & "CodConceitoSelConsensual " & fTpDado(4, 0, False, 2)
 			sSql = sSql & sFP
-			Executa(sSql, sErro, iCancelado, sTabela, dPercent, 0)
+			Executa(sSql, sTabAux, iCont, sTabela, dPercent, 0)
 		End If
 
 		'#####################################################################################################################################################
@@ -446,7 +446,7 @@ Partial Module Pack2
 				sSql = sSql & ")"
 			End If
 
-			Executa(sSql, sErro, iCancelado, sTabela, dPercent, 0)
+			Executa(sSql, sTabAux, iCont, sTabela, dPercent, 0)
 		End If
 
 		If Not fSeJaExisteTabela("WEB_ADC_COMPETENCIA_ITEM") Then
@@ -481,7 +481,7 @@ Partial Module Pack2
 				sSql = sSql & ")"
 			End If
 
-			Executa(sSql, sErro, iCancelado, sTabela, dPercent, 0)
+			Executa(sSql, sTabAux, iCont, sTabela, dPercent, 0)
 		End If
 
 		'#####################################################################################################################################################
@@ -490,10 +490,10 @@ Partial Module Pack2
 			sSql = "ALTER TABLE ADC_TIPO_FICHAS" & sInc & sAP
 			sSql = sSql & "NotificaAvaliador " & fTpDado(3, 0, False, 4)
 			sSql = sSql & sFP
-			Executa(sSql, sErro, iCancelado, sTabela, dPercent, 0)
+			Executa(sSql, sTabAux, iCont, sTabela, dPercent, 0)
 
 			sSql = "UPDATE ADC_TIPO_FICHAS Set NotificaAvaliador = 0"
-			Executa(sSql, sErro, iCancelado, sTabela, dPercent, 0)
+			Executa(sSql, sTabAux, iCont, sTabela, dPercent, 0)
 		End If
 		'#####################################################################################################################################################
 
@@ -502,7 +502,7 @@ Partial Module Pack2
 			sSql = "ALTER TABLE WEB_ADC_COMPETENCIA_ITEM" & sInc & sAP
 			sSql = sSql & "PesoItem " & fTpDado(7, 0, False, 4)
 			sSql = sSql & sFP
-			Executa(sSql, sErro, iCancelado, sTabela, dPercent, 0)
+			Executa(sSql, sTabAux, iCont, sTabela, dPercent, 0)
 		End If
 
 		' The related steps run only when their own tables, rows or columns are missing.
@@ -544,7 +544,7 @@ Partial Module Pack2
 					sSql = "ALTER TABLE WEB_PROGRAMACAO_FERIAS DROP PRIMARY KEY"
 				End If
 
-				Executa(sSql, sErro, iCancelado, sTabela, dPercent, 0)
+				Executa(sSql, sTabAux, iCont, sTabela, dPercent, 0)
 
 				sSql = "ALTER TABLE WEB_PROGRAMACAO_FERIAS" & sInc & sAP
 				' The new column is required and defaults to 1, so existing vacation rows get
@@ -566,7 +566,7 @@ Partial Module Pack2
 
 				End Select
 
-				Executa(sSql, sErro, iCancelado, sTabela, dPercent, 0)
+				Executa(sSql, sTabAux, iCont, sTabela, dPercent, 0)
 
 				' Approval rows with Rotina 11 and NroReq 0 are copied with NroReq 1, and then the
 				' originals are deleted. The delete has to follow the copy because it removes the
@@ -599,21 +599,21 @@ Partial Module Pack2
 
 					sSql = sSql & ")"
 
-					Executa(sSql, sErro, iCancelado, sTabela, dPercent, 0)
+					Executa(sSql, sTabAux, iCont, sTabela, dPercent, 0)
 					oRs.MoveNext()
 				Loop
 				sFechaRecordset769(oRs)
 
 				sSql = "delete from web_aprovacao_status where Rotina = 11 and NroReq = 0"
 
-				Executa(sSql, sErro, iCancelado, sTabela, dPercent, 0)
+				Executa(sSql, sTabAux, iCont, sTabela, dPercent, 0)
 
 				' The new key adds prfNroSequencial, so one person, acquisition period and
 				' enjoyment period can hold several rows.
 				sSql = "ALTER TABLE WEB_PROGRAMACAO_FERIAS ADD CONSTRAINT "
 				sSql = sSql & "PK_WPROGFER1 PRIMARY KEY (prfCodPessoa, prfInicPerAquisitivo, prfNroPeriodoGozo, prfNroSequencial)"
 
-				Executa(sSql, sErro, iCancelado, sTabela, dPercent, 0)
+				Executa(sSql, sTabAux, iCont, sTabela, dPercent, 0)
 
 			End If
 		End If
@@ -628,7 +628,7 @@ Partial Module Pack2
 		' The old record is deleted first, so a rerun leaves a single row for version 7770,
 		' service 781.
 		sSql = "DELETE FROM SIS_CONTROLE_SERVICO WHERE Versao = '7770' AND NroServico = 781"
-		Executa(sSql, sErro, iCancelado, sTabela, dPercent, 0)
+		Executa(sSql, sTabAux, iCont, sTabela, dPercent, 0)
 
 		sSql = "INSERT INTO SIS_CONTROLE_SERVICO"
 		sSql = sSql & " VALUES "
@@ -638,7 +638,7 @@ Partial Module Pack2
 		' The date recorded is today's date, without time.
 		sSql = sSql & "," & oLib.CR_fFormatDataEdit(Format6(Today(), "dd/mm/yyyy"), mClasseBD, "")
 		sSql = sSql & ")"
-		Executa(sSql, sErro, iCancelado, sTabela, dPercent, 0)
+		Executa(sSql, sTabAux, iCont, sTabela, dPercent, 0)
 
 		fSvcPack781 = ""
 Fim:

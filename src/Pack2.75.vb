@@ -21,8 +21,8 @@ Partial Module Pack2
         Dim sProcessando As String
         Dim sProcessoAux As String
         Dim sMsg As String
-        Dim sMsgErro As String
-        Dim pos As Short
+        Dim sTabAux As String
+        Dim iCont As Short
         Dim pos_fecha As Short
         Dim Progresso As Double
         Dim sSP As String
@@ -41,7 +41,7 @@ Partial Module Pack2
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
         Progresso = 100
-        pos = 0
+        iCont = 0
         Call oProg.CR_SetProgresso("Verificação", Progresso * 1)
         DoEvents6()
         ' Storage areas are asked for only when mClasseBD = 1 and either name is still empty. If
@@ -96,11 +96,11 @@ Partial Module Pack2
         If Not rsWMC.EOF Then GoTo LABEL_RETORNO
 
         sSQL = "INSERT INTO WEB_MENU_PORTAL(wmpcodmenu, wmpNome) VALUES(14004, 'Solicitação do 13o Salário')"
-        Call Executa(sSQL, sMsgErro, pos, sProcessoAux, Progresso, 0)
+        Call Executa(sSQL, sTabAux, iCont, sProcessoAux, Progresso, 0)
         sSQL = "INSERT INTO WEB_MENU_PORTAL(wmpcodmenu, wmpNome) VALUES(14005, 'Inclusão de Dependente')"
-        Call Executa(sSQL, sMsgErro, pos, sProcessoAux, Progresso, 0)
+        Call Executa(sSQL, sTabAux, iCont, sProcessoAux, Progresso, 0)
         sSQL = "INSERT INTO WEB_MENU_PORTAL(wmpcodmenu, wmpNome) VALUES(14006, 'Solicitações de Benefícios')"
-        Call Executa(sSQL, sMsgErro, pos, sProcessoAux, Progresso, 0)
+        Call Executa(sSQL, sTabAux, iCont, sProcessoAux, Progresso, 0)
 
         sSQL = ""
 
@@ -109,13 +109,13 @@ Partial Module Pack2
             ' Doubling single quotes keeps a company code that contains an apostrophe inside the
             ' SQL string literal.
             sSQL = "INSERT INTO WEB_MENU_PORTAL_CONFIG(wmcCodEmp,wmcCodMenu,wmcExibe) VALUES('" & Replace(sEmp, "'", "''") & "', 14004, 1)"
-            Call Executa(sSQL, sMsgErro, pos, sProcessoAux, Progresso, 0)
+            Call Executa(sSQL, sTabAux, iCont, sProcessoAux, Progresso, 0)
 
             sSQL = "INSERT INTO WEB_MENU_PORTAL_CONFIG(wmcCodEmp,wmcCodMenu,wmcExibe) VALUES('" & Replace(sEmp, "'", "''") & "', 14005, 1)"
-            Call Executa(sSQL, sMsgErro, pos, sProcessoAux, Progresso, 0)
+            Call Executa(sSQL, sTabAux, iCont, sProcessoAux, Progresso, 0)
 
             sSQL = "INSERT INTO WEB_MENU_PORTAL_CONFIG(wmcCodEmp,wmcCodMenu,wmcExibe) VALUES('" & Replace(sEmp, "'", "''") & "', 14006, 1)"
-            Call Executa(sSQL, sMsgErro, pos, sProcessoAux, Progresso, 0)
+            Call Executa(sSQL, sTabAux, iCont, sProcessoAux, Progresso, 0)
         Next
 
 
@@ -159,8 +159,8 @@ Trata_Erro:
         Dim sInCreate As String
         Dim sCampo As String
         Dim sMsg As String
-        Dim sMsgErro As String
-        Dim pos As Short
+        Dim sTabAux As String
+        Dim iCont As Short
         Dim pos_fecha As Short
         Dim Progresso As Double
         Dim sSP As String
@@ -183,7 +183,7 @@ Trata_Erro:
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
         Progresso = 100 / 2
-        pos = 0
+        iCont = 0
         Call oProg.CR_SetProgresso("Verificação", Progresso * 1)
         DoEvents6()
         If (mClasseBD = 1) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
@@ -252,10 +252,10 @@ LABEL_ERRO_SQWL:
                 sSetPermiteStrNula(sNomeTabela)
             End If
         End If
-        pos = pos + 1
-        ' The value passed grows by Progresso for each executed statement. After the ALTER pos is
-        ' 1 and 50 is shown, after the UPDATE pos is 2 and 100 is shown.
-        iPos = oProg.CR_SetProgresso(sProcessoAux, Progresso * pos) : DoEvents6()
+        iCont = iCont + 1
+        ' The value passed grows by Progresso for each executed statement. After the ALTER iCont is
+        ' 1 and 50 is shown, after the UPDATE iCont is 2 and 100 is shown.
+        iPos = oProg.CR_SetProgresso(sProcessoAux, Progresso * iCont) : DoEvents6()
         ' An empty stack means the executor was reached with no next step pushed. Raising error 3
         ' sends control to Trata_Erro instead of running off the end of the function.
         If PilhaProcesso.Count = 0 Then Err.Raise(3)
@@ -290,8 +290,8 @@ LABEL_ERRO_SQWL:
         Dim sInCreate As String
         Dim sCampo As String
         Dim sMsg As String
-        Dim sMsgErro As String
-        Dim pos As Short
+        Dim sTabAux As String
+        Dim iCont As Short
         Dim pos_fecha As Short
         Dim Progresso As Double
         Dim sSP As String
@@ -314,7 +314,7 @@ LABEL_ERRO_SQWL:
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
         Progresso = 100 / 3
-        pos = 0
+        iCont = 0
         Call oProg.CR_SetProgresso("Verificação", Progresso * 1)
         DoEvents6()
         If (mClasseBD = 1) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
@@ -400,8 +400,8 @@ LABEL_ERRO_SQWL:
                 sSetPermiteStrNula(sNomeTabela)
             End If
         End If
-        pos = pos + 1
-        iPos = oProg.CR_SetProgresso(sProcessoAux, Progresso * pos) : DoEvents6()
+        iCont = iCont + 1
+        iPos = oProg.CR_SetProgresso(sProcessoAux, Progresso * iCont) : DoEvents6()
         If PilhaProcesso.Count = 0 Then Err.Raise(3)
         ' Case 1 resumes at the WEB_SOLICITACAO_DEPEND check, 2 at HIST_WEB_SOLIC_DEPEND, and 3
         ' ends the update.

@@ -390,8 +390,8 @@ Comum_Prox_Servico:
         On Error GoTo Trata_Erro
 
         Dim sSql As String = ""
-        Dim sDescrFrm As String = ""
-        Dim sItens As String = ""
+        Dim sProcesso As String = ""
+        Dim sTabAux As String = ""
         Dim sErr As String = ""
         Dim i As Short
         Dim dTotal As Double
@@ -418,7 +418,7 @@ Comum_Prox_Servico:
         If mClasseBD = 1 And _
             (gsTSDADOS = "" Or gsTSINDEX = "") Then
 
-            sDescrFrm = "Solicitação Tablespaces"
+            sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
 
             If Not gfTSStatus Then
@@ -471,7 +471,7 @@ Comum_Prox_Servico:
         '  Incluir Opção 'Solicitação de Treinamento' no menu
         sSql = "INSERT INTO WEB_MENU_PORTAL(wmpcodmenu, wmpNome) VALUES(14007, 'Solicitações de Treinamento')"
         ' The menu code 14007 here must match the wmcCodMenu written for each company below.
-        Executa(sSql, sItens, i, sDescrFrm, dTotal, 100)
+        Executa(sSql, sTabAux, i, sProcesso, dTotal, 100)
 
         '=================================================================================
         '  Configurar nova opção Solicitação de Treinamento mostrar
@@ -481,7 +481,7 @@ Comum_Prox_Servico:
             ' Single quotes in a company code are doubled so the code stays one SQL string
             ' literal.
             sSql = "INSERT INTO WEB_MENU_PORTAL_CONFIG(wmcCodEmp,wmcCodMenu,wmcExibe) VALUES('" & Replace(chave, "'", "''") & "', 14007, 1)"
-            Executa(sSql, sItens, i, sDescrFrm, dTotal, 100)
+            Executa(sSql, sTabAux, i, sProcesso, dTotal, 100)
         Next
 
 
@@ -489,7 +489,7 @@ Comum_Prox_Servico:
 
         ' Deleting before inserting keeps at most one control row for 7770/832.
         sSql = "DELETE FROM SIS_CONTROLE_SERVICO WHERE Versao = '7770' AND NroServico = 832"
-        Executa(sSql, sItens, i, sDescrFrm, dTotal, 100)
+        Executa(sSql, sTabAux, i, sProcesso, dTotal, 100)
 
         sSql = "INSERT INTO SIS_CONTROLE_SERVICO"
         sSql &= " VALUES "
@@ -498,7 +498,7 @@ Comum_Prox_Servico:
         sSql &= "," & "832" & ""
         sSql &= "," & oLib.CR_fFormatDataEdit(Format6(Today, "dd/mm/yyyy", 0, 0), mClasseBD, "")
         sSql &= ")"
-        Executa(sSql, sItens, i, sDescrFrm, dTotal, 100)
+        Executa(sSql, sTabAux, i, sProcesso, dTotal, 100)
 
         fSvcPack832 = ""
 
@@ -510,7 +510,7 @@ Fim_Fim:
         Exit Function
 Trata_Erro:
 
-        sErr = "(" & Err.Number & ")" & "-" & Err.Description & ControlChars.CrLf & "Processo: " & sDescrFrm & ControlChars.CrLf & sSql
+        sErr = "(" & Err.Number & ")" & "-" & Err.Description & ControlChars.CrLf & "Processo: " & sProcesso & ControlChars.CrLf & sSql
 
         ' With Yes, a failed INSERT for one company continues with the next statement, so the
         ' remaining companies are still processed.

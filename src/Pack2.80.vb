@@ -33,8 +33,8 @@ Partial Module Pack2
 		Dim sHistorico As String = ""
 		Dim RsTemp As Recordset
 		Dim RsTemp2 As Recordset
-		Dim iRetorno As Short
-		Dim iNroReg As Double
+		Dim iCont As Short
+		Dim dPerc As Double
 		Dim sAlt As String = ""
 		Dim sInc As String = ""
 		Dim sAP As String = ""
@@ -48,9 +48,9 @@ Partial Module Pack2
 			.CR_iTituloJanela = "Atualização 836"
 			.CR_iTituloProcesso = "Atualizando tabelas..."
 		End With
-		iNroReg = 100 / 14
-		iRetorno = 0
-		oProg.CR_SetProgresso("Verificação", iNroReg)
+		dPerc = 100 / 14
+		iCont = 0
+		oProg.CR_SetProgresso("Verificação", dPerc)
 		VB6Methods.DoEvents6()
 		If mClasseBD = eClasseBD.eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
 			sProcesso = "Solicitação Tablespaces"
@@ -112,17 +112,17 @@ ReCreate_Tabelas:
 				If Not RsTemp.EOF Then
 					'habilitar tabela antiga para funcionar no insert e re-criar nova
 					SQL = "INSERT INTO EML_EMAIL_ENVIO_T select * from EML_EMAIL_ENVIO"
-					Call Executa(SQL, sErro, iRetorno, sProcesso, iNroReg, 0)
+					Call Executa(SQL, sErro, iCont, sProcesso, dPerc, 0)
 				End If
 				SQL = "DROP TABLE EML_EMAIL_ENVIO"
-				Call Executa(SQL, sErro, iRetorno, sProcesso, iNroReg, 0)
+				Call Executa(SQL, sErro, iCont, sProcesso, dPerc, 0)
 				'
 				If Not RsTemp2.EOF Then
 					SQL = "INSERT INTO HIST_EML_EMAIL_ENVIO_T select * from HIST_EML_EMAIL_ENVIO"
-					Call Executa(SQL, sErro, iRetorno, sProcesso, iNroReg, 0)
+					Call Executa(SQL, sErro, iCont, sProcesso, dPerc, 0)
 				End If
 				SQL = "DROP TABLE HIST_EML_EMAIL_ENVIO"
-				Call Executa(SQL, sErro, iRetorno, sProcesso, iNroReg, 0)
+				Call Executa(SQL, sErro, iCont, sProcesso, dPerc, 0)
 			End If
 		End If
 		'
@@ -178,7 +178,7 @@ Cria_Tabelas:
 				Else
 					SQL = SQL & ")"
 				End If
-				Call Executa(SQL, sErro, iRetorno, sProcesso, iNroReg, 0)
+				Call Executa(SQL, sErro, iCont, sProcesso, dPerc, 0)
 			End If
 		Next
 
@@ -203,19 +203,19 @@ Cria_Tabelas:
 				sHistorico = sHistorico & " _T.Fields.Count: " & RsTemp.Fields.Count _
 					& " EML.Fields.Count: " & RsTemp2.Fields.Count & " "
 				SQL = "INSERT INTO EML_EMAIL_ENVIO select * from EML_EMAIL_ENVIO_T"
-				Call Executa(SQL, sErro, iRetorno, sProcesso, iNroReg, 0)
+				Call Executa(SQL, sErro, iCont, sProcesso, dPerc, 0)
 			End If
 			SQL = "SELECT * FROM HIST_EML_EMAIL_ENVIO_T "
 			RsTemp2 = mHdlADO.Execute(SQL, , 0)
 			If Not RsTemp2.EOF Then
 				SQL = "INSERT INTO HIST_EML_EMAIL_ENVIO select * from HIST_EML_EMAIL_ENVIO_T"
-				Call Executa(SQL, sErro, iRetorno, sProcesso, iNroReg, 0)
+				Call Executa(SQL, sErro, iCont, sProcesso, dPerc, 0)
 			End If
 			' habilitar tabela nova antes de dar delete
 			SQL = "DROP TABLE EML_EMAIL_ENVIO_T"
-			Call Executa(SQL, sErro, iRetorno, sProcesso, iNroReg, 0)
+			Call Executa(SQL, sErro, iCont, sProcesso, dPerc, 0)
 			SQL = "DROP TABLE HIST_EML_EMAIL_ENVIO_T"
-			Call Executa(SQL, sErro, iRetorno, sProcesso, iNroReg, 0)
+			Call Executa(SQL, sErro, iCont, sProcesso, dPerc, 0)
 
 
 		End If
@@ -224,7 +224,7 @@ Cria_Tabelas:
 		SQL = "DELETE FROM SIS_CONTROLE_SERVICO WHERE Versao = '7770' AND NroServico = 836"
 		' Deleting first keeps a single control row for version 7770 and step 836 when the update
 		' runs again.
-		Call Executa(SQL, sErro, iRetorno, sProcesso, iNroReg, 0)
+		Call Executa(SQL, sErro, iCont, sProcesso, dPerc, 0)
 		SQL = "INSERT INTO SIS_CONTROLE_SERVICO"
 		SQL = SQL & " VALUES "
 		SQL = SQL & "("
@@ -232,7 +232,7 @@ Cria_Tabelas:
 		SQL = SQL & ",836"
 		SQL = SQL & "," & oLib.CR_fFormatDataEdit(VB6Methods.Format6(Today, "dd/mm/yyyy", 0, 0), mClasseBD)
 		SQL = SQL & ")"
-		Call Executa(SQL, sErro, iRetorno, sProcesso, iNroReg, 0)
+		Call Executa(SQL, sErro, iCont, sProcesso, dPerc, 0)
 		oProg.CR_SetProgresso("Setando Versão", 100)
 		fSvcPack836 = ""
 ROTINA_SAIDA:
@@ -301,8 +301,8 @@ ErrorHandler:
 		On Error GoTo ErrorHandler
 		Dim sCmd As String = ""
 		Dim sProcesso As String = ""
-		Dim iRetorno As Short
-		Dim iNroReg As Double
+		Dim iCont As Short
+		Dim dPerc As Double
 		Dim sTabela As String = ""
 		Dim iTamString, iPos As Short
 		Dim sReferencia As String = ""
@@ -317,9 +317,9 @@ ErrorHandler:
 			.CR_iTituloJanela = "Atualização #839"
 			.CR_iTituloProcesso = "Atualizando tabelas..."
 		End With
-		iRetorno = 0
-		iNroReg = 100 / 11
-		oProg.CR_SetProgresso("Verificação", iNroReg)
+		iCont = 0
+		dPerc = 100 / 11
+		oProg.CR_SetProgresso("Verificação", dPerc)
 		VB6Methods.DoEvents6()
 		If mClasseBD = eClasseBD.eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
 			sProcesso = "Solicitação Tablespaces"
@@ -582,8 +582,8 @@ ValidaSQL:
 		End If
 
 
-		iRetorno = iRetorno + 1
-		iTamString = oProg.CR_SetProgresso(sProcesso, iRetorno * iNroReg)
+		iCont = iCont + 1
+		iTamString = oProg.CR_SetProgresso(sProcesso, iCont * dPerc)
 
 		VB6Methods.DoEvents6()
 

@@ -13,13 +13,13 @@ Partial Module Pack2
         Dim PilhaRetorno As New Stack(Of Integer)
         On Error GoTo Trata_Erro
         Dim vSQL As String = ""
-        Dim sBanco As String = ""
-        Dim iRet As Short
+        Dim sProcesso As String = ""
+        Dim iCont As Short
         Dim sErro As String = ""
         Dim iPos1 As Short
         Dim iPos2 As Short
         Dim sTabela As String = ""
-        Dim vNroVersao As Double
+        Dim vPerc As Double
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -28,16 +28,16 @@ Partial Module Pack2
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        iRet = 0
-        vNroVersao = 100 / 3
-        oProg.CR_SetProgresso("Verificação", vNroVersao * 1)
+        iCont = 0
+        vPerc = 100 / 3
+        oProg.CR_SetProgresso("Verificação", vPerc * 1)
         VB6Methods.DoEvents6()
 
         ' With mClasseBD 1 the CREATE statements need both tablespace names, and the modal dialog
         ' is shown only while either name is empty. Returning here happens before any SQL runs, so
         ' nothing changes and the step is not recorded.
         If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
-            sBanco = "Solicitação Tablespaces"
+            sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
                 Call oProg.CR_Termina()
@@ -56,9 +56,9 @@ Partial Module Pack2
 
         'ALTER TABLE RGL_GRUPO_HORARIO
         If Not fSeJaExisteColuna("RGL_GRUPO_HORARIO", "Habilitado") Then
-            ' sBanco names the current action in the progress window and in the error text built
+            ' sProcesso names the current action in the progress window and in the error text built
             ' by Trata_Erro.
-            sBanco = "Alterando RGL_GRUPO_HORARIO"
+            sProcesso = "Alterando RGL_GRUPO_HORARIO"
             vSQL = "ALTER TABLE RGL_GRUPO_HORARIO" & sInc & sAP
             vSQL = vSQL & "Habilitado " & fTpDado(3, 0, False, 4)
             vSQL = vSQL & sFP
@@ -97,7 +97,7 @@ FIM:
 
 Trata_Erro:
         sErro = "(" & Err.Number & ")-" & Err.Description & vbNewLine & _
-                "Processo: " & sBanco & vbNewLine & _
+                "Processo: " & sProcesso & vbNewLine & _
                 vSQL
         ' Yes resumes at the statement after the one that failed. When the failure is inside
         ' Executa_SQL, the counter and the pop still run, so the step moves on to its next label
@@ -123,8 +123,8 @@ Executa_SQL:
                 sSetPermiteStrNula(sTabela)
             End If
         End If
-        iRet = iRet + 1
-        iPos1 = oProg.CR_SetProgresso(sBanco, iRet * vNroVersao)
+        iCont = iCont + 1
+        iPos1 = oProg.CR_SetProgresso(sProcesso, iCont * vPerc)
         VB6Methods.DoEvents6()
         ' An empty stack means Executa_SQL was reached with no return code pushed. Error 3 then
         ' goes through Trata_Erro like any failed statement.
@@ -147,10 +147,10 @@ Executa_SQL:
         Dim PilhaRetorno As New Stack(Of Integer)
         On Error GoTo Trata_Erro
         Dim vSQL As String = ""
-        Dim sBanco As String = ""
-        Dim iRet As Short
+        Dim sProcesso As String = ""
+        Dim iCont As Short
         Dim sErro As String = ""
-        Dim vNroVersao As Double
+        Dim vPerc As Double
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -159,13 +159,13 @@ Executa_SQL:
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        iRet = 0
-        vNroVersao = 100 / 4
-        oProg.CR_SetProgresso("Verificação", vNroVersao * 1)
+        iCont = 0
+        vPerc = 100 / 4
+        oProg.CR_SetProgresso("Verificação", vPerc * 1)
         VB6Methods.DoEvents6()
 
         If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
-            sBanco = "Solicitação Tablespaces"
+            sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
                 Call oProg.CR_Termina()
@@ -183,7 +183,7 @@ Executa_SQL:
         ' Each table is created only if it is missing, so running the step again changes nothing
         ' but its record.
         If Not fSeJaExisteTabela("WEB_PESSOA_ESTCIVIL") Then
-            sBanco = "Criando WEB_PESSOA_ESTCIVIL"
+            sProcesso = "Criando WEB_PESSOA_ESTCIVIL"
             vSQL = "CREATE " & mTableComplemento & " TABLE WEB_PESSOA_ESTCIVIL("
             vSQL = vSQL & "CodPessoa " & fTpDado(4, 0, True, 0)
             vSQL = vSQL & "EstadoCivil " & fTpDado(10, 2, False, 0)
@@ -199,11 +199,11 @@ Executa_SQL:
             Else
                 vSQL = vSQL & ")"
             End If
-            Executa(vSQL, sErro, iRet, sBanco, vNroVersao, 0)
+            Executa(vSQL, sErro, iCont, sProcesso, vPerc, 0)
         End If
 
         If Not fSeJaExisteTabela("HIST_WEB_PESSOA_ESTCIVIL") Then
-            sBanco = "Criando HIST_WEB_PESSOA_ESTCIVIL"
+            sProcesso = "Criando HIST_WEB_PESSOA_ESTCIVIL"
             vSQL = "CREATE " & mTableComplemento & " TABLE HIST_WEB_PESSOA_ESTCIVIL("
             vSQL = vSQL & "NroSolic " & fTpDado(4, 0, True, 0)
             vSQL = vSQL & "CodPessoa " & fTpDado(4, 0, True, 0)
@@ -221,13 +221,13 @@ Executa_SQL:
             Else
                 vSQL = vSQL & ")"
             End If
-            Executa(vSQL, sErro, iRet, sBanco, vNroVersao, 0)
+            Executa(vSQL, sErro, iCont, sProcesso, vPerc, 0)
         End If
 
 ' Nothing jumps to these labels in this step; control runs straight through them.
 Atualiza_Servico:
         vSQL = "DELETE FROM SIS_CONTROLE_SERVICO WHERE Versao = '7770' AND NroServico = 846"
-        Executa(vSQL, sErro, iRet, sBanco, vNroVersao, 0)
+        Executa(vSQL, sErro, iCont, sProcesso, vPerc, 0)
 
 Proximo_Servico:
         vSQL = "INSERT INTO SIS_CONTROLE_SERVICO"
@@ -237,7 +237,7 @@ Proximo_Servico:
         vSQL = vSQL & "," & 846
         vSQL = vSQL & "," & oLib.CR_fFormatDataEdit(VB6Methods.Format6(Today, "dd/mm/yyyy", 0, 0), mClasseBD, "")
         vSQL = vSQL & ")"
-        Executa(vSQL, sErro, iRet, sBanco, vNroVersao, 0)
+        Executa(vSQL, sErro, iCont, sProcesso, vPerc, 0)
 
 StatusAtualização:
         Call oProg.CR_SetProgresso("Setando Versão", 100)
@@ -249,7 +249,7 @@ FIM:
 
 Trata_Erro:
         sErro = "(" & Err.Number & ")-" & Err.Description & vbNewLine & _
-                "Processo: " & sBanco & vbNewLine & _
+                "Processo: " & sProcesso & vbNewLine & _
                 vSQL
         If vbYes = VB6Methods.MsgBox6(sErro & "!Continua atualização?", vbYesNo, "Confirmação") Then
             Resume Next
@@ -267,10 +267,10 @@ Trata_Erro:
         Dim PilhaRetorno As New Stack(Of Integer)
         On Error GoTo Trata_Erro
         Dim vSQL As String = ""
-        Dim sBanco As String = ""
-        Dim iRet As Short
+        Dim sProcesso As String = ""
+        Dim iCont As Short
         Dim sErro As String = ""
-        Dim vNroVersao As Double
+        Dim vPerc As Double
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -279,13 +279,13 @@ Trata_Erro:
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        iRet = 0
-        vNroVersao = 100 / 2
-        oProg.CR_SetProgresso("Verificação", vNroVersao * 1)
+        iCont = 0
+        vPerc = 100 / 2
+        oProg.CR_SetProgresso("Verificação", vPerc * 1)
         VB6Methods.DoEvents6()
 
         If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
-            sBanco = "Solicitação Tablespaces"
+            sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
                 Call oProg.CR_Termina()
@@ -323,7 +323,7 @@ Trata_Erro:
 ' The row for 847 is written only after every step above returned "".
 Atualiza_Servico:
         vSQL = "DELETE FROM SIS_CONTROLE_SERVICO WHERE Versao = '7770' AND NroServico = 847"
-        Executa(vSQL, sErro, iRet, sBanco, vNroVersao, 0)
+        Executa(vSQL, sErro, iCont, sProcesso, vPerc, 0)
 
 Proximo_Servico:
         vSQL = "INSERT INTO SIS_CONTROLE_SERVICO"
@@ -333,7 +333,7 @@ Proximo_Servico:
         vSQL = vSQL & "," & 847
         vSQL = vSQL & "," & oLib.CR_fFormatDataEdit(VB6Methods.Format6(Today, "dd/mm/yyyy", 0, 0), mClasseBD, "")
         vSQL = vSQL & ")"
-        Executa(vSQL, sErro, iRet, sBanco, vNroVersao, 0)
+        Executa(vSQL, sErro, iCont, sProcesso, vPerc, 0)
 
 StatusAtualização:
         Call oProg.CR_SetProgresso("Setando Versão", 100)
@@ -345,7 +345,7 @@ FIM:
 
 Trata_Erro:
         sErro = "(" & Err.Number & ")-" & Err.Description & vbNewLine & _
-                "Processo: " & sBanco & vbNewLine & _
+                "Processo: " & sProcesso & vbNewLine & _
                 vSQL
         If vbYes = VB6Methods.MsgBox6(sErro & "!Continua atualização?", vbYesNo, "Confirmação") Then
             Resume Next
@@ -363,10 +363,10 @@ Trata_Erro:
         Dim PilhaRetorno As New Stack(Of Integer)
         On Error GoTo Trata_Erro
         Dim vSQL As String = ""
-        Dim sBanco As String = ""
-        Dim iRet As Short
+        Dim sProcesso As String = ""
+        Dim iCont As Short
         Dim sErro As String = ""
-        Dim vNroVersao As Double
+        Dim vPerc As Double
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -375,13 +375,13 @@ Trata_Erro:
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        iRet = 0
-        vNroVersao = 100 / 3
-        oProg.CR_SetProgresso("Verificação", vNroVersao * 1)
+        iCont = 0
+        vPerc = 100 / 3
+        oProg.CR_SetProgresso("Verificação", vPerc * 1)
         VB6Methods.DoEvents6()
 
         If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
-            sBanco = "Solicitação Tablespaces"
+            sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
                 Call oProg.CR_Termina()
@@ -398,16 +398,16 @@ Trata_Erro:
 
         'ALTER TABLE SIS_USUARIO
         If Not fSeJaExisteColuna("SIS_USUARIO", "AdmAtualizacoes") Then
-            sBanco = "Alterando SIS_USUARIO"
+            sProcesso = "Alterando SIS_USUARIO"
             vSQL = "ALTER TABLE SIS_USUARIO" & sInc & sAP
             vSQL = vSQL & "AdmAtualizacoes " & fTpDado(3, 0, False, 4)
             vSQL = vSQL & sFP
-            Executa(vSQL, sErro, iRet, sBanco, vNroVersao, 0)
+            Executa(vSQL, sErro, iCont, sProcesso, vPerc, 0)
         End If
 
 Atualiza_Servico:
         vSQL = "DELETE FROM SIS_CONTROLE_SERVICO WHERE Versao = '7770' AND NroServico = 848"
-        Executa(vSQL, sErro, iRet, sBanco, vNroVersao, 0)
+        Executa(vSQL, sErro, iCont, sProcesso, vPerc, 0)
 
 Proximo_Servico:
         vSQL = "INSERT INTO SIS_CONTROLE_SERVICO"
@@ -417,7 +417,7 @@ Proximo_Servico:
         vSQL = vSQL & "," & 848
         vSQL = vSQL & "," & oLib.CR_fFormatDataEdit(VB6Methods.Format6(Today, "dd/mm/yyyy", 0, 0), mClasseBD, "")
         vSQL = vSQL & ")"
-        Executa(vSQL, sErro, iRet, sBanco, vNroVersao, 0)
+        Executa(vSQL, sErro, iCont, sProcesso, vPerc, 0)
 
 StatusAtualização:
         Call oProg.CR_SetProgresso("Setando Versão", 100)
@@ -429,7 +429,7 @@ FIM:
 
 Trata_Erro:
         sErro = "(" & Err.Number & ")-" & Err.Description & vbNewLine & _
-                "Processo: " & sBanco & vbNewLine & _
+                "Processo: " & sProcesso & vbNewLine & _
                 vSQL
         If vbYes = VB6Methods.MsgBox6(sErro & "!Continua atualização?", vbYesNo, "Confirmação") Then
             Resume Next
@@ -447,13 +447,13 @@ Trata_Erro:
         Dim PilhaRetorno As New Stack(Of Integer)
         On Error GoTo Trata_Erro
         Dim vSQL As String = ""
-        Dim sBanco As String = ""
-        Dim iRet As Short
+        Dim sProcesso As String = ""
+        Dim iCont As Short
         Dim sErro As String = ""
         Dim iPos1 As Short
         Dim iPos2 As Short
         Dim sTabela As String = ""
-        Dim vNroVersao As Double
+        Dim vPerc As Double
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -462,13 +462,13 @@ Trata_Erro:
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        iRet = 0
-        vNroVersao = 100 / 3
-        oProg.CR_SetProgresso("Verificação", vNroVersao * 1)
+        iCont = 0
+        vPerc = 100 / 3
+        oProg.CR_SetProgresso("Verificação", vPerc * 1)
         VB6Methods.DoEvents6()
 
         If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
-            sBanco = "Solicitação Tablespaces"
+            sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
                 Call oProg.CR_Termina()
@@ -485,7 +485,7 @@ Trata_Erro:
 
         'ALTER TABLE BANCO_CONTA_DEBITO
         If Not fSeJaExisteColuna("BANCO_CONTA_DEBITO", "NroConvenioFornecedor") Then
-            sBanco = "Alterando BANCO_CONTA_DEBITO"
+            sProcesso = "Alterando BANCO_CONTA_DEBITO"
             vSQL = "ALTER TABLE BANCO_CONTA_DEBITO" & sInc & sAP
             vSQL = vSQL & "NroConvenioFornecedor " & fTpDado(10, 20, False, 4)
             vSQL = vSQL & sFP
@@ -522,7 +522,7 @@ FIM:
 
 Trata_Erro:
         sErro = "(" & Err.Number & ")-" & Err.Description & vbNewLine & _
-                "Processo: " & sBanco & vbNewLine & _
+                "Processo: " & sProcesso & vbNewLine & _
                 vSQL
         If vbYes = VB6Methods.MsgBox6(sErro & "!Continua atualização?", vbYesNo, "Confirmação") Then
             Resume Next
@@ -543,8 +543,8 @@ Executa_SQL:
                 sSetPermiteStrNula(sTabela)
             End If
         End If
-        iRet = iRet + 1
-        iPos1 = oProg.CR_SetProgresso(sBanco, iRet * vNroVersao)
+        iCont = iCont + 1
+        iPos1 = oProg.CR_SetProgresso(sProcesso, iCont * vPerc)
         VB6Methods.DoEvents6()
         If PilhaRetorno.Count = 0 Then Err.Raise(3)
         Select Case PilhaRetorno.Pop()
@@ -560,10 +560,10 @@ Executa_SQL:
         Dim PilhaRetorno As New Stack(Of Integer)
         On Error GoTo Trata_Erro
         Dim vSQL As String = ""
-        Dim sBanco As String = ""
-        Dim iRet As Short
+        Dim sProcesso As String = ""
+        Dim iCont As Short
         Dim sErro As String = ""
-        Dim vNroVersao As Double
+        Dim vPerc As Double
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -572,13 +572,13 @@ Executa_SQL:
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        iRet = 0
-        vNroVersao = 100 / 4
-        oProg.CR_SetProgresso("Verificação", vNroVersao * 1)
+        iCont = 0
+        vPerc = 100 / 4
+        oProg.CR_SetProgresso("Verificação", vPerc * 1)
         VB6Methods.DoEvents6()
 
         If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
-            sBanco = "Solicitação Tablespaces"
+            sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
                 Call oProg.CR_Termina()
@@ -594,20 +594,20 @@ Executa_SQL:
         InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         If Not fSeJaExisteColuna("CES_TABSAL_HEADER", "StepFixo") Then
-            sBanco = "Alterando CES_TABSAL_HEADER"
+            sProcesso = "Alterando CES_TABSAL_HEADER"
             vSQL = "ALTER TABLE CES_TABSAL_HEADER" & sInc & sAP
             vSQL = vSQL & "StepFixo " & fTpDado(3, 0, False, 4)
             vSQL = vSQL & sFP
-            Executa(vSQL, sErro, iRet, sBanco, vNroVersao, 0)
+            Executa(vSQL, sErro, iCont, sProcesso, vPerc, 0)
             ' The UPDATE runs only right after the column is added, so rows changed later are not
             ' reset to 1 when the step runs again.
             vSQL = "UPDATE CES_TABSAL_HEADER set StepFixo = 1"
-            Executa(vSQL, sErro, iRet, sBanco, vNroVersao, 0)
+            Executa(vSQL, sErro, iCont, sProcesso, vPerc, 0)
         End If
 
 Atualiza_Servico:
         vSQL = "DELETE FROM SIS_CONTROLE_SERVICO WHERE Versao = '7770' AND NroServico = 850"
-        Executa(vSQL, sErro, iRet, sBanco, vNroVersao, 0)
+        Executa(vSQL, sErro, iCont, sProcesso, vPerc, 0)
 
 Proximo_Servico:
         vSQL = "INSERT INTO SIS_CONTROLE_SERVICO"
@@ -617,7 +617,7 @@ Proximo_Servico:
         vSQL = vSQL & "," & 850
         vSQL = vSQL & "," & oLib.CR_fFormatDataEdit(VB6Methods.Format6(Today, "dd/mm/yyyy", 0, 0), mClasseBD, "")
         vSQL = vSQL & ")"
-        Executa(vSQL, sErro, iRet, sBanco, vNroVersao, 0)
+        Executa(vSQL, sErro, iCont, sProcesso, vPerc, 0)
 
 StatusAtualização:
         Call oProg.CR_SetProgresso("Setando Versão", 100)
@@ -629,7 +629,7 @@ FIM:
 
 Trata_Erro:
         sErro = "(" & Err.Number & ")-" & Err.Description & vbNewLine & _
-                "Processo: " & sBanco & vbNewLine & _
+                "Processo: " & sProcesso & vbNewLine & _
                 vSQL
         If vbYes = VB6Methods.MsgBox6(sErro & "!Continua atualização?", vbYesNo, "Confirmação") Then
             Resume Next

@@ -38,8 +38,8 @@ Partial Module Pack2
         Dim sSQL As String
         Dim rsAux As ADODB.Recordset
         Dim sProcesso As String = ""
-        Dim sProcessoSQL As String = ""
-        Dim bCancel As Short
+        Dim sTabAux As String = ""
+        Dim iCont As Short
 
         Dim sErroTitulo As String = ""
 
@@ -61,7 +61,7 @@ Partial Module Pack2
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        bCancel = 0
+        iCont = 0
 
         dProgress = 100 / 63
         CRRotinas.oProg.CR_SetProgresso("Verificação", dProgress * 1)
@@ -99,7 +99,7 @@ Partial Module Pack2
             ' adding, removing or reordering columns.
             sSQL = sSQL & "rubESindApurIR " & fTpDado(Tipo.numerico2, 0, False, 2)
             sSQL = sSQL & sFP
-            Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
+            Executa(sSQL, sTabAux, iCont, sProcesso, dProgress)
         End If
 
         ' ESO_S1200_REMUN 
@@ -108,7 +108,7 @@ Partial Module Pack2
             sSQL = "ALTER TABLE ESO_S1200_REMUN" & sInc & sAP
             sSQL = sSQL & "listaDiasTrabInterm " & fTpDado(Tipo.alfanumerico, 250, False, 2)
             sSQL = sSQL & sFP
-            Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
+            Executa(sSQL, sTabAux, iCont, sProcesso, dProgress)
         End If
 
         ' ESO_S1200_REMUN_REC_ITENS
@@ -117,7 +117,7 @@ Partial Module Pack2
             sSQL = "ALTER TABLE ESO_S1200_REMUN_REC_ITENS" & sInc & sAP
             sSQL = sSQL & "indApurIR " & fTpDado(Tipo.numerico2, 0, False, 2)
             sSQL = sSQL & sFP
-            Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
+            Executa(sSQL, sTabAux, iCont, sProcesso, dProgress)
         End If
 
         ' ESO_S1200_REMUN_REC_ITENS_PA
@@ -126,7 +126,7 @@ Partial Module Pack2
             sSQL = "ALTER TABLE ESO_S1200_REMUN_REC_ITENS_PA" & sInc & sAP
             sSQL = sSQL & "indApurIR " & fTpDado(Tipo.numerico2, 0, False, 2)
             sSQL = sSQL & sFP
-            Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
+            Executa(sSQL, sTabAux, iCont, sProcesso, dProgress)
         End If
 
         'ESO_REG_PRELIMINAR
@@ -145,7 +145,7 @@ Partial Module Pack2
             ' dtTermino then passes 3.
             sSQL = sSQL & "dtTermino" & " " & fTpDado(Tipo.data, 0, False, 4)
             sSQL = sSQL & sFP
-            Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
+            Executa(sSQL, sTabAux, iCont, sProcesso, dProgress)
 
         End If
 
@@ -237,7 +237,7 @@ Partial Module Pack2
                 ' A 21st set must take over that 4 on its own last column.
                 sSQL = sSQL & "eprIndDeposito20" & " " & fTpDado(Tipo.numerico2, 0, False, 4)
                 sSQL = sSQL & sFP
-                Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
+                Executa(sSQL, sTabAux, iCont, sProcesso, dProgress)
             End If
         End If
 
@@ -328,7 +328,7 @@ Partial Module Pack2
                 ' As in ESO_PROCESSO_ESOCIAL, only the last column of the twentieth set passes 4.
                 sSQL = sSQL & "IndDeposito20" & " " & fTpDado(Tipo.numerico2, 0, False, 4)
                 sSQL = sSQL & sFP
-                Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
+                Executa(sSQL, sTabAux, iCont, sProcesso, dProgress)
             End If
         End If
 
@@ -341,7 +341,7 @@ Partial Module Pack2
             sSQL = sSQL & "hafESMEindRemunCargo" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
             sSQL = sSQL & "hafESCessaoRespRemun" & " " & fTpDado(Tipo.numerico2, 0, False, 4)
             sSQL = sSQL & sFP
-            Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
+            Executa(sSQL, sTabAux, iCont, sProcesso, dProgress)
         End If
 
         'ESO_AFAST_TEMPORARIO
@@ -351,7 +351,7 @@ Partial Module Pack2
             sSQL = sSQL & "perAqsDtInicio " & fTpDado(Tipo.data, 0, False, 3)
             sSQL = sSQL & "perAqsDtFim" & " " & fTpDado(Tipo.data, 0, False, 4)
             sSQL = sSQL & sFP
-            Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
+            Executa(sSQL, sTabAux, iCont, sProcesso, dProgress)
         End If
 
         ' This block has its own check column, separate from the block above. Databases that
@@ -362,7 +362,7 @@ Partial Module Pack2
             sSQL = sSQL & "MEcnpjMandElet " & fTpDado(Tipo.alfanumerico, 20, False, 3)
             sSQL = sSQL & "MEindRemunCargo" & " " & fTpDado(Tipo.alfanumerico, 1, False, 4)
             sSQL = sSQL & sFP
-            Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
+            Executa(sSQL, sTabAux, iCont, sProcesso, dProgress)
         End If
 
         'ESO_AFAST_CESSAO
@@ -371,7 +371,7 @@ Partial Module Pack2
             sSQL = "ALTER TABLE ESO_AFAST_CESSAO" & sInc & sAP
             sSQL = sSQL & "CessaoRespRemun " & fTpDado(Tipo.alfanumerico, 20, False, 2)
             sSQL = sSQL & sFP
-            Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
+            Executa(sSQL, sTabAux, iCont, sProcesso, dProgress)
         End If
 
         'ESO_SAU_LOT_CARGO_RISCO_EPI
@@ -380,7 +380,7 @@ Partial Module Pack2
             sSQL = "ALTER TABLE ESO_SAU_LOT_CARGO_RISCO_EPI" & sAlt & sAP
             sSQL = sSQL & "emeNroCA " & fTpDado(Tipo.alfanumerico, 255, False, 2)
             sSQL = sSQL & sFP
-            Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
+            Executa(sSQL, sTabAux, iCont, sProcesso, dProgress)
         End If
 
         'ESO_COND_AMB_TRAB_EPI
@@ -389,7 +389,7 @@ Partial Module Pack2
             sSQL = "ALTER TABLE ESO_COND_AMB_TRAB_EPI" & sAlt & sAP
             sSQL = sSQL & "caEPI " & fTpDado(Tipo.alfanumerico, 255, False, 2)
             sSQL = sSQL & sFP
-            Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
+            Executa(sSQL, sTabAux, iCont, sProcesso, dProgress)
         End If
 
         'ESO_COND_AMB_TRAB_ATIV
@@ -401,7 +401,7 @@ Partial Module Pack2
             sSQL = sSQL & "tpInsc" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
             sSQL = sSQL & "nrInsc" & " " & fTpDado(Tipo.alfanumerico, 20, False, 4)
             sSQL = sSQL & sFP
-            Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
+            Executa(sSQL, sTabAux, iCont, sProcesso, dProgress)
         End If
 
         'ESO_REINTEGRACAO
@@ -411,7 +411,7 @@ Partial Module Pack2
             sSQL = sSQL & "codMotAfast" & " " & fTpDado(Tipo.alfanumerico, 2, False, 3)
             sSQL = sSQL & "dtIniAfast" & " " & fTpDado(Tipo.data, 0, False, 4)
             sSQL = sSQL & sFP
-            Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
+            Executa(sSQL, sTabAux, iCont, sProcesso, dProgress)
         End If
 
         ' ESO_S2299_REMUN_REC_ITENS
@@ -420,7 +420,7 @@ Partial Module Pack2
             sSQL = "ALTER TABLE ESO_S2299_REMUN_REC_ITENS" & sInc & sAP
             sSQL = sSQL & "indApurIR " & fTpDado(Tipo.numerico2, 0, False, 2)
             sSQL = sSQL & sFP
-            Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
+            Executa(sSQL, sTabAux, iCont, sProcesso, dProgress)
         End If
 
         ' ESO_S2299_REMUN_REC_ITENS_PA
@@ -429,7 +429,7 @@ Partial Module Pack2
             sSQL = "ALTER TABLE ESO_S2299_REMUN_REC_ITENS_PA" & sInc & sAP
             sSQL = sSQL & "indApurIR " & fTpDado(Tipo.numerico2, 0, False, 2)
             sSQL = sSQL & sFP
-            Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
+            Executa(sSQL, sTabAux, iCont, sProcesso, dProgress)
         End If
 
         ' ESO_S2299_REMUN
@@ -438,7 +438,7 @@ Partial Module Pack2
             sSQL = "ALTER TABLE ESO_S2299_REMUN" & sInc & sAP
             sSQL = sSQL & "listaDiasTrabInterm " & fTpDado(Tipo.alfanumerico, 250, False, 2)
             sSQL = sSQL & sFP
-            Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
+            Executa(sSQL, sTabAux, iCont, sProcesso, dProgress)
         End If
 
         ' ESO_S2299_REMUN
@@ -447,7 +447,7 @@ Partial Module Pack2
             sSQL = "ALTER TABLE ESO_S2299_REMUN" & sInc & sAP
             sSQL = sSQL & "dtAvisoPrevio " & fTpDado(Tipo.data, 0, False, 2)
             sSQL = sSQL & sFP
-            Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
+            Executa(sSQL, sTabAux, iCont, sProcesso, dProgress)
         End If
 
         'ESO_S1202_RMRPPS
@@ -462,7 +462,7 @@ Partial Module Pack2
             sSQL = sSQL & "obsInfoCompl " & fTpDado(Tipo.alfanumerico, 255, False, 3)
             sSQL = sSQL & "tpInscAnt" & " " & fTpDado(Tipo.numerico2, 0, False, 4)
             sSQL = sSQL & sFP
-            Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
+            Executa(sSQL, sTabAux, iCont, sProcesso, dProgress)
         End If
 
         ' ESO_S1202_RMRPPS_REC_ITENS
@@ -471,7 +471,7 @@ Partial Module Pack2
             sSQL = "ALTER TABLE ESO_S1202_RMRPPS_REC_ITENS" & sInc & sAP
             sSQL = sSQL & "indApurIR " & fTpDado(Tipo.numerico2, 0, False, 2)
             sSQL = sSQL & sFP
-            Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
+            Executa(sSQL, sTabAux, iCont, sProcesso, dProgress)
         End If
 
         ' ESO_S1202_RMRPPS_REC_ITENS_PA
@@ -480,7 +480,7 @@ Partial Module Pack2
             sSQL = "ALTER TABLE ESO_S1202_RMRPPS_REC_ITENS_PA" & sInc & sAP
             sSQL = sSQL & "indApurIR " & fTpDado(Tipo.numerico2, 0, False, 2)
             sSQL = sSQL & sFP
-            Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
+            Executa(sSQL, sTabAux, iCont, sProcesso, dProgress)
         End If
 
         ' ESO_S1202_RMRPPS_REC_PA
@@ -490,7 +490,7 @@ Partial Module Pack2
                 sSQL = "ALTER TABLE ESO_S1202_RMRPPS_REC_PA" & sInc & sAP
                 sSQL = sSQL & "remunSuc " & fTpDado(Tipo.alfanumerico, 1, False, 2)
                 sSQL = sSQL & sFP
-                Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
+                Executa(sSQL, sTabAux, iCont, sProcesso, dProgress)
             End If
         End If
 
@@ -500,7 +500,7 @@ Partial Module Pack2
             sSQL = "ALTER TABLE ESO_S1207_BEN_PREV_REC_ITENS" & sInc & sAP
             sSQL = sSQL & "indApurIR " & fTpDado(Tipo.numerico2, 0, False, 2)
             sSQL = sSQL & sFP
-            Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
+            Executa(sSQL, sTabAux, iCont, sProcesso, dProgress)
         End If
 
         ' ESO_S1207_BEN_PREV_REC_ITENS_P
@@ -509,7 +509,7 @@ Partial Module Pack2
             sSQL = "ALTER TABLE ESO_S1207_BEN_PREV_REC_ITENS_P" & sInc & sAP
             sSQL = sSQL & "indApurIR " & fTpDado(Tipo.numerico2, 0, False, 2)
             sSQL = sSQL & sFP
-            Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
+            Executa(sSQL, sTabAux, iCont, sProcesso, dProgress)
         End If
 
         ' ESO_S2399_REMUN_REC_ITENS
@@ -518,7 +518,7 @@ Partial Module Pack2
             sSQL = "ALTER TABLE ESO_S2399_REMUN_REC_ITENS" & sInc & sAP
             sSQL = sSQL & "indApurIR " & fTpDado(Tipo.numerico2, 0, False, 2)
             sSQL = sSQL & sFP
-            Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
+            Executa(sSQL, sTabAux, iCont, sProcesso, dProgress)
         End If
 
         'CAD_BENEF_PREVIDENCIA
@@ -530,7 +530,7 @@ Partial Module Pack2
             sSQL = sSQL & "cbpDtEfetivReativ" & " " & fTpDado(Tipo.data, 0, False, 3)
             sSQL = sSQL & "cbpDtEfeitoReativ" & " " & fTpDado(Tipo.data, 0, False, 4)
             sSQL = sSQL & sFP
-            Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
+            Executa(sSQL, sTabAux, iCont, sProcesso, dProgress)
         End If
 
         ' ESO_S2410_BENEF_PREVID
@@ -540,7 +540,7 @@ Partial Module Pack2
             sSQL = sSQL & "dtTermBeneficio " & fTpDado(Tipo.data, 0, False, 3)
             sSQL = sSQL & "mtvBeneficio" & " " & fTpDado(Tipo.alfanumerico, 2, False, 4)
             sSQL = sSQL & sFP
-            Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
+            Executa(sSQL, sTabAux, iCont, sProcesso, dProgress)
         End If
 
         ' ESO_S2418_BENEF_PREVID
@@ -595,14 +595,14 @@ Partial Module Pack2
                 sSQL = sSQL & ")"
             End If
 
-            Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
+            Executa(sSQL, sTabAux, iCont, sProcesso, dProgress)
 
             sProcesso = "Criando Indice ID de ESO_S2418_BENEF_PREVID"
             ' This sits inside the same guard as the CREATE TABLE. Once the table exists, a rerun
             ' does not try the index again, so an index that failed here is not retried.
             sSQL = "CREATE INDEX IDX_S2418 ON ESO_S2418_BENEF_PREVID(IdEvento)"
             If mClasseBD = 1 Then sSQL = sSQL & " TABLESPACE " & gsTSINDEX
-            Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
+            Executa(sSQL, sTabAux, iCont, sProcesso, dProgress)
 
         End If
 
@@ -624,7 +624,7 @@ Partial Module Pack2
                 sSQL = sSQL & ")"
             End If
 
-            Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
+            Executa(sSQL, sTabAux, iCont, sProcesso, dProgress)
         End If
 
         'ESO_S5002_IRRF
@@ -636,7 +636,7 @@ Partial Module Pack2
             sSQL = sSQL & "tpPgto " & fTpDado(Tipo.numerico2, 0, False, 3)
             sSQL = sSQL & "dtPgto " & fTpDado(Tipo.data, 0, False, 4)
             sSQL = sSQL & sFP
-            Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
+            Executa(sSQL, sTabAux, iCont, sProcesso, dProgress)
         End If
 
         'ESO_S5003_FGTS_TRAB
@@ -668,7 +668,7 @@ Partial Module Pack2
             sSQL = sSQL & "nrProcE " & fTpDado(Tipo.alfanumerico, 50, False, 3)
             sSQL = sSQL & "nrProcJud " & fTpDado(Tipo.alfanumerico, 50, False, 4)
             sSQL = sSQL & sFP
-            Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
+            Executa(sSQL, sTabAux, iCont, sProcesso, dProgress)
         End If
 
         'ESO_S5013_FGTS_CONTR
@@ -684,7 +684,7 @@ Partial Module Pack2
             sSQL = sSQL & "IndIncid " & fTpDado(Tipo.numerico2, 0, False, 3)
             sSQL = sSQL & "IndIncidE " & fTpDado(Tipo.numerico2, 5, False, 4)
             sSQL = sSQL & sFP
-            Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
+            Executa(sSQL, sTabAux, iCont, sProcesso, dProgress)
         End If
 
         'PESSOA_FIS_FUNC
@@ -695,7 +695,7 @@ Partial Module Pack2
             sSQL = sSQL & "pffESdescSalVariavel2" & " " & fTpDado(Tipo.alfanumerico, 255, False, 3)
             sSQL = sSQL & "pffESdescSalVariavel3" & " " & fTpDado(Tipo.alfanumerico, 255, False, 4)
             sSQL = sSQL & sFP
-            Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
+            Executa(sSQL, sTabAux, iCont, sProcesso, dProgress)
         End If
 
         'ESO_CAD_TRABALHADOR
@@ -720,7 +720,7 @@ Partial Module Pack2
             sSQL = sSQL & "codTreiCap1" & " " & fTpDado(Tipo.alfanumerico, 255, False, 3)
             sSQL = sSQL & "codTreiCap2" & " " & fTpDado(Tipo.alfanumerico, 255, False, 4)
             sSQL = sSQL & sFP
-            Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
+            Executa(sSQL, sTabAux, iCont, sProcesso, dProgress)
         End If
 
         'PESSOA_FISICA
@@ -729,7 +729,7 @@ Partial Module Pack2
             sSQL = "ALTER TABLE PESSOA_FISICA" & sInc & sAP
             sSQL = sSQL & "pfiESEstrTmpResid" & " " & fTpDado(Tipo.numerico2, 0, False, 2)
             sSQL = sSQL & sFP
-            Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
+            Executa(sSQL, sTabAux, iCont, sProcesso, dProgress)
         End If
 
         'RGL_HORARIO
@@ -738,7 +738,7 @@ Partial Module Pack2
             sSQL = "ALTER TABLE RGL_HORARIO" & sInc & sAP
             sSQL = sSQL & "ESHorNoturno" & " " & fTpDado(Tipo.numerico2, 0, False, 2)
             sSQL = sSQL & sFP
-            Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
+            Executa(sSQL, sTabAux, iCont, sProcesso, dProgress)
         End If
 
         'ESO_CAD_TRABALHADOR
@@ -747,7 +747,7 @@ Partial Module Pack2
             sSQL = "ALTER TABLE ESO_CAD_TRABALHADOR" & sInc & sAP
             sSQL = sSQL & "tpInscOrigemTSVDS" & " " & fTpDado(Tipo.numerico2, 0, False, 2)
             sSQL = sSQL & sFP
-            Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
+            Executa(sSQL, sTabAux, iCont, sProcesso, dProgress)
         End If
 
         'PESSOA_FIS_FUNC
@@ -756,7 +756,7 @@ Partial Module Pack2
             sSQL = "ALTER TABLE PESSOA_FIS_FUNC" & sAlt & sAP
             sSQL = sSQL & "pffESESAreaAtuacao " & fTpDado(Tipo.alfanumerico, 255, False, 2)
             sSQL = sSQL & sFP
-            Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
+            Executa(sSQL, sTabAux, iCont, sProcesso, dProgress)
         End If
 
         'ESO_CAD_TRABALHADOR
@@ -765,7 +765,7 @@ Partial Module Pack2
             sSQL = "ALTER TABLE ESO_CAD_TRABALHADOR" & sAlt & sAP
             sSQL = sSQL & "areaAtuacaoTSVES " & fTpDado(Tipo.alfanumerico, 255, False, 2)
             sSQL = sSQL & sFP
-            Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
+            Executa(sSQL, sTabAux, iCont, sProcesso, dProgress)
         End If
 
         ' ESO_S1200_REMUN
@@ -774,7 +774,7 @@ Partial Module Pack2
             sSQL = "ALTER TABLE ESO_S1200_REMUN" & sInc & sAP
             sSQL = sSQL & "indGuia " & fTpDado(Tipo.numerico2, 0, False, 2)
             sSQL = sSQL & sFP
-            Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
+            Executa(sSQL, sTabAux, iCont, sProcesso, dProgress)
         End If
 
         ' ESO_S1210_PAGTO_REND_TRAB
@@ -783,7 +783,7 @@ Partial Module Pack2
             sSQL = "ALTER TABLE ESO_S1210_PAGTO_REND_TRAB" & sInc & sAP
             sSQL = sSQL & "indGuia " & fTpDado(Tipo.numerico2, 0, False, 2)
             sSQL = sSQL & sFP
-            Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
+            Executa(sSQL, sTabAux, iCont, sProcesso, dProgress)
         End If
 
         ' ESO_S1260_MENSAL_COM_PRODUCAO
@@ -792,7 +792,7 @@ Partial Module Pack2
             sSQL = "ALTER TABLE ESO_S1260_MENSAL_COM_PRODUCAO" & sInc & sAP
             sSQL = sSQL & "indGuia " & fTpDado(Tipo.numerico2, 0, False, 2)
             sSQL = sSQL & sFP
-            Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
+            Executa(sSQL, sTabAux, iCont, sProcesso, dProgress)
         End If
 
         ' ESO_S1270_CAD_TRAB_AVUL_NP
@@ -801,7 +801,7 @@ Partial Module Pack2
             sSQL = "ALTER TABLE ESO_S1270_CAD_TRAB_AVUL_NP" & sInc & sAP
             sSQL = sSQL & "indGuia " & fTpDado(Tipo.numerico2, 0, False, 2)
             sSQL = sSQL & sFP
-            Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
+            Executa(sSQL, sTabAux, iCont, sProcesso, dProgress)
         End If
 
         ' ESO_S1280_INFO_COMPL_PERIODIC
@@ -810,7 +810,7 @@ Partial Module Pack2
             sSQL = "ALTER TABLE ESO_S1280_INFO_COMPL_PERIODIC" & sInc & sAP
             sSQL = sSQL & "indGuia " & fTpDado(Tipo.numerico2, 0, False, 2)
             sSQL = sSQL & sFP
-            Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
+            Executa(sSQL, sTabAux, iCont, sProcesso, dProgress)
         End If
 
         ' ESO_S1298_REABERTURA_EVENTO
@@ -819,7 +819,7 @@ Partial Module Pack2
             sSQL = "ALTER TABLE ESO_S1298_REABERTURA_EVENTO" & sInc & sAP
             sSQL = sSQL & "indGuia " & fTpDado(Tipo.numerico2, 0, False, 2)
             sSQL = sSQL & sFP
-            Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
+            Executa(sSQL, sTabAux, iCont, sProcesso, dProgress)
         End If
 
         ' ESO_S1299_FECHAMENTO_EVENTO
@@ -828,7 +828,7 @@ Partial Module Pack2
             sSQL = "ALTER TABLE ESO_S1299_FECHAMENTO_EVENTO" & sInc & sAP
             sSQL = sSQL & "indGuia " & fTpDado(Tipo.numerico2, 0, False, 2)
             sSQL = sSQL & sFP
-            Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
+            Executa(sSQL, sTabAux, iCont, sProcesso, dProgress)
         End If
 
         ' ESO_S2299_REMUN
@@ -837,7 +837,7 @@ Partial Module Pack2
             sSQL = "ALTER TABLE ESO_S2299_REMUN" & sInc & sAP
             sSQL = sSQL & "indGuia " & fTpDado(Tipo.numerico2, 0, False, 2)
             sSQL = sSQL & sFP
-            Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
+            Executa(sSQL, sTabAux, iCont, sProcesso, dProgress)
         End If
 
         ' ESO_S2399_REMUN
@@ -846,7 +846,7 @@ Partial Module Pack2
             sSQL = "ALTER TABLE ESO_S2399_REMUN" & sInc & sAP
             sSQL = sSQL & "indGuia " & fTpDado(Tipo.numerico2, 0, False, 2)
             sSQL = sSQL & sFP
-            Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
+            Executa(sSQL, sTabAux, iCont, sProcesso, dProgress)
         End If
 
         'CAD_BENEF_PREVIDENCIA
@@ -866,7 +866,7 @@ Partial Module Pack2
             sSQL = sSQL & "cbpSUCnpjOrgaoSuc" & " " & fTpDado(Tipo.alfanumerico, 20, False, 3)
             sSQL = sSQL & "cbpSUNovoCpf" & " " & fTpDado(Tipo.alfanumerico, 20, False, 4)
             sSQL = sSQL & sFP
-            Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
+            Executa(sSQL, sTabAux, iCont, sProcesso, dProgress)
         End If
 
         ' ESO_S2410_BENEF_PREVID
@@ -884,7 +884,7 @@ Partial Module Pack2
             sSQL = sSQL & "MDDtAltCpf" & " " & fTpDado(Tipo.data, 0, False, 3)
             sSQL = sSQL & "MDObservacao" & " " & fTpDado(Tipo.alfanumerico, 255, False, 4)
             sSQL = sSQL & sFP
-            Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
+            Executa(sSQL, sTabAux, iCont, sProcesso, dProgress)
         End If
 
         ' ESO_S2420_BENEF_PREVID
@@ -894,7 +894,7 @@ Partial Module Pack2
             sSQL = sSQL & "SUCnpjOrgaoSuc " & fTpDado(Tipo.alfanumerico, 20, False, 3)
             sSQL = sSQL & "SUNovoCpf" & " " & fTpDado(Tipo.alfanumerico, 20, False, 4)
             sSQL = sSQL & sFP
-            Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
+            Executa(sSQL, sTabAux, iCont, sProcesso, dProgress)
         End If
 
         'ESO_S5001_BASETRAB
@@ -914,7 +914,7 @@ Partial Module Pack2
             sSQL = sSQL & "natAtividade" & " " & fTpDado(Tipo.numerico2, 0, False, 3)
             sSQL = sSQL & "qtdDiasTrab" & " " & fTpDado(Tipo.numerico2, 0, False, 4)
             sSQL = sSQL & sFP
-            Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
+            Executa(sSQL, sTabAux, iCont, sProcesso, dProgress)
         End If
 
         ' ESO_S5003_FGTS_TRAB
@@ -930,7 +930,7 @@ Partial Module Pack2
             sSQL = sSQL & "ideTabRubrPA" & " " & fTpDado(Tipo.alfanumerico, 8, False, 3)
             sSQL = sSQL & "vrRubrPA" & " " & fTpDado(Tipo.valor, 0, False, 4)
             sSQL = sSQL & sFP
-            Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
+            Executa(sSQL, sTabAux, iCont, sProcesso, dProgress)
         End If
 
         ' ESO_S5013_FGTS_CONTR
@@ -939,7 +939,7 @@ Partial Module Pack2
             sSQL = "ALTER TABLE ESO_S5013_FGTS_CONTR" & sInc & sAP
             sSQL = sSQL & "indApuracao " & fTpDado(Tipo.numerico2, 0, False, 2)
             sSQL = sSQL & sFP
-            Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
+            Executa(sSQL, sTabAux, iCont, sProcesso, dProgress)
         End If
 
         ' Same as the emeNroCA block: repeated on every run while cadDenominacao exists in
@@ -949,7 +949,7 @@ Partial Module Pack2
             sSQL = "ALTER TABLE ESTAGAT" & sAlt & sAP
             sSQL = sSQL & "cadDenominacao " & fTpDado(Tipo.alfanumerico, 100, False, 2)
             sSQL = sSQL & sFP
-            Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
+            Executa(sSQL, sTabAux, iCont, sProcesso, dProgress)
         End If
 
         ' ESO_S1020_TAB_LOTACAO
@@ -959,7 +959,7 @@ Partial Module Pack2
             sSQL = sSQL & "aliqRat " & fTpDado(Tipo.numerico2, 0, False, 3)
             sSQL = sSQL & "fap " & fTpDado(Tipo.valor, 0, False, 4)
             sSQL = sSQL & sFP
-            Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
+            Executa(sSQL, sTabAux, iCont, sProcesso, dProgress)
         End If
 
         ' ESO_S5003_FGTS_TRAB
@@ -968,7 +968,7 @@ Partial Module Pack2
             sSQL = "ALTER TABLE ESO_S5003_FGTS_TRAB" & sInc & sAP
             sSQL = sSQL & "tpAcConv " & fTpDado(Tipo.alfanumerico, 1, False, 2)
             sSQL = sSQL & sFP
-            Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
+            Executa(sSQL, sTabAux, iCont, sProcesso, dProgress)
         End If
 
         ' ESO_S5013_FGTS_CONTR
@@ -977,7 +977,7 @@ Partial Module Pack2
             sSQL = "ALTER TABLE ESO_S5013_FGTS_CONTR" & sInc & sAP
             sSQL = sSQL & "tpAcConv " & fTpDado(Tipo.alfanumerico, 1, False, 2)
             sSQL = sSQL & sFP
-            Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
+            Executa(sSQL, sTabAux, iCont, sProcesso, dProgress)
         End If
 
         ' Runs on every execution, outside the SIS_CONTROLE_SERVICO check. Repeating it changes
@@ -1016,25 +1016,25 @@ Partial Module Pack2
                         ' 6 decimal places and up to 12 digits before the point. For example, 7.5
                         ' is stored as 7.500000, and the largest value is 999999999999.999999.
                         sSQL = "ALTER TABLE " & sTabela & " ALTER COLUMN  " & sCampo1 & " DOUBLE NULL"
-                        Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress, 100)
+                        Executa(sSQL, sTabAux, iCont, sProcesso, dProgress, 100)
                     Case TipoBD.Oracle
                         sProcesso = "Alterando " & sTabela
                         ' Oracle's MODIFY with no NULL clause keeps the column's current
                         ' nullability.
                         sSQL = "ALTER TABLE " & sTabela & " MODIFY  " & sCampo1 & "  NUMBER(18,6)"
-                        Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress, 100)
+                        Executa(sSQL, sTabAux, iCont, sProcesso, dProgress, 100)
                     Case TipoBD.SQLServer
                         sProcesso = "Alterando " & sTabela
                         sSQL = "ALTER TABLE " & sTabela & " ALTER COLUMN  " & sCampo1 & "  NUMERIC(18,6) NULL"
-                        Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress, 100)
+                        Executa(sSQL, sTabAux, iCont, sProcesso, dProgress, 100)
                     Case TipoBD.PostgreSQL
                         sProcesso = "Alterando " & sTabela
                         sSQL = "ALTER TABLE " & sTabela & " ALTER COLUMN  " & sCampo1 & "  TYPE NUMERIC (18,6) "
-                        Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress, 100)
+                        Executa(sSQL, sTabAux, iCont, sProcesso, dProgress, 100)
                     Case TipoBD.Sybase
                         sProcesso = "Alterando " & sTabela
                         sSQL = "ALTER TABLE " & sTabela & " ALTER  (" & sCampo1 & "  DECIMAL(18,6))"
-                        Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress, 100)
+                        Executa(sSQL, sTabAux, iCont, sProcesso, dProgress, 100)
 
                 End Select
 
@@ -1052,7 +1052,7 @@ Partial Module Pack2
                     gsVersao & "' AND NroServico = 851"
         ' Deleting first means a rerun for the same gsVersao leaves one row for update 851 instead
         ' of adding a second one.
-        Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
+        Executa(sSQL, sTabAux, iCont, sProcesso, dProgress)
         ' The INSERT has no column list, so its values are taken in table order. The table's
         ' columns must be, in this order, version, update number and date, with no others.
         sSQL = "INSERT INTO SIS_CONTROLE_SERVICO"
@@ -1067,7 +1067,7 @@ Partial Module Pack2
         sSQL = sSQL & "," & oLib.CR_fFormatDataEdit(VB6Methods.Format6(Today, "dd/mm/yyyy", 0, 0), mClasseBD, "")
         sSQL = sSQL & ")"
 
-        Executa(sSQL, sProcessoSQL, bCancel, sProcesso, dProgress)
+        Executa(sSQL, sTabAux, iCont, sProcesso, dProgress)
 
         '-----------------------------------------------------------------------------------------------------------------
         'SETAR Versão

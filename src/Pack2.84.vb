@@ -17,7 +17,7 @@ Partial Module Pack2
 		Dim sSql As String = ""
 		Dim sProcesso As String = ""
 		Dim nConta As Short
-		Dim sErro As String = ""
+		Dim sTabAux As String = ""
 		Dim sMsg As String = ""
 		Dim sAlt As String = ""
 		Dim sInc As String = ""
@@ -78,7 +78,7 @@ Partial Module Pack2
 		' Values are given by position with no column list, so they must follow the column order
 		' of SIS_CONTROLE_SERVICO: version, step number, date.
 		sSql = "DELETE FROM SIS_CONTROLE_SERVICO WHERE Versao = '7770' AND NroServico = " & "852"
-		Call Executa(sSql, sErro, nConta, sProcesso, nProgress, 0)
+		Call Executa(sSql, sTabAux, nConta, sProcesso, nProgress, 0)
 		sSql = "INSERT INTO SIS_CONTROLE_SERVICO"
 		sSql = sSql & " VALUES "
 		sSql = sSql & "("
@@ -87,7 +87,7 @@ Partial Module Pack2
 		sSql = sSql & "," & oLib.CR_fFormatDataEdit(VB6Methods.Format6(Today, "dd/mm/yyyy", 0, 0), mClasseBD, "")
 		sSql = sSql & ")"
 		
-		Call Executa(sSql, sErro, nConta, sProcesso, nProgress, 0)
+		Call Executa(sSql, sTabAux, nConta, sProcesso, nProgress, 0)
 		
 		oProg.CR_SetProgresso("Setando Versão", 100)
 		
@@ -128,7 +128,7 @@ TrataErro:
 		Dim sSql As String = ""
 		Dim sProcesso As String = ""
 		Dim nConta As Short
-		Dim sErro As String = ""
+		Dim sTabAux As String = ""
 		Dim sMsg As String = ""
 		Dim sAlt As String = ""
 		Dim sInc As String = ""
@@ -182,7 +182,7 @@ TrataErro:
 			Else
 				sSql = sSql & ")"
 			End If
-			Call Executa(sSql, sErro, nConta, sProcesso, nProgress, 0)
+			Call Executa(sSql, sTabAux, nConta, sProcesso, nProgress, 0)
 		End If
 		
 		If Not fSeJaExisteTabela("DASH_GRAF_FILTRO_FAVORITO") Then
@@ -205,7 +205,7 @@ TrataErro:
 			Else
 				sSql = sSql & ")"
 			End If
-			Call Executa(sSql, sErro, nConta, sProcesso, nProgress, 0)
+			Call Executa(sSql, sTabAux, nConta, sProcesso, nProgress, 0)
 		End If
 		
 		If Not fSeJaExisteTabela("DASH_GRAF_CONFIG_FAVORITO") Then
@@ -223,7 +223,7 @@ TrataErro:
 			Else
 				sSql = sSql & ")"
 			End If
-			Call Executa(sSql, sErro, nConta, sProcesso, nProgress, 0)
+			Call Executa(sSql, sTabAux, nConta, sProcesso, nProgress, 0)
 		End If
 
         If Not fSeJaExisteTabela("DASH_GRAF_TIPO_FAVORITO") Then
@@ -240,14 +240,14 @@ TrataErro:
             Else
                 sSql = sSql & ")"
             End If
-            Call Executa(sSql, sErro, nConta, sProcesso, nProgress, 0)
+            Call Executa(sSql, sTabAux, nConta, sProcesso, nProgress, 0)
         End If
 		
 		'Verifica se o servico já foi executado para a versão
 		sSql = "DELETE FROM SIS_CONTROLE_SERVICO WHERE Versao = '7770' AND NroServico = " & "853"
 		' Deleting first means a rerun leaves exactly one control row for this version and step
 		' instead of failing or adding a duplicate.
-		Call Executa(sSql, sErro, nConta, sProcesso, nProgress, 0)
+		Call Executa(sSql, sTabAux, nConta, sProcesso, nProgress, 0)
 		
 		sSql = "INSERT INTO SIS_CONTROLE_SERVICO"
 		sSql = sSql & " VALUES "
@@ -257,7 +257,7 @@ TrataErro:
 		sSql = sSql & "," & oLib.CR_fFormatDataEdit(VB6Methods.Format6(Today, "dd/mm/yyyy", 0, 0), mClasseBD, "")
 		sSql = sSql & ")"
 		
-		Call Executa(sSql, sErro, nConta, sProcesso, nProgress, 0)
+		Call Executa(sSql, sTabAux, nConta, sProcesso, nProgress, 0)
 		
 		oProg.CR_SetProgresso("Setando Versão", 100)
 		
@@ -293,7 +293,7 @@ TrataErro:
 		Dim sSql As String = ""
 		Dim sProcesso As String = ""
 		Dim nConta As Short
-		Dim sErro As String = ""
+		Dim sTabAux As String = ""
 		Dim sMsg As String = ""
 		Dim sAlt As String = ""
 		Dim sInc As String = ""
@@ -357,7 +357,7 @@ TrataErro:
 				sSql = sSql & "CodBancoPagamento " & fTpDado(10, 8, False, 3)
 				sSql = sSql & "DataAdmissao " & fTpDado(8, 0, False, 4)
 				sSql = sSql & sFP
-				Call Executa(sSql, sErro, nConta, sProcesso, nProgress, 0)
+				Call Executa(sSql, sTabAux, nConta, sProcesso, nProgress, 0)
 			End If
 		Next 
 		
@@ -367,13 +367,13 @@ TrataErro:
 			sSql = sSql & "pslRequisitos " & fTpDado(10, 250, False, 4)
 			sSql = sSql & sFP
 			sSql = sSql
-			Call Executa(sSql, sErro, nConta, sProcesso, nProgress, 0)
+			Call Executa(sSql, sTabAux, nConta, sProcesso, nProgress, 0)
 		End If
 		
 		
 		'Verifica se o servico já foi executado para a versão
 		sSql = "DELETE FROM SIS_CONTROLE_SERVICO WHERE Versao = '7770' AND NroServico = " & "854"
-		Call Executa(sSql, sErro, nConta, sProcesso, nProgress, 0)
+		Call Executa(sSql, sTabAux, nConta, sProcesso, nProgress, 0)
 		
 		sSql = "INSERT INTO SIS_CONTROLE_SERVICO"
 		sSql = sSql & " VALUES "
@@ -383,7 +383,7 @@ TrataErro:
 		sSql = sSql & "," & oLib.CR_fFormatDataEdit(VB6Methods.Format6(Today, "dd/mm/yyyy", 0, 0), mClasseBD, "")
 		sSql = sSql & ")"
 		
-		Call Executa(sSql, sErro, nConta, sProcesso, nProgress, 0)
+		Call Executa(sSql, sTabAux, nConta, sProcesso, nProgress, 0)
 		
 		oProg.CR_SetProgresso("Setando Versão", 100)
 		
@@ -418,7 +418,7 @@ TrataErro:
 		Dim sSql As String = ""
 		Dim sProcesso As String = ""
 		Dim nConta As Short
-		Dim sErro As String = ""
+		Dim sTabAux As String = ""
 		Dim sMsg As String = ""
 		Dim sAlt As String = ""
 		Dim sInc As String = ""
@@ -482,7 +482,7 @@ TrataErro:
 				End If
 				sSql = sSql & "PendenteAprovGestor " & fTpDado(3, 0, False, 4)
 				sSql = sSql & sFP
-				Call Executa(sSql, sErro, nConta, sProcesso, nProgress, 0)
+				Call Executa(sSql, sTabAux, nConta, sProcesso, nProgress, 0)
 			End If
 		Next 
 		
@@ -521,12 +521,12 @@ TrataErro:
 			Else
 				sSql = sSql & ")"
 			End If
-			Call Executa(sSql, sErro, nConta, sProcesso, nProgress, 0)
+			Call Executa(sSql, sTabAux, nConta, sProcesso, nProgress, 0)
 		End If
 		
 		'Verifica se o servico já foi executado para a versão
 		sSql = "DELETE FROM SIS_CONTROLE_SERVICO WHERE Versao = '7770' AND NroServico = " & "855"
-		Call Executa(sSql, sErro, nConta, sProcesso, nProgress, 0)
+		Call Executa(sSql, sTabAux, nConta, sProcesso, nProgress, 0)
 		
 		sSql = "INSERT INTO SIS_CONTROLE_SERVICO"
 		sSql = sSql & " VALUES "
@@ -536,7 +536,7 @@ TrataErro:
 		sSql = sSql & "," & oLib.CR_fFormatDataEdit(VB6Methods.Format6(Today, "dd/mm/yyyy", 0, 0), mClasseBD, "")
 		sSql = sSql & ")"
 		
-		Call Executa(sSql, sErro, nConta, sProcesso, nProgress, 0)
+		Call Executa(sSql, sTabAux, nConta, sProcesso, nProgress, 0)
 		
 		oProg.CR_SetProgresso("Setando Versão", 100)
 		
@@ -571,7 +571,7 @@ TrataErro:
 		Dim sSql As String = ""
 		Dim sProcesso As String = ""
 		Dim nConta As Short
-		Dim sErro As String = ""
+		Dim sTabAux As String = ""
 		Dim sMsg As String = ""
 		Dim sAlt As String = ""
 		Dim sInc As String = ""
@@ -614,13 +614,13 @@ TrataErro:
 			sSql = "ALTER TABLE SAU_PERFIL_PROF_RESP" & sInc & sAP
 			sSql = sSql & "scrdscOC " & fTpDado(10, 50, False, 4)
 			sSql = sSql & sFP
-			Call Executa(sSql, sErro, nConta, sProcesso, nProgress, 0)
+			Call Executa(sSql, sTabAux, nConta, sProcesso, nProgress, 0)
 		End If
 		
 		
 		'Verifica se o servico já foi executado para a versão
 		sSql = "DELETE FROM SIS_CONTROLE_SERVICO WHERE Versao = '7770' AND NroServico = " & "856"
-		Call Executa(sSql, sErro, nConta, sProcesso, nProgress, 0)
+		Call Executa(sSql, sTabAux, nConta, sProcesso, nProgress, 0)
 		
 		sSql = "INSERT INTO SIS_CONTROLE_SERVICO"
 		sSql = sSql & " VALUES "
@@ -630,7 +630,7 @@ TrataErro:
 		sSql = sSql & "," & oLib.CR_fFormatDataEdit(VB6Methods.Format6(Today, "dd/mm/yyyy", 0, 0), mClasseBD, "")
 		sSql = sSql & ")"
 		
-		Call Executa(sSql, sErro, nConta, sProcesso, nProgress, 0)
+		Call Executa(sSql, sTabAux, nConta, sProcesso, nProgress, 0)
 		
 		oProg.CR_SetProgresso("Setando Versão", 100)
 		

@@ -11,12 +11,12 @@ Partial Module Pack2
         On Error GoTo Trata_Erro
 
         Dim vCmd As String
-        Dim vFase As String
-        Dim vErro As Short
+        Dim vProcesso As String
+        Dim vCont As Short
 
         Dim vMens As String
 
-        Dim vTeste As String
+        Dim vTabAux As String
         Dim vProgresso As Double
 
         Dim vAlt As String
@@ -35,7 +35,7 @@ Partial Module Pack2
 
         End With
 
-        vErro = 0
+        vCont = 0
 
         ' One share per statement this update can run; the check shows the first share.
         vProgresso = 100 / 18
@@ -44,7 +44,7 @@ Partial Module Pack2
 
         '************** Tabelas Cadastrais **************
         If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
-            vFase = "Solicitação Tablespaces"
+            vProcesso = "Solicitação Tablespaces"
 
             SPTablespace.Show(1, Nothing)
 
@@ -64,7 +64,7 @@ Partial Module Pack2
         '********************************************************************************************
         'ira adicionar
         If fSeJaExisteColuna("PESSOA_PESS", "pesAdminTrabConosco") = False Then
-            vFase = "Alterando PESSOA_PESS"
+            vProcesso = "Alterando PESSOA_PESS"
 
             vCmd = "ALTER TABLE PESSOA_PESS"
             vCmd = vCmd & vInc
@@ -73,7 +73,7 @@ Partial Module Pack2
             vCmd = vCmd & fTpDado(3, 0, False, 4)
             vCmd = vCmd & vFP
 
-            Call Executa(vCmd, vTeste, vErro, vFase, vProgresso, 0)
+            Call Executa(vCmd, vTabAux, vCont, vProcesso, vProgresso, 0)
         End If
 
         ' These steps run here in this order. A message returned by one of them ends this step.
@@ -89,7 +89,7 @@ Partial Module Pack2
         '********************************************************************************************
         'ira adicionar
         If fSeJaExisteColuna("CST_IDIOMAS", "NivelEntende") = False Then
-            vFase = "Alterando CST_IDIOMAS"
+            vProcesso = "Alterando CST_IDIOMAS"
 
             vCmd = "ALTER TABLE CST_IDIOMAS"
             vCmd = vCmd & vInc
@@ -106,11 +106,11 @@ Partial Module Pack2
             vCmd = vCmd & fTpDado(10, 8, False, 4)
             vCmd = vCmd & vFP
 
-            Call Executa(vCmd, vTeste, vErro, vFase, vProgresso, 0)
+            Call Executa(vCmd, vTabAux, vCont, vProcesso, vProgresso, 0)
         End If
 
         If fSeJaExisteColuna("WEB_CST_IDIOMAS", "NivelEntende") = False Then
-            vFase = "Alterando WEB_CST_IDIOMAS"
+            vProcesso = "Alterando WEB_CST_IDIOMAS"
 
             vCmd = "ALTER TABLE WEB_CST_IDIOMAS"
             vCmd = vCmd & vInc
@@ -125,11 +125,11 @@ Partial Module Pack2
             vCmd = vCmd & fTpDado(10, 8, False, 4)
             vCmd = vCmd & vFP
 
-            Call Executa(vCmd, vTeste, vErro, vFase, vProgresso, 0)
+            Call Executa(vCmd, vTabAux, vCont, vProcesso, vProgresso, 0)
         End If
 
         If fSeJaExisteColuna("HIST_WEB_CST_IDIOMAS", "NivelEntende") = False Then
-            vFase = "Alterando HIST_WEB_CST_IDIOMAS"
+            vProcesso = "Alterando HIST_WEB_CST_IDIOMAS"
 
             vCmd = "ALTER TABLE HIST_WEB_CST_IDIOMAS"
             vCmd = vCmd & vInc
@@ -144,14 +144,14 @@ Partial Module Pack2
             vCmd = vCmd & fTpDado(10, 8, False, 4)
             vCmd = vCmd & vFP
 
-            Call Executa(vCmd, vTeste, vErro, vFase, vProgresso, 0)
+            Call Executa(vCmd, vTabAux, vCont, vProcesso, vProgresso, 0)
         End If
 
         '******************************************************************************
         '************************ CRIAÇÂO DA TABELA NVLIDMEN **************
         '******************************************************************************
         If fSeJaExisteTabela("NVLIDMEN") = False Then
-            vFase = "Criando NVLIDMEN"
+            vProcesso = "Criando NVLIDMEN"
 
             vCmd = "CREATE " & mTableComplemento & " TABLE " & "NVLIDMEN" & " ("
             vCmd = vCmd & "cadCodDetAssunto "
@@ -176,28 +176,28 @@ Partial Module Pack2
                 vCmd = vCmd & ")"
             End If
 
-            Call Executa(vCmd, vTeste, vErro, vFase, vProgresso, 0)
+            Call Executa(vCmd, vTabAux, vCont, vProcesso, vProgresso, 0)
 
         End If
 
         ' The header row is deleted and then reinserted on every run, even when the table already
         ' existed. This keeps a rerun to exactly one row per lookup table.
-        vFase = "Atualizando Características..."
+        vProcesso = "Atualizando Características..."
 
         vCmd = "DELETE FROM " & "CARACTERISTICA_HEADER" & " WHERE " & "cahCodAssunto" & "=" & "'" & "NVLIDMEN" & "'"
-        Call Executa(vCmd, vTeste, vErro, vFase, vProgresso, 0)
+        Call Executa(vCmd, vTabAux, vCont, vProcesso, vProgresso, 0)
 
         ' VALUES is positional, so the literal order must match the column order of
         ' CARACTERISTICA_HEADER. The code is the table name and the text is its displayed name.
         vCmd = "INSERT INTO " & "CARACTERISTICA_HEADER" & " VALUES " & "(" & "'" & "NVLIDMEN" & "','" & "Nível Entendimento do Idioma" & "',1,NULL)"
-        Call Executa(vCmd, vTeste, vErro, vFase, vProgresso, 0)
+        Call Executa(vCmd, vTabAux, vCont, vProcesso, vProgresso, 0)
 
 
         '******************************************************************************
         '************************ CRIAÇÂO DA TABELA NVLIDMLE **************
         '******************************************************************************
         If fSeJaExisteTabela("NVLIDMLE") = False Then
-            vFase = "Criando NVLIDMLE"
+            vProcesso = "Criando NVLIDMLE"
 
             vCmd = "CREATE " & mTableComplemento & " TABLE " & "NVLIDMLE" & " ("
             vCmd = vCmd & "cadCodDetAssunto "
@@ -219,24 +219,24 @@ Partial Module Pack2
                 vCmd = vCmd & ")"
             End If
 
-            Call Executa(vCmd, vTeste, vErro, vFase, vProgresso, 0)
+            Call Executa(vCmd, vTabAux, vCont, vProcesso, vProgresso, 0)
 
         End If
 
-        vFase = "Atualizando Características..."
+        vProcesso = "Atualizando Características..."
 
         vCmd = "DELETE FROM " & "CARACTERISTICA_HEADER" & " WHERE " & "cahCodAssunto" & "=" & "'" & "NVLIDMLE" & "'"
-        Call Executa(vCmd, vTeste, vErro, vFase, vProgresso, 0)
+        Call Executa(vCmd, vTabAux, vCont, vProcesso, vProgresso, 0)
 
         vCmd = "INSERT INTO " & "CARACTERISTICA_HEADER" & " VALUES " & "(" & "'" & "NVLIDMLE" & "','" & "Nível Leitura do Idioma" & "',1,NULL)"
-        Call Executa(vCmd, vTeste, vErro, vFase, vProgresso, 0)
+        Call Executa(vCmd, vTabAux, vCont, vProcesso, vProgresso, 0)
 
 
         '******************************************************************************
         '************************ CRIAÇÂO DA TABELA NVLIDMES **************
         '******************************************************************************
         If fSeJaExisteTabela("NVLIDMES") = False Then
-            vFase = "Criando NVLIDMES"
+            vProcesso = "Criando NVLIDMES"
 
             vCmd = "CREATE " & mTableComplemento & " TABLE " & "NVLIDMES" & " ("
             vCmd = vCmd & "cadCodDetAssunto "
@@ -258,24 +258,24 @@ Partial Module Pack2
                 vCmd = vCmd & ")"
             End If
 
-            Call Executa(vCmd, vTeste, vErro, vFase, vProgresso, 0)
+            Call Executa(vCmd, vTabAux, vCont, vProcesso, vProgresso, 0)
 
         End If
 
-        vFase = "Atualizando Características..."
+        vProcesso = "Atualizando Características..."
 
         vCmd = "DELETE FROM " & "CARACTERISTICA_HEADER" & " WHERE " & "cahCodAssunto" & "=" & "'" & "NVLIDMES" & "'"
-        Call Executa(vCmd, vTeste, vErro, vFase, vProgresso, 0)
+        Call Executa(vCmd, vTabAux, vCont, vProcesso, vProgresso, 0)
 
         vCmd = "INSERT INTO " & "CARACTERISTICA_HEADER" & " VALUES " & "(" & "'" & "NVLIDMES" & "','" & "Nível Escrita do Idioma" & "',1,NULL)"
-        Call Executa(vCmd, vTeste, vErro, vFase, vProgresso, 0)
+        Call Executa(vCmd, vTabAux, vCont, vProcesso, vProgresso, 0)
 
 
         '******************************************************************************
         '************************ CRIAÇÂO DA TABELA NVLIDMFA **************
         '******************************************************************************
         If fSeJaExisteTabela("NVLIDMFA") = False Then
-            vFase = "Criando NVLIDMFA"
+            vProcesso = "Criando NVLIDMFA"
 
             vCmd = "CREATE " & mTableComplemento & " TABLE " & "NVLIDMFA" & " ("
             vCmd = vCmd & "cadCodDetAssunto "
@@ -297,24 +297,24 @@ Partial Module Pack2
                 vCmd = vCmd & ")"
             End If
 
-            Call Executa(vCmd, vTeste, vErro, vFase, vProgresso, 0)
+            Call Executa(vCmd, vTabAux, vCont, vProcesso, vProgresso, 0)
 
         End If
 
-        vFase = "Atualizando Características..."
+        vProcesso = "Atualizando Características..."
 
         vCmd = "DELETE FROM " & "CARACTERISTICA_HEADER" & " WHERE " & "cahCodAssunto" & "=" & "'" & "NVLIDMFA" & "'"
-        Call Executa(vCmd, vTeste, vErro, vFase, vProgresso, 0)
+        Call Executa(vCmd, vTabAux, vCont, vProcesso, vProgresso, 0)
 
         vCmd = "INSERT INTO " & "CARACTERISTICA_HEADER" & " VALUES " & "(" & "'" & "NVLIDMFA" & "','" & "Nível Fala do Idioma" & "',1,NULL)"
-        Call Executa(vCmd, vTeste, vErro, vFase, vProgresso, 0)
+        Call Executa(vCmd, vTabAux, vCont, vProcesso, vProgresso, 0)
 
         '********************************************************************************************
         '************************ FIM-NOVAS TABELAS **********************
         '********************************************************************************************
 
         vCmd = "DELETE FROM SIS_CONTROLE_SERVICO WHERE Versao = '7770' AND NroServico = 857"
-        Call Executa(vCmd, vTeste, vErro, vFase, vProgresso, 0)
+        Call Executa(vCmd, vTabAux, vCont, vProcesso, vProgresso, 0)
 
         ' Together with the delete just above, a rerun leaves a single control row for version
         ' 7770, service 857.
@@ -327,7 +327,7 @@ Partial Module Pack2
         ' current database class.
         vCmd = vCmd & "," & oLib.CR_fFormatDataEdit(VB6Methods.Format6(Today, "dd/mm/yyyy", 0, 0), mClasseBD, "") 'Date
         vCmd = vCmd & ")"
-        Call Executa(vCmd, vTeste, vErro, vFase, vProgresso, 0)
+        Call Executa(vCmd, vTabAux, vCont, vProcesso, vProgresso, 0)
 
         ' Progress jumps to 100 only after the control row is written.
         oProg.CR_SetProgresso("Setando Versão", 100)
@@ -343,7 +343,7 @@ Trata_Saida:
 
 Trata_Erro:
         vMens = "(" & Err.Number & ")-" & Err.Description & vbCrLf & _
-           "Processo: " & vFase & vbCrLf & _
+           "Processo: " & vProcesso & vbCrLf & _
            vCmd
         If VB6Methods.MsgBox6(vMens & "!Continua atualização?", MsgBoxStyle.YesNo, "Confirmação") = MsgBoxResult.Yes Then
             ' Yes resumes at the statement after the one that failed, so a failed ALTER or CREATE
@@ -364,12 +364,12 @@ Trata_Erro:
         On Error GoTo Trata_Erro
 
         Dim vCmd As String
-        Dim vFase As String
-        Dim vErro As Short
+        Dim vProcesso As String
+        Dim vCont As Short
 
         Dim vMens As String
 
-        Dim vTeste As String
+        Dim vTabAux As String
         Dim vProgresso As Double
 
         Dim vAlt As String
@@ -386,7 +386,7 @@ Trata_Erro:
 
         End With
 
-        vErro = 0
+        vCont = 0
 
         vProgresso = 100 / 2
         oProg.CR_SetProgresso("Verificação", vProgresso * 1)
@@ -394,7 +394,7 @@ Trata_Erro:
 
         '************** Tabelas Cadastrais **************
         If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
-            vFase = "Solicitação Tablespaces"
+            vProcesso = "Solicitação Tablespaces"
 
             ' The dialog is modal, and gfTSStatus reports whether the names were supplied.
             SPTablespace.Show(1, Nothing)
@@ -431,7 +431,7 @@ Trata_Erro:
         '********************************************************************************************
 
         vCmd = "DELETE FROM SIS_CONTROLE_SERVICO WHERE Versao = '7770' AND NroServico = 858"
-        Call Executa(vCmd, vTeste, vErro, vFase, vProgresso, 0)
+        Call Executa(vCmd, vTabAux, vCont, vProcesso, vProgresso, 0)
 
         ' Together with the delete just above, a rerun leaves a single control row for version
         ' 7770, service 858.
@@ -442,7 +442,7 @@ Trata_Erro:
         vCmd = vCmd & "," & 858
         vCmd = vCmd & "," & oLib.CR_fFormatDataEdit(VB6Methods.Format6(Today, "dd/mm/yyyy", 0, 0), mClasseBD, "") 'Date
         vCmd = vCmd & ")"
-        Call Executa(vCmd, vTeste, vErro, vFase, vProgresso, 0)
+        Call Executa(vCmd, vTabAux, vCont, vProcesso, vProgresso, 0)
 
         oProg.CR_SetProgresso("Setando Versão", 100)
 
@@ -457,7 +457,7 @@ Trata_Saida:
 
 Trata_Erro:
         vMens = "(" & Err.Number & ")-" & Err.Description & vbCrLf & _
-           "Processo: " & vFase & vbCrLf & _
+           "Processo: " & vProcesso & vbCrLf & _
            vCmd
         If VB6Methods.MsgBox6(vMens & "!Continua atualização?", MsgBoxStyle.YesNo, "Confirmação") = MsgBoxResult.Yes Then
             ' Yes resumes after the failing statement. No returns the message and closes the

@@ -14,7 +14,7 @@ Partial Module Pack2
         Dim vSQL As String = ""
         Dim vProcess As String = ""
         Dim InxPrc As Short
-        Dim vMsgFor As String = ""
+        Dim vTabAux As String = ""
         Dim mMsgErro As String = ""
         Dim mAlt As String = ""
         Dim mInc As String = ""
@@ -100,7 +100,7 @@ Partial Module Pack2
                 vSQL += ")"
             End If
 
-            Executa(vSQL, vMsgFor, InxPrc, vProcess, vProgTotal)
+            Executa(vSQL, vTabAux, InxPrc, vProcess, vProgTotal)
         End If
 
         If fSeJaExisteTabela("RGL_GRAF_MOV_TRAB") = False Then
@@ -120,7 +120,7 @@ Partial Module Pack2
             Else
                 vSQL += ")"
             End If
-            Executa(vSQL, vMsgFor, InxPrc, vProcess, vProgTotal)
+            Executa(vSQL, vTabAux, InxPrc, vProcess, vProgTotal)
         End If
 
         If fSeJaExisteTabela("RGL_GRAF_AFASTAMENTO_TMP") = False Then
@@ -149,7 +149,7 @@ Partial Module Pack2
             Else
                 vSQL += ")"
             End If
-            Executa(vSQL, vMsgFor, InxPrc, vProcess, vProgTotal)
+            Executa(vSQL, vTabAux, InxPrc, vProcess, vProgTotal)
         End If
 
         If fSeJaExisteTabela("RGL_GRAF_MOV_OCORR_TMP") = False Then
@@ -174,7 +174,7 @@ Partial Module Pack2
                 vSQL += ")"
             End If
 
-            Executa(vSQL, vMsgFor, InxPrc, vProcess, vProgTotal)
+            Executa(vSQL, vTabAux, InxPrc, vProcess, vProgTotal)
         End If
 
 
@@ -195,7 +195,7 @@ Partial Module Pack2
             Else
                 vSQL += ")"
             End If
-            Executa(vSQL, vMsgFor, InxPrc, vProcess, vProgTotal)
+            Executa(vSQL, vTabAux, InxPrc, vProcess, vProgTotal)
         End If
 
         If fSeJaExisteTabela("RGL_GRAF_MOVIMENTO_TMP") = False Then
@@ -225,7 +225,7 @@ Partial Module Pack2
             Else
                 vSQL += ")"
             End If
-            Executa(vSQL, vMsgFor, InxPrc, vProcess, vProgTotal)
+            Executa(vSQL, vTabAux, InxPrc, vProcess, vProgTotal)
         End If
 
         If fSeJaExisteTabela("GRAF_FINANCEIRO_TMP") = False Then
@@ -255,13 +255,13 @@ Partial Module Pack2
             Else
                 vSQL += ")"
             End If
-            Executa(vSQL, vMsgFor, InxPrc, vProcess, vProgTotal)
+            Executa(vSQL, vTabAux, InxPrc, vProcess, vProgTotal)
         End If
 
 
         ' Deleting first keeps a single row per version and step when the step is run again.
         vSQL = "DELETE FROM SIS_CONTROLE_SERVICO WHERE Versao = '7770' AND NroServico = 859"
-        Executa(vSQL, vMsgFor, InxPrc, vProcess, vProgTotal)
+        Executa(vSQL, vTabAux, InxPrc, vProcess, vProgTotal)
 
         vSQL = "INSERT INTO SIS_CONTROLE_SERVICO"
         vSQL &= " VALUES "
@@ -272,7 +272,7 @@ Partial Module Pack2
         ' accepts.
         vSQL &= "," & oLib.CR_fFormatDataEdit(Format6(Today, "dd/mm/yyyy"), mClasseBD)
         vSQL &= ")"
-        Executa(vSQL, vMsgFor, InxPrc, vProcess, vProgTotal)
+        Executa(vSQL, vTabAux, InxPrc, vProcess, vProgTotal)
 
         oProg.CR_SetProgresso("Setando Versão", 100)
 
@@ -304,7 +304,7 @@ TrataErro:
         Dim vSQL As String = ""
         Dim vProcess As String = ""
         Dim InxPrc As Short
-        Dim vMsgFor As String = ""
+        Dim vTabAux As String = ""
         Dim mMsgErro As String = ""
         Dim vEtapa As String = ""
         Dim mAlt As String = ""
@@ -419,17 +419,17 @@ InserteBase:
             ' select * copies by column position, so the old table's columns must line up with the
             ' new layout in count and order.
             vSQL = "INSERT INTO EML_EMAIL_ENVIO_T select * from EML_EMAIL_ENVIO"
-            Executa(vSQL, vMsgFor, InxPrc, vProcess, vProgTotal)
+            Executa(vSQL, vTabAux, InxPrc, vProcess, vProgTotal)
         End If
         vSQL = "DROP TABLE EML_EMAIL_ENVIO"
-        Executa(vSQL, vMsgFor, InxPrc, vProcess, vProgTotal)
+        Executa(vSQL, vTabAux, InxPrc, vProcess, vProgTotal)
 
         If SeQuer1.EOF = False Then
             vSQL = "INSERT INTO HIST_EML_EMAIL_ENVIO_T select * from HIST_EML_EMAIL_ENVIO"
-            Executa(vSQL, vMsgFor, InxPrc, vProcess, vProgTotal)
+            Executa(vSQL, vTabAux, InxPrc, vProcess, vProgTotal)
         End If
         vSQL = "DROP TABLE HIST_EML_EMAIL_ENVIO"
-        Executa(vSQL, vMsgFor, InxPrc, vProcess, vProgTotal)
+        Executa(vSQL, vTabAux, InxPrc, vProcess, vProgTotal)
 
 ' Reached twice when the tables hold rows. The first pass (bBackup True) builds EML_EMAIL_ENVIO_T
 ' and HIST_EML_EMAIL_ENVIO_T in the new layout. After InserteBase drops the originals, the second
@@ -493,7 +493,7 @@ PreparaUpdate:
                 Else
                     vSQL += ")"
                 End If
-                Executa(vSQL, vMsgFor, InxPrc, vProcess, vProgTotal)
+                Executa(vSQL, vTabAux, InxPrc, vProcess, vProgTotal)
             End If
         Next
 
@@ -514,7 +514,7 @@ PreparaUpdate:
 
             If SeQQuer.EOF = False Then
                 vSQL = "INSERT INTO EML_EMAIL_ENVIO select * from EML_EMAIL_ENVIO_T"
-                Executa(vSQL, vMsgFor, InxPrc, vProcess, vProgTotal)
+                Executa(vSQL, vTabAux, InxPrc, vProcess, vProgTotal)
             End If
 
             vSQL = "SELECT * FROM HIST_EML_EMAIL_ENVIO_T "
@@ -522,13 +522,13 @@ PreparaUpdate:
 
             If SeQuer1.EOF = False Then
                 vSQL = "INSERT INTO HIST_EML_EMAIL_ENVIO select * from HIST_EML_EMAIL_ENVIO_T"
-                Executa(vSQL, vMsgFor, InxPrc, vProcess, vProgTotal)
+                Executa(vSQL, vTabAux, InxPrc, vProcess, vProgTotal)
             End If
 
             vSQL = "DROP TABLE EML_EMAIL_ENVIO_T"
-            Executa(vSQL, vMsgFor, InxPrc, vProcess, vProgTotal)
+            Executa(vSQL, vTabAux, InxPrc, vProcess, vProgTotal)
             vSQL = "DROP TABLE HIST_EML_EMAIL_ENVIO_T"
-            Executa(vSQL, vMsgFor, InxPrc, vProcess, vProgTotal)
+            Executa(vSQL, vTabAux, InxPrc, vProcess, vProgTotal)
 
         End If
 
@@ -537,7 +537,7 @@ PreparaUpdate:
 
         ' Deleting first keeps a single row per version and step when the step is run again.
         vSQL = "DELETE FROM SIS_CONTROLE_SERVICO WHERE Versao = '7770' AND NroServico = 860"
-        Executa(vSQL, vMsgFor, InxPrc, vProcess, vProgTotal)
+        Executa(vSQL, vTabAux, InxPrc, vProcess, vProgTotal)
 
         vSQL = "INSERT INTO SIS_CONTROLE_SERVICO"
         vSQL &= " VALUES "
@@ -546,7 +546,7 @@ PreparaUpdate:
         vSQL &= ",860"
         vSQL &= "," & oLib.CR_fFormatDataEdit(Format6(Today, "dd/mm/yyyy"), mClasseBD)
         vSQL &= ")"
-        Executa(vSQL, vMsgFor, InxPrc, vProcess, vProgTotal)
+        Executa(vSQL, vTabAux, InxPrc, vProcess, vProgTotal)
 
         oProg.CR_SetProgresso("Setando Versão", 100)
 

@@ -9,15 +9,15 @@ Partial Module Pack2
         '''''''''''''''''''''''''''''''''''''''''''''''''''
         ' Declaração das variáveis
 
-        Dim mSql As String = "", mMsg As String = ""
+        Dim mSql As String = "", mTabAux As String = ""
         Dim mPassoProc As String = ""
-        Dim mCompl As Short
+        Dim mCont As Short
         Dim mTabela As String = ""
         Dim mAP As String = "", mAlt As String = "", mFP As String = "", mInc As String = ""
         Dim mRsTmp As ADODB.Recordset
         Dim mAdoError As String = ""
 
-        Dim lAD As Double
+        Dim mPerc As Double
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -26,10 +26,10 @@ Partial Module Pack2
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        mCompl = 0
+        mCont = 0
 
-        lAD = 100 / 6
-        oProg.CR_SetProgresso("Verificação", lAD * 1)
+        mPerc = 100 / 6
+        oProg.CR_SetProgresso("Verificação", mPerc * 1)
 
         VBLibrary.VB6Methods.DoEvents6()
 
@@ -60,11 +60,11 @@ Partial Module Pack2
         mSql = "delete from " & mTabela & " where wmpcodmenu = 10004;"
         ' Deleting before inserting keeps one menu 10004 row, even when the step is run more than
         ' once.
-        Call Executa(mSql, mMsg, mCompl, mPassoProc, lAD, 300)
+        Call Executa(mSql, mTabAux, mCont, mPassoProc, mPerc, 300)
 
         '' Insere os dados do menu
         mSql = "insert into " & mTabela & "(wmpcodmenu, wmpNome) values(10004,'Relatórios da Equipe') ;"
-        Call Executa(mSql, mMsg, mCompl, mPassoProc, lAD, 300)
+        Call Executa(mSql, mTabAux, mCont, mPassoProc, mPerc, 300)
 
 
         '' Alterações na estrutura
@@ -95,14 +95,14 @@ Partial Module Pack2
             ' The old rows are removed for every company at once, and then each company gets its
             ' own row.
             mSql = "delete from " & mTabela & " where wmcCodMenu = 10004;"
-            Call Executa(mSql, mMsg, mCompl, mPassoProc, lAD, 300)
+            Call Executa(mSql, mTabAux, mCont, mPassoProc, mPerc, 300)
 
             '' Insere os dados do menu
             For Each v In eRs
                 ' Single quotes are doubled so that a company code containing an apostrophe stays
                 ' one SQL literal.
                 mSql = "INSERT INTO " & mTabela & "(wmcCodEmp,wmcCodMenu,wmcExibe) VALUES('" & Replace(CStr(v), "'", "''") & "', 10004, 2)"
-                Call Executa(mSql, mMsg, mCompl, mPassoProc, lAD, 300)
+                Call Executa(mSql, mTabAux, mCont, mPassoProc, mPerc, 300)
             Next
 
         End If
@@ -112,7 +112,7 @@ Partial Module Pack2
         mSql = "DELETE FROM SIS_CONTROLE_SERVICO WHERE Versao = '7770' AND NroServico = 861"
         ' Deleting first means that running the step again still leaves a single control row for
         ' service 861.
-        Call Executa(mSql, mMsg, mCompl, mPassoProc, lAD, 0)
+        Call Executa(mSql, mTabAux, mCont, mPassoProc, mPerc, 0)
 
         '' Finaliza versão: Debitando o serviço da especificação
         mSql = "INSERT INTO SIS_CONTROLE_SERVICO"
@@ -123,7 +123,7 @@ Partial Module Pack2
         ' The date text is built according to mClasseBD.
         mSql = mSql + "," & oLib.CR_fFormatDataEdit(VBLibrary.VB6Methods.Format6(Today, "dd/mm/yyyy", 0, 0), mClasseBD, "")
         mSql = mSql + ")"
-        Call Executa(mSql, mMsg, mCompl, mPassoProc, lAD, 0)
+        Call Executa(mSql, mTabAux, mCont, mPassoProc, mPerc, 0)
 
         oProg.CR_SetProgresso("Setando Versão", 100)
 

@@ -17,7 +17,7 @@ Partial Module Pack2
         Dim mSQL As String = ""
         Dim mMsg As String = ""
         Dim mIntContSeq As Short = 0
-        Dim mLinha As String = ""
+        Dim mTabAux As String = ""
         Dim mErro As String = ""
         Dim mFP As String = ""
         Dim mAlt As String = ""
@@ -83,7 +83,7 @@ Partial Module Pack2
                 mSQL = mSQL & ")"
             End If
 
-            Call Executa(mSQL, mLinha, mIntContSeq, mMsg, mPercentual, 0)
+            Call Executa(mSQL, mTabAux, mIntContSeq, mMsg, mPercentual, 0)
         End If
 
 
@@ -105,7 +105,7 @@ Partial Module Pack2
                 mSQL = mSQL & ")"
             End If
 
-            Call Executa(mSQL, mLinha, mIntContSeq, mMsg, mPercentual, 0)
+            Call Executa(mSQL, mTabAux, mIntContSeq, mMsg, mPercentual, 0)
         End If
 
         If fSeJaExisteTabela("PONTOMAIS_DEPARA_CARGO") = False Then
@@ -126,7 +126,7 @@ Partial Module Pack2
                 mSQL = mSQL & ")"
             End If
 
-            Call Executa(mSQL, mLinha, mIntContSeq, mMsg, mPercentual, 0)
+            Call Executa(mSQL, mTabAux, mIntContSeq, mMsg, mPercentual, 0)
         End If
 
         If fSeJaExisteTabela("PONTOMAIS_DEPARA_LOTACAO") = False Then
@@ -150,7 +150,7 @@ Partial Module Pack2
                 mSQL = mSQL & ")"
             End If
 
-            Call Executa(mSQL, mLinha, mIntContSeq, mMsg, mPercentual, 0)
+            Call Executa(mSQL, mTabAux, mIntContSeq, mMsg, mPercentual, 0)
         End If
 
         If fSeJaExisteTabela("PONTOMAIS_DEPARA_TIME") = False Then
@@ -176,7 +176,7 @@ Partial Module Pack2
                 mSQL = mSQL & ")"
             End If
 
-            Call Executa(mSQL, mLinha, mIntContSeq, mMsg, mPercentual, 0)
+            Call Executa(mSQL, mTabAux, mIntContSeq, mMsg, mPercentual, 0)
         End If
 
         If fSeJaExisteTabela("PONTOMAIS_DEPARA_HORARIO") = False Then
@@ -197,7 +197,7 @@ Partial Module Pack2
                 mSQL = mSQL & ")"
             End If
 
-            Call Executa(mSQL, mLinha, mIntContSeq, mMsg, mPercentual, 0)
+            Call Executa(mSQL, mTabAux, mIntContSeq, mMsg, mPercentual, 0)
         End If
 
         If fSeJaExisteTabela("PONTOMAIS_DEPARA_COLABORADOR") = False Then
@@ -218,7 +218,7 @@ Partial Module Pack2
                 mSQL = mSQL & ")"
             End If
 
-            Call Executa(mSQL, mLinha, mIntContSeq, mMsg, mPercentual, 0)
+            Call Executa(mSQL, mTabAux, mIntContSeq, mMsg, mPercentual, 0)
         End If
 
         If fSeJaExisteTabela("PONTOMAIS_UNIDADE_NEGOCIO") = False Then
@@ -254,7 +254,7 @@ Partial Module Pack2
                 mSQL = mSQL & ")"
             End If
 
-            Call Executa(mSQL, mLinha, mIntContSeq, mMsg, mPercentual, 0)
+            Call Executa(mSQL, mTabAux, mIntContSeq, mMsg, mPercentual, 0)
         End If
 
         If fSeJaExisteTabela("PONTOMAIS_LOTACAO") = False Then
@@ -278,7 +278,7 @@ Partial Module Pack2
                 mSQL = mSQL & ")"
             End If
 
-            Call Executa(mSQL, mLinha, mIntContSeq, mMsg, mPercentual, 0)
+            Call Executa(mSQL, mTabAux, mIntContSeq, mMsg, mPercentual, 0)
         End If
 
         If fSeJaExisteTabela("PONTOMAIS_CARGO") = False Then
@@ -302,7 +302,7 @@ Partial Module Pack2
                 mSQL = mSQL & ")"
             End If
 
-            Call Executa(mSQL, mLinha, mIntContSeq, mMsg, mPercentual, 0)
+            Call Executa(mSQL, mTabAux, mIntContSeq, mMsg, mPercentual, 0)
         End If
 
         If fSeJaExisteTabela("PONTOMAIS_TIME") = False Then
@@ -328,7 +328,7 @@ Partial Module Pack2
                 mSQL = mSQL & ")"
             End If
 
-            Call Executa(mSQL, mLinha, mIntContSeq, mMsg, mPercentual, 0)
+            Call Executa(mSQL, mTabAux, mIntContSeq, mMsg, mPercentual, 0)
         End If
 
         If fSeJaExisteTabela("PONTOMAIS_COLABORADOR") = False Then
@@ -367,7 +367,7 @@ Partial Module Pack2
                 mSQL = mSQL & ")"
             End If
 
-            Call Executa(mSQL, mLinha, mIntContSeq, mMsg, mPercentual, 0)
+            Call Executa(mSQL, mTabAux, mIntContSeq, mMsg, mPercentual, 0)
         End If
 
         ' Adds the salary column to a PONTOMAIS_COLABORADOR that exists without it. Because the
@@ -378,7 +378,7 @@ Partial Module Pack2
             mSQL = "ALTER TABLE PONTOMAIS_COLABORADOR" & mInc & mAP
             mSQL = mSQL & "pm_colValorSalario " & fTpDado(7, 0, False, 4)
             mSQL = mSQL & mFP
-            Call Executa(mSQL, mLinha, mIntContSeq, mMsg, mPercentual, 0)
+            Call Executa(mSQL, mTabAux, mIntContSeq, mMsg, mPercentual, 0)
         End If
 
         If fSeJaExisteTabela("PONTOMAIS_AUSENCIA") = False Then
@@ -410,7 +410,7 @@ Partial Module Pack2
                 mSQL = mSQL & ")"
             End If
 
-            Call Executa(mSQL, mLinha, mIntContSeq, mMsg, mPercentual, 0)
+            Call Executa(mSQL, mTabAux, mIntContSeq, mMsg, mPercentual, 0)
         End If
 
         ' Same pattern as the salary column. It runs after the CREATE so it covers both a new
@@ -420,13 +420,13 @@ Partial Module Pack2
             mSQL = "ALTER TABLE PONTOMAIS_AUSENCIA" & mInc & mAP
             mSQL = mSQL & "pm_asIgnoraRegistro " & fTpDado(3, 0, False, 4)
             mSQL = mSQL & mFP
-            Call Executa(mSQL, mLinha, mIntContSeq, mMsg, mPercentual, 0)
+            Call Executa(mSQL, mTabAux, mIntContSeq, mMsg, mPercentual, 0)
         End If
 
         ' These two statements do not set mMsg, so an error here reports the name of the last
         ' create or alter step. If no step ran, it reports whatever mMsg held before.
         mSQL = "DELETE FROM SIS_CONTROLE_SERVICO WHERE Versao = '7770' AND NroServico = 862"
-        Call Executa(mSQL, mLinha, mIntContSeq, mMsg, mPercentual, 0)
+        Call Executa(mSQL, mTabAux, mIntContSeq, mMsg, mPercentual, 0)
 
         ' No column list is given, so the values must match the table's column order: version,
         ' service number, date.
@@ -439,7 +439,7 @@ Partial Module Pack2
         ' literal for the current mClasseBD.
         mSQL = mSQL & "," & oLib.CR_fFormatDataEdit(Format6(Today, "dd/mm/yyyy", 0, 0), mClasseBD, "")
         mSQL = mSQL & ")"
-        Call Executa(mSQL, mLinha, mIntContSeq, mMsg, mPercentual, 0)
+        Call Executa(mSQL, mTabAux, mIntContSeq, mMsg, mPercentual, 0)
         ' 100 * 100 \ 100 is integer division and evaluates to 100.
         oProg.CR_SetProgresso("Setando Versão", 100 * 100 \ 100)
         ' An empty result tells the caller the update finished. The error path returns mErro

@@ -16,11 +16,11 @@ Partial Module Pack2
 
         Dim sSql As String = ""
         Dim mvarTitulo As String = ""
-        Dim iStack As Short
+        Dim iPasso As Short
         Dim vSql() As String
         Dim iCont As Short
         Dim xPercent As Double
-        Dim gErro As String = ""
+        Dim sTabAux As String = ""
         Dim gTexto As String = ""
         Dim sAlt As String = ""
         Dim sInc As String = ""
@@ -34,7 +34,7 @@ Partial Module Pack2
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        iStack = 0
+        iPasso = 0
 
         xPercent = 100 / 5
         oProg.CR_SetProgresso("Verificação", 1 * xPercent)
@@ -72,16 +72,16 @@ Partial Module Pack2
             Else
                 sSql = sSql & ")"
             End If
-            Executa(sSql, gErro, iStack, mvarTitulo, xPercent, 0)
+            Executa(sSql, sTabAux, iPasso, mvarTitulo, xPercent, 0)
 
             mvarTitulo = "Atualizando Características..."
             ' Deleting first keeps a leftover CODCBO header row from colliding with the insert
             ' that follows.
             sSql = "DELETE FROM CARACTERISTICA_HEADER WHERE cahCodAssunto='CODCBO'"
-            Executa(sSql, gErro, iStack, mvarTitulo, xPercent, 0)
+            Executa(sSql, sTabAux, iPasso, mvarTitulo, xPercent, 0)
 
             sSql = "INSERT INTO CARACTERISTICA_HEADER VALUES ('CODCBO','Cadastro de CBO',1,NULL)"
-            Executa(sSql, gErro, iStack, mvarTitulo, xPercent, 0)
+            Executa(sSql, sTabAux, iPasso, mvarTitulo, xPercent, 0)
 
         End If
 
@@ -91,7 +91,7 @@ Partial Module Pack2
         sSql = "DELETE FROM SIS_CONTROLE_SERVICO WHERE Versao = '7770' AND NroServico = 863"
         ' Delete then insert keeps exactly one control row for this version and service. That row
         ' is stamped with today's date on every run.
-        Executa(sSql, gErro, iStack, mvarTitulo, xPercent, 0)
+        Executa(sSql, sTabAux, iPasso, mvarTitulo, xPercent, 0)
         sSql = "INSERT INTO SIS_CONTROLE_SERVICO"
         sSql = sSql & " VALUES "
         sSql = sSql & "("
@@ -101,7 +101,7 @@ Partial Module Pack2
         ' the insert.
         sSql = sSql & "," & oLib.CR_fFormatDataEdit(VB6Methods.Format6(Today, "dd/mm/yyyy", 0, 0), mClasseBD, "")
         sSql = sSql & ")"
-        Executa(sSql, gErro, iStack, mvarTitulo, xPercent, 0)
+        Executa(sSql, sTabAux, iPasso, mvarTitulo, xPercent, 0)
 
         oProg.CR_SetProgresso("Setando Versão", 100)
 
@@ -134,10 +134,10 @@ TrataErro:
 
         Dim sSql As String = ""
         Dim mvarTitulo As String = ""
-        Dim iStack As Short
+        Dim iPasso As Short
         Dim rs As ADODB.Recordset
         Dim xPercent As Double
-        Dim gErro As String = ""
+        Dim sTabAux As String = ""
         Dim gTexto As String = ""
         Dim sAlt As String = ""
         Dim sInc As String = ""
@@ -151,7 +151,7 @@ TrataErro:
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        iStack = 0
+        iPasso = 0
 
         xPercent = 100 / 8
         oProg.CR_SetProgresso("Verificação", 1 * xPercent)
@@ -192,7 +192,7 @@ TrataErro:
             Else
                 sSql = sSql & ")"
             End If
-            Executa(sSql, gErro, iStack, mvarTitulo, xPercent, 0)
+            Executa(sSql, sTabAux, iPasso, mvarTitulo, xPercent, 0)
         End If
         '========================
         If Not fSeJaExisteTabela("CONSIGALINX_INFORME_HEADER") Then
@@ -214,7 +214,7 @@ TrataErro:
             Else
                 sSql = sSql & ")"
             End If
-            Executa(sSql, gErro, iStack, mvarTitulo, xPercent, 0)
+            Executa(sSql, sTabAux, iPasso, mvarTitulo, xPercent, 0)
         End If
         '========================
         If Not fSeJaExisteTabela("CONSIGALINX_INFORME_DETALHE") Then
@@ -241,7 +241,7 @@ TrataErro:
             Else
                 sSql = sSql & ")"
             End If
-            Executa(sSql, gErro, iStack, mvarTitulo, xPercent, 0)
+            Executa(sSql, sTabAux, iPasso, mvarTitulo, xPercent, 0)
         End If
         '========================
         If Not fSeJaExisteTabela("CONSIGALINX_INFORME_NOTIFICA") Then
@@ -261,7 +261,7 @@ TrataErro:
             Else
                 sSql = sSql & ")"
             End If
-            Executa(sSql, gErro, iStack, mvarTitulo, xPercent, 0)
+            Executa(sSql, sTabAux, iPasso, mvarTitulo, xPercent, 0)
         End If
         '========================
 
@@ -273,7 +273,7 @@ TrataErro:
         If rs.EOF Then
             sFechaRecordset769(rs)
             sSql = String.Format("INSERT INTO WEB_MENU_PORTAL(wmpcodmenu, wmpNome) VALUES({0}, 'Consiga Linx')", 4002)
-            Executa(sSql, gErro, iStack, mvarTitulo, xPercent, 100)
+            Executa(sSql, sTabAux, iPasso, mvarTitulo, xPercent, 100)
 
             sSql = "SELECT empCodEmpresa FROM EMPRESA"
             rs = mHdlADO.Execute(sSql, , 0)
@@ -281,7 +281,7 @@ TrataErro:
                 ' Company codes are quoted with embedded apostrophes doubled. Every company starts
                 ' with wmcExibe = 0.
                 sSql = String.Format("INSERT INTO WEB_MENU_PORTAL_CONFIG(wmcCodEmp, wmcCodMenu, wmcExibe) VALUES('{0}', {1}, 0)", Replace(Convert.ToString(rs.Fields("empCodEmpresa").Value), "'", "''"), 4002)
-                Executa(sSql, gErro, iStack, mvarTitulo, xPercent, 100)
+                Executa(sSql, sTabAux, iPasso, mvarTitulo, xPercent, 100)
                 rs.MoveNext()
             Loop
         End If
@@ -290,7 +290,7 @@ TrataErro:
         'Controle dos Serviços
         '============================================================
         sSql = "DELETE FROM SIS_CONTROLE_SERVICO WHERE Versao = '7770' AND NroServico = 864"
-        Executa(sSql, gErro, iStack, mvarTitulo, xPercent, 0)
+        Executa(sSql, sTabAux, iPasso, mvarTitulo, xPercent, 0)
         sSql = "INSERT INTO SIS_CONTROLE_SERVICO"
         sSql = sSql & " VALUES "
         sSql = sSql & "("
@@ -298,7 +298,7 @@ TrataErro:
         sSql = sSql & ",864"
         sSql = sSql & "," & oLib.CR_fFormatDataEdit(VB6Methods.Format6(Today, "dd/mm/yyyy", 0, 0), mClasseBD, "")
         sSql = sSql & ")"
-        Executa(sSql, gErro, iStack, mvarTitulo, xPercent, 0)
+        Executa(sSql, sTabAux, iPasso, mvarTitulo, xPercent, 0)
 
         oProg.CR_SetProgresso("Setando Versão", 100)
 
@@ -336,7 +336,7 @@ TrataErro:
 
         Dim sSql As String = ""
         Dim mvarTitulo As String = ""
-        Dim iStack As Short
+        Dim iPasso As Short
         Dim rs As ADODB.Recordset
         Dim iOracle As Short
         Dim iPerc As Short
@@ -357,7 +357,7 @@ TrataErro:
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        iStack = 0
+        iPasso = 0
 
         xPercent = 100 / 3
         oProg.CR_SetProgresso("Verificação", 1 * xPercent)
@@ -447,9 +447,9 @@ ExecutaSql:
             End If
         End If
 
-        ' iStack counts the executed statements to drive the progress bar.
-        iStack = iStack + 1
-        iOracle = oProg.CR_SetProgresso(mvarTitulo, iStack * xPercent)
+        ' iPasso counts the executed statements to drive the progress bar.
+        iPasso = iPasso + 1
+        iOracle = oProg.CR_SetProgresso(mvarTitulo, iPasso * xPercent)
         VB6Methods.DoEvents6()
 
         ' An empty stack means ExecutaSql was reached without a pushed return id. Error 3 matches

@@ -13,8 +13,8 @@ Partial Module Pack2
         Dim mPercentual As Double
 
         Rem - Alinha SQl
-        Dim mErro As Short
-        Dim mMsgErro As String = ""
+        Dim mCont As Short
+        Dim mTabAux As String = ""
         Dim mAlt As String = ""
         Dim mInc As String = ""
         Dim mFP As String = ""
@@ -27,7 +27,7 @@ Partial Module Pack2
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        mErro = 0
+        mCont = 0
         mPercentual = 100 / 17
         oProg.CR_SetProgresso("Verificação", mPercentual)
         ' From here on, runtime errors continue at the next statement, so TrataErro only receives
@@ -80,7 +80,7 @@ Partial Module Pack2
             Else
                 mTextoSQL &= ")"
             End If
-            Executa(mTextoSQL, mMsgErro, mErro, mProcesso, mPercentual)
+            Executa(mTextoSQL, mTabAux, mCont, mProcesso, mPercentual)
         End If
 
         ' If the table is absent nothing is added and the table is not created, so only databases
@@ -99,7 +99,7 @@ Partial Module Pack2
                 mTextoSQL &= "ObservacaoAprov3 " & fTpDado(eTipoDado.Caracter, 250, False, 3)
                 mTextoSQL &= "ObservacaoAprov4 " & fTpDado(eTipoDado.Caracter, 250, False, 4)
                 mTextoSQL &= mFP
-                Executa(mTextoSQL, mMsgErro, mErro, mProcesso, mPercentual)
+                Executa(mTextoSQL, mTabAux, mCont, mProcesso, mPercentual)
             End If
         End If
 
@@ -113,7 +113,7 @@ Partial Module Pack2
                 mTextoSQL &= "ObservacaoAprov3 " & fTpDado(eTipoDado.Caracter, 250, False, 3)
                 mTextoSQL &= "ObservacaoAprov4 " & fTpDado(eTipoDado.Caracter, 250, False, 4)
                 mTextoSQL &= mFP
-                Executa(mTextoSQL, mMsgErro, mErro, mProcesso, mPercentual)
+                Executa(mTextoSQL, mTabAux, mCont, mProcesso, mPercentual)
             End If
         End If
         If fSeJaExisteTabela("HIST_WEB_CRL_FORMACAO_ESCOLAR") = True Then
@@ -126,7 +126,7 @@ Partial Module Pack2
                 mTextoSQL &= "ObservacaoAprov3 " & fTpDado(eTipoDado.Caracter, 250, False, 3)
                 mTextoSQL &= "ObservacaoAprov4 " & fTpDado(eTipoDado.Caracter, 250, False, 4)
                 mTextoSQL &= mFP
-                Executa(mTextoSQL, mMsgErro, mErro, mProcesso, mPercentual)
+                Executa(mTextoSQL, mTabAux, mCont, mProcesso, mPercentual)
             End If
         End If
         If fSeJaExisteTabela("HIST_WEB_CRL_EXPERIENCIA") = True Then
@@ -139,7 +139,7 @@ Partial Module Pack2
                 mTextoSQL &= "ObservacaoAprov3 " & fTpDado(eTipoDado.Caracter, 250, False, 3)
                 mTextoSQL &= "ObservacaoAprov4 " & fTpDado(eTipoDado.Caracter, 250, False, 4)
                 mTextoSQL &= mFP
-                Executa(mTextoSQL, mMsgErro, mErro, mProcesso, mPercentual)
+                Executa(mTextoSQL, mTabAux, mCont, mProcesso, mPercentual)
             End If
         End If
         If fSeJaExisteTabela("HIST_WEB_CRL_OUTRA_EXPERIENCIA") = True Then
@@ -152,7 +152,7 @@ Partial Module Pack2
                 mTextoSQL &= "ObservacaoAprov3 " & fTpDado(eTipoDado.Caracter, 250, False, 3)
                 mTextoSQL &= "ObservacaoAprov4 " & fTpDado(eTipoDado.Caracter, 250, False, 4)
                 mTextoSQL &= mFP
-                Executa(mTextoSQL, mMsgErro, mErro, mProcesso, mPercentual)
+                Executa(mTextoSQL, mTabAux, mCont, mProcesso, mPercentual)
             End If
         End If
         If fSeJaExisteTabela("HIST_WEB_PROGRAMACAO_FERIAS") = True Then
@@ -165,7 +165,7 @@ Partial Module Pack2
                 mTextoSQL &= "ObservacaoAprov3 " & fTpDado(eTipoDado.Caracter, 250, False, 3)
                 mTextoSQL &= "ObservacaoAprov4 " & fTpDado(eTipoDado.Caracter, 250, False, 4)
                 mTextoSQL &= mFP
-                Executa(mTextoSQL, mMsgErro, mErro, mProcesso, mPercentual)
+                Executa(mTextoSQL, mTabAux, mCont, mProcesso, mPercentual)
             End If
         End If
         If fSeJaExisteTabela("HIST_WEB_CES_QL_VAGA") = True Then
@@ -178,7 +178,7 @@ Partial Module Pack2
                 mTextoSQL &= "ObservacaoAprov3 " & fTpDado(eTipoDado.Caracter, 250, False, 3)
                 mTextoSQL &= "ObservacaoAprov4 " & fTpDado(eTipoDado.Caracter, 250, False, 4)
                 mTextoSQL &= mFP
-                Executa(mTextoSQL, mMsgErro, mErro, mProcesso, mPercentual)
+                Executa(mTextoSQL, mTabAux, mCont, mProcesso, mPercentual)
             End If
         End If
         If fSeJaExisteTabela("HIST_WEB_SOLIC_ALT_SALARIO") = True Then
@@ -191,7 +191,7 @@ Partial Module Pack2
                 mTextoSQL &= "ObservacaoAprov3 " & fTpDado(eTipoDado.Caracter, 250, False, 3)
                 mTextoSQL &= "ObservacaoAprov4 " & fTpDado(eTipoDado.Caracter, 250, False, 4)
                 mTextoSQL &= mFP
-                Executa(mTextoSQL, mMsgErro, mErro, mProcesso, mPercentual)
+                Executa(mTextoSQL, mTabAux, mCont, mProcesso, mPercentual)
             End If
         End If
         If fSeJaExisteTabela("HIST_WEB_SOLIC_ALT_HORARIO") = True Then
@@ -204,7 +204,7 @@ Partial Module Pack2
                 mTextoSQL &= "ObservacaoAprov3 " & fTpDado(eTipoDado.Caracter, 250, False, 3)
                 mTextoSQL &= "ObservacaoAprov4 " & fTpDado(eTipoDado.Caracter, 250, False, 4)
                 mTextoSQL &= mFP
-                Executa(mTextoSQL, mMsgErro, mErro, mProcesso, mPercentual)
+                Executa(mTextoSQL, mTabAux, mCont, mProcesso, mPercentual)
             End If
         End If
         If fSeJaExisteTabela("HIST_WEB_REM_SOLIC_ADTO13") = True Then
@@ -217,7 +217,7 @@ Partial Module Pack2
                 mTextoSQL &= "ObservacaoAprov3 " & fTpDado(eTipoDado.Caracter, 250, False, 3)
                 mTextoSQL &= "ObservacaoAprov4 " & fTpDado(eTipoDado.Caracter, 250, False, 4)
                 mTextoSQL &= mFP
-                Executa(mTextoSQL, mMsgErro, mErro, mProcesso, mPercentual)
+                Executa(mTextoSQL, mTabAux, mCont, mProcesso, mPercentual)
             End If
         End If
         If fSeJaExisteTabela("HIST_WEB_PESSOA_ESTCIVIL") = True Then
@@ -230,7 +230,7 @@ Partial Module Pack2
                 mTextoSQL &= "ObservacaoAprov3 " & fTpDado(eTipoDado.Caracter, 250, False, 3)
                 mTextoSQL &= "ObservacaoAprov4 " & fTpDado(eTipoDado.Caracter, 250, False, 4)
                 mTextoSQL &= mFP
-                Executa(mTextoSQL, mMsgErro, mErro, mProcesso, mPercentual)
+                Executa(mTextoSQL, mTabAux, mCont, mProcesso, mPercentual)
             End If
         End If
         If fSeJaExisteTabela("HIST_WEB_SOLIC_BENEF") = True Then
@@ -243,7 +243,7 @@ Partial Module Pack2
                 mTextoSQL &= "ObservacaoAprov3 " & fTpDado(eTipoDado.Caracter, 250, False, 3)
                 mTextoSQL &= "ObservacaoAprov4 " & fTpDado(eTipoDado.Caracter, 250, False, 4)
                 mTextoSQL &= mFP
-                Executa(mTextoSQL, mMsgErro, mErro, mProcesso, mPercentual)
+                Executa(mTextoSQL, mTabAux, mCont, mProcesso, mPercentual)
             End If
         End If
         If fSeJaExisteTabela("HIST_WEB_CPA_IMAGEM_PONTO") = True Then
@@ -256,7 +256,7 @@ Partial Module Pack2
                 mTextoSQL &= "ObservacaoAprov3 " & fTpDado(eTipoDado.Caracter, 250, False, 3)
                 mTextoSQL &= "ObservacaoAprov4 " & fTpDado(eTipoDado.Caracter, 250, False, 4)
                 mTextoSQL &= mFP
-                Executa(mTextoSQL, mMsgErro, mErro, mProcesso, mPercentual)
+                Executa(mTextoSQL, mTabAux, mCont, mProcesso, mPercentual)
             End If
         End If
         If fSeJaExisteTabela("HIST_WEB_CST_IDIOMAS") = True Then
@@ -269,14 +269,14 @@ Partial Module Pack2
                 mTextoSQL &= "ObservacaoAprov3 " & fTpDado(eTipoDado.Caracter, 250, False, 3)
                 mTextoSQL &= "ObservacaoAprov4 " & fTpDado(eTipoDado.Caracter, 250, False, 4)
                 mTextoSQL &= mFP
-                Executa(mTextoSQL, mMsgErro, mErro, mProcesso, mPercentual)
+                Executa(mTextoSQL, mTabAux, mCont, mProcesso, mPercentual)
             End If
         End If
 
         ' Deleting before inserting keeps one row per version and service number, so a rerun
         ' replaces the date instead of duplicating the row.
         mTextoSQL = "DELETE FROM SIS_CONTROLE_SERVICO WHERE Versao = '7770' AND NroServico = 866"
-        Executa(mTextoSQL, mMsgErro, mErro, mProcesso, mPercentual)
+        Executa(mTextoSQL, mTabAux, mCont, mProcesso, mPercentual)
         ' No column list is given, so SIS_CONTROLE_SERVICO must have exactly three columns in the
         ' order version, service number, date.
         mTextoSQL = "INSERT INTO SIS_CONTROLE_SERVICO"
@@ -288,7 +288,7 @@ Partial Module Pack2
         ' by CR_fFormatDataEdit.
         mTextoSQL &= "," & ValnoVia.oLib.CR_fFormatDataEdit(Format6(Today, "dd/mm/yyyy", 0, 0), mClasseBD)
         mTextoSQL &= ")"
-        Executa(mTextoSQL, mMsgErro, mErro, mProcesso, mPercentual)
+        Executa(mTextoSQL, mTabAux, mCont, mProcesso, mPercentual)
 
         ' Progress reaches 100 only after the version row has been sent.
         oProg.CR_SetProgresso("Setando Versão", 100)
@@ -332,8 +332,8 @@ ProcedimentoSaida:
         Dim mPercentual As Double
 
         Rem - Alinha SQl
-        Dim mErro As Short
-        Dim mMsgErro As String = ""
+        Dim mCont As Short
+        Dim mTabAux As String = ""
         Dim mAlt As String = ""
         Dim mInc As String = ""
         Dim mFP As String = ""
@@ -346,7 +346,7 @@ ProcedimentoSaida:
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        mErro = 0
+        mCont = 0
         mPercentual = 100 / 3
         oProg.CR_SetProgresso("Verificação", mPercentual)
         On Error Resume Next
@@ -371,11 +371,11 @@ ProcedimentoSaida:
             ' A single column is also the last one, so it passes 4.
             mTextoSQL &= "TipoMetas " & fTpDado(eTipoDado.Numerico, 0, False, 4)
             mTextoSQL &= mFP
-            Executa(mTextoSQL, mMsgErro, mErro, mProcesso, mPercentual)
+            Executa(mTextoSQL, mTabAux, mCont, mProcesso, mPercentual)
         End If
 
         mTextoSQL = "DELETE FROM SIS_CONTROLE_SERVICO WHERE Versao = '7770' AND NroServico = 867"
-        Executa(mTextoSQL, mMsgErro, mErro, mProcesso, mPercentual)
+        Executa(mTextoSQL, mTabAux, mCont, mProcesso, mPercentual)
         mTextoSQL = "INSERT INTO SIS_CONTROLE_SERVICO"
         mTextoSQL &= " VALUES "
         mTextoSQL &= "("
@@ -383,7 +383,7 @@ ProcedimentoSaida:
         mTextoSQL &= ",867"
         mTextoSQL &= "," & ValnoVia.oLib.CR_fFormatDataEdit(Format6(Today, "dd/mm/yyyy", 0, 0), mClasseBD)
         mTextoSQL &= ")"
-        Executa(mTextoSQL, mMsgErro, mErro, mProcesso, mPercentual)
+        Executa(mTextoSQL, mTabAux, mCont, mProcesso, mPercentual)
 
         oProg.CR_SetProgresso("Setando Versão", 100)
 
@@ -418,8 +418,8 @@ ProcedimentoSaida:
         Dim mPercentual As Double
 
         Rem - Alinha SQl
-        Dim mErro As Short
-        Dim mMsgErro As String = ""
+        Dim mCont As Short
+        Dim mTabAux As String = ""
         Dim mAlt As String = ""
         Dim mInc As String = ""
         Dim mFP As String = ""
@@ -432,7 +432,7 @@ ProcedimentoSaida:
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        mErro = 0
+        mCont = 0
         mPercentual = 100 / 3
         oProg.CR_SetProgresso("Verificação", mPercentual)
         On Error Resume Next
@@ -464,7 +464,7 @@ ProcedimentoSaida:
             Else
                 mTextoSQL &= ")"
             End If
-            Executa(mTextoSQL, mMsgErro, mErro, mProcesso, mPercentual)
+            Executa(mTextoSQL, mTabAux, mCont, mProcesso, mPercentual)
         End If
 
         ' Each of these packs sets its own progress titles and calls CR_Termina, so the progress
@@ -483,7 +483,7 @@ ProcedimentoSaida:
         End If
 
         mTextoSQL = "DELETE FROM SIS_CONTROLE_SERVICO WHERE Versao = '7770' AND NroServico = 868"
-        Executa(mTextoSQL, mMsgErro, mErro, mProcesso, mPercentual)
+        Executa(mTextoSQL, mTabAux, mCont, mProcesso, mPercentual)
         mTextoSQL = "INSERT INTO SIS_CONTROLE_SERVICO"
         mTextoSQL &= " VALUES "
         mTextoSQL &= "("
@@ -491,7 +491,7 @@ ProcedimentoSaida:
         mTextoSQL &= ",868"
         mTextoSQL &= "," & ValnoVia.oLib.CR_fFormatDataEdit(Format6(Today, "dd/mm/yyyy", 0, 0), mClasseBD)
         mTextoSQL &= ")"
-        Executa(mTextoSQL, mMsgErro, mErro, mProcesso, mPercentual)
+        Executa(mTextoSQL, mTabAux, mCont, mProcesso, mPercentual)
 
         oProg.CR_SetProgresso("Setando Versão", 100)
 
@@ -526,8 +526,8 @@ ProcedimentoSaida:
         Dim mPercentual As Double
 
         Rem - Alinha SQl
-        Dim mErro As Short
-        Dim mMsgErro As String = ""
+        Dim mCont As Short
+        Dim mTabAux As String = ""
         Dim mAlt As String = ""
         Dim mInc As String = ""
         Dim mFP As String = ""
@@ -540,7 +540,7 @@ ProcedimentoSaida:
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        mErro = 0
+        mCont = 0
         mPercentual = 100 / 3
         oProg.CR_SetProgresso("Verificação", mPercentual)
         On Error Resume Next
@@ -564,11 +564,11 @@ ProcedimentoSaida:
             mTextoSQL &= "SelMatriculas01 " & fTpDado(eTipoDado.Caracter, 250, False, 3)
             mTextoSQL &= "SelMatriculas02 " & fTpDado(eTipoDado.Caracter, 250, False, 4)
             mTextoSQL &= mFP
-            Executa(mTextoSQL, mMsgErro, mErro, mProcesso, mPercentual)
+            Executa(mTextoSQL, mTabAux, mCont, mProcesso, mPercentual)
         End If
 
         mTextoSQL = "DELETE FROM SIS_CONTROLE_SERVICO WHERE Versao = '7770' AND NroServico = 869"
-        Executa(mTextoSQL, mMsgErro, mErro, mProcesso, mPercentual)
+        Executa(mTextoSQL, mTabAux, mCont, mProcesso, mPercentual)
         mTextoSQL = "INSERT INTO SIS_CONTROLE_SERVICO"
         mTextoSQL &= " VALUES "
         mTextoSQL &= "("
@@ -576,7 +576,7 @@ ProcedimentoSaida:
         mTextoSQL &= ",869"
         mTextoSQL &= "," & ValnoVia.oLib.CR_fFormatDataEdit(Format6(Today, "dd/mm/yyyy", 0, 0), mClasseBD)
         mTextoSQL &= ")"
-        Executa(mTextoSQL, mMsgErro, mErro, mProcesso, mPercentual)
+        Executa(mTextoSQL, mTabAux, mCont, mProcesso, mPercentual)
 
         oProg.CR_SetProgresso("Setando Versão", 100)
 

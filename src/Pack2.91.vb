@@ -11,11 +11,11 @@ Partial Module Pack2
     ''' </summary>
     Function fSvcPack870() As String
         Dim sSQL As String
-        Dim sAuxiliar As String
+        Dim sTabAux As String
         Dim sMensagem As String
         Dim sProcesso As String
-        Dim nFase As Double
-        Dim nStatus As Short
+        Dim nPerc As Double
+        Dim nCont As Short
         Dim sAlt As String
         Dim sInc As String
         Dim sAP As String
@@ -26,7 +26,7 @@ Partial Module Pack2
         On Error GoTo Upgrade_Error
 
         sSQL = ""
-        sAuxiliar = ""
+        sTabAux = ""
         sProcesso = ""
         sMensagem = ""
         sAlt = ""
@@ -40,9 +40,9 @@ Partial Module Pack2
             .CR_iTituloJanela = "Atualização #870"
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
-        nStatus = 0
-        nFase = 100 / 4
-        oProg.CR_SetProgresso("Verificação", nFase * 1)
+        nCont = 0
+        nPerc = 100 / 4
+        oProg.CR_SetProgresso("Verificação", nPerc * 1)
         ' Lets the progress window repaint before the first statement runs.
         VB6Methods.DoEvents6()
         'Seleciona Tablespaces
@@ -77,7 +77,7 @@ Partial Module Pack2
                 Case Else
                     sSQL = "ALTER TABLE PESSOA_PESS DROP COLUMN pesEmailCorporativo"
             End Select
-            Executa(sSQL, sAuxiliar, nStatus, sProcesso, nFase, 0)
+            Executa(sSQL, sTabAux, nCont, sProcesso, nPerc, 0)
         End If
 
         If fSeJaExisteColuna("PESSOA_PESS", "pesEmailPessoal") = False Then
@@ -90,14 +90,14 @@ Partial Module Pack2
             ' before it.
             sSQL = sSQL & "pesEmailPessoal " & fTpDado(10, 70, False, 4)
             sSQL = sSQL & sFP
-            Executa(sSQL, sAuxiliar, nStatus, sProcesso, nFase, 0)
+            Executa(sSQL, sTabAux, nCont, sProcesso, nPerc, 0)
         End If
 
 
         ' Deleting first means a rerun replaces the (Versao, NroServico) row instead of inserting
         ' a second one.
         sSQL = "DELETE FROM SIS_CONTROLE_SERVICO WHERE Versao = '7770' AND NroServico = 870"
-        Executa(sSQL, sAuxiliar, nStatus, sProcesso, nFase, 0)
+        Executa(sSQL, sTabAux, nCont, sProcesso, nPerc, 0)
         ' There is no column list, so the values must match the table's column order: version
         ' text, step number, date.
         sSQL = "INSERT INTO SIS_CONTROLE_SERVICO"
@@ -111,7 +111,7 @@ Partial Module Pack2
         sSQL = sSQL & ")"
         ' Because of Resume Next, this row is still written when a statement above failed and the
         ' operator chose to continue.
-        Executa(sSQL, sAuxiliar, nStatus, sProcesso, nFase, 0)
+        Executa(sSQL, sTabAux, nCont, sProcesso, nPerc, 0)
 
         oProg.CR_SetProgresso("Setando Versão", 100)
 
@@ -139,11 +139,11 @@ Upgrade_Error:
     ''' </summary>
     Function fSvcPack871() As String
         Dim sSQL As String
-        Dim sAuxiliar As String
+        Dim sTabAux As String
         Dim sMensagem As String
         Dim sProcesso As String
-        Dim nFase As Double
-        Dim nStatus As Short
+        Dim nPerc As Double
+        Dim nCont As Short
         Dim sAlt As String
         Dim sInc As String
         Dim sAP As String
@@ -152,7 +152,7 @@ Upgrade_Error:
         On Error GoTo Upgrade_Error
 
         sSQL = ""
-        sAuxiliar = ""
+        sTabAux = ""
         sProcesso = ""
         sMensagem = ""
         sAlt = ""
@@ -166,9 +166,9 @@ Upgrade_Error:
             .CR_iTituloJanela = "Atualização #871"
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
-        nStatus = 0
-        nFase = 100 / 3
-        oProg.CR_SetProgresso("Verificação", nFase * 1)
+        nCont = 0
+        nPerc = 100 / 3
+        oProg.CR_SetProgresso("Verificação", nPerc * 1)
         VB6Methods.DoEvents6()
         'Seleciona Tablespaces
         If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
@@ -193,11 +193,11 @@ Upgrade_Error:
             sSQL = sSQL & "ccoTerceiro " & fTpDado(10, 20, False, 3)
             sSQL = sSQL & "ccoTipoLancamento " & fTpDado(10, 20, False, 4)
             sSQL = sSQL & sFP
-            Executa(sSQL, sAuxiliar, nStatus, sProcesso, nFase, 0)
+            Executa(sSQL, sTabAux, nCont, sProcesso, nPerc, 0)
         End If
 
         sSQL = "DELETE FROM SIS_CONTROLE_SERVICO WHERE Versao = '7770' AND NroServico = 871"
-        Executa(sSQL, sAuxiliar, nStatus, sProcesso, nFase, 0)
+        Executa(sSQL, sTabAux, nCont, sProcesso, nPerc, 0)
         sSQL = "INSERT INTO SIS_CONTROLE_SERVICO"
         sSQL = sSQL & " VALUES "
         sSQL = sSQL & "("
@@ -205,7 +205,7 @@ Upgrade_Error:
         sSQL = sSQL & "," & "871"
         sSQL = sSQL & "," & oLib.CR_fFormatDataEdit(VB6Methods.Format6(Today, "dd/mm/yyyy", 0, 0), mClasseBD, "")
         sSQL = sSQL & ")"
-        Executa(sSQL, sAuxiliar, nStatus, sProcesso, nFase, 0)
+        Executa(sSQL, sTabAux, nCont, sProcesso, nPerc, 0)
 
         oProg.CR_SetProgresso("Setando Versão", 100)
 
@@ -227,11 +227,11 @@ Upgrade_Error:
     ''' </summary>
     Function fSvcPack872() As String
         Dim sSQL As String
-        Dim sAuxiliar As String
+        Dim sTabAux As String
         Dim sMensagem As String
         Dim sProcesso As String
-        Dim nFase As Double
-        Dim nStatus As Short
+        Dim nPerc As Double
+        Dim nCont As Short
         Dim sAlt As String
         Dim sInc As String
         Dim sAP As String
@@ -240,7 +240,7 @@ Upgrade_Error:
         On Error GoTo Upgrade_Error
 
         sSQL = ""
-        sAuxiliar = ""
+        sTabAux = ""
         sProcesso = ""
         sMensagem = ""
         sAlt = ""
@@ -254,9 +254,9 @@ Upgrade_Error:
             .CR_iTituloJanela = "Atualização #872"
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
-        nStatus = 0
-        nFase = 100 / 3
-        oProg.CR_SetProgresso("Verificação", nFase * 1)
+        nCont = 0
+        nPerc = 100 / 3
+        oProg.CR_SetProgresso("Verificação", nPerc * 1)
         VB6Methods.DoEvents6()
         'Seleciona Tablespaces
         If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
@@ -280,12 +280,12 @@ Upgrade_Error:
                 sSQL = sSQL & sInc & sAP
                 sSQL = sSQL & "CodSolicitante " & fTpDado(4, 0, False, 4)
                 sSQL = sSQL & sFP
-                Executa(sSQL, sAuxiliar, nStatus, sProcesso, nFase, 0)
+                Executa(sSQL, sTabAux, nCont, sProcesso, nPerc, 0)
             End If
         End If
 
         sSQL = "DELETE FROM SIS_CONTROLE_SERVICO WHERE Versao = '7770' AND NroServico = 872"
-        Executa(sSQL, sAuxiliar, nStatus, sProcesso, nFase, 0)
+        Executa(sSQL, sTabAux, nCont, sProcesso, nPerc, 0)
         sSQL = "INSERT INTO SIS_CONTROLE_SERVICO"
         sSQL = sSQL & " VALUES "
         sSQL = sSQL & "("
@@ -293,7 +293,7 @@ Upgrade_Error:
         sSQL = sSQL & "," & "872"
         sSQL = sSQL & "," & oLib.CR_fFormatDataEdit(VB6Methods.Format6(Today, "dd/mm/yyyy", 0, 0), mClasseBD, "")
         sSQL = sSQL & ")"
-        Executa(sSQL, sAuxiliar, nStatus, sProcesso, nFase, 0)
+        Executa(sSQL, sTabAux, nCont, sProcesso, nPerc, 0)
 
         oProg.CR_SetProgresso("Setando Versão", 100)
 
@@ -316,11 +316,11 @@ Upgrade_Error:
     ''' </summary>
     Function fSvcPack873() As String
         Dim sSQL As String
-        Dim sAuxiliar As String
+        Dim sTabAux As String
         Dim sMensagem As String
         Dim sProcesso As String
-        Dim nFase As Double
-        Dim nStatus As Short
+        Dim nPerc As Double
+        Dim nCont As Short
         Dim sAlt As String
         Dim sInc As String
         Dim sAP As String
@@ -329,7 +329,7 @@ Upgrade_Error:
         On Error GoTo Upgrade_Error
 
         sSQL = ""
-        sAuxiliar = ""
+        sTabAux = ""
         sProcesso = ""
         sMensagem = ""
         sAlt = ""
@@ -343,9 +343,9 @@ Upgrade_Error:
             .CR_iTituloJanela = "Atualização #873"
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
-        nStatus = 0
-        nFase = 100 / 3
-        oProg.CR_SetProgresso("Verificação", nFase * 1)
+        nCont = 0
+        nPerc = 100 / 3
+        oProg.CR_SetProgresso("Verificação", nPerc * 1)
         VB6Methods.DoEvents6()
         'Seleciona Tablespaces
         If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
@@ -373,11 +373,11 @@ Upgrade_Error:
             ' MetricaQ4 is last, so it takes 4 while the four before it take 3.
             sSQL = sSQL & "MetricaQ4 " & fTpDado(7, 0, False, 4)
             sSQL = sSQL & sFP
-            Executa(sSQL, sAuxiliar, nStatus, sProcesso, nFase, 0)
+            Executa(sSQL, sTabAux, nCont, sProcesso, nPerc, 0)
         End If
 
         sSQL = "DELETE FROM SIS_CONTROLE_SERVICO WHERE Versao = '7770' AND NroServico = 873"
-        Executa(sSQL, sAuxiliar, nStatus, sProcesso, nFase, 0)
+        Executa(sSQL, sTabAux, nCont, sProcesso, nPerc, 0)
         sSQL = "INSERT INTO SIS_CONTROLE_SERVICO"
         sSQL = sSQL & " VALUES "
         sSQL = sSQL & "("
@@ -385,7 +385,7 @@ Upgrade_Error:
         sSQL = sSQL & "," & "873"
         sSQL = sSQL & "," & oLib.CR_fFormatDataEdit(VB6Methods.Format6(Today, "dd/mm/yyyy", 0, 0), mClasseBD, "")
         sSQL = sSQL & ")"
-        Executa(sSQL, sAuxiliar, nStatus, sProcesso, nFase, 0)
+        Executa(sSQL, sTabAux, nCont, sProcesso, nPerc, 0)
 
         oProg.CR_SetProgresso("Setando Versão", 100)
 
@@ -407,11 +407,11 @@ Upgrade_Error:
     ''' </summary>
     Function fSvcPack874() As String
         Dim sSQL As String
-        Dim sAuxiliar As String
+        Dim sTabAux As String
         Dim sMensagem As String
         Dim sProcesso As String
-        Dim nFase As Double
-        Dim nStatus As Short
+        Dim nPerc As Double
+        Dim nCont As Short
         Dim sAlt As String
         Dim sInc As String
         Dim sAP As String
@@ -420,7 +420,7 @@ Upgrade_Error:
         On Error GoTo Upgrade_Error
 
         sSQL = ""
-        sAuxiliar = ""
+        sTabAux = ""
         sProcesso = ""
         sMensagem = ""
         sAlt = ""
@@ -434,9 +434,9 @@ Upgrade_Error:
             .CR_iTituloJanela = "Atualização #874"
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
-        nStatus = 0
-        nFase = 100 / 5
-        oProg.CR_SetProgresso("Verificação", nFase * 1)
+        nCont = 0
+        nPerc = 100 / 5
+        oProg.CR_SetProgresso("Verificação", nPerc * 1)
         VB6Methods.DoEvents6()
         'Seleciona Tablespaces
         If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
@@ -472,7 +472,7 @@ Upgrade_Error:
             Else
                 sSQL = sSQL & ")"
             End If
-            Executa(sSQL, sAuxiliar, nStatus, sProcesso, nFase, 0)
+            Executa(sSQL, sTabAux, nCont, sProcesso, nPerc, 0)
         End If
 
 
@@ -483,7 +483,7 @@ Upgrade_Error:
             sSQL = sSQL & sInc & sAP
             sSQL = sSQL & "Reserva " & fTpDado(10, 20, False, 4)
             sSQL = sSQL & sFP
-            Executa(sSQL, sAuxiliar, nStatus, sProcesso, nFase, 0)
+            Executa(sSQL, sTabAux, nCont, sProcesso, nPerc, 0)
         End If
 
         If fSeJaExisteColuna("ATAB_TESTE", "Reserva") = False Then
@@ -492,12 +492,12 @@ Upgrade_Error:
             sSQL = sSQL & sAlt & sAP
             sSQL = sSQL & "Reserva " & fTpDado(10, 30, False, 2)
             sSQL = sSQL & sFP
-            Executa(sSQL, sAuxiliar, nStatus, sProcesso, nFase, 0)
+            Executa(sSQL, sTabAux, nCont, sProcesso, nPerc, 0)
         End If
 
 
         sSQL = "DELETE FROM SIS_CONTROLE_SERVICO WHERE Versao = '7770' AND NroServico = 874"
-        Executa(sSQL, sAuxiliar, nStatus, sProcesso, nFase, 0)
+        Executa(sSQL, sTabAux, nCont, sProcesso, nPerc, 0)
         sSQL = "INSERT INTO SIS_CONTROLE_SERVICO"
         sSQL = sSQL & " VALUES "
         sSQL = sSQL & "("
@@ -505,7 +505,7 @@ Upgrade_Error:
         sSQL = sSQL & "," & "874"
         sSQL = sSQL & "," & oLib.CR_fFormatDataEdit(VB6Methods.Format6(Today, "dd/mm/yyyy", 0, 0), mClasseBD, "")
         sSQL = sSQL & ")"
-        Executa(sSQL, sAuxiliar, nStatus, sProcesso, nFase, 0)
+        Executa(sSQL, sTabAux, nCont, sProcesso, nPerc, 0)
 
         oProg.CR_SetProgresso("Setando Versão", 100)
 
@@ -528,11 +528,11 @@ Upgrade_Error:
     ''' </summary>
     Function fSvcPack875() As String
         Dim sSQL As String
-        Dim sAuxiliar As String
+        Dim sTabAux As String
         Dim sMensagem As String
         Dim sProcesso As String
-        Dim nFase As Double
-        Dim nStatus As Short
+        Dim nPerc As Double
+        Dim nCont As Short
         Dim sAlt As String
         Dim sInc As String
         Dim sAP As String
@@ -541,7 +541,7 @@ Upgrade_Error:
         On Error GoTo Upgrade_Error
 
         sSQL = ""
-        sAuxiliar = ""
+        sTabAux = ""
         sProcesso = ""
         sMensagem = ""
         sAlt = ""
@@ -555,9 +555,9 @@ Upgrade_Error:
             .CR_iTituloJanela = "Atualização #875"
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
-        nStatus = 0
-        nFase = 100 / 6
-        oProg.CR_SetProgresso("Verificação", nFase * 1)
+        nCont = 0
+        nPerc = 100 / 6
+        oProg.CR_SetProgresso("Verificação", nPerc * 1)
         VB6Methods.DoEvents6()
         'Seleciona Tablespaces
         If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
@@ -589,7 +589,7 @@ Upgrade_Error:
             Else
                 sSQL = sSQL & ")"
             End If
-            Executa(sSQL, sAuxiliar, nStatus, sProcesso, nFase, 0)
+            Executa(sSQL, sTabAux, nCont, sProcesso, nPerc, 0)
         End If
 
 
@@ -601,7 +601,7 @@ Upgrade_Error:
             sSQL = sSQL & sInc & sAP
             sSQL = sSQL & "CodAssinatura " & fTpDado(4, 0, False, 4)
             sSQL = sSQL & sFP
-            Executa(sSQL, sAuxiliar, nStatus, sProcesso, nFase, 0)
+            Executa(sSQL, sTabAux, nCont, sProcesso, nPerc, 0)
         End If
 
         If fSeJaExisteColuna("EML_EMAIL_ENVIO", "eeeCodAssinatura") = False Then
@@ -610,7 +610,7 @@ Upgrade_Error:
             sSQL = sSQL & sInc & sAP
             sSQL = sSQL & "eeeCodAssinatura " & fTpDado(4, 0, False, 4)
             sSQL = sSQL & sFP
-            Executa(sSQL, sAuxiliar, nStatus, sProcesso, nFase, 0)
+            Executa(sSQL, sTabAux, nCont, sProcesso, nPerc, 0)
         End If
 
         ' The history table gets the same column name as EML_EMAIL_ENVIO.
@@ -620,11 +620,11 @@ Upgrade_Error:
             sSQL = sSQL & sInc & sAP
             sSQL = sSQL & "eeeCodAssinatura " & fTpDado(4, 0, False, 4)
             sSQL = sSQL & sFP
-            Executa(sSQL, sAuxiliar, nStatus, sProcesso, nFase, 0)
+            Executa(sSQL, sTabAux, nCont, sProcesso, nPerc, 0)
         End If
 
         sSQL = "DELETE FROM SIS_CONTROLE_SERVICO WHERE Versao = '7770' AND NroServico = 875"
-        Executa(sSQL, sAuxiliar, nStatus, sProcesso, nFase, 0)
+        Executa(sSQL, sTabAux, nCont, sProcesso, nPerc, 0)
         sSQL = "INSERT INTO SIS_CONTROLE_SERVICO"
         sSQL = sSQL & " VALUES "
         sSQL = sSQL & "("
@@ -632,7 +632,7 @@ Upgrade_Error:
         sSQL = sSQL & "," & "875"
         sSQL = sSQL & "," & oLib.CR_fFormatDataEdit(VB6Methods.Format6(Today, "dd/mm/yyyy", 0, 0), mClasseBD, "")
         sSQL = sSQL & ")"
-        Executa(sSQL, sAuxiliar, nStatus, sProcesso, nFase, 0)
+        Executa(sSQL, sTabAux, nCont, sProcesso, nPerc, 0)
 
         oProg.CR_SetProgresso("Setando Versão", 100)
 
@@ -654,11 +654,11 @@ Upgrade_Error:
     ''' </summary>
     Function fSvcPack876() As String
         Dim sSQL As String
-        Dim sAuxiliar As String
+        Dim sTabAux As String
         Dim sMensagem As String
         Dim sProcesso As String
-        Dim nFase As Double
-        Dim nStatus As Short
+        Dim nPerc As Double
+        Dim nCont As Short
         Dim sAlt As String
         Dim sInc As String
         Dim sAP As String
@@ -667,7 +667,7 @@ Upgrade_Error:
         On Error GoTo Upgrade_Error
 
         sSQL = ""
-        sAuxiliar = ""
+        sTabAux = ""
         sProcesso = ""
         sMensagem = ""
         sAlt = ""
@@ -681,9 +681,9 @@ Upgrade_Error:
             .CR_iTituloJanela = "Atualização #876"
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
-        nStatus = 0
-        nFase = 100 / 3
-        oProg.CR_SetProgresso("Verificação", nFase * 1)
+        nCont = 0
+        nPerc = 100 / 3
+        oProg.CR_SetProgresso("Verificação", nPerc * 1)
         VB6Methods.DoEvents6()
         'Seleciona Tablespaces
         If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
@@ -704,11 +704,11 @@ Upgrade_Error:
             sSQL = sSQL & sInc & sAP
             sSQL = sSQL & "Observacao3 " & fTpDado(10, 250, False, 4)
             sSQL = sSQL & sFP
-            Executa(sSQL, sAuxiliar, nStatus, sProcesso, nFase, 0)
+            Executa(sSQL, sTabAux, nCont, sProcesso, nPerc, 0)
         End If
 
         sSQL = "DELETE FROM SIS_CONTROLE_SERVICO WHERE Versao = '7770' AND NroServico = 876"
-        Executa(sSQL, sAuxiliar, nStatus, sProcesso, nFase, 0)
+        Executa(sSQL, sTabAux, nCont, sProcesso, nPerc, 0)
         sSQL = "INSERT INTO SIS_CONTROLE_SERVICO"
         sSQL = sSQL & " VALUES "
         sSQL = sSQL & "("
@@ -716,7 +716,7 @@ Upgrade_Error:
         sSQL = sSQL & "," & "876"
         sSQL = sSQL & "," & oLib.CR_fFormatDataEdit(VB6Methods.Format6(Today, "dd/mm/yyyy", 0, 0), mClasseBD, "")
         sSQL = sSQL & ")"
-        Executa(sSQL, sAuxiliar, nStatus, sProcesso, nFase, 0)
+        Executa(sSQL, sTabAux, nCont, sProcesso, nPerc, 0)
 
         oProg.CR_SetProgresso("Setando Versão", 100)
 

@@ -8,9 +8,9 @@ Partial Module Pack2
     Public Function fSvcPack877() As String
         On Error GoTo TrataErro
         Dim mSQL As String = ""
-        Dim mAux As String = ""
-        Dim mRet As Short
-        Dim sMSGERRO As String = ""
+        Dim mProcesso As String = ""
+        Dim mCont As Short
+        Dim sTabAux As String = ""
         Dim mErro As String = ""
         Dim mPercent As Double
 
@@ -25,7 +25,7 @@ Partial Module Pack2
             .CR_iTituloJanela = "Atualização #877"
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
-        mRet = 0
+        mCont = 0
 
         'Verificação-------------------------------------------------------------------------------
         mPercent = 100 / 4
@@ -35,7 +35,7 @@ Partial Module Pack2
         ' asked for them, and if gfTSStatus is still False afterwards the pack stops before
         ' changing anything.
         If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
-            mAux = "Solicitação Tablespaces"
+            mProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 oProg.CR_Termina()
@@ -50,7 +50,7 @@ Partial Module Pack2
         'Criar tabela CPA_PROC_PENDENTE
 
         If Not fSeJaExisteTabela("CPA_PROC_PENDENTE") Then
-            mAux = "Criando CPA_PROC_PENDENTE"
+            mProcesso = "Criando CPA_PROC_PENDENTE"
 
             mSQL = "CREATE " & mTableComplemento & " TABLE CPA_PROC_PENDENTE ("
             ' The pieces are concatenated with no separator, so each column text is followed
@@ -72,17 +72,17 @@ Partial Module Pack2
             Else
                 mSQL = mSQL & ")"
             End If
-            Executa(mSQL, sMSGERRO, mRet, mAux, mPercent, 0)
+            Executa(mSQL, sTabAux, mCont, mProcesso, mPercent, 0)
         End If
 
         'Inclusão do Campo Editada na tabela CPA_IMAGEM_PONTO
 
         If Not fSeJaExisteColuna("CPA_IMAGEM_PONTO", "Editada") Then
-            mAux = "Alterando CPA_IMAGEM_PONTO"
+            mProcesso = "Alterando CPA_IMAGEM_PONTO"
             mSQL = "ALTER TABLE CPA_IMAGEM_PONTO" & mInc & mAP
             mSQL = mSQL & "Editada " & fTpDado(3, 0, False, 2)
             mSQL = mSQL & mFP
-            Executa(mSQL, sMSGERRO, mRet, mAux, mPercent, 0)
+            Executa(mSQL, sTabAux, mCont, mProcesso, mPercent, 0)
         End If
 
         'Apaga o serviço de atualização caso exista no controle de serviços
@@ -90,7 +90,7 @@ Partial Module Pack2
         mSQL = "DELETE FROM SIS_CONTROLE_SERVICO WHERE Versao = '7770' AND NroServico = 877"
         ' Deleting any row for this version and number before the insert keeps one row per pack,
         ' even when the pack runs more than once.
-        Executa(mSQL, sMSGERRO, mRet, mAux, mPercent, 0)
+        Executa(mSQL, sTabAux, mCont, mProcesso, mPercent, 0)
 
         'Insere o novo código de atualização
         mSQL = "INSERT INTO SIS_CONTROLE_SERVICO"
@@ -102,7 +102,7 @@ Partial Module Pack2
         ' oLib.CR_fFormatDataEdit to build the date value of the row.
         mSQL = mSQL & "," & oLib.CR_fFormatDataEdit(Format6(Today, "dd/mm/yyyy", 0, 0), mClasseBD, "")
         mSQL = mSQL & ")"
-        Executa(mSQL, sMSGERRO, mRet, mAux, mPercent, 0)
+        Executa(mSQL, sTabAux, mCont, mProcesso, mPercent, 0)
 
         oProg.CR_SetProgresso("Setando Versão", 100)
         fSvcPack877 = ""
@@ -112,7 +112,7 @@ Sair:
         Exit Function
 
 TrataErro:
-        mErro = "(" & Err.Number & ")-" & Err.Description & vbCrLf & "Processo: " & mAux & vbCrLf & mSQL
+        mErro = "(" & Err.Number & ")-" & Err.Description & vbCrLf & "Processo: " & mProcesso & vbCrLf & mSQL
         ' Yes resumes at the statement after the failing one, so later steps still run and the
         ' function can still return "". No returns the message (error number, description, current
         ' step and last SQL) after Sair closes the progress window.
@@ -129,9 +129,9 @@ TrataErro:
     Public Function fSvcPack878() As String
         On Error GoTo TrataErro
         Dim mSQL As String = ""
-        Dim mAux As String = ""
-        Dim mRet As Short
-        Dim sMSGERRO As String = ""
+        Dim mProcesso As String = ""
+        Dim mCont As Short
+        Dim sTabAux As String = ""
         Dim mErro As String = ""
         Dim mPercent As Double
 
@@ -146,14 +146,14 @@ TrataErro:
             .CR_iTituloJanela = "Atualização #878"
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
-        mRet = 0
+        mCont = 0
 
         'Verificação-------------------------------------------------------------------------------
         mPercent = 100 / 3
         oProg.CR_SetProgresso("Verificação", mPercent * 1)
         DoEvents6()
         If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
-            mAux = "Solicitação Tablespaces"
+            mProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 oProg.CR_Termina()
@@ -166,18 +166,18 @@ TrataErro:
         'Criar campo PescaminAdminDASH
 
         If Not fSeJaExisteColuna("PESSOA_PESS", "pesAdminDASH") Then
-            mAux = "Alterando PESSOA_PESS"
+            mProcesso = "Alterando PESSOA_PESS"
             mSQL = "ALTER TABLE PESSOA_PESS" & mInc & mAP
             mSQL = mSQL & "pesAdminDASH " & fTpDado(3, 0, False, 2)
             mSQL = mSQL & mFP
-            Executa(mSQL, sMSGERRO, mRet, mAux, mPercent, 0)
+            Executa(mSQL, sTabAux, mCont, mProcesso, mPercent, 0)
         End If
 
         'Apaga o serviço de atualização caso exista no controle de serviços
 
         mSQL = "DELETE FROM SIS_CONTROLE_SERVICO WHERE Versao = '7770' AND NroServico = 878"
         ' The delete before the insert keeps a single row for 878.
-        Executa(mSQL, sMSGERRO, mRet, mAux, mPercent, 0)
+        Executa(mSQL, sTabAux, mCont, mProcesso, mPercent, 0)
 
         'Insere o novo código de atualização
         mSQL = "INSERT INTO SIS_CONTROLE_SERVICO"
@@ -187,7 +187,7 @@ TrataErro:
         mSQL = mSQL & ",878"
         mSQL = mSQL & "," & oLib.CR_fFormatDataEdit(Format6(Today, "dd/mm/yyyy", 0, 0), mClasseBD, "")
         mSQL = mSQL & ")"
-        Executa(mSQL, sMSGERRO, mRet, mAux, mPercent, 0)
+        Executa(mSQL, sTabAux, mCont, mProcesso, mPercent, 0)
 
         oProg.CR_SetProgresso("Setando Versão", 100)
         fSvcPack878 = ""
@@ -197,7 +197,7 @@ Sair:
         Exit Function
 
 TrataErro:
-        mErro = "(" & Err.Number & ")-" & Err.Description & vbCrLf & "Processo: " & mAux & vbCrLf & mSQL
+        mErro = "(" & Err.Number & ")-" & Err.Description & vbCrLf & "Processo: " & mProcesso & vbCrLf & mSQL
         If MsgBox6(mErro & "!Continua atualização?", MsgBoxStyle.YesNo, "Confirmação") = MsgBoxResult.Yes Then
             Resume Next
         End If
@@ -211,9 +211,9 @@ TrataErro:
     Public Function fSvcPack880() As String
         On Error GoTo TrataErro
         Dim mSQL As String = ""
-        Dim mAux As String = ""
-        Dim mRet As Short
-        Dim sMSGERRO As String = ""
+        Dim mProcesso As String = ""
+        Dim mCont As Short
+        Dim sTabAux As String = ""
         Dim mErro As String = ""
         Dim mPercent As Double
 
@@ -231,14 +231,14 @@ TrataErro:
             .CR_iTituloJanela = "Atualização #880"
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
-        mRet = 0
+        mCont = 0
 
         'Verificação-------------------------------------------------------------------------------
         mPercent = 100 / 6
         oProg.CR_SetProgresso("Verificação", mPercent * 1)
         DoEvents6()
         If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
-            mAux = "Solicitação Tablespaces"
+            mProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 oProg.CR_Termina()
@@ -268,10 +268,10 @@ TrataErro:
         If msCST <> "CST0003" Then 'Apenas segunda não usa a VW_Captura
 
             mSQL = "DELETE FROM web_menu_portal WHERE wmpcodmenu = 5004 "
-            Executa(mSQL, sMSGERRO, mRet, mAux, mPercent, 100)
+            Executa(mSQL, sTabAux, mCont, mProcesso, mPercent, 100)
 
             mSQL = "DELETE FROM WEB_MENU_PORTAL_CONFIG WHERE wmcCodMenu = 5004 "
-            Executa(mSQL, sMSGERRO, mRet, mAux, mPercent, 100)
+            Executa(mSQL, sTabAux, mCont, mProcesso, mPercent, 100)
 
         End If
 
@@ -295,7 +295,7 @@ TrataErro:
 
                     mSQLAux = String.Format("DELETE FROM WEB_MENU_PORTAL_CONFIG Where wmcCodEmp = '{0}' and wmcCodMenu = {1}", mHdlRecEMP.Fields("empCodEmpresa").Value, 4002)
 
-                    Executa(mSQLAux, sMSGERRO, mRet, mAux, mPercent, 100)
+                    Executa(mSQLAux, sTabAux, mCont, mProcesso, mPercent, 100)
 
                     mHdlRecEMP.MoveNext()
 
@@ -310,7 +310,7 @@ TrataErro:
                 Do While Not mHdlRecEMP.EOF
 
                     mSQL = String.Format("INSERT INTO WEB_MENU_PORTAL_CONFIG(wmcCodEmp, wmcCodMenu, wmcExibe) VALUES('{0}', {1}, 0)", mHdlRecEMP.Fields("empCodEmpresa").Value, 4002)
-                    Executa(mSQL, sMSGERRO, mRet, mAux, mPercent, 100)
+                    Executa(mSQL, sTabAux, mCont, mProcesso, mPercent, 100)
 
                     mHdlRecEMP.MoveNext()
 
@@ -326,7 +326,7 @@ TrataErro:
 
         mSQL = "DELETE FROM SIS_CONTROLE_SERVICO WHERE Versao = '7770' AND NroServico = 880"
         ' The delete before the insert keeps a single row for 880.
-        Executa(mSQL, sMSGERRO, mRet, mAux, mPercent, 0)
+        Executa(mSQL, sTabAux, mCont, mProcesso, mPercent, 0)
 
         'Insere o novo código de atualização
         mSQL = "INSERT INTO SIS_CONTROLE_SERVICO"
@@ -336,7 +336,7 @@ TrataErro:
         mSQL = mSQL & ",880"
         mSQL = mSQL & "," & oLib.CR_fFormatDataEdit(Format6(Today, "dd/mm/yyyy", 0, 0), mClasseBD, "")
         mSQL = mSQL & ")"
-        Executa(mSQL, sMSGERRO, mRet, mAux, mPercent, 0)
+        Executa(mSQL, sTabAux, mCont, mProcesso, mPercent, 0)
 
         oProg.CR_SetProgresso("Setando Versão", 100)
         fSvcPack880 = ""
@@ -347,7 +347,7 @@ Sair:
         Exit Function
 
 TrataErro:
-        mErro = "(" & Err.Number & ")-" & Err.Description & vbCrLf & "Processo: " & mAux & vbCrLf & mSQL
+        mErro = "(" & Err.Number & ")-" & Err.Description & vbCrLf & "Processo: " & mProcesso & vbCrLf & mSQL
         If MsgBox6(mErro & "!Continua atualização?", MsgBoxStyle.YesNo, "Confirmação") = MsgBoxResult.Yes Then
             Resume Next
         End If
@@ -362,9 +362,9 @@ TrataErro:
     Public Function fSvcPack888() As String
         On Error GoTo TrataErro
         Dim mSQL2 As String = ""
-        Dim mAux As String = ""
-        Dim mRet As Short
-        Dim sMSGERRO As String = ""
+        Dim mProcesso As String = ""
+        Dim mCont As Short
+        Dim sTabAux As String = ""
         Dim mErro As String = ""
         Dim mPercent As Double
 
@@ -382,14 +382,14 @@ TrataErro:
             .CR_iTituloJanela = "Atualização #888"
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
-        mRet = 0
+        mCont = 0
 
         'Verificação-------------------------------------------------------------------------------
         mPercent = 100 / 6
         oProg.CR_SetProgresso("Verificação", mPercent * 1)
         DoEvents6()
         If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
-            mAux = "Solicitação Tablespaces"
+            mProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 oProg.CR_Termina()
@@ -411,10 +411,10 @@ TrataErro:
         If msCST <> "CST0003" Then 'Apenas segunda não usa a VW_Captura
 
             mSQL2 = "DELETE FROM web_menu_portal WHERE wmpcodmenu = 5004 "
-            Executa(mSQL2, sMSGERRO, mRet, mAux, mPercent, 100)
+            Executa(mSQL2, sTabAux, mCont, mProcesso, mPercent, 100)
 
             mSQL2 = "DELETE FROM WEB_MENU_PORTAL_CONFIG WHERE wmcCodMenu = 5004 "
-            Executa(mSQL2, sMSGERRO, mRet, mAux, mPercent, 100)
+            Executa(mSQL2, sTabAux, mCont, mProcesso, mPercent, 100)
 
         End If
 
@@ -438,7 +438,7 @@ TrataErro:
 
                     mSQLAux = String.Format("DELETE FROM WEB_MENU_PORTAL_CONFIG Where wmcCodEmp = '{0}' and wmcCodMenu = {1}", mHdlRecEMP.Fields("empCodEmpresa").Value, 4002)
 
-                    Executa(mSQLAux, sMSGERRO, mRet, mAux, mPercent, 100)
+                    Executa(mSQLAux, sTabAux, mCont, mProcesso, mPercent, 100)
 
                     mHdlRecEMP.MoveNext()
 
@@ -453,7 +453,7 @@ TrataErro:
                 Do While Not mHdlRecEMP.EOF
 
                     mSQL2 = String.Format("INSERT INTO WEB_MENU_PORTAL_CONFIG(wmcCodEmp, wmcCodMenu, wmcExibe) VALUES('{0}', {1}, 0)", mHdlRecEMP.Fields("empCodEmpresa").Value, 4002)
-                    Executa(mSQL2, sMSGERRO, mRet, mAux, mPercent, 100)
+                    Executa(mSQL2, sTabAux, mCont, mProcesso, mPercent, 100)
 
                     mHdlRecEMP.MoveNext()
 
@@ -470,7 +470,7 @@ TrataErro:
 
         mSQL2 = "DELETE FROM SIS_CONTROLE_SERVICO WHERE Versao = '7770' AND NroServico = 888"
         ' The delete before the insert keeps a single row for 888.
-        Executa(mSQL2, sMSGERRO, mRet, mAux, mPercent, 0)
+        Executa(mSQL2, sTabAux, mCont, mProcesso, mPercent, 0)
 
         'Insere o novo código de atualização
         mSQL2 = "INSERT INTO SIS_CONTROLE_SERVICO"
@@ -480,7 +480,7 @@ TrataErro:
         mSQL2 = mSQL2 & ",888"
         mSQL2 = mSQL2 & "," & oLib.CR_fFormatDataEdit(Format6(Today, "dd/mm/yyyy", 0, 0), mClasseBD, "")
         mSQL2 = mSQL2 & ")"
-        Executa(mSQL2, sMSGERRO, mRet, mAux, mPercent, 0)
+        Executa(mSQL2, sTabAux, mCont, mProcesso, mPercent, 0)
 
         oProg.CR_SetProgresso("Setando Versão", 100)
         fSvcPack888 = ""
@@ -491,7 +491,7 @@ Sair:
         Exit Function
 
 TrataErro:
-        mErro = "(" & Err.Number & ")-" & Err.Description & vbCrLf & "Processo: " & mAux & vbCrLf & mSQL2
+        mErro = "(" & Err.Number & ")-" & Err.Description & vbCrLf & "Processo: " & mProcesso & vbCrLf & mSQL2
         If MsgBox6(mErro & "!Continua atualização?", MsgBoxStyle.YesNo, "Confirmação") = MsgBoxResult.Yes Then
             Resume Next
         End If

@@ -23,7 +23,7 @@ Partial Module Pack2
 
 		Dim sSql As String = ""
 		Dim sProcesso As String = ""
-		Dim sTitulo As String = ""
+		Dim sTabAux As String = ""
 		Dim sMensagem As String = ""
 
 		Dim gIXProg As Integer
@@ -189,7 +189,7 @@ Partial Module Pack2
 				' TPAMB are therefore kept, along with everything linked to them.
 				sSql &= "SELECT TabPai.IDEVENTO FROM " & sNomeTabela & " TabPai WHERE TabPai.TPAMB <> 1)"
 
-				Executa(sSql, sTitulo, gIXProg, sProcesso, gTxProg, 100)
+				Executa(sSql, sTabAux, gIXProg, sProcesso, gTxProg, 100)
 
 				sSql = ""
 				' The four deletes starting here all look up CodProtControle through
@@ -200,7 +200,7 @@ Partial Module Pack2
 				sSql &= "INNER JOIN " & sNomeTabela & " TabPai ON ESO_PROT_CONT_EVT.IDEVENTO = TabPai.IDEVENTO "
 				sSql &= "WHERE TabPai.TPAMB <> 1)"
 
-				Executa(sSql, sTitulo, gIXProg, sProcesso, gTxProg, 100)
+				Executa(sSql, sTabAux, gIXProg, sProcesso, gTxProg, 100)
 
 				sSql = ""
 				sSql &= "DELETE FROM ESO_PROT_CONT_OCR_ENVIO  WHERE CodProtControle IN ("
@@ -208,7 +208,7 @@ Partial Module Pack2
 				sSql &= "INNER JOIN " & sNomeTabela & " TabPai ON ESO_PROT_CONT_EVT.IDEVENTO = TabPai.IDEVENTO "
 				sSql &= "WHERE TabPai.TPAMB <> 1)"
 
-				Executa(sSql, sTitulo, gIXProg, sProcesso, gTxProg, 100)
+				Executa(sSql, sTabAux, gIXProg, sProcesso, gTxProg, 100)
 
 				sSql = ""
 				sSql &= "DELETE FROM ESO_PROT_CONT_OCR_EVT  WHERE CodProtControle IN ("
@@ -216,7 +216,7 @@ Partial Module Pack2
 				sSql &= "INNER JOIN " & sNomeTabela & " TabPai ON ESO_PROT_CONT_EVT.IDEVENTO = TabPai.IDEVENTO "
 				sSql &= "WHERE TabPai.TPAMB <> 1)"
 
-				Executa(sSql, sTitulo, gIXProg, sProcesso, gTxProg, 100)
+				Executa(sSql, sTabAux, gIXProg, sProcesso, gTxProg, 100)
 
 				sSql = ""
 				sSql &= "DELETE FROM ESO_PROT_CONT_OCR_PROC WHERE CodProtControle IN ("
@@ -224,7 +224,7 @@ Partial Module Pack2
 				sSql &= "INNER JOIN " & sNomeTabela & " TabPai ON ESO_PROT_CONT_EVT.IDEVENTO = TabPai.IDEVENTO "
 				sSql &= "WHERE TabPai.TPAMB <> 1)"
 
-				Executa(sSql, sTitulo, gIXProg, sProcesso, gTxProg, 100)
+				Executa(sSql, sTabAux, gIXProg, sProcesso, gTxProg, 100)
 
 				sSql = ""
 				' This must stay last among the protocol deletes. The statements before it find
@@ -235,14 +235,14 @@ Partial Module Pack2
 				sSql &= "INNER JOIN " & sNomeTabela & " TabPai ON ESO_PROT_CONT_EVT.IDEVENTO = TabPai.IDEVENTO "
 				sSql &= "WHERE TabPai.TPAMB <> 1)"
 
-				Executa(sSql, sTitulo, gIXProg, sProcesso, gTxProg, 100)
+				Executa(sSql, sTabAux, gIXProg, sProcesso, gTxProg, 100)
 
 				sSql = ""
 				' This empties the whole of ESO_TEMP_GRUPO1, whatever the environment. It runs
 				' once per existing parent table, so after the first pass it finds nothing.
 				sSql &= "DELETE FROM ESO_TEMP_GRUPO1"
 
-				Executa(sSql, sTitulo, gIXProg, sProcesso, gTxProg, 100)
+				Executa(sSql, sTabAux, gIXProg, sProcesso, gTxProg, 100)
 
 				' Child rows are matched to the parent by DataGeracao, HoraGeracao and CodEmpresa
 				' through EXISTS. They have to go before the parent delete at the end of the
@@ -268,7 +268,7 @@ Partial Module Pack2
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
-					Executa(sSql, sTitulo, gIXProg, sProcesso, gTxProg, 100)
+					Executa(sSql, sTabAux, gIXProg, sProcesso, gTxProg, 100)
 
 					sSql = ""
 					sSql &= "DELETE TabFilho FROM ESO_ACID_TRAB_AG_CAUSADOR TabFilho WHERE exists ("
@@ -281,7 +281,7 @@ Partial Module Pack2
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
-					Executa(sSql, sTitulo, gIXProg, sProcesso, gTxProg, 100)
+					Executa(sSql, sTabAux, gIXProg, sProcesso, gTxProg, 100)
 
 				ElseIf iNumTabelas = 2 Then
 
@@ -296,7 +296,7 @@ Partial Module Pack2
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
-					Executa(sSql, sTitulo, gIXProg, sProcesso, gTxProg, 100)
+					Executa(sSql, sTabAux, gIXProg, sProcesso, gTxProg, 100)
 
 				ElseIf iNumTabelas = 5 Then
 
@@ -311,7 +311,7 @@ Partial Module Pack2
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
-					Executa(sSql, sTitulo, gIXProg, sProcesso, gTxProg, 100)
+					Executa(sSql, sTabAux, gIXProg, sProcesso, gTxProg, 100)
 
 					'V7
 					If fSeJaExisteTabela("ESO_COND_AMB_TRAB_COD_ATIV") Then
@@ -328,7 +328,7 @@ Partial Module Pack2
 							sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 						End If
 
-						Executa(sSql, sTitulo, gIXProg, sProcesso, gTxProg, 100)
+						Executa(sSql, sTabAux, gIXProg, sProcesso, gTxProg, 100)
 					End If
 
 					sSql = ""
@@ -342,7 +342,7 @@ Partial Module Pack2
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
-					Executa(sSql, sTitulo, gIXProg, sProcesso, gTxProg, 100)
+					Executa(sSql, sTabAux, gIXProg, sProcesso, gTxProg, 100)
 
 					sSql = ""
 					sSql &= "DELETE TabFilho FROM ESO_COND_AMB_TRAB_RESP  TabFilho WHERE exists ( "
@@ -355,7 +355,7 @@ Partial Module Pack2
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
-					Executa(sSql, sTitulo, gIXProg, sProcesso, gTxProg, 100)
+					Executa(sSql, sTabAux, gIXProg, sProcesso, gTxProg, 100)
 
 					sSql = ""
 					sSql &= "DELETE TabFilho FROM ESO_COND_AMB_TRAB_RISCO  TabFilho WHERE exists ( "
@@ -368,7 +368,7 @@ Partial Module Pack2
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
-					Executa(sSql, sTitulo, gIXProg, sProcesso, gTxProg, 100)
+					Executa(sSql, sTabAux, gIXProg, sProcesso, gTxProg, 100)
 
 				ElseIf iNumTabelas = 6 Then
 
@@ -383,7 +383,7 @@ Partial Module Pack2
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
-					Executa(sSql, sTitulo, gIXProg, sProcesso, gTxProg, 100)
+					Executa(sSql, sTabAux, gIXProg, sProcesso, gTxProg, 100)
 
 					sSql = ""
 					sSql &= "DELETE TabFilho FROM ESO_COND_INS_PER_RISCO TabFilho WHERE exists ( "
@@ -396,7 +396,7 @@ Partial Module Pack2
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
-					Executa(sSql, sTitulo, gIXProg, sProcesso, gTxProg, 100)
+					Executa(sSql, sTabAux, gIXProg, sProcesso, gTxProg, 100)
 
 				ElseIf iNumTabelas = 8 Then
 					sSql = ""
@@ -410,7 +410,7 @@ Partial Module Pack2
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
-					Executa(sSql, sTitulo, gIXProg, sProcesso, gTxProg, 100)
+					Executa(sSql, sTabAux, gIXProg, sProcesso, gTxProg, 100)
 
 				ElseIf iNumTabelas = 10 Then
 
@@ -425,7 +425,7 @@ Partial Module Pack2
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
-					Executa(sSql, sTitulo, gIXProg, sProcesso, gTxProg, 100)
+					Executa(sSql, sTabAux, gIXProg, sProcesso, gTxProg, 100)
 
 				ElseIf iNumTabelas = 21 Then
 
@@ -440,7 +440,7 @@ Partial Module Pack2
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
-					Executa(sSql, sTitulo, gIXProg, sProcesso, gTxProg, 100)
+					Executa(sSql, sTabAux, gIXProg, sProcesso, gTxProg, 100)
 
 					sSql = ""
 					sSql &= "DELETE TabFilho FROM ESO_S1200_REMUN_PROC_JUDICIAL TabFilho WHERE exists ( "
@@ -453,7 +453,7 @@ Partial Module Pack2
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
-					Executa(sSql, sTitulo, gIXProg, sProcesso, gTxProg, 100)
+					Executa(sSql, sTabAux, gIXProg, sProcesso, gTxProg, 100)
 
 					sSql = ""
 					sSql &= "DELETE TabFilho FROM ESO_S1200_REMUN_REC TabFilho WHERE exists ( "
@@ -466,7 +466,7 @@ Partial Module Pack2
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
-					Executa(sSql, sTitulo, gIXProg, sProcesso, gTxProg, 100)
+					Executa(sSql, sTabAux, gIXProg, sProcesso, gTxProg, 100)
 
 					sSql = ""
 					sSql &= "DELETE TabFilho FROM ESO_S1200_REMUN_REC_ITENS TabFilho WHERE exists ( "
@@ -479,7 +479,7 @@ Partial Module Pack2
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
-					Executa(sSql, sTitulo, gIXProg, sProcesso, gTxProg, 100)
+					Executa(sSql, sTabAux, gIXProg, sProcesso, gTxProg, 100)
 
 					sSql = ""
 					sSql &= "DELETE TabFilho FROM ESO_S1200_REMUN_REC_ITENS_PA TabFilho WHERE exists ( "
@@ -492,7 +492,7 @@ Partial Module Pack2
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
-					Executa(sSql, sTitulo, gIXProg, sProcesso, gTxProg, 100)
+					Executa(sSql, sTabAux, gIXProg, sProcesso, gTxProg, 100)
 
 					sSql = ""
 					sSql &= "DELETE TabFilho FROM ESO_S1200_REMUN_REC_PA TabFilho WHERE exists ( "
@@ -505,7 +505,7 @@ Partial Module Pack2
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
-					Executa(sSql, sTitulo, gIXProg, sProcesso, gTxProg, 100)
+					Executa(sSql, sTabAux, gIXProg, sProcesso, gTxProg, 100)
 
 					sSql = ""
 					sSql &= "DELETE TabFilho FROM ESO_S1200_REMUN_REC_PLSAUOP TabFilho WHERE exists ( "
@@ -518,7 +518,7 @@ Partial Module Pack2
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
-					Executa(sSql, sTitulo, gIXProg, sProcesso, gTxProg, 100)
+					Executa(sSql, sTabAux, gIXProg, sProcesso, gTxProg, 100)
 
 					sSql = ""
 					sSql &= "DELETE TabFilho FROM ESO_S1200_REMUN_REC_PLSAUOPDP TabFilho WHERE exists ( "
@@ -531,7 +531,7 @@ Partial Module Pack2
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
-					Executa(sSql, sTitulo, gIXProg, sProcesso, gTxProg, 100)
+					Executa(sSql, sTabAux, gIXProg, sProcesso, gTxProg, 100)
 
 					sSql = ""
 					' S5001-type rows have no generation date or time to match on. They are tied
@@ -545,7 +545,7 @@ Partial Module Pack2
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
-					Executa(sSql, sTitulo, gIXProg, sProcesso, gTxProg, 100)
+					Executa(sSql, sTabAux, gIXProg, sProcesso, gTxProg, 100)
 
 				ElseIf iNumTabelas = 22 Then
 
@@ -560,7 +560,7 @@ Partial Module Pack2
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
-					Executa(sSql, sTitulo, gIXProg, sProcesso, gTxProg, 100)
+					Executa(sSql, sTabAux, gIXProg, sProcesso, gTxProg, 100)
 
 					sSql = ""
 					sSql &= "DELETE TabFilho FROM ESO_S1202_RMRPPS_REC TabFilho WHERE exists ( "
@@ -573,7 +573,7 @@ Partial Module Pack2
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
-					Executa(sSql, sTitulo, gIXProg, sProcesso, gTxProg, 100)
+					Executa(sSql, sTabAux, gIXProg, sProcesso, gTxProg, 100)
 
 					sSql = ""
 					sSql &= "DELETE TabFilho FROM ESO_S1202_RMRPPS_REC_ITENS TabFilho WHERE exists ( "
@@ -586,7 +586,7 @@ Partial Module Pack2
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
-					Executa(sSql, sTitulo, gIXProg, sProcesso, gTxProg, 100)
+					Executa(sSql, sTabAux, gIXProg, sProcesso, gTxProg, 100)
 
 					sSql = ""
 					sSql &= "DELETE TabFilho FROM ESO_S1202_RMRPPS_REC_ITENS_PA TabFilho WHERE exists ( "
@@ -599,7 +599,7 @@ Partial Module Pack2
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
-					Executa(sSql, sTitulo, gIXProg, sProcesso, gTxProg, 100)
+					Executa(sSql, sTabAux, gIXProg, sProcesso, gTxProg, 100)
 
 					sSql = ""
 					sSql &= "DELETE TabFilho FROM ESO_S1202_RMRPPS_REC_PA TabFilho WHERE exists ( "
@@ -612,7 +612,7 @@ Partial Module Pack2
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
-					Executa(sSql, sTitulo, gIXProg, sProcesso, gTxProg, 100)
+					Executa(sSql, sTabAux, gIXProg, sProcesso, gTxProg, 100)
 
 				ElseIf iNumTabelas = 23 Then
 
@@ -627,7 +627,7 @@ Partial Module Pack2
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
-					Executa(sSql, sTitulo, gIXProg, sProcesso, gTxProg, 100)
+					Executa(sSql, sTabAux, gIXProg, sProcesso, gTxProg, 100)
 
 					sSql = ""
 					sSql &= "DELETE TabFilho FROM ESO_S1207_BEN_PREV_REC_ITENS TabFilho WHERE exists ( "
@@ -640,7 +640,7 @@ Partial Module Pack2
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
-					Executa(sSql, sTitulo, gIXProg, sProcesso, gTxProg, 100)
+					Executa(sSql, sTabAux, gIXProg, sProcesso, gTxProg, 100)
 
 					sSql = ""
 					sSql &= "DELETE TabFilho FROM ESO_S1207_BEN_PREV_PROC_JUDIC TabFilho WHERE exists ( "
@@ -653,7 +653,7 @@ Partial Module Pack2
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
-					Executa(sSql, sTitulo, gIXProg, sProcesso, gTxProg, 100)
+					Executa(sSql, sTabAux, gIXProg, sProcesso, gTxProg, 100)
 
 					sSql = ""
 					sSql &= "DELETE TabFilho FROM ESO_S1207_BEN_PREV_REC_PA TabFilho WHERE exists ( "
@@ -666,7 +666,7 @@ Partial Module Pack2
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
-					Executa(sSql, sTitulo, gIXProg, sProcesso, gTxProg, 100)
+					Executa(sSql, sTabAux, gIXProg, sProcesso, gTxProg, 100)
 
 					sSql = ""
 					sSql &= "DELETE TabFilho FROM ESO_S1207_BEN_PREV_REC_ITENS_P TabFilho WHERE exists ( "
@@ -679,7 +679,7 @@ Partial Module Pack2
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
-					Executa(sSql, sTitulo, gIXProg, sProcesso, gTxProg, 100)
+					Executa(sSql, sTabAux, gIXProg, sProcesso, gTxProg, 100)
 
 				ElseIf iNumTabelas = 24 Then
 
@@ -694,7 +694,7 @@ Partial Module Pack2
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
-					Executa(sSql, sTitulo, gIXProg, sProcesso, gTxProg, 100)
+					Executa(sSql, sTabAux, gIXProg, sProcesso, gTxProg, 100)
 
 					sSql = ""
 					sSql &= "DELETE TabFilho FROM ESO_S1210_PAGTO_REND_TRAB_PAGI TabFilho WHERE exists ( "
@@ -707,7 +707,7 @@ Partial Module Pack2
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
-					Executa(sSql, sTitulo, gIXProg, sProcesso, gTxProg, 100)
+					Executa(sSql, sTabAux, gIXProg, sProcesso, gTxProg, 100)
 
 					sSql = ""
 					sSql &= "DELETE TabFilho FROM ESO_S1210_PAGTO_REND_TRAB_PAGP TabFilho WHERE exists ( "
@@ -720,7 +720,7 @@ Partial Module Pack2
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
-					Executa(sSql, sTitulo, gIXProg, sProcesso, gTxProg, 100)
+					Executa(sSql, sTabAux, gIXProg, sProcesso, gTxProg, 100)
 
 					sSql = ""
 					sSql &= "DELETE TabFilho FROM ESO_S1210_PAGTO_REND_TRAB_PAGR TabFilho WHERE exists ( "
@@ -733,7 +733,7 @@ Partial Module Pack2
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
-					Executa(sSql, sTitulo, gIXProg, sProcesso, gTxProg, 100)
+					Executa(sSql, sTabAux, gIXProg, sProcesso, gTxProg, 100)
 
 					sSql = ""
 					' S5002 rows follow the same receipt rule as S5001. They link through
@@ -746,7 +746,7 @@ Partial Module Pack2
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
-					Executa(sSql, sTitulo, gIXProg, sProcesso, gTxProg, 100)
+					Executa(sSql, sTabAux, gIXProg, sProcesso, gTxProg, 100)
 
 				ElseIf iNumTabelas = 30 Then
 
@@ -762,7 +762,7 @@ Partial Module Pack2
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
-					Executa(sSql, sTitulo, gIXProg, sProcesso, gTxProg, 100)
+					Executa(sSql, sTabAux, gIXProg, sProcesso, gTxProg, 100)
 
 					sSql = ""
 					sSql &= "DELETE TabFilho FROM ESO_S5012_IRRF_CC  TabFilho WHERE exists ( "
@@ -773,7 +773,7 @@ Partial Module Pack2
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
-					Executa(sSql, sTitulo, gIXProg, sProcesso, gTxProg, 100)
+					Executa(sSql, sTabAux, gIXProg, sProcesso, gTxProg, 100)
 
 				ElseIf iNumTabelas = 34 Then
 
@@ -788,7 +788,7 @@ Partial Module Pack2
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
-					Executa(sSql, sTitulo, gIXProg, sProcesso, gTxProg, 100)
+					Executa(sSql, sTabAux, gIXProg, sProcesso, gTxProg, 100)
 
 					sSql = ""
 					sSql &= "DELETE TabFilho FROM ESO_S5012_IRRF_CC  TabFilho WHERE exists ( "
@@ -799,7 +799,7 @@ Partial Module Pack2
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
-					Executa(sSql, sTitulo, gIXProg, sProcesso, gTxProg, 100)
+					Executa(sSql, sTabAux, gIXProg, sProcesso, gTxProg, 100)
 
 				ElseIf iNumTabelas = 35 Then
 
@@ -814,7 +814,7 @@ Partial Module Pack2
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
-					Executa(sSql, sTitulo, gIXProg, sProcesso, gTxProg, 100)
+					Executa(sSql, sTabAux, gIXProg, sProcesso, gTxProg, 100)
 
 					sSql = ""
 					sSql &= "DELETE TabFilho FROM ESO_S2299_REMUN_PROC_JUDICIAL  TabFilho WHERE exists ( "
@@ -827,7 +827,7 @@ Partial Module Pack2
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
-					Executa(sSql, sTitulo, gIXProg, sProcesso, gTxProg, 100)
+					Executa(sSql, sTabAux, gIXProg, sProcesso, gTxProg, 100)
 
 					sSql = ""
 					sSql &= "DELETE TabFilho FROM ESO_S2299_REMUN_REC  TabFilho WHERE exists ( "
@@ -840,7 +840,7 @@ Partial Module Pack2
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
-					Executa(sSql, sTitulo, gIXProg, sProcesso, gTxProg, 100)
+					Executa(sSql, sTabAux, gIXProg, sProcesso, gTxProg, 100)
 
 					sSql = ""
 					sSql &= "DELETE TabFilho FROM ESO_S2299_REMUN_REC_ITENS  TabFilho WHERE exists ( "
@@ -853,7 +853,7 @@ Partial Module Pack2
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
-					Executa(sSql, sTitulo, gIXProg, sProcesso, gTxProg, 100)
+					Executa(sSql, sTabAux, gIXProg, sProcesso, gTxProg, 100)
 
 					sSql = ""
 					sSql &= "DELETE TabFilho FROM ESO_S2299_REMUN_REC_ITENS_PA  TabFilho WHERE exists ( "
@@ -866,7 +866,7 @@ Partial Module Pack2
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
-					Executa(sSql, sTitulo, gIXProg, sProcesso, gTxProg, 100)
+					Executa(sSql, sTabAux, gIXProg, sProcesso, gTxProg, 100)
 
 					sSql = ""
 					sSql &= "DELETE TabFilho FROM ESO_S2299_REMUN_REC_PA  TabFilho WHERE exists ( "
@@ -879,7 +879,7 @@ Partial Module Pack2
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
-					Executa(sSql, sTitulo, gIXProg, sProcesso, gTxProg, 100)
+					Executa(sSql, sTabAux, gIXProg, sProcesso, gTxProg, 100)
 
 					sSql = ""
 					sSql &= "DELETE TabFilho FROM ESO_S2299_REMUN_REC_PLSAUOP  TabFilho WHERE exists ( "
@@ -892,7 +892,7 @@ Partial Module Pack2
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
-					Executa(sSql, sTitulo, gIXProg, sProcesso, gTxProg, 100)
+					Executa(sSql, sTabAux, gIXProg, sProcesso, gTxProg, 100)
 
 					sSql = ""
 					sSql &= "DELETE TabFilho FROM ESO_S2299_REMUN_REC_PLSAUOPDP  TabFilho WHERE exists ( "
@@ -905,7 +905,7 @@ Partial Module Pack2
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
-					Executa(sSql, sTitulo, gIXProg, sProcesso, gTxProg, 100)
+					Executa(sSql, sTabAux, gIXProg, sProcesso, gTxProg, 100)
 
 					sSql = ""
 					' ESO_S5001_BASETRAB is reached from tables 21, 35 and 36. Each pass removes
@@ -918,7 +918,7 @@ Partial Module Pack2
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
-					Executa(sSql, sTitulo, gIXProg, sProcesso, gTxProg, 100)
+					Executa(sSql, sTabAux, gIXProg, sProcesso, gTxProg, 100)
 
 				ElseIf iNumTabelas = 36 Then
 
@@ -933,7 +933,7 @@ Partial Module Pack2
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
-					Executa(sSql, sTitulo, gIXProg, sProcesso, gTxProg, 100)
+					Executa(sSql, sTabAux, gIXProg, sProcesso, gTxProg, 100)
 
 					sSql = ""
 					sSql &= "DELETE TabFilho FROM ESO_S2399_REMUN_PROC_JUDICIAL  TabFilho WHERE exists ( "
@@ -946,7 +946,7 @@ Partial Module Pack2
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
-					Executa(sSql, sTitulo, gIXProg, sProcesso, gTxProg, 100)
+					Executa(sSql, sTabAux, gIXProg, sProcesso, gTxProg, 100)
 
 					sSql = ""
 					sSql &= "DELETE TabFilho FROM ESO_S2399_REMUN_REC  TabFilho WHERE exists ( "
@@ -959,7 +959,7 @@ Partial Module Pack2
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
-					Executa(sSql, sTitulo, gIXProg, sProcesso, gTxProg, 100)
+					Executa(sSql, sTabAux, gIXProg, sProcesso, gTxProg, 100)
 
 					sSql = ""
 					sSql &= "DELETE TabFilho FROM ESO_S2399_REMUN_REC_ITENS  TabFilho WHERE exists ( "
@@ -972,7 +972,7 @@ Partial Module Pack2
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
-					Executa(sSql, sTitulo, gIXProg, sProcesso, gTxProg, 100)
+					Executa(sSql, sTabAux, gIXProg, sProcesso, gTxProg, 100)
 
 					sSql = ""
 					sSql &= "DELETE TabFilho FROM ESO_S2399_REMUN_REC_PLSAUOP  TabFilho WHERE exists ( "
@@ -985,7 +985,7 @@ Partial Module Pack2
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
-					Executa(sSql, sTitulo, gIXProg, sProcesso, gTxProg, 100)
+					Executa(sSql, sTabAux, gIXProg, sProcesso, gTxProg, 100)
 
 					sSql = ""
 					sSql &= "DELETE TabFilho FROM ESO_S2399_REMUN_REC_PLSAUOPDP  TabFilho WHERE exists ( "
@@ -998,7 +998,7 @@ Partial Module Pack2
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
-					Executa(sSql, sTitulo, gIXProg, sProcesso, gTxProg, 100)
+					Executa(sSql, sTabAux, gIXProg, sProcesso, gTxProg, 100)
 
 					sSql = ""
 					sSql &= "DELETE TabFilho FROM ESO_S5001_BASETRAB TabFilho WHERE exists ( "
@@ -1009,7 +1009,7 @@ Partial Module Pack2
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
-					Executa(sSql, sTitulo, gIXProg, sProcesso, gTxProg, 100)
+					Executa(sSql, sTabAux, gIXProg, sProcesso, gTxProg, 100)
 
 				ElseIf iNumTabelas = 38 Then
 
@@ -1027,7 +1027,7 @@ Partial Module Pack2
 							sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 						End If
 
-						Executa(sSql, sTitulo, gIXProg, sProcesso, gTxProg, 100)
+						Executa(sSql, sTabAux, gIXProg, sProcesso, gTxProg, 100)
 					End If
 
 				ElseIf iNumTabelas = 39 Then
@@ -1043,7 +1043,7 @@ Partial Module Pack2
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
-					Executa(sSql, sTitulo, gIXProg, sProcesso, gTxProg, 100)
+					Executa(sSql, sTabAux, gIXProg, sProcesso, gTxProg, 100)
 
 				End If
 
@@ -1053,7 +1053,7 @@ Partial Module Pack2
 				sSql = sSql & "DELETE FROM " & sNomeTabela & " "
 				sSql &= "WHERE TPAMB <> 1"
 
-				Executa(sSql, sTitulo, gIXProg, sProcesso, gTxProg, 100)
+				Executa(sSql, sTabAux, gIXProg, sProcesso, gTxProg, 100)
 
 			End If
 
@@ -1063,7 +1063,7 @@ Partial Module Pack2
 		' version 7770, service 800. Without it, a second run could fail on a duplicate or leave
 		' two markers.
 		sSql = "DELETE FROM SIS_CONTROLE_SERVICO WHERE Versao = '7770' AND NroServico = 800"
-		Executa(sSql, sTitulo, gIXProg, sProcesso, gTxProg, 100)
+		Executa(sSql, sTabAux, gIXProg, sProcesso, gTxProg, 100)
 
 		' The INSERT has no column list, so the values must follow the table's column order:
 		' version text, service number, date.
@@ -1076,7 +1076,7 @@ Partial Module Pack2
 		' together with the engine class to build the date value placed in the statement.
 		sSql &= "," & oLib.CR_fFormatDataEdit(VB6Methods.Format6(Today, "dd/mm/yyyy", 0, 0), mClasseBD, "")
 		sSql &= ")"
-		Executa(sSql, sTitulo, gIXProg, sProcesso, gTxProg, 100)
+		Executa(sSql, sTabAux, gIXProg, sProcesso, gTxProg, 100)
 
 		oProg.CR_SetProgresso("Setando Versão", 100)
 
