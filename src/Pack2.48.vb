@@ -14,7 +14,7 @@ Partial Module Pack2
         Dim ssql As String = ""
         Dim iPos1, iPos2 As Short
         Dim sTableName As String = ""
-        Dim sComando As String = ""
+        Dim sNomeTabela As String = ""
         Dim sMsg As String = ""
         Dim iItem As Short
         Dim dVlrItem As Double
@@ -135,8 +135,8 @@ ExecutaSQL:
                 iPos2 = InStr(ssql, "(")
                 ' The name runs from the end of the CREATE prefix up to the first "(", so it follows
                 ' the length of mTableComplemento.
-                sComando = Trim(Mid(ssql, iPos1 + Len("CREATE " & mTableComplemento & " TABLE"), iPos2 - iPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
-                sSetPermiteStrNula(sComando)
+                sNomeTabela = Trim(Mid(ssql, iPos1 + Len("CREATE " & mTableComplemento & " TABLE"), iPos2 - iPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
+                sSetPermiteStrNula(sNomeTabela)
             End If
         End If
 
@@ -169,7 +169,7 @@ ExecutaSQL:
         Dim ssql As String = ""
         Dim iPos1, iPos2 As Short
         Dim sTableName As String = ""
-        Dim sComando As String = ""
+        Dim sNomeTabela As String = ""
         Dim sMsg As String = ""
         Dim iItem As Short
         Dim dVlrItem As Double
@@ -629,8 +629,8 @@ ExecutaSQL:
             iPos1 = InStr(ssql, "CREATE " & mTableComplemento & " TABLE")
             If iPos1 > 0 Then 'Seta SET NOT NULL
                 iPos2 = InStr(ssql, "(")
-                sComando = Trim(Mid(ssql, iPos1 + Len("CREATE " & mTableComplemento & " TABLE"), iPos2 - iPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
-                sSetPermiteStrNula(sComando)
+                sNomeTabela = Trim(Mid(ssql, iPos1 + Len("CREATE " & mTableComplemento & " TABLE"), iPos2 - iPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
+                sSetPermiteStrNula(sNomeTabela)
             End If
         End If
 

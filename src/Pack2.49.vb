@@ -11,7 +11,7 @@ Partial Module Pack2
         On Error GoTo ROT_ERRO
         Dim sCmdSQL As String = ""
         Dim i, j As Short
-        Dim sLinha As String = ""
+        Dim sNomeTabela As String = ""
         Dim sStr As String = ""
         Dim sSessao As String = ""
         Dim nSeq As Short
@@ -126,8 +126,8 @@ Executa_Atualizacao:
                 j = InStr(sCmdSQL, "(")
                 ' The start follows the length of the CREATE prefix. Trim strips the surrounding
                 ' spaces.
-                sLinha = Trim(Mid$(sCmdSQL, i + Len("CREATE " & mTableComplemento & " TABLE"), j - i - Len("CREATE " & mTableComplemento & " TABLE")))
-                sSetPermiteStrNula(sLinha)
+                sNomeTabela = Trim(Mid$(sCmdSQL, i + Len("CREATE " & mTableComplemento & " TABLE"), j - i - Len("CREATE " & mTableComplemento & " TABLE")))
+                sSetPermiteStrNula(sNomeTabela)
 
             End If
         End If
@@ -154,7 +154,7 @@ Executa_Atualizacao:
         On Error GoTo ROT_ERRO
         Dim sCmdSQL As String = ""
         Dim i, j As Short
-        Dim sLinha As String = ""
+        Dim sNomeTabela As String = ""
         Dim sStr As String = ""
         Dim sSessao As String = ""
         Dim nSeq As Short
@@ -237,8 +237,8 @@ Executa_Atualizacao:
 
             If i Then
                 j = InStr(sCmdSQL, "(")
-                sLinha = Trim(Mid$(sCmdSQL, i + Len("CREATE " & mTableComplemento & " TABLE"), j - i - Len("CREATE " & mTableComplemento & " TABLE")))
-                sSetPermiteStrNula(sLinha)
+                sNomeTabela = Trim(Mid$(sCmdSQL, i + Len("CREATE " & mTableComplemento & " TABLE"), j - i - Len("CREATE " & mTableComplemento & " TABLE")))
+                sSetPermiteStrNula(sNomeTabela)
             End If
         End If
 
@@ -264,7 +264,7 @@ Executa_Atualizacao:
         On Error GoTo ROT_ERRO
         Dim sCmdSQL As String = ""
         Dim i, j As Short
-        Dim sLinha As String = ""
+        Dim sNomeTabela As String = ""
         Dim sStr As String = ""
         Dim sSessao As String = ""
         Dim nSeq As Short
@@ -340,8 +340,8 @@ Executa_Atualizacao:
 
             If i Then
                 j = InStr(sCmdSQL, "(")
-                sLinha = Trim(Mid$(sCmdSQL, i + Len("CREATE " & mTableComplemento & " TABLE"), j - i - Len("CREATE " & mTableComplemento & " TABLE")))
-                sSetPermiteStrNula(sLinha)
+                sNomeTabela = Trim(Mid$(sCmdSQL, i + Len("CREATE " & mTableComplemento & " TABLE"), j - i - Len("CREATE " & mTableComplemento & " TABLE")))
+                sSetPermiteStrNula(sNomeTabela)
             End If
         End If
 
@@ -362,7 +362,7 @@ Executa_Atualizacao:
         On Error GoTo ROT_ERRO
         Dim sCmdSQL As String = ""
         Dim i, j As Short
-        Dim sLinha As String = ""
+        Dim sNomeTabela As String = ""
         Dim sStr As String = ""
         Dim sSessao As String = ""
         Dim nSeq As Short
@@ -447,8 +447,8 @@ Executa_Atualizacao:
 
             If i Then
                 j = InStr(sCmdSQL, "(")
-                sLinha = Trim(Mid$(sCmdSQL, i + Len("CREATE " & mTableComplemento & " TABLE"), j - i - Len("CREATE " & mTableComplemento & " TABLE")))
-                sSetPermiteStrNula(sLinha)
+                sNomeTabela = Trim(Mid$(sCmdSQL, i + Len("CREATE " & mTableComplemento & " TABLE"), j - i - Len("CREATE " & mTableComplemento & " TABLE")))
+                sSetPermiteStrNula(sNomeTabela)
             End If
         End If
 
@@ -470,7 +470,7 @@ Executa_Atualizacao:
         On Error GoTo ROT_ERRO
         Dim sCmdSQL As String = ""
         Dim i, j As Short
-        Dim sLinha As String = ""
+        Dim sNomeTabela As String = ""
         Dim sStr As String = ""
         Dim sSessao As String = ""
         Dim nSeq As Short
@@ -540,8 +540,8 @@ Executa_Atualizacao:
 
             If i Then
                 j = InStr(sCmdSQL, "(")
-                sLinha = Trim(Mid$(sCmdSQL, i + Len("CREATE " & mTableComplemento & " TABLE"), j - i - Len("CREATE " & mTableComplemento & " TABLE")))
-                sSetPermiteStrNula(sLinha)
+                sNomeTabela = Trim(Mid$(sCmdSQL, i + Len("CREATE " & mTableComplemento & " TABLE"), j - i - Len("CREATE " & mTableComplemento & " TABLE")))
+                sSetPermiteStrNula(sNomeTabela)
             End If
         End If
 

@@ -8,7 +8,7 @@ Partial Module Pack2
     ''' </summary>
     Function fSvcPack743() As String
         Dim mTitulo As String = ""
-        Dim mPos, mTotChar As Short
+        Dim mPos, mPosFim As Short
         Dim mTexto As String = ""
         Dim mTableName As String = ""
         Dim mSQL As String
@@ -543,10 +543,10 @@ Pulo:
         If mClasseBD = 0 Then
             mPos = InStr(mSQL, "CREATE " & mTableComplemento & " TABLE")
             If mPos <> 0 Then
-                mTotChar = InStr(mSQL, "(")
+                mPosFim = InStr(mSQL, "(")
                 ' The name is cut between the end of the CREATE prefix and the first parenthesis,
                 ' then trimmed.
-                mTableName = Trim(Mid(mSQL, mPos + Len("CREATE " & mTableComplemento & " TABLE"), mTotChar - mPos - Len("CREATE " & mTableComplemento & " TABLE")))
+                mTableName = Trim(Mid(mSQL, mPos + Len("CREATE " & mTableComplemento & " TABLE"), mPosFim - mPos - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(mTableName)
             End If
         End If

@@ -23,7 +23,7 @@ Partial Module Pack2
 		Dim mPilhaRetorno As Stack(Of Int32) = New Stack(Of Int32)
 		On Error GoTo ErrorHandler
 		
-		Dim S As String = ""
+		Dim mNomeTabela As String = ""
 		
 		Dim n, mPosTabela As Short
 		Dim mTabela As String = ""
@@ -192,8 +192,8 @@ ExecutaComandosSQL:
 			n = InStr(mTabela, "CREATE " & mTableComplemento & " TABLE")
 			If n Then
 				mPosTabela = InStr(mTabela, "(")
-				S = Trim(Mid(mTabela, n + Len("CREATE " & mTableComplemento & " TABLE"), mPosTabela - n - Len("CREATE " & mTableComplemento & " TABLE")))
-				Call sSetPermiteStrNula(S)
+				mNomeTabela = Trim(Mid(mTabela, n + Len("CREATE " & mTableComplemento & " TABLE"), mPosTabela - n - Len("CREATE " & mTableComplemento & " TABLE")))
+				Call sSetPermiteStrNula(mNomeTabela)
 			End If
 		End If
 		
@@ -251,7 +251,7 @@ Termina:
 		Dim mPilhaRetorno As Stack(Of Int32) = New Stack(Of Int32)
 		On Error GoTo ErrorHandler
 		
-		Dim S As String = ""
+		Dim mNomeTabela As String = ""
 		
 		Dim n, mPosTabela As Short
 		Dim mTabela As String = ""
@@ -321,8 +321,8 @@ ExecutaComandosSQL:
             n = InStr(mTabela, "CREATE " & mTableComplemento & " TABLE")
             If n Then
                 mPosTabela = InStr(mTabela, "(")
-                S = Trim(Mid(mTabela, n + Len("CREATE " & mTableComplemento & " TABLE"), mPosTabela - n - Len("CREATE " & mTableComplemento & " TABLE")))
-                Call sSetPermiteStrNula(S)
+                mNomeTabela = Trim(Mid(mTabela, n + Len("CREATE " & mTableComplemento & " TABLE"), mPosTabela - n - Len("CREATE " & mTableComplemento & " TABLE")))
+                Call sSetPermiteStrNula(mNomeTabela)
             End If
         End If
 
@@ -359,7 +359,7 @@ Termina:
         Dim mPilhaRetorno As Stack(Of Int32) = New Stack(Of Int32)
         On Error GoTo ErrorHandler
 
-        Dim S As String = ""
+        Dim mNomeTabela As String = ""
 
         Dim n, mPosTabela As Short
         Dim mTabela As String = ""
@@ -444,8 +444,8 @@ ExecutaComandosSQL:
             n = InStr(mTabela, "CREATE " & mTableComplemento & " TABLE")
             If n Then
                 mPosTabela = InStr(mTabela, "(")
-                S = Trim(Mid(mTabela, n + Len("CREATE " & mTableComplemento & " TABLE"), mPosTabela - n - Len("CREATE " & mTableComplemento & " TABLE")))
-                Call sSetPermiteStrNula(S)
+                mNomeTabela = Trim(Mid(mTabela, n + Len("CREATE " & mTableComplemento & " TABLE"), mPosTabela - n - Len("CREATE " & mTableComplemento & " TABLE")))
+                Call sSetPermiteStrNula(mNomeTabela)
             End If
         End If
 
@@ -487,7 +487,7 @@ Termina:
 		Dim mPilhaRetorno As Stack(Of Int32) = New Stack(Of Int32)
 		On Error GoTo ErrorHandler
 		
-		Dim S As String = ""
+		Dim mNomeTabela As String = ""
 		
 		Dim n, mPosTabela As Short
 		Dim mTabela As String = ""
@@ -549,8 +549,8 @@ ExecutaComandosSQL:
             n = InStr(mTabela, "CREATE " & mTableComplemento & " TABLE")
             If n Then
                 mPosTabela = InStr(mTabela, "(")
-                S = Trim(Mid(mTabela, n + Len("CREATE " & mTableComplemento & " TABLE"), mPosTabela - n - Len("CREATE " & mTableComplemento & " TABLE")))
-                Call sSetPermiteStrNula(S)
+                mNomeTabela = Trim(Mid(mTabela, n + Len("CREATE " & mTableComplemento & " TABLE"), mPosTabela - n - Len("CREATE " & mTableComplemento & " TABLE")))
+                Call sSetPermiteStrNula(mNomeTabela)
             End If
         End If
 

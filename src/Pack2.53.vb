@@ -15,7 +15,7 @@ Partial Module Pack2
         Dim I As Short, mDummy As Short
         Dim mProcesso As String
         Dim mMsg As String = ""
-        Dim mPKConstraint As String = ""
+        Dim mNomeTabela As String = ""
         Dim mContador As Short
         Dim mPercProg As Double
         Dim mInc As String = ""
@@ -392,9 +392,9 @@ ExecutaSQL:
             If mDummy Then
                 I = InStr(mUltimoSQL, "(")
                 ' pega só o nome da tabela
-                mPKConstraint = Trim(Mid(mUltimoSQL, mDummy + Len("CREATE " & mTableComplemento & " TABLE"), I - mDummy - Len("CREATE " & mTableComplemento & " TABLE")))
+                mNomeTabela = Trim(Mid(mUltimoSQL, mDummy + Len("CREATE " & mTableComplemento & " TABLE"), I - mDummy - Len("CREATE " & mTableComplemento & " TABLE")))
 
-                Call sSetPermiteStrNula(mPKConstraint)
+                Call sSetPermiteStrNula(mNomeTabela)
             End If
         End If
 

@@ -12,7 +12,7 @@ Imports VBLibrary.VB6Methods
 Partial Module Pack2
     Public Function fSvcPack763() As String
         Dim mSQL As String = ""
-        Dim NumErro As Short
+        Dim PosIni As Short
         Dim Pos As Short
         Dim mProcesso As String = ""
         Dim mMsg As String = ""
@@ -388,7 +388,7 @@ Partial Module Pack2
         'Atualizando Tipo de Dependente eSocial
         mProcesso = "Atualizando Tipo de Dependente eSocial"
         ' Runs whether or not any schema step executed, and always after all of them.
-        NumErro = oProg.CR_SetProgresso(mProcesso, pp * k)
+        PosIni = oProg.CR_SetProgresso(mProcesso, pp * k)
         mMsgErro = ""
         If Not fAtualizaTipoDependESoclialV23() AndAlso mMsgErro <> "" Then
             sReturn = mMsgErro
@@ -425,18 +425,18 @@ Monta_SQL:
         ' sSetPermiteStrNula. ALTER, DROP and CREATE INDEX statements are not matched here.
         If mClasseBD = 0 Then
             'Access...
-            NumErro = InStr(mSQL, "CREATE " & mTableComplemento & " TABLE")
-            ' NumErro is reused here as the position of the CREATE text; 0 means not found.
-            If NumErro Then
+            PosIni = InStr(mSQL, "CREATE " & mTableComplemento & " TABLE")
+            ' PosIni is reused here as the position of the CREATE text; 0 means not found.
+            If PosIni Then
                 Pos = InStr(mSQL, "(")
-                mTabela = Trim(Mid(mSQL, NumErro + Len("CREATE " & mTableComplemento & " TABLE"), Pos - NumErro - Len("CREATE " & mTableComplemento & " TABLE")))
+                mTabela = Trim(Mid(mSQL, PosIni + Len("CREATE " & mTableComplemento & " TABLE"), Pos - PosIni - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(mTabela)
             End If
         End If
         ' pp counts executed statements. With k = 100 / 17, the value reaches 100 only when all
         ' 17 statements run.
         pp = pp + 1
-        NumErro = oProg.CR_SetProgresso(mProcesso, pp * k)
+        PosIni = oProg.CR_SetProgresso(mProcesso, pp * k)
         DoEvents6()
         ' A jump to Monta_SQL without a pushed code has nowhere to return to, so it is raised as
         ' an error and goes to ErrFim.

@@ -13,10 +13,10 @@ Partial Module Pack2
         Dim stack As New Stack(Of Integer)()
         On Error GoTo TrataErro
 
-        Dim iResp As Short
+        Dim iPosFim As Short
         Dim sSQL As String = ""
-        Dim Cont As Short
-        Dim sProeTipo As String = ""
+        Dim iPosIni As Short
+        Dim sNomeTabela As String = ""
         Dim sProcesso As String = ""
         Dim sMsg As String = ""
         Dim Indice As Short
@@ -422,16 +422,16 @@ EXECUTA:
         ' Only CREATE TABLE statements on mClasseBD = 0 reach sSetPermiteStrNula. ALTER, index and
         ' UPDATE statements skip it.
         If mClasseBD = 0 Then
-            Cont = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
-            If Cont Then
-                iResp = InStr(sSQL, "(")
-                sProeTipo = Trim(Mid(sSQL, Cont + Len("CREATE " & mTableComplemento & " TABLE"), iResp - Cont - Len("CREATE " & mTableComplemento & " TABLE")))
-                Call sSetPermiteStrNula(sProeTipo)
+            iPosIni = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
+            If iPosIni Then
+                iPosFim = InStr(sSQL, "(")
+                sNomeTabela = Trim(Mid(sSQL, iPosIni + Len("CREATE " & mTableComplemento & " TABLE"), iPosFim - iPosIni - Len("CREATE " & mTableComplemento & " TABLE")))
+                Call sSetPermiteStrNula(sNomeTabela)
             End If
         End If
 
         Indice = Indice + 1
-        Cont = CRRotinas.oProg.CR_SetProgresso(sProcesso, Indice * Vl_Perc)
+        iPosIni = CRRotinas.oProg.CR_SetProgresso(sProcesso, Indice * Vl_Perc)
         VBLibrary.VB6Methods.DoEvents6()
 
         ' Every path into COMANDO pushes exactly one number first, and it is popped here before

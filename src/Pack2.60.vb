@@ -19,7 +19,7 @@ Partial Module Pack2
         Dim iPosIni As Short
         Dim iPosFim As Short
         Dim sTabela As String = ""
-        Dim sPKOld As String = ""
+        Dim sNomeTabela As String = ""
         Dim sMsg As String = ""
         Dim iProcessoAtual As Short
 
@@ -165,7 +165,7 @@ TrataErro:
         Dim iPosIni As Short
         Dim iPosFim As Short
         Dim sTabela As String = ""
-        Dim sPKOld As String = ""
+        Dim sNomeTabela As String = ""
         Dim sMsg As String = ""
         Dim iProcessoAtual As Short
 
@@ -368,8 +368,8 @@ Continua:
             iPosIni = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iPosIni Then
                 iPosFim = InStr(sSQL, "(")
-                sPKOld = Trim(Mid(sSQL, iPosIni + Len("CREATE " & mTableComplemento & " TABLE"), iPosFim - iPosIni - Len("CREATE " & mTableComplemento & " TABLE")))
-                sSetPermiteStrNula(sPKOld)
+                sNomeTabela = Trim(Mid(sSQL, iPosIni + Len("CREATE " & mTableComplemento & " TABLE"), iPosFim - iPosIni - Len("CREATE " & mTableComplemento & " TABLE")))
+                sSetPermiteStrNula(sNomeTabela)
             End If
         End If
 

@@ -15,7 +15,7 @@ Partial Module Pack2
         Dim rsCadCodDetAssunto As ADODB.Recordset
         Dim sProcesso As String = ""
         Dim iPos1, iPos2 As Int16
-        Dim sBackupNomeTab As String = ""
+        Dim sNomeTabela As String = ""
 
         ' The progress window cannot be interrupted, so every row is processed unless an error is
         ' answered with No.
@@ -320,8 +320,8 @@ TrataErro:
             iPos1 = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iPos1 <> 0 Then
                 iPos2 = InStr(sSQL, "(")
-                sBackupNomeTab = Trim(Mid(sSQL, iPos1 + Len("CREATE " & mTableComplemento & " TABLE"), iPos2 - iPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
-                sSetPermiteStrNula(sBackupNomeTab)
+                sNomeTabela = Trim(Mid(sSQL, iPos1 + Len("CREATE " & mTableComplemento & " TABLE"), iPos2 - iPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
+                sSetPermiteStrNula(sNomeTabela)
             End If
         End If
 
@@ -350,7 +350,7 @@ TrataErro:
         Dim sSQL As String = ""
         Dim sProcesso As String = ""
         Dim iPos1, iPos2 As Int16
-        Dim sBackupNomeTab As String = ""
+        Dim sNomeTabela As String = ""
         Dim sLogErro As String = ""
         Dim sInc As String = ""
         Dim sAlt As String = ""
@@ -443,8 +443,8 @@ sb_Executa:
             iPos1 = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iPos1 <> 0 Then
                 iPos2 = InStr(sSQL, "(")
-                sBackupNomeTab = Trim(Mid(sSQL, iPos1 + Len("CREATE " & mTableComplemento & " TABLE"), iPos2 - iPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
-                sSetPermiteStrNula(sBackupNomeTab)
+                sNomeTabela = Trim(Mid(sSQL, iPos1 + Len("CREATE " & mTableComplemento & " TABLE"), iPos2 - iPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
+                sSetPermiteStrNula(sNomeTabela)
             End If
         End If
 

@@ -17,7 +17,7 @@ Partial Module Pack2
         On Error GoTo TrataErro
         Dim sSQL As String
         Dim Msg As String
-        Dim Topico As String
+        Dim sTabela As String
         Dim PosIni As Short
         Dim PosFim As Short
         Dim NomeTabela As String
@@ -2006,8 +2006,8 @@ ExcluiRegistros:
             If PosIni Then
                 '       Verifica nome tabela
                 PosFim = InStr(sSQL, "(")
-                Topico = Trim(Mid(sSQL, PosIni + Len("CREATE " & mTableComplemento & " TABLE"), PosFim - PosIni - Len("CREATE " & mTableComplemento & " TABLE")))
-                Call sSetPermiteStrNula(Topico)
+                sTabela = Trim(Mid(sSQL, PosIni + Len("CREATE " & mTableComplemento & " TABLE"), PosFim - PosIni - Len("CREATE " & mTableComplemento & " TABLE")))
+                Call sSetPermiteStrNula(sTabela)
             End If
         End If
         ' StatusIncremento is an Integer, so it keeps counting well past 32,767 executed

@@ -14,7 +14,7 @@ Partial Module Pack2
 		
 		Dim lSQL As String = ""
 		Dim lInStr As Short
-		Dim lInStrPK As Short
+		Dim lInStrParentese As Short
 		Dim lTitulo As String = ""
 		Dim xNomeTabela As String = ""
 		Dim lErro As String = ""
@@ -109,8 +109,8 @@ Chama_SQL:
 		If mClasseBD = 0 Then
 			lInStr = InStr(lSQL, "CREATE " & mTableComplemento & " TABLE")
 			If lInStr <> 0 Then
-				lInStrPK = InStr(lSQL, "(")
-				xNomeTabela = Trim(Mid(lSQL, lInStr + Len("CREATE " & mTableComplemento & " TABLE"), lInStrPK - lInStr - Len("CREATE " & mTableComplemento & " TABLE")))
+				lInStrParentese = InStr(lSQL, "(")
+				xNomeTabela = Trim(Mid(lSQL, lInStr + Len("CREATE " & mTableComplemento & " TABLE"), lInStrParentese - lInStr - Len("CREATE " & mTableComplemento & " TABLE")))
 				sSetPermiteStrNula(xNomeTabela)
 			End If
 		End If
@@ -141,7 +141,7 @@ Chama_SQL:
 		
 		Dim lSQL As String = ""
 		Dim lInStr As Short
-		Dim lInStrPK As Short
+		Dim lInStrParentese As Short
 		Dim lTitulo As String = ""
 		Dim xNomeTabela As String = ""
 		Dim lErro As String = ""
@@ -284,8 +284,8 @@ Chama_SQL:
 		If mClasseBD = 0 Then
 			lInStr = InStr(lSQL, "CREATE " & mTableComplemento & " TABLE")
 			If lInStr <> 0 Then
-				lInStrPK = InStr(lSQL, "(")
-				xNomeTabela = Trim(Mid(lSQL, lInStr + Len("CREATE " & mTableComplemento & " TABLE"), lInStrPK - lInStr - Len("CREATE " & mTableComplemento & " TABLE")))
+				lInStrParentese = InStr(lSQL, "(")
+				xNomeTabela = Trim(Mid(lSQL, lInStr + Len("CREATE " & mTableComplemento & " TABLE"), lInStrParentese - lInStr - Len("CREATE " & mTableComplemento & " TABLE")))
 				sSetPermiteStrNula(xNomeTabela)
 			End If
 		End If

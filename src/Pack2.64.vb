@@ -30,8 +30,8 @@ Partial Module Pack2
     ''' </summary>
     Function fSvcPack776() As String
         Dim lsSQL As String
-        Dim lNdxEDB As Short
-        Dim lNdxABC As Short
+        Dim lPosFim As Short
+        Dim lPosIni As Short
         Dim lsErro As String
         Dim lsProcesso As String
         Dim Tabelas As New Stack(Of Integer)
@@ -445,10 +445,10 @@ ExecutaComando:
         ' Only a CREATE statement contains the searched text. For DROP, InStr returns 0 and the
         ' block is skipped. The table name is cut from the text before the first "(".
         If mClasseBD = 0 Then
-            lNdxABC = InStr(lsSQL, "CREATE " & mTableComplemento & " TABLE")
-            If lNdxABC Then
-                lNdxEDB = InStr(lsSQL, "(")
-                lsTable = Trim$(Mid$(lsSQL, lNdxABC + Len("CREATE " & mTableComplemento & " TABLE"), lNdxEDB - lNdxABC - Len("CREATE " & mTableComplemento & " TABLE")))
+            lPosIni = InStr(lsSQL, "CREATE " & mTableComplemento & " TABLE")
+            If lPosIni Then
+                lPosFim = InStr(lsSQL, "(")
+                lsTable = Trim$(Mid$(lsSQL, lPosIni + Len("CREATE " & mTableComplemento & " TABLE"), lPosFim - lPosIni - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(lsTable)
             End If
         End If
@@ -457,7 +457,7 @@ ExecutaComando:
         mCont = mCont + 1
         ' Each executed statement adds mPercent (100 / 7) to the value sent, so the value stays
         ' within 100.
-        lNdxABC = oProg.CR_SetProgresso(lsProcesso, CShort(mCont * mPercent))
+        lPosIni = oProg.CR_SetProgresso(lsProcesso, CShort(mCont * mPercent))
 
         DoEvents6()
 
@@ -519,8 +519,8 @@ verifica_Erro:
     ''' </summary>
     Function fSvcPack777() As String
         Dim lsSQL As String
-        Dim lNdxEDB As Short
-        Dim lNdxABC As Short
+        Dim lPosFim As Short
+        Dim lPosIni As Short
         Dim lsErro As String
         Dim lsProcesso As String
         Dim Tabelas As New Stack(Of Integer)
@@ -609,17 +609,17 @@ fSvcPack777F:
         mHdlADO.Execute(lsSQL)
 
         If mClasseBD = 0 Then
-            lNdxABC = InStr(lsSQL, "CREATE " & mTableComplemento & " TABLE")
-            If lNdxABC Then
-                lNdxEDB = InStr(lsSQL, "(")
-                lsTable = Trim$(Mid$(lsSQL, lNdxABC + Len("CREATE " & mTableComplemento & " TABLE"), lNdxEDB - lNdxABC - Len("CREATE " & mTableComplemento & " TABLE")))
+            lPosIni = InStr(lsSQL, "CREATE " & mTableComplemento & " TABLE")
+            If lPosIni Then
+                lPosFim = InStr(lsSQL, "(")
+                lsTable = Trim$(Mid$(lsSQL, lPosIni + Len("CREATE " & mTableComplemento & " TABLE"), lPosFim - lPosIni - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(lsTable)
             End If
         End If
 
         'Incremento do progresso
         mCont = mCont + 1
-        lNdxABC = oProg.CR_SetProgresso(lsProcesso, CShort(mCont * mPercent))
+        lPosIni = oProg.CR_SetProgresso(lsProcesso, CShort(mCont * mPercent))
 
         DoEvents6()
 
@@ -662,8 +662,8 @@ verifica_Erro:
     ''' </summary>
     Function fSvcPack778() As String
         Dim lsSQL As String
-        Dim lNdxEDB As Short
-        Dim lNdxABC As Short
+        Dim lPosFim As Short
+        Dim lPosIni As Short
         Dim lsErro As String
         Dim lsProcesso As String
         Dim Tabelas As New Stack(Of Integer)
@@ -744,17 +744,17 @@ fSvcPack778F:
         mHdlADO.Execute(lsSQL)
 
         If mClasseBD = 0 Then
-            lNdxABC = InStr(lsSQL, "CREATE " & mTableComplemento & " TABLE")
-            If lNdxABC Then
-                lNdxEDB = InStr(lsSQL, "(")
-                lsTable = Trim$(Mid$(lsSQL, lNdxABC + Len("CREATE " & mTableComplemento & " TABLE"), lNdxEDB - lNdxABC - Len("CREATE " & mTableComplemento & " TABLE")))
+            lPosIni = InStr(lsSQL, "CREATE " & mTableComplemento & " TABLE")
+            If lPosIni Then
+                lPosFim = InStr(lsSQL, "(")
+                lsTable = Trim$(Mid$(lsSQL, lPosIni + Len("CREATE " & mTableComplemento & " TABLE"), lPosFim - lPosIni - Len("CREATE " & mTableComplemento & " TABLE")))
                 Call sSetPermiteStrNula(lsTable)
             End If
         End If
 
         'Incremento do progresso
         mCont = mCont + 1
-        lNdxABC = oProg.CR_SetProgresso(lsProcesso, CShort(mCont * mPercent))
+        lPosIni = oProg.CR_SetProgresso(lsProcesso, CShort(mCont * mPercent))
 
         DoEvents6()
 

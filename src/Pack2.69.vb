@@ -18,7 +18,7 @@ Partial Module Pack2
         Dim iInicio As Short
         Dim iFim As Short
         Dim sStr As String = ""
-        Dim sStr2 As String = ""
+        Dim sNomeTabela As String = ""
         Dim sCmd As String = ""
         Dim iPercent As Short
         Dim iValor As Double
@@ -218,8 +218,8 @@ NoResume:
             iInicio = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iInicio Then
                 iFim = InStr(sSQL, "(")
-                sStr2 = Trim(Mid(sSQL, iInicio + Len("CREATE " & mTableComplemento & " TABLE"), iFim - iInicio - Len("CREATE " & mTableComplemento & " TABLE")))
-                sSetPermiteStrNula(sStr2)
+                sNomeTabela = Trim(Mid(sSQL, iInicio + Len("CREATE " & mTableComplemento & " TABLE"), iFim - iInicio - Len("CREATE " & mTableComplemento & " TABLE")))
+                sSetPermiteStrNula(sNomeTabela)
             End If
         End If
 

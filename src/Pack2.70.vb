@@ -25,7 +25,7 @@ Partial Module Pack2
 		' exceptions are the run of RUBRICA_ESOCIAL_PROCESSOS statements, the tpBenef statement
 		' and the control row, which run again every time.
 		Dim sSQL As String
-		Dim sSQLOracle As String
+		Dim sNomeTabela As String
 		Dim sAlt As String
 		Dim sInc As String
 		Dim sFP As String
@@ -40,10 +40,10 @@ Partial Module Pack2
         ' the end.
         Dim PilhaRetorno As New Stack(Of Integer)
 		
-		' iTam and iPos are used only inside TrataExecSQL. iTam also receives the return value of
+		' iPosIni and iPos are used only inside TrataExecSQL. iPosIni also receives the return value of
 		' CR_SetProgresso there.
 		Dim iPos As Short
-		Dim iTam As Short
+		Dim iPosIni As Short
         Dim iCont As Short
 
         ' This is the progress step size, 100 / 84. After the nth executed statement the position
@@ -56,7 +56,7 @@ Partial Module Pack2
 		On Error GoTo TrataErro
 		
 		sSQL = ""
-		sSQLOracle = ""
+		sNomeTabela = ""
 		sAlt = ""
 		sInc = ""
 		sFP = ""
@@ -1465,15 +1465,15 @@ TrataExecSQL:
         mHdlADO.Execute(sSQL)
 
         ' This runs only when mClasseBD is 0 and the statement is a CREATE TABLE built in this
-        ' function. Those statements begin with the searched text, so iTam is 1 on a match. The
+        ' function. Those statements begin with the searched text, so iPosIni is 1 on a match. The
         ' text between the end of that prefix and the first "(" is trimmed and passed to
         ' sSetPermiteStrNula. ALTER, DROP, DELETE and INSERT statements never reach that call.
         If mClasseBD = 0 Then
-            iTam = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
-            If iTam <> 0 Then
+            iPosIni = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
+            If iPosIni <> 0 Then
                 iPos = InStr(sSQL, "(")
-                sSQLOracle = Trim(Mid(sSQL, iTam + Len("CREATE " & mTableComplemento & " TABLE"), iPos - iTam - Len("CREATE " & mTableComplemento & " TABLE")))
-                sSetPermiteStrNula(sSQLOracle)
+                sNomeTabela = Trim(Mid(sSQL, iPosIni + Len("CREATE " & mTableComplemento & " TABLE"), iPos - iPosIni - Len("CREATE " & mTableComplemento & " TABLE")))
+                sSetPermiteStrNula(sNomeTabela)
             End If
         End If
 
@@ -1481,9 +1481,9 @@ TrataExecSQL:
         ' chose to continue past.
         iCont = iCont + 1
 
-        ' iTam's earlier value is no longer needed at this point, so the progress return
+        ' iPosIni's earlier value is no longer needed at this point, so the progress return
         ' overwrites it.
-        iTam = oProg.CR_SetProgresso(sProcesso, dProgresso * iCont)
+        iPosIni = oProg.CR_SetProgresso(sProcesso, dProgresso * iCont)
 
         DoEvents6()
 

@@ -17,7 +17,7 @@ Partial Module Pack2
         Dim mi1 As Short
         Dim mi2 As Short
         Dim mTabela As String = ""
-        Dim mCampo As String = ""
+        Dim mNomeTabela As String = ""
         Dim mMsgErro As String = ""
         Dim miProg As Short
         Dim mr1 As Double
@@ -164,8 +164,8 @@ ExecutaSQL:
             mi1 = InStr(mSQL, ("CREATE " & mTableComplemento & " TABLE"))
             If mi1 Then
                 mi2 = InStr(mSQL, "(")
-                mCampo = Trim(Mid(mSQL, mi1 + Len("CREATE " & mTableComplemento & " TABLE"), mi2 - mi1 - Len("CREATE " & mTableComplemento & " TABLE")))
-                sSetPermiteStrNula(mCampo)
+                mNomeTabela = Trim(Mid(mSQL, mi1 + Len("CREATE " & mTableComplemento & " TABLE"), mi2 - mi1 - Len("CREATE " & mTableComplemento & " TABLE")))
+                sSetPermiteStrNula(mNomeTabela)
             End If
         End If
 
@@ -201,7 +201,7 @@ ExecutaSQL:
         Dim mi1 As Short
         Dim mi2 As Short
         Dim mTabela As String = ""
-        Dim mCampo As String = ""
+        Dim mNomeTabela As String = ""
         Dim mMsgErro As String = ""
         Dim miProg As Short
         Dim mr1 As Double
@@ -277,8 +277,8 @@ ExecutaSQL:
             mi1 = InStr(mSQL, ("CREATE " & mTableComplemento & " TABLE"))
             If mi1 Then
                 mi2 = InStr(mSQL, "(")
-                mCampo = Trim(Mid(mSQL, mi1 + Len("CREATE " & mTableComplemento & " TABLE"), mi2 - mi1 - Len("CREATE " & mTableComplemento & " TABLE")))
-                sSetPermiteStrNula(mCampo)
+                mNomeTabela = Trim(Mid(mSQL, mi1 + Len("CREATE " & mTableComplemento & " TABLE"), mi2 - mi1 - Len("CREATE " & mTableComplemento & " TABLE")))
+                sSetPermiteStrNula(mNomeTabela)
             End If
         End If
 
@@ -308,7 +308,7 @@ ExecutaSQL:
         Dim mi1 As Short
         Dim mi2 As Short
         Dim mTabela As String = ""
-        Dim mCampo As String = ""
+        Dim mNomeTabela As String = ""
         Dim mMsgErro As String = ""
         Dim miProg As Short
         Dim mr1 As Double
@@ -465,8 +465,8 @@ ExecutaSQL:
             mi1 = InStr(mSQL, ("CREATE " & mTableComplemento & " TABLE"))
             If mi1 Then
                 mi2 = InStr(mSQL, "(")
-                mCampo = Trim(Mid(mSQL, mi1 + Len("CREATE " & mTableComplemento & " TABLE"), mi2 - mi1 - Len("CREATE " & mTableComplemento & " TABLE")))
-                sSetPermiteStrNula(mCampo)
+                mNomeTabela = Trim(Mid(mSQL, mi1 + Len("CREATE " & mTableComplemento & " TABLE"), mi2 - mi1 - Len("CREATE " & mTableComplemento & " TABLE")))
+                sSetPermiteStrNula(mNomeTabela)
             End If
         End If
 

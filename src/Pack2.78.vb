@@ -25,7 +25,7 @@ Partial Module Pack2
         Dim iTamAtual As Short, iPosIni As Short, iPosFin As Short
         Dim rTamSelect As Double
         Dim sNomeTabela As String = ""
-        Dim sStatus As String = ""
+        Dim sTabelaCriada As String = ""
         Dim sErrDes As String = ""
         Dim sAlt As String = ""
         Dim sInc As String = ""
@@ -174,8 +174,8 @@ ExecutaSQL:
                 iPosFin = InStr(sSQL, "(")
                 ' The table name is cut from the end of the "CREATE ... TABLE" prefix up to the
                 ' first "(".
-                sStatus = Trim(Mid(sSQL, iPosIni + Len("CREATE " & CRRotinas.mTableComplemento & " TABLE"), iPosFin - iPosIni - Len("CREATE " & CRRotinas.mTableComplemento & " TABLE")))
-                Call sSetPermiteStrNula(sStatus)
+                sTabelaCriada = Trim(Mid(sSQL, iPosIni + Len("CREATE " & CRRotinas.mTableComplemento & " TABLE"), iPosFin - iPosIni - Len("CREATE " & CRRotinas.mTableComplemento & " TABLE")))
+                Call sSetPermiteStrNula(sTabelaCriada)
             End If
         End If
         ' The return value of CR_SetProgresso lands in iPosIni, which is free again once the
@@ -230,7 +230,7 @@ AlteraTabela:
         Dim cmpReaderSQL As New System.Collections.Generic.Stack(Of Integer)
         Dim iTamAtual As Short, iPosIni As Short, iPosFin As Short
         Dim rTamSelect As Double
-        Dim sStatus As String = ""
+        Dim sTabelaCriada As String = ""
         Dim sOperacao As String = ""
         Dim sErrDes As String = ""
         Dim sInc As String = ""
@@ -515,8 +515,8 @@ ExecutaSQL:
             iPosIni = InStr(sSQL, "CREATE " & CRRotinas.mTableComplemento & " TABLE")
             If iPosIni <> 0 Then
                 iPosFin = InStr(sSQL, "(")
-                sStatus = Trim(Mid(sSQL, iPosIni + Len("CREATE " & CRRotinas.mTableComplemento & " TABLE"), iPosFin - iPosIni - Len("CREATE " & CRRotinas.mTableComplemento & " TABLE")))
-                Call sSetPermiteStrNula(sStatus)
+                sTabelaCriada = Trim(Mid(sSQL, iPosIni + Len("CREATE " & CRRotinas.mTableComplemento & " TABLE"), iPosFin - iPosIni - Len("CREATE " & CRRotinas.mTableComplemento & " TABLE")))
+                Call sSetPermiteStrNula(sTabelaCriada)
             End If
         End If
         iTamAtual += 1 : iPosIni = CRRotinas.oProg.CR_SetProgresso(sOperacao, CShort(iTamAtual * rTamSelect))

@@ -9,10 +9,10 @@ Partial Module Pack2
         On Error GoTo Trata_Erro
 
         Dim sSql As String = ""
-        Dim iLenFormula As Short
-        Dim iPosFormula As Short
+        Dim iPosFim As Short
+        Dim iPosIni As Short
         Dim sDescrFrm As String = ""
-        Dim sItens As String = ""
+        Dim sNomeTabela As String = ""
         Dim sErr As String = ""
         Dim i As Short
         Dim dTotal As Double
@@ -343,19 +343,19 @@ Comum_Prox_Servico:
         ' before the first "(".
         If mClasseBD = 0 Then
 
-            iPosFormula = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
-            If iPosFormula > 0 Then
-                iLenFormula = InStr(sSql, "(")
-                sItens = Trim(Mid(sSql, iPosFormula + Len("CREATE " & mTableComplemento & " TABLE"), iLenFormula - iPosFormula - Len("CREATE " & mTableComplemento & " TABLE")))
-                sSetPermiteStrNula(sItens)
+            iPosIni = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
+            If iPosIni > 0 Then
+                iPosFim = InStr(sSql, "(")
+                sNomeTabela = Trim(Mid(sSql, iPosIni + Len("CREATE " & mTableComplemento & " TABLE"), iPosFim - iPosIni - Len("CREATE " & mTableComplemento & " TABLE")))
+                sSetPermiteStrNula(sNomeTabela)
             End If
         End If
 
         i = i + 1
 
         ' The value grows by dTotal per executed statement: after the third statement it is 3 *
-        ' 100 = 300. iPosFormula is reused to hold the result.
-        iPosFormula = oProg.CR_SetProgresso(sDescrFrm, i * dTotal)
+        ' 100 = 300. iPosIni is reused to hold the result.
+        iPosIni = oProg.CR_SetProgresso(sDescrFrm, i * dTotal)
 
         DoEvents6()
 

@@ -304,7 +304,7 @@ ErrorHandler:
 		Dim iCont As Short
 		Dim dPerc As Double
 		Dim sTabela As String = ""
-		Dim iTamString, iPos As Short
+		Dim iPosIni, iPos As Short
 		Dim sReferencia As String = ""
 		Dim sAlt As String = ""
 		Dim sInc As String = ""
@@ -573,17 +573,17 @@ ValidaSQL:
 		If mClasseBD = eClasseBD.eSQLServer Then
 			' InStr returns 0 for the INSERT and DELETE commands, so only CREATE commands reach
 			' sSetPermiteStrNula.
-			iTamString = InStr(sCmd, "CREATE " & mTableComplemento & " TABLE")
-			If iTamString Then
+			iPosIni = InStr(sCmd, "CREATE " & mTableComplemento & " TABLE")
+			If iPosIni Then
 				iPos = InStr(sCmd, "(")
-				sTabela = Trim(Mid(sCmd, iTamString + Len("CREATE " & mTableComplemento & " TABLE"), iPos - iTamString - Len("CREATE " & mTableComplemento & " TABLE")))
+				sTabela = Trim(Mid(sCmd, iPosIni + Len("CREATE " & mTableComplemento & " TABLE"), iPos - iPosIni - Len("CREATE " & mTableComplemento & " TABLE")))
 				sSetPermiteStrNula(sTabela)
 			End If
 		End If
 
 
 		iCont = iCont + 1
-		iTamString = oProg.CR_SetProgresso(sProcesso, iCont * dPerc)
+		iPosIni = oProg.CR_SetProgresso(sProcesso, iCont * dPerc)
 
 		VB6Methods.DoEvents6()
 

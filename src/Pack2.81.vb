@@ -25,13 +25,13 @@ Partial Module Pack2
         Dim sProcesso As String = ""
         Dim nProg As Short
 
-        Dim sTpTabela As String = ""
+        Dim sNomeTabela As String = ""
 
         '### Posição na pilha dos Fontes que serão executados ###
         Dim Pilha As New Stack(Of Integer)
 
 
-        Dim nSeqErrNe As Short
+        Dim nPosIni As Short
         Dim sMsg As String = ""
 
         Dim sAlt As String = ""
@@ -138,17 +138,17 @@ ExecutaSql:     '###############################################################
             ' Only CREATE TABLE statements reach this branch. The slice starts right after the
             ' CREATE prefix and ends before the first parenthesis, which must come right after the
             ' table name.
-            nSeqErrNe = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
-            If nSeqErrNe <> 0 Then
+            nPosIni = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
+            If nPosIni <> 0 Then
                 Dim nPosPar As Short
                 nPosPar = InStr(sSql, "(")
-                sTpTabela = Trim(Mid(sSql, nSeqErrNe + Len("CREATE " & mTableComplemento & " TABLE"), nPosPar - nSeqErrNe - Len("CREATE " & mTableComplemento & " TABLE")))
-                sSetPermiteStrNula(sTpTabela)
+                sNomeTabela = Trim(Mid(sSql, nPosIni + Len("CREATE " & mTableComplemento & " TABLE"), nPosPar - nPosIni - Len("CREATE " & mTableComplemento & " TABLE")))
+                sSetPermiteStrNula(sNomeTabela)
             End If
         End If
 
         nProg = nProg + 1
-        nSeqErrNe = oProg.CR_SetProgresso(sProcesso, iVezes * nProg)
+        nPosIni = oProg.CR_SetProgresso(sProcesso, iVezes * nProg)
         DoEvents6()
 
         ' An empty stack means ExecutaSql was reached with no return step pushed. Error 3 sends
@@ -178,13 +178,13 @@ ExecutaSql:     '###############################################################
         Dim sProcesso As String = ""
         Dim nProg As Short
 
-        Dim sTpTabela As String = ""
+        Dim sNomeTabela As String = ""
 
         '### Posição na pilha dos Fontes que serão executados ###
         Dim Pilha As New Stack(Of Integer)
 
 
-        Dim nSeqErrNe As Short
+        Dim nPosIni As Short
         Dim sMsg As String = ""
 
         Dim sAlt As String = ""
@@ -284,17 +284,17 @@ ExecutaSql:     '###############################################################
         mHdlADO.Execute(sSql)
 
         If mClasseBD = eClasseBD.PostgreSql Then
-            nSeqErrNe = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
-            If nSeqErrNe <> 0 Then
+            nPosIni = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
+            If nPosIni <> 0 Then
                 Dim nPosPar As Short
                 nPosPar = InStr(sSql, "(")
-                sTpTabela = Trim(Mid(sSql, nSeqErrNe + Len("CREATE " & mTableComplemento & " TABLE"), nPosPar - nSeqErrNe - Len("CREATE " & mTableComplemento & " TABLE")))
-                sSetPermiteStrNula(sTpTabela)
+                sNomeTabela = Trim(Mid(sSql, nPosIni + Len("CREATE " & mTableComplemento & " TABLE"), nPosPar - nPosIni - Len("CREATE " & mTableComplemento & " TABLE")))
+                sSetPermiteStrNula(sNomeTabela)
             End If
         End If
 
         nProg = nProg + 1
-        nSeqErrNe = oProg.CR_SetProgresso(sProcesso, iVezes * nProg)
+        nPosIni = oProg.CR_SetProgresso(sProcesso, iVezes * nProg)
         DoEvents6()
 
         If Pilha.Count = 0 Then
@@ -326,13 +326,13 @@ ExecutaSql:     '###############################################################
         Dim sProcesso As String = ""
         Dim nProg As Short
 
-        Dim sTpTabela As String = ""
+        Dim sNomeTabela As String = ""
 
         '### Posição na pilha dos Fontes que serão executados ###
         Dim Pilha As New Stack(Of Integer)
 
 
-        Dim nSeqErrNe As Short
+        Dim nPosIni As Short
         Dim sMsg As String = ""
 
         Dim sAlt As String = ""
@@ -451,17 +451,17 @@ ExecutaSql:     '###############################################################
         mHdlADO.Execute(sSql)
 
         If mClasseBD = eClasseBD.PostgreSql Then
-            nSeqErrNe = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
-            If nSeqErrNe <> 0 Then
+            nPosIni = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
+            If nPosIni <> 0 Then
                 Dim nPosPar As Short
                 nPosPar = InStr(sSql, "(")
-                sTpTabela = Trim(Mid(sSql, nSeqErrNe + Len("CREATE " & mTableComplemento & " TABLE"), nPosPar - nSeqErrNe - Len("CREATE " & mTableComplemento & " TABLE")))
-                sSetPermiteStrNula(sTpTabela)
+                sNomeTabela = Trim(Mid(sSql, nPosIni + Len("CREATE " & mTableComplemento & " TABLE"), nPosPar - nPosIni - Len("CREATE " & mTableComplemento & " TABLE")))
+                sSetPermiteStrNula(sNomeTabela)
             End If
         End If
 
         nProg = nProg + 1
-        nSeqErrNe = oProg.CR_SetProgresso(sProcesso, iVezes * nProg)
+        nPosIni = oProg.CR_SetProgresso(sProcesso, iVezes * nProg)
         DoEvents6()
 
         If Pilha.Count = 0 Then
@@ -493,13 +493,13 @@ ExecutaSql:     '###############################################################
         Dim sTabela As String = ""
         Dim nProg As Short
 
-        Dim sTpTabela As String = ""
+        Dim sNomeTabela As String = ""
 
         '### Posição na pilha dos Fontes que serão executados ###
         Dim Pilha As New Stack(Of Integer)
 
 
-        Dim nSeqErrNe As Short
+        Dim nPosIni As Short
         Dim sMsg As String = ""
 
         Dim sAlt As String = ""
@@ -605,17 +605,17 @@ ExecutaSql:     '###############################################################
         mHdlADO.Execute(sSql)
 
         If mClasseBD = eClasseBD.PostgreSql Then
-            nSeqErrNe = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
-            If nSeqErrNe <> 0 Then
+            nPosIni = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
+            If nPosIni <> 0 Then
                 Dim nPosPar As Short
                 nPosPar = InStr(sSql, "(")
-                sTpTabela = Trim(Mid(sSql, nSeqErrNe + Len("CREATE " & mTableComplemento & " TABLE"), nPosPar - nSeqErrNe - Len("CREATE " & mTableComplemento & " TABLE")))
-                sSetPermiteStrNula(sTpTabela)
+                sNomeTabela = Trim(Mid(sSql, nPosIni + Len("CREATE " & mTableComplemento & " TABLE"), nPosPar - nPosIni - Len("CREATE " & mTableComplemento & " TABLE")))
+                sSetPermiteStrNula(sNomeTabela)
             End If
         End If
 
         nProg = nProg + 1
-        nSeqErrNe = oProg.CR_SetProgresso(sProcesso, iVezes * nProg)
+        nPosIni = oProg.CR_SetProgresso(sProcesso, iVezes * nProg)
         DoEvents6()
 
         If Pilha.Count = 0 Then

@@ -338,13 +338,13 @@ TrataErro:
         Dim mvarTitulo As String = ""
         Dim iPasso As Short
         Dim rs As ADODB.Recordset
-        Dim iOracle As Short
-        Dim iPerc As Short
+        Dim iPosIni As Short
+        Dim iPosFim As Short
         Dim vSql() As String
         Dim iCont As Short
         Dim xPercent As Double
         Dim gTexto As String = ""
-        Dim sAux As String = ""
+        Dim sNomeTabela As String = ""
         Dim sAlt As String = ""
         Dim sInc As String = ""
         Dim sAP As String = ""
@@ -439,17 +439,17 @@ ExecutaSql:
         mHdlADO.Execute(sSql)
 
         If mClasseBD = 0 Then
-            iOracle = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
-            If iOracle <> 0 Then
-                iPerc = InStr(sSql, "(")
-                sAux = Trim(Mid(sSql, iOracle + Len("CREATE " & mTableComplemento & " TABLE"), iPerc - iOracle - Len("CREATE " & mTableComplemento & " TABLE")))
-                sSetPermiteStrNula(sAux)
+            iPosIni = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
+            If iPosIni <> 0 Then
+                iPosFim = InStr(sSql, "(")
+                sNomeTabela = Trim(Mid(sSql, iPosIni + Len("CREATE " & mTableComplemento & " TABLE"), iPosFim - iPosIni - Len("CREATE " & mTableComplemento & " TABLE")))
+                sSetPermiteStrNula(sNomeTabela)
             End If
         End If
 
         ' iPasso counts the executed statements to drive the progress bar.
         iPasso = iPasso + 1
-        iOracle = oProg.CR_SetProgresso(mvarTitulo, iPasso * xPercent)
+        iPosIni = oProg.CR_SetProgresso(mvarTitulo, iPasso * xPercent)
         VB6Methods.DoEvents6()
 
         ' An empty stack means ExecutaSql was reached without a pushed return id. Error 3 matches
