@@ -25,7 +25,7 @@ Partial Module Pack2
         ' Works as a hand-made return address. Each step pushes its own number before jumping to
         ' GRAVA, and PROXIMO pops it to pick the next label. It never holds more than one entry at
         ' a time.
-        Dim mlGo As New Stack(Of Integer)
+        Dim PilhaRetorno As New Stack(Of Integer)
 
         On Error GoTo ERRO
 
@@ -72,7 +72,7 @@ SVCPACK:
             lsSQL = lsSQL & "hacESNrInscricaoRgCat " & fTpDado(10, 20, False, 2)
             lsSQL = lsSQL & lsFP
             ' The push must come before the jump, or PROXIMO finds an empty stack.
-            mlGo.Push(1)
+            PilhaRetorno.Push(1)
             GoTo GRAVA
         End If
 PASSO2:
@@ -81,7 +81,7 @@ PASSO2:
             lsSQL = "ALTER TABLE SAU_CONVOCACAO" & lsInc & lsAP
             lsSQL = lsSQL & "scnCodCNES " & fTpDado(10, 10, False, 4)
             lsSQL = lsSQL & lsFP
-            mlGo.Push(2)
+            PilhaRetorno.Push(2)
             GoTo GRAVA
         End If
 PASSO3:
@@ -90,7 +90,7 @@ PASSO3:
             lsSQL = "ALTER TABLE SINDICATO" & lsInc & lsAP
             lsSQL = lsSQL & "sinEstabilDirSindic " & fTpDado(3, 0, False, 4)
             lsSQL = lsSQL & lsFP
-            mlGo.Push(3)
+            PilhaRetorno.Push(3)
             GoTo GRAVA
         End If
 PASSO4:
@@ -100,7 +100,7 @@ PASSO4:
             lsSQL = lsSQL & "hdcObservacao1 " & fTpDado(10, 250, False, 3)
             lsSQL = lsSQL & "hdcObservacao2 " & fTpDado(10, 250, False, 4)
             lsSQL = lsSQL & lsFP
-            mlGo.Push(4)
+            PilhaRetorno.Push(4)
             GoTo GRAVA
         End If
 PASSO5:
@@ -120,7 +120,7 @@ PASSO5:
             Else
                 lsSQL = lsSQL & ")"
             End If
-            mlGo.Push(5)
+            PilhaRetorno.Push(5)
             GoTo GRAVA
         End If
 PASSO6:
@@ -129,7 +129,7 @@ PASSO6:
             lsSQL = "ALTER TABLE PESSOA_FISICA" & lsInc & lsAP
             lsSQL = lsSQL & "pfiCotaPNP " & fTpDado(3, 0, False, 4)
             lsSQL = lsSQL & lsFP
-            mlGo.Push(6)
+            PilhaRetorno.Push(6)
             GoTo GRAVA
         End If
 PASSO7:
@@ -138,7 +138,7 @@ PASSO7:
             lsSQL = "ALTER TABLE LOTACAO" & lsInc & lsAP
             lsSQL = lsSQL & "lotCodlotacaoMega " & fTpDado(10, 17, False, 2)
             lsSQL = lsSQL & lsFP
-            mlGo.Push(7)
+            PilhaRetorno.Push(7)
             GoTo GRAVA
         End If
 PASSO8:
@@ -147,7 +147,7 @@ PASSO8:
             lsSQL = "ALTER TABLE CENTRO_CUSTO" & lsInc & lsAP
             lsSQL = lsSQL & "ccuCodCentroCustoMega " & fTpDado(10, 17, False, 2)
             lsSQL = lsSQL & lsFP
-            mlGo.Push(8)
+            PilhaRetorno.Push(8)
             GoTo GRAVA
         End If
 PASSO9:
@@ -156,7 +156,7 @@ PASSO9:
             lsSQL = "ALTER TABLE MOVIMENTO" & lsAlt & lsAP
             lsSQL = lsSQL & "movReserva " & fTpDado(10, 100, False, 2)
             lsSQL = lsSQL & lsFP
-            mlGo.Push(9)
+            PilhaRetorno.Push(9)
             GoTo GRAVA
         End If
 PASSO10:
@@ -166,7 +166,7 @@ PASSO10:
             lsSQL = lsSQL & "hafCidPendInd " & fTpDado(3, 0, False, 3)
             lsSQL = lsSQL & "hafCidPendData " & fTpDado(8, 0, False, 4)
             lsSQL = lsSQL & lsFP
-            mlGo.Push(10)
+            PilhaRetorno.Push(10)
             GoTo GRAVA
         End If
 PASSO11:
@@ -175,7 +175,7 @@ PASSO11:
             lsSQL = "ALTER TABLE PESSOA_FISICA" & lsInc & lsAP
             lsSQL = lsSQL & "pfiCotaPNE " & fTpDado(3, 0, False, 4)
             lsSQL = lsSQL & lsFP
-            mlGo.Push(11)
+            PilhaRetorno.Push(11)
             GoTo GRAVA
         End If
 PASSO12:
@@ -184,7 +184,7 @@ PASSO12:
             lsSQL = "ALTER TABLE TIPO_PESSOA" & lsInc & lsAP
             lsSQL = lsSQL & "tppImpCurriculo " & fTpDado(3, 0, False, 4)
             lsSQL = lsSQL & lsFP
-            mlGo.Push(12)
+            PilhaRetorno.Push(12)
             GoTo GRAVA
         End If
 PASSO13:
@@ -202,7 +202,7 @@ PASSO13:
             Else
                 lsSQL = lsSQL & ")"
             End If
-            mlGo.Push(13)
+            PilhaRetorno.Push(13)
             GoTo GRAVA
         End If
 PASSO14:
@@ -211,7 +211,7 @@ PASSO14:
             lsSQL = "ALTER TABLE TREINAM_NR" & lsAlt & lsAP
             lsSQL = lsSQL & "tnrDenominacao " & fTpDado(10, 100, False, 2)
             lsSQL = lsSQL & lsFP
-            mlGo.Push(14)
+            PilhaRetorno.Push(14)
             GoTo GRAVA
         End If
 PASSO15:
@@ -221,7 +221,7 @@ PASSO15:
             lsSQL = lsSQL & "hltEndCobranca " & fTpDado(10, 250, False, 3)
             lsSQL = lsSQL & "hltEndCobranca1 " & fTpDado(10, 250, False, 4)
             lsSQL = lsSQL & lsFP
-            mlGo.Push(15)
+            PilhaRetorno.Push(15)
             GoTo GRAVA
         End If
 PASSO16:
@@ -230,7 +230,7 @@ PASSO16:
             lsSQL = "ALTER TABLE EXAME_MEDICO" & lsInc & lsAP
             lsSQL = lsSQL & "exmHabilitado " & fTpDado(3, 0, False, 2)
             lsSQL = lsSQL & lsFP
-            mlGo.Push(16)
+            PilhaRetorno.Push(16)
             GoTo GRAVA
         End If
 PASSO17:
@@ -239,7 +239,7 @@ PASSO17:
             lsSQL = "ALTER TABLE SAU_CAD_RISCO" & lsInc & lsAP
             lsSQL = lsSQL & "srsHabilitado " & fTpDado(3, 0, False, 2)
             lsSQL = lsSQL & lsFP
-            mlGo.Push(17)
+            PilhaRetorno.Push(17)
             GoTo GRAVA
         End If
 PASSO18:
@@ -248,7 +248,7 @@ PASSO18:
             lsSQL = "ALTER TABLE EXAME_MEDICO" & lsAlt & lsAP
             lsSQL = lsSQL & "exmDenominacao " & fTpDado(10, 100, False, 2)
             lsSQL = lsSQL & lsFP
-            mlGo.Push(18)
+            PilhaRetorno.Push(18)
             GoTo GRAVA
         End If
 PASSO19:
@@ -257,7 +257,7 @@ PASSO19:
             lsSQL = "ALTER TABLE MOVIMENTO" & lsAlt & lsAP
             lsSQL = lsSQL & "movIdentProces " & fTpDado(10, 50, False, 2)
             lsSQL = lsSQL & lsFP
-            mlGo.Push(19)
+            PilhaRetorno.Push(19)
             GoTo GRAVA
         End If
 PASSO20:
@@ -266,7 +266,7 @@ PASSO20:
             lsSQL = "ALTER TABLE SAU_CONSULTA" & lsInc & lsAP
             lsSQL = lsSQL & "cslAtestado " & fTpDado(3, 0, False, 4)
             lsSQL = lsSQL & lsFP
-            mlGo.Push(20)
+            PilhaRetorno.Push(20)
             GoTo GRAVA
         End If
 PASSO21:
@@ -275,7 +275,7 @@ PASSO21:
             lsSQL = "ALTER TABLE HIST_AFASTAMENTO" & lsInc & lsAP
             lsSQL = lsSQL & "hafNroProtocolo " & fTpDado(10, 50, False, 4)
             lsSQL = lsSQL & lsFP
-            mlGo.Push(21)
+            PilhaRetorno.Push(21)
             GoTo GRAVA
         End If
 PASSO22:
@@ -285,7 +285,7 @@ PASSO22:
         If fSeJaExisteTabela("PARAMETRO_ESOCIAL_GLOBAL") Then
             If fSeJaExisteColuna("PARAMETRO_ESOCIAL_GLOBAL", "paGloConteudoParam") Then
                 lsSQL = "DROP TABLE PARAMETRO_ESOCIAL_GLOBAL"
-                mlGo.Push(22)
+                PilhaRetorno.Push(22)
                 GoTo GRAVA
             End If
         End If
@@ -308,7 +308,7 @@ PASSO23:
             Else
                 lsSQL = lsSQL & ")"
             End If
-            mlGo.Push(23)
+            PilhaRetorno.Push(23)
             GoTo GRAVA
         End If
 PASSO24:
@@ -318,7 +318,7 @@ PASSO24:
             lsSQL = lsSQL & "ecuObservacao1 " & fTpDado(10, 250, False, 3)
             lsSQL = lsSQL & "ecuObservacao2 " & fTpDado(10, 250, False, 4)
             lsSQL = lsSQL & lsFP
-            mlGo.Push(24)
+            PilhaRetorno.Push(24)
             GoTo GRAVA
         End If
 PASSO25:
@@ -327,7 +327,7 @@ PASSO25:
             lsSQL = "ALTER TABLE MOVIM_LOTE" & lsAlt & lsAP
             lsSQL = lsSQL & "mvlDenomLote " & fTpDado(10, 80, False, 2)
             lsSQL = lsSQL & lsFP
-            mlGo.Push(25)
+            PilhaRetorno.Push(25)
             GoTo GRAVA
         End If
 PASSO26:
@@ -354,7 +354,7 @@ PASSO26:
         ' Deleting first keeps a rerun from leaving two rows for this version. Step 27 inserts the
         ' row again.
         lsSQL = "DELETE FROM DB_VERSAO WHERE dbvVersao = '7770SP24'"
-        mlGo.Push(26)
+        PilhaRetorno.Push(26)
         GoTo GRAVA
 SP24:
         'Faz o insert na tabela DB_VERSAO
@@ -362,7 +362,7 @@ SP24:
         ' The date text is formatted per mClasseBD, so the same INSERT works for each database
         ' class.
         lsSQL = lsSQL & "'7770SP24'," & CRRotinas.oLib.CR_fFormatDataEdit(Format6(Today, "dd/mm/yyyy", 0, 0), mClasseBD, "") & ")"
-        mlGo.Push(27)
+        PilhaRetorno.Push(27)
         GoTo GRAVA
 
 FIM:
@@ -413,14 +413,14 @@ GRAVA:
 
 PROXIMO:
         ' Guards the Pop below, which cannot run on an empty stack.
-        If mlGo.Count = 0 Then
+        If PilhaRetorno.Count = 0 Then
             'Nenhum salto no stack
             Err.Raise(3)
         End If
 
         ' Each case goes to the step after the one that pushed it. Case 26 leads to the version
         ' INSERT and case 27 to the end. A new step needs a new label, a push and a case here.
-        Select Case mlGo.Pop()
+        Select Case PilhaRetorno.Pop()
             Case 1
                 GoTo PASSO2
             Case 2
@@ -493,7 +493,7 @@ PROXIMO:
         Dim liInc As Double
         Dim liUltimaLeitura As Short
         Const miSvcPack As String = "732"
-        Dim mlGo As New Stack(Of Integer)
+        Dim PilhaRetorno As New Stack(Of Integer)
         Dim lsTabWsp As String
 
         On Error GoTo ERRO
@@ -543,7 +543,7 @@ SVCPACK:
             Else
                 lsSQL = lsSQL & ")"
             End If
-            mlGo.Push(1)
+            PilhaRetorno.Push(1)
             GoTo GRAVA
         End If
 
@@ -615,13 +615,13 @@ GRAVA:
         liPos = oProg.CR_SetProgresso(lsProcesso, liUltimaLeitura * liInc)
         DoEvents6()
         ' Guards the Pop below, which cannot run on an empty stack.
-        If mlGo.Count = 0 Then
+        If PilhaRetorno.Count = 0 Then
             'Nenhum salto no stack
             Err.Raise(3)
         End If
 
         ' Case 1 is the only push, so this always leads to FIM.
-        Select Case mlGo.Pop()
+        Select Case PilhaRetorno.Pop()
             Case 1
                 GoTo FIM
         End Select

@@ -10,7 +10,7 @@ Partial Module Pack2
 
         ' Return stack for the ExecutaSql subroutine. Each step pushes the number of the label to
         ' come back to, and ExecutaSql pops it and jumps there, so it works like GoSub/Return.
-        Dim stm As Stack(Of Integer) = New Stack(Of Integer)
+        Dim PilhaRetorno As Stack(Of Integer) = New Stack(Of Integer)
 
         ' Every error, including a failed statement, goes to Trata_Erro, which asks the user
         ' whether to go on.
@@ -71,7 +71,7 @@ Partial Module Pack2
             sSql = sSql & sFP
             ' Every GoTo ExecutaSql must push a number that has a matching Case below. A new step
             ' needs a new label, a new number and a new Case.
-            stm.Push(1) : GoTo ExecutaSql
+            PilhaRetorno.Push(1) : GoTo ExecutaSql
         End If
 LabResume1:
         If fSeJaExisteTabela("ESO_S1295_SOL_TOT_PAG") = False Then
@@ -109,7 +109,7 @@ LabResume1:
             Else
                 sSql = sSql & ")"
             End If
-            stm.Push(2) : GoTo ExecutaSql
+            PilhaRetorno.Push(2) : GoTo ExecutaSql
 ' Reached only after the table was just created. If the table already exists but IDX_S1295 is
 ' missing, the index is not created.
 LabResume2:
@@ -118,7 +118,7 @@ LabResume2:
             If mClasseBD = 1 Then
                 sSql = sSql & " TABLESPACE " & gsTSINDEX
             End If
-            stm.Push(3) : GoTo ExecutaSql
+            PilhaRetorno.Push(3) : GoTo ExecutaSql
         End If
 LabResume3:
         If fSeJaExisteTabela("ESO_TEMP_GRUPO1") = False Then
@@ -136,7 +136,7 @@ LabResume3:
             Else
                 sSql = sSql & ")"
             End If
-            stm.Push(4) : GoTo ExecutaSql
+            PilhaRetorno.Push(4) : GoTo ExecutaSql
         End If
 LabResume4:
         ' An absent table is skipped here, not created, so these ALTERs only extend tables that
@@ -152,7 +152,7 @@ LabResume4:
                 sSql = sSql & "dtAdm " & fTpDado(8, 0, False, 3)
                 sSql = sSql & "obsInfoCompl " & fTpDado(10, 255, False, 4)
                 sSql = sSql & sFP
-                stm.Push(5) : GoTo ExecutaSql
+                PilhaRetorno.Push(5) : GoTo ExecutaSql
             End If
         End If
 LabResume5:
@@ -162,7 +162,7 @@ LabResume5:
                 sSql = "ALTER TABLE ESO_S1200_REMUN_REC_PLSAUOPDP" & sInc & sAP
                 sSql = sSql & "tpDep " & fTpDado(10, 2, False, 4)
                 sSql = sSql & sFP
-                stm.Push(6) : GoTo ExecutaSql
+                PilhaRetorno.Push(6) : GoTo ExecutaSql
             End If
         End If
 LabResume6:
@@ -172,7 +172,7 @@ LabResume6:
                 sSql = "ALTER TABLE ESO_S1202_RMRPPS_REC_PLSAUOPDP" & sInc & sAP
                 sSql = sSql & "tpDep " & fTpDado(10, 2, False, 4)
                 sSql = sSql & sFP
-                stm.Push(7) : GoTo ExecutaSql
+                PilhaRetorno.Push(7) : GoTo ExecutaSql
             End If
         End If
 LabResume7:
@@ -183,7 +183,7 @@ LabResume7:
                 sSql = sSql & "compAcConv " & fTpDado(10, 7, False, 3)
                 sSql = sSql & "remunSuc " & fTpDado(10, 1, False, 4)
                 sSql = sSql & sFP
-                stm.Push(8) : GoTo ExecutaSql
+                PilhaRetorno.Push(8) : GoTo ExecutaSql
             End If
         End If
 LabResume8:
@@ -193,7 +193,7 @@ LabResume8:
             sSql = sSql & "fihEScompAcConv " & fTpDado(10, 7, False, 3)
             sSql = sSql & "fihESremunSuc " & fTpDado(3, 0, False, 4)
             sSql = sSql & sFP
-            stm.Push(9) : GoTo ExecutaSql
+            PilhaRetorno.Push(9) : GoTo ExecutaSql
         End If
 LabResume9:
         If fSeJaExisteColuna("PARAMCALC", "pclEScompAcConv") = False Then
@@ -202,13 +202,13 @@ LabResume9:
             sSql = sSql & "pclEScompAcConv " & fTpDado(10, 7, False, 3)
             sSql = sSql & "pclESremunSuc " & fTpDado(3, 0, False, 4)
             sSql = sSql & sFP
-            stm.Push(10) : GoTo ExecutaSql
+            PilhaRetorno.Push(10) : GoTo ExecutaSql
         End If
 LabResume10:
         ' Unlike the other steps, this table is dropped on every run, together with its rows, and
         ' rebuilt with the layout below.
         If fSeJaExisteTabela("ESO_AFAST_TEMPORARIO") Then
-            sSql = "DROP TABLE ESO_AFAST_TEMPORARIO" : stm.Push(11) : GoTo ExecutaSql
+            sSql = "DROP TABLE ESO_AFAST_TEMPORARIO" : PilhaRetorno.Push(11) : GoTo ExecutaSql
         End If
 LabResume11:
         ' Checked again after the drop. If the drop failed and the user chose to continue, the old
@@ -279,7 +279,7 @@ LabResume11:
             Else
                 sSql = sSql & ")"
             End If
-            stm.Push(12) : GoTo ExecutaSql
+            PilhaRetorno.Push(12) : GoTo ExecutaSql
 LabResume12:
             vProcesso = "Criando Indice ID de ESO_AFAST_TEMPORARIO"
             ' As with IDX_S1295, this index is created only together with the table.
@@ -287,7 +287,7 @@ LabResume12:
             If mClasseBD = 1 Then
                 sSql = sSql & " TABLESPACE " & gsTSINDEX
             End If
-            stm.Push(13) : GoTo ExecutaSql
+            PilhaRetorno.Push(13) : GoTo ExecutaSql
         End If
 LabResume13:
         If fSeJaExisteTabela("ESO_CAD_TRABALHADOR") Then
@@ -296,7 +296,7 @@ LabResume13:
                 sSql = "ALTER TABLE ESO_CAD_TRABALHADOR" & sInc & sAP
                 sSql = sSql & "clauAsseg " & fTpDado(10, 1, False, 4)
                 sSql = sSql & sFP
-                stm.Push(14) : GoTo ExecutaSql
+                PilhaRetorno.Push(14) : GoTo ExecutaSql
             End If
         End If
 LabResume14:
@@ -306,7 +306,7 @@ LabResume14:
                 sSql = "ALTER TABLE ESO_S2299_REMUN_REC_PLSAUOPDP" & sInc & sAP
                 sSql = sSql & "tpDep " & fTpDado(10, 2, False, 4)
                 sSql = sSql & sFP
-                stm.Push(15) : GoTo ExecutaSql
+                PilhaRetorno.Push(15) : GoTo ExecutaSql
             End If
         End If
 LabResume15:
@@ -316,7 +316,7 @@ LabResume15:
                 sSql = "ALTER TABLE ESO_S2299_REMUN_REC_PA" & sInc & sAP
                 sSql = sSql & "compAcConv " & fTpDado(10, 7, False, 4)
                 sSql = sSql & sFP
-                stm.Push(16) : GoTo ExecutaSql
+                PilhaRetorno.Push(16) : GoTo ExecutaSql
             End If
         End If
 LabResume16:
@@ -326,7 +326,7 @@ LabResume16:
                 sSql = "ALTER TABLE ESO_S2399_REMUN_REC_PLSAUOPDP" & sInc & sAP
                 sSql = sSql & "tpDep " & fTpDado(10, 2, False, 4)
                 sSql = sSql & sFP
-                stm.Push(17) : GoTo ExecutaSql
+                PilhaRetorno.Push(17) : GoTo ExecutaSql
             End If
         End If
 LabResume17:
@@ -395,7 +395,7 @@ LabResume17:
             Else
                 sSql = sSql & ")"
             End If
-            stm.Push(18) : GoTo ExecutaSql
+            PilhaRetorno.Push(18) : GoTo ExecutaSql
         End If
 ' Reached from Case 18, or directly when RGL_HORARIO_DIA_VARIAVEL already exists.
 EcranLegenda:
@@ -463,10 +463,10 @@ ExecutaSql:
 
         ' An empty stack means ExecutaSql was entered without a return point. Error 3 is the VB
         ' runtime's "Return without GoSub".
-        If stm.Count = 0 Then Err.Raise(3)
+        If PilhaRetorno.Count = 0 Then Err.Raise(3)
         ' Case 18 is the last DDL step and continues with the remaining packs instead of another
         ' LabResume label.
-        Select Case stm.Pop
+        Select Case PilhaRetorno.Pop
             Case 1 : GoTo LabResume1
             Case 2 : GoTo LabResume2
             Case 3 : GoTo LabResume3

@@ -9,7 +9,7 @@ Partial Module Pack2
         Dim iPos2 As Short
         Dim sSqlCmd As String
         Dim sTableName As String
-        Dim sTSTratada As String
+        Dim sMsgErro As String
         Dim iPasso As Short
         Dim dPasso As Double
         Dim sInc As String = ""
@@ -20,7 +20,7 @@ Partial Module Pack2
         On Error GoTo Fim
 
         sSqlTmp = ""
-        sTSTratada = ""
+        sMsgErro = ""
         sSqlCmd = ""        'Nome completo do sql atual
         sTableName = ""     'Nome da tabela corrente
 
@@ -173,12 +173,12 @@ FimOK:
 ' Reached only through On Error, since Exit Function sits just above. The text carries the error
 ' number, description, step name and the SQL being run.
 Fim:    'Deu tilt ou usuário interrompeu processo
-        sTSTratada = "(" & Err.Number & ")-" & Err.Description & vbNewLine & "Processo: " & sSqlCmd & vbNewLine & sSqlTmp
+        sMsgErro = "(" & Err.Number & ")-" & Err.Description & vbNewLine & "Processo: " & sSqlCmd & vbNewLine & sSqlTmp
         ' Yes resumes at the statement after the one that failed. A failed Execute therefore still
         ' advances the progress bar and pops the stack, and the next step runs. No returns the
         ' message and skips every remaining step.
-        If VB6Methods.MsgBox6(sTSTratada & "!Continua atualização?", MsgBoxStyle.YesNo, "Confirmação") = MsgBoxResult.Yes Then Resume Next
-        fSvcPack792 = sTSTratada
+        If VB6Methods.MsgBox6(sMsgErro & "!Continua atualização?", MsgBoxStyle.YesNo, "Confirmação") = MsgBoxResult.Yes Then Resume Next
+        fSvcPack792 = sMsgErro
         Resume FimOK
 
 ' The shared execution block sits after Fim, so it runs only when a step jumps here with its
@@ -233,7 +233,7 @@ Continua_3:
         Dim iPos2 As Short
         Dim sSqlCmd As String
         Dim sTableName As String
-        Dim sTSTratada As String
+        Dim sMsgErro As String
         Dim iPasso As Short
         Dim dPasso As Double
         Dim sInc As String = ""
@@ -244,7 +244,7 @@ Continua_3:
         On Error GoTo Fim
 
         sSqlTmp = ""
-        sTSTratada = ""
+        sMsgErro = ""
         sSqlCmd = ""        'Nome completo do sql atual
         sTableName = ""     'Nome da tabela corrente
 
@@ -314,9 +314,9 @@ FimOK:
         Exit Function
 
 Fim:    'Deu tilt ou usuário interrompeu processo
-        sTSTratada = "(" & Err.Number & ")-" & Err.Description & vbNewLine & "Processo: " & sSqlCmd & vbNewLine & sSqlTmp
-        If VB6Methods.MsgBox6(sTSTratada & "!Continua atualização?", MsgBoxStyle.YesNo, "Confirmação") = MsgBoxResult.Yes Then Resume Next
-        fSvcPack782 = sTSTratada
+        sMsgErro = "(" & Err.Number & ")-" & Err.Description & vbNewLine & "Processo: " & sSqlCmd & vbNewLine & sSqlTmp
+        If VB6Methods.MsgBox6(sMsgErro & "!Continua atualização?", MsgBoxStyle.YesNo, "Confirmação") = MsgBoxResult.Yes Then Resume Next
+        fSvcPack782 = sMsgErro
         Resume FimOK
 
 Continua_2:
@@ -361,7 +361,7 @@ Continua_2:
         Dim iPos2 As Short
         Dim sSqlCmd As String
         Dim sTableName As String
-        Dim sTSTratada As String
+        Dim sMsgErro As String
         Dim iPasso As Short
         Dim dPasso As Double
         Dim sInc As String = ""
@@ -372,7 +372,7 @@ Continua_2:
         On Error GoTo Fim
 
         sSqlTmp = ""
-        sTSTratada = ""
+        sMsgErro = ""
         sSqlCmd = ""        'Nome completo do sql atual
         sTableName = ""     'Nome da tabela corrente
 
@@ -457,9 +457,9 @@ FimOK:
         Exit Function
 
 Fim:    'Deu tilt ou usuário interrompeu processo
-        sTSTratada = "(" & Err.Number & ")-" & Err.Description & vbNewLine & "Processo: " & sSqlCmd & vbNewLine & sSqlTmp
-        If VB6Methods.MsgBox6(sTSTratada & "!Continua atualização?", MsgBoxStyle.YesNo, "Confirmação") = MsgBoxResult.Yes Then Resume Next
-        fSvcPack784 = sTSTratada
+        sMsgErro = "(" & Err.Number & ")-" & Err.Description & vbNewLine & "Processo: " & sSqlCmd & vbNewLine & sSqlTmp
+        If VB6Methods.MsgBox6(sMsgErro & "!Continua atualização?", MsgBoxStyle.YesNo, "Confirmação") = MsgBoxResult.Yes Then Resume Next
+        fSvcPack784 = sMsgErro
         Resume FimOK
 
 Continua_3:
@@ -507,7 +507,7 @@ Continua_3:
         Dim iPos2 As Short
         Dim sSqlCmd As String
         Dim sTableName As String
-        Dim sTSTratada As String
+        Dim sMsgErro As String
         Dim iPasso As Short
         Dim dPasso As Double
         Dim sInc As String = ""
@@ -518,7 +518,7 @@ Continua_3:
         On Error GoTo Fim
 
         sSqlTmp = ""
-        sTSTratada = ""
+        sMsgErro = ""
         sSqlCmd = ""        'Nome completo do sql atual
         sTableName = ""     'Nome da tabela corrente
 
@@ -596,9 +596,9 @@ FimOK:
         Exit Function
 
 Fim:    'Deu tilt ou usuário interrompeu processo
-        sTSTratada = "(" & Err.Number & ")-" & Err.Description & vbNewLine & "Processo: " & sSqlCmd & vbNewLine & sSqlTmp
-        If VB6Methods.MsgBox6(sTSTratada & "!Continua atualização?", MsgBoxStyle.YesNo, "Confirmação") = MsgBoxResult.Yes Then Resume Next
-        fSvcPack788 = sTSTratada
+        sMsgErro = "(" & Err.Number & ")-" & Err.Description & vbNewLine & "Processo: " & sSqlCmd & vbNewLine & sSqlTmp
+        If VB6Methods.MsgBox6(sMsgErro & "!Continua atualização?", MsgBoxStyle.YesNo, "Confirmação") = MsgBoxResult.Yes Then Resume Next
+        fSvcPack788 = sMsgErro
         Resume FimOK
 
 Continua_2:

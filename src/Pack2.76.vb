@@ -20,7 +20,7 @@ Dim vProcesso As String = ""
 Dim nroProgresso As Short
 Dim vTabelaAtuando As String = ""
 Dim j As Short, n As Short
-Dim oaux As String = ""
+Dim vMsgErro As String = ""
 Dim sInc As String = ""
 Dim sAlt As String = ""
 Dim sAP As String = ""
@@ -260,15 +260,15 @@ Termino:
 erro:
         ' The message holds the error number, the step name and the full SQL that was running, so
         ' the operator can see which statement failed.
-        oaux = "(" & Err.Number & ")-" & Err.Description & vbNewLine & "Processo: " & vProcesso & vbNewLine & TabelaCriar
+        vMsgErro = "(" & Err.Number & ")-" & Err.Description & vbNewLine & "Processo: " & vProcesso & vbNewLine & TabelaCriar
         'Verifica se é para continuar
-        If VBLibrary.VB6Methods.MsgBox6(oaux & "!Continua atualização?", MsgBoxStyle.YesNo, "Confirmação") = MsgBoxResult.Yes Then
+        If VBLibrary.VB6Methods.MsgBox6(vMsgErro & "!Continua atualização?", MsgBoxStyle.YesNo, "Confirmação") = MsgBoxResult.Yes Then
             ' Yes resumes at the statement after the one that failed. If a DDL statement fails
             ' inside fimCase, progress is still updated and the stack is still popped, so the next
             ' table is tried.
             Resume Next
         End If
-        fSvcPack813 = oaux
+        fSvcPack813 = vMsgErro
         ' No returns the error text as the result and goes through Termino, so the progress window
         ' is closed.
         Resume Termino

@@ -21,7 +21,7 @@ Partial Module Pack2
         Dim sOperacao As String = ""
         ' This is a return stack of step codes. Each jump to ExecutaSQL or AlteraTabela pushes the
         ' code of the step to resume at, and Retorno pops it to pick the next label.
-        Dim cmpReaderSQL As New System.Collections.Generic.Stack(Of Integer)
+        Dim PilhaRetorno As New System.Collections.Generic.Stack(Of Integer)
         Dim iTamAtual As Short, iPosIni As Short, iPosFin As Short
         Dim rTamSelect As Double
         Dim sNomeTabela As String = ""
@@ -81,13 +81,13 @@ Partial Module Pack2
             End If
             ' Code 1 makes ExecutaSQL continue at Renumero. A freshly created table already has
             ' CpUsu, so the rebuild is skipped.
-            cmpReaderSQL.Push(1) : GoTo ExecutaSQL
+            PilhaRetorno.Push(1) : GoTo ExecutaSQL
         End If
         ' An existing table that lacks CpUsu is copied aside and rebuilt. One that already has it
         ' goes straight to the version record.
         If Not fSeJaExisteColuna("CST_SITFUNC", "CpUsu") Then
             sNomeTabela = "CST_SITFUNC"
-            cmpReaderSQL.Push(2) : GoTo AlteraTabela
+            PilhaRetorno.Push(2) : GoTo AlteraTabela
         Else
             GoTo Renumero
         End If
@@ -112,7 +112,7 @@ RecriaTabela:
         Else
             sSQL &= ")"
         End If
-        cmpReaderSQL.Push(3) : GoTo ExecutaSQL
+        PilhaRetorno.Push(3) : GoTo ExecutaSQL
 
 CriaTabelaOK:
 
@@ -120,14 +120,14 @@ CriaTabelaOK:
         ' three-column key stays unique. T_CST_SITFUNC is kept here, not dropped.
         sSQL = "Insert into CST_SITFUNC (CodTpPes,CodCargo,CpUsu,SitFuncional) "
         sSQL &= " select CodTpPes,CodCargo,0,SitFuncional from T_CST_SITFUNC"
-        cmpReaderSQL.Push(4) : GoTo ExecutaSQL
+        PilhaRetorno.Push(4) : GoTo ExecutaSQL
 
 Renumero:
 
         ' The delete runs before the insert, so running the update again replaces the 826 row
         ' instead of adding a second one.
         sSQL = "DELETE FROM SIS_CONTROLE_SERVICO WHERE Versao = '7770' AND NroServico = 826"
-        cmpReaderSQL.Push(5) : GoTo ExecutaSQL
+        PilhaRetorno.Push(5) : GoTo ExecutaSQL
 
 AjustaVersao:
         ' -------------------- prepara o insert para gravar a versão na tabela de controle de serviço
@@ -140,7 +140,7 @@ AjustaVersao:
         ' form for mClasseBD.
         sSQL &= "," & oLib.CR_fFormatDataEdit(VB6Methods.Format6(Today, "dd/mm/yyyy", 0, 0), mClasseBD, "")
         sSQL &= ")"
-        cmpReaderSQL.Push(6) : GoTo ExecutaSQL
+        PilhaRetorno.Push(6) : GoTo ExecutaSQL
 
 FinalizaProcesso:
         CRRotinas.oProg.CR_SetProgresso("Setando Versão", 100)
@@ -187,8 +187,8 @@ ExecutaSQL:
 Retorno:
         ' An empty stack means a jump came without a pushed code. Raising error 3 sends it to
         ' Curto.
-        If cmpReaderSQL.Count = 0 Then Err.Raise(3)
-        Select Case cmpReaderSQL.Pop
+        If PilhaRetorno.Count = 0 Then Err.Raise(3)
+        Select Case PilhaRetorno.Pop
             Case 1 : GoTo Renumero
             Case 2 : GoTo RecriaTabela
             Case 3 : GoTo CriaTabelaOK
@@ -227,7 +227,7 @@ AlteraTabela:
 
         On Error GoTo Curto
         Dim sSQL As String = ""
-        Dim cmpReaderSQL As New System.Collections.Generic.Stack(Of Integer)
+        Dim PilhaRetorno As New System.Collections.Generic.Stack(Of Integer)
         Dim iTamAtual As Short, iPosIni As Short, iPosFin As Short
         Dim rTamSelect As Double
         Dim sTabelaCriada As String = ""
@@ -284,7 +284,7 @@ AlteraTabela:
             Else
                 sSQL = sSQL & ")"
             End If
-            cmpReaderSQL.Push(1) : GoTo ExecutaSQL
+            PilhaRetorno.Push(1) : GoTo ExecutaSQL
         End If
 ' Each CriaTabelaOKn label follows table block n. Code n resumes here after that block's CREATE,
 ' and an existing table falls through without a pushed code.
@@ -312,7 +312,7 @@ CriaTabelaOK1:
                 sSQL = sSQL & ")"
             End If
 
-            cmpReaderSql.Push(2) : GoTo ExecutaSql
+            PilhaRetorno.Push(2) : GoTo ExecutaSql
         End If
 CriaTabelaOK2:
 
@@ -335,7 +335,7 @@ CriaTabelaOK2:
                 sSQL = sSQL & ")"
             End If
 
-            cmpReaderSql.Push(3) : GoTo ExecutaSql
+            PilhaRetorno.Push(3) : GoTo ExecutaSql
         End If
 CriaTabelaOK3:
 
@@ -358,7 +358,7 @@ CriaTabelaOK3:
                 sSQL = sSQL & ")"
             End If
 
-            cmpReaderSql.Push(4) : GoTo ExecutaSql
+            PilhaRetorno.Push(4) : GoTo ExecutaSql
         End If
 CriaTabelaOK4:
 
@@ -381,7 +381,7 @@ CriaTabelaOK4:
                 sSQL = sSQL & ")"
             End If
 
-            cmpReaderSql.Push(5) : GoTo ExecutaSql
+            PilhaRetorno.Push(5) : GoTo ExecutaSql
         End If
 CriaTabelaOK5:
 
@@ -419,7 +419,7 @@ CriaTabelaOK5:
                 sSQL = sSQL & ")"
             End If
 
-            cmpReaderSql.Push(6) : GoTo ExecutaSql
+            PilhaRetorno.Push(6) : GoTo ExecutaSql
         End If
 CriaTabelaOK6:
 
@@ -448,7 +448,7 @@ CriaTabelaOK6:
                 sSQL = sSQL & ")"
             End If
 
-            cmpReaderSql.Push(7) : GoTo ExecutaSql
+            PilhaRetorno.Push(7) : GoTo ExecutaSql
         End If
 CriaTabelaOK7:
 
@@ -471,14 +471,14 @@ CriaTabelaOK7:
                 sSQL = sSQL & ")"
             End If
 
-            cmpReaderSql.Push(8) : GoTo ExecutaSql
+            PilhaRetorno.Push(8) : GoTo ExecutaSql
         End If
 CriaTabelaOK8:
 
         ' The delete runs before the insert, so running the update again replaces the 827 row
         ' instead of adding a second one.
         sSQL = "DELETE FROM SIS_CONTROLE_SERVICO WHERE Versao = '7770' AND NroServico = 827"
-        cmpReaderSQL.Push(9) : GoTo ExecutaSql
+        PilhaRetorno.Push(9) : GoTo ExecutaSql
 
 AjustaVersao:
         ' -------------------- prepara o insert para gravar a versão na tabela de controle de serviço
@@ -489,7 +489,7 @@ AjustaVersao:
         sSQL &= ",827"
         sSQL &= "," & oLib.CR_fFormatDataEdit(VB6Methods.Format6(Today, "dd/mm/yyyy", 0, 0), mClasseBD, "")
         sSQL &= ")"
-        cmpReaderSQL.Push(10) : GoTo ExecutaSql
+        PilhaRetorno.Push(10) : GoTo ExecutaSql
 
 FinalizaProcesso:
         CRRotinas.oProg.CR_SetProgresso("Setando Versão", 100)
@@ -523,8 +523,8 @@ ExecutaSQL:
         VB6Methods.DoEvents6()
         ' Unlike update 826, this function has no separate Retorno label, because no step here
         ' returns without executing SQL.
-        If cmpReaderSQL.Count = 0 Then Err.Raise(3)
-        Select Case cmpReaderSQL.Pop
+        If PilhaRetorno.Count = 0 Then Err.Raise(3)
+        Select Case PilhaRetorno.Pop
             Case 1 : GoTo CriaTabelaOK1
             Case 2 : GoTo CriaTabelaOK2
             Case 3 : GoTo CriaTabelaOK3
@@ -548,7 +548,7 @@ ExecutaSQL:
         Dim sSQL As String = ""
         Dim sOperacao As String = ""
         Dim sErrDes As String = ""
-        Dim cmpReaderSQL As New System.Collections.Generic.Stack(Of Integer)
+        Dim PilhaRetorno As New System.Collections.Generic.Stack(Of Integer)
         Dim iTamAtual As Short
         Dim sInc As String = ""
         Dim sAP As String = ""
@@ -575,7 +575,7 @@ ExecutaSQL:
 
         sOperacao = "Setando Versão"
         sSQL = "DELETE FROM SIS_CONTROLE_SERVICO WHERE Versao = '7770' AND NroServico = 828"
-        cmpReaderSQL.Push(1) : GoTo ExecutaSQL
+        PilhaRetorno.Push(1) : GoTo ExecutaSQL
 
 AjustaVersao:
         sSQL = "INSERT INTO SIS_CONTROLE_SERVICO"
@@ -585,7 +585,7 @@ AjustaVersao:
         sSQL &= ",828"
         sSQL &= "," & oLib.CR_fFormatDataEdit(VB6Methods.Format6(Today, "dd/mm/yyyy", 0, 0), mClasseBD, "")
         sSQL &= ")"
-        cmpReaderSQL.Push(2) : GoTo ExecutaSQL
+        PilhaRetorno.Push(2) : GoTo ExecutaSQL
 
 FinalizaProcesso:
         CRRotinas.oProg.CR_SetProgresso("Setando Versão", 100)
@@ -607,8 +607,8 @@ ExecutaSQL:
         mHdlADO.Execute(sSQL)
         iTamAtual += 1 : CRRotinas.oProg.CR_SetProgresso(sOperacao, CShort(iTamAtual * 100 / 2))
         VB6Methods.DoEvents6()
-        If cmpReaderSQL.Count = 0 Then Err.Raise(3)
-        Select Case cmpReaderSQL.Pop
+        If PilhaRetorno.Count = 0 Then Err.Raise(3)
+        Select Case PilhaRetorno.Pop
             Case 1 : GoTo AjustaVersao
             Case 2 : GoTo FinalizaProcesso
         End Select
@@ -624,7 +624,7 @@ ExecutaSQL:
         Dim sSQL As String = ""
         Dim sOperacao As String = ""
         Dim sErrDes As String = ""
-        Dim cmpReaderSQL As New System.Collections.Generic.Stack(Of Integer)
+        Dim PilhaRetorno As New System.Collections.Generic.Stack(Of Integer)
         Dim iTamAtual As Short
         Dim sInc As String = ""
         Dim sAP As String = ""
@@ -651,7 +651,7 @@ ExecutaSQL:
 
         sOperacao = "Setando Versão"
         sSQL = "DELETE FROM SIS_CONTROLE_SERVICO WHERE Versao = '7770' AND NroServico = 829"
-        cmpReaderSQL.Push(1) : GoTo ExecutaSQL
+        PilhaRetorno.Push(1) : GoTo ExecutaSQL
 
 AjustaVersao:
         sSQL = "INSERT INTO SIS_CONTROLE_SERVICO"
@@ -661,7 +661,7 @@ AjustaVersao:
         sSQL &= ",829"
         sSQL &= "," & oLib.CR_fFormatDataEdit(VB6Methods.Format6(Today, "dd/mm/yyyy", 0, 0), mClasseBD, "")
         sSQL &= ")"
-        cmpReaderSQL.Push(2) : GoTo ExecutaSQL
+        PilhaRetorno.Push(2) : GoTo ExecutaSQL
 
 FinalizaProcesso:
         CRRotinas.oProg.CR_SetProgresso("Setando Versão", 100)
@@ -683,8 +683,8 @@ ExecutaSQL:
         mHdlADO.Execute(sSQL)
         iTamAtual += 1 : CRRotinas.oProg.CR_SetProgresso(sOperacao, CShort(iTamAtual * 100 / 2))
         VB6Methods.DoEvents6()
-        If cmpReaderSQL.Count = 0 Then Err.Raise(3)
-        Select Case cmpReaderSQL.Pop
+        If PilhaRetorno.Count = 0 Then Err.Raise(3)
+        Select Case PilhaRetorno.Pop
             Case 1 : GoTo AjustaVersao
             Case 2 : GoTo FinalizaProcesso
         End Select
@@ -700,7 +700,7 @@ ExecutaSQL:
         Dim sSQL As String = ""
         Dim sOperacao As String = ""
         Dim sErrDes As String = ""
-        Dim cmpReaderSQL As New System.Collections.Generic.Stack(Of Integer)
+        Dim PilhaRetorno As New System.Collections.Generic.Stack(Of Integer)
         Dim iTamAtual As Short
         Dim sInc As String = ""
         Dim sAP As String = ""
@@ -727,7 +727,7 @@ ExecutaSQL:
 
         sOperacao = "Setando Versão"
         sSQL = "DELETE FROM SIS_CONTROLE_SERVICO WHERE Versao = '7770' AND NroServico = 830"
-        cmpReaderSQL.Push(1) : GoTo ExecutaSQL
+        PilhaRetorno.Push(1) : GoTo ExecutaSQL
 
 AjustaVersao:
         sSQL = "INSERT INTO SIS_CONTROLE_SERVICO"
@@ -737,7 +737,7 @@ AjustaVersao:
         sSQL &= ",830"
         sSQL &= "," & oLib.CR_fFormatDataEdit(VB6Methods.Format6(Today, "dd/mm/yyyy", 0, 0), mClasseBD, "")
         sSQL &= ")"
-        cmpReaderSQL.Push(2) : GoTo ExecutaSQL
+        PilhaRetorno.Push(2) : GoTo ExecutaSQL
 
 FinalizaProcesso:
         CRRotinas.oProg.CR_SetProgresso("Setando Versão", 100)
@@ -759,8 +759,8 @@ ExecutaSQL:
         mHdlADO.Execute(sSQL)
         iTamAtual += 1 : CRRotinas.oProg.CR_SetProgresso(sOperacao, CShort(iTamAtual * 100 / 2))
         VB6Methods.DoEvents6()
-        If cmpReaderSQL.Count = 0 Then Err.Raise(3)
-        Select Case cmpReaderSQL.Pop
+        If PilhaRetorno.Count = 0 Then Err.Raise(3)
+        Select Case PilhaRetorno.Pop
             Case 1 : GoTo AjustaVersao
             Case 2 : GoTo FinalizaProcesso
         End Select
