@@ -554,7 +554,7 @@ Pulo:
         mNroPeso = mNroPeso + 1
         ' mNroPeso * mPercPeso grows by one share for each executed statement. At most 19
         ' statements run here, so the value stays within 100.
-        mPos = CShort(oProg.CR_SetProgresso(mTitulo, CShort(mNroPeso * mPercPeso)))
+        mPos = oProg.CR_SetProgresso(mTitulo, CShort(mNroPeso * mPercPeso))
         DoEvents6()
 
         ' Reached only if Pulo is entered without a pushed code. Error 3 then goes to TrataErro

@@ -256,7 +256,7 @@ ExecutaSQL:
             For Each vEmpresa In vEmpresas
                 ' Single quotes in the company code are doubled so the value stays one SQL string
                 ' literal.
-                vSql = "INSERT INTO " & vTabelaName & "(wmcCodEmp,wmcCodMenu,wmcExibe) VALUES('" & Replace(CStr(vEmpresa), "'", "''") & "', 10002, 1)"
+                vSql = "INSERT INTO " & vTabelaName & "(wmcCodEmp,wmcCodMenu,wmcExibe) VALUES('" & Replace(vEmpresa, "'", "''") & "', 10002, 1)"
                 Executa(vSql, vTabAux, vIndice, vProcesso, vPerc, 300)
             Next
         End If
@@ -362,7 +362,7 @@ TrataErro:
             Executa(vSql, vTabAux, vIndice, vProcesso, vPerc, 300)
 
             For Each vEmpresa In vEmpresas
-                vSql = "INSERT INTO " & vTabelaName & "(wmcCodEmp,wmcCodMenu,wmcExibe) VALUES('" & Replace(CStr(vEmpresa), "'", "''") & "', 10003, 2)"
+                vSql = "INSERT INTO " & vTabelaName & "(wmcCodEmp,wmcCodMenu,wmcExibe) VALUES('" & Replace(vEmpresa, "'", "''") & "', 10003, 2)"
                 Executa(vSql, vTabAux, vIndice, vProcesso, vPerc, 300)
             Next
         End If

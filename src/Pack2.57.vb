@@ -447,9 +447,9 @@ ExecutaSql:
         ' TABLE prefix and the first "(" must come right after the name. ALTER and CREATE INDEX
         ' statements do not match the InStr and are skipped.
         If mClasseBD = 0 Then
-            iRet = CInt(InStr(sSql, "CREATE " & mTableComplemento & " TABLE"))
+            iRet = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If iRet <> 0 Then
-                vPos = CInt(InStr(sSql, "("))
+                vPos = InStr(sSql, "(")
                 vObjeto = Trim(Mid(sSql, iRet + Len("CREATE " & mTableComplemento & " TABLE"), (vPos - iRet - Len("CREATE " & mTableComplemento & " TABLE"))))
                 sSetPermiteStrNula(vObjeto)
             End If

@@ -400,7 +400,7 @@ FIM:
         Exit Function
 
 TrataErro:
-        sMsg = "(" & CStr(Err.Number) & ")-" & Err.Description & vbNewLine & _
+        sMsg = "(" & Err.Number & ")-" & Err.Description & vbNewLine & _
                "Processo: " & sProcesso & vbNewLine & sSQL
         If VBLibrary.VB6Methods.MsgBox6(sMsg & "!Continua atualização?", vbYesNo, "Confirmação") = vbYes Then
             ' Resume Next restarts at the statement after the one that failed. When Execute fails,

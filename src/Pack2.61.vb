@@ -62,7 +62,7 @@ Partial Module Pack2
 
         'Update Tipo Logradouro e cod municipio
         'Recupera pessoatodas com matricula ativa e endereco nao nulo e campo Tp logradouro nulo
-        oProg.CR_SetProgresso("Atualização Endereço (Tipo Logradouro e Cód. Município", CShort(0))
+        oProg.CR_SetProgresso("Atualização Endereço (Tipo Logradouro e Cód. Município", 0)
 
         ' This count must use the same WHERE as the SELECT below, or the progress step will not
         ' match the rows processed.
@@ -187,7 +187,7 @@ Partial Module Pack2
             Loop
         End If
 
-        oProg.CR_SetProgresso("Atualização Local Nascimento (Cód. Município e País Nascimento", CShort(0))
+        oProg.CR_SetProgresso("Atualização Local Nascimento (Cód. Município e País Nascimento", 0)
 
         sSQL = "SELECT COUNT(pfiCodPessoa) As TotReg"
         sSQL = sSQL & " FROM PESSOA_FISICA, MATRICULA_EXTERNA"
@@ -293,7 +293,7 @@ Partial Module Pack2
             Loop
         End If
 
-        oProg.CR_SetProgresso("Atualização", CShort(100))
+        oProg.CR_SetProgresso("Atualização", 100)
 
         fSvcPack767 = ""
 

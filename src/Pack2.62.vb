@@ -1969,7 +1969,7 @@ TrataErro:
         ' an approval insert or a delete therefore reports the name of the table that was last
         ' created or altered, not the table the failing statement touches. The SQL text that
         ' follows in the message shows the actual statement.
-        Msg = "(" & CStr(Err.Number) & ")-" & Err.Description & vbCrLf & "Processo: " & NomeTabela & vbCrLf & sSQL
+        Msg = "(" & Err.Number & ")-" & Err.Description & vbCrLf & "Processo: " & NomeTabela & vbCrLf & sSQL
         If VBLibrary.VB6Methods.MsgBox6(Msg & "!Continua atualização?", MsgBoxStyle.YesNo, "Confirmação") = MsgBoxResult.Yes Then
             ' Resume Next continues with the statement after the one that failed. When the failure
             ' is the Execute in ExcluiRegistros, the progress update and the Pop still run. The

@@ -118,7 +118,7 @@ Chama_SQL:
 		iCont = iCont + 1
 		' Progress is the step count times vPerc: the first statement sends 100 and a second sends
 		' 200. The return value only reuses lInStr.
-		lInStr = CShort(oProg.CR_SetProgresso(lTitulo, iCont * vPerc))
+		lInStr = oProg.CR_SetProgresso(lTitulo, iCont * vPerc)
 		VB6Methods.DoEvents6()
 		
 		' An empty stack means no return point was pushed, so error 3 sends control to Trata_Erro
@@ -291,7 +291,7 @@ Chama_SQL:
 		End If
 		
 		iCont = iCont + 1
-		lInStr = CShort(oProg.CR_SetProgresso(lTitulo, iCont * vPerc))
+		lInStr = oProg.CR_SetProgresso(lTitulo, iCont * vPerc)
 		VB6Methods.DoEvents6()
 		
 		If vPilhaRetorno.Count = 0 Then

@@ -498,7 +498,7 @@ fim:
 verifica_Erro:
         ' The message carries the step name and the full SQL, so the user can see which statement
         ' failed.
-        lsErro = "(" & CStr(Err.Number) & ")-" & Err.Description & vbNewLine & "Processo: " & lsProcesso & vbNewLine & lsSQL
+        lsErro = "(" & Err.Number & ")-" & Err.Description & vbNewLine & "Processo: " & lsProcesso & vbNewLine & lsSQL
         If MsgBox6(lsErro & "!Continua atualização?", vbYesNo, "Confirmação") = vbYes Then
             ' Resume Next continues after the failing statement. If Execute failed, that statement
             ' is skipped, the progress still advances, and the flow moves on to the next step.
@@ -645,7 +645,7 @@ fim:
         Exit Function
 
 verifica_Erro:
-        lsErro = "(" & CStr(Err.Number) & ")-" & Err.Description & vbNewLine & "Processo: " & lsProcesso & vbNewLine & lsSQL
+        lsErro = "(" & Err.Number & ")-" & Err.Description & vbNewLine & "Processo: " & lsProcesso & vbNewLine & lsSQL
         ' Resuming after a failed ALTER still pops the pushed code, so the next step runs.
         If MsgBox6(lsErro & "!Continua atualização?", vbYesNo, "Confirmação") = vbYes Then
             Resume Next
@@ -779,7 +779,7 @@ fim:
         Exit Function
 
 verifica_Erro:
-        lsErro = "(" & CStr(Err.Number) & ")-" & Err.Description & vbNewLine & "Processo: " & lsProcesso & vbNewLine & lsSQL
+        lsErro = "(" & Err.Number & ")-" & Err.Description & vbNewLine & "Processo: " & lsProcesso & vbNewLine & lsSQL
         If MsgBox6(lsErro & "!Continua atualização?", vbYesNo, "Confirmação") = vbYes Then
             ' If the ALTER fails and the user continues, the pop still leads to the UPDATE. That
             ' UPDATE needs the new columns to exist.

@@ -425,7 +425,7 @@ vExecuta:
         ' Progress grows by vProgresso (100 / 9) for each table actually created, so it stays
         ' within 100. Tables that already exist add nothing, so the final figure depends on how
         ' many were missing.
-        vPosIni = CShort(oProg.CR_SetProgresso(vProcesso, CShort(vPasso * vProgresso)))
+        vPosIni = oProg.CR_SetProgresso(vProcesso, CShort(vPasso * vProgresso))
         DoEvents6()
 
         ' Running vExecuta with nothing on the stack would leave no way back. Raising error 3

@@ -298,7 +298,7 @@ fimCase:
     ' table.
     nroProgresso = nroProgresso + 1
     
-    j = CShort(CRRotinas.oProg.CR_SetProgresso(vProcesso, CShort(nroProgresso * TotalProgresso)))
+    j = CRRotinas.oProg.CR_SetProgresso(vProcesso, CShort(nroProgresso * TotalProgresso))
     
     ' DoEvents keeps the progress window responsive between statements.
     VBLibrary.VB6Methods.DoEvents6()

@@ -101,7 +101,7 @@ Partial Module Pack2
             For Each v In eRs
                 ' Single quotes are doubled so that a company code containing an apostrophe stays
                 ' one SQL literal.
-                mSql = "INSERT INTO " & mTabela & "(wmcCodEmp,wmcCodMenu,wmcExibe) VALUES('" & Replace(CStr(v), "'", "''") & "', 10004, 2)"
+                mSql = "INSERT INTO " & mTabela & "(wmcCodEmp,wmcCodMenu,wmcExibe) VALUES('" & Replace(v, "'", "''") & "', 10004, 2)"
                 Call Executa(mSql, mTabAux, mCont, mPassoProc, mPerc, 300)
             Next
 

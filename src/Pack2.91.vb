@@ -123,7 +123,7 @@ Upgrade_Sair:
 Upgrade_Error:
         ' Shows the error number, description, current process label and the last SQL built, which
         ' for an Executa failure is the failing statement.
-        sMensagem = "(" & CStr(Err.Number) & ")-" & Err.Description & vbNewLine & "Processo: " & sProcesso & vbNewLine & sSQL
+        sMensagem = "(" & Err.Number & ")-" & Err.Description & vbNewLine & "Processo: " & sProcesso & vbNewLine & sSQL
         If VB6Methods.MsgBox6(sMensagem & "!Continua atualização?", MsgBoxStyle.YesNo, "Confirmação") = MsgBoxResult.Yes Then
             ' Continues with the statement after the one that failed, so the remaining changes and
             ' the control row still run.
@@ -214,7 +214,7 @@ Upgrade_Sair:
         oProg.CR_Termina()
         Exit Function
 Upgrade_Error:
-        sMensagem = "(" & CStr(Err.Number) & ")-" & Err.Description & vbNewLine & "Processo: " & sProcesso & vbNewLine & sSQL
+        sMensagem = "(" & Err.Number & ")-" & Err.Description & vbNewLine & "Processo: " & sProcesso & vbNewLine & sSQL
         If VB6Methods.MsgBox6(sMensagem & "!Continua atualização?", MsgBoxStyle.YesNo, "Confirmação") = MsgBoxResult.Yes Then
             Resume Next
         End If
@@ -302,7 +302,7 @@ Upgrade_Sair:
         oProg.CR_Termina()
         Exit Function
 Upgrade_Error:
-        sMensagem = "(" & CStr(Err.Number) & ")-" & Err.Description & vbNewLine & "Processo: " & sProcesso & vbNewLine & sSQL
+        sMensagem = "(" & Err.Number & ")-" & Err.Description & vbNewLine & "Processo: " & sProcesso & vbNewLine & sSQL
         If VB6Methods.MsgBox6(sMensagem & "!Continua atualização?", MsgBoxStyle.YesNo, "Confirmação") = MsgBoxResult.Yes Then
             Resume Next
         End If
@@ -394,7 +394,7 @@ Upgrade_Sair:
         oProg.CR_Termina()
         Exit Function
 Upgrade_Error:
-        sMensagem = "(" & CStr(Err.Number) & ")-" & Err.Description & vbNewLine & "Processo: " & sProcesso & vbNewLine & sSQL
+        sMensagem = "(" & Err.Number & ")-" & Err.Description & vbNewLine & "Processo: " & sProcesso & vbNewLine & sSQL
         If VB6Methods.MsgBox6(sMensagem & "!Continua atualização?", MsgBoxStyle.YesNo, "Confirmação") = MsgBoxResult.Yes Then
             Resume Next
         End If
@@ -514,7 +514,7 @@ Upgrade_Sair:
         oProg.CR_Termina()
         Exit Function
 Upgrade_Error:
-        sMensagem = "(" & CStr(Err.Number) & ")-" & Err.Description & vbNewLine & "Processo: " & sProcesso & vbNewLine & sSQL
+        sMensagem = "(" & Err.Number & ")-" & Err.Description & vbNewLine & "Processo: " & sProcesso & vbNewLine & sSQL
         If VB6Methods.MsgBox6(sMensagem & "!Continua atualização?", MsgBoxStyle.YesNo, "Confirmação") = MsgBoxResult.Yes Then
             Resume Next
         End If
@@ -641,7 +641,7 @@ Upgrade_Sair:
         oProg.CR_Termina()
         Exit Function
 Upgrade_Error:
-        sMensagem = "(" & CStr(Err.Number) & ")-" & Err.Description & vbNewLine & "Processo: " & sProcesso & vbNewLine & sSQL
+        sMensagem = "(" & Err.Number & ")-" & Err.Description & vbNewLine & "Processo: " & sProcesso & vbNewLine & sSQL
         If VB6Methods.MsgBox6(sMensagem & "!Continua atualização?", MsgBoxStyle.YesNo, "Confirmação") = MsgBoxResult.Yes Then
             Resume Next
         End If
@@ -725,7 +725,7 @@ Upgrade_Sair:
         oProg.CR_Termina()
         Exit Function
 Upgrade_Error:
-        sMensagem = "(" & CStr(Err.Number) & ")-" & Err.Description & vbNewLine & "Processo: " & sProcesso & vbNewLine & sSQL
+        sMensagem = "(" & Err.Number & ")-" & Err.Description & vbNewLine & "Processo: " & sProcesso & vbNewLine & sSQL
         If VB6Methods.MsgBox6(sMensagem & "!Continua atualização?", MsgBoxStyle.YesNo, "Confirmação") = MsgBoxResult.Yes Then
             Resume Next
         End If
