@@ -11,7 +11,7 @@ Partial Module Pack2
         Dim sSql As String = ""
         Dim iPosFim As Short
         Dim iPosIni As Short
-        Dim sDescrFrm As String = ""
+        Dim sProcesso As String = ""
         Dim sNomeTabela As String = ""
         Dim sErr As String = ""
         Dim i As Short
@@ -43,7 +43,7 @@ Partial Module Pack2
         If mClasseBD = 1 And _
             (gsTSDADOS = "" Or gsTSINDEX = "") Then
 
-            sDescrFrm = "Solicitação Tablespaces"
+            sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
 
             If Not gfTSStatus Then
@@ -73,7 +73,7 @@ step2:
         ' tables still missing, and an existing table falls through to the next step label.
         sTabela = "TRN_SOLIC_TREIN"
         If Not fSeJaExisteTabela(sTabela) Then
-            sDescrFrm = "Criando " & sTabela
+            sProcesso = "Criando " & sTabela
             sSql = "CREATE " & mTableComplemento & " TABLE " & sTabela & "("
 
             ' Only the key columns pass True as the third argument of fTpDado. Keep this column
@@ -143,7 +143,7 @@ step2:
 step3:
         sTabela = "WEB_TRN_SOLIC_TREIN"
         If Not fSeJaExisteTabela(sTabela) Then
-            sDescrFrm = "Criando " & sTabela
+            sProcesso = "Criando " & sTabela
             sSql = "CREATE " & mTableComplemento & " TABLE " & sTabela & "("
 
             sSql &= "CodEmpresa " & fTpDado(10, 3, True, 0)
@@ -210,7 +210,7 @@ step3:
 step4:
         sTabela = "HIST_WEB_TRN_SOLIC_TREIN"
         If Not fSeJaExisteTabela(sTabela) Then
-            sDescrFrm = "Criando " & sTabela
+            sProcesso = "Criando " & sTabela
             sSql = "CREATE " & mTableComplemento & " TABLE " & sTabela & "("
 
             sSql &= "CodEmpresa " & fTpDado(10, 3, True, 0)
@@ -320,7 +320,7 @@ Fim_Fim:
 Trata_Erro:
 
         ' The message carries the error number, the step being run and the SQL text.
-        sErr = "(" & Err.Number & ")" & "-" & Err.Description & ControlChars.CrLf & "Processo: " & sDescrFrm & ControlChars.CrLf & sSql
+        sErr = "(" & Err.Number & ")" & "-" & Err.Description & ControlChars.CrLf & "Processo: " & sProcesso & ControlChars.CrLf & sSql
 
         ' Yes resumes at the statement after the failing one. A failed Execute in
         ' Comum_Prox_Servico still reaches the Pop and continues with the next step. No returns
@@ -355,7 +355,7 @@ Comum_Prox_Servico:
 
         ' The value grows by dTotal per executed statement: after the third statement it is 3 *
         ' 100 = 300. iPosIni is reused to hold the result.
-        iPosIni = oProg.CR_SetProgresso(sDescrFrm, i * dTotal)
+        iPosIni = oProg.CR_SetProgresso(sProcesso, i * dTotal)
 
         DoEvents6()
 
