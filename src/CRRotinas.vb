@@ -44,12 +44,12 @@ Module CRRotinas
 
     ' The callers only test for Access (0, before sSetPermiteStrNula) and Oracle (1, tablespaces).
     Public Enum eClasseBD
-        ODBC = 0
+        MSACCESS = 0
         SQLORA7 = 1
         eOracle = 1
-        eSQLServer = 0
+        eAccess = 0
         Oracle = 1
-        PostgreSql = 0
+        Access = 0
     End Enum
 
     Public Enum enumClasseBD

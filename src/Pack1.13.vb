@@ -3,7 +3,7 @@ Imports VBLibrary
 Partial Module Pack1
     ' Database classes (mClasseBD): 0 Access, 1 Oracle.
     Private Enum eTipoBancoDado
-        eSQLServer = 0
+        eAccess = 0
         eOracle = 1
     End Enum
 
@@ -337,9 +337,9 @@ Exec_Proc:
     AtualizaPostgres(sSQL)
     mHdlADO.Execute(sSQL)
 
-    If mClasseBD = eTipoBancoDado.eSQLServer Then
+    If mClasseBD = eTipoBancoDado.eAccess Then
 
-        ' Only for SQL Server, and only for CREATE statements: the table name is cut from the SQL
+        ' Only for Access, and only for CREATE statements: the table name is cut from the SQL
         ' text between the CREATE prefix and the opening parenthesis and passed to
         ' sSetPermiteStrNula. The start is taken from the length of the CREATE prefix.
         lLinCab = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")

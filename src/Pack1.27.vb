@@ -4,7 +4,7 @@ Partial Module Pack1
 
     ' Database classes (mClasseBD): 0 Access, 1 Oracle.
     Private Enum eBaseDados
-        SQLServer = 0
+        Access = 0
         Oracle = 1
     End Enum
 
@@ -277,7 +277,7 @@ GrvBaseCRS:
         AtualizaPostgres(vInstrucao)
         Call mHdlADO.Execute(vInstrucao)
 GrvBaseCRCriaComentarioOracle:
-        If mClasseBD = eBaseDados.SQLServer Then
+        If mClasseBD = eBaseDados.Access Then
             ' Only CREATE TABLE statements match, so ALTER, DROP and UPDATE steps skip
             ' sSetPermiteStrNula. The search text uses the same mTableComplemento as the CREATE,
             ' so the two must stay in step.
@@ -404,7 +404,7 @@ GrvBaseCRS:
         AtualizaPostgres(vInstrucao)
         Call mHdlADO.Execute(vInstrucao)
 GrvBaseCRCriaComentarioOracle:
-        If mClasseBD = eBaseDados.SQLServer Then
+        If mClasseBD = eBaseDados.Access Then
             viPos1 = InStr(vInstrucao, "CREATE " & mTableComplemento & " TABLE")
             If viPos1 Then
                 viPos2 = InStr(vInstrucao, "(")
@@ -514,7 +514,7 @@ GrvBaseCRS:
         AtualizaPostgres(vInstrucao)
         Call mHdlADO.Execute(vInstrucao)
 GrvBaseCRCriaComentarioOracle:
-        If mClasseBD = eBaseDados.SQLServer Then
+        If mClasseBD = eBaseDados.Access Then
             viPos1 = InStr(vInstrucao, "CREATE " & mTableComplemento & " TABLE")
             If viPos1 Then
                 viPos2 = InStr(vInstrucao, "(")

@@ -4,8 +4,8 @@ Imports VBLibrary.VB6Methods
 
 Partial Module Pack1
 ' Database classes (mClasseBD): 0 Access, 1 Oracle.
-Private Const CR_cPadraoDB As Short = 0
-Private Const CR_cFolhaDB As Short = 1
+Private Const CR_cAccessDB As Short = 0
+Private Const CR_cOracleDB As Short = 1
 ' CR_iNao serves as False and as the fTpDado separator code 0; CR_iSim serves as True.
 Private Const CR_iNao As Short = 0
 Private Const CR_iSim As Short = -1
@@ -44,8 +44,8 @@ Public Function fSvcPack511() As String
     oProg.CR_SetProgresso("Verificação", PercPassba * 1)
     DoEvents6()
     
-    If mClasseBD = CR_cFolhaDB Then
-        ' On CR_cFolhaDB every CREATE names gsTSDADOS and gsTSINDEX, so both must be filled before
+    If mClasseBD = CR_cOracleDB Then
+        ' On CR_cOracleDB every CREATE names gsTSDADOS and gsTSINDEX, so both must be filled before
         ' any step. If either is empty, the modal dialog asks for them, and a False gfTSStatus
         ' ends the update with a message before anything runs.
         If gsTSDADOS = "" Or gsTSINDEX = "" Then
@@ -72,7 +72,7 @@ Public Function fSvcPack511() As String
         Sql = Sql & "cadReserva " & fTpDado(10, 20, CR_iNao, CR_iNao)
         Sql = Sql & "Constraint PK_FORMATRN "
         Sql = Sql & "Primary Key(cadCodDetAssunto)"
-        If mClasseBD = CR_cFolhaDB Then
+        If mClasseBD = CR_cOracleDB Then
             Sql = Sql & " USING INDEX TABLESPACE " & gsTSINDEX
             Sql = Sql & ") TABLESPACE " & gsTSDADOS
         Else
@@ -92,7 +92,7 @@ Formatrn:
         Sql = Sql & "cadReserva " & fTpDado(10, 20, CR_iNao, CR_iNao)
         Sql = Sql & "Constraint PK_METODTEC "
         Sql = Sql & "Primary Key(cadCodDetAssunto)"
-        If mClasseBD = CR_cFolhaDB Then
+        If mClasseBD = CR_cOracleDB Then
             Sql = Sql & " USING INDEX TABLESPACE " & gsTSINDEX
             Sql = Sql & ") TABLESPACE " & gsTSDADOS
         Else
@@ -112,7 +112,7 @@ Metodtec:
         Sql = Sql & "cadReserva " & fTpDado(10, 20, CR_iNao, CR_iNao)
         Sql = Sql & "Constraint PK_TIPOTRN "
         Sql = Sql & "Primary Key(cadCodDetAssunto)"
-        If mClasseBD = CR_cFolhaDB Then
+        If mClasseBD = CR_cOracleDB Then
             Sql = Sql & " USING INDEX TABLESPACE " & gsTSINDEX
             Sql = Sql & ") TABLESPACE " & gsTSDADOS
         Else
@@ -202,11 +202,11 @@ TrataErro:
 ExecutarInstrucao:
     AtualizaPostgres(Sql)
     mHdlADO.Execute(Sql)
-    If mClasseBD = CR_cPadraoDB Then
+    If mClasseBD = CR_cAccessDB Then
         Ini = InStr(Sql, "CREATE " & mTableComplemento & " TABLE")
         If Ini Then
             Fim = InStr(Sql, "(")
-            ' Only CREATE statements on CR_cPadraoDB get here; ALTER and DROP do not match. The
+            ' Only CREATE statements on CR_cAccessDB get here; ALTER and DROP do not match. The
             ' slice runs from the end of the searched text up to the first "(", then is trimmed.
             Tabela = Trim(Mid(Sql, Ini + Len("CREATE " & mTableComplemento & " TABLE"), Fim - Ini - Len("CREATE " & mTableComplemento & " TABLE")))
             sSetPermiteStrNula(Tabela)
@@ -280,7 +280,7 @@ Public Function fSvcPack512() As String
     oProg.CR_SetProgresso("Verificação", PercPassba * 1)
     DoEvents6()
     
-    If mClasseBD = CR_cFolhaDB Then
+    If mClasseBD = CR_cOracleDB Then
         If gsTSDADOS = "" Or gsTSINDEX = "" Then
             Processo = "Solicitação Tablespaces"
             SPTablespace.Show(1)
@@ -315,7 +315,7 @@ Public Function fSvcPack512() As String
         Sql = Sql & "Constraint PK_CESLOTLOC "
         Sql = Sql & "Primary Key(cllCodEmpresa,cllNroFilial,cllCodLotacao,cllCodCargo)"
 
-        If mClasseBD = CR_cFolhaDB Then
+        If mClasseBD = CR_cOracleDB Then
             Sql = Sql & " USING INDEX TABLESPACE " & gsTSINDEX
             Sql = Sql & ") TABLESPACE " & gsTSDADOS
         Else
@@ -338,7 +338,7 @@ TrataErro:
 ExecutarInstrucao:
     AtualizaPostgres(Sql)
     mHdlADO.Execute(Sql)
-    If mClasseBD = CR_cPadraoDB Then
+    If mClasseBD = CR_cAccessDB Then
         Ini = InStr(Sql, "CREATE " & mTableComplemento & " TABLE")
         If Ini Then
             Fim = InStr(Sql, "(")
@@ -393,7 +393,7 @@ Public Function fSvcPack513() As String
     oProg.CR_SetProgresso("Verificação", PercPassba * 1)
     DoEvents6()
     
-    If mClasseBD = CR_cFolhaDB Then
+    If mClasseBD = CR_cOracleDB Then
         If gsTSDADOS = "" Or gsTSINDEX = "" Then
             Processo = "Solicitação Tablespaces"
             SPTablespace.Show(1)
@@ -437,7 +437,7 @@ tabtemp1:
         ' fail their insert in fConverteFase1LotMDO and reach its prompt.
         Sql = Sql & " PRIMARY KEY (lmoCodEmpresa,lmoCodLotacao)"
 
-        If mClasseBD = CR_cFolhaDB Then
+        If mClasseBD = CR_cOracleDB Then
             Sql = Sql & " USING INDEX TABLESPACE " & gsTSINDEX
             Sql = Sql & ") TABLESPACE " & gsTSDADOS
         Else
@@ -476,7 +476,7 @@ fazerfase2:
     Sql = Sql & " CONSTRAINT PK_LOTACAO_MDO"
     Sql = Sql & " PRIMARY KEY (lmoCodEmpresa,lmoCodLotacao,lmoCodMaoObra)"
 
-    If mClasseBD = CR_cFolhaDB Then
+    If mClasseBD = CR_cOracleDB Then
         Sql = Sql & " USING INDEX TABLESPACE " & gsTSINDEX
         Sql = Sql & ") TABLESPACE " & gsTSDADOS
     Else
@@ -515,7 +515,7 @@ lottime:
         Sql = Sql & " CONSTRAINT PK_LOTACAO_TIME"
         Sql = Sql & " PRIMARY KEY (ltmCodEmpresa,ltmCodLotacao,ltmCodTime)"
 
-        If mClasseBD = CR_cFolhaDB Then
+        If mClasseBD = CR_cOracleDB Then
             Sql = Sql & " USING INDEX TABLESPACE " & gsTSINDEX
             Sql = Sql & ") TABLESPACE " & gsTSDADOS
         Else
@@ -540,7 +540,7 @@ TrataErro:
 ExecutarInstrucao:
     AtualizaPostgres(Sql)
     mHdlADO.Execute(Sql)
-    If mClasseBD = CR_cPadraoDB Then
+    If mClasseBD = CR_cAccessDB Then
         Ini = InStr(Sql, "CREATE " & mTableComplemento & " TABLE")
         If Ini Then
             Fim = InStr(Sql, "(")

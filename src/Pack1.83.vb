@@ -425,7 +425,7 @@ ExecutaSQL:
 
 		' Only Access databases post-process a CREATE TABLE. The table name is cut from the text
 		' before the first parenthesis and passed to sSetPermiteStrNula.
-		If CRRotinas.mClasseBD = CRRotinas.eClasseBD.ODBC Then
+		If CRRotinas.mClasseBD = CRRotinas.eClasseBD.MSACCESS Then
 			' InStr returns the match position or 0, so any nonzero value means this statement was
 			' a CREATE TABLE.
 			vPosCreate = InStr(vSQL, "CREATE " & CRRotinas.mTableComplemento & " TABLE")

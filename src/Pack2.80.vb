@@ -570,7 +570,7 @@ ValidaSQL:
 		AtualizaPostgres(sCmd)
 
 		mHdlADO.Execute(sCmd)
-		If mClasseBD = eClasseBD.eSQLServer Then
+		If mClasseBD = eClasseBD.eAccess Then
 			' InStr returns 0 for the INSERT and DELETE commands, so only CREATE commands reach
 			' sSetPermiteStrNula.
 			iPosIni = InStr(sCmd, "CREATE " & mTableComplemento & " TABLE")

@@ -134,7 +134,7 @@ ExecutaSql:     '###############################################################
         AtualizaPostgres(sSql)
         mHdlADO.Execute(sSql)
 
-        If mClasseBD = eClasseBD.PostgreSql Then
+        If mClasseBD = eClasseBD.Access Then
             ' Only CREATE TABLE statements reach this branch. The slice starts right after the
             ' CREATE prefix and ends before the first parenthesis, which must come right after the
             ' table name.
@@ -283,7 +283,7 @@ ExecutaSql:     '###############################################################
         AtualizaPostgres(sSql)
         mHdlADO.Execute(sSql)
 
-        If mClasseBD = eClasseBD.PostgreSql Then
+        If mClasseBD = eClasseBD.Access Then
             nPosIni = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If nPosIni <> 0 Then
                 Dim nPosPar As Short
@@ -450,7 +450,7 @@ ExecutaSql:     '###############################################################
         AtualizaPostgres(sSql)
         mHdlADO.Execute(sSql)
 
-        If mClasseBD = eClasseBD.PostgreSql Then
+        If mClasseBD = eClasseBD.Access Then
             nPosIni = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If nPosIni <> 0 Then
                 Dim nPosPar As Short
@@ -604,7 +604,7 @@ ExecutaSql:     '###############################################################
         AtualizaPostgres(sSql)
         mHdlADO.Execute(sSql)
 
-        If mClasseBD = eClasseBD.PostgreSql Then
+        If mClasseBD = eClasseBD.Access Then
             nPosIni = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If nPosIni <> 0 Then
                 Dim nPosPar As Short
