@@ -4,7 +4,7 @@ Partial Module Pack1
     ' fTpDado type codes: 3 small integer, 4 long integer, 7 NUMERIC(18,6), 8 date, 10 VARCHAR(pTam).
     Private Const ADC_SHORT As Short = 3
     Private Const ADC_LONG As Short = 4
-    Private Const ADC_SINGLE As Short = 7
+    Private Const ADC_DOUBLE As Short = 7
     Private Const ADC_DATA As Short = 8
     Private Const ADC_STR As Short = 10
 
@@ -258,12 +258,12 @@ Partial Module Pack1
             sSQL = sSQL & "cttCodGrupo " & fTpDado(ADC_SHORT, 0, False, 0)
             sSQL = sSQL & "cttCodSubGrupo " & fTpDado(ADC_SHORT, 0, True, 0)
             sSQL = sSQL & "cttCodContaEstrutMestra " & fTpDado(ADC_STR, 17, True, 0)
-            sSQL = sSQL & "cttValor " & fTpDado(ADC_SINGLE, 0, False, 0)
+            sSQL = sSQL & "cttValor " & fTpDado(ADC_DOUBLE, 0, False, 0)
             sSQL = sSQL & "cttTipoSalar " & fTpDado(ADC_STR, 1, False, 0)
             sSQL = sSQL & "cttCodReceb " & fTpDado(ADC_STR, 1, False, 0)
             sSQL = sSQL & "cttTipoPessoa " & fTpDado(ADC_STR, 2, False, 0)
             sSQL = sSQL & "cttCodMaoObra " & fTpDado(ADC_STR, 2, False, 0)
-            sSQL = sSQL & "cttRefer " & fTpDado(ADC_SINGLE, 7, False, 0)
+            sSQL = sSQL & "cttRefer " & fTpDado(ADC_DOUBLE, 7, False, 0)
             sSQL = sSQL & "cttCodTime " & fTpDado(ADC_STR, 17, False, 0)
             sSQL = sSQL & "cttDataPagto " & fTpDado(ADC_DATA, 0, False, 0)
             sSQL = sSQL & "cttDataGeracao " & fTpDado(ADC_DATA, 0, False, 0)

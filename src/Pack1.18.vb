@@ -4,7 +4,7 @@ Partial Module Pack1
 ' fTpDado type codes: 3 small integer, 4 long integer, 7 NUMERIC(18,6), 8 date, 10 VARCHAR(pTam).
 Private Const tpDadoInteiro As Short = 3
 Private Const tpDadoLong As Short = 4
-Private Const tpDado5Numeros As Short = 7
+Private Const tpDadoDecimal As Short = 7
 Private Const tpDadoData As Short = 8
 Private Const tpDadoCaracter As Short = 10
 ' Return codes pushed on mModulo; each must differ, since the Select Case on the popped code
@@ -399,7 +399,7 @@ Passo5:
         vSQL = "CREATE " & mTableComplemento & " TABLE CPJ_PROCESSO_PEDIDO ("
         vSQL = vSQL & "Processo " & fTpDado(tpDadoCaracter, 30, True)
         vSQL = vSQL & "codPedido " & fTpDado(tpDadoCaracter, 10, True)
-        vSQL = vSQL & "ValorEstimado " & fTpDado(tpDado5Numeros)
+        vSQL = vSQL & "ValorEstimado " & fTpDado(tpDadoDecimal)
         vSQL = vSQL & "Status " & fTpDado(tpDadoCaracter, 10)
         vSQL = vSQL & "Observacao1 " & fTpDado(tpDadoCaracter, 250)
         vSQL = vSQL & "Observacao2 " & fTpDado(tpDadoCaracter, 250)
@@ -473,7 +473,7 @@ Passo8:
         vSQL = vSQL & "TipoProbabilidade " & fTpDado(tpDadoInteiro, 0, False, 3)
         vSQL = vSQL & "TipoIntegracao " & fTpDado(tpDadoInteiro, 0, False, 3)
         vSQL = vSQL & "EventoFuturo " & fTpDado(tpDadoInteiro, 0, False, 3)
-        vSQL = vSQL & "ValorEstimPedido " & fTpDado(tpDado5Numeros, 0, False, 4)
+        vSQL = vSQL & "ValorEstimPedido " & fTpDado(tpDadoDecimal, 0, False, 4)
         vSQL = vSQL & psSegmentoSeq
         mModulo.Push(vbFunctionCode9)
         GoTo Msg
