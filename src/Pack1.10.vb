@@ -28,10 +28,10 @@ Partial Module Pack1
         Dim lTamArray As Short
         Dim liIncremento As Double
 
-        Dim ssTabelaTO As String = ""
-        Dim ssTipoCp As String = ""
-        Dim ssTamCp As String = ""
-        Dim ssPermitenulo As String = ""
+        Dim sInclui As String = ""
+        Dim sAltera As String = ""
+        Dim sAbrePar As String = ""
+        Dim sFechaPar As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -59,7 +59,7 @@ Partial Module Pack1
             End If
         End If
 
-        Call InicializaVariaveis(ssTipoCp, ssTabelaTO, ssTamCp, ssPermitenulo)
+        Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
         '</CR-SCHEMA>-------------------------
         If fSeJaExisteTabela("PROJETO_PESSOA_ATIV_HORAS") = True Then
             sMsgErros = "Removendo PROJETO_PESSOA_ATIV_HORAS"
@@ -160,10 +160,10 @@ ProcessaTry:
         Dim lTamArray As Short
         Dim liIncremento As Double
 
-        Dim ssTabelaTO As String = ""
-        Dim ssTipoCp As String = ""
-        Dim ssTamCp As String = ""
-        Dim ssPermitenulo As String = ""
+        Dim sInclui As String = ""
+        Dim sAltera As String = ""
+        Dim sAbrePar As String = ""
+        Dim sFechaPar As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -187,7 +187,7 @@ ProcessaTry:
             End If
         End If
 
-        Call InicializaVariaveis(ssTipoCp, ssTabelaTO, ssTamCp, ssPermitenulo)
+        Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
         '</CR-SCHEMA>-------------------------
         If fSeJaExisteTabela("PESSOA_PREFERENCIA") = True Then
             sMsgErros = "Removendo PESSOA_PREFERENCIA"

@@ -21,9 +21,8 @@ Partial Module Pack1
 		Dim iContaItens As Short
 		Dim dPerc As Double
 		
-		' In VB.NET all four variables are String, not only the last. sET needs brackets because
-		' Set is a keyword.
-		Dim sTbl, sDB, sCampos, [sET] As String
+		' In VB.NET all four variables are String, not only the last.
+		Dim sInclui, sFechaPar, sAbrePar, sAltera As String
 		
 		
 		sSQL = ""
@@ -62,20 +61,20 @@ Partial Module Pack1
 			End If
 		End If
 		
-		' Fills the ALTER fragments. sTbl and sCampos go between the table name and the first
-		' column, and sDB closes the statement.
-		CRRotinas.InicializaVariaveis([sET], sTbl, sCampos, sDB)
+		' Fills the ALTER fragments. sInclui and sAbrePar go between the table name and the first
+		' column, and sFechaPar closes the statement.
+		CRRotinas.InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
 		
 		If Not CRRotinas.fSeJaExisteColuna("PESSOA_FUNC", "pfuRequisVaga") Then
 			sEtapa = "Alterando PESSOA_FUNC"
 			
-			sSQL = "ALTER TABLE PESSOA_FUNC" & sTbl & sCampos
+			sSQL = "ALTER TABLE PESSOA_FUNC" & sInclui & sAbrePar
 			' The last argument of fTpDado follows the column's place in the list. It is 2 for a
 			' lone added column, 3 for each column of a group but the last, and 4 for the last.
 			' Inside CREATE TABLE it is 0, where the constraint clause follows. New columns must
 			' keep this pattern.
 			sSQL = sSQL & "pfuRequisVaga " & CRRotinas.fTpDado(3, 0, False, 2)
-			sSQL = sSQL & sDB
+			sSQL = sSQL & sFechaPar
 			
             Pilha.Push(1)
             GoTo fim
@@ -85,9 +84,9 @@ Partial Module Pack1
 		If Not CRRotinas.fSeJaExisteColuna("PESSOA_FUNC", "pfuDireitoBaixada") Then
 			sEtapa = "Alterando PESSOA_FUNC"
 			
-			sSQL = "ALTER TABLE PESSOA_FUNC" & sTbl & sCampos
+			sSQL = "ALTER TABLE PESSOA_FUNC" & sInclui & sAbrePar
 			sSQL = sSQL & "pfuDireitoBaixada " & CRRotinas.fTpDado(3, 0, False, 2)
-			sSQL = sSQL & sDB
+			sSQL = sSQL & sFechaPar
 			
             Pilha.Push(2)
             GoTo fim
@@ -97,9 +96,9 @@ Partial Module Pack1
 		If Not CRRotinas.fSeJaExisteColuna("PESSOA_FUNC", "pfuAlojar") Then
 			sEtapa = "Alterando PESSOA_FUNC"
 			
-			sSQL = "ALTER TABLE PESSOA_FUNC" & sTbl & sCampos
+			sSQL = "ALTER TABLE PESSOA_FUNC" & sInclui & sAbrePar
 			sSQL = sSQL & "pfuAlojar " & CRRotinas.fTpDado(3, 0, False, 2)
-			sSQL = sSQL & sDB
+			sSQL = sSQL & sFechaPar
 			
             Pilha.Push(3)
             GoTo fim
@@ -109,9 +108,9 @@ Partial Module Pack1
 		If Not CRRotinas.fSeJaExisteColuna("PESSOA_FUNC", "pfuTipoAlojamento") Then
 			sEtapa = "Alterando PESSOA_FUNC"
 			
-			sSQL = "ALTER TABLE PESSOA_FUNC" & sTbl & sCampos
+			sSQL = "ALTER TABLE PESSOA_FUNC" & sInclui & sAbrePar
 			sSQL = sSQL & "pfuTipoAlojamento " & CRRotinas.fTpDado(10, 10, False, 2)
-			sSQL = sSQL & sDB
+			sSQL = sSQL & sFechaPar
 			
             Pilha.Push(4)
             GoTo fim
@@ -121,9 +120,9 @@ Partial Module Pack1
 		If Not CRRotinas.fSeJaExisteColuna("PESSOA_FUNC", "pfuCodAlojamento") Then
 			sEtapa = "Alterando PESSOA_FUNC"
 			
-			sSQL = "ALTER TABLE PESSOA_FUNC" & sTbl & sCampos
+			sSQL = "ALTER TABLE PESSOA_FUNC" & sInclui & sAbrePar
 			sSQL = sSQL & "pfuCodAlojamento " & CRRotinas.fTpDado(10, 10, False, 2)
-			sSQL = sSQL & sDB
+			sSQL = sSQL & sFechaPar
 			
             Pilha.Push(5)
             GoTo fim
@@ -133,9 +132,9 @@ Partial Module Pack1
 		If Not CRRotinas.fSeJaExisteColuna("LOTE_INFO_ADM", "liaRequisVaga") Then
 			sEtapa = "Alterando LOTE_INFO_ADM"
 			
-			sSQL = "ALTER TABLE LOTE_INFO_ADM" & sTbl & sCampos
+			sSQL = "ALTER TABLE LOTE_INFO_ADM" & sInclui & sAbrePar
 			sSQL = sSQL & "liaRequisVaga " & CRRotinas.fTpDado(3, 0, False, 2)
-			sSQL = sSQL & sDB
+			sSQL = sSQL & sFechaPar
 			
             Pilha.Push(6)
             GoTo fim
@@ -145,9 +144,9 @@ Partial Module Pack1
 		If Not CRRotinas.fSeJaExisteColuna("LOTE_INFO_ADM", "liaDireitoBaixada") Then
 			sEtapa = "Alterando LOTE_INFO_ADM"
 			
-			sSQL = "ALTER TABLE LOTE_INFO_ADM" & sTbl & sCampos
+			sSQL = "ALTER TABLE LOTE_INFO_ADM" & sInclui & sAbrePar
 			sSQL = sSQL & "liaDireitoBaixada " & CRRotinas.fTpDado(3, 0, False, 2)
-			sSQL = sSQL & sDB
+			sSQL = sSQL & sFechaPar
 			
             Pilha.Push(7)
             GoTo fim
@@ -157,9 +156,9 @@ Partial Module Pack1
 		If Not CRRotinas.fSeJaExisteColuna("LOTE_INFO_ADM", "liaAlojar") Then
 			sEtapa = "Alterando LOTE_INFO_ADM"
 			
-			sSQL = "ALTER TABLE LOTE_INFO_ADM" & sTbl & sCampos
+			sSQL = "ALTER TABLE LOTE_INFO_ADM" & sInclui & sAbrePar
 			sSQL = sSQL & "liaAlojar " & CRRotinas.fTpDado(3, 0, False, 2)
-			sSQL = sSQL & sDB
+			sSQL = sSQL & sFechaPar
 			
             Pilha.Push(8)
             GoTo fim
@@ -169,9 +168,9 @@ Partial Module Pack1
 		If Not CRRotinas.fSeJaExisteColuna("LOTE_INFO_ADM", "liaTipoAlojamento") Then
 			sEtapa = "Alterando LOTE_INFO_ADM"
 			
-			sSQL = "ALTER TABLE LOTE_INFO_ADM" & sTbl & sCampos
+			sSQL = "ALTER TABLE LOTE_INFO_ADM" & sInclui & sAbrePar
 			sSQL = sSQL & "liaTipoAlojamento " & CRRotinas.fTpDado(10, 10, False, 2)
-			sSQL = sSQL & sDB
+			sSQL = sSQL & sFechaPar
 			
             Pilha.Push(9)
             GoTo fim
@@ -181,9 +180,9 @@ Partial Module Pack1
 		If Not CRRotinas.fSeJaExisteColuna("LOTE_INFO_ADM", "liaCodAlojamento") Then
 			sEtapa = "Alterando LOTE_INFO_ADM"
 			
-			sSQL = "ALTER TABLE LOTE_INFO_ADM" & sTbl & sCampos
+			sSQL = "ALTER TABLE LOTE_INFO_ADM" & sInclui & sAbrePar
 			sSQL = sSQL & "liaCodAlojamento " & CRRotinas.fTpDado(10, 10, False, 2)
-			sSQL = sSQL & sDB
+			sSQL = sSQL & sFechaPar
 			
             Pilha.Push(10)
             GoTo fim
@@ -196,7 +195,7 @@ Partial Module Pack1
 		If Not CRRotinas.fSeJaExisteColuna("RES_PROC_SELETIVO", "pslCodRequisitante") Then
 			sEtapa = "Alterando RES_PROC_SELETIVO"
 			
-			sSQL = "ALTER TABLE RES_PROC_SELETIVO" & sTbl & sCampos
+			sSQL = "ALTER TABLE RES_PROC_SELETIVO" & sInclui & sAbrePar
 			sSQL = sSQL & "pslCodRequisitante " & CRRotinas.fTpDado(4, 0, False, 3)
 			sSQL = sSQL & "pslPeriodo " & CRRotinas.fTpDado(3, 0, False, 3)
 			sSQL = sSQL & "pslTipoSalario " & CRRotinas.fTpDado(10, 1, False, 3)
@@ -207,7 +206,7 @@ Partial Module Pack1
 			sSQL = sSQL & "pslQtdeDisponivel " & CRRotinas.fTpDado(3, 0, False, 3)
 			sSQL = sSQL & "pslCandPreAdm " & CRRotinas.fTpDado(3, 0, False, 3)
 			sSQL = sSQL & "pslVagasDispCPreAdm " & CRRotinas.fTpDado(3, 0, False, 4)
-			sSQL = sSQL & sDB
+			sSQL = sSQL & sFechaPar
 			
             Pilha.Push(11)
             GoTo fim
@@ -219,7 +218,7 @@ Partial Module Pack1
 		If Not CRRotinas.fSeJaExisteColuna("PESSOA_CANDIDATO", "pcaCodProcSeletivo") Then
 			sEtapa = "Alterando PESSOA_CANDIDATO"
 			
-			sSQL = "ALTER TABLE PESSOA_CANDIDATO" & sTbl & sCampos
+			sSQL = "ALTER TABLE PESSOA_CANDIDATO" & sInclui & sAbrePar
 			sSQL = sSQL & "pcaCodProcSeletivo " & CRRotinas.fTpDado(10, 8, False, 3)
 			sSQL = sSQL & "pcaTipoSalario " & CRRotinas.fTpDado(10, 1, False, 3)
 			sSQL = sSQL & "pcaCodHorario " & CRRotinas.fTpDado(10, 8, False, 3)
@@ -279,7 +278,7 @@ Partial Module Pack1
 			sSQL = sSQL & "pcaObservacaoSolicIF8 " & CRRotinas.fTpDado(10, 250, False, 3)
 			sSQL = sSQL & "pcaObservacaoSolicIF9 " & CRRotinas.fTpDado(10, 250, False, 3)
 			sSQL = sSQL & "pcaObservacaoSolicIF10 " & CRRotinas.fTpDado(10, 250, False, 4)
-			sSQL = sSQL & sDB
+			sSQL = sSQL & sFechaPar
 			
             Pilha.Push(12)
             GoTo fim
@@ -556,9 +555,9 @@ Partial Module Pack1
 		If Not CRRotinas.fSeJaExisteColuna("PRESTADOR_BENEFICIO", "prsClinica") Then
 			sEtapa = "Alterando PRESTADOR_BENEFICIO"
 			
-			sSQL = "ALTER TABLE PRESTADOR_BENEFICIO" & sTbl & sCampos
+			sSQL = "ALTER TABLE PRESTADOR_BENEFICIO" & sInclui & sAbrePar
 			sSQL = sSQL & "prsClinica " & CRRotinas.fTpDado(3, 0, False, 2)
-			sSQL = sSQL & sDB
+			sSQL = sSQL & sFechaPar
 			
             Pilha.Push(22)
             GoTo fim
@@ -671,9 +670,9 @@ Partial Module Pack1
 		If Not CRRotinas.fSeJaExisteColuna("TRN_CURSO", "crsExigido") Then
 			sEtapa = "Alterando TRN_CURSO"
 			
-			sSQL = "ALTER TABLE TRN_CURSO" & sTbl & sCampos
+			sSQL = "ALTER TABLE TRN_CURSO" & sInclui & sAbrePar
 			sSQL = sSQL & "crsExigido " & CRRotinas.fTpDado(3, 0, False, 2)
-			sSQL = sSQL & sDB
+			sSQL = sSQL & sFechaPar
 			
             Pilha.Push(26)
             GoTo fim
@@ -686,9 +685,9 @@ Partial Module Pack1
 		If Not CRRotinas.fSeJaExisteColuna("TRN_CURSO", "crsTreinamento") Then
 			sEtapa = "Alterando TRN_CURSO"
 			
-			sSQL = "ALTER TABLE TRN_CURSO" & sTbl & sCampos
+			sSQL = "ALTER TABLE TRN_CURSO" & sInclui & sAbrePar
 			sSQL = sSQL & "crsTreinamento " & CRRotinas.fTpDado(3, 0, False, 2)
-			sSQL = sSQL & sDB
+			sSQL = sSQL & sFechaPar
 			
             Pilha.Push(27)
             GoTo fim

@@ -26,10 +26,10 @@ Partial Module Pack1
         Dim lProcesso As String = ""
         Dim lPosicao As Short
         Dim lPercent As Double
-        Dim sTabela As String = ""
-        Dim sChave As String = ""
-        Dim sComplemento As String = ""
-        Dim sTablespace As String = ""
+        Dim sInclui As String = ""
+        Dim sAbrePar As String = ""
+        Dim sAltera As String = ""
+        Dim sFechaPar As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -58,7 +58,7 @@ Partial Module Pack1
             End If
         End If
 
-        Call InicializaVariaveis(sComplemento, sTabela, sChave, sTablespace)
+        Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
 
 iBNF_TABELA_HEADER:
         '--- BNF_TABELA_HEADER
@@ -229,10 +229,10 @@ Prox_Comando:
         Dim lProcesso As String = ""
         Dim lPosicao As Short
         Dim lPercent As Double
-        Dim sTabela As String = ""
-        Dim sChave As String = ""
-        Dim sComplemento As String = ""
-        Dim sTablespace As String = ""
+        Dim sInclui As String = ""
+        Dim sAbrePar As String = ""
+        Dim sAltera As String = ""
+        Dim sFechaPar As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -257,7 +257,7 @@ Prox_Comando:
             End If
         End If
 
-        Call InicializaVariaveis(sComplemento, sTabela, sChave, sTablespace)
+        Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
 
 iEML_CADASTRO_EMAIL:
         '--- EML_CADASTRO_EMAIL
@@ -472,10 +472,10 @@ Prox_Comando:
         Dim lProcesso As String = ""
         Dim lPosicao As Short
         Dim lPercent As Double
-        Dim sTabela As String = ""
-        Dim sChave As String = ""
-        Dim sComplemento As String = ""
-        Dim sTablespace As String = ""
+        Dim sInclui As String = ""
+        Dim sAbrePar As String = ""
+        Dim sAltera As String = ""
+        Dim sFechaPar As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -501,7 +501,7 @@ Prox_Comando:
             End If
         End If
 
-        Call InicializaVariaveis(sComplemento, sTabela, sChave, sTablespace)
+        Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
 
         '--- Incluindo registro
 iAlteraInteiro:

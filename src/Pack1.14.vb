@@ -24,11 +24,11 @@ Partial Module Pack1
 
         Dim sProcesso As String
 
-        Dim sTabela As String
+        Dim sAltera As String
 
-        Dim vMsg As String
-        Dim vCampo As String
-        Dim vValor As String
+        Dim sInclui As String
+        Dim sAbrePar As String
+        Dim sFechaPar As String
 
         ' Holds the label number to jump back to once ExecutaDDL has run a statement. Every value
         ' pushed here needs a matching Case at the end of the function.
@@ -71,7 +71,7 @@ Partial Module Pack1
 
 
         '----------------------------------------------------------------------
-        Call InicializaVariaveis(sTabela, vMsg, vCampo, vValor)
+        Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
 
         '----------------------------------------------------------------------
         If fSeJaExisteTabela("MOV_FINANCEIRO_HEADER") Then

@@ -25,10 +25,10 @@ Partial Module Pack1
         Dim iLinOrigem As Short
         Dim dPercent As Double
 
-        Dim sFldNulo As String
-        Dim sFldDefault As String
-        Dim sChvPrimaria As String
-        Dim sNotNull As String
+        Dim sInclui As String
+        Dim sAltera As String
+        Dim sFechaPar As String
+        Dim sAbrePar As String
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -60,14 +60,14 @@ Partial Module Pack1
 
         ' Fills the database-specific fragments the statements below are built from. It must run
         ' before any sSql is assembled.
-        Call InicializaVariaveis(sFldDefault, sFldNulo, sNotNull, sChvPrimaria)
+        Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
 
         If Not fSeJaExisteColuna("SELECAO_RESCISAO", "rscGeracaoGRRF") Then
 
             sProcesso = "Alterando SELECAO_RESCISAO"
-            sSql = "ALTER TABLE SELECAO_RESCISAO" & sFldNulo & sNotNull
+            sSql = "ALTER TABLE SELECAO_RESCISAO" & sInclui & sAbrePar
             sSql = sSql & "rscGeracaoGRRF " & fTpDado(3, 0, False, 2)
-            sSql = sSql & sChvPrimaria
+            sSql = sSql & sFechaPar
             ' The push must come before the GoTo. The 1 sends TrataSql back to label 1.
             lSeq.Push(1)
             GoTo TrataSql
@@ -156,10 +156,10 @@ TrataSql:
         Dim iLinOrigem As Short
         Dim dPercent As Double
 
-        Dim sFldNulo As String
-        Dim sFldDefault As String
-        Dim sChvPrimaria As String
-        Dim sNotNull As String
+        Dim sInclui As String
+        Dim sAltera As String
+        Dim sFechaPar As String
+        Dim sAbrePar As String
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -183,7 +183,7 @@ TrataSql:
             End If
         End If
 
-        Call InicializaVariaveis(sFldDefault, sFldNulo, sNotNull, sChvPrimaria)
+        Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
 
         If Not fSeJaExisteTabela("EML_AVISO") Then
 
@@ -275,10 +275,10 @@ TrataSql:
         Dim iLinOrigem As Short
         Dim dPercent As Double
 
-        Dim sFldNulo As String
-        Dim sFldDefault As String
-        Dim sChvPrimaria As String
-        Dim sNotNull As String
+        Dim sInclui As String
+        Dim sAltera As String
+        Dim sFechaPar As String
+        Dim sAbrePar As String
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -302,7 +302,7 @@ TrataSql:
             End If
         End If
 
-        Call InicializaVariaveis(sFldDefault, sFldNulo, sNotNull, sChvPrimaria)
+        Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
 
 
         If Not fSeJaExisteTabela("CPA_INICIO_CICLO") Then
@@ -391,10 +391,10 @@ TrataSql:
         Dim iLinOrigem As Short
         Dim dPercent As Double
 
-        Dim sFldNulo As String
-        Dim sFldDefault As String
-        Dim sChvPrimaria As String
-        Dim sNotNull As String
+        Dim sInclui As String
+        Dim sAltera As String
+        Dim sFechaPar As String
+        Dim sAbrePar As String
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -418,7 +418,7 @@ TrataSql:
             End If
         End If
 
-        Call InicializaVariaveis(sFldDefault, sFldNulo, sNotNull, sChvPrimaria)
+        Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
 
 
         If Not fSeJaExisteTabela("CPA_REL_AUS") Then
@@ -506,10 +506,10 @@ TrataSql:
         Dim iLinOrigem As Short
         Dim dPercent As Double
 
-        Dim sFldNulo As String
-        Dim sFldDefault As String
-        Dim sChvPrimaria As String
-        Dim sNotNull As String
+        Dim sInclui As String
+        Dim sAltera As String
+        Dim sFechaPar As String
+        Dim sAbrePar As String
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -533,7 +533,7 @@ TrataSql:
             End If
         End If
 
-        Call InicializaVariaveis(sFldDefault, sFldNulo, sNotNull, sChvPrimaria)
+        Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
 
         '-----------
         If Not fSeJaExisteTabela("CST_PESSOA_CPM") Then

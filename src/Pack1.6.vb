@@ -24,10 +24,10 @@ Partial Module Pack1
     Dim iPasso     As Int16
     Dim dPassoProg As Double
     
-    Dim sTextoComp1 As String: sTextoComp1 = ""
-    Dim sTextoComp2 As String: sTextoComp2 = ""
-    Dim sTextoComp3 As String: sTextoComp3 = ""
-    Dim sTextoComp4 As String: sTextoComp4 = ""
+    Dim sInclui As String: sInclui = ""
+    Dim sAltera As String: sAltera = ""
+    Dim sAbrePar As String: sAbrePar = ""
+    Dim sFechaPar As String: sFechaPar = ""
     
     With oProg
       .CR_iAtivaGlobal = False
@@ -56,9 +56,9 @@ Partial Module Pack1
       End If
     End If
     
-    ' sTextoComp1 to sTextoComp4 are filled here. Missing columns use sTextoComp1 with fTpDado
-    ' mode 4. Existing columns use sTextoComp2 with mode 2.
-    Call InicializaVariaveis(sTextoComp2, sTextoComp1, sTextoComp3, sTextoComp4)
+    ' sAltera, sInclui, sAbrePar and sFechaPar are filled here. Missing columns use sInclui with fTpDado
+    ' mode 4. Existing columns use sAltera with mode 2.
+    Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
     
     If Not fSeJaExisteTabela("LOTE_INFO_ADM") Then
       sPrefixoFMT = "Criando LOTE_INFO_ADM"
@@ -138,9 +138,9 @@ Partial Module Pack1
     ' 2) is reapplied each time the pack runs.
     If fSeJaExisteColuna("LOTE_INFO_ADM", "liaDenomLote") Then
       sPrefixoFMT = "Alterando LOTE_INFO_ADM"
-      sSQL = "ALTER TABLE LOTE_INFO_ADM" & sTextoComp2 & sTextoComp3
+      sSQL = "ALTER TABLE LOTE_INFO_ADM" & sAltera & sAbrePar
       sSQL = sSQL & "liaDenomLote " & fTpDado(10, 70, False, 2)
-      sSQL = sSQL & sTextoComp4
+      sSQL = sSQL & sFechaPar
       oStack.Push(2)
       GoTo AtualizaPostgreSQL
     End If
@@ -149,9 +149,9 @@ CodTipoBenef:
 
     If Not fSeJaExisteColuna("LOTE_INFO_ADM", "liaTipoBeneficiario") Then
       sPrefixoFMT = "Alterando LOTE_INFO_ADM"
-      sSQL = "ALTER TABLE LOTE_INFO_ADM" & sTextoComp1 & sTextoComp3
+      sSQL = "ALTER TABLE LOTE_INFO_ADM" & sInclui & sAbrePar
       sSQL = sSQL & "liaTipoBeneficiario " & fTpDado(10, 2, False, 4)
-      sSQL = sSQL & sTextoComp4
+      sSQL = sSQL & sFechaPar
       oStack.Push(3)
       GoTo AtualizaPostgreSQL
     End If
@@ -160,9 +160,9 @@ CodDtTermProrrog:
 
     If Not fSeJaExisteColuna("LOTE_INFO_ADM", "liaDtTermProrrogContr") Then
       sPrefixoFMT = "Alterando LOTE_INFO_ADM"
-      sSQL = "ALTER TABLE LOTE_INFO_ADM" & sTextoComp1 & sTextoComp3
+      sSQL = "ALTER TABLE LOTE_INFO_ADM" & sInclui & sAbrePar
       sSQL = sSQL & "liaDtTermProrrogContr " & fTpDado(8, 0, False, 4)
-      sSQL = sSQL & sTextoComp4
+      sSQL = sSQL & sFechaPar
       oStack.Push(4)
       GoTo AtualizaPostgreSQL
     End If
@@ -171,9 +171,9 @@ CodCodTime:
 
     If Not fSeJaExisteColuna("LOTE_INFO_ADM", "liaCodTime") Then
       sPrefixoFMT = "Alterando LOTE_INFO_ADM"
-      sSQL = "ALTER TABLE LOTE_INFO_ADM" & sTextoComp1 & sTextoComp3
+      sSQL = "ALTER TABLE LOTE_INFO_ADM" & sInclui & sAbrePar
       sSQL = sSQL & "liaCodTime " & fTpDado(10, 17, False, 4)
-      sSQL = sSQL & sTextoComp4
+      sSQL = sSQL & sFechaPar
       oStack.Push(5)
       GoTo AtualizaPostgreSQL
     End If
@@ -236,9 +236,9 @@ CodCampoUsuario:
     ' This step is reached only when CAMPO_USUARIO_ADM already existed. It reapplies the cuaString
     ' definition on every run.
     sPrefixoFMT = "Alterando CAMPO_USUARIO_ADM"
-    sSQL = "ALTER TABLE CAMPO_USUARIO_ADM" & sTextoComp2 & sTextoComp3
+    sSQL = "ALTER TABLE CAMPO_USUARIO_ADM" & sAltera & sAbrePar
     sSQL = sSQL & "cuaString " & fTpDado(10, 250, False, 2)
-    sSQL = sSQL & sTextoComp4
+    sSQL = sSQL & sFechaPar
     
     oStack.Push(8)
     GoTo AtualizaPostgreSQL
@@ -389,10 +389,10 @@ AtualizaPostgreSQL:
     Dim iPasso     As Int16
     Dim dPassoProg As Double
     
-    Dim sTextoComp1 As String: sTextoComp1 = ""
-    Dim sTextoComp2 As String: sTextoComp2 = ""
-    Dim sTextoComp3 As String: sTextoComp3 = ""
-    Dim sTextoComp4 As String: sTextoComp4 = ""
+    Dim sInclui As String: sInclui = ""
+    Dim sAltera As String: sAltera = ""
+    Dim sAbrePar As String: sAbrePar = ""
+    Dim sFechaPar As String: sFechaPar = ""
     
     With oProg
       .CR_iAtivaGlobal = False
@@ -417,7 +417,7 @@ AtualizaPostgreSQL:
       End If
     End If
     
-    Call InicializaVariaveis(sTextoComp2, sTextoComp1, sTextoComp3, sTextoComp4)
+    Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
     
     If Not fSeJaExisteTabela("DOCUMENTO_GRUPO") Then
       sPrefixoFMT = "Criando DOCUMENTO_GRUPO"

@@ -69,10 +69,10 @@ Partial Module Pack1
         Dim Cont As Short
         Dim Perc As Double
 
-        Dim sAr1 As String
-        Dim sAr2 As String
-        Dim sConstraint As String
-        Dim sConstraint2 As String
+        Dim sInclui As String
+        Dim sAbrePar As String
+        Dim sAltera As String
+        Dim sFechaPar As String
 
         On Error GoTo TrataErro
 
@@ -101,7 +101,7 @@ Partial Module Pack1
             End If
         End If
 
-        InicializaVariaveis(sConstraint, sAr1, sAr2, sConstraint2)
+        InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
 
         ' Each table is created only if it is absent, so rerunning the update skips finished
         ' tables. An existing table is never altered to match these definitions.
@@ -336,10 +336,10 @@ TrataErro:
         Dim Cont As Short
         Dim Perc As Double
 
-        Dim sAr1 As String
-        Dim sAr2 As String
-        Dim sConstraint As String
-        Dim sConstraint2 As String
+        Dim sInclui As String
+        Dim sAbrePar As String
+        Dim sAltera As String
+        Dim sFechaPar As String
 
         On Error GoTo TrataErro
 
@@ -366,19 +366,19 @@ TrataErro:
             End If
         End If
 
-        InicializaVariaveis(sConstraint, sAr1, sAr2, sConstraint2)
+        InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
 
         ' Checking for the column first lets the update run again without trying to add DiaVencto
         ' twice.
         If Not fSeJaExisteColuna("CST_RUBRICAS_SIECON", "DiaVencto") Then
             sProcesso = "Alterando CST_RUBRICAS_SIECON"
-            ' sAr1, sAr2 and sConstraint2 come from InicializaVariaveis and frame the added
+            ' sInclui, sAbrePar and sFechaPar come from InicializaVariaveis and frame the added
             ' column. This is why InicializaVariaveis must run before this statement is built.
-            Sql = "ALTER TABLE CST_RUBRICAS_SIECON" & sAr1 & sAr2
+            Sql = "ALTER TABLE CST_RUBRICAS_SIECON" & sInclui & sAbrePar
             ' Unlike the CREATE statements, which pass 0, this column is passed
             ' TpObrigatoriedade.Complemento as its last fTpDado argument.
             Sql = Sql & "DiaVencto " & fTpDado(10, 2, False, TpObrigatoriedade.Complemento)
-            Sql = Sql & sConstraint2
+            Sql = Sql & sFechaPar
             Executa(Sql, sTabAux, Cont, sProcesso, Perc, 1)
         End If
 

@@ -22,10 +22,10 @@ Partial Module Pack2
         Dim iAux1 As Short
         Dim iAux2 As Short
         Dim sMSGSysErr As String = ""
-        Dim sColunasExcluir As String = ""
-        Dim sColunasSQLAlt As String = ""
-        Dim sColunasSQLDrop As String = ""
-        Dim sColunasSQLAddTrasFim As String = ""
+        Dim sInclui As String = ""
+        Dim sAltera As String = ""
+        Dim sAbrePar As String = ""
+        Dim sFechaPar As String = ""
 
 
         With oProg
@@ -55,7 +55,7 @@ Partial Module Pack2
             End If
         End If
 
-        CRRotinas.InicializaVariaveis(sColunasSQLAlt, sColunasExcluir, sColunasSQLDrop, sColunasSQLAddTrasFim)
+        CRRotinas.InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
 
 
         ' The drop runs only when DIRF exists, so a database without it goes straight to the
