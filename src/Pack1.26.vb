@@ -21,10 +21,10 @@ Partial Module Pack1
         Dim sRetorno As String
         Dim iConta As Short
         Dim dQtAtual As Double
-        Dim sAlter As String
-        Dim sEspecifica As String
-        Dim sQueryNulo As String
-        Dim sUpdate As String
+        Dim sInclui As String
+        Dim sFechaPar As String
+        Dim sAbrePar As String
+        Dim sAltera As String
 
         Dim oPilha As Stack(Of Integer) = New Stack(Of Integer)()
 
@@ -61,7 +61,7 @@ Partial Module Pack1
 
         End If
 
-        Call InicializaVariaveis(sUpdate, sAlter, sQueryNulo, sEspecifica)
+        Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
 
         ' Each step is guarded by an existence check, so running the update again skips what is
         ' already there.
@@ -118,9 +118,9 @@ Pilha2:
 
         If Not fSeJaExisteColuna("CES_CARGO_DESCRICAO", "Papel") Then
             sDescrOcorrencia = "Alterando CES_CARGO_DESCRICAO"
-            vProcura = "ALTER TABLE CES_CARGO_DESCRICAO" & sAlter & sQueryNulo
+            vProcura = "ALTER TABLE CES_CARGO_DESCRICAO" & sInclui & sAbrePar
             vProcura = vProcura & "Papel " & fTpDado(mtVARCHAR, 80, False, 4)
-            vProcura = vProcura & sEspecifica
+            vProcura = vProcura & sFechaPar
 
             oPilha.Push(3)
             GoTo ExecutaAtualizacao
@@ -194,7 +194,7 @@ ExecutaAtualizacao:
 
     ''' <summary>
     ''' Runs update 559. These two steps have no existence check, so they execute on every run and
-    ''' must be safe to repeat. They use sUpdate rather than sAlter.
+    ''' must be safe to repeat. They use sAltera rather than sInclui.
     ''' </summary>
     Public Function fSvcPack559() As String
 
@@ -206,10 +206,10 @@ ExecutaAtualizacao:
         Dim sRetorno As String
         Dim iConta As Short
         Dim dQtAtual As Double
-        Dim sAlter As String
-        Dim sEspecifica As String
-        Dim sQueryNulo As String
-        Dim sUpdate As String
+        Dim sInclui As String
+        Dim sFechaPar As String
+        Dim sAbrePar As String
+        Dim sAltera As String
 
         Dim oPilha As Stack(Of Integer) = New Stack(Of Integer)()
 
@@ -240,22 +240,22 @@ ExecutaAtualizacao:
 
         End If
 
-        Call InicializaVariaveis(sUpdate, sAlter, sQueryNulo, sEspecifica)
+        Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
 
         ' sDescrOcorrencia is set before the statement is built, so the error message names the
         ' table being changed.
         sDescrOcorrencia = "Alterando TPCTTRCT"
-        vProcura = "ALTER TABLE TPCTTRCT" & sUpdate & sQueryNulo
+        vProcura = "ALTER TABLE TPCTTRCT" & sAltera & sAbrePar
         vProcura = vProcura & "cadDenominacao " & fTpDado(mtVARCHAR, 100, False, 2)
-        vProcura = vProcura & sEspecifica
+        vProcura = vProcura & sFechaPar
         oPilha.Push(1)
         GoTo ExecutaAtualizacao
 Pilha1:
 
         sDescrOcorrencia = "Alterando CARACTERISTICA_DETALHE"
-        vProcura = "ALTER TABLE CARACTERISTICA_DETALHE" & sUpdate & sQueryNulo
+        vProcura = "ALTER TABLE CARACTERISTICA_DETALHE" & sAltera & sAbrePar
         vProcura = vProcura & "cadDenominacao " & fTpDado(mtVARCHAR, 100, False, 2)
-        vProcura = vProcura & sEspecifica
+        vProcura = vProcura & sFechaPar
         oPilha.Push(2)
         GoTo ExecutaAtualizacao
 Pilha2:
@@ -326,10 +326,10 @@ ExecutaAtualizacao:
         Dim sRetorno As String
         Dim iConta As Short
         Dim dQtAtual As Double
-        Dim sAlter As String
-        Dim sEspecifica As String
-        Dim sQueryNulo As String
-        Dim sUpdate As String
+        Dim sInclui As String
+        Dim sFechaPar As String
+        Dim sAbrePar As String
+        Dim sAltera As String
 
         Dim oPilha As Stack(Of Integer) = New Stack(Of Integer)()
 
@@ -360,17 +360,17 @@ ExecutaAtualizacao:
 
         End If
 
-        Call InicializaVariaveis(sUpdate, sAlter, sQueryNulo, sEspecifica)
+        Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
 
         ' If hafNomeMedico exists, the whole statement is skipped, including hafNroCRM and
         ' hafNomeClinica.
         If Not fSeJaExisteColuna("HIST_AFASTAMENTO", "hafNomeMedico") Then
             sDescrOcorrencia = "Alterando HIST_AFASTAMENTO"
-            vProcura = "ALTER TABLE HIST_AFASTAMENTO" & sAlter & sQueryNulo
+            vProcura = "ALTER TABLE HIST_AFASTAMENTO" & sInclui & sAbrePar
             vProcura = vProcura & "hafNomeMedico " & fTpDado(mtVARCHAR, 40, False, 3)
             vProcura = vProcura & "hafNroCRM " & fTpDado(mtVARCHAR, 40, False, 3)
             vProcura = vProcura & "hafNomeClinica " & fTpDado(mtVARCHAR, 250, False, 2)
-            vProcura = vProcura & sEspecifica
+            vProcura = vProcura & sFechaPar
 
             oPilha.Push(1)
             GoTo ExecutaAtualizacao
@@ -441,10 +441,10 @@ ExecutaAtualizacao:
         Dim sRetorno As String
         Dim iConta As Short
         Dim dQtAtual As Double
-        Dim sAlter As String
-        Dim sEspecifica As String
-        Dim sQueryNulo As String
-        Dim sUpdate As String
+        Dim sInclui As String
+        Dim sFechaPar As String
+        Dim sAbrePar As String
+        Dim sAltera As String
 
         Dim oPilha As Stack(Of Integer) = New Stack(Of Integer)()
 
@@ -475,13 +475,13 @@ ExecutaAtualizacao:
 
         End If
 
-        Call InicializaVariaveis(sUpdate, sAlter, sQueryNulo, sEspecifica)
+        Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
 
         If Not fSeJaExisteColuna("CPJ_ADVOGADO", "Defende") Then
             sDescrOcorrencia = "Alterando CPJ_ADVOGADO"
-            vProcura = "ALTER TABLE CPJ_ADVOGADO" & sAlter & sQueryNulo
+            vProcura = "ALTER TABLE CPJ_ADVOGADO" & sInclui & sAbrePar
             vProcura = vProcura & "Defende " & fTpDado(3, 0, False, 2)
-            vProcura = vProcura & sEspecifica
+            vProcura = vProcura & sFechaPar
             oPilha.Push(1)
             GoTo ExecutaAtualizacao
 ' This label sits inside the If block, so it is reached only by returning from the ALTER above it.
@@ -497,9 +497,9 @@ Pilha2:
 
         If Not fSeJaExisteColuna("CPJ_JUIZ", "CodigoVara") Then
             sDescrOcorrencia = "Alterando CPJ_JUIZ"
-            vProcura = "ALTER TABLE CPJ_JUIZ" & sAlter & sQueryNulo
+            vProcura = "ALTER TABLE CPJ_JUIZ" & sInclui & sAbrePar
             vProcura = vProcura & "CodigoVara " & fTpDado(4, 0, False, 2)
-            vProcura = vProcura & sEspecifica
+            vProcura = vProcura & sFechaPar
             oPilha.Push(3)
             GoTo ExecutaAtualizacao
 Pilha3:
@@ -534,9 +534,9 @@ Pilha5:
 
         If Not fSeJaExisteColuna("CPJ_PROCESSO", "CodigoVara") Then
             sDescrOcorrencia = "Alterando CPJ_PROCESSO"
-            vProcura = "ALTER TABLE CPJ_PROCESSO" & sAlter & sQueryNulo
+            vProcura = "ALTER TABLE CPJ_PROCESSO" & sInclui & sAbrePar
             vProcura = vProcura & "CodigoVara " & fTpDado(4, 0, False, 2)
-            vProcura = vProcura & sEspecifica
+            vProcura = vProcura & sFechaPar
 
             oPilha.Push(6)
             GoTo ExecutaAtualizacao
@@ -548,11 +548,11 @@ Pilha6:
             GoTo ExecutaAtualizacao
 Pilha7:
 
-            ' VaraJunta is changed with sUpdate only on the run that adds CodigoVara. Databases
+            ' VaraJunta is changed with sAltera only on the run that adds CodigoVara. Databases
             ' that already have CodigoVara skip this statement.
-            vProcura = "ALTER TABLE CPJ_PROCESSO" & sUpdate & sQueryNulo
+            vProcura = "ALTER TABLE CPJ_PROCESSO" & sAltera & sAbrePar
             vProcura = vProcura & "VaraJunta " & fTpDado(mtVARCHAR, 250, False, 2)
-            vProcura = vProcura & sEspecifica
+            vProcura = vProcura & sFechaPar
 
             oPilha.Push(8)
             GoTo ExecutaAtualizacao
@@ -563,10 +563,10 @@ Pilha8:
         ' and then set to 0 for existing rows.
         If Not fSeJaExisteColuna("FICHAFINANC_HEADER", "fihUltSituacao") Then
             sDescrOcorrencia = "Alterando FICHAFINANC_HEADER"
-            vProcura = "ALTER TABLE FICHAFINANC_HEADER" & sAlter & sQueryNulo
+            vProcura = "ALTER TABLE FICHAFINANC_HEADER" & sInclui & sAbrePar
             vProcura = vProcura & "fihUltSituacao " & fTpDado(mtVARCHAR, 2, False)
             vProcura = vProcura & "fihProcMeioMagto " & fTpDado(3, 0, False, 2)
-            vProcura = vProcura & sEspecifica
+            vProcura = vProcura & sFechaPar
 
             oPilha.Push(9)
             GoTo ExecutaAtualizacao

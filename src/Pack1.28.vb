@@ -18,10 +18,10 @@ Partial Module Pack1
         Dim mMsg As String = "" 'Msg de retorno
         Dim iCont As Short 'Controle de barra de progresso
         Dim sProg As Double 'Controle da barra de progresso
-        Dim vTemp000 As String = "" 'CONVERSAO
-        Dim vTemp001 As String = "" 'CONVERSAO
-        Dim vTemp002 As String = "" 'CONVERSAO
-        Dim vTemp003 As String = "" 'CONVERSAO
+        Dim vInclui As String = "" 'CONVERSAO
+        Dim vAltera As String = "" 'CONVERSAO
+        Dim vAbrePar As String = "" 'CONVERSAO
+        Dim vFechaPar As String = "" 'CONVERSAO
 
         'Métodos-----------------------
         With oProg
@@ -52,8 +52,8 @@ Partial Module Pack1
             End If
         End If
 
-        ' This must run before any step that concatenates vTemp000..vTemp003 into its SQL.
-        InicializaVariaveis(vTemp001, vTemp000, vTemp002, vTemp003)
+        ' This must run before any step that concatenates vAltera, vInclui, vAbrePar or vFechaPar into its SQL.
+        InicializaVariaveis(vAltera, vInclui, vAbrePar, vFechaPar)
 
         'Criação da tabela CST_DISCIPLINA - Retrocompatibilidade
         If Not fSeJaExisteTabela("CST_DISCIPLINA") Then
@@ -174,10 +174,10 @@ Proximo:
         Dim mMsg As String = "" 'Msg de retorno
         Dim iCont As Short 'Controle de barra de progresso
         Dim sProg As Double 'Controle da barra de progresso
-        Dim vTemp000 As String = "" 'CONVERSAO
-        Dim vTemp001 As String = "" 'CONVERSAO
-        Dim vTemp002 As String = "" 'CONVERSAO
-        Dim vTemp003 As String = "" 'CONVERSAO
+        Dim vInclui As String = "" 'CONVERSAO
+        Dim vAltera As String = "" 'CONVERSAO
+        Dim vAbrePar As String = "" 'CONVERSAO
+        Dim vFechaPar As String = "" 'CONVERSAO
 
         'Métodos-----------------------
         With oProg
@@ -205,7 +205,7 @@ Proximo:
             End If
         End If
 
-        InicializaVariaveis(vTemp001, vTemp000, vTemp002, vTemp003)
+        InicializaVariaveis(vAltera, vInclui, vAbrePar, vFechaPar)
 
         '==============================================================================================================
         'CES_QL_VAGA_OCUPACAO
@@ -355,9 +355,9 @@ idxOK3:
             msg1 = "Alterando RES_PROC_SELETIVO"
             ' This statement is built from the pieces InicializaVariaveis filled in, so that call
             ' must stay ahead of this step.
-            mSQL = "ALTER TABLE RES_PROC_SELETIVO" & vTemp000 & vTemp002
+            mSQL = "ALTER TABLE RES_PROC_SELETIVO" & vInclui & vAbrePar
             mSQL = mSQL & "pslVincRequisVaga " & fTpDado(3, 0, False, 2)
-            mSQL = mSQL & vTemp003
+            mSQL = mSQL & vFechaPar
             ' Ids 1 to 6 are pushed in order of the steps. Renumbering them requires matching
             ' changes in the Select Case at Proximo.
             mPilha.Push(5)

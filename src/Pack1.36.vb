@@ -30,7 +30,7 @@ Partial Module Pack1
         Dim lAcerto As Double
         Dim sCmdDelete As String
 
-        Dim sCmd1 As String, sCmd2 As String, sCmd3 As String, sCmd4 As String
+        Dim sInclui As String, sAltera As String, sAbrePar As String, sFechaPar As String
 
         Dim SvcPackPilha As New Stack(Of Integer)
 
@@ -72,7 +72,7 @@ Partial Module Pack1
         End If
 
         'Determina caracterísitcas da SQL
-        Call InicializaVariaveis(sCmd2, sCmd1, sCmd3, sCmd4)
+        Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
 
         'Criando TPCUSTAC
         If fSeJaExisteTabela("TPCUSTAC") = False Then   '*** 1
@@ -215,7 +215,7 @@ PróximoPasso:
         Dim lAcerto As Double
         Dim sCmdDelete As String
 
-        Dim sCmd1 As String, sCmd2 As String, sCmd3 As String, sCmd4 As String
+        Dim sInclui As String, sAltera As String, sAbrePar As String, sFechaPar As String
 
         Dim SvcPackPilha As New Stack(Of Integer)
 
@@ -253,18 +253,18 @@ PróximoPasso:
         End If
 
         'Determina caracterísitcas da SQL
-        Call InicializaVariaveis(sCmd2, sCmd1, sCmd3, sCmd4)
+        Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
 
         ' The column is added only when it is missing, so running this pack again does not alter
         ' the table twice.
         If fSeJaExisteColuna("CES_QL_VAGA", "CodRequisitante") = False Then   '*** 1
             sEtapa = "Alterando CES_QL_VAGA"
 
-            ' sCmd1, sCmd3 and sCmd4 are filled by InicializaVariaveis, so that call must stay
+            ' sInclui, sAbrePar and sFechaPar are filled by InicializaVariaveis, so that call must stay
             ' before this statement is built.
-            sSQL = "ALTER TABLE CES_QL_VAGA" & sCmd1 & sCmd3
+            sSQL = "ALTER TABLE CES_QL_VAGA" & sInclui & sAbrePar
             sSQL = sSQL & "CodRequisitante " & fTpDado(4, 0, False, 2)
-            sSQL = sSQL & sCmd4
+            sSQL = sSQL & sFechaPar
             SvcPackPilha.Push(1)
             GoTo AlterandoTabela
         End If
@@ -349,7 +349,7 @@ PróximoPasso:
         Dim lAcerto As Double
         Dim sCmdDelete As String
 
-        Dim sCmd1 As String, sCmd2 As String, sCmd3 As String, sCmd4 As String
+        Dim sInclui As String, sAltera As String, sAbrePar As String, sFechaPar As String
 
         Dim SvcPackPilha As New Stack(Of Integer)
 
@@ -387,7 +387,7 @@ PróximoPasso:
         End If
 
         'Determina caracterísitcas da SQL
-        Call InicializaVariaveis(sCmd2, sCmd1, sCmd3, sCmd4)
+        Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
 
         If fSeJaExisteTabela("WEB_MENU_FAVORITOS") = False Then   '*** 1
             sEtapa = "Criando WEB_MENU_FAVORITOS"

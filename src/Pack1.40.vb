@@ -33,14 +33,14 @@ Partial Module Pack1
 		Dim nTabela As String = ""
 		Dim vOutrosSQL As String = ""
 
-		Dim vcTempFilial As String = ""
-		Dim vcTempEmpresa As String = ""
-		Dim vTipoDado As String = ""
-		Dim vValorDado As String = ""
+		Dim vInclui As String = ""
+		Dim vAltera As String = ""
+		Dim vAbrePar As String = ""
+		Dim vFechaPar As String = ""
 
 
 		' The four strings are passed in here. Only the ALTER at L19 reads them afterwards.
-		CRRotinas.InicializaVariaveis(vcTempEmpresa, vcTempFilial, vTipoDado, vValorDado)
+		CRRotinas.InicializaVariaveis(vAltera, vInclui, vAbrePar, vFechaPar)
 
 
 		' The tables up to S1080 are keyed by DataGeracao, HoraGeracao, CodEmpresa and NroFilial,
@@ -1351,15 +1351,15 @@ L19:
 
 		' This runs only when idEventoContr already exists. That includes a table created earlier
 		' in this run, since the CREATE above lists that column. The words around the column name
-		' come from vcTempEmpresa, vTipoDado and vValorDado, which InicializaVariaveis filled at
+		' come from vAltera, vAbrePar and vFechaPar, which InicializaVariaveis filled at
 		' the start, so the exact statement depends on that routine.
 		If CRRotinas.fSeJaExisteColuna("ESO_CAD_TRABALHADOR", "idEventoContr") Then
 			vProc = "Alterando ESO_CAD_TRABALHADOR"
-			nSQL = "ALTER TABLE ESO_CAD_TRABALHADOR" & vcTempEmpresa & vTipoDado
+			nSQL = "ALTER TABLE ESO_CAD_TRABALHADOR" & vAltera & vAbrePar
 			' This is the only call that passes a fourth argument to fTpDado; every CREATE line
 			' uses the three-argument form.
 			nSQL = nSQL & "idEventoContr " & CRRotinas.fTpDado(10, 30, False, 2)
-			nSQL = nSQL & vValorDado
+			nSQL = nSQL & vFechaPar
 			' No GoTo follows: proximo is the next label, so control falls into executaSQL. Code
 			' placed between End If and proximo would run on this path only, because the Else
 			' branch jumps straight to compacto.
