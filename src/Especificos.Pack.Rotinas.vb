@@ -23,7 +23,7 @@ Partial Module Pack1
 
         ' Holds return codes for the shared AtualizaBanco block. Push a code and jump there; the
         ' block pops the code and jumps back to the matching VoltaN label.
-        Dim wTr As New Stack(Of Integer)
+        Dim wPilha As New Stack(Of Integer)
         Dim sSql As String = ""
 
         Dim i1 As Short
@@ -39,8 +39,8 @@ Partial Module Pack1
         Dim wAbrePar As String = ""
         Dim wFechaPar As String = ""
 
-        Dim wCodigo As Short
-        Dim wTotal As Double
+        Dim wContador As Short
+        Dim wPercPasso As Double
 
         ' Processo inicial, ativando a barra de progresso
         With oProg
@@ -52,11 +52,11 @@ Partial Module Pack1
 
         ' Progress value per executed statement. The single ALTER reports 1 * 50 = 50, then
         ' "Setando Versão" reports 100.
-        wTotal = 50
-        wCodigo = 0
+        wPercPasso = 50
+        wContador = 0
 
         ' Barra de progresso em 1%
-        oProg.CR_SetProgresso("Verificação", wTotal * 1)
+        oProg.CR_SetProgresso("Verificação", wPercPasso * 1)
 
         ' Lets the progress form repaint before the dialog and the first query.
         VB6Methods.DoEvents6()
@@ -89,7 +89,7 @@ Partial Module Pack1
             sSql = sSql & wFechaPar
 
             ' Each pushed code needs a matching Case in the Select at the end of AtualizaBanco.
-            wTr.Push(1)
+            wPilha.Push(1)
             GoTo AtualizaBanco
 Volta1:
 
@@ -146,12 +146,12 @@ AtualizaBanco:
             End If
         End If
 
-        wCodigo = wCodigo + 1
-        i1 = oProg.CR_SetProgresso(wProcesso, wCodigo * wTotal)
+        wContador = wContador + 1
+        i1 = oProg.CR_SetProgresso(wProcesso, wContador * wPercPasso)
 
         VB6Methods.DoEvents6()
 
-        If wTr.Count = 0 Then
+        If wPilha.Count = 0 Then
             ' Arriving here with no pending code means the block was entered without a push. Error
             ' 3 sends that case to Erro instead of falling through.
             Err.Raise(3)
@@ -159,7 +159,7 @@ AtualizaBanco:
 
         ' A code with no matching Case falls to the Exit Function below, which leaves without
         ' passing through INFO.
-        Select Case (wTr.Pop())
+        Select Case (wPilha.Pop())
 
             Case 1
                 GoTo Volta1
@@ -180,7 +180,7 @@ AtualizaBanco:
         ' Same return rule as fSvcPack668.
         On Error GoTo Erro
 
-        Dim wTr As New Stack(Of Integer)
+        Dim wPilha As New Stack(Of Integer)
         Dim sSql As String = ""
 
         Dim i1 As Short
@@ -196,8 +196,8 @@ AtualizaBanco:
         Dim wAbrePar As String = ""
         Dim wFechaPar As String = ""
 
-        Dim wCodigo As Short
-        Dim wTotal As Double
+        Dim wContador As Short
+        Dim wPercPasso As Double
 
         ' Processo inicial, ativando a barra de progresso
         With oProg
@@ -207,11 +207,11 @@ AtualizaBanco:
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        wTotal = 100 / 4
-        wCodigo = 0
+        wPercPasso = 100 / 4
+        wContador = 0
 
         ' Barra de progresso em 1%
-        oProg.CR_SetProgresso("Verificação", wTotal * 1)
+        oProg.CR_SetProgresso("Verificação", wPercPasso * 1)
 
         VB6Methods.DoEvents6()
 
@@ -252,7 +252,7 @@ AtualizaBanco:
                 sSql = sSql & ")"
             End If
 
-            wTr.Push(1)
+            wPilha.Push(1)
             GoTo AtualizaBanco
 Volta1:
 
@@ -277,7 +277,7 @@ Volta1:
 
             sSql = sSql & wFechaPar
 
-            wTr.Push(2)
+            wPilha.Push(2)
             GoTo AtualizaBanco
 Volta2:
 
@@ -288,7 +288,7 @@ Volta2:
         ' below from adding a second 'NVLIDIOM' row.
         sSql = "DELETE FROM CARACTERISTICA_HEADER WHERE cahCodAssunto='NVLIDIOM'"
 
-        wTr.Push(3)
+        wPilha.Push(3)
         GoTo AtualizaBanco
 Volta3:
 
@@ -296,7 +296,7 @@ Volta3:
         ' these four columns in this order.
         sSql = "INSERT INTO CARACTERISTICA_HEADER VALUES ('NVLIDIOM','Nível do Idioma',1,NULL)"
 
-        wTr.Push(4)
+        wPilha.Push(4)
         GoTo AtualizaBanco
 Volta4:
 
@@ -336,17 +336,17 @@ AtualizaBanco:
             End If
         End If
 
-        wCodigo = wCodigo + 1
-        i1 = oProg.CR_SetProgresso(wProcesso, wCodigo * wTotal)
+        wContador = wContador + 1
+        i1 = oProg.CR_SetProgresso(wProcesso, wContador * wPercPasso)
 
         VB6Methods.DoEvents6()
 
-        If wTr.Count = 0 Then
+        If wPilha.Count = 0 Then
             Err.Raise(3)
         End If
 
         ' Codes 1 to 4 match the four pushes above. A new step needs a new code, label and Case.
-        Select Case (wTr.Pop())
+        Select Case (wPilha.Pop())
 
             Case 1
                 GoTo Volta1
@@ -372,7 +372,7 @@ AtualizaBanco:
         ' as fSvcPack668.
         On Error GoTo Erro
 
-        Dim wTr As New Stack(Of Integer)
+        Dim wPilha As New Stack(Of Integer)
         Dim sSql As String = ""
 
         Dim i1 As Short
@@ -388,8 +388,8 @@ AtualizaBanco:
         Dim wAbrePar As String = ""
         Dim wFechaPar As String = ""
 
-        Dim wCodigo As Short
-        Dim wTotal As Double
+        Dim wContador As Short
+        Dim wPercPasso As Double
 
         ' Processo inicial, ativando a barra de progresso
         With oProg
@@ -401,11 +401,11 @@ AtualizaBanco:
 
         ' With 100 per statement, the single ALTER already reports 1 * 100 = 100 before "Setando
         ' Versão".
-        wTotal = 100
-        wCodigo = 0
+        wPercPasso = 100
+        wContador = 0
 
         ' Barra de progresso em 1%
-        oProg.CR_SetProgresso("Verificação", wTotal * 1)
+        oProg.CR_SetProgresso("Verificação", wPercPasso * 1)
 
         VB6Methods.DoEvents6()
 
@@ -433,7 +433,7 @@ AtualizaBanco:
 
             sSql = sSql & wFechaPar
 
-            wTr.Push(1)
+            wPilha.Push(1)
             GoTo AtualizaBanco
 Volta1:
 
@@ -476,16 +476,16 @@ AtualizaBanco:
             End If
         End If
 
-        wCodigo = wCodigo + 1
-        i1 = oProg.CR_SetProgresso(wProcesso, wCodigo * wTotal)
+        wContador = wContador + 1
+        i1 = oProg.CR_SetProgresso(wProcesso, wContador * wPercPasso)
 
         VB6Methods.DoEvents6()
 
-        If wTr.Count = 0 Then
+        If wPilha.Count = 0 Then
             Err.Raise(3)
         End If
 
-        Select Case (wTr.Pop())
+        Select Case (wPilha.Pop())
 
             Case 1
                 GoTo Volta1
@@ -505,7 +505,7 @@ AtualizaBanco:
         ' as fSvcPack668.
         On Error GoTo Erro
 
-        Dim wTr As New Stack(Of Integer)
+        Dim wPilha As New Stack(Of Integer)
         Dim sSql As String = ""
 
         Dim i1 As Short
@@ -521,8 +521,8 @@ AtualizaBanco:
         Dim wAbrePar As String = ""
         Dim wFechaPar As String = ""
 
-        Dim wCodigo As Short
-        Dim wTotal As Double
+        Dim wContador As Short
+        Dim wPercPasso As Double
 
         ' Processo inicial, ativando a barra de progresso
         With oProg
@@ -532,11 +532,11 @@ AtualizaBanco:
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        wTotal = 100
-        wCodigo = 0
+        wPercPasso = 100
+        wContador = 0
 
         ' Barra de progresso em 1%
-        oProg.CR_SetProgresso("Verificação", wTotal * 1)
+        oProg.CR_SetProgresso("Verificação", wPercPasso * 1)
 
         VB6Methods.DoEvents6()
 
@@ -564,7 +564,7 @@ AtualizaBanco:
 
             sSql = sSql & wFechaPar
 
-            wTr.Push(1)
+            wPilha.Push(1)
             GoTo AtualizaBanco
 Volta1:
 
@@ -607,16 +607,16 @@ AtualizaBanco:
             End If
         End If
 
-        wCodigo = wCodigo + 1
-        i1 = oProg.CR_SetProgresso(wProcesso, wCodigo * wTotal)
+        wContador = wContador + 1
+        i1 = oProg.CR_SetProgresso(wProcesso, wContador * wPercPasso)
 
         VB6Methods.DoEvents6()
 
-        If wTr.Count = 0 Then
+        If wPilha.Count = 0 Then
             Err.Raise(3)
         End If
 
-        Select Case (wTr.Pop())
+        Select Case (wPilha.Pop())
 
             Case 1
                 GoTo Volta1
@@ -636,7 +636,7 @@ AtualizaBanco:
         ' as fSvcPack668.
         On Error GoTo Erro
 
-        Dim wTr As New Stack(Of Integer)
+        Dim wPilha As New Stack(Of Integer)
         Dim sSql As String = ""
 
         Dim i1 As Short
@@ -652,8 +652,8 @@ AtualizaBanco:
         Dim wAbrePar As String = ""
         Dim wFechaPar As String = ""
 
-        Dim wCodigo As Short
-        Dim wTotal As Double
+        Dim wContador As Short
+        Dim wPercPasso As Double
 
         ' Processo inicial, ativando a barra de progresso
         With oProg
@@ -663,11 +663,11 @@ AtualizaBanco:
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        wTotal = 100
-        wCodigo = 0
+        wPercPasso = 100
+        wContador = 0
 
         ' Barra de progresso em 1%
-        oProg.CR_SetProgresso("Verificação", wTotal * 1)
+        oProg.CR_SetProgresso("Verificação", wPercPasso * 1)
 
         VB6Methods.DoEvents6()
 
@@ -695,7 +695,7 @@ AtualizaBanco:
 
             sSql = sSql & wFechaPar
 
-            wTr.Push(1)
+            wPilha.Push(1)
             GoTo AtualizaBanco
 Volta1:
 
@@ -738,16 +738,16 @@ AtualizaBanco:
             End If
         End If
 
-        wCodigo = wCodigo + 1
-        i1 = oProg.CR_SetProgresso(wProcesso, wCodigo * wTotal)
+        wContador = wContador + 1
+        i1 = oProg.CR_SetProgresso(wProcesso, wContador * wPercPasso)
 
         VB6Methods.DoEvents6()
 
-        If wTr.Count = 0 Then
+        If wPilha.Count = 0 Then
             Err.Raise(3)
         End If
 
-        Select Case (wTr.Pop())
+        Select Case (wPilha.Pop())
 
             Case 1
                 GoTo Volta1
@@ -767,7 +767,7 @@ AtualizaBanco:
         ' rule as fSvcPack668.
         On Error GoTo Erro
 
-        Dim wTr As New Stack(Of Integer)
+        Dim wPilha As New Stack(Of Integer)
         Dim sSql As String = ""
 
         Dim i1 As Short
@@ -783,8 +783,8 @@ AtualizaBanco:
         Dim wAbrePar As String = ""
         Dim wFechaPar As String = ""
 
-        Dim wCodigo As Short
-        Dim wTotal As Double
+        Dim wContador As Short
+        Dim wPercPasso As Double
 
         ' Processo inicial, ativando a barra de progresso
         With oProg
@@ -794,11 +794,11 @@ AtualizaBanco:
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        wTotal = 100
-        wCodigo = 0
+        wPercPasso = 100
+        wContador = 0
 
         ' Barra de progresso em 1%
-        oProg.CR_SetProgresso("Verificação", wTotal * 1)
+        oProg.CR_SetProgresso("Verificação", wPercPasso * 1)
 
         VB6Methods.DoEvents6()
 
@@ -825,7 +825,7 @@ AtualizaBanco:
 
             sSql = sSql & wFechaPar
 
-            wTr.Push(1)
+            wPilha.Push(1)
             GoTo AtualizaBanco
 Volta1:
 
@@ -868,16 +868,16 @@ AtualizaBanco:
             End If
         End If
 
-        wCodigo = wCodigo + 1
-        i1 = oProg.CR_SetProgresso(wProcesso, wCodigo * wTotal)
+        wContador = wContador + 1
+        i1 = oProg.CR_SetProgresso(wProcesso, wContador * wPercPasso)
 
         VB6Methods.DoEvents6()
 
-        If wTr.Count = 0 Then
+        If wPilha.Count = 0 Then
             Err.Raise(3)
         End If
 
-        Select Case (wTr.Pop())
+        Select Case (wPilha.Pop())
 
             Case 1
                 GoTo Volta1

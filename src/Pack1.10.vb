@@ -21,11 +21,11 @@ Partial Module Pack1
 
         Dim lIndice1 As Short
         Dim lIndice2 As Short
-        Dim sMsgErros As String = ""
-        Dim sDml As String = ""
+        Dim sProcesso As String = ""
+        Dim sNomeTabela As String = ""
         Dim sErro As String = ""
 
-        Dim lTamArray As Short
+        Dim lContador As Short
         Dim liIncremento As Double
 
         Dim sInclui As String = ""
@@ -44,14 +44,14 @@ Partial Module Pack1
         liIncremento = 50 / 1
         ' Each statement through ProcessaTry adds 50, so the bar shows 50 after the drop and 100
         ' after the create.
-        lTamArray = 0
+        lContador = 0
         '<CR-SCHEMA>-------------------------
         oProg.CR_SetProgresso("Verificação", liIncremento * 1)
         VB6Methods.DoEvents6()
         ' On Oracle (class 1) both tablespace names are needed for the CREATE clauses. The form is
         ' shown modally, and if the user gives none the step ends before any DROP runs.
         If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
-            sMsgErros = "Solicitação Tablespaces"
+            sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 fSvcPack522 = "Tablespaces não informadas!"
@@ -62,7 +62,7 @@ Partial Module Pack1
         Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
         '</CR-SCHEMA>-------------------------
         If fSeJaExisteTabela("PROJETO_PESSOA_ATIV_HORAS") = True Then
-            sMsgErros = "Removendo PROJETO_PESSOA_ATIV_HORAS"
+            sProcesso = "Removendo PROJETO_PESSOA_ATIV_HORAS"
             sSql = "DROP TABLE PROJETO_PESSOA_ATIV_HORAS"
             liErrStack.Push(1)
             GoTo ProcessaTry
@@ -72,7 +72,7 @@ ProcessaCatch1:
         ' The create is skipped while the column still exists, so a failed DROP that the user
         ' chose to continue past leaves the old table in place.
         If fSeJaExisteColuna("PROJETO_PESSOA_ATIV_HORAS", "pjpCodPessoa") = False Then
-            sMsgErros = "Criando PROJETO_PESSOA_ATIV_HORAS"
+            sProcesso = "Criando PROJETO_PESSOA_ATIV_HORAS"
             sSql = "CREATE " & mTableComplemento & " TABLE PROJETO_PESSOA_ATIV_HORAS ("
             sSql = sSql & "pjpCodPessoa " & fTpDado(4, 0, True, 0)
             sSql = sSql & "pjpCodProjeto " & fTpDado(10, 17, True, 0)
@@ -100,7 +100,7 @@ Saida:
         oProg.CR_Termina()
         Exit Function
 TrataErro:
-        sErro = "(" & Err.Number & ")-" & Err.Description & vbCrLf & "Processo: " & sMsgErros & vbCrLf & sSql
+        sErro = "(" & Err.Number & ")-" & Err.Description & vbCrLf & "Processo: " & sProcesso & vbCrLf & sSql
         ' Resume Next goes to the statement after the one that failed. A failed Execute therefore
         ' still updates progress and pops the stack, which is how the run continues.
         If VB6Methods.MsgBox6(sErro & "!Continua atualização?", MsgBoxStyle.YesNo, "Confirmação") = MsgBoxResult.Yes Then
@@ -122,13 +122,13 @@ ProcessaTry:
             lIndice2 = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If lIndice2 <> 0 Then
                 lIndice1 = InStr(sSql, "(")
-                sDml = Trim(Mid(sSql, lIndice2 + Len("CREATE " & mTableComplemento & " TABLE"), lIndice1 - lIndice2 - Len("CREATE " & mTableComplemento & " TABLE")))
-                Call sSetPermiteStrNula(sDml)
+                sNomeTabela = Trim(Mid(sSql, lIndice2 + Len("CREATE " & mTableComplemento & " TABLE"), lIndice1 - lIndice2 - Len("CREATE " & mTableComplemento & " TABLE")))
+                Call sSetPermiteStrNula(sNomeTabela)
             End If
         End If
 
-        lTamArray = lTamArray + 1
-        lIndice2 = CShort(oProg.CR_SetProgresso(sMsgErros, lTamArray * liIncremento))
+        lContador = lContador + 1
+        lIndice2 = CShort(oProg.CR_SetProgresso(sProcesso, lContador * liIncremento))
         VB6Methods.DoEvents6()
         ' An empty stack means there is nowhere to return to. Error 3 sends flow to TrataErro.
         If liErrStack.Count = 0 Then
@@ -153,11 +153,11 @@ ProcessaTry:
 
         Dim lIndice1 As Short
         Dim lIndice2 As Short
-        Dim sMsgErros As String = ""
-        Dim sDml As String = ""
+        Dim sProcesso As String = ""
+        Dim sNomeTabela As String = ""
         Dim sErro As String = ""
 
-        Dim lTamArray As Short
+        Dim lContador As Short
         Dim liIncremento As Double
 
         Dim sInclui As String = ""
@@ -174,12 +174,12 @@ ProcessaTry:
         '</CR-SCHEMA>-------------------------
 
         liIncremento = 100 / 2
-        lTamArray = 0
+        lContador = 0
         '<CR-SCHEMA>-------------------------
         oProg.CR_SetProgresso("Verificação", liIncremento * 1)
         VB6Methods.DoEvents6()
         If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
-            sMsgErros = "Solicitação Tablespaces"
+            sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 fSvcPack525 = "Tablespaces não informadas!"
@@ -190,7 +190,7 @@ ProcessaTry:
         Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
         '</CR-SCHEMA>-------------------------
         If fSeJaExisteTabela("PESSOA_PREFERENCIA") = True Then
-            sMsgErros = "Removendo PESSOA_PREFERENCIA"
+            sProcesso = "Removendo PESSOA_PREFERENCIA"
             sSql = "DROP TABLE PESSOA_PREFERENCIA"
             liErrStack.Push(1)
             GoTo ProcessaTry
@@ -199,7 +199,7 @@ ProcessaTry:
 ' There is no existence check here. When the DROP failed and the user continued, this CREATE runs
 ' against the existing table and raises another error.
 ProcessaCatch1:
-        sMsgErros = "Criando PESSOA_PREFERENCIA"
+        sProcesso = "Criando PESSOA_PREFERENCIA"
         sSql = "CREATE " & mTableComplemento & " TABLE PESSOA_PREFERENCIA ("
         sSql = sSql & "CodPessoa " & fTpDado(4, 0, True, 0)
         sSql = sSql & "Hobbies1 " & fTpDado(10, 255, False, 0)
@@ -244,7 +244,7 @@ Saida:
         oProg.CR_Termina()
         Exit Function
 TrataErro:
-        sErro = "(" & Err.Number & ")-" & Err.Description & vbCrLf & "Processo: " & sMsgErros & vbCrLf & sSql
+        sErro = "(" & Err.Number & ")-" & Err.Description & vbCrLf & "Processo: " & sProcesso & vbCrLf & sSql
         If VB6Methods.MsgBox6(sErro & "!Continua atualização?", MsgBoxStyle.YesNo, "Confirmação") = MsgBoxResult.Yes Then
             Resume Next
         Else
@@ -260,13 +260,13 @@ ProcessaTry:
             lIndice2 = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If lIndice2 <> 0 Then
                 lIndice1 = InStr(sSql, "(")
-                sDml = Trim(Mid(sSql, lIndice2 + Len("CREATE " & mTableComplemento & " TABLE"), lIndice1 - lIndice2 - Len("CREATE " & mTableComplemento & " TABLE")))
-                Call sSetPermiteStrNula(sDml)
+                sNomeTabela = Trim(Mid(sSql, lIndice2 + Len("CREATE " & mTableComplemento & " TABLE"), lIndice1 - lIndice2 - Len("CREATE " & mTableComplemento & " TABLE")))
+                Call sSetPermiteStrNula(sNomeTabela)
             End If
         End If
 
-        lTamArray = lTamArray + 1
-        lIndice2 = CShort(oProg.CR_SetProgresso(sMsgErros, lTamArray * liIncremento))
+        lContador = lContador + 1
+        lIndice2 = CShort(oProg.CR_SetProgresso(sProcesso, lContador * liIncremento))
         VB6Methods.DoEvents6()
         ' An empty stack means there is nowhere to return to. Error 3 sends flow to TrataErro.
         If liErrStack.Count = 0 Then

@@ -16,7 +16,7 @@ Partial Module Pack1
         Dim vSQL As String = ""
         Dim vAux As Short
         Dim vAux1 As Short
-        Dim vTabela As String = ""
+        Dim vProcesso As String = ""
         Dim vAux2 As String = ""
         Dim vErro As String = ""
         Dim iPosProc As Short
@@ -43,7 +43,7 @@ Partial Module Pack1
         ' first. If the dialog leaves gfTSStatus False, nothing has been changed when the
         ' procedure returns.
         If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
-            vTabela = "Solicitação Tablespaces"
+            vProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 oProg.CR_Termina()
@@ -53,11 +53,11 @@ Partial Module Pack1
         Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
         ' ------------------------------------------------------------------------------------------
         If fSeJaExisteTabela("CFF_IMAGEM_PONTO") Then
-            vTabela = "Removendo CFF_IMAGEM_PONTO"
+            vProcesso = "Removendo CFF_IMAGEM_PONTO"
             mHdlADO.Execute("DROP TABLE CFF_IMAGEM_PONTO")
         End If
         If Not fSeJaExisteTabela("CFF_IMAGEM_PONTO") Then
-            vTabela = "Criando CFF_IMAGEM_PONTO"
+            vProcesso = "Criando CFF_IMAGEM_PONTO"
             vSQL = "CREATE " & mTableComplemento & " TABLE  CFF_IMAGEM_PONTO ("
             vSQL = vSQL & "CodPessoa " & fTpDado(4, 0, True, 0)
             vSQL = vSQL & "Competencia " & fTpDado(4, 0, True, 0)
@@ -87,11 +87,11 @@ Partial Module Pack1
 VerificaObra:
         ' Like CFF_IMAGEM_PONTO, CFF_OBRA is dropped and recreated on every run, losing its rows.
         If fSeJaExisteTabela("CFF_OBRA") Then
-            vTabela = "Removendo CFF_OBRA"
+            vProcesso = "Removendo CFF_OBRA"
             mHdlADO.Execute("DROP TABLE CFF_OBRA")
         End If
         If Not fSeJaExisteTabela("CFF_OBRA") Then
-            vTabela = "Criando CFF_OBRA"
+            vProcesso = "Criando CFF_OBRA"
             vSQL = "CREATE " & mTableComplemento & " TABLE CFF_OBRA ("
             vSQL = vSQL & "Codigo " & fTpDado(10, 8, True, 0)
             vSQL = vSQL & "CodSubobra " & fTpDado(10, 8, True, 0)
@@ -121,7 +121,7 @@ VerificaHistoricoObra:
         ' Unlike the two tables above, CFF_HISTORICO_OBRA is kept if present. In that case the
         ' procedure goes straight to Fim527.
         If Not fSeJaExisteTabela("CFF_HISTORICO_OBRA") Then
-            vTabela = "Criando CFF_HISTORICO_OBRA"
+            vProcesso = "Criando CFF_HISTORICO_OBRA"
             vSQL = "CREATE " & mTableComplemento & " TABLE  CFF_HISTORICO_OBRA ("
             vSQL = vSQL & "CodPessoa " & fTpDado(4, 0, True, 0)
             vSQL = vSQL & "DataAlteracao " & fTpDado(8, 0, True, 0)
@@ -152,7 +152,7 @@ TrataErro:
         ' vSQL is only reassigned when a CREATE or ALTER is built. An error in a DROP therefore
         ' shows the previously built statement, or nothing for the first table.
         vErro = "(" & Err.Number & ")-" & Err.Description & vbNewLine & _
-                "Processo: " & vTabela & vbNewLine & _
+                "Processo: " & vProcesso & vbNewLine & _
                 vSQL
         If VB6Methods.MsgBox6(vErro & "!Continua atualização?", vbYesNo, "Confirmação") = vbYes Then
             ' Resume Next carries on at the statement after the one that failed. A failed Execute
@@ -183,7 +183,7 @@ AtualizaValorPadrao:
             End If
         End If
         iPosProc = iPosProc + 1
-        vAux = oProg.CR_SetProgresso(vTabela, iPosProc * f)
+        vAux = oProg.CR_SetProgresso(vProcesso, iPosProc * f)
         VB6Methods.DoEvents6()
         ' An empty stack means AtualizaValorPadrao was reached without a step pushing its number.
         ' Error 3 sends this to TrataErro instead of letting the Select fall through.
@@ -214,7 +214,7 @@ AtualizaValorPadrao:
         Dim vSQL As String = ""
         Dim vAux As Short
         Dim vAux1 As Short
-        Dim vTabela As String = ""
+        Dim vProcesso As String = ""
         Dim vAux2 As String = ""
         Dim vErro As String = ""
         Dim iPosProc As Short
@@ -236,7 +236,7 @@ AtualizaValorPadrao:
         oProg.CR_SetProgresso("Verificação", f * 1)
         VB6Methods.DoEvents6()
         If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
-            vTabela = "Solicitação Tablespaces"
+            vProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 oProg.CR_Termina()
@@ -247,14 +247,14 @@ AtualizaValorPadrao:
         ' call must come before the first step.
         Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
         ' ------------------------------------------------------------------------------------------
-        vTabela = "Alterando SUBCONTR"
+        vProcesso = "Alterando SUBCONTR"
         ' The column text sits between the table name plus the fragments and sFechaPar. The
         ' statement only makes sense once all three fragments are in place.
         vSQL = "ALTER TABLE " & "SUBCONTR" & sAltera & sAbrePar & "cadDenominacao " & fTpDado(10, 100, False, 2) & sFechaPar
         vSvcPack.Push(1)
         GoTo AtualizaValorPadrao
 AtuSubContr:
-        vTabela = "Alterando CARACTERISTICA_DETALHE"
+        vProcesso = "Alterando CARACTERISTICA_DETALHE"
         vSQL = "ALTER TABLE " & "CARACTERISTICA_DETALHE" & sAltera & sAbrePar & "cadDenominacao " & fTpDado(10, 100, False, 2) & sFechaPar
         vSvcPack.Push(2)
         GoTo AtualizaValorPadrao
@@ -266,7 +266,7 @@ Terminar:
         Exit Function
 TrataErro:
         vErro = "(" & Err.Number & ")-" & Err.Description & vbNewLine & _
-                "Processo: " & vTabela & vbNewLine & _
+                "Processo: " & vProcesso & vbNewLine & _
                 vSQL
         If VB6Methods.MsgBox6(vErro & "!Continua atualização?", vbYesNo, "Confirmação") = vbYes Then
             Resume Next
@@ -287,7 +287,7 @@ AtualizaValorPadrao:
             End If
         End If
         iPosProc = iPosProc + 1
-        vAux = oProg.CR_SetProgresso(vTabela, iPosProc * f)
+        vAux = oProg.CR_SetProgresso(vProcesso, iPosProc * f)
         VB6Methods.DoEvents6()
         If vSvcPack.Count = 0 Then Err.Raise(3)
         Select Case vSvcPack.Pop
@@ -311,7 +311,7 @@ AtualizaValorPadrao:
         Dim vSQL As String = ""
         Dim vAux As Short
         Dim vAux1 As Short
-        Dim vTabela As String = ""
+        Dim vProcesso As String = ""
         Dim vAux2 As String = ""
         Dim vErro As String = ""
         Dim iPosProc As Short
@@ -333,7 +333,7 @@ AtualizaValorPadrao:
         oProg.CR_SetProgresso("Verificação", f * 1)
         VB6Methods.DoEvents6()
         If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
-            vTabela = "Solicitação Tablespaces"
+            vProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 oProg.CR_Termina()
@@ -344,17 +344,17 @@ AtualizaValorPadrao:
         ' ahead of them.
         Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
         ' ------------------------------------------------------------------------------------------
-        vTabela = "Alterando RES_TPQUESTAO_TITCOL"
+        vProcesso = "Alterando RES_TPQUESTAO_TITCOL"
         vSQL = "ALTER TABLE " & "RES_TPQUESTAO_TITCOL" & sAltera & sAbrePar & "etcTituloColuna " & fTpDado(10, 80, False, 2) & sFechaPar
         vSvcPack.Push(1)
         GoTo AtualizaValorPadrao
 RAIS:
-        vTabela = "Alterando RAIS"
+        vProcesso = "Alterando RAIS"
         vSQL = "ALTER TABLE " & "RAIS" & sAltera & sAbrePar & "raiNome " & fTpDado(10, 52, False, 2) & sFechaPar
         vSvcPack.Push(2)
         GoTo AtualizaValorPadrao
 RES_ENTRDESL:
-        vTabela = "Alterando RES_ENTRDESL_TABIMP"
+        vProcesso = "Alterando RES_ENTRDESL_TABIMP"
         vSQL = "ALTER TABLE " & "RES_ENTRDESL_TABIMP" & sAltera & sAbrePar & "etiTituloColuna " & fTpDado(10, 80, False, 2) & sFechaPar
         vSvcPack.Push(3)
         GoTo AtualizaValorPadrao
@@ -366,7 +366,7 @@ Terminar:
         Exit Function
 TrataErro:
         vErro = "(" & Err.Number & ")-" & Err.Description & vbNewLine & _
-                "Processo: " & vTabela & vbNewLine & _
+                "Processo: " & vProcesso & vbNewLine & _
                 vSQL
         If VB6Methods.MsgBox6(vErro & "!Continua atualização?", vbYesNo, "Confirmação") = vbYes Then
             Resume Next
@@ -387,7 +387,7 @@ AtualizaValorPadrao:
             End If
         End If
         iPosProc = iPosProc + 1
-        vAux = oProg.CR_SetProgresso(vTabela, iPosProc * f)
+        vAux = oProg.CR_SetProgresso(vProcesso, iPosProc * f)
         VB6Methods.DoEvents6()
         If vSvcPack.Count = 0 Then Err.Raise(3)
         Select Case vSvcPack.Pop
@@ -413,7 +413,7 @@ AtualizaValorPadrao:
         Dim vSQL As String = ""
         Dim vAux As Short
         Dim vAux1 As Short
-        Dim vTabela As String = ""
+        Dim vProcesso As String = ""
         Dim vAux2 As String = ""
         Dim vErro As String = ""
         Dim iPosProc As Short
@@ -435,7 +435,7 @@ AtualizaValorPadrao:
         oProg.CR_SetProgresso("Verificação", f * 1)
         VB6Methods.DoEvents6()
         If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
-            vTabela = "Solicitação Tablespaces"
+            vProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 oProg.CR_Termina()
@@ -445,7 +445,7 @@ AtualizaValorPadrao:
         Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
         ' ------------------------------------------------------------------------------------------
         If Not fSeJaExisteTabela("PROJETO_PESSOA_ATIV_LOTAC") Then
-            vTabela = "Criando PROJETO_PESSOA_ATIV_LOTAC"
+            vProcesso = "Criando PROJETO_PESSOA_ATIV_LOTAC"
             vSQL = "CREATE " & mTableComplemento & " TABLE PROJETO_PESSOA_ATIV_LOTAC ("
             vSQL = vSQL & "pjpCodPessoa " & fTpDado(4, 0, True, 0)
             vSQL = vSQL & "pjpCodProjeto " & fTpDado(10, 17, True, 0)
@@ -487,7 +487,7 @@ Terminar:
         Exit Function
 TrataErro:
         vErro = "(" & Err.Number & ")-" & Err.Description & vbNewLine & _
-                "Processo: " & vTabela & vbNewLine & _
+                "Processo: " & vProcesso & vbNewLine & _
                 vSQL
         If VB6Methods.MsgBox6(vErro & "!Continua atualização?", vbYesNo, "Confirmação") = vbYes Then
             Resume Next
@@ -508,7 +508,7 @@ AtualizaValorPadrao:
             End If
         End If
         iPosProc = iPosProc + 1
-        vAux = oProg.CR_SetProgresso(vTabela, iPosProc * f)
+        vAux = oProg.CR_SetProgresso(vProcesso, iPosProc * f)
         VB6Methods.DoEvents6()
         ' Step 1 is the only step here, so any other popped value leaves the Select with no jump.
         If vSvcPack.Count = 0 Then Err.Raise(3)

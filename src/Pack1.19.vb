@@ -22,7 +22,7 @@ Partial Module Pack1
         Dim sNomeObjeto As String
 
         Dim sMsg As String
-        Dim iLinOrigem As Short
+        Dim iContador As Short
         Dim dPercent As Double
 
         Dim sInclui As String
@@ -38,7 +38,7 @@ Partial Module Pack1
         End With 'Progresso
 
         dPercent = 100
-        iLinOrigem = 0
+        iContador = 0
         oProg.CR_SetProgresso("Verificação", dPercent * 1)
         VB6Methods.DoEvents6()
 
@@ -120,10 +120,10 @@ TrataSql:
 
         ' Counts executed statements, not checked ones. Each statement adds dPercent to the value
         ' sent; pack 543, which can run six statements, uses 100 / 6 so it also ends at 100.
-        iLinOrigem = iLinOrigem + 1
+        iContador = iContador + 1
 
         ' The return value stored in iInstr is not used.
-        iInstr = oProg.CR_SetProgresso(sProcesso, iLinOrigem * dPercent)
+        iInstr = oProg.CR_SetProgresso(sProcesso, iContador * dPercent)
         ' Lets the progress window repaint between statements.
         VB6Methods.DoEvents6()
 
@@ -153,7 +153,7 @@ TrataSql:
         Dim sNomeObjeto As String
 
         Dim sMsg As String
-        Dim iLinOrigem As Short
+        Dim iContador As Short
         Dim dPercent As Double
 
         Dim sInclui As String
@@ -169,7 +169,7 @@ TrataSql:
         End With 'Progresso
 
         dPercent = 100
-        iLinOrigem = 0
+        iContador = 0
         oProg.CR_SetProgresso("Verificação", dPercent * 1)
         VB6Methods.DoEvents6()
 
@@ -245,9 +245,9 @@ TrataSql:
             End If
         End If
 
-        iLinOrigem = iLinOrigem + 1
+        iContador = iContador + 1
 
-        iInstr = oProg.CR_SetProgresso(sProcesso, iLinOrigem * dPercent)
+        iInstr = oProg.CR_SetProgresso(sProcesso, iContador * dPercent)
         VB6Methods.DoEvents6()
 
         If lSeq.Count = 0 Then Err.Raise(3)
@@ -272,7 +272,7 @@ TrataSql:
         Dim sNomeObjeto As String
 
         Dim sMsg As String
-        Dim iLinOrigem As Short
+        Dim iContador As Short
         Dim dPercent As Double
 
         Dim sInclui As String
@@ -288,7 +288,7 @@ TrataSql:
         End With 'Progresso
 
         dPercent = 100
-        iLinOrigem = 0
+        iContador = 0
         oProg.CR_SetProgresso("Verificação", dPercent * 1)
         VB6Methods.DoEvents6()
 
@@ -361,9 +361,9 @@ TrataSql:
             End If
         End If
 
-        iLinOrigem = iLinOrigem + 1
+        iContador = iContador + 1
 
-        iInstr = oProg.CR_SetProgresso(sProcesso, iLinOrigem * dPercent)
+        iInstr = oProg.CR_SetProgresso(sProcesso, iContador * dPercent)
         VB6Methods.DoEvents6()
 
         If lSeq.Count = 0 Then Err.Raise(3)
@@ -388,7 +388,7 @@ TrataSql:
         Dim sNomeObjeto As String
 
         Dim sMsg As String
-        Dim iLinOrigem As Short
+        Dim iContador As Short
         Dim dPercent As Double
 
         Dim sInclui As String
@@ -404,7 +404,7 @@ TrataSql:
         End With 'Progresso
 
         dPercent = 100
-        iLinOrigem = 0
+        iContador = 0
         oProg.CR_SetProgresso("Verificação", dPercent * 1)
         VB6Methods.DoEvents6()
 
@@ -476,9 +476,9 @@ TrataSql:
             End If
         End If
 
-        iLinOrigem = iLinOrigem + 1
+        iContador = iContador + 1
 
-        iInstr = oProg.CR_SetProgresso(sProcesso, iLinOrigem * dPercent)
+        iInstr = oProg.CR_SetProgresso(sProcesso, iContador * dPercent)
         VB6Methods.DoEvents6()
 
         If lSeq.Count = 0 Then Err.Raise(3)
@@ -503,7 +503,7 @@ TrataSql:
         Dim sNomeObjeto As String
 
         Dim sMsg As String
-        Dim iLinOrigem As Short
+        Dim iContador As Short
         Dim dPercent As Double
 
         Dim sInclui As String
@@ -519,7 +519,7 @@ TrataSql:
         End With 'Progresso
 
         dPercent = 100 / 6
-        iLinOrigem = 0
+        iContador = 0
         oProg.CR_SetProgresso("Verificação", dPercent * 1)
         VB6Methods.DoEvents6()
 
@@ -716,9 +716,9 @@ TrataSql:
             End If
         End If
 
-        iLinOrigem = iLinOrigem + 1
+        iContador = iContador + 1
 
-        iInstr = oProg.CR_SetProgresso(sProcesso, iLinOrigem * dPercent)
+        iInstr = oProg.CR_SetProgresso(sProcesso, iContador * dPercent)
         VB6Methods.DoEvents6()
 
         ' Cases 1 to 6 match the numbers pushed by the six steps.

@@ -13,7 +13,7 @@ Partial Module Pack1
         Dim lPosVir As Short
         Dim sTabelaCria As String = ""
         Dim sSqlErro As String = ""
-        Dim sTabPktP As String = ""
+        Dim sNomeTabela As String = ""
         Dim lItem As Short
         Dim lPorcProgItem As Double
         Dim sFechaPar As String = ""
@@ -426,8 +426,8 @@ EXECUTA_SQL_1:
                 ' mTableComplemento. Changing how the CREATE prefix is built changes the name
                 ' passed on. The length taken runs from the end of that prefix up to the first
                 ' "(".
-                sTabPktP = Trim(Mid(sSql, lPos + Len("CREATE " & CRRotinas.mTableComplemento & " TABLE"), (lPosVir - lPos - Len("CREATE " & CRRotinas.mTableComplemento & " TABLE"))))
-                Call CRRotinas.sSetPermiteStrNula(sTabPktP)
+                sNomeTabela = Trim(Mid(sSql, lPos + Len("CREATE " & CRRotinas.mTableComplemento & " TABLE"), (lPosVir - lPos - Len("CREATE " & CRRotinas.mTableComplemento & " TABLE"))))
+                Call CRRotinas.sSetPermiteStrNula(sNomeTabela)
             End If
         End If
         lItem = lItem + 1

@@ -14,7 +14,7 @@ Partial Module Pack1
         ' tablespace prompt, reaches TrataErro.
         On Error GoTo TrataErro
         Dim sSql As String = ""
-        Dim iPosConfigName, iPosConfig As Short
+        Dim iPos1, iPos2 As Short
         Dim sProcesso As String = ""
         Dim sMsgErro As String = ""
         Dim sTableName As String = ""
@@ -109,16 +109,16 @@ Executa:
         ' Runs only for mClasseBD 0 and only for CREATE TABLE statements. ALTER statements never
         ' match and skip this block.
         If CRRotinas.mClasseBD = 0 Then
-            iPosConfigName = InStr(sSql, "CREATE " & CRRotinas.mTableComplemento & " TABLE")
-            If iPosConfigName <> 0 Then
-                iPosConfig = InStr(sSql, "(")
-                sTableName = Trim(Mid(sSql, iPosConfigName + Len("CREATE " & CRRotinas.mTableComplemento & " TABLE"), iPosConfig - iPosConfigName - Len("CREATE " & CRRotinas.mTableComplemento & " TABLE")))
+            iPos1 = InStr(sSql, "CREATE " & CRRotinas.mTableComplemento & " TABLE")
+            If iPos1 <> 0 Then
+                iPos2 = InStr(sSql, "(")
+                sTableName = Trim(Mid(sSql, iPos1 + Len("CREATE " & CRRotinas.mTableComplemento & " TABLE"), iPos2 - iPos1 - Len("CREATE " & CRRotinas.mTableComplemento & " TABLE")))
                 CRRotinas.sSetPermiteStrNula(sTableName)
             End If
         End If
         ''
         dProg += 1
-        iPosConfigName = oProg.CR_SetProgresso(sProcesso, dProg * dIncremento)
+        iPos1 = oProg.CR_SetProgresso(sProcesso, dProg * dIncremento)
         VB6Methods.DoEvents6()
         ' An empty stack means Executa was reached without a step pushing a return point. Error 3
         ' is the VB "Return without GoSub" code and lands in TrataErro.
@@ -139,7 +139,7 @@ Executa:
         Dim oPilha As New Stack(Of Integer)
         On Error GoTo TrataErro
         Dim sSql As String = ""
-        Dim iPosConfigName, iPosConfig As Short
+        Dim iPos1, iPos2 As Short
         Dim sProcesso As String = ""
         Dim sMsgErro As String = ""
         Dim sTableName As String = ""
@@ -199,16 +199,16 @@ Executa:
         CRRotinas.mHdlADO.Execute(sSql)
 
         If CRRotinas.mClasseBD = 0 Then
-            iPosConfigName = InStr(sSql, "CREATE " & CRRotinas.mTableComplemento & " TABLE")
-            If iPosConfigName <> 0 Then
-                iPosConfig = InStr(sSql, "(")
-                sTableName = Trim(Mid(sSql, iPosConfigName + Len("CREATE " & CRRotinas.mTableComplemento & " TABLE"), iPosConfig - iPosConfigName - Len("CREATE " & CRRotinas.mTableComplemento & " TABLE")))
+            iPos1 = InStr(sSql, "CREATE " & CRRotinas.mTableComplemento & " TABLE")
+            If iPos1 <> 0 Then
+                iPos2 = InStr(sSql, "(")
+                sTableName = Trim(Mid(sSql, iPos1 + Len("CREATE " & CRRotinas.mTableComplemento & " TABLE"), iPos2 - iPos1 - Len("CREATE " & CRRotinas.mTableComplemento & " TABLE")))
                 CRRotinas.sSetPermiteStrNula(sTableName)
             End If
         End If
         ''
         dProg += 1
-        iPosConfigName = oProg.CR_SetProgresso(sProcesso, dProg * dIncremento)
+        iPos1 = oProg.CR_SetProgresso(sProcesso, dProg * dIncremento)
         VB6Methods.DoEvents6()
         If oPilha.Count = 0 Then Err.Raise(3)
         Select Case oPilha.Pop
@@ -224,7 +224,7 @@ Executa:
         Dim oPilha As New Stack(Of Integer)
         On Error GoTo TrataErro
         Dim sSql As String = ""
-        Dim iPosConfigName, iPosConfig As Short
+        Dim iPos1, iPos2 As Short
         Dim sProcesso As String = ""
         Dim sMsgErro As String = ""
         Dim sTableName As String = ""
@@ -305,16 +305,16 @@ Executa:
         CRRotinas.mHdlADO.Execute(sSql)
 
         If CRRotinas.mClasseBD = 0 Then
-            iPosConfigName = InStr(sSql, "CREATE " & CRRotinas.mTableComplemento & " TABLE")
-            If iPosConfigName <> 0 Then
-                iPosConfig = InStr(sSql, "(")
-                sTableName = Trim(Mid(sSql, iPosConfigName + Len("CREATE " & CRRotinas.mTableComplemento & " TABLE"), iPosConfig - iPosConfigName - Len("CREATE " & CRRotinas.mTableComplemento & " TABLE")))
+            iPos1 = InStr(sSql, "CREATE " & CRRotinas.mTableComplemento & " TABLE")
+            If iPos1 <> 0 Then
+                iPos2 = InStr(sSql, "(")
+                sTableName = Trim(Mid(sSql, iPos1 + Len("CREATE " & CRRotinas.mTableComplemento & " TABLE"), iPos2 - iPos1 - Len("CREATE " & CRRotinas.mTableComplemento & " TABLE")))
                 CRRotinas.sSetPermiteStrNula(sTableName)
             End If
         End If
         ''
         dProg += 1
-        iPosConfigName = oProg.CR_SetProgresso(sProcesso, dProg * dIncremento)
+        iPos1 = oProg.CR_SetProgresso(sProcesso, dProg * dIncremento)
         VB6Methods.DoEvents6()
         If oPilha.Count = 0 Then Err.Raise(3)
         Select Case oPilha.Pop
@@ -332,7 +332,7 @@ Executa:
         Dim oPilha As New Stack(Of Integer)
         On Error GoTo TrataErro
         Dim sSql As String = ""
-        Dim iPosConfigName, iPosConfig As Short
+        Dim iPos1, iPos2 As Short
         Dim sProcesso As String = ""
         Dim sMsgErro As String = ""
         Dim sTableName As String = ""
@@ -453,16 +453,16 @@ Executa:
         CRRotinas.mHdlADO.Execute(sSql)
 
         If CRRotinas.mClasseBD = 0 Then
-            iPosConfigName = InStr(sSql, "CREATE " & CRRotinas.mTableComplemento & " TABLE")
-            If iPosConfigName <> 0 Then
-                iPosConfig = InStr(sSql, "(")
-                sTableName = Trim(Mid(sSql, iPosConfigName + Len("CREATE " & CRRotinas.mTableComplemento & " TABLE"), iPosConfig - iPosConfigName - Len("CREATE " & CRRotinas.mTableComplemento & " TABLE")))
+            iPos1 = InStr(sSql, "CREATE " & CRRotinas.mTableComplemento & " TABLE")
+            If iPos1 <> 0 Then
+                iPos2 = InStr(sSql, "(")
+                sTableName = Trim(Mid(sSql, iPos1 + Len("CREATE " & CRRotinas.mTableComplemento & " TABLE"), iPos2 - iPos1 - Len("CREATE " & CRRotinas.mTableComplemento & " TABLE")))
                 CRRotinas.sSetPermiteStrNula(sTableName)
             End If
         End If
         ''
         dProg += 1
-        iPosConfigName = oProg.CR_SetProgresso(sProcesso, dProg * dIncremento)
+        iPos1 = oProg.CR_SetProgresso(sProcesso, dProg * dIncremento)
         VB6Methods.DoEvents6()
         If oPilha.Count = 0 Then Err.Raise(3)
         ' Cases 1 to 7 continue the chain in order and 8 ends it. A new step needs its own label,

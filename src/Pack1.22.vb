@@ -25,7 +25,7 @@ Partial Module Pack1
         Dim iPosParentese As Short
 
         Dim sTableName As String = ""
-        Dim sTableNameAux As String = ""
+        Dim sProcesso As String = ""
         Dim sSQLErr As String = ""
 
         Dim vDoubleInc As Double
@@ -56,7 +56,7 @@ Partial Module Pack1
         ' Oracle (mClasseBD = 1) needs both the data and the index tablespaces for the CREATE
         ' below. The modal form asks for them only when either one is still empty.
         If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
-            sTableNameAux = "Solicitação Tablespaces"
+            sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 ' Leaves before any DDL has run.
@@ -71,7 +71,7 @@ Partial Module Pack1
         ' The existence check makes the step safe to rerun. On a second run, control falls
         ' straight through to Finaliza.
         If Not fSeJaExisteTabela("CES_QL_LOTAC_ENCARGO") Then
-            sTableNameAux = "Criando CES_QL_LOTAC_ENCARGO"
+            sProcesso = "Criando CES_QL_LOTAC_ENCARGO"
             sSQLCmd = "CREATE " & mTableComplemento & " TABLE CES_QL_LOTAC_ENCARGO ("
             ' Each fTpDado fragment is appended with no separator, so it has to carry whatever
             ' follows the column definition. The constraint is appended directly after the last
@@ -110,7 +110,7 @@ Termina:
 
 fErro:
         sSQLErr = "(" & Err.Number & ")-" & Err.Description & vbCrLf & _
-                  "Processo: " & sTableNameAux & vbCrLf & _
+                  "Processo: " & sProcesso & vbCrLf & _
                   sSQLCmd
         ' Yes resumes at the statement after the failing one. After a failed Execute, that is the
         ' PostgreSQL permission step, and the function later returns "" as if the step had
@@ -140,7 +140,7 @@ Continue_1:
 
         iInc = iInc + 1
         ' iPos is reused here only to receive the return value of CR_SetProgresso.
-        iPos = oProg.CR_SetProgresso(sTableNameAux, iInc * vDoubleInc)
+        iPos = oProg.CR_SetProgresso(sProcesso, iInc * vDoubleInc)
         DoEvents6()
 
         If cNiveis.Count = 0 Then
@@ -170,7 +170,7 @@ Continue_1:
         Dim iPosParentese As Short
 
         Dim sTableName As String = ""
-        Dim sTableNameAux As String = ""
+        Dim sProcesso As String = ""
         Dim sSQLErr As String = ""
 
         Dim vDoubleInc As Double
@@ -195,7 +195,7 @@ Continue_1:
         DoEvents6()
 
         If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
-            sTableNameAux = "Solicitação Tablespaces"
+            sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 Call oProg.CR_Termina()
@@ -207,7 +207,7 @@ Continue_1:
 
         ' If the table already exists, nothing is executed and the function returns "".
         If Not fSeJaExisteTabela("CES_QL_FILIAL_ENCARGO") Then
-            sTableNameAux = "Criando CES_QL_FILIAL_ENCARGO"
+            sProcesso = "Criando CES_QL_FILIAL_ENCARGO"
             sSQLCmd = "CREATE " & mTableComplemento & " TABLE CES_QL_FILIAL_ENCARGO ("
             sSQLCmd = sSQLCmd & "CodEmpresa " & fTpDado(10, 3, True, 0)
             sSQLCmd = sSQLCmd & "NroFilial " & fTpDado(3, 0, True, 0)
@@ -238,7 +238,7 @@ Termina:
 
 fErro:
         sSQLErr = "(" & Err.Number & ")-" & Err.Description & vbCrLf & _
-                  "Processo: " & sTableNameAux & vbCrLf & _
+                  "Processo: " & sProcesso & vbCrLf & _
                   sSQLCmd
         If MsgBox6(sSQLErr & "!Continua atualização?", vbYesNo, "Confirmação") = vbYes Then Resume Next
         fSvcPack548 = sSQLErr : Resume Termina
@@ -257,7 +257,7 @@ Continue_1:
         End If
 
         iInc = iInc + 1
-        iPos = oProg.CR_SetProgresso(sTableNameAux, iInc * vDoubleInc)
+        iPos = oProg.CR_SetProgresso(sProcesso, iInc * vDoubleInc)
         DoEvents6()
 
         If cNiveis.Count = 0 Then
@@ -288,7 +288,7 @@ Continue_1:
         Dim iPosParentese As Short
 
         Dim sTableName As String = ""
-        Dim sTableNameAux As String = ""
+        Dim sProcesso As String = ""
         Dim sSQLErr As String = ""
 
         Dim vDoubleInc As Double
@@ -313,7 +313,7 @@ Continue_1:
         DoEvents6()
 
         If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
-            sTableNameAux = "Solicitação Tablespaces"
+            sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 Call oProg.CR_Termina()
@@ -324,7 +324,7 @@ Continue_1:
         Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
 
         If Not fSeJaExisteColuna("RGL_HORARIO", "Observacao1") Then
-            sTableNameAux = "Alterando RGL_HORARIO"
+            sProcesso = "Alterando RGL_HORARIO"
             ' The column list is wrapped by the pieces InicializaVariaveis produced, so building
             ' it must stay after that call.
             sSQLCmd = "ALTER TABLE RGL_HORARIO" & sInclui & sAbrePar
@@ -351,7 +351,7 @@ Termina:
 
 fErro:
         sSQLErr = "(" & Err.Number & ")-" & Err.Description & vbCrLf & _
-                  "Processo: " & sTableNameAux & vbCrLf & _
+                  "Processo: " & sProcesso & vbCrLf & _
                   sSQLCmd
         If MsgBox6(sSQLErr & "!Continua atualização?", vbYesNo, "Confirmação") = vbYes Then Resume Next
         fSvcPack549 = sSQLErr : Resume Termina
@@ -370,7 +370,7 @@ Continue_1:
         End If
 
         iInc = iInc + 1
-        iPos = oProg.CR_SetProgresso(sTableNameAux, iInc * vDoubleInc)
+        iPos = oProg.CR_SetProgresso(sProcesso, iInc * vDoubleInc)
         DoEvents6()
 
         If cNiveis.Count = 0 Then
@@ -400,7 +400,7 @@ Continue_1:
         Dim iPosParentese As Short
 
         Dim sTableName As String = ""
-        Dim sTableNameAux As String = ""
+        Dim sProcesso As String = ""
         Dim sSQLErr As String = ""
 
         Dim vDoubleInc As Double
@@ -425,7 +425,7 @@ Continue_1:
         DoEvents6()
 
         If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
-            sTableNameAux = "Solicitação Tablespaces"
+            sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 Call oProg.CR_Termina()
@@ -437,7 +437,7 @@ Continue_1:
 
         ' The check and the ALTER name the same column, so a rerun after success skips the step.
         If Not fSeJaExisteColuna("CPA_AFD_TR3", "Desconsidera") Then
-            sTableNameAux = "Alterando CPA_AFD_TR3"
+            sProcesso = "Alterando CPA_AFD_TR3"
             sSQLCmd = "ALTER TABLE CPA_AFD_TR3" & sInclui & sAbrePar
             sSQLCmd = sSQLCmd & "Desconsidera " & fTpDado(3, 0, False, 2)
             sSQLCmd = sSQLCmd & sFechaPar
@@ -455,7 +455,7 @@ Termina:
 
 fErro:
         sSQLErr = "(" & Err.Number & ")-" & Err.Description & vbCrLf & _
-                  "Processo: " & sTableNameAux & vbCrLf & _
+                  "Processo: " & sProcesso & vbCrLf & _
                   sSQLCmd
         If MsgBox6(sSQLErr & "!Continua atualização?", vbYesNo, "Confirmação") = vbYes Then Resume Next
         fSvcPack550 = sSQLErr : Resume Termina
@@ -474,7 +474,7 @@ Continue_1:
         End If
 
         iInc = iInc + 1
-        iPos = oProg.CR_SetProgresso(sTableNameAux, iInc * vDoubleInc)
+        iPos = oProg.CR_SetProgresso(sProcesso, iInc * vDoubleInc)
         DoEvents6()
 
         If cNiveis.Count = 0 Then
@@ -503,7 +503,7 @@ Continue_1:
         Dim iPosParentese As Short
 
         Dim sTableName As String = ""
-        Dim sTableNameAux As String = ""
+        Dim sProcesso As String = ""
         Dim sSQLErr As String = ""
 
         Dim vDoubleInc As Double
@@ -528,7 +528,7 @@ Continue_1:
         DoEvents6()
 
         If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
-            sTableNameAux = "Solicitação Tablespaces"
+            sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 Call oProg.CR_Termina()
@@ -539,7 +539,7 @@ Continue_1:
         Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
 
         If Not fSeJaExisteColuna("CPA_PESSOA", "CarregadoREP") Then
-            sTableNameAux = "Alterando CPA_PESSOA"
+            sProcesso = "Alterando CPA_PESSOA"
             sSQLCmd = "ALTER TABLE CPA_PESSOA" & sInclui & sAbrePar
             sSQLCmd = sSQLCmd & "CarregadoREP " & fTpDado(3, 0, False, 2)
             sSQLCmd = sSQLCmd & sFechaPar
@@ -557,7 +557,7 @@ Termina:
 
 fErro:
         sSQLErr = "(" & Err.Number & ")-" & Err.Description & vbCrLf & _
-                  "Processo: " & sTableNameAux & vbCrLf & _
+                  "Processo: " & sProcesso & vbCrLf & _
                   sSQLCmd
         If MsgBox6(sSQLErr & "!Continua atualização?", vbYesNo, "Confirmação") = vbYes Then Resume Next
         fSvcPack551 = sSQLErr : Resume Termina
@@ -576,7 +576,7 @@ Continue_1:
         End If
 
         iInc = iInc + 1
-        iPos = oProg.CR_SetProgresso(sTableNameAux, iInc * vDoubleInc)
+        iPos = oProg.CR_SetProgresso(sProcesso, iInc * vDoubleInc)
         DoEvents6()
 
         If cNiveis.Count = 0 Then
@@ -606,7 +606,7 @@ Continue_1:
         Dim iPosParentese As Short
 
         Dim sTableName As String = ""
-        Dim sTableNameAux As String = ""
+        Dim sProcesso As String = ""
         Dim sSQLErr As String = ""
 
         Dim vDoubleInc As Double
@@ -631,7 +631,7 @@ Continue_1:
         DoEvents6()
 
         If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
-            sTableNameAux = "Solicitação Tablespaces"
+            sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
                 Call oProg.CR_Termina()
@@ -642,7 +642,7 @@ Continue_1:
         Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
 
         If Not fSeJaExisteColuna("EXAME_MEDICO_PESSOA", "expDataVecto") Then
-            sTableNameAux = "Alterando EXAME_MEDICO_PESSOA"
+            sProcesso = "Alterando EXAME_MEDICO_PESSOA"
             sSQLCmd = "ALTER TABLE EXAME_MEDICO_PESSOA" & sInclui & sAbrePar
             sSQLCmd = sSQLCmd & "expDataVecto " & fTpDado(8, 0, False, 2)
             sSQLCmd = sSQLCmd & sFechaPar
@@ -660,7 +660,7 @@ Termina:
 
 fErro:
         sSQLErr = "(" & Err.Number & ")-" & Err.Description & vbCrLf & _
-                  "Processo: " & sTableNameAux & vbCrLf & _
+                  "Processo: " & sProcesso & vbCrLf & _
                   sSQLCmd
         If MsgBox6(sSQLErr & "!Continua atualização?", vbYesNo, "Confirmação") = vbYes Then Resume Next
         fSvcPack552 = sSQLErr : Resume Termina
@@ -679,7 +679,7 @@ Continue_1:
         End If
 
         iInc = iInc + 1
-        iPos = oProg.CR_SetProgresso(sTableNameAux, iInc * vDoubleInc)
+        iPos = oProg.CR_SetProgresso(sProcesso, iInc * vDoubleInc)
         DoEvents6()
 
         If cNiveis.Count = 0 Then

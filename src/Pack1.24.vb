@@ -21,7 +21,7 @@ Partial Module Pack1
 
         Dim tEtapa As String = ""
         Dim tTabela As String = ""
-        Dim tRotEtapa As String = ""
+        Dim tMsgErro As String = ""
         Dim nTot As Short
 
         Dim sAltera As String = ""
@@ -375,13 +375,13 @@ ExitProcess:
         Exit Function
 
 TrataErro:
-        tRotEtapa = "(" & Err.Number & ")-" & Err.Description & vbNewLine & "Processo: " & tEtapa & vbNewLine & tSQL
+        tMsgErro = "(" & Err.Number & ")-" & Err.Description & vbNewLine & "Processo: " & tEtapa & vbNewLine & tSQL
         ' Resume Next continues at the statement after the one that failed. When Execute fails,
         ' that is the next line of Atualiza, so the progress update and the pop still run and the
         ' remaining steps continue. Answering No returns the error text and closes the progress
         ' window.
-        If VB6Methods.MsgBox6(tRotEtapa & "!Continua atualização?", vbYesNo, "Confirmação") = vbYes Then Resume Next
-        fSvcPack554 = tRotEtapa
+        If VB6Methods.MsgBox6(tMsgErro & "!Continua atualização?", vbYesNo, "Confirmação") = vbYes Then Resume Next
+        fSvcPack554 = tMsgErro
         Resume ExitProcess
 
 Atualiza:
@@ -471,7 +471,7 @@ Atualiza:
 
         Dim tEtapa As String = ""
         Dim tTabela As String = ""
-        Dim tRotEtapa As String = ""
+        Dim tMsgErro As String = ""
         Dim nTot As Short
 
         Dim sAltera As String = ""
@@ -536,11 +536,11 @@ ExitProcess:
         Exit Function
 
 TrataErro:
-        tRotEtapa = "(" & Err.Number & ")-" & Err.Description & vbNewLine & "Processo: " & tEtapa & vbNewLine & tSQL
+        tMsgErro = "(" & Err.Number & ")-" & Err.Description & vbNewLine & "Processo: " & tEtapa & vbNewLine & tSQL
         ' Answering Yes resumes after the failing statement, so the pop below still returns to
         ' label 1. Answering No returns the error text.
-        If VB6Methods.MsgBox6(tRotEtapa & "!Continua atualização?", vbYesNo, "Confirmação") = vbYes Then Resume Next
-        fSvcPack555 = tRotEtapa
+        If VB6Methods.MsgBox6(tMsgErro & "!Continua atualização?", vbYesNo, "Confirmação") = vbYes Then Resume Next
+        fSvcPack555 = tMsgErro
         Resume ExitProcess
 
 Atualiza:

@@ -15,12 +15,12 @@ Partial Module Pack1
         Dim sSql      As String = ""
         Dim sProgName As String = ""
         Dim sTableNew As String = ""
-        Dim iRetorno  As Short
+        Dim iContador  As Short
         Dim iTotReg   As Double
         Dim sTmp      As String = ""
         Dim iPos1     As Short
         Dim iPos2     As Short
-        Dim aLinhas   As String = ""
+        Dim sMsgErro   As String = ""
         Dim sInclui As String = ""
         Dim sAltera As String = ""
         Dim sAbrePar As String = ""
@@ -36,8 +36,8 @@ Partial Module Pack1
 
         ' Atribui valores locais
         iTotReg = 2
-        iRetorno = 0
-        ' Progress is iRetorno * iTotReg. This check reports 2, the first executed step also
+        iContador = 0
+        ' Progress is iContador * iTotReg. This check reports 2, the first executed step also
         ' reports 2, and the second reports 4.
         oProg.CR_SetProgresso("Verificação", CShort(iTotReg * 1))
         VBLibrary.VB6Methods.DoEvents6()
@@ -113,13 +113,13 @@ FimSub:
         Exit Function
 
 TrataErro:
-        aLinhas = "(" & Err.Number & ")-" & Err.Description & vbNewLine & "Processo: " & sProgName & vbNewLine & sSql
+        sMsgErro = "(" & Err.Number & ")-" & Err.Description & vbNewLine & "Processo: " & sProgName & vbNewLine & sSql
         ' Yes resumes at the statement after the failing one, so later steps still run. No returns
         ' the message and goes to FimSub.
-        If VBLibrary.VB6Methods.MsgBox6(aLinhas & "!Continua atualização?", vbYesNo, "Confirmação") = vbYes Then
+        If VBLibrary.VB6Methods.MsgBox6(sMsgErro & "!Continua atualização?", vbYesNo, "Confirmação") = vbYes Then
             Resume Next
         End If
-        fSvcPack556 = aLinhas
+        fSvcPack556 = sMsgErro
         Resume FimSub
 
 ' Shared step that runs sSql, advances the progress bar and returns through Retorno.
@@ -136,8 +136,8 @@ PulaPasso0:
                 sSetPermiteStrNula(sTmp)
             End If
         End If
-        iRetorno = iRetorno + 1
-        iPos1 = CShort(oProg.CR_SetProgresso(sProgName, CShort(iRetorno * iTotReg)))
+        iContador = iContador + 1
+        iPos1 = CShort(oProg.CR_SetProgresso(sProgName, CShort(iContador * iTotReg)))
         VBLibrary.VB6Methods.DoEvents6()
         GoTo Retorno
 
@@ -190,12 +190,12 @@ Retorno:
         Dim sSql      As String = ""
         Dim sProgName As String = ""
         Dim sTableNew As String = ""
-        Dim iRetorno  As Short
+        Dim iContador  As Short
         Dim iTotReg   As Double
         Dim sTmp      As String = ""
         Dim iPos1     As Short
         Dim iPos2     As Short
-        Dim aLinhas   As String = ""
+        Dim sMsgErro   As String = ""
         Dim sInclui As String = ""
         Dim sAltera As String = ""
         Dim sAbrePar As String = ""
@@ -211,7 +211,7 @@ Retorno:
 
         ' Atribui valores locais
         iTotReg = 2
-        iRetorno = 0
+        iContador = 0
         oProg.CR_SetProgresso("Verificação", CShort(iTotReg * 1))
         VBLibrary.VB6Methods.DoEvents6()
         If (mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "")) Then
@@ -298,11 +298,11 @@ FimSub:
         Exit Function
 
 TrataErro:
-        aLinhas = "(" & Err.Number & ")-" & Err.Description & vbNewLine & "Processo: " & sProgName & vbNewLine & sSql
-        If VBLibrary.VB6Methods.MsgBox6(aLinhas & "!Continua atualização?", vbYesNo, "Confirmação") = vbYes Then
+        sMsgErro = "(" & Err.Number & ")-" & Err.Description & vbNewLine & "Processo: " & sProgName & vbNewLine & sSql
+        If VBLibrary.VB6Methods.MsgBox6(sMsgErro & "!Continua atualização?", vbYesNo, "Confirmação") = vbYes Then
             Resume Next
         End If
-        fSvcPack677 = aLinhas
+        fSvcPack677 = sMsgErro
         Resume FimSub
 
 PulaPasso0:
@@ -316,8 +316,8 @@ PulaPasso0:
                 sSetPermiteStrNula(sTmp)
             End If
         End If
-        iRetorno = iRetorno + 1
-        iPos1 = CShort(oProg.CR_SetProgresso(sProgName, CShort(iRetorno * iTotReg)))
+        iContador = iContador + 1
+        iPos1 = CShort(oProg.CR_SetProgresso(sProgName, CShort(iContador * iTotReg)))
         VBLibrary.VB6Methods.DoEvents6()
         GoTo Retorno
 
@@ -364,12 +364,12 @@ Retorno:
         Dim sSql      As String = ""
         Dim sProgName As String = ""
         Dim sTableNew As String = ""
-        Dim iRetorno  As Short
+        Dim iContador  As Short
         Dim iTotReg   As Double
         Dim sTmp      As String = ""
         Dim iPos1     As Short
         Dim iPos2     As Short
-        Dim aLinhas   As String = ""
+        Dim sMsgErro   As String = ""
         Dim sInclui As String = ""
         Dim sAltera As String = ""
         Dim sAbrePar As String = ""
@@ -385,7 +385,7 @@ Retorno:
 
         ' Atribui valores locais
         iTotReg = 2
-        iRetorno = 0
+        iContador = 0
         oProg.CR_SetProgresso("Verificação", CShort(iTotReg * 1))
         VBLibrary.VB6Methods.DoEvents6()
         If (mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "")) Then
@@ -443,11 +443,11 @@ FimSub:
         Exit Function
 
 TrataErro:
-        aLinhas = "(" & Err.Number & ")-" & Err.Description & vbNewLine & "Processo: " & sProgName & vbNewLine & sSql
-        If VBLibrary.VB6Methods.MsgBox6(aLinhas & "!Continua atualização?", vbYesNo, "Confirmação") = vbYes Then
+        sMsgErro = "(" & Err.Number & ")-" & Err.Description & vbNewLine & "Processo: " & sProgName & vbNewLine & sSql
+        If VBLibrary.VB6Methods.MsgBox6(sMsgErro & "!Continua atualização?", vbYesNo, "Confirmação") = vbYes Then
             Resume Next
         End If
-        fSvcPack557 = aLinhas
+        fSvcPack557 = sMsgErro
         Resume FimSub
 
 PulaPasso0:
@@ -461,8 +461,8 @@ PulaPasso0:
                 sSetPermiteStrNula(sTmp)
             End If
         End If
-        iRetorno = iRetorno + 1
-        iPos1 = CShort(oProg.CR_SetProgresso(sProgName, CShort(iRetorno * iTotReg)))
+        iContador = iContador + 1
+        iPos1 = CShort(oProg.CR_SetProgresso(sProgName, CShort(iContador * iTotReg)))
         VBLibrary.VB6Methods.DoEvents6()
 
 ' Here PulaPasso0 falls through into Retorno instead of jumping to it.

@@ -13,7 +13,7 @@ Partial Module Pack1
     ''' </summary>
     Public Function fSvcPack558() As String
 
-        Dim vProcura As String
+        Dim vSQL As String
         Dim vPos As Short
         Dim vPos1 As Short
         Dim sTabela As String
@@ -67,24 +67,24 @@ Partial Module Pack1
         ' already there.
         If Not fSeJaExisteTabela("WEB_LOTACAO_META") Then
             sDescrOcorrencia = "Criando WEB_LOTACAO_META"
-            vProcura = "CREATE " & mTableComplemento & " TABLE WEB_LOTACAO_META "
-            vProcura = vProcura & "("
-            vProcura = vProcura & "CodEmpresa " & fTpDado(mtVARCHAR, 3, True)
-            vProcura = vProcura & "CodLotacao " & fTpDado(mtVARCHAR, 17, True)
-            vProcura = vProcura & "Meta1 " & fTpDado(mtVARCHAR, 250, False)
-            vProcura = vProcura & "Meta2 " & fTpDado(mtVARCHAR, 250, False)
-            vProcura = vProcura & "Meta3 " & fTpDado(mtVARCHAR, 250, False)
-            vProcura = vProcura & "Meta4 " & fTpDado(mtVARCHAR, 250, False)
-            vProcura = vProcura & "CONSTRAINT PK_WLOT_META "
-            vProcura = vProcura & "PRIMARY KEY(CodEmpresa, CodLotacao) "
+            vSQL = "CREATE " & mTableComplemento & " TABLE WEB_LOTACAO_META "
+            vSQL = vSQL & "("
+            vSQL = vSQL & "CodEmpresa " & fTpDado(mtVARCHAR, 3, True)
+            vSQL = vSQL & "CodLotacao " & fTpDado(mtVARCHAR, 17, True)
+            vSQL = vSQL & "Meta1 " & fTpDado(mtVARCHAR, 250, False)
+            vSQL = vSQL & "Meta2 " & fTpDado(mtVARCHAR, 250, False)
+            vSQL = vSQL & "Meta3 " & fTpDado(mtVARCHAR, 250, False)
+            vSQL = vSQL & "Meta4 " & fTpDado(mtVARCHAR, 250, False)
+            vSQL = vSQL & "CONSTRAINT PK_WLOT_META "
+            vSQL = vSQL & "PRIMARY KEY(CodEmpresa, CodLotacao) "
 
             ' USING INDEX TABLESPACE belongs to the primary key constraint, so it goes before the
             ' closing parenthesis, and the table's TABLESPACE goes after it.
             If mClasseBD = 1 Then
-                vProcura = vProcura & " USING INDEX TABLESPACE " & gsTSINDEX
-                vProcura = vProcura & ") TABLESPACE " & gsTSDADOS
+                vSQL = vSQL & " USING INDEX TABLESPACE " & gsTSINDEX
+                vSQL = vSQL & ") TABLESPACE " & gsTSDADOS
             Else
-                vProcura = vProcura & ")"
+                vSQL = vSQL & ")"
             End If
 
             oPilha.Push(1)
@@ -94,21 +94,21 @@ Pilha1:
 
         If Not fSeJaExisteTabela("WEB_PESSOA_META") Then
             sDescrOcorrencia = "Criando WEB_PESSOA_META"
-            vProcura = "CREATE " & mTableComplemento & " TABLE WEB_PESSOA_META "
-            vProcura = vProcura & "("
-            vProcura = vProcura & "CodPessoa " & fTpDado(4, 0, True)
-            vProcura = vProcura & "Meta1 " & fTpDado(mtVARCHAR, 250, False)
-            vProcura = vProcura & "Meta2 " & fTpDado(mtVARCHAR, 250, False)
-            vProcura = vProcura & "Meta3 " & fTpDado(mtVARCHAR, 250, False)
-            vProcura = vProcura & "Meta4 " & fTpDado(mtVARCHAR, 250, False)
-            vProcura = vProcura & "CONSTRAINT PK_WPES_META "
-            vProcura = vProcura & "PRIMARY KEY(CodPessoa) "
+            vSQL = "CREATE " & mTableComplemento & " TABLE WEB_PESSOA_META "
+            vSQL = vSQL & "("
+            vSQL = vSQL & "CodPessoa " & fTpDado(4, 0, True)
+            vSQL = vSQL & "Meta1 " & fTpDado(mtVARCHAR, 250, False)
+            vSQL = vSQL & "Meta2 " & fTpDado(mtVARCHAR, 250, False)
+            vSQL = vSQL & "Meta3 " & fTpDado(mtVARCHAR, 250, False)
+            vSQL = vSQL & "Meta4 " & fTpDado(mtVARCHAR, 250, False)
+            vSQL = vSQL & "CONSTRAINT PK_WPES_META "
+            vSQL = vSQL & "PRIMARY KEY(CodPessoa) "
 
             If mClasseBD = 1 Then
-                vProcura = vProcura & " USING INDEX TABLESPACE " & gsTSINDEX
-                vProcura = vProcura & ") TABLESPACE " & gsTSDADOS
+                vSQL = vSQL & " USING INDEX TABLESPACE " & gsTSINDEX
+                vSQL = vSQL & ") TABLESPACE " & gsTSDADOS
             Else
-                vProcura = vProcura & ")"
+                vSQL = vSQL & ")"
             End If
 
             oPilha.Push(2)
@@ -118,9 +118,9 @@ Pilha2:
 
         If Not fSeJaExisteColuna("CES_CARGO_DESCRICAO", "Papel") Then
             sDescrOcorrencia = "Alterando CES_CARGO_DESCRICAO"
-            vProcura = "ALTER TABLE CES_CARGO_DESCRICAO" & sInclui & sAbrePar
-            vProcura = vProcura & "Papel " & fTpDado(mtVARCHAR, 80, False, 4)
-            vProcura = vProcura & sFechaPar
+            vSQL = "ALTER TABLE CES_CARGO_DESCRICAO" & sInclui & sAbrePar
+            vSQL = vSQL & "Papel " & fTpDado(mtVARCHAR, 80, False, 4)
+            vSQL = vSQL & sFechaPar
 
             oPilha.Push(3)
             GoTo ExecutaAtualizacao
@@ -140,7 +140,7 @@ TrataErro:
                    vbNewLine & _
                    "Processo: " & sDescrOcorrencia & _
                    vbNewLine & _
-                   vProcura
+                   vSQL
 
         If VB6Methods.MsgBox6(sRetorno & "!Continua atualização?", vbYesNo, "Confirmação") = vbYes Then
             ' Resuming on the next line skips only the statement that failed.
@@ -151,20 +151,20 @@ TrataErro:
             Resume TerminaAqui
         End If
 
-' This acts as a shared subroutine: it runs vProcura, then returns to the label whose number was
+' This acts as a shared subroutine: it runs vSQL, then returns to the label whose number was
 ' pushed last.
 ExecutaAtualizacao:
-        AtualizaPostgres(vProcura)
+        AtualizaPostgres(vSQL)
 
-        mHdlADO.Execute(vProcura)
+        mHdlADO.Execute(vSQL)
 
         ' This runs only after CREATE TABLE statements when mClasseBD = 0. It takes the new
         ' table's name from the statement text and passes it to sSetPermiteStrNula.
         If mClasseBD = 0 Then
-            vPos = InStr(vProcura, "CREATE " & mTableComplemento & " TABLE")
+            vPos = InStr(vSQL, "CREATE " & mTableComplemento & " TABLE")
             If vPos Then
-                vPos1 = InStr(vProcura, "(")
-                sTabela = Trim(Mid(vProcura, vPos + Len("CREATE " & mTableComplemento & " TABLE"), vPos1 - vPos - Len("CREATE " & mTableComplemento & " TABLE")))
+                vPos1 = InStr(vSQL, "(")
+                sTabela = Trim(Mid(vSQL, vPos + Len("CREATE " & mTableComplemento & " TABLE"), vPos1 - vPos - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sTabela)
             End If
         End If
@@ -198,7 +198,7 @@ ExecutaAtualizacao:
     ''' </summary>
     Public Function fSvcPack559() As String
 
-        Dim vProcura As String
+        Dim vSQL As String
         Dim vPos As Short
         Dim vPos1 As Short
         Dim sTabela As String
@@ -245,17 +245,17 @@ ExecutaAtualizacao:
         ' sDescrOcorrencia is set before the statement is built, so the error message names the
         ' table being changed.
         sDescrOcorrencia = "Alterando TPCTTRCT"
-        vProcura = "ALTER TABLE TPCTTRCT" & sAltera & sAbrePar
-        vProcura = vProcura & "cadDenominacao " & fTpDado(mtVARCHAR, 100, False, 2)
-        vProcura = vProcura & sFechaPar
+        vSQL = "ALTER TABLE TPCTTRCT" & sAltera & sAbrePar
+        vSQL = vSQL & "cadDenominacao " & fTpDado(mtVARCHAR, 100, False, 2)
+        vSQL = vSQL & sFechaPar
         oPilha.Push(1)
         GoTo ExecutaAtualizacao
 Pilha1:
 
         sDescrOcorrencia = "Alterando CARACTERISTICA_DETALHE"
-        vProcura = "ALTER TABLE CARACTERISTICA_DETALHE" & sAltera & sAbrePar
-        vProcura = vProcura & "cadDenominacao " & fTpDado(mtVARCHAR, 100, False, 2)
-        vProcura = vProcura & sFechaPar
+        vSQL = "ALTER TABLE CARACTERISTICA_DETALHE" & sAltera & sAbrePar
+        vSQL = vSQL & "cadDenominacao " & fTpDado(mtVARCHAR, 100, False, 2)
+        vSQL = vSQL & sFechaPar
         oPilha.Push(2)
         GoTo ExecutaAtualizacao
 Pilha2:
@@ -271,7 +271,7 @@ TrataErro:
                    vbNewLine & _
                    "Processo: " & sDescrOcorrencia & _
                    vbNewLine & _
-                   vProcura
+                   vSQL
 
         If VB6Methods.MsgBox6(sRetorno & "!Continua atualização?", vbYesNo, "Confirmação") = vbYes Then
             Resume Next
@@ -281,15 +281,15 @@ TrataErro:
         End If
 
 ExecutaAtualizacao:
-        AtualizaPostgres(vProcura)
+        AtualizaPostgres(vSQL)
 
-        mHdlADO.Execute(vProcura)
+        mHdlADO.Execute(vSQL)
 
         If mClasseBD = 0 Then
-            vPos = InStr(vProcura, "CREATE " & mTableComplemento & " TABLE")
+            vPos = InStr(vSQL, "CREATE " & mTableComplemento & " TABLE")
             If vPos Then
-                vPos1 = InStr(vProcura, "(")
-                sTabela = Trim(Mid(vProcura, vPos + Len("CREATE " & mTableComplemento & " TABLE"), vPos1 - vPos - Len("CREATE " & mTableComplemento & " TABLE")))
+                vPos1 = InStr(vSQL, "(")
+                sTabela = Trim(Mid(vSQL, vPos + Len("CREATE " & mTableComplemento & " TABLE"), vPos1 - vPos - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sTabela)
             End If
         End If
@@ -318,7 +318,7 @@ ExecutaAtualizacao:
     ''' </summary>
     Public Function fSvcPack560() As String
 
-        Dim vProcura As String
+        Dim vSQL As String
         Dim vPos As Short
         Dim vPos1 As Short
         Dim sTabela As String
@@ -366,11 +366,11 @@ ExecutaAtualizacao:
         ' hafNomeClinica.
         If Not fSeJaExisteColuna("HIST_AFASTAMENTO", "hafNomeMedico") Then
             sDescrOcorrencia = "Alterando HIST_AFASTAMENTO"
-            vProcura = "ALTER TABLE HIST_AFASTAMENTO" & sInclui & sAbrePar
-            vProcura = vProcura & "hafNomeMedico " & fTpDado(mtVARCHAR, 40, False, 3)
-            vProcura = vProcura & "hafNroCRM " & fTpDado(mtVARCHAR, 40, False, 3)
-            vProcura = vProcura & "hafNomeClinica " & fTpDado(mtVARCHAR, 250, False, 2)
-            vProcura = vProcura & sFechaPar
+            vSQL = "ALTER TABLE HIST_AFASTAMENTO" & sInclui & sAbrePar
+            vSQL = vSQL & "hafNomeMedico " & fTpDado(mtVARCHAR, 40, False, 3)
+            vSQL = vSQL & "hafNroCRM " & fTpDado(mtVARCHAR, 40, False, 3)
+            vSQL = vSQL & "hafNomeClinica " & fTpDado(mtVARCHAR, 250, False, 2)
+            vSQL = vSQL & sFechaPar
 
             oPilha.Push(1)
             GoTo ExecutaAtualizacao
@@ -387,7 +387,7 @@ TrataErro:
                    vbNewLine & _
                    "Processo: " & sDescrOcorrencia & _
                    vbNewLine & _
-                   vProcura
+                   vSQL
 
         If VB6Methods.MsgBox6(sRetorno & "!Continua atualização?", vbYesNo, "Confirmação") = vbYes Then
             Resume Next
@@ -397,15 +397,15 @@ TrataErro:
         End If
 
 ExecutaAtualizacao:
-        AtualizaPostgres(vProcura)
+        AtualizaPostgres(vSQL)
 
-        mHdlADO.Execute(vProcura)
+        mHdlADO.Execute(vSQL)
 
         If mClasseBD = 0 Then
-            vPos = InStr(vProcura, "CREATE " & mTableComplemento & " TABLE")
+            vPos = InStr(vSQL, "CREATE " & mTableComplemento & " TABLE")
             If vPos Then
-                vPos1 = InStr(vProcura, "(")
-                sTabela = Trim(Mid(vProcura, vPos + Len("CREATE " & mTableComplemento & " TABLE"), vPos1 - vPos - Len("CREATE " & mTableComplemento & " TABLE")))
+                vPos1 = InStr(vSQL, "(")
+                sTabela = Trim(Mid(vSQL, vPos + Len("CREATE " & mTableComplemento & " TABLE"), vPos1 - vPos - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sTabela)
             End If
         End If
@@ -433,7 +433,7 @@ ExecutaAtualizacao:
 
         'Processos
 
-        Dim vProcura As String
+        Dim vSQL As String
         Dim vPos As Short
         Dim vPos1 As Short
         Dim sTabela As String
@@ -479,9 +479,9 @@ ExecutaAtualizacao:
 
         If Not fSeJaExisteColuna("CPJ_ADVOGADO", "Defende") Then
             sDescrOcorrencia = "Alterando CPJ_ADVOGADO"
-            vProcura = "ALTER TABLE CPJ_ADVOGADO" & sInclui & sAbrePar
-            vProcura = vProcura & "Defende " & fTpDado(3, 0, False, 2)
-            vProcura = vProcura & sFechaPar
+            vSQL = "ALTER TABLE CPJ_ADVOGADO" & sInclui & sAbrePar
+            vSQL = vSQL & "Defende " & fTpDado(3, 0, False, 2)
+            vSQL = vSQL & sFechaPar
             oPilha.Push(1)
             GoTo ExecutaAtualizacao
 ' This label sits inside the If block, so it is reached only by returning from the ALTER above it.
@@ -489,7 +489,7 @@ Pilha1:
 
             ' Every existing lawyer row gets Defende = 1 once, right after the column is created.
             ' sDescrOcorrencia still names the ALTER step.
-            vProcura = "UPDATE CPJ_ADVOGADO SET Defende = 1"
+            vSQL = "UPDATE CPJ_ADVOGADO SET Defende = 1"
             oPilha.Push(2)
             GoTo ExecutaAtualizacao
         End If
@@ -497,15 +497,15 @@ Pilha2:
 
         If Not fSeJaExisteColuna("CPJ_JUIZ", "CodigoVara") Then
             sDescrOcorrencia = "Alterando CPJ_JUIZ"
-            vProcura = "ALTER TABLE CPJ_JUIZ" & sInclui & sAbrePar
-            vProcura = vProcura & "CodigoVara " & fTpDado(4, 0, False, 2)
-            vProcura = vProcura & sFechaPar
+            vSQL = "ALTER TABLE CPJ_JUIZ" & sInclui & sAbrePar
+            vSQL = vSQL & "CodigoVara " & fTpDado(4, 0, False, 2)
+            vSQL = vSQL & sFechaPar
             oPilha.Push(3)
             GoTo ExecutaAtualizacao
 Pilha3:
 
             ' Existing judges get CodigoVara = 0, since CPJ_VARA is only created in the next step.
-            vProcura = "UPDATE CPJ_JUIZ SET CodigoVara = 0"
+            vSQL = "UPDATE CPJ_JUIZ SET CodigoVara = 0"
             oPilha.Push(4)
             GoTo ExecutaAtualizacao
         End If
@@ -513,18 +513,18 @@ Pilha4:
 
         If Not fSeJaExisteTabela("CPJ_VARA") Then
             sDescrOcorrencia = "Criando CPJ_VARA"
-            vProcura = "CREATE " & mTableComplemento & " TABLE CPJ_VARA "
-            vProcura = vProcura & "("
-            vProcura = vProcura & "CodigoVara " & fTpDado(4, 0, True)
-            vProcura = vProcura & "Denominacao " & fTpDado(mtVARCHAR, 250, False)
-            vProcura = vProcura & "CONSTRAINT PK_CPJ_VARA "
-            vProcura = vProcura & "PRIMARY KEY(CodigoVara) "
+            vSQL = "CREATE " & mTableComplemento & " TABLE CPJ_VARA "
+            vSQL = vSQL & "("
+            vSQL = vSQL & "CodigoVara " & fTpDado(4, 0, True)
+            vSQL = vSQL & "Denominacao " & fTpDado(mtVARCHAR, 250, False)
+            vSQL = vSQL & "CONSTRAINT PK_CPJ_VARA "
+            vSQL = vSQL & "PRIMARY KEY(CodigoVara) "
 
             If mClasseBD = 1 Then
-                vProcura = vProcura & " USING INDEX TABLESPACE " & gsTSINDEX
-                vProcura = vProcura & ") TABLESPACE " & gsTSDADOS
+                vSQL = vSQL & " USING INDEX TABLESPACE " & gsTSINDEX
+                vSQL = vSQL & ") TABLESPACE " & gsTSDADOS
             Else
-                vProcura = vProcura & ")"
+                vSQL = vSQL & ")"
             End If
 
             oPilha.Push(5)
@@ -534,15 +534,15 @@ Pilha5:
 
         If Not fSeJaExisteColuna("CPJ_PROCESSO", "CodigoVara") Then
             sDescrOcorrencia = "Alterando CPJ_PROCESSO"
-            vProcura = "ALTER TABLE CPJ_PROCESSO" & sInclui & sAbrePar
-            vProcura = vProcura & "CodigoVara " & fTpDado(4, 0, False, 2)
-            vProcura = vProcura & sFechaPar
+            vSQL = "ALTER TABLE CPJ_PROCESSO" & sInclui & sAbrePar
+            vSQL = vSQL & "CodigoVara " & fTpDado(4, 0, False, 2)
+            vSQL = vSQL & sFechaPar
 
             oPilha.Push(6)
             GoTo ExecutaAtualizacao
 Pilha6:
 
-            vProcura = "UPDATE CPJ_PROCESSO SET CodigoVara = 0"
+            vSQL = "UPDATE CPJ_PROCESSO SET CodigoVara = 0"
 
             oPilha.Push(7)
             GoTo ExecutaAtualizacao
@@ -550,9 +550,9 @@ Pilha7:
 
             ' VaraJunta is changed with sAltera only on the run that adds CodigoVara. Databases
             ' that already have CodigoVara skip this statement.
-            vProcura = "ALTER TABLE CPJ_PROCESSO" & sAltera & sAbrePar
-            vProcura = vProcura & "VaraJunta " & fTpDado(mtVARCHAR, 250, False, 2)
-            vProcura = vProcura & sFechaPar
+            vSQL = "ALTER TABLE CPJ_PROCESSO" & sAltera & sAbrePar
+            vSQL = vSQL & "VaraJunta " & fTpDado(mtVARCHAR, 250, False, 2)
+            vSQL = vSQL & sFechaPar
 
             oPilha.Push(8)
             GoTo ExecutaAtualizacao
@@ -563,16 +563,16 @@ Pilha8:
         ' and then set to 0 for existing rows.
         If Not fSeJaExisteColuna("FICHAFINANC_HEADER", "fihUltSituacao") Then
             sDescrOcorrencia = "Alterando FICHAFINANC_HEADER"
-            vProcura = "ALTER TABLE FICHAFINANC_HEADER" & sInclui & sAbrePar
-            vProcura = vProcura & "fihUltSituacao " & fTpDado(mtVARCHAR, 2, False)
-            vProcura = vProcura & "fihProcMeioMagto " & fTpDado(3, 0, False, 2)
-            vProcura = vProcura & sFechaPar
+            vSQL = "ALTER TABLE FICHAFINANC_HEADER" & sInclui & sAbrePar
+            vSQL = vSQL & "fihUltSituacao " & fTpDado(mtVARCHAR, 2, False)
+            vSQL = vSQL & "fihProcMeioMagto " & fTpDado(3, 0, False, 2)
+            vSQL = vSQL & sFechaPar
 
             oPilha.Push(9)
             GoTo ExecutaAtualizacao
 Pilha9:
 
-            vProcura = "UPDATE FICHAFINANC_HEADER SET fihProcMeioMagto = 0"
+            vSQL = "UPDATE FICHAFINANC_HEADER SET fihProcMeioMagto = 0"
             oPilha.Push(10)
             GoTo ExecutaAtualizacao
         End If
@@ -588,7 +588,7 @@ TrataErro:
                    vbNewLine & _
                    "Processo: " & sDescrOcorrencia & _
                    vbNewLine & _
-                   vProcura
+                   vSQL
 
         If VB6Methods.MsgBox6(sRetorno & "!Continua atualização?", vbYesNo, "Confirmação") = vbYes Then
             Resume Next
@@ -598,15 +598,15 @@ TrataErro:
         End If
 
 ExecutaAtualizacao:
-        AtualizaPostgres(vProcura)
+        AtualizaPostgres(vSQL)
 
-        mHdlADO.Execute(vProcura)
+        mHdlADO.Execute(vSQL)
 
         If mClasseBD = 0 Then
-            vPos = InStr(vProcura, "CREATE " & mTableComplemento & " TABLE")
+            vPos = InStr(vSQL, "CREATE " & mTableComplemento & " TABLE")
             If vPos Then
-                vPos1 = InStr(vProcura, "(")
-                sTabela = Trim(Mid(vProcura, vPos + Len("CREATE " & mTableComplemento & " TABLE"), vPos1 - vPos - Len("CREATE " & mTableComplemento & " TABLE")))
+                vPos1 = InStr(vSQL, "(")
+                sTabela = Trim(Mid(vSQL, vPos + Len("CREATE " & mTableComplemento & " TABLE"), vPos1 - vPos - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(sTabela)
             End If
         End If

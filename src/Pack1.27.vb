@@ -26,7 +26,7 @@ Partial Module Pack1
         '---------------------------------------------------------------------------------------
         ' procedure : fSvcPack562
         '---------------------------------------------------------------------------------------
-        Dim mProgresso As New Stack(Of Integer)
+        Dim mPilha As New Stack(Of Integer)
         ' The handler is set before anything runs, so a failure in any check or statement reaches
         ' Err_Executar and the continue prompt.
         On Error GoTo Err_Executar
@@ -34,7 +34,7 @@ Partial Module Pack1
         Dim viPos1 As Short
         Dim viPos2 As Short
         Dim mTabelaAtt As String = ""
-        Dim mComentario As String = ""
+        Dim mNomeTabela As String = ""
         Dim mstrerro As String = ""
         Dim viItem As Short
         Dim vdProgTotal As Double
@@ -77,7 +77,7 @@ Partial Module Pack1
             ' passes 2. Keep that pattern when adding or reordering columns.
             vInstrucao = vInstrucao & "srsIdPressao " & fTpDado(eTipo.Logico, 0, False, 4)
             vInstrucao = vInstrucao & mFechaPar
-            mProgresso.Push(1)
+            mPilha.Push(1)
             GoTo ProximoComando
         End If
 Atualiza_Verificacao9:
@@ -120,7 +120,7 @@ Atualiza_Verificacao9:
             vInstrucao = vInstrucao & "slrGerNiveisMedidosMax " & fTpDado(eTipo.Moeda, 0, False, 3)
             vInstrucao = vInstrucao & "slrGerGravidade " & fTpDado(eTipo.Logico, 0, False, 4)
             vInstrucao = vInstrucao & mFechaPar
-            mProgresso.Push(2)
+            mPilha.Push(2)
             GoTo ProximoComando
         Else
             ' When the slrGer columns already exist, Atualiza_Verificacao11 is skipped. So
@@ -135,10 +135,10 @@ Atualiza_Verificacao11:
         ' still show "Alterando SAU_LOT_CARGO_RISCO".
         If vUpdate = "CST0080" Then
             vInstrucao = "UPDATE SAU_LOT_CARGO_RISCO SET slrGerRiscoIntASO = 1"
-            mProgresso.Push(3)
+            mPilha.Push(3)
         Else
             vInstrucao = "UPDATE SAU_LOT_CARGO_RISCO SET slrGerRiscoIntASO = 0"
-            mProgresso.Push(4)
+            mPilha.Push(4)
         End If
         GoTo ProximoComando
 Atualiza_Verificacao12:
@@ -170,7 +170,7 @@ Atualiza_Verificacao12:
             vInstrucao = vInstrucao & "expObservacaoASO5 " & fTpDado(eTipo.Caracter, 250, False, 3)
             vInstrucao = vInstrucao & "expObservacaoASO6 " & fTpDado(eTipo.Caracter, 250, False, 4)
             vInstrucao = vInstrucao & mFechaPar
-            mProgresso.Push(5)
+            mPilha.Push(5)
             GoTo ProximoComando
         End If
 Atualiza_Verificacao13:
@@ -193,7 +193,7 @@ Atualiza_Verificacao13:
             Else
                 vInstrucao = vInstrucao & ")"
             End If
-            mProgresso.Push(6)
+            mPilha.Push(6)
             GoTo ProximoComando
         End If
 Atualiza_Verificacao14:
@@ -202,7 +202,7 @@ Atualiza_Verificacao14:
             vInstrucao = "ALTER TABLE EXAME_MEDICO" & mInclui & mAbrePar
             vInstrucao = vInstrucao & "exmExmAsoVincGHECargos " & fTpDado(eTipo.Logico, 0, False, 2)
             vInstrucao = vInstrucao & mFechaPar
-            mProgresso.Push(7)
+            mPilha.Push(7)
             GoTo ProximoComando
         End If
 Atualiza_Verificacao17:
@@ -223,7 +223,7 @@ Atualiza_Verificacao17:
             Else
                 vInstrucao = vInstrucao & ")"
             End If
-            mProgresso.Push(8)
+            mPilha.Push(8)
             GoTo ProximoComando
         End If
 Atualiza_Verificacao18:
@@ -244,7 +244,7 @@ Atualiza_Verificacao18:
             Else
                 vInstrucao = vInstrucao & ")"
             End If
-            mProgresso.Push(9)
+            mPilha.Push(9)
         Else
             ' When SAU_CONS_EXAMES already exists, nothing remains to run. Otherwise code 9 is
             ' pushed and the flow falls into ProximoComando.
@@ -284,8 +284,8 @@ GrvBaseCRCriaComentarioOracle:
             viPos1 = InStr(vInstrucao, "CREATE " & mTableComplemento & " TABLE")
             If viPos1 Then
                 viPos2 = InStr(vInstrucao, "(")
-                mComentario = Trim(Mid(vInstrucao, viPos1 + Len("CREATE " & mTableComplemento & " TABLE"), viPos2 - viPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
-                sSetPermiteStrNula(mComentario)
+                mNomeTabela = Trim(Mid(vInstrucao, viPos1 + Len("CREATE " & mTableComplemento & " TABLE"), viPos2 - viPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
+                sSetPermiteStrNula(mNomeTabela)
             End If
         End If
 GrvBaseCRFim:
@@ -295,11 +295,11 @@ GrvBaseCRFim:
         viPos1 = oProg.CR_SetProgresso(mTabelaAtt, viItem * vdProgTotal) : DoEvents6()
         ' A statement that runs without a pushed code raises error 3 here, so it lands in
         ' Err_Executar instead of reaching the Select.
-        If mProgresso.Count = 0 Then Err.Raise(3)
+        If mPilha.Count = 0 Then Err.Raise(3)
         ' The popped code records which step just ran and picks the next check. Each block pushes
         ' exactly one code before reaching GrvBaseCRS. Codes 3 and 4 differ only in which UPDATE
         ' ran, and both continue at Atualiza_Verificacao12.
-        Select Case mProgresso.Pop
+        Select Case mPilha.Pop
             Case 1 : GoTo Atualiza_Verificacao9
             Case 2 : GoTo Atualiza_Verificacao11
             Case 3 : GoTo Atualiza_Verificacao12
@@ -320,13 +320,13 @@ GrvBaseCRFim:
         '---------------------------------------------------------------------------------------
         ' procedure : fSvcPack563
         '---------------------------------------------------------------------------------------
-        Dim mProgresso As New Stack(Of Integer)
+        Dim mPilha As New Stack(Of Integer)
         On Error GoTo Err_Executar
         Dim vInstrucao As String = "" 'Instrução SQL utilizada na atualização
         Dim viPos1 As Short
         Dim viPos2 As Short
         Dim mTabelaAtt As String = ""
-        Dim mComentario As String = ""
+        Dim mNomeTabela As String = ""
         Dim mstrerro As String = ""
         Dim viItem As Short
         Dim vdProgTotal As Double
@@ -374,13 +374,13 @@ GrvBaseCRFim:
             Else
                 vInstrucao = vInstrucao & ")"
             End If
-            mProgresso.Push(1)
+            mPilha.Push(1)
         ElseIf Not fSeJaExisteColuna("LANCAMENTO_CONTABIL_COMPL", "lctReferenciaLancamento") Then
             mTabelaAtt = "Alterando LANCAMENTO_CONTABIL_COMPL"
             vInstrucao = "ALTER TABLE LANCAMENTO_CONTABIL_COMPL" & mInclui & mAbrePar
             vInstrucao = vInstrucao & "lctReferenciaLancamento " & fTpDado(eTipo.Moeda, 0, False, 2)
             vInstrucao = vInstrucao & mFechaPar
-            mProgresso.Push(2)
+            mPilha.Push(2)
         Else
             GoTo SaidaRotina
         End If
@@ -408,17 +408,17 @@ GrvBaseCRCriaComentarioOracle:
             viPos1 = InStr(vInstrucao, "CREATE " & mTableComplemento & " TABLE")
             If viPos1 Then
                 viPos2 = InStr(vInstrucao, "(")
-                mComentario = Trim(Mid(vInstrucao, viPos1 + Len("CREATE " & mTableComplemento & " TABLE"), viPos2 - viPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
-                sSetPermiteStrNula(mComentario)
+                mNomeTabela = Trim(Mid(vInstrucao, viPos1 + Len("CREATE " & mTableComplemento & " TABLE"), viPos2 - viPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
+                sSetPermiteStrNula(mNomeTabela)
             End If
         End If
 GrvBaseCRFim:
         viItem = viItem + 1
         viPos1 = oProg.CR_SetProgresso(mTabelaAtt, viItem * vdProgTotal) : DoEvents6()
-        If mProgresso.Count = 0 Then Err.Raise(3)
+        If mPilha.Count = 0 Then Err.Raise(3)
         ' Both codes end the routine. The Pop still has to run so that an empty stack is caught by
         ' the check above.
-        Select Case mProgresso.Pop
+        Select Case mPilha.Pop
             Case 1 : GoTo SaidaRotina
             Case 2 : GoTo SaidaRotina
         End Select
@@ -432,13 +432,13 @@ GrvBaseCRFim:
         '---------------------------------------------------------------------------------------
         ' procedure : fSvcPack564
         '---------------------------------------------------------------------------------------
-        Dim mProgresso As New Stack(Of Integer)
+        Dim mPilha As New Stack(Of Integer)
         On Error GoTo Err_Executar
         Dim vInstrucao As String = "" 'Instrução SQL utilizada na atualização
         Dim viPos1 As Short
         Dim viPos2 As Short
         Dim mTabelaAtt As String = ""
-        Dim mComentario As String = ""
+        Dim mNomeTabela As String = ""
         Dim mstrerro As String = ""
         Dim viItem As Short
         Dim vdProgTotal As Double
@@ -467,7 +467,7 @@ GrvBaseCRFim:
         If fSeJaExisteTabela("WEB_AVALDESEMP_PARAMETRO") Then
             mTabelaAtt = "Removendo WEB_AVALDESEMP_PARAMETRO"
             vInstrucao = "DROP TABLE WEB_AVALDESEMP_PARAMETRO "
-            mProgresso.Push(1)
+            mPilha.Push(1)
             GoTo ProximoComando
         End If
 Atualiza_Verificacao10:
@@ -490,7 +490,7 @@ Atualiza_Verificacao10:
             Else
                 vInstrucao = vInstrucao & ")"
             End If
-            mProgresso.Push(2)
+            mPilha.Push(2)
         Else
             GoTo SaidaRotina
         End If
@@ -518,15 +518,15 @@ GrvBaseCRCriaComentarioOracle:
             viPos1 = InStr(vInstrucao, "CREATE " & mTableComplemento & " TABLE")
             If viPos1 Then
                 viPos2 = InStr(vInstrucao, "(")
-                mComentario = Trim(Mid(vInstrucao, viPos1 + Len("CREATE " & mTableComplemento & " TABLE"), viPos2 - viPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
-                sSetPermiteStrNula(mComentario)
+                mNomeTabela = Trim(Mid(vInstrucao, viPos1 + Len("CREATE " & mTableComplemento & " TABLE"), viPos2 - viPos1 - Len("CREATE " & mTableComplemento & " TABLE")))
+                sSetPermiteStrNula(mNomeTabela)
             End If
         End If
 GrvBaseCRFim:
         viItem = viItem + 1
         viPos1 = oProg.CR_SetProgresso(mTabelaAtt, viItem * vdProgTotal) : DoEvents6()
-        If mProgresso.Count = 0 Then Err.Raise(3)
-        Select Case mProgresso.Pop
+        If mPilha.Count = 0 Then Err.Raise(3)
+        Select Case mPilha.Pop
             Case 1 : GoTo Atualiza_Verificacao10
             Case 2 : GoTo SaidaRotina
         End Select

@@ -12,9 +12,9 @@ Partial Module Pack1
 		Dim sSQL As String = ""
 		Dim i As Short
 		Dim j As Short
-		Dim iStep As String = ""
-		Dim sTS As String = ""
-		Dim iErr As String = ""
+		Dim sProcesso As String = ""
+		Dim sNomeTabela As String = ""
+		Dim sMsgErro As String = ""
 		Dim iRef As Short
 		Dim iVlr As Double
 		Dim sInclui As String = ""
@@ -43,7 +43,7 @@ Partial Module Pack1
 		' Class 1 builds tablespace clauses into every CREATE. If the dialog is cancelled, nothing
 		' has been changed yet.
 		If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
-			iStep = "Solicitação Tablespaces"
+			sProcesso = "Solicitação Tablespaces"
 			SPTablespace.Show(1, Nothing)
 			If Not gfTSStatus Then
 				fSvcPack569 = "Tablespaces não informadas!"
@@ -58,7 +58,7 @@ Partial Module Pack1
 		' recreated and refilled rather than altered.
 		If Not fSeJaExisteColuna("CPA_OCORRENCIA", "Sindicato") Then
 
-			iStep = "Alterando CPA_OCORRENCIA"
+			sProcesso = "Alterando CPA_OCORRENCIA"
 			If mClasseBD = 1 Then
 				sSQL = "CREATE " & mTableComplemento & " TABLE T_CPA_OCORRENCIA AS SELECT * FROM CPA_OCORRENCIA"
 				mHdlADO.Execute(sSQL)
@@ -71,7 +71,7 @@ Partial Module Pack1
 				mHdlADO.Execute("DROP TABLE CPA_OCORRENCIA")
 			End If
 
-			iStep = "Criando CPA_OCORRENCIA"
+			sProcesso = "Criando CPA_OCORRENCIA"
 			sSQL = "CREATE " & mTableComplemento & " TABLE CPA_OCORRENCIA ("
 			sSQL = sSQL & "Codigo " & fTpDado(3, 0, True, 0)
 			sSQL = sSQL & "Sindicato " & fTpDado(10, 3, True, 0)
@@ -130,7 +130,7 @@ CopiaOcorrencia:
 
 VerificaOcorrenciaTmp:
 		If Not fSeJaExisteTabela("CPA_OCORRENCIA_TMP") Then
-			iStep = "Criando CPA_OCORRENCIA_TMP"
+			sProcesso = "Criando CPA_OCORRENCIA_TMP"
 			sSQL = "CREATE " & mTableComplemento & " TABLE CPA_OCORRENCIA_TMP ("
 			sSQL = sSQL & "NroEstacao " & fTpDado(4, 0, True, 0)
 			sSQL = sSQL & "Codigo " & fTpDado(3, 0, True, 0)
@@ -158,7 +158,7 @@ VerificaOcorrenciaTmp:
 VerificaMovimento:
 		If Not fSeJaExisteColuna("CPA_MOVIMENTO_APURADO", "CodLotacao") Then
 
-			iStep = "Alterando CPA_MOVIMENTO_APURADO"
+			sProcesso = "Alterando CPA_MOVIMENTO_APURADO"
 			If mClasseBD = 1 Then
 				sSQL = "CREATE " & mTableComplemento & " TABLE T_CPA_MOVIMENTO_APURADO AS SELECT * FROM CPA_MOVIMENTO_APURADO"
 				mHdlADO.Execute(sSQL)
@@ -171,7 +171,7 @@ VerificaMovimento:
 				mHdlADO.Execute("DROP TABLE CPA_MOVIMENTO_APURADO")
 			End If
 
-			iStep = "Criando CPA_MOVIMENTO_APURADO"
+			sProcesso = "Criando CPA_MOVIMENTO_APURADO"
 			sSQL = "CREATE " & mTableComplemento & " TABLE CPA_MOVIMENTO_APURADO ("
 			sSQL = sSQL & "CodPessoa " & fTpDado(4, 0, True, 0)
 			sSQL = sSQL & "Competencia " & fTpDado(4, 0, True, 0)
@@ -223,7 +223,7 @@ VerificaDispEmpLotac:
 		' Every Verifica step checks for the column or table first, so rerunning the pack skips
 		' work already done.
 		If Not fSeJaExisteColuna("CPA_DISPOSITIVO", "CodEmpLotac") Then
-			iStep = "Alterando CPA_DISPOSITIVO"
+			sProcesso = "Alterando CPA_DISPOSITIVO"
 			sSQL = "ALTER TABLE CPA_DISPOSITIVO" & sInclui & sAbrePar
 			sSQL = sSQL & "CodEmpLotac " & fTpDado(10, 3, False, 2)
 			sSQL = sSQL & sFechaPar
@@ -233,7 +233,7 @@ VerificaDispEmpLotac:
 
 VerificaDispLotacao:
 		If Not fSeJaExisteColuna("CPA_DISPOSITIVO", "CodLotacao") Then
-			iStep = "Alterando CPA_DISPOSITIVO"
+			sProcesso = "Alterando CPA_DISPOSITIVO"
 			sSQL = "ALTER TABLE CPA_DISPOSITIVO" & sInclui & sAbrePar
 			sSQL = sSQL & "CodLotacao " & fTpDado(10, 17, False, 2)
 			sSQL = sSQL & sFechaPar
@@ -243,7 +243,7 @@ VerificaDispLotacao:
 
 VerificaAfd:
 		If Not fSeJaExisteColuna("CPA_AFD_TR3", "NroFabricaREP") Then
-			iStep = "Alterando CPA_AFD_TR3"
+			sProcesso = "Alterando CPA_AFD_TR3"
 			sSQL = "ALTER TABLE CPA_AFD_TR3" & sInclui & sAbrePar
 			sSQL = sSQL & "NroFabricaREP " & fTpDado(10, 17, False, 2)
 			sSQL = sSQL & sFechaPar
@@ -253,7 +253,7 @@ VerificaAfd:
 
 VerificaImagemLotacao:
 		If Not fSeJaExisteColuna("CPA_IMAGEM_PONTO", "CodLotacao") Then
-			iStep = "Alterando CPA_IMAGEM_PONTO"
+			sProcesso = "Alterando CPA_IMAGEM_PONTO"
 			sSQL = "ALTER TABLE CPA_IMAGEM_PONTO" & sInclui & sAbrePar
 			sSQL = sSQL & "CodLotacao " & fTpDado(10, 17, False, 2)
 			sSQL = sSQL & sFechaPar
@@ -263,7 +263,7 @@ VerificaImagemLotacao:
 
 VerificaImagemEmpLotac:
 		If Not fSeJaExisteColuna("CPA_IMAGEM_PONTO", "CodEmpLotac") Then
-			iStep = "Alterando CPA_IMAGEM_PONTO"
+			sProcesso = "Alterando CPA_IMAGEM_PONTO"
 			sSQL = "ALTER TABLE CPA_IMAGEM_PONTO" & sInclui & sAbrePar
 			sSQL = sSQL & "CodEmpLotac " & fTpDado(10, 3, False, 2)
 			sSQL = sSQL & sFechaPar
@@ -281,11 +281,11 @@ Fim:
 		Exit Function
 
 TrataErro:
-		iErr = "(" & Err.Number & ")-" & Err.Description & vbCrLf & "Processo: " & iStep & vbCrLf & sSQL
+		sMsgErro = "(" & Err.Number & ")-" & Err.Description & vbCrLf & "Processo: " & sProcesso & vbCrLf & sSQL
 		' Yes resumes at the statement after the failing one. Inside ExecutaSQL the return code is
 		' still popped, so the remaining steps keep running.
-		If MsgBox6(iErr & "!Continua atualização?", vbYesNo, "Confirmação") = vbYes Then Resume Next
-		fSvcPack569 = iErr
+		If MsgBox6(sMsgErro & "!Continua atualização?", vbYesNo, "Confirmação") = vbYes Then Resume Next
+		fSvcPack569 = sMsgErro
 		Resume Fim
 
 ExecutaSQL:
@@ -297,13 +297,13 @@ ExecutaSQL:
 			i = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
 			If i <> 0 Then
 				j = InStr(sSQL, "(")
-				sTS = Trim(Mid(sSQL, i + Len("CREATE " & mTableComplemento & " TABLE"), j - i - Len("CREATE " & mTableComplemento & " TABLE")))
-				sSetPermiteStrNula(sTS)
+				sNomeTabela = Trim(Mid(sSQL, i + Len("CREATE " & mTableComplemento & " TABLE"), j - i - Len("CREATE " & mTableComplemento & " TABLE")))
+				sSetPermiteStrNula(sNomeTabela)
 			End If
 		End If
 
 		iRef = iRef + 1
-		i = oProg.CR_SetProgresso(iStep, iRef * iVlr)
+		i = oProg.CR_SetProgresso(sProcesso, iRef * iVlr)
 		DoEvents6()
 
 		' An empty stack means ExecutaSQL was reached without a pushed return code; error 3 is

@@ -17,11 +17,11 @@ Partial Module Pack1
 		
 		On Error GoTo Trata_Erro
 		
-		Dim S As String
+		Dim wMsgErro As String
 		Dim wInicio As Short
 		Dim wFim As Short
 		Dim wProcesso As String
-		Dim wTabela As String
+		Dim wSQL As String
 		Dim wTabTemp As String
 		Dim mContador As Short
 		Dim mPercentual As Double
@@ -59,41 +59,41 @@ Partial Module Pack1
 		'Projeto questões laboral - Pendência 216 - Criar tabela de requisição de vagas
 		If Not fSeJaExisteTabela("CES_QL_VAGA") Then
 			wProcesso = "Criando CES_QL_VAGA"
-			wTabela = "CREATE " & mTableComplemento & " TABLE CES_QL_VAGA ("
-			wTabela = wTabela & "CodEmpresa " & fTpDado(10, 3, True, 0)
-			wTabela = wTabela & "NroVaga " & fTpDado(4, 0, True, 0)
-			wTabela = wTabela & "CodEmpLotacao " & fTpDado(10, 3, False, 0)
-			wTabela = wTabela & "CodLotacao " & fTpDado(10, 17, False, 0)
-			wTabela = wTabela & "TipoPessoa " & fTpDado(10, 2, False, 0)
-			wTabela = wTabela & "CodEmpCargo " & fTpDado(10, 3, False, 0)
-			wTabela = wTabela & "CodCargo " & fTpDado(10, 8, False, 0)
-			wTabela = wTabela & "NroFilial " & fTpDado(3, 0, False, 0)
-			wTabela = wTabela & "CompetenciaCriacao " & fTpDado(4, 0, False, 0)
-			wTabela = wTabela & "DataCriacao " & fTpDado(8, 0, False, 0)
-			wTabela = wTabela & "Descricao1Vaga " & fTpDado(10, 250, False, 0)
-			wTabela = wTabela & "Descricao2Vaga " & fTpDado(10, 250, False, 0)
-			wTabela = wTabela & "Descricao3Vaga " & fTpDado(10, 250, False, 0)
-			wTabela = wTabela & "Descricao4Vaga " & fTpDado(10, 250, False, 0)
-			wTabela = wTabela & "Observacao1 " & fTpDado(10, 250, False, 0)
-			wTabela = wTabela & "Observacao2 " & fTpDado(10, 250, False, 0)
-			wTabela = wTabela & "Observacao3 " & fTpDado(10, 250, False, 0)
-			wTabela = wTabela & "Observacao4 " & fTpDado(10, 250, False, 0)
-			wTabela = wTabela & "Desabilitada " & fTpDado(3, 0, False, 0)
-			wTabela = wTabela & "CompetDesabilitacao " & fTpDado(4, 0, False, 0)
-			wTabela = wTabela & "DataDesabilitacao " & fTpDado(8, 0, False, 0)
-			wTabela = wTabela & "Situacao " & fTpDado(3, 0, False, 0)
-			wTabela = wTabela & "DataAprovacao " & fTpDado(8, 0, False, 0)
-			wTabela = wTabela & "CodAprovador " & fTpDado(4, 0, False, 0)
-			wTabela = wTabela & "Ocupada " & fTpDado(3, 0, False, 0)
+			wSQL = "CREATE " & mTableComplemento & " TABLE CES_QL_VAGA ("
+			wSQL = wSQL & "CodEmpresa " & fTpDado(10, 3, True, 0)
+			wSQL = wSQL & "NroVaga " & fTpDado(4, 0, True, 0)
+			wSQL = wSQL & "CodEmpLotacao " & fTpDado(10, 3, False, 0)
+			wSQL = wSQL & "CodLotacao " & fTpDado(10, 17, False, 0)
+			wSQL = wSQL & "TipoPessoa " & fTpDado(10, 2, False, 0)
+			wSQL = wSQL & "CodEmpCargo " & fTpDado(10, 3, False, 0)
+			wSQL = wSQL & "CodCargo " & fTpDado(10, 8, False, 0)
+			wSQL = wSQL & "NroFilial " & fTpDado(3, 0, False, 0)
+			wSQL = wSQL & "CompetenciaCriacao " & fTpDado(4, 0, False, 0)
+			wSQL = wSQL & "DataCriacao " & fTpDado(8, 0, False, 0)
+			wSQL = wSQL & "Descricao1Vaga " & fTpDado(10, 250, False, 0)
+			wSQL = wSQL & "Descricao2Vaga " & fTpDado(10, 250, False, 0)
+			wSQL = wSQL & "Descricao3Vaga " & fTpDado(10, 250, False, 0)
+			wSQL = wSQL & "Descricao4Vaga " & fTpDado(10, 250, False, 0)
+			wSQL = wSQL & "Observacao1 " & fTpDado(10, 250, False, 0)
+			wSQL = wSQL & "Observacao2 " & fTpDado(10, 250, False, 0)
+			wSQL = wSQL & "Observacao3 " & fTpDado(10, 250, False, 0)
+			wSQL = wSQL & "Observacao4 " & fTpDado(10, 250, False, 0)
+			wSQL = wSQL & "Desabilitada " & fTpDado(3, 0, False, 0)
+			wSQL = wSQL & "CompetDesabilitacao " & fTpDado(4, 0, False, 0)
+			wSQL = wSQL & "DataDesabilitacao " & fTpDado(8, 0, False, 0)
+			wSQL = wSQL & "Situacao " & fTpDado(3, 0, False, 0)
+			wSQL = wSQL & "DataAprovacao " & fTpDado(8, 0, False, 0)
+			wSQL = wSQL & "CodAprovador " & fTpDado(4, 0, False, 0)
+			wSQL = wSQL & "Ocupada " & fTpDado(3, 0, False, 0)
 			' The primary key and tablespace clauses follow the last column directly. New columns
 			' go above this line.
-			wTabela = wTabela & "Constraint PK_QLVAGA "
-			wTabela = wTabela & "Primary Key(CodEmpresa, NroVaga)"
+			wSQL = wSQL & "Constraint PK_QLVAGA "
+			wSQL = wSQL & "Primary Key(CodEmpresa, NroVaga)"
 			If mClasseBD = 1 Then
-				wTabela = wTabela & " USING INDEX TABLESPACE " & gsTSINDEX
-				wTabela = wTabela & ") TABLESPACE " & gsTSDADOS
+				wSQL = wSQL & " USING INDEX TABLESPACE " & gsTSINDEX
+				wSQL = wSQL & ") TABLESPACE " & gsTSDADOS
 			Else
-				wTabela = wTabela & ")"
+				wSQL = wSQL & ")"
 			End If
 			' The pushed number must match a Case below that jumps to the label after this step.
 			pilha567.Push(1)
@@ -104,44 +104,44 @@ Proximo_Passo_1:
 		'Projeto questões laboral - Pendência 216 - Criar tabela de requisição de pessoal
 		If Not fSeJaExisteTabela("CES_QL_REQUISICAO_PESSOAL") Then
 			wProcesso = "Criando CES_QL_REQUISICAO_PESSOAL"
-			wTabela = "CREATE " & mTableComplemento & " TABLE CES_QL_REQUISICAO_PESSOAL ("
-			wTabela = wTabela & "CodEmpresa " & fTpDado(10, 3, True, 0)
-			wTabela = wTabela & "NroRequisicao " & fTpDado(4, 0, True, 0)
-			wTabela = wTabela & "DataInclusao " & fTpDado(8, 0, False, 0)
-			wTabela = wTabela & "TipoRequisicao " & fTpDado(3, 0, False, 0)
-			wTabela = wTabela & "TipoSubstituicao " & fTpDado(3, 0, False, 0)
-			wTabela = wTabela & "CodPessoaSubstituido " & fTpDado(4, 0, False, 0)
-			wTabela = wTabela & "Justificativa1 " & fTpDado(10, 250, False, 0)
-			wTabela = wTabela & "Justificativa2 " & fTpDado(10, 250, False, 0)
-			wTabela = wTabela & "Justificativa3 " & fTpDado(10, 250, False, 0)
-			wTabela = wTabela & "Justificativa4 " & fTpDado(10, 250, False, 0)
-			wTabela = wTabela & "NroVaga " & fTpDado(4, 0, False, 0)
-			wTabela = wTabela & "OrigemRequisicao " & fTpDado(3, 0, False, 0)
-			wTabela = wTabela & "CodRequisitante " & fTpDado(4, 0, False, 0)
-			wTabela = wTabela & "Turno " & fTpDado(3, 0, False, 0)
-			wTabela = wTabela & "TipoSalario " & fTpDado(10, 1, False, 0)
-			wTabela = wTabela & "Salario " & fTpDado(7, 0, False, 0)
-			wTabela = wTabela & "CodHorario " & fTpDado(10, 8, False, 0)
-			wTabela = wTabela & "ObservacaoRequis1 " & fTpDado(10, 250, False, 0)
-			wTabela = wTabela & "ObservacaoRequis2 " & fTpDado(10, 250, False, 0)
-			wTabela = wTabela & "ObservacaoRequis3 " & fTpDado(10, 250, False, 0)
-			wTabela = wTabela & "ObservacaoRequis4 " & fTpDado(10, 250, False, 0)
-			wTabela = wTabela & "CodAprovador " & fTpDado(4, 0, False, 0)
-			wTabela = wTabela & "DataAprovacao " & fTpDado(8, 0, False, 0)
-			wTabela = wTabela & "ObservacaoAprov1 " & fTpDado(10, 250, False, 0)
-			wTabela = wTabela & "ObservacaoAprov2 " & fTpDado(10, 250, False, 0)
-			wTabela = wTabela & "ObservacaoAprov3 " & fTpDado(10, 250, False, 0)
-			wTabela = wTabela & "ObservacaoAprov4 " & fTpDado(10, 250, False, 0)
-			wTabela = wTabela & "CodEmpProcSeletivo " & fTpDado(10, 3, False, 0)
-			wTabela = wTabela & "CodProcSeletivo " & fTpDado(10, 8, False, 0)
-			wTabela = wTabela & "Situacao " & fTpDado(3, 0, False, 0)
-			wTabela = wTabela & "Constraint PK_QLREQPESS "
-			wTabela = wTabela & "Primary Key(CodEmpresa, NroRequisicao)"
+			wSQL = "CREATE " & mTableComplemento & " TABLE CES_QL_REQUISICAO_PESSOAL ("
+			wSQL = wSQL & "CodEmpresa " & fTpDado(10, 3, True, 0)
+			wSQL = wSQL & "NroRequisicao " & fTpDado(4, 0, True, 0)
+			wSQL = wSQL & "DataInclusao " & fTpDado(8, 0, False, 0)
+			wSQL = wSQL & "TipoRequisicao " & fTpDado(3, 0, False, 0)
+			wSQL = wSQL & "TipoSubstituicao " & fTpDado(3, 0, False, 0)
+			wSQL = wSQL & "CodPessoaSubstituido " & fTpDado(4, 0, False, 0)
+			wSQL = wSQL & "Justificativa1 " & fTpDado(10, 250, False, 0)
+			wSQL = wSQL & "Justificativa2 " & fTpDado(10, 250, False, 0)
+			wSQL = wSQL & "Justificativa3 " & fTpDado(10, 250, False, 0)
+			wSQL = wSQL & "Justificativa4 " & fTpDado(10, 250, False, 0)
+			wSQL = wSQL & "NroVaga " & fTpDado(4, 0, False, 0)
+			wSQL = wSQL & "OrigemRequisicao " & fTpDado(3, 0, False, 0)
+			wSQL = wSQL & "CodRequisitante " & fTpDado(4, 0, False, 0)
+			wSQL = wSQL & "Turno " & fTpDado(3, 0, False, 0)
+			wSQL = wSQL & "TipoSalario " & fTpDado(10, 1, False, 0)
+			wSQL = wSQL & "Salario " & fTpDado(7, 0, False, 0)
+			wSQL = wSQL & "CodHorario " & fTpDado(10, 8, False, 0)
+			wSQL = wSQL & "ObservacaoRequis1 " & fTpDado(10, 250, False, 0)
+			wSQL = wSQL & "ObservacaoRequis2 " & fTpDado(10, 250, False, 0)
+			wSQL = wSQL & "ObservacaoRequis3 " & fTpDado(10, 250, False, 0)
+			wSQL = wSQL & "ObservacaoRequis4 " & fTpDado(10, 250, False, 0)
+			wSQL = wSQL & "CodAprovador " & fTpDado(4, 0, False, 0)
+			wSQL = wSQL & "DataAprovacao " & fTpDado(8, 0, False, 0)
+			wSQL = wSQL & "ObservacaoAprov1 " & fTpDado(10, 250, False, 0)
+			wSQL = wSQL & "ObservacaoAprov2 " & fTpDado(10, 250, False, 0)
+			wSQL = wSQL & "ObservacaoAprov3 " & fTpDado(10, 250, False, 0)
+			wSQL = wSQL & "ObservacaoAprov4 " & fTpDado(10, 250, False, 0)
+			wSQL = wSQL & "CodEmpProcSeletivo " & fTpDado(10, 3, False, 0)
+			wSQL = wSQL & "CodProcSeletivo " & fTpDado(10, 8, False, 0)
+			wSQL = wSQL & "Situacao " & fTpDado(3, 0, False, 0)
+			wSQL = wSQL & "Constraint PK_QLREQPESS "
+			wSQL = wSQL & "Primary Key(CodEmpresa, NroRequisicao)"
 			If mClasseBD = 1 Then
-				wTabela = wTabela & " USING INDEX TABLESPACE " & gsTSINDEX
-				wTabela = wTabela & ") TABLESPACE " & gsTSDADOS
+				wSQL = wSQL & " USING INDEX TABLESPACE " & gsTSINDEX
+				wSQL = wSQL & ") TABLESPACE " & gsTSDADOS
 			Else
-				wTabela = wTabela & ")"
+				wSQL = wSQL & ")"
 			End If
 			pilha567.Push(2)
 			GoTo proximo_passo
@@ -153,9 +153,9 @@ Proximo_Passo_2:
 			wProcesso = "Alterando RES_PROC_SELETIVO"
 			' The ALTER prefix and suffix come from InicializaVariaveis, so the same text works
 			' for each database class.
-			wTabela = "ALTER TABLE RES_PROC_SELETIVO" & mInclui & mAbrePar
-			wTabela = wTabela & "pslVincRequisVaga " & fTpDado(3, 0, False, 2)
-			wTabela = wTabela & mFechaPar
+			wSQL = "ALTER TABLE RES_PROC_SELETIVO" & mInclui & mAbrePar
+			wSQL = wSQL & "pslVincRequisVaga " & fTpDado(3, 0, False, 2)
+			wSQL = wSQL & mFechaPar
 			pilha567.Push(3)
 			GoTo proximo_passo
 		End If
@@ -164,9 +164,9 @@ Proximo_Passo_3:
 		'Projeto questões laboral - Pendência 216
 		If Not fSeJaExisteColuna("RES_PROC_SELETIVO", "pslCodPessoaConsResp") Then
 			wProcesso = "Alterando RES_PROC_SELETIVO"
-			wTabela = "ALTER TABLE RES_PROC_SELETIVO" & mInclui & mAbrePar
-			wTabela = wTabela & "pslCodPessoaConsResp " & fTpDado(4, 0, False, 2)
-			wTabela = wTabela & mFechaPar
+			wSQL = "ALTER TABLE RES_PROC_SELETIVO" & mInclui & mAbrePar
+			wSQL = wSQL & "pslCodPessoaConsResp " & fTpDado(4, 0, False, 2)
+			wSQL = wSQL & mFechaPar
 			pilha567.Push(4)
 			GoTo proximo_passo
 		End If
@@ -182,23 +182,23 @@ SAIDA:
 ' the next step. No returns the message and goes to SAIDA, which closes the progress window.
 Trata_Erro: 
 		
-		S = "(" & CStr(Err.Number) & ")-" & Err.Description & vbNewLine & "Processo: " & wProcesso & vbNewLine & wTabela
-		If MsgBox6(S & "!Continua atualização?", vbYesNo, "Confirmação") = vbYes Then Resume Next
-		fSvcPack570 = S
+		wMsgErro = "(" & CStr(Err.Number) & ")-" & Err.Description & vbNewLine & "Processo: " & wProcesso & vbNewLine & wSQL
+		If MsgBox6(wMsgErro & "!Continua atualização?", vbYesNo, "Confirmação") = vbYes Then Resume Next
+		fSvcPack570 = wMsgErro
 		Resume SAIDA
 		
 proximo_passo: 
-		AtualizaPostgres(wTabela)
-		mHdlADO.Execute(wTabela)
+		AtualizaPostgres(wSQL)
+		mHdlADO.Execute(wSQL)
 		
 		' For mClasseBD = 0, a CREATE statement also passes the new table's name to
 		' sSetPermiteStrNula. ALTER statements skip this.
 		If mClasseBD = 0 Then
 			
-			wInicio = InStr(wTabela, "CREATE " & mTableComplemento & " TABLE")
+			wInicio = InStr(wSQL, "CREATE " & mTableComplemento & " TABLE")
 			If wInicio Then
-				wFim = InStr(wTabela, "(")
-				wTabTemp = Trim(Mid(wTabela, wInicio + Len("CREATE " & mTableComplemento & " TABLE"), wFim - wInicio - Len("CREATE " & mTableComplemento & " TABLE")))
+				wFim = InStr(wSQL, "(")
+				wTabTemp = Trim(Mid(wSQL, wInicio + Len("CREATE " & mTableComplemento & " TABLE"), wFim - wInicio - Len("CREATE " & mTableComplemento & " TABLE")))
 				sSetPermiteStrNula(wTabTemp)
 			End If
 		End If
@@ -241,11 +241,11 @@ proximo_passo:
 		
 		On Error GoTo Trata_Erro
 		
-		Dim S As String
+		Dim wMsgErro As String
 		Dim wInicio As Short
 		Dim wFim As Short
 		Dim wProcesso As String
-		Dim wTabela As String
+		Dim wSQL As String
 		Dim wTabTemp As String
 		Dim mContador As Short
 		Dim mPercentual As Double
@@ -282,17 +282,17 @@ proximo_passo:
 		'Projeto questões laboral - Deve se inserir as 7 novas descrições ao cadastro de curso.
 		If Not fSeJaExisteColuna("TRN_CURSO", "crsDescricao5") Then
 			wProcesso = "Alterando TRN_CURSO"
-			wTabela = "ALTER TABLE TRN_CURSO" & mInclui & mAbrePar
-			wTabela = wTabela & "crsDescricao5 " & fTpDado(10, 250, False, 3)
-			wTabela = wTabela & "crsDescricao6 " & fTpDado(10, 250, False, 3)
-			wTabela = wTabela & "crsDescricao7 " & fTpDado(10, 250, False, 3)
-			wTabela = wTabela & "crsDescricao8 " & fTpDado(10, 250, False, 3)
-			wTabela = wTabela & "crsDescricao9 " & fTpDado(10, 250, False, 3)
-			wTabela = wTabela & "crsDescricao10 " & fTpDado(10, 250, False, 3)
+			wSQL = "ALTER TABLE TRN_CURSO" & mInclui & mAbrePar
+			wSQL = wSQL & "crsDescricao5 " & fTpDado(10, 250, False, 3)
+			wSQL = wSQL & "crsDescricao6 " & fTpDado(10, 250, False, 3)
+			wSQL = wSQL & "crsDescricao7 " & fTpDado(10, 250, False, 3)
+			wSQL = wSQL & "crsDescricao8 " & fTpDado(10, 250, False, 3)
+			wSQL = wSQL & "crsDescricao9 " & fTpDado(10, 250, False, 3)
+			wSQL = wSQL & "crsDescricao10 " & fTpDado(10, 250, False, 3)
 			' The last column passes 4 to fTpDado where the others pass 3. Keep that pattern when
 			' adding or reordering columns.
-			wTabela = wTabela & "crsDescricao11 " & fTpDado(10, 250, False, 4)
-			wTabela = wTabela & mFechaPar
+			wSQL = wSQL & "crsDescricao11 " & fTpDado(10, 250, False, 4)
+			wSQL = wSQL & mFechaPar
 			' Must match Case 1 below, which resumes at Proximo_Passo_1.
 			pilha568.Push(1)
 			GoTo proximo_passo
@@ -308,20 +308,20 @@ SAIDA:
 		
 Trata_Erro: 
 		
-		S = "(" & CStr(Err.Number) & ")-" & Err.Description & vbNewLine & "Processo: " & wProcesso & vbNewLine & wTabela
-		If MsgBox6(S & "!Continua atualização?", vbYesNo, "Confirmação") = vbYes Then Resume Next
-		fSvcPack571 = S
+		wMsgErro = "(" & CStr(Err.Number) & ")-" & Err.Description & vbNewLine & "Processo: " & wProcesso & vbNewLine & wSQL
+		If MsgBox6(wMsgErro & "!Continua atualização?", vbYesNo, "Confirmação") = vbYes Then Resume Next
+		fSvcPack571 = wMsgErro
 		Resume SAIDA
 		
 proximo_passo: 
-		AtualizaPostgres(wTabela)
-		mHdlADO.Execute(wTabela)
+		AtualizaPostgres(wSQL)
+		mHdlADO.Execute(wSQL)
 		
 		If mClasseBD = 0 Then
-			wInicio = InStr(wTabela, "CREATE " & mTableComplemento & " TABLE")
+			wInicio = InStr(wSQL, "CREATE " & mTableComplemento & " TABLE")
 			If wInicio Then
-				wFim = InStr(wTabela, "(")
-				wTabTemp = Trim(Mid(wTabela, wInicio + Len("CREATE " & mTableComplemento & " TABLE"), wFim - wInicio - Len("CREATE " & mTableComplemento & " TABLE")))
+				wFim = InStr(wSQL, "(")
+				wTabTemp = Trim(Mid(wSQL, wInicio + Len("CREATE " & mTableComplemento & " TABLE"), wFim - wInicio - Len("CREATE " & mTableComplemento & " TABLE")))
 				sSetPermiteStrNula(wTabTemp)
 			End If
 		End If
@@ -349,11 +349,11 @@ proximo_passo:
 		
 		On Error GoTo Trata_Erro
 		
-		Dim S As String
+		Dim wMsgErro As String
 		Dim wInicio As Short
 		Dim wFim As Short
 		Dim wProcesso As String
-		Dim wTabela As String
+		Dim wSQL As String
 		Dim wTabTemp As String
 		Dim mContador As Short
 		Dim mPercentual As Double
@@ -395,20 +395,20 @@ SAIDA:
 		
 Trata_Erro: 
 		
-		S = "(" & CStr(Err.Number) & ")-" & Err.Description & vbNewLine & "Processo: " & wProcesso & vbNewLine & wTabela
-		If MsgBox6(S & "!Continua atualização?", vbYesNo, "Confirmação") = vbYes Then Resume Next
-		fSvcPack572 = S
+		wMsgErro = "(" & CStr(Err.Number) & ")-" & Err.Description & vbNewLine & "Processo: " & wProcesso & vbNewLine & wSQL
+		If MsgBox6(wMsgErro & "!Continua atualização?", vbYesNo, "Confirmação") = vbYes Then Resume Next
+		fSvcPack572 = wMsgErro
 		Resume SAIDA
 		
 proximo_passo: 
-		AtualizaPostgres(wTabela)
-		mHdlADO.Execute(wTabela)
+		AtualizaPostgres(wSQL)
+		mHdlADO.Execute(wSQL)
 		
 		If mClasseBD = 0 Then
-			wInicio = InStr(wTabela, "CREATE " & mTableComplemento & " TABLE")
+			wInicio = InStr(wSQL, "CREATE " & mTableComplemento & " TABLE")
 			If wInicio Then
-				wFim = InStr(wTabela, "(")
-				wTabTemp = Trim(Mid(wTabela, wInicio + Len("CREATE " & mTableComplemento & " TABLE"), wFim - wInicio - Len("CREATE " & mTableComplemento & " TABLE")))
+				wFim = InStr(wSQL, "(")
+				wTabTemp = Trim(Mid(wSQL, wInicio + Len("CREATE " & mTableComplemento & " TABLE"), wFim - wInicio - Len("CREATE " & mTableComplemento & " TABLE")))
 				sSetPermiteStrNula(wTabTemp)
 			End If
 		End If
@@ -432,7 +432,7 @@ proximo_passo:
 		
 		On Error GoTo Trata_Erro
 		
-		Dim S As String
+		Dim wMsgErro As String
 		Dim wProcesso As String
 		Dim mInclui As String
 		Dim mAbrePar As String
@@ -470,9 +470,9 @@ SAIDA:
 		
 Trata_Erro: 
 		
-		S = "(" & CStr(Err.Number) & ")-" & Err.Description & vbNewLine & "Processo: " & wProcesso
-		If MsgBox6(S & "!Continua atualização?", vbYesNo, "Confirmação") = vbYes Then Resume Next
-		fSvcPack573 = S
+		wMsgErro = "(" & CStr(Err.Number) & ")-" & Err.Description & vbNewLine & "Processo: " & wProcesso
+		If MsgBox6(wMsgErro & "!Continua atualização?", vbYesNo, "Confirmação") = vbYes Then Resume Next
+		fSvcPack573 = wMsgErro
 		Resume SAIDA
 		
 	End Function
@@ -485,7 +485,7 @@ Trata_Erro:
 		
 		On Error GoTo Trata_Erro
 		
-		Dim S As String
+		Dim wMsgErro As String
 		Dim wProcesso As String
 		Dim mInclui As String
 		Dim mAbrePar As String
@@ -523,9 +523,9 @@ SAIDA:
 		
 Trata_Erro: 
 		
-		S = "(" & CStr(Err.Number) & ")-" & Err.Description & vbNewLine & "Processo: " & wProcesso
-		If MsgBox6(S & "!Continua atualização?", vbYesNo, "Confirmação") = vbYes Then Resume Next
-		fSvcPack574 = S
+		wMsgErro = "(" & CStr(Err.Number) & ")-" & Err.Description & vbNewLine & "Processo: " & wProcesso
+		If MsgBox6(wMsgErro & "!Continua atualização?", vbYesNo, "Confirmação") = vbYes Then Resume Next
+		fSvcPack574 = wMsgErro
 		Resume SAIDA
 		
 	End Function
@@ -539,7 +539,7 @@ Trata_Erro:
 		
 		On Error GoTo Trata_Erro
 		
-		Dim S As String
+		Dim wMsgErro As String
 		Dim wProcesso As String
 		Dim mInclui As String
 		Dim mAbrePar As String
@@ -577,9 +577,9 @@ SAIDA:
 		
 Trata_Erro: 
 		
-		S = "(" & CStr(Err.Number) & ")-" & Err.Description & vbNewLine & "Processo: " & wProcesso
-		If MsgBox6(S & "!Continua atualização?", vbYesNo, "Confirmação") = vbYes Then Resume Next
-		fSvcPack575 = S
+		wMsgErro = "(" & CStr(Err.Number) & ")-" & Err.Description & vbNewLine & "Processo: " & wProcesso
+		If MsgBox6(wMsgErro & "!Continua atualização?", vbYesNo, "Confirmação") = vbYes Then Resume Next
+		fSvcPack575 = wMsgErro
 		Resume SAIDA
 		
 	End Function

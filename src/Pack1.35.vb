@@ -22,7 +22,7 @@ Partial Module Pack1
         Dim iCont As Short, iCont2 As Short
         Dim sMsg As String = ""
         Dim sResp As String = ""
-        Dim sRespDet As String = ""
+        Dim sNomeTabela As String = ""
         Dim iItemCont As Short
         Dim iTotal As Double
         Dim sInclui As String = ""
@@ -141,8 +141,8 @@ Proximo:
             iCont = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iCont Then
                 iCont2 = InStr(sSQL, "(")
-                sRespDet = Trim(Mid(sSQL, iCont + Len("CREATE " & mTableComplemento & " TABLE"), iCont2 - iCont - Len("CREATE " & mTableComplemento & " TABLE")))
-                sSetPermiteStrNula(sRespDet)
+                sNomeTabela = Trim(Mid(sSQL, iCont + Len("CREATE " & mTableComplemento & " TABLE"), iCont2 - iCont - Len("CREATE " & mTableComplemento & " TABLE")))
+                sSetPermiteStrNula(sNomeTabela)
             End If
         End If
 
@@ -179,7 +179,7 @@ Proximo:
         Dim iCont As Short, iCont2 As Short
         Dim sMsg As String = ""
         Dim sResp As String = ""
-        Dim sRespDet As String = ""
+        Dim sNomeTabela As String = ""
         Dim iItemCont As Short
         Dim iTotal As Double
         Dim sInclui As String = ""
@@ -266,8 +266,8 @@ Proximo:
             iCont = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iCont Then
                 iCont2 = InStr(sSQL, "(")
-                sRespDet = Trim(Mid(sSQL, iCont + Len("CREATE " & mTableComplemento & " TABLE"), iCont2 - iCont - Len("CREATE " & mTableComplemento & " TABLE")))
-                sSetPermiteStrNula(sRespDet)
+                sNomeTabela = Trim(Mid(sSQL, iCont + Len("CREATE " & mTableComplemento & " TABLE"), iCont2 - iCont - Len("CREATE " & mTableComplemento & " TABLE")))
+                sSetPermiteStrNula(sNomeTabela)
             End If
         End If
 
@@ -303,7 +303,7 @@ Proximo:
         Dim iCont As Short, iCont2 As Short
         Dim sMsg As String = ""
         Dim sResp As String = ""
-        Dim sRespDet As String = ""
+        Dim sNomeTabela As String = ""
         Dim iItemCont As Short
         Dim iTotal As Double
         Dim sInclui As String = ""
@@ -573,8 +573,8 @@ Proximo:
             iCont = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iCont Then
                 iCont2 = InStr(sSQL, "(")
-                sRespDet = Trim(Mid(sSQL, iCont + Len("CREATE " & mTableComplemento & " TABLE"), iCont2 - iCont - Len("CREATE " & mTableComplemento & " TABLE")))
-                sSetPermiteStrNula(sRespDet)
+                sNomeTabela = Trim(Mid(sSQL, iCont + Len("CREATE " & mTableComplemento & " TABLE"), iCont2 - iCont - Len("CREATE " & mTableComplemento & " TABLE")))
+                sSetPermiteStrNula(sNomeTabela)
             End If
         End If
 

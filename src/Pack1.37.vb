@@ -11,7 +11,7 @@ Partial Module Pack1
 
         Dim sSQL As String
 
-        Dim sTabela As String
+        Dim sProcesso As String
         Dim sMsg As String
         Dim sNomeTabela As String
 
@@ -30,7 +30,7 @@ Partial Module Pack1
         Dim p_nNivel As New Stack(Of Integer)
 
         ' Any failure lands in Sair, including a failed statement inside ExecutarSQL. Sair shows
-        ' the error together with sTabela and sSQL and lets the user skip the step.
+        ' the error together with sProcesso and sSQL and lets the user skip the step.
         On Error GoTo Sair
 
         sSQL = ""
@@ -50,7 +50,7 @@ Partial Module Pack1
 
         If Not fSeJaExisteTabela("ESO_S1200_REMUN") Then
 
-            sTabela = "Criando ESO_S1200_REMUN"
+            sProcesso = "Criando ESO_S1200_REMUN"
 
             ' mTableComplemento sits between CREATE and TABLE in every create statement.
             ' ExecutarSQL searches for the same text to recognise a CREATE, so a statement built
@@ -130,7 +130,7 @@ Partial Module Pack1
 
 0:      If Not fSeJaExisteTabela("ESO_S1200_REMUN_OUTR_REM_MV") Then
 
-            sTabela = "Criando ESO_S1200_REMUN_OUTR_REM_MV"
+            sProcesso = "Criando ESO_S1200_REMUN_OUTR_REM_MV"
 
             sSQL = "CREATE " & mTableComplemento & " TABLE ESO_S1200_REMUN_OUTR_REM_MV ("
             sSQL = sSQL & "DataGeracao " & fTpDado(8, 0, True, 0) 'Chave
@@ -162,7 +162,7 @@ Partial Module Pack1
 
 1:      If Not fSeJaExisteTabela("ESO_S1200_REMUN_PROC_JUDICIAL") Then
 
-            sTabela = "Criando ESO_S1200_REMUN_PROC_JUDICIAL"
+            sProcesso = "Criando ESO_S1200_REMUN_PROC_JUDICIAL"
 
             sSQL = "CREATE " & mTableComplemento & " TABLE ESO_S1200_REMUN_PROC_JUDICIAL ("
             sSQL = sSQL & "DataGeracao " & fTpDado(8, 0, True, 0) 'Chave
@@ -197,7 +197,7 @@ Partial Module Pack1
         ' the run that creates ESO_S1200_REMUN_REC.
         If Not fSeJaExisteTabela("ESO_S1200_REMUN_REC") Then
 
-            sTabela = "Criando ESO_S1200_REMUN_REC"
+            sProcesso = "Criando ESO_S1200_REMUN_REC"
 
             ' This CREATE leaves out dtPgto and MatrESocial. Labels 4 and 5 add them to new and
             ' old tables alike, so those ALTER steps must stay after this one.
@@ -242,7 +242,7 @@ Partial Module Pack1
             ' Runs both for the table created just above and for an older table without dtPgto.
             ' The index IX1_S1200RREC built at label 53 is on CodEmpresa and dtPgto, so this
             ' column has to exist before the rebuild.
-            sTabela = "Alterando ESO_S1200_REMUN_REC"
+            sProcesso = "Alterando ESO_S1200_REMUN_REC"
             sSQL = "ALTER TABLE ESO_S1200_REMUN_REC" & sInclui & sAbrePar
             ' Column additions pass 4 as the last fTpDado argument, where the CREATE statements
             ' pass 0. New ALTER steps should follow the same pattern.
@@ -256,7 +256,7 @@ Partial Module Pack1
 5:      If Not fSeJaExisteColuna("ESO_S1200_REMUN_REC", "MatrESocial") Then
             ' MatrESocial is added separately from dtPgto, so a table that already has one of them
             ' still gets the other.
-            sTabela = "Alterando ESO_S1200_REMUN_REC"
+            sProcesso = "Alterando ESO_S1200_REMUN_REC"
             sSQL = "ALTER TABLE ESO_S1200_REMUN_REC" & sInclui & sAbrePar
             sSQL = sSQL & "MatrESocial " & fTpDado(10, 30, False, 4)
             sSQL = sSQL & sFechaPar
@@ -270,7 +270,7 @@ Partial Module Pack1
             ' dropped together with its rows and recreated at label 7. The new layout includes
             ' that column, so the drop happens once. Removing the column from the CREATE would
             ' make every run drop the table.
-            sTabela = "Alterando ESO_S1200_REMUN_REC_ITENS"
+            sProcesso = "Alterando ESO_S1200_REMUN_REC_ITENS"
             sSQL = "DROP TABLE ESO_S1200_REMUN_REC_ITENS"
 
             p_nNivel.Push(7)
@@ -280,7 +280,7 @@ Partial Module Pack1
 
 7:      If Not fSeJaExisteTabela("ESO_S1200_REMUN_REC_ITENS") Then
 
-            sTabela = "Criando ESO_S1200_REMUN_REC_ITENS"
+            sProcesso = "Criando ESO_S1200_REMUN_REC_ITENS"
             ' Created here both on a first run and after the drop at label 6.
             sSQL = "CREATE " & mTableComplemento & " TABLE ESO_S1200_REMUN_REC_ITENS ("
             sSQL = sSQL & "DataGeracao " & fTpDado(8, 0, True, 0) 'Chave
@@ -320,7 +320,7 @@ Partial Module Pack1
 
 8:      If Not fSeJaExisteTabela("ESO_S1200_REMUN_REC_PENSAO") Then
 
-            sTabela = "Criando ESO_S1200_REMUN_REC_PENSAO"
+            sProcesso = "Criando ESO_S1200_REMUN_REC_PENSAO"
             ' Pension rows are keyed down to cpfBenef, so each beneficiary CPF appears once per
             ' receipt and ideChaveLocal.
             sSQL = "CREATE " & mTableComplemento & " TABLE ESO_S1200_REMUN_REC_PENSAO ("
@@ -359,7 +359,7 @@ Partial Module Pack1
 9:      If fSeJaExisteTabela("ESO_S1200_REMUN_REC_PLSAUOP") AndAlso Not fSeJaExisteColuna("ESO_S1200_REMUN_REC_PLSAUOP", "ideEstabLotTpInsc") Then
             ' Same one-time replacement as for ESO_S1200_REMUN_REC_ITENS. The tested column is
             ' part of the CREATE at label 10, so a table built by this code is never dropped here.
-            sTabela = "Alterando ESO_S1200_REMUN_REC_PLSAUOP"
+            sProcesso = "Alterando ESO_S1200_REMUN_REC_PLSAUOP"
             sSQL = "DROP TABLE ESO_S1200_REMUN_REC_PLSAUOP"
 
             p_nNivel.Push(10)
@@ -369,7 +369,7 @@ Partial Module Pack1
 
 10:     If Not fSeJaExisteTabela("ESO_S1200_REMUN_REC_PLSAUOP") Then
 
-            sTabela = "Criando ESO_S1200_REMUN_REC_PLSAUOP"
+            sProcesso = "Criando ESO_S1200_REMUN_REC_PLSAUOP"
             sSQL = "CREATE " & mTableComplemento & " TABLE ESO_S1200_REMUN_REC_PLSAUOP ("
             sSQL = sSQL & "DataGeracao " & fTpDado(8, 0, True, 0) 'Chave
             sSQL = sSQL & "HoraGeracao " & fTpDado(10, 8, True, 0) 'Chave
@@ -407,7 +407,7 @@ Partial Module Pack1
 11:     If fSeJaExisteTabela("ESO_S1200_REMUN_REC_PLSAUOPDP") AndAlso Not fSeJaExisteColuna("ESO_S1200_REMUN_REC_PLSAUOPDP", "ideEstabLotTpInsc") Then
             ' Same one-time replacement for ESO_S1200_REMUN_REC_PLSAUOPDP, which is rebuilt at
             ' label 12 with the tested column.
-            sTabela = "Alterando ESO_S1200_REMUN_REC_PLSAUOPDP"
+            sProcesso = "Alterando ESO_S1200_REMUN_REC_PLSAUOPDP"
             sSQL = "DROP TABLE ESO_S1200_REMUN_REC_PLSAUOPDP"
 
             p_nNivel.Push(12)
@@ -417,7 +417,7 @@ Partial Module Pack1
 
 12:     If Not fSeJaExisteTabela("ESO_S1200_REMUN_REC_PLSAUOPDP") Then
 
-            sTabela = "Criando ESO_S1200_REMUN_REC_PLSAUOPDP"
+            sProcesso = "Criando ESO_S1200_REMUN_REC_PLSAUOPDP"
             sSQL = "CREATE " & mTableComplemento & " TABLE ESO_S1200_REMUN_REC_PLSAUOPDP ("
             sSQL = sSQL & "DataGeracao " & fTpDado(8, 0, True, 0) 'Chave
             sSQL = sSQL & "HoraGeracao " & fTpDado(10, 8, True, 0) 'Chave
@@ -509,7 +509,7 @@ Partial Module Pack1
 
 17:     If Not fSeJaExisteTabela("ESO_S1200_REMUN_REC_PA") Then
 
-            sTabela = "Criando ESO_S1200_REMUN_REC_PA"
+            sProcesso = "Criando ESO_S1200_REMUN_REC_PA"
 
             ' The key uses ideChavePeriodo where the REC table uses ideRecPgto; here ideRecPgto is
             ' a plain column. dtPgto and MatrESocial are again left out and are added at labels 18
@@ -551,7 +551,7 @@ Partial Module Pack1
 18:     If Not fSeJaExisteColuna("ESO_S1200_REMUN_REC_PA", "dtPgto") Then
             ' The index IX1_S1200RRECPA rebuilt at label 55 covers this column, so it must be
             ' added before that point.
-            sTabela = "Alterando ESO_S1200_REMUN_REC_PA"
+            sProcesso = "Alterando ESO_S1200_REMUN_REC_PA"
             sSQL = "ALTER TABLE ESO_S1200_REMUN_REC_PA" & sInclui & sAbrePar
             sSQL = sSQL & "dtPgto " & fTpDado(8, 0, False, 4)
             sSQL = sSQL & sFechaPar
@@ -561,7 +561,7 @@ Partial Module Pack1
         End If
 
 19:     If Not fSeJaExisteColuna("ESO_S1200_REMUN_REC_PA", "MatrESocial") Then
-            sTabela = "Alterando ESO_S1200_REMUN_REC_PA"
+            sProcesso = "Alterando ESO_S1200_REMUN_REC_PA"
             sSQL = "ALTER TABLE ESO_S1200_REMUN_REC_PA" & sInclui & sAbrePar
             sSQL = sSQL & "MatrESocial " & fTpDado(10, 30, False, 4)
             sSQL = sSQL & sFechaPar
@@ -572,7 +572,7 @@ Partial Module Pack1
 
 20:     If Not fSeJaExisteTabela("ESO_S1200_REMUN_REC_ITENS_PA") Then
 
-            sTabela = "Criando ESO_S1200_REMUN_REC_ITENS_PA"
+            sProcesso = "Criando ESO_S1200_REMUN_REC_ITENS_PA"
 
             sSQL = "CREATE " & mTableComplemento & " TABLE ESO_S1200_REMUN_REC_ITENS_PA ("
             sSQL = sSQL & "DataGeracao " & fTpDado(8, 0, True, 0) 'Chave
@@ -613,7 +613,7 @@ Partial Module Pack1
 
 21:     If Not fSeJaExisteTabela("ESO_S1200_REMUN_REC_PENSAO_PA") Then
 
-            sTabela = "Criando ESO_S1200_REMUN_REC_PENSAO_PA"
+            sProcesso = "Criando ESO_S1200_REMUN_REC_PENSAO_PA"
             sSQL = "CREATE " & mTableComplemento & " TABLE ESO_S1200_REMUN_REC_PENSAO_PA ("
             sSQL = sSQL & "DataGeracao " & fTpDado(8, 0, True, 0) 'Chave
             sSQL = sSQL & "HoraGeracao " & fTpDado(10, 8, True, 0) 'Chave
@@ -677,7 +677,7 @@ Partial Module Pack1
 
 24:     If Not fSeJaExisteTabela("ESO_S1210_PAGTO_REND_TRAB") Then
 
-            sTabela = "Criando ESO_S1210_PAGTO_REND_TRAB"
+            sProcesso = "Criando ESO_S1210_PAGTO_REND_TRAB"
 
             ' Same worker key as ESO_S1200_REMUN.
             sSQL = "CREATE " & mTableComplemento & " TABLE ESO_S1210_PAGTO_REND_TRAB ("
@@ -728,7 +728,7 @@ Partial Module Pack1
 
 25:     If Not fSeJaExisteTabela("ESO_S1210_PAGTO_REND_TRAB_PAG") Then
 
-            sTabela = "Criando ESO_S1210_PAGTO_REND_TRAB_PAG"
+            sProcesso = "Criando ESO_S1210_PAGTO_REND_TRAB_PAG"
 
             sSQL = "CREATE " & mTableComplemento & " TABLE ESO_S1210_PAGTO_REND_TRAB_PAG ("
             sSQL = sSQL & "DataGeracao " & fTpDado(8, 0, True, 0) 'Chave
@@ -780,7 +780,7 @@ Partial Module Pack1
 
 26:     If Not fSeJaExisteTabela("ESO_S1202_RMRPPS") Then
 
-            sTabela = "Criando ESO_S1202_RMRPPS"
+            sProcesso = "Criando ESO_S1202_RMRPPS"
 
             ' Same shape as ESO_S1200_REMUN, without qtdDepSF and the infCompl columns.
             sSQL = "CREATE " & mTableComplemento & " TABLE ESO_S1202_RMRPPS ("
@@ -832,7 +832,7 @@ Partial Module Pack1
 
 27:     If Not fSeJaExisteTabela("ESO_S1202_RMRPPS_PROC_JUDICIAL") Then
 
-            sTabela = "Criando ESO_S1202_RMRPPS_PROC_JUDICIAL"
+            sProcesso = "Criando ESO_S1202_RMRPPS_PROC_JUDICIAL"
             sSQL = "CREATE " & mTableComplemento & " TABLE ESO_S1202_RMRPPS_PROC_JUDICIAL ("
             sSQL = sSQL & "DataGeracao " & fTpDado(8, 0, True, 0) 'Chave
             sSQL = sSQL & "HoraGeracao " & fTpDado(10, 8, True, 0) 'Chave
@@ -859,7 +859,7 @@ Partial Module Pack1
 
 28:     If Not fSeJaExisteTabela("ESO_S1202_RMRPPS_REC") Then
 
-            sTabela = "Criando ESO_S1202_RMRPPS_REC"
+            sProcesso = "Criando ESO_S1202_RMRPPS_REC"
 
             ' Like ESO_S1200_REMUN_REC without indSimples and grauExp. dtPgto and MatrESocial come
             ' from labels 29 and 30, which must stay after this CREATE.
@@ -894,7 +894,7 @@ Partial Module Pack1
         End If
 
 29:     If Not fSeJaExisteColuna("ESO_S1202_RMRPPS_REC", "dtPgto") Then
-            sTabela = "Alterando ESO_S1202_RMRPPS_REC"
+            sProcesso = "Alterando ESO_S1202_RMRPPS_REC"
             ' The index IX1_S1202RREC rebuilt at label 57 covers this column.
             sSQL = "ALTER TABLE ESO_S1202_RMRPPS_REC" & sInclui & sAbrePar
             sSQL = sSQL & "dtPgto " & fTpDado(8, 0, False, 4)
@@ -905,7 +905,7 @@ Partial Module Pack1
         End If
 
 30:     If Not fSeJaExisteColuna("ESO_S1202_RMRPPS_REC", "MatrESocial") Then
-            sTabela = "Alterando ESO_S1202_RMRPPS_REC"
+            sProcesso = "Alterando ESO_S1202_RMRPPS_REC"
             sSQL = "ALTER TABLE ESO_S1202_RMRPPS_REC" & sInclui & sAbrePar
             sSQL = sSQL & "MatrESocial " & fTpDado(10, 30, False, 4)
             sSQL = sSQL & sFechaPar
@@ -916,7 +916,7 @@ Partial Module Pack1
 
 31:     If Not fSeJaExisteTabela("ESO_S1202_RMRPPS_REC_ITENS") Then
 
-            sTabela = "Criando ESO_S1202_RMRPPS_REC_ITENS"
+            sProcesso = "Criando ESO_S1202_RMRPPS_REC_ITENS"
 
             sSQL = "CREATE " & mTableComplemento & " TABLE ESO_S1202_RMRPPS_REC_ITENS ("
             sSQL = sSQL & "DataGeracao " & fTpDado(8, 0, True, 0) 'Chave
@@ -952,7 +952,7 @@ Partial Module Pack1
 
 32:     If Not fSeJaExisteTabela("ESO_S1202_RMRPPS_REC_PENSAO") Then
 
-            sTabela = "Criando ESO_S1202_RMRPPS_REC_PENSAO"
+            sProcesso = "Criando ESO_S1202_RMRPPS_REC_PENSAO"
             sSQL = "CREATE " & mTableComplemento & " TABLE ESO_S1202_RMRPPS_REC_PENSAO ("
             sSQL = sSQL & "DataGeracao " & fTpDado(8, 0, True, 0) 'Chave
             sSQL = sSQL & "HoraGeracao " & fTpDado(10, 8, True, 0) 'Chave
@@ -984,7 +984,7 @@ Partial Module Pack1
 
 33:     If Not fSeJaExisteTabela("ESO_S1202_RMRPPS_REC_PLSAUOP") Then
 
-            sTabela = "Criando ESO_S1202_RMRPPS_REC_PLSAUOP"
+            sProcesso = "Criando ESO_S1202_RMRPPS_REC_PLSAUOP"
             sSQL = "CREATE " & mTableComplemento & " TABLE ESO_S1202_RMRPPS_REC_PLSAUOP ("
             sSQL = sSQL & "DataGeracao " & fTpDado(8, 0, True, 0) 'Chave
             sSQL = sSQL & "HoraGeracao " & fTpDado(10, 8, True, 0) 'Chave
@@ -1016,7 +1016,7 @@ Partial Module Pack1
 
 34:     If Not fSeJaExisteTabela("ESO_S1202_RMRPPS_REC_PLSAUOPDP") Then
 
-            sTabela = "Criando ESO_S1202_RMRPPS_REC_PLSAUOPDP"
+            sProcesso = "Criando ESO_S1202_RMRPPS_REC_PLSAUOPDP"
             sSQL = "CREATE " & mTableComplemento & " TABLE ESO_S1202_RMRPPS_REC_PLSAUOPDP ("
             sSQL = sSQL & "DataGeracao " & fTpDado(8, 0, True, 0) 'Chave
             sSQL = sSQL & "HoraGeracao " & fTpDado(10, 8, True, 0) 'Chave
@@ -1096,7 +1096,7 @@ Partial Module Pack1
 
 39:     If Not fSeJaExisteTabela("ESO_S1202_RMRPPS_REC_PA") Then
 
-            sTabela = "Criando ESO_S1202_RMRPPS_REC_PA"
+            sProcesso = "Criando ESO_S1202_RMRPPS_REC_PA"
 
             sSQL = "CREATE " & mTableComplemento & " TABLE ESO_S1202_RMRPPS_REC_PA ("
             sSQL = sSQL & "DataGeracao " & fTpDado(8, 0, True, 0) 'Chave
@@ -1129,7 +1129,7 @@ Partial Module Pack1
         End If
 
 40:     If Not fSeJaExisteColuna("ESO_S1202_RMRPPS_REC_PA", "dtPgto") Then
-            sTabela = "Alterando ESO_S1202_RMRPPS_REC_PA"
+            sProcesso = "Alterando ESO_S1202_RMRPPS_REC_PA"
             ' The index IX1_S1202RRECPA rebuilt at label 59 covers this column.
             sSQL = "ALTER TABLE ESO_S1202_RMRPPS_REC_PA" & sInclui & sAbrePar
             sSQL = sSQL & "dtPgto " & fTpDado(8, 0, False, 4)
@@ -1140,7 +1140,7 @@ Partial Module Pack1
         End If
 
 41:     If Not fSeJaExisteColuna("ESO_S1202_RMRPPS_REC_PA", "MatrESocial") Then
-            sTabela = "Alterando ESO_S1202_RMRPPS_REC_PA"
+            sProcesso = "Alterando ESO_S1202_RMRPPS_REC_PA"
             sSQL = "ALTER TABLE ESO_S1202_RMRPPS_REC_PA" & sInclui & sAbrePar
             sSQL = sSQL & "MatrESocial " & fTpDado(10, 30, False, 4)
             sSQL = sSQL & sFechaPar
@@ -1151,7 +1151,7 @@ Partial Module Pack1
 
 42:     If Not fSeJaExisteTabela("ESO_S1202_RMRPPS_REC_ITENS_PA") Then
 
-            sTabela = "Criando ESO_S1202_RMRPPS_REC_ITENS_PA"
+            sProcesso = "Criando ESO_S1202_RMRPPS_REC_ITENS_PA"
 
             sSQL = "CREATE " & mTableComplemento & " TABLE ESO_S1202_RMRPPS_REC_ITENS_PA ("
             sSQL = sSQL & "DataGeracao " & fTpDado(8, 0, True, 0) 'Chave
@@ -1187,7 +1187,7 @@ Partial Module Pack1
 
 43:     If Not fSeJaExisteTabela("ESO_S1202_RMRPPS_REC_PENSAO_PA") Then
 
-            sTabela = "Criando ESO_S1202_RMRPPS_REC_PENSAO_PA"
+            sProcesso = "Criando ESO_S1202_RMRPPS_REC_PENSAO_PA"
             sSQL = "CREATE " & mTableComplemento & " TABLE ESO_S1202_RMRPPS_REC_PENSAO_PA ("
             sSQL = sSQL & "DataGeracao " & fTpDado(8, 0, True, 0) 'Chave
             sSQL = sSQL & "HoraGeracao " & fTpDado(10, 8, True, 0) 'Chave
@@ -1220,7 +1220,7 @@ Partial Module Pack1
 
 44:     If Not fSeJaExisteTabela("ESO_S1270_CAD_TRAB_AVUL_NP") Then
 
-            sTabela = "Criando ESO_S1270_CAD_TRAB_AVUL_NP"
+            sProcesso = "Criando ESO_S1270_CAD_TRAB_AVUL_NP"
             ' From here the key uses NroFilial instead of a worker column. NroFilial is a key
             ' column in these tables, while in the worker tables it is a plain column.
             sSQL = "CREATE " & mTableComplemento & " TABLE ESO_S1270_CAD_TRAB_AVUL_NP ("
@@ -1272,7 +1272,7 @@ Partial Module Pack1
 
 45:     If Not fSeJaExisteTabela("ESO_S1280_INFO_COMPL_PERIODIC") Then
 
-            sTabela = "Criando ESO_S1280_INFO_COMPL_PERIODIC"
+            sProcesso = "Criando ESO_S1280_INFO_COMPL_PERIODIC"
 
             sSQL = "CREATE " & mTableComplemento & " TABLE ESO_S1280_INFO_COMPL_PERIODIC ("
             sSQL = sSQL & "DataGeracao " & fTpDado(8, 0, True, 0) 'Chave
@@ -1323,7 +1323,7 @@ Partial Module Pack1
 
 46:     If Not fSeJaExisteTabela("ESO_S1300_CONTR_SIND_PATRON") Then
 
-            sTabela = "Criando ESO_S1300_CONTR_SIND_PATRON"
+            sProcesso = "Criando ESO_S1300_CONTR_SIND_PATRON"
 
             sSQL = "CREATE " & mTableComplemento & " TABLE ESO_S1300_CONTR_SIND_PATRON ("
             sSQL = sSQL & "DataGeracao " & fTpDado(8, 0, True, 0) 'Chave
@@ -1369,7 +1369,7 @@ Partial Module Pack1
 
 47:     If Not fSeJaExisteTabela("ESO_S1298_REABERTURA_EVENTO") Then
 
-            sTabela = "Criando ESO_S1298_REABERTURA_EVENTO"
+            sProcesso = "Criando ESO_S1298_REABERTURA_EVENTO"
 
             ' Reopening and closing events hold one row per branch per generation.
             sSQL = "CREATE " & mTableComplemento & " TABLE ESO_S1298_REABERTURA_EVENTO ("
@@ -1412,7 +1412,7 @@ Partial Module Pack1
 
 48:     If Not fSeJaExisteTabela("ESO_S1299_FECHAMENTO_EVENTO") Then
 
-            sTabela = "Criando ESO_S1299_FECHAMENTO_EVENTO"
+            sProcesso = "Criando ESO_S1299_FECHAMENTO_EVENTO"
 
             sSQL = "CREATE " & mTableComplemento & " TABLE ESO_S1299_FECHAMENTO_EVENTO ("
             sSQL = sSQL & "DataGeracao " & fTpDado(8, 0, True, 0) 'Chave
@@ -1469,7 +1469,7 @@ Partial Module Pack1
 
 49:     If Not fSeJaExisteTabela("ESO_S1220_PAGTO_BENEF_NI") Then
 
-            sTabela = "Criando ESO_S1220_PAGTO_BENEF_NI"
+            sProcesso = "Criando ESO_S1220_PAGTO_BENEF_NI"
 
             sSQL = "CREATE " & mTableComplemento & " TABLE ESO_S1220_PAGTO_BENEF_NI ("
             sSQL = sSQL & "DataGeracao " & fTpDado(8, 0, True, 0) 'Chave
@@ -1685,7 +1685,7 @@ Partial Module Pack1
 
             ' Keyed by chvIdentificacao instead of cpfTrab, which is an ordinary column in this
             ' table.
-            sTabela = "Criando ESO_S2299_REMUN"
+            sProcesso = "Criando ESO_S2299_REMUN"
             sSQL = "CREATE " & mTableComplemento & " TABLE ESO_S2299_REMUN ("
             sSQL = sSQL & "DataGeracao  " & fTpDado(8, 0, True, 0) 'Chave
             sSQL = sSQL & "HoraGeracao " & fTpDado(10, 8, True, 0) 'Chave
@@ -1743,7 +1743,7 @@ Partial Module Pack1
 
 61:     If Not fSeJaExisteTabela("ESO_S2299_REMUN_PROC_JUDICIAL") Then
 
-            sTabela = "Criando ESO_S2299_REMUN_PROC_JUDICIAL"
+            sProcesso = "Criando ESO_S2299_REMUN_PROC_JUDICIAL"
             sSQL = "CREATE " & mTableComplemento & " TABLE ESO_S2299_REMUN_PROC_JUDICIAL ("
             sSQL = sSQL & "DataGeracao " & fTpDado(8, 0, True, 0) 'Chave
             sSQL = sSQL & "HoraGeracao " & fTpDado(10, 8, True, 0) 'Chave
@@ -1770,7 +1770,7 @@ Partial Module Pack1
 
 62:     If Not fSeJaExisteTabela("ESO_S2299_REMUN_REC") Then
 
-            sTabela = "Criando ESO_S2299_REMUN_REC"
+            sProcesso = "Criando ESO_S2299_REMUN_REC"
 
             sSQL = "CREATE " & mTableComplemento & " TABLE ESO_S2299_REMUN_REC ("
             sSQL = sSQL & "DataGeracao " & fTpDado(8, 0, True, 0) 'Chave
@@ -1801,7 +1801,7 @@ Partial Module Pack1
 
 63:     If Not fSeJaExisteTabela("ESO_S2299_REMUN_REC_ITENS") Then
 
-            sTabela = "Criando ESO_S2299_REMUN_REC_ITENS"
+            sProcesso = "Criando ESO_S2299_REMUN_REC_ITENS"
             sSQL = "CREATE " & mTableComplemento & " TABLE ESO_S2299_REMUN_REC_ITENS ("
             sSQL = sSQL & "DataGeracao " & fTpDado(8, 0, True, 0) 'Chave
             sSQL = sSQL & "HoraGeracao " & fTpDado(10, 8, True, 0) 'Chave
@@ -1868,7 +1868,7 @@ Partial Module Pack1
 
 67:     If Not fSeJaExisteTabela("ESO_S2399_REMUN") Then
 
-            sTabela = "Criando ESO_S2399_REMUN"
+            sProcesso = "Criando ESO_S2399_REMUN"
             sSQL = "CREATE " & mTableComplemento & " TABLE ESO_S2399_REMUN ("
             sSQL = sSQL & "DataGeracao  " & fTpDado(8, 0, True, 0) 'Chave
             sSQL = sSQL & "HoraGeracao " & fTpDado(10, 8, True, 0) 'Chave
@@ -1917,7 +1917,7 @@ Partial Module Pack1
 
 68:     If Not fSeJaExisteTabela("ESO_S2399_REMUN_REC") Then
 
-            sTabela = "Criando ESO_S2399_REMUN_REC"
+            sProcesso = "Criando ESO_S2399_REMUN_REC"
 
             sSQL = "CREATE " & mTableComplemento & " TABLE ESO_S2399_REMUN_REC ("
             sSQL = sSQL & "DataGeracao " & fTpDado(8, 0, True, 0) 'Chave
@@ -1947,7 +1947,7 @@ Partial Module Pack1
 
 69:     If Not fSeJaExisteTabela("ESO_S2399_REMUN_REC_ITENS") Then
 
-            sTabela = "Criando ESO_S2399_REMUN_REC_ITENS"
+            sProcesso = "Criando ESO_S2399_REMUN_REC_ITENS"
 
             sSQL = "CREATE " & mTableComplemento & " TABLE ESO_S2399_REMUN_REC_ITENS ("
             sSQL = sSQL & "DataGeracao " & fTpDado(8, 0, True, 0) 'Chave
@@ -1985,9 +1985,9 @@ Partial Module Pack1
         ' reached through the pop instead.
         GoTo FimProcesso
 
-' The message carries the error, the step text from sTabela and the full statement, so the user
+' The message carries the error, the step text from sProcesso and the full statement, so the user
 ' can see which DDL failed.
-Sair:   sMsg = "(" & Err.Number & ")-" & Err.Description & vbNewLine & "Processo: " & sTabela & vbNewLine & sSQL
+Sair:   sMsg = "(" & Err.Number & ")-" & Err.Description & vbNewLine & "Processo: " & sProcesso & vbNewLine & sSQL
 
         ' Yes resumes at the statement after the one that raised the error. If that was the
         ' Execute in ExecutarSQL, the rest of that block still runs: the progress count and the
@@ -2023,7 +2023,7 @@ ExecutarSQL:
         ' nCont counts statements executed in this run. Steps skipped because the schema is
         ' already current do not add to it.
         nCont = nCont + 1
-        nPosSupres = oProg.CR_SetProgresso(sTabela, nCont * nIt)
+        nPosSupres = oProg.CR_SetProgresso(sProcesso, nCont * nIt)
         DoEvents6()
 
 ContinuarProximo:

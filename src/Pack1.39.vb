@@ -4,7 +4,7 @@ Imports VBLibrary.VB6Methods
 Partial Module Pack1
     ''' <summary>
     ''' Runs each schema change as a separate step. A step builds Stm, pushes a numeric token onto
-    ''' Tabelas, and jumps to Continua. Continua executes the statement, updates progress, pops the
+    ''' Pilha, and jumps to Continua. Continua executes the statement, updates progress, pops the
     ''' token and jumps to the next step. Steps whose check finds the change already done fall
     ''' through to the next label without executing anything, so the function can be run again on an
     ''' already upgraded database. Returns "" on success, or the error text if the user stops at an
@@ -19,7 +19,7 @@ Partial Module Pack1
         Dim MsgErro As String = ""
         ' Holds the token of the step to resume after Continua runs a statement. It never holds
         ' more than one entry at a time.
-        Dim Tabelas As New Stack(Of Integer)
+        Dim Pilha As New Stack(Of Integer)
         ' IncIndice starts at 10 and grows by one per executed statement. Skipped steps do not
         ' advance it.
         Dim IncIndice As Short = 10, TFinal As Double
@@ -67,7 +67,7 @@ Partial Module Pack1
             ' the user chooses to continue. Resume Next then carries on through Continua, pops
             ' this token and moves to the next step. Every step must push its own token before
             ' going to AtualizaBanco.
-            Tabelas.Push(1)
+            Pilha.Push(1)
             GoTo AtualizaBanco
         End If
         Label0:
@@ -91,7 +91,7 @@ Partial Module Pack1
             Else
                 Stm = Stm & ")"
             End If
-            Tabelas.Push(2)
+            Pilha.Push(2)
             GoTo AtualizaBanco
         End If
         Label1:
@@ -115,7 +115,7 @@ Partial Module Pack1
             Else
                 Stm = Stm & ")"
             End If
-            Tabelas.Push(3)
+            Pilha.Push(3)
             GoTo AtualizaBanco
         End If
         Label2:
@@ -140,7 +140,7 @@ Partial Module Pack1
             Else
                 Stm = Stm & ")"
             End If
-            Tabelas.Push(4)
+            Pilha.Push(4)
             GoTo AtualizaBanco
         End If
 
@@ -162,7 +162,7 @@ Partial Module Pack1
             Else
                 Stm = Stm & ")"
             End If
-            Tabelas.Push(5)
+            Pilha.Push(5)
             GoTo AtualizaBanco
         End If
 
@@ -175,7 +175,7 @@ Partial Module Pack1
         Stm = "ALTER TABLE CARACTERISTICA_DETALHE" & mAltera & mAbrePar
         Stm = Stm & "cadDenominacao " & fTpDado(10, 250, False, 2)
         Stm = Stm & mFechaPar
-        Tabelas.Push(6)
+        Pilha.Push(6)
         GoTo AtualizaBanco
 
 
@@ -194,7 +194,7 @@ Partial Module Pack1
             ' when adding, removing or reordering columns.
             Stm = Stm & "rubESObservacao " & fTpDado(10, 255, False, 4)
             Stm = Stm & mFechaPar
-            Tabelas.Push(7)
+            Pilha.Push(7)
             GoTo AtualizaBanco
         End If
         Label6:
@@ -209,7 +209,7 @@ Partial Module Pack1
             Stm = Stm & "ESdtLei " & fTpDado(8, 0, False, 3)
             Stm = Stm & "ESsitCargo " & fTpDado(3, 0, False, 4)
             Stm = Stm & mFechaPar
-            Tabelas.Push(8)
+            Pilha.Push(8)
             GoTo AtualizaBanco
         End If
         Label7:
@@ -220,7 +220,7 @@ Partial Module Pack1
             Stm = Stm & "ESdurJornada " & fTpDado(3, 0, False, 3)
             Stm = Stm & "EStpRegJor " & fTpDado(3, 0, False, 4)
             Stm = Stm & mFechaPar
-            Tabelas.Push(9)
+            Pilha.Push(9)
             GoTo AtualizaBanco
         End If
         Label8:
@@ -265,7 +265,7 @@ Partial Module Pack1
             Stm = Stm & "ESTipoIntervalo9 " & fTpDado(3, 0, False, 3)
             Stm = Stm & "ESTipoIntervalo10 " & fTpDado(3, 0, False, 4)
             Stm = Stm & mFechaPar
-            Tabelas.Push(10)
+            Pilha.Push(10)
             GoTo AtualizaBanco
         End If
         Label9:
@@ -274,7 +274,7 @@ Partial Module Pack1
             Stm = "ALTER TABLE LOTACAO" & mInclui & mAbrePar
             Stm = Stm & "lotCodLotacaoReduzido " & fTpDado(10, 17, False, 4)
             Stm = Stm & mFechaPar
-            Tabelas.Push(11)
+            Pilha.Push(11)
             GoTo AtualizaBanco
         Else
             ' If the column already exists, the jump skips Label10, so fTrasfColLotacaoReduzido
@@ -296,7 +296,7 @@ Partial Module Pack1
             Stm = Stm & "srsCodAgenteInsPerPen " & fTpDado(10, 10, False, 3)
             Stm = Stm & "srsCodAgenteAposEsp " & fTpDado(10, 10, False, 4)
             Stm = Stm & mFechaPar
-            Tabelas.Push(12)
+            Pilha.Push(12)
             GoTo AtualizaBanco
         End If
         Label13:
@@ -308,7 +308,7 @@ Partial Module Pack1
             Stm = Stm & "slrGerLocalAmbiente " & fTpDado(3, 0, False, 3)
             Stm = Stm & "slrGerCodGpsVinculada " & fTpDado(3, 0, False, 4)
             Stm = Stm & mFechaPar
-            Tabelas.Push(13)
+            Pilha.Push(13)
             GoTo AtualizaBanco
         End If
         Label17:
@@ -317,7 +317,7 @@ Partial Module Pack1
             Stm = "ALTER TABLE PESSOA_PESS" & mInclui & mAbrePar
             Stm = Stm & "pesESResidExterior " & fTpDado(3, 0, False, 4)
             Stm = Stm & mFechaPar
-            Tabelas.Push(14)
+            Pilha.Push(14)
             GoTo AtualizaBanco
         End If
         Label18:
@@ -326,7 +326,7 @@ Partial Module Pack1
             Stm = "ALTER TABLE TIPO_DEPEND" & mInclui & mAbrePar
             Stm = Stm & "tdpTipoDepDIRFESocial " & fTpDado(10, 2, False, 4)
             Stm = Stm & mFechaPar
-            Tabelas.Push(15)
+            Pilha.Push(15)
             GoTo AtualizaBanco
         End If
         Label23:
@@ -352,7 +352,7 @@ Partial Module Pack1
             Else
                 Stm = Stm & ")"
             End If
-            Tabelas.Push(16)
+            Pilha.Push(16)
             GoTo AtualizaBanco
         End If
 
@@ -363,7 +363,7 @@ Partial Module Pack1
         If fSeJaExisteTabela("ESO_GPS_AQS_PRODUCAO") AndAlso Not fSeJaExisteColuna("ESO_GPS_AQS_PRODUCAO", "espVrCPNRet") Then
             'Refazendo a tabela incluindo os campos notificado e retido
             Stm = "DROP TABLE ESO_GPS_AQS_PRODUCAO"
-            Tabelas.Push(17)
+            Pilha.Push(17)
             GoTo AtualizaBanco
         End If
 
@@ -400,7 +400,7 @@ Partial Module Pack1
             Else
                 Stm = Stm & ")"
             End If
-            Tabelas.Push(18)
+            Pilha.Push(18)
             GoTo AtualizaBanco
         End If
 
@@ -410,7 +410,7 @@ Partial Module Pack1
         If fSeJaExisteTabela("ESO_GPS_COM_PRODUCAO") AndAlso Not fSeJaExisteColuna("ESO_GPS_COM_PRODUCAO", "espNrProcJud") Then
             'Refazendo a tabela incluindo os campos de processos judiciais
             Stm = "DROP TABLE ESO_GPS_COM_PRODUCAO"
-            Tabelas.Push(19)
+            Pilha.Push(19)
             GoTo AtualizaBanco
         End If
 
@@ -440,7 +440,7 @@ Partial Module Pack1
             Else
                 Stm = Stm & ")"
             End If
-            Tabelas.Push(20)
+            Pilha.Push(20)
             GoTo AtualizaBanco
         End If
 
@@ -449,224 +449,224 @@ Partial Module Pack1
         ' do not set Processo, so progress and error text show the previous step's Processo value.
         If fSeJaExisteTabela("ESO_GPS_COMPLEMENTO") Then
             Stm = "DROP TABLE ESO_GPS_COMPLEMENTO"
-            Tabelas.Push(21)
+            Pilha.Push(21)
             GoTo AtualizaBanco
         End If
 
         Label3B:
         If fSeJaExisteTabela("ESO_GPS_ESPETAC_DESP_DESP_MO") Then
             Stm = "DROP TABLE ESO_GPS_ESPETAC_DESP_DESP_MO"
-            Tabelas.Push(22)
+            Pilha.Push(22)
             GoTo AtualizaBanco
         End If
 
         Label3C:
         If fSeJaExisteTabela("ESO_GPS_ESPETAC_DESP_DESPESAS") Then
             Stm = "DROP TABLE ESO_GPS_ESPETAC_DESP_DESPESAS"
-            Tabelas.Push(23)
+            Pilha.Push(23)
             GoTo AtualizaBanco
         End If
 
         Label3D:
         If fSeJaExisteTabela("ESO_GPS_ESPETAC_DESP_INGRESSOS") Then
             Stm = "DROP TABLE ESO_GPS_ESPETAC_DESP_INGRESSOS"
-            Tabelas.Push(24)
+            Pilha.Push(24)
             GoTo AtualizaBanco
         End If
 
         Label3E:
         If fSeJaExisteTabela("ESO_GPS_ESPETAC_DESP_OUTR_REC") Then
             Stm = "DROP TABLE ESO_GPS_ESPETAC_DESP_OUTR_REC"
-            Tabelas.Push(25)
+            Pilha.Push(25)
             GoTo AtualizaBanco
         End If
 
         Label3F:
         If fSeJaExisteTabela("ESO_GPS_ESPETAC_DESP_REC_INGR") Then
             Stm = "DROP TABLE ESO_GPS_ESPETAC_DESP_REC_INGR"
-            Tabelas.Push(26)
+            Pilha.Push(26)
             GoTo AtualizaBanco
         End If
 
         Label3G:
         If fSeJaExisteTabela("ESO_GPS_ESPETAC_DESPORT") Then
             Stm = "DROP TABLE ESO_GPS_ESPETAC_DESPORT"
-            Tabelas.Push(27)
+            Pilha.Push(27)
             GoTo AtualizaBanco
         End If
 
         Label3H:
         If fSeJaExisteTabela("ESO_GPS_REC_REC_CLUBE") Then
             Stm = "DROP TABLE ESO_GPS_REC_REC_CLUBE"
-            Tabelas.Push(28)
+            Pilha.Push(28)
             GoTo AtualizaBanco
         End If
 
         Label3I:
         If fSeJaExisteTabela("ESO_GPS_REC_REP_CLUBE") Then
             Stm = "DROP TABLE ESO_GPS_REC_REP_CLUBE"
-            Tabelas.Push(29)
+            Pilha.Push(29)
             GoTo AtualizaBanco
         End If
 
         Label3J:
         If fSeJaExisteTabela("ESO_GPS_SERV_PREST_COOP") Then
             Stm = "DROP TABLE ESO_GPS_SERV_PREST_COOP"
-            Tabelas.Push(30)
+            Pilha.Push(30)
             GoTo AtualizaBanco
         End If
 
         Label3K:
         If fSeJaExisteTabela("ESO_GPS_SERV_PRESTADOS") Then
             Stm = "DROP TABLE ESO_GPS_SERV_PRESTADOS"
-            Tabelas.Push(31)
+            Pilha.Push(31)
             GoTo AtualizaBanco
         End If
 
         Label3L:
         If fSeJaExisteTabela("ESO_GPS_SERV_PRESTADOS_ITEM_NF") Then
             Stm = "DROP TABLE ESO_GPS_SERV_PRESTADOS_ITEM_NF"
-            Tabelas.Push(32)
+            Pilha.Push(32)
             GoTo AtualizaBanco
         End If
 
         Label3M:
         If fSeJaExisteTabela("ESO_GPS_SERV_TOM_COOP") Then
             Stm = "DROP TABLE ESO_GPS_SERV_TOM_COOP"
-            Tabelas.Push(33)
+            Pilha.Push(33)
             GoTo AtualizaBanco
         End If
 
         Label3N:
         If fSeJaExisteTabela("ESO_GPS_SERV_TOMADOS") Then
             Stm = "DROP TABLE ESO_GPS_SERV_TOMADOS"
-            Tabelas.Push(34)
+            Pilha.Push(34)
             GoTo AtualizaBanco
         End If
 
         Label3O:
         If fSeJaExisteTabela("ESO_GPS_SERV_TOMADOS_ITEM_NF") Then
             Stm = "DROP TABLE ESO_GPS_SERV_TOMADOS_ITEM_NF"
-            Tabelas.Push(35)
+            Pilha.Push(35)
             GoTo AtualizaBanco
         End If
 
         Label3P:
         If fSeJaExisteTabela("ESO_S1060_TAB_ESTABELECIMENTO") Then
             Stm = "DROP TABLE ESO_S1060_TAB_ESTABELECIMENTO"
-            Tabelas.Push(36)
+            Pilha.Push(36)
             GoTo AtualizaBanco
         End If
 
         Label3Q:
         If fSeJaExisteTabela("ESO_S1100_MENSAL_ABERTURA") Then
             Stm = "DROP TABLE ESO_S1100_MENSAL_ABERTURA"
-            Tabelas.Push(37)
+            Pilha.Push(37)
             GoTo AtualizaBanco
         End If
 
         Label3R:
         If fSeJaExisteTabela("ESO_S1310_MENSAL_SERV_TOM") Then
             Stm = "DROP TABLE ESO_S1310_MENSAL_SERV_TOM"
-            Tabelas.Push(38)
+            Pilha.Push(38)
             GoTo AtualizaBanco
         End If
 
         Label3S:
         If fSeJaExisteTabela("ESO_S1310_MENSAL_SERV_TOM_NF") Then
             Stm = "DROP TABLE ESO_S1310_MENSAL_SERV_TOM_NF"
-            Tabelas.Push(39)
+            Pilha.Push(39)
             GoTo AtualizaBanco
         End If
 
         Label3T:
         If fSeJaExisteTabela("ESO_S1320_MENSAL_SERV_PREST") Then
             Stm = "DROP TABLE ESO_S1320_MENSAL_SERV_PREST"
-            Tabelas.Push(40)
+            Pilha.Push(40)
             GoTo AtualizaBanco
         End If
 
         Label3U:
         If fSeJaExisteTabela("ESO_S1320_MENSAL_SERV_PREST_NF") Then
             Stm = "DROP TABLE ESO_S1320_MENSAL_SERV_PREST_NF"
-            Tabelas.Push(41)
+            Pilha.Push(41)
             GoTo AtualizaBanco
         End If
 
         Label4A:
         If fSeJaExisteTabela("ESO_S1330_MENSAL_SERV_TOM_COOP") Then
             Stm = "DROP TABLE ESO_S1330_MENSAL_SERV_TOM_COOP"
-            Tabelas.Push(42)
+            Pilha.Push(42)
             GoTo AtualizaBanco
         End If
 
         Label4B:
         If fSeJaExisteTabela("ESO_S1340_MENSAL_SRV_PRST_COOP") Then
             Stm = "DROP TABLE ESO_S1340_MENSAL_SRV_PRST_COOP"
-            Tabelas.Push(43)
+            Pilha.Push(43)
             GoTo AtualizaBanco
         End If
 
         Label4C:
         If fSeJaExisteTabela("ESO_S1370_MENSAL_RECURSO_CLUBE") Then
             Stm = "DROP TABLE ESO_S1370_MENSAL_RECURSO_CLUBE"
-            Tabelas.Push(44)
+            Pilha.Push(44)
             GoTo AtualizaBanco
         End If
 
         Label4D:
         If fSeJaExisteTabela("ESO_S1380_MENSAL_INF_DESON") Then
             Stm = "DROP TABLE ESO_S1380_MENSAL_INF_DESON"
-            Tabelas.Push(45)
+            Pilha.Push(45)
             GoTo AtualizaBanco
         End If
 
         Label4E:
         If fSeJaExisteTabela("ESO_S1390_MENSAL_ATIV_CONC") Then
             Stm = "DROP TABLE ESO_S1390_MENSAL_ATIV_CONC"
-            Tabelas.Push(46)
+            Pilha.Push(46)
             GoTo AtualizaBanco
         End If
 
         Label4F:
         If fSeJaExisteTabela("ESO_S1800_ESP_DESPOR_DESP_MO") Then
             Stm = "DROP TABLE ESO_S1800_ESP_DESPOR_DESP_MO"
-            Tabelas.Push(47)
+            Pilha.Push(47)
             GoTo AtualizaBanco
         End If
 
         Label4G:
         If fSeJaExisteTabela("ESO_S1800_ESP_DESPOR_DESPESAS") Then
             Stm = "DROP TABLE ESO_S1800_ESP_DESPOR_DESPESAS"
-            Tabelas.Push(48)
+            Pilha.Push(48)
             GoTo AtualizaBanco
         End If
 
         Label4H:
         If fSeJaExisteTabela("ESO_S1800_ESP_DESPOR_INGRESSOS") Then
             Stm = "DROP TABLE ESO_S1800_ESP_DESPOR_INGRESSOS"
-            Tabelas.Push(49)
+            Pilha.Push(49)
             GoTo AtualizaBanco
         End If
 
         Label4I:
         If fSeJaExisteTabela("ESO_S1800_ESP_DESPOR_OUTR_REC") Then
             Stm = "DROP TABLE ESO_S1800_ESP_DESPOR_OUTR_REC"
-            Tabelas.Push(50)
+            Pilha.Push(50)
             GoTo AtualizaBanco
         End If
 
         Label4J:
         If fSeJaExisteTabela("ESO_S1800_ESP_DESPOR_REC_INGR") Then
             Stm = "DROP TABLE ESO_S1800_ESP_DESPOR_REC_INGR"
-            Tabelas.Push(51)
+            Pilha.Push(51)
             GoTo AtualizaBanco
         End If
 
         Label4K:
         If fSeJaExisteTabela("ESO_S1800_ESP_DESPORTIVO") Then
             Stm = "DROP TABLE ESO_S1800_ESP_DESPORTIVO"
-            Tabelas.Push(52)
+            Pilha.Push(52)
             GoTo AtualizaBanco
         End If
 
@@ -692,7 +692,7 @@ Partial Module Pack1
             Else
                 Stm = Stm & ")"
             End If
-            Tabelas.Push(53)
+            Pilha.Push(53)
             GoTo AtualizaBanco
         End If
 
@@ -712,7 +712,7 @@ Partial Module Pack1
             Stm = "ALTER TABLE GRATIF_VALOR" & mInclui & mAbrePar
             Stm = Stm & "gvlIdFuncaoConfESocial " & fTpDado(3, 2, False, 4)
             Stm = Stm & mFechaPar
-            Tabelas.Push(54)
+            Pilha.Push(54)
             GoTo AtualizaBanco
         End If
 
@@ -724,7 +724,7 @@ Partial Module Pack1
             Stm = Stm & "pfiESCNHDtPrimHabilitacao " & fTpDado(8, 0, False, 3)
             Stm = Stm & "pfiESEstrClassifCond " & fTpDado(3, 0, False, 4)
             Stm = Stm & mFechaPar
-            Tabelas.Push(55)
+            Pilha.Push(55)
             GoTo AtualizaBanco
         End If
 
@@ -736,7 +736,7 @@ Partial Module Pack1
             Stm = Stm & "depESDepPrevidPermanente " & fTpDado(3, 0, False, 3)
             Stm = Stm & "depESDepPrevidIdadeLim " & fTpDado(3, 0, False, 4)
             Stm = Stm & mFechaPar
-            Tabelas.Push(56)
+            Pilha.Push(56)
             GoTo AtualizaBanco
         End If
 
@@ -747,7 +747,7 @@ Partial Module Pack1
             Stm = Stm & "liaESCodSindReprCateg " & fTpDado(10, 3, False, 3)
             Stm = Stm & "liaESReintIndPagtoJuizo " & fTpDado(3, 0, False, 4)
             Stm = Stm & mFechaPar
-            Tabelas.Push(57)
+            Pilha.Push(57)
             GoTo AtualizaBanco
         End If
 
@@ -764,7 +764,7 @@ Partial Module Pack1
             Stm = Stm & "pffESDtExercicio " & fTpDado(8, 0, False, 3)
             Stm = Stm & "pffESCECategOrigem " & fTpDado(10, 3, False, 4)
             Stm = Stm & mFechaPar
-            Tabelas.Push(58)
+            Pilha.Push(58)
             GoTo AtualizaBanco
         End If
 
@@ -774,7 +774,7 @@ Partial Module Pack1
             Stm = "ALTER TABLE SELECAO_RESCISAO" & mInclui & mAbrePar
             Stm = Stm & "rscESDtFimQuarentena " & fTpDado(8, 0, False, 4)
             Stm = Stm & mFechaPar
-            Tabelas.Push(59)
+            Pilha.Push(59)
             GoTo AtualizaBanco
         End If
 
@@ -789,7 +789,7 @@ Partial Module Pack1
             Stm = Stm & "hacESObservacaoCAT " & fTpDado(10, 255, False, 3)
             Stm = Stm & "hacESLateralidade " & fTpDado(3, 0, False, 4)
             Stm = Stm & mFechaPar
-            Tabelas.Push(60)
+            Pilha.Push(60)
             GoTo AtualizaBanco
         End If
 
@@ -801,7 +801,7 @@ Partial Module Pack1
             Stm = Stm & "cslCNESTelefone " & fTpDado(10, 100, False, 3)
             Stm = Stm & "cslCNESEmail " & fTpDado(10, 100, False, 4)
             Stm = Stm & mFechaPar
-            Tabelas.Push(61)
+            Pilha.Push(61)
             GoTo AtualizaBanco
         End If
 
@@ -811,7 +811,7 @@ Partial Module Pack1
             Stm = "ALTER TABLE SAU_MEDICO" & mInclui & mAbrePar
             Stm = Stm & "smdTpProfis " & fTpDado(3, 0, False, 4)
             Stm = Stm & mFechaPar
-            Tabelas.Push(62)
+            Pilha.Push(62)
             GoTo AtualizaBanco
         End If
 
@@ -821,7 +821,7 @@ Partial Module Pack1
             Stm = "ALTER TABLE EXAME_MEDICO_PESSOA" & mInclui & mAbrePar
             Stm = Stm & "expESProcRealizado " & fTpDado(10, 10, False, 4)
             Stm = Stm & mFechaPar
-            Tabelas.Push(63)
+            Pilha.Push(63)
             GoTo AtualizaBanco
         End If
 
@@ -832,7 +832,7 @@ Partial Module Pack1
         Stm = "ALTER TABLE REGINTERNO" & mAltera & mAbrePar
         Stm = Stm & "rgiDescricao " & fTpDado(10, 50, False, 2)
         Stm = Stm & mFechaPar
-        Tabelas.Push(64)
+        Pilha.Push(64)
         GoTo AtualizaBanco
 
         Label7L:
@@ -842,7 +842,7 @@ Partial Module Pack1
             Stm = Stm & "hafCodESocial " & fTpDado(10, 3, False, 3)
             Stm = Stm & "hafCodESocialRet " & fTpDado(10, 3, False, 4)
             Stm = Stm & mFechaPar
-            Tabelas.Push(65)
+            Pilha.Push(65)
             GoTo AtualizaBanco
         End If
 
@@ -855,7 +855,7 @@ Partial Module Pack1
             Stm = "ALTER TABLE TBPAISES " & mInclui & mAbrePar
             Stm = Stm & "cadCodRAIS " & fTpDado(10, 5, False, 4)
             Stm = Stm & mFechaPar
-            Tabelas.Push(66)
+            Pilha.Push(66)
         Else
             GoTo AtualizaVers
         End If
@@ -929,7 +929,7 @@ Partial Module Pack1
 
         ' At most one token is waiting at any time. If control reaches here with none, the raised
         ' error sends it to TrataErro instead of popping an empty stack.
-        If Tabelas.Count = 0 Then
+        If Pilha.Count = 0 Then
             Err.Raise(3)
         End If
 
@@ -937,7 +937,7 @@ Partial Module Pack1
         ' example, SAU_CAD_RISCO pushes 12, which leads to Label13. Label names are not in token
         ' order and several numbers are skipped. A new step needs an unused token, a push before
         ' its jump, and a Case here pointing to the label after it.
-        Select Case Tabelas.Pop()
+        Select Case Pilha.Pop()
             Case 1 : GoTo Label0
             Case 2 : GoTo Label1
             Case 3 : GoTo Label2

@@ -31,7 +31,7 @@ Partial Module Pack1
 
         Dim vAux As String = ""
 
-        Dim vNomeIndex As Short
+        Dim vPos As Short
         Dim vPIniPrim As Short
 
         Dim vAltera As String = ""
@@ -253,10 +253,10 @@ NEXT_COMANDO:
         ' Only a CREATE TABLE statement takes this branch. The ALTER, DELETE and INSERT statements
         ' built in this module never contain that text.
         If mClasseBD = 0 Then
-            vNomeIndex = InStr(vSql, "CREATE " & mTableComplemento & " TABLE")
-            If vNomeIndex <> 0 Then
+            vPos = InStr(vSql, "CREATE " & mTableComplemento & " TABLE")
+            If vPos <> 0 Then
                 vPIniPrim = InStr(vSql, "(")
-                vAux = Trim(Mid(vSql, vNomeIndex + Len("CREATE " & mTableComplemento & " TABLE"), vPIniPrim - vNomeIndex - Len("CREATE " & mTableComplemento & " TABLE")))
+                vAux = Trim(Mid(vSql, vPos + Len("CREATE " & mTableComplemento & " TABLE"), vPIniPrim - vPos - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(vAux)
             End If
 
@@ -264,7 +264,7 @@ NEXT_COMANDO:
 
         vProgrIndex = vProgrIndex + 1
         ' The bar is set from the count of executed statements, not from the step number.
-        vNomeIndex = oProg.CR_SetProgresso(vDescrFase, CShort(vProgrIndex * vPercInc))
+        vPos = oProg.CR_SetProgresso(vDescrFase, CShort(vProgrIndex * vPercInc))
         VB6Methods.DoEvents6()
 
 
@@ -334,7 +334,7 @@ RETORNA_COMANDO:
 
         Dim vAux As String = ""
 
-        Dim vNomeIndex As Short
+        Dim vPos As Short
         Dim vPIniPrim As Short
 
         Dim vAltera As String = ""
@@ -462,10 +462,10 @@ NEXT_COMANDO:
         mHdlADO.Execute(vSql)
 
         If mClasseBD = 0 Then
-            vNomeIndex = InStr(vSql, "CREATE " & mTableComplemento & " TABLE")
-            If vNomeIndex <> 0 Then
+            vPos = InStr(vSql, "CREATE " & mTableComplemento & " TABLE")
+            If vPos <> 0 Then
                 vPIniPrim = InStr(vSql, "(")
-                vAux = Trim(Mid(vSql, vNomeIndex + Len("CREATE " & mTableComplemento & " TABLE"), vPIniPrim - vNomeIndex - Len("CREATE " & mTableComplemento & " TABLE")))
+                vAux = Trim(Mid(vSql, vPos + Len("CREATE " & mTableComplemento & " TABLE"), vPIniPrim - vPos - Len("CREATE " & mTableComplemento & " TABLE")))
                 sSetPermiteStrNula(vAux)
             End If
 
@@ -474,7 +474,7 @@ NEXT_COMANDO:
         ' As in fSvcPack508, only executed statements advance the bar. If all columns already
         ' exist, just the two version statements move it, to about 17 and then 33.
         vProgrIndex = vProgrIndex + 1
-        vNomeIndex = oProg.CR_SetProgresso(vDescrFase, CShort(vProgrIndex * vPercInc))
+        vPos = oProg.CR_SetProgresso(vDescrFase, CShort(vProgrIndex * vPercInc))
         VB6Methods.DoEvents6()
 
 

@@ -13,7 +13,7 @@ Partial Module Pack1
 	''' </summary>
 	Public Function fSvcPack593B() As String
 
-		Dim nAtuBilhetes As Short
+		Dim nContador As Short
 		Dim nPercentual As Double
 		nPercentual = 100 / 21
 		' Holds the resume point of the block whose statement is running. On the normal path each
@@ -31,7 +31,7 @@ Partial Module Pack1
 		Dim nPos2 As Short
 		Dim vProc As String = ""
 		Dim nTabela As String = ""
-		Dim vOutrosSQL As String = ""
+		Dim vMsgErro As String = ""
 
 		Dim vInclui As String = ""
 		Dim vAltera As String = ""
@@ -1386,10 +1386,10 @@ Sair:
 
 TrataErro:
 		' mensagem de erro
-		vOutrosSQL = "(" & Err.Number & ")-" & Err.Description & vbNewLine & "Processo: " & vProc & vbNewLine & nSQL
+		vMsgErro = "(" & Err.Number & ")-" & Err.Description & vbNewLine & "Processo: " & vProc & vbNewLine & nSQL
 		' The message shows the error number and description, the step label and the full
 		' statement. Answering No abandons every statement not yet run.
-		If VB6Methods.MsgBox6(vOutrosSQL & "!Continua atualização?", MsgBoxStyle.YesNo, "Confirmação") = MsgBoxResult.Yes Then
+		If VB6Methods.MsgBox6(vMsgErro & "!Continua atualização?", MsgBoxStyle.YesNo, "Confirmação") = MsgBoxResult.Yes Then
 			' Resume Next restarts at the statement after the one that failed. When Execute fails,
 			' the code after it still pops the pending number, so the upgrade carries on and only
 			' the failed statement is lost. A table that was not created stays missing, and the
@@ -1399,7 +1399,7 @@ TrataErro:
 		' Only the No answer returns text. Every run that reaches compacto returns an empty
 		' string, even after errors the user chose to skip, so callers cannot tell a skipped
 		' statement from success.
-		fSvcPack593B = vOutrosSQL
+		fSvcPack593B = vMsgErro
 		' Resume Sair clears the error and still runs CR_Termina, so the progress display is also
 		' closed when the user aborts.
 		Resume Sair
@@ -1428,10 +1428,10 @@ executaSQL:
 		End If
 		' Counts every statement executed, including failed ones the user skipped with Yes. There
 		' are at most 21 per run, one per resume number, so Short cannot overflow.
-		nAtuBilhetes = nAtuBilhetes + 1
+		nContador = nContador + 1
 		' nPos1 only receives the return value here. Nothing reads it before the next CREATE check
 		' overwrites it.
-		nPos1 = CShort(CRRotinas.oProg.CR_SetProgresso(vProc, nAtuBilhetes * nPercentual))
+		nPos1 = CShort(CRRotinas.oProg.CR_SetProgresso(vProc, nContador * nPercentual))
 		' Lets the form repaint the progress and process pending input between statements. Event
 		' handlers can run at this point while the upgrade is only partly done.
 		VB6Methods.DoEvents6()

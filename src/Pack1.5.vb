@@ -7,7 +7,7 @@ Partial Module Pack1
 	
 	Function fSvcPack500() As String
 		Dim xSql As String
-		Dim sSql As String = ""
+		Dim sNomeTabela As String = ""
 		Dim sTask As String = ""
 		Dim StrErr As String = ""
 		Dim TTMov, CtaV, CtaT As Short
@@ -252,8 +252,8 @@ ConfimaSvcPack:
 			CtaV = InStr(xSql, "CREATE " & mTableComplemento & " TABLE")
 			If CtaV <> 0 Then
 				CtaT = InStr(xSql, "(")
-				sSql = Trim(Mid(xSql, CtaV + Len("CREATE " & mTableComplemento & " TABLE"), CtaT - CtaV - Len("CREATE " & mTableComplemento & " TABLE")))
-				sSetPermiteStrNula(sSql)
+				sNomeTabela = Trim(Mid(xSql, CtaV + Len("CREATE " & mTableComplemento & " TABLE"), CtaT - CtaV - Len("CREATE " & mTableComplemento & " TABLE")))
+				sSetPermiteStrNula(sNomeTabela)
 			End If
 		End If
 		TTMov = TTMov + 1

@@ -16,10 +16,10 @@ Partial Module Pack1
     On Error GoTo TrataErro
     
     Dim sSQL       As String: sSQL = ""
-    Dim iLenPrefixo As Int16
-    Dim iPosPrefixo As Int16
-    Dim sPrefixoFMT As String: sPrefixoFMT = ""
-    Dim sMsgAux    As String: sMsgAux = ""
+    Dim iPos1 As Int16
+    Dim iPos2 As Int16
+    Dim sProcesso As String: sProcesso = ""
+    Dim sNomeTabela    As String: sNomeTabela = ""
     Dim sMsgErr    As String: sMsgErr = ""
     Dim iPasso     As Int16
     Dim dPassoProg As Double
@@ -46,7 +46,7 @@ Partial Module Pack1
     ' When mClasseBD is 1, every CREATE below appends gsTSINDEX and gsTSDADOS, so both must be
     ' known before any statement is built.
     If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
-      sPrefixoFMT = "Solicitação Tablespaces"
+      sProcesso = "Solicitação Tablespaces"
       SPTablespace.Show(1)
             
       If Not gfTSStatus Then
@@ -61,7 +61,7 @@ Partial Module Pack1
     Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
     
     If Not fSeJaExisteTabela("LOTE_INFO_ADM") Then
-      sPrefixoFMT = "Criando LOTE_INFO_ADM"
+      sProcesso = "Criando LOTE_INFO_ADM"
       sSQL = "CREATE " & mTableComplemento & " TABLE LOTE_INFO_ADM ("
       sSQL = sSQL & "liaCodLote " & fTpDado(10, 10, True)
       sSQL = sSQL & "liaDenomLote " & fTpDado(10, 70, False)
@@ -137,7 +137,7 @@ Partial Module Pack1
     ' This runs on every pass where the column exists, so the definition in fTpDado(10, 70, False,
     ' 2) is reapplied each time the pack runs.
     If fSeJaExisteColuna("LOTE_INFO_ADM", "liaDenomLote") Then
-      sPrefixoFMT = "Alterando LOTE_INFO_ADM"
+      sProcesso = "Alterando LOTE_INFO_ADM"
       sSQL = "ALTER TABLE LOTE_INFO_ADM" & sAltera & sAbrePar
       sSQL = sSQL & "liaDenomLote " & fTpDado(10, 70, False, 2)
       sSQL = sSQL & sFechaPar
@@ -148,7 +148,7 @@ Partial Module Pack1
 CodTipoBenef:
 
     If Not fSeJaExisteColuna("LOTE_INFO_ADM", "liaTipoBeneficiario") Then
-      sPrefixoFMT = "Alterando LOTE_INFO_ADM"
+      sProcesso = "Alterando LOTE_INFO_ADM"
       sSQL = "ALTER TABLE LOTE_INFO_ADM" & sInclui & sAbrePar
       sSQL = sSQL & "liaTipoBeneficiario " & fTpDado(10, 2, False, 4)
       sSQL = sSQL & sFechaPar
@@ -159,7 +159,7 @@ CodTipoBenef:
 CodDtTermProrrog:
 
     If Not fSeJaExisteColuna("LOTE_INFO_ADM", "liaDtTermProrrogContr") Then
-      sPrefixoFMT = "Alterando LOTE_INFO_ADM"
+      sProcesso = "Alterando LOTE_INFO_ADM"
       sSQL = "ALTER TABLE LOTE_INFO_ADM" & sInclui & sAbrePar
       sSQL = sSQL & "liaDtTermProrrogContr " & fTpDado(8, 0, False, 4)
       sSQL = sSQL & sFechaPar
@@ -170,7 +170,7 @@ CodDtTermProrrog:
 CodCodTime:
 
     If Not fSeJaExisteColuna("LOTE_INFO_ADM", "liaCodTime") Then
-      sPrefixoFMT = "Alterando LOTE_INFO_ADM"
+      sProcesso = "Alterando LOTE_INFO_ADM"
       sSQL = "ALTER TABLE LOTE_INFO_ADM" & sInclui & sAbrePar
       sSQL = sSQL & "liaCodTime " & fTpDado(10, 17, False, 4)
       sSQL = sSQL & sFechaPar
@@ -183,7 +183,7 @@ CodGratif:
     ' GRATIF_PESSOA_ADM is only created, never altered. An existing table keeps whatever columns
     ' it already has.
     If Not fSeJaExisteTabela("GRATIF_PESSOA_ADM") Then
-      sPrefixoFMT = "Criando GRATIF_PESSOA_ADM"
+      sProcesso = "Criando GRATIF_PESSOA_ADM"
       sSQL = "CREATE " & mTableComplemento & " TABLE GRATIF_PESSOA_ADM ("
       sSQL = sSQL & "gpaCodPreCad " & fTpDado(4, 0, True)
       sSQL = sSQL & "gpaCodLote " & fTpDado(10, 10, True)
@@ -208,7 +208,7 @@ CodGratif:
 CodCampoUsuario:
 
     If Not fSeJaExisteTabela("CAMPO_USUARIO_ADM") Then
-      sPrefixoFMT = "Criando CAMPO_USUARIO_ADM"
+      sProcesso = "Criando CAMPO_USUARIO_ADM"
       sSQL = "CREATE " & mTableComplemento & " TABLE CAMPO_USUARIO_ADM ("
       sSQL = sSQL & "cuaCodPreCad " & fTpDado(4, 0, True)
       sSQL = sSQL & "cuaUsuNroSeql " & fTpDado(3, 0, True)
@@ -235,7 +235,7 @@ CodCampoUsuario:
     
     ' This step is reached only when CAMPO_USUARIO_ADM already existed. It reapplies the cuaString
     ' definition on every run.
-    sPrefixoFMT = "Alterando CAMPO_USUARIO_ADM"
+    sProcesso = "Alterando CAMPO_USUARIO_ADM"
     sSQL = "ALTER TABLE CAMPO_USUARIO_ADM" & sAltera & sAbrePar
     sSQL = sSQL & "cuaString " & fTpDado(10, 250, False, 2)
     sSQL = sSQL & sFechaPar
@@ -246,7 +246,7 @@ CodCampoUsuario:
 CodBnfOpcao:
 
     If Not fSeJaExisteTabela("BNF_OPCAO_PESSOA_ADM") Then
-      sPrefixoFMT = "Criando BNF_OPCAO_PESSOA_ADM"
+      sProcesso = "Criando BNF_OPCAO_PESSOA_ADM"
       sSQL = "CREATE " & mTableComplemento & " TABLE BNF_OPCAO_PESSOA_ADM ("
       sSQL = sSQL & "bpaCodPreCad " & fTpDado(4, 0, True)
       sSQL = sSQL & "bpaNroDependente " & fTpDado(3, 0, True)
@@ -291,7 +291,7 @@ TrataErro:
 
     ' The message carries the step name and the full statement so the user can judge whether to go
     ' on.
-    sMsgErr = "(" & Err.Number & ")-" & Err.Description & vbCrLf & "Processo: " & sPrefixoFMT & vbCrLf & sSQL
+    sMsgErr = "(" & Err.Number & ")-" & Err.Description & vbCrLf & "Processo: " & sProcesso & vbCrLf & sSQL
     If VB6Methods.MsgBox6(sMsgErr & "!Continua atualização?", MsgBoxStyle.YesNo, "Confirmação") = MsgBoxResult.Yes Then
       ' Resume Next continues after the failing line. For a failed Execute, that skips only that
       ' statement: the code still advances the progress, pops the stack and moves on to the next
@@ -313,18 +313,18 @@ AtualizaPostgreSQL:
       ' Only CREATE statements reach sSetPermiteStrNula, and only when mClasseBD is 0. ALTER
       ' statements never do. The table name is cut from sSQL between the CREATE prefix and the
       ' first bracket, so the text in front of the table name must keep its current shape.
-      iLenPrefixo = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
-      If iLenPrefixo <> 0 Then
-        iPosPrefixo = InStr(sSQL, "(")
-        sMsgAux = Trim(Mid(sSQL, iLenPrefixo + Len("CREATE " & mTableComplemento & " TABLE"), CShort(iPosPrefixo - iLenPrefixo - Len("CREATE " & mTableComplemento & " TABLE"))))
-        Call sSetPermiteStrNula(sMsgAux)
+      iPos1 = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
+      If iPos1 <> 0 Then
+        iPos2 = InStr(sSQL, "(")
+        sNomeTabela = Trim(Mid(sSQL, iPos1 + Len("CREATE " & mTableComplemento & " TABLE"), CShort(iPos2 - iPos1 - Len("CREATE " & mTableComplemento & " TABLE"))))
+        Call sSetPermiteStrNula(sNomeTabela)
       End If
     End If
     
     iPasso = iPasso + 1
-    ' iLenPrefixo is reused here only to take the return value. Its earlier meaning is no longer
+    ' iPos1 is reused here only to take the return value. Its earlier meaning is no longer
     ' needed.
-    iLenPrefixo = oProg.CR_SetProgresso(sPrefixoFMT, iPasso * dPassoProg)
+    iPos1 = oProg.CR_SetProgresso(sProcesso, iPasso * dPassoProg)
     VB6Methods.DoEvents6()
     
     ' With the shown paths the stack is never empty here. Error 3 is VB's "Return without GoSub",
@@ -381,10 +381,10 @@ AtualizaPostgreSQL:
     On Error GoTo TrataErro
     
     Dim sSQL       As String: sSQL = ""
-    Dim iLenPrefixo As Int16
-    Dim iPosPrefixo As Int16
-    Dim sPrefixoFMT As String: sPrefixoFMT = ""
-    Dim sMsgAux    As String: sMsgAux = ""
+    Dim iPos1 As Int16
+    Dim iPos2 As Int16
+    Dim sProcesso As String: sProcesso = ""
+    Dim sNomeTabela    As String: sNomeTabela = ""
     Dim sMsgErr    As String: sMsgErr = ""
     Dim iPasso     As Int16
     Dim dPassoProg As Double
@@ -407,7 +407,7 @@ AtualizaPostgreSQL:
     VB6Methods.DoEvents6()
     
     If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
-      sPrefixoFMT = "Solicitação Tablespaces"
+      sProcesso = "Solicitação Tablespaces"
       SPTablespace.Show(1)
             
       If Not gfTSStatus Then
@@ -420,7 +420,7 @@ AtualizaPostgreSQL:
     Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
     
     If Not fSeJaExisteTabela("DOCUMENTO_GRUPO") Then
-      sPrefixoFMT = "Criando DOCUMENTO_GRUPO"
+      sProcesso = "Criando DOCUMENTO_GRUPO"
       sSQL = "CREATE " & mTableComplemento & " TABLE DOCUMENTO_GRUPO ("
       sSQL = sSQL & "CodGrupo " & fTpDado(10, 10, True)
       sSQL = sSQL & "Denominacao " & fTpDado(10, 70, False)
@@ -441,7 +441,7 @@ AtualizaPostgreSQL:
 CodDocDetalhe:
 
     If Not fSeJaExisteTabela("DOCUMENTO_DETALHE") Then
-      sPrefixoFMT = "Criando DOCUMENTO_DETALHE"
+      sProcesso = "Criando DOCUMENTO_DETALHE"
       sSQL = "CREATE " & mTableComplemento & " TABLE DOCUMENTO_DETALHE ("
       sSQL = sSQL & "CodGrupo " & fTpDado(10, 10, True)
       sSQL = sSQL & "CodDocumento " & fTpDado(10, 10, True)
@@ -465,7 +465,7 @@ CodDocDetalhe:
 CodDocParametros:
 
     If Not fSeJaExisteTabela("DOCUMENTO_PARAMETROS") Then
-      sPrefixoFMT = "Criando DOCUMENTO_PARAMETROS"
+      sProcesso = "Criando DOCUMENTO_PARAMETROS"
       sSQL = "CREATE " & mTableComplemento & " TABLE DOCUMENTO_PARAMETROS ("
       sSQL = sSQL & "TipoArquivo " & fTpDado(10, 10, True)
       sSQL = sSQL & "Denominacao " & fTpDado(10, 70, False)
@@ -501,7 +501,7 @@ Sair:
     
 TrataErro:
 
-    sMsgErr = "(" & Err.Number & ")-" & Err.Description & vbCrLf & "Processo: " & sPrefixoFMT & vbCrLf & sSQL
+    sMsgErr = "(" & Err.Number & ")-" & Err.Description & vbCrLf & "Processo: " & sProcesso & vbCrLf & sSQL
     If VB6Methods.MsgBox6(sMsgErr & "!Continua atualização?", MsgBoxStyle.YesNo, "Confirmação") = MsgBoxResult.Yes Then
       ' Resume Next after a failed Execute skips that statement and still pops the stack to the
       ' next step.
@@ -517,16 +517,16 @@ AtualizaPostgreSQL:
     mHdlADO.Execute(sSQL)
     
     If mClasseBD = 0 Then
-      iLenPrefixo = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
-      If iLenPrefixo <> 0 Then
-        iPosPrefixo = InStr(sSQL, "(")
-        sMsgAux = Trim(Mid(sSQL, iLenPrefixo + Len("CREATE " & mTableComplemento & " TABLE"), CShort(iPosPrefixo - iLenPrefixo - Len("CREATE " & mTableComplemento & " TABLE"))))
-        Call sSetPermiteStrNula(sMsgAux)
+      iPos1 = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
+      If iPos1 <> 0 Then
+        iPos2 = InStr(sSQL, "(")
+        sNomeTabela = Trim(Mid(sSQL, iPos1 + Len("CREATE " & mTableComplemento & " TABLE"), CShort(iPos2 - iPos1 - Len("CREATE " & mTableComplemento & " TABLE"))))
+        Call sSetPermiteStrNula(sNomeTabela)
       End If
     End If
     
     iPasso = iPasso + 1
-    iLenPrefixo = oProg.CR_SetProgresso(sPrefixoFMT, iPasso * dPassoProg)
+    iPos1 = oProg.CR_SetProgresso(sProcesso, iPasso * dPassoProg)
     VB6Methods.DoEvents6()
     
     If oStack.Count = 0 Then

@@ -25,8 +25,8 @@ Public Function fSvcPack511() As String
     Dim Processo As String = ""
     Dim Tabela As String = ""
     Dim MsgErro As String = ""
-    Dim Passba As Short
-    Dim PercPassba As Double
+    Dim Passo As Short
+    Dim PercPasso As Double
     Dim strInclui As String = ""
     Dim strAltera As String = ""
     Dim strAbrePar As String = ""
@@ -39,9 +39,9 @@ Public Function fSvcPack511() As String
         .CR_iTituloProcesso = "Atualizando tabelas..."
     End With
     
-    PercPassba = 100 / 8
-    Passba = 0
-    oProg.CR_SetProgresso("Verificação", PercPassba * 1)
+    PercPasso = 100 / 8
+    Passo = 0
+    oProg.CR_SetProgresso("Verificação", PercPasso * 1)
     DoEvents6()
     
     If mClasseBD = CR_cOracleDB Then
@@ -212,10 +212,10 @@ ExecutarInstrucao:
             sSetPermiteStrNula(Tabela)
         End If
     End If
-    Passba = Passba + 1
-    ' Progress is Passba * 50: 50 after the first executed statement, 100 after the second, 150
+    Passo = Passo + 1
+    ' Progress is Passo * 50: 50 after the first executed statement, 100 after the second, 150
     ' after the third. Ini is reused to hold the return value.
-    Ini = oProg.CR_SetProgresso(Processo, Passba * PercPassba)
+    Ini = oProg.CR_SetProgresso(Processo, Passo * PercPasso)
     DoEvents6()
     ' Reaching here with nothing pushed raises error 3, which goes to TrataErro like any failed
     ' statement.
@@ -261,8 +261,8 @@ Public Function fSvcPack512() As String
     Dim Processo As String = ""
     Dim Tabela As String = ""
     Dim MsgErro As String = ""
-    Dim Passba As Short
-    Dim PercPassba As Double
+    Dim Passo As Short
+    Dim PercPasso As Double
     Dim strInclui As String = ""
     Dim strAltera As String = ""
     Dim strAbrePar As String = ""
@@ -275,9 +275,9 @@ Public Function fSvcPack512() As String
         .CR_iTituloProcesso = "Atualizando tabelas..."
     End With
     
-    PercPassba = 50
-    Passba = 0
-    oProg.CR_SetProgresso("Verificação", PercPassba * 1)
+    PercPasso = 50
+    Passo = 0
+    oProg.CR_SetProgresso("Verificação", PercPasso * 1)
     DoEvents6()
     
     If mClasseBD = CR_cOracleDB Then
@@ -346,8 +346,8 @@ ExecutarInstrucao:
             sSetPermiteStrNula(Tabela)
         End If
     End If
-    Passba = Passba + 1
-    Ini = oProg.CR_SetProgresso(Processo, Passba * PercPassba)
+    Passo = Passo + 1
+    Ini = oProg.CR_SetProgresso(Processo, Passo * PercPasso)
     DoEvents6()
     If Pilha.Count = 0 Then
         Err.Raise(3)
@@ -374,8 +374,8 @@ Public Function fSvcPack513() As String
     Dim Processo As String = ""
     Dim Tabela As String = ""
     Dim MsgErro As String = ""
-    Dim Passba As Short
-    Dim PercPassba As Double
+    Dim Passo As Short
+    Dim PercPasso As Double
     Dim strInclui As String = ""
     Dim strAltera As String = ""
     Dim strAbrePar As String = ""
@@ -388,9 +388,9 @@ Public Function fSvcPack513() As String
         .CR_iTituloProcesso = "Atualizando tabelas..."
     End With
     
-    PercPassba = 100 / 6
-    Passba = 0
-    oProg.CR_SetProgresso("Verificação", PercPassba * 1)
+    PercPasso = 100 / 6
+    Passo = 0
+    oProg.CR_SetProgresso("Verificação", PercPasso * 1)
     DoEvents6()
     
     If mClasseBD = CR_cOracleDB Then
@@ -548,8 +548,8 @@ ExecutarInstrucao:
             sSetPermiteStrNula(Tabela)
         End If
     End If
-    Passba = Passba + 1
-    Ini = oProg.CR_SetProgresso(Processo, Passba * PercPassba)
+    Passo = Passo + 1
+    Ini = oProg.CR_SetProgresso(Processo, Passo * PercPasso)
     DoEvents6()
     If Pilha.Count = 0 Then
         Err.Raise(3)

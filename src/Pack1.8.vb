@@ -5,7 +5,7 @@ Partial Module Pack1
     Public Function fSvcPack515() As String
 
         'Atualização #515
-        Dim lA As Stack(Of Integer) = New Stack(Of Integer)
+        Dim lPilha As Stack(Of Integer) = New Stack(Of Integer)
 
         On Error GoTo Erro_Default
 
@@ -15,7 +15,7 @@ Partial Module Pack1
         Dim sNomeTabela As String = ""
         Dim sTitulo As String = ""
         'Variaveis genericas para atualizaçao de QUALQUER tabela.
-        Dim lColunas As Int16
+        Dim lContador As Int16
         Dim lProgresso As Double
         Dim sFechaPar As String = ""
         Dim sInclui As String = ""
@@ -30,7 +30,7 @@ Partial Module Pack1
         End With
 
         lProgresso = 100
-        lColunas = 0
+        lContador = 0
 
         'FAZ CRITICAS INICIAIS DA ATUALIZACAO
 
@@ -71,7 +71,7 @@ Partial Module Pack1
             lsSql = lsSql & "depDIEstado " & fTpDado(10, 2, False, 4)
             lsSql = lsSql & sFechaPar
 
-            lA.Push(1)
+            lPilha.Push(1)
 
             GoTo Atualiza
         End If
@@ -117,20 +117,20 @@ Atualiza:
             End If
         End If
 
-        lColunas = lColunas + 1
-        ' Each executed statement reports lColunas * lProgresso, so the second statement shows 2 *
+        lContador = lContador + 1
+        ' Each executed statement reports lContador * lProgresso, so the second statement shows 2 *
         ' 100 = 200.
-        lPosA = CShort(oProg.CR_SetProgresso(sTitulo, lColunas * lProgresso))
+        lPosA = CShort(oProg.CR_SetProgresso(sTitulo, lContador * lProgresso))
         ' This lets the progress window repaint between statements.
         VB6Methods.DoEvents6()
 
         ' An empty stack means Atualiza was reached without a pushed return point. Error 3 is the
         ' VB "Return without GoSub" number and goes to Erro_Default.
-        If lA.Count = 0 Then Err.Raise(3)
+        If lPilha.Count = 0 Then Err.Raise(3)
 
         ' Every number pushed above needs a Case here. A number with no Case falls out of the
         ' Select to End Function, which skips CR_Termina and the return value.
-        Select Case lA.Pop()
+        Select Case lPilha.Pop()
             Case 1 : GoTo AtualReg
         End Select
 
@@ -139,7 +139,7 @@ Atualiza:
     Public Function fSvcPack517() As String
 
         'Atualização #517
-        Dim lA As Stack(Of Integer) = New Stack(Of Integer)
+        Dim lPilha As Stack(Of Integer) = New Stack(Of Integer)
         On Error GoTo Erro_Default
         Dim lsSql As String = ""
         Dim lPosA, lPosB As Int16
@@ -147,7 +147,7 @@ Atualiza:
         Dim sNomeTabela As String = ""
         Dim sTitulo As String = ""
         'Variaveis genericas para atualizaçao de QUALQUER tabela.
-        Dim lColunas As Int16
+        Dim lContador As Int16
         Dim lProgresso As Double
         Dim sFechaPar As String = ""
         Dim sInclui As String = ""
@@ -162,7 +162,7 @@ Atualiza:
         End With
 
         lProgresso = 100 / 2
-        lColunas = 0
+        lContador = 0
 
         'FAZ CRITICAS INICIAIS DA ATUALIZACAO
 
@@ -188,7 +188,7 @@ Atualiza:
             ' Any existing RATEIO_PROJETO_ATIV is dropped along with its rows, so every run of
             ' this update recreates the table empty.
             lsSql = "DROP TABLE RATEIO_PROJETO_ATIV"
-            lA.Push(1)
+            lPilha.Push(1)
             GoTo Atualiza
         End If
 AtualReg1:
@@ -228,7 +228,7 @@ AtualReg1:
             End If
 
             ' AtualReg2 goes straight to the version step.
-            lA.Push(2)
+            lPilha.Push(2)
             GoTo Atualiza
 
         End If
@@ -267,13 +267,13 @@ Atualiza:
             End If
         End If
 
-        lColunas = lColunas + 1
-        lPosA = CShort(oProg.CR_SetProgresso(sTitulo, lColunas * lProgresso))
+        lContador = lContador + 1
+        lPosA = CShort(oProg.CR_SetProgresso(sTitulo, lContador * lProgresso))
         VB6Methods.DoEvents6()
 
-        If lA.Count = 0 Then Err.Raise(3)
+        If lPilha.Count = 0 Then Err.Raise(3)
 
-        Select Case lA.Pop()
+        Select Case lPilha.Pop()
             Case 1 : GoTo AtualReg1
             Case 2 : GoTo AtualReg2
         End Select
@@ -283,7 +283,7 @@ Atualiza:
     Public Function fSvcPack518() As String
 
         'Atualização #518
-        Dim lA As Stack(Of Integer) = New Stack(Of Integer)
+        Dim lPilha As Stack(Of Integer) = New Stack(Of Integer)
         On Error GoTo Erro_Default
         Dim lsSql As String = ""
         Dim lPosA, lPosB As Int16
@@ -291,7 +291,7 @@ Atualiza:
         Dim sNomeTabela As String = ""
         Dim sTitulo As String = ""
         'Variaveis genericas para atualizaçao de QUALQUER tabela.
-        Dim lColunas As Int16
+        Dim lContador As Int16
         Dim lProgresso As Double
         Dim sFechaPar As String = ""
         Dim sInclui As String = ""
@@ -306,7 +306,7 @@ Atualiza:
         End With
 
         lProgresso = 100
-        lColunas = 0
+        lContador = 0
 
         'FAZ CRITICAS INICIAIS DA ATUALIZACAO
 
@@ -335,7 +335,7 @@ Atualiza:
             lsSql = lsSql & "crsObservacao4 " & fTpDado(10, 250, False, 4)
             lsSql = lsSql & sFechaPar
 
-            lA.Push(1)
+            lPilha.Push(1)
 
             GoTo Atualiza
         End If
@@ -372,13 +372,13 @@ Atualiza:
             End If
         End If
 
-        lColunas = lColunas + 1
-        lPosA = CShort(oProg.CR_SetProgresso(sTitulo, lColunas * lProgresso))
+        lContador = lContador + 1
+        lPosA = CShort(oProg.CR_SetProgresso(sTitulo, lContador * lProgresso))
         VB6Methods.DoEvents6()
 
-        If lA.Count = 0 Then Err.Raise(3)
+        If lPilha.Count = 0 Then Err.Raise(3)
 
-        Select Case lA.Pop()
+        Select Case lPilha.Pop()
             Case 1 : GoTo AtualReg1
         End Select
 
@@ -387,7 +387,7 @@ Atualiza:
     Public Function fSvcPack516() As String
 
         'Atualização #516
-        Dim lA As Stack(Of Integer) = New Stack(Of Integer)
+        Dim lPilha As Stack(Of Integer) = New Stack(Of Integer)
 
         On Error GoTo Erro_Default
 
@@ -397,7 +397,7 @@ Atualiza:
         Dim sNomeTabela As String = ""
         Dim sTitulo As String = ""
         'Variaveis genericas para atualizaçao de QUALQUER tabela.
-        Dim lColunas As Int16
+        Dim lContador As Int16
         Dim lProgresso As Double
         Dim sFechaPar As String = ""
         Dim sInclui As String = ""
@@ -412,7 +412,7 @@ Atualiza:
         End With
 
         lProgresso = 100 / 8
-        lColunas = 0
+        lContador = 0
 
         'FAZ CRITICAS INICIAIS DA ATUALIZACAO
 
@@ -439,7 +439,7 @@ Atualiza:
             lsSql = lsSql & sFechaPar
             ' Each following step repeats the same pattern: check one column or table, build the
             ' statement, push its own label number and jump.
-            lA.Push(1)
+            lPilha.Push(1)
             GoTo Atualiza
         End If
 AtualReg1:
@@ -448,7 +448,7 @@ AtualReg1:
             lsSql = "ALTER TABLE SINDICATO" & sInclui & sAbrePar
             lsSql = lsSql & "sinCodigoSindical " & fTpDado(10, 20, False, 4)
             lsSql = lsSql & sFechaPar
-            lA.Push(2)
+            lPilha.Push(2)
             GoTo Atualiza
         End If
 AtualReg2:
@@ -457,7 +457,7 @@ AtualReg2:
             lsSql = "ALTER TABLE TIPCONTR" & sInclui & sAbrePar
             lsSql = lsSql & "cadCodTipoContrTRCT " & fTpDado(10, 2, False, 4)
             lsSql = lsSql & sFechaPar
-            lA.Push(3)
+            lPilha.Push(3)
             GoTo Atualiza
         End If
 AtualReg3:
@@ -475,7 +475,7 @@ AtualReg3:
             Else
                 lsSql += ")"
             End If
-            lA.Push(4)
+            lPilha.Push(4)
             GoTo Atualiza
         End If
 AtualReg4:
@@ -490,7 +490,7 @@ AtualReg4:
             lsSql = lsSql & "trdDenRubrica2 " & fTpDado(10, 70, False, 3)
             lsSql = lsSql & "trdDenRubrica3 " & fTpDado(10, 70, False, 4)
             lsSql = lsSql & sFechaPar
-            lA.Push(5)
+            lPilha.Push(5)
             GoTo Atualiza
         End If
 AtualReg5:
@@ -516,7 +516,7 @@ AtualReg5:
             Else
                 lsSql += ")"
             End If
-            lA.Push(6)
+            lPilha.Push(6)
             GoTo Atualiza
         End If
 AtualReg6:
@@ -527,7 +527,7 @@ AtualReg6:
             lsSql = lsSql & "pffSiglaPessoa " & fTpDado(10, 10, False, 3)
             lsSql = lsSql & "pffIdTimeSheet " & fTpDado(4, 0, False, 4)
             lsSql = lsSql & sFechaPar
-            lA.Push(7)
+            lPilha.Push(7)
             GoTo Atualiza
         End If
 AtualReg7:
@@ -537,7 +537,7 @@ AtualReg7:
             lsSql = "ALTER TABLE RGL_GRUPO_HORARIO" & sInclui & sAbrePar
             lsSql = lsSql & "CHTimeSheet " & fTpDado(7, 0, False, 4)
             lsSql = lsSql & sFechaPar
-            lA.Push(8)
+            lPilha.Push(8)
             GoTo Atualiza
         End If
 AtualReg8:
@@ -572,15 +572,15 @@ Atualiza:
             End If
         End If
 
-        lColunas = lColunas + 1
-        lPosA = CShort(oProg.CR_SetProgresso(sTitulo, lColunas * lProgresso))
+        lContador = lContador + 1
+        lPosA = CShort(oProg.CR_SetProgresso(sTitulo, lContador * lProgresso))
         VB6Methods.DoEvents6()
 
-        If lA.Count = 0 Then Err.Raise(3)
+        If lPilha.Count = 0 Then Err.Raise(3)
 
         ' Push n always returns to AtualRegn. Keep the pushed numbers, the labels and these cases
         ' matched when a step is added.
-        Select Case lA.Pop()
+        Select Case lPilha.Pop()
             Case 1 : GoTo AtualReg1
             Case 2 : GoTo AtualReg2
             Case 3 : GoTo AtualReg3

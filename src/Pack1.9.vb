@@ -11,7 +11,7 @@ Partial Module Pack1
         On Error GoTo TrataErro
         Dim lSql As String = "", lTPos0 As Short, lTPos1 As Short
         Dim lProcesso As String = "", lNomeTabela As String = "", lMsgErro As String = ""
-        Dim lAtualizacaoConcluida As Short, lVlrTotal As Double
+        Dim lContador As Short, lVlrTotal As Double
         Dim lAltera As String = "", lInclui As String = "", lAbrePar As String = "", lFechaPar As String = ""
 
         With oProg
@@ -21,7 +21,7 @@ Partial Module Pack1
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
         lVlrTotal = 100  'query de verificacao
-        lAtualizacaoConcluida = 0
+        lContador = 0
         oProg.CR_SetProgresso("Verificação", CShort(lVlrTotal * 1))
         VB6Methods.DoEvents6()
 
@@ -94,10 +94,10 @@ AtualizaBanco:
             End If
         End If
 
-        lAtualizacaoConcluida = lAtualizacaoConcluida + 1
+        lContador = lContador + 1
         ' Progress grows by lVlrTotal for each statement executed. One step here reports 1 * 100 =
         ' 100. The product goes through CShort, so it must stay within 32767.
-        lTPos0 = oProg.CR_SetProgresso(lProcesso, CShort(lAtualizacaoConcluida * lVlrTotal))
+        lTPos0 = oProg.CR_SetProgresso(lProcesso, CShort(lContador * lVlrTotal))
         ' DoEvents6 lets the progress window repaint between statements.
         VB6Methods.DoEvents6()
 
@@ -127,7 +127,7 @@ AtualizaBanco:
         On Error GoTo TrataErro
         Dim lSql As String = "", lTPos0 As Short, lTPos1 As Short
         Dim lProcesso As String = "", lNomeTabela As String = "", lMsgErro As String = ""
-        Dim lAtualizacaoConcluida As Short, lVlrTotal As Double
+        Dim lContador As Short, lVlrTotal As Double
         Dim lAltera As String = "", lInclui As String = "", lAbrePar As String = "", lFechaPar As String = ""
 
         With oProg
@@ -137,7 +137,7 @@ AtualizaBanco:
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
         lVlrTotal = 100 / 2  'query de verificacao
-        lAtualizacaoConcluida = 0
+        lContador = 0
         oProg.CR_SetProgresso("Verificação", CShort(lVlrTotal * 1))
         VB6Methods.DoEvents6()
 
@@ -227,8 +227,8 @@ AtualizaBanco:
             End If
         End If
 
-        lAtualizacaoConcluida = lAtualizacaoConcluida + 1
-        lTPos0 = oProg.CR_SetProgresso(lProcesso, CShort(lAtualizacaoConcluida * lVlrTotal))
+        lContador = lContador + 1
+        lTPos0 = oProg.CR_SetProgresso(lProcesso, CShort(lContador * lVlrTotal))
         VB6Methods.DoEvents6()
 
         If (PilhaDestino.Count = 0) Then
@@ -255,7 +255,7 @@ AtualizaBanco:
         On Error GoTo TrataErro
         Dim lSql As String = "", lTPos0 As Short, lTPos1 As Short
         Dim lProcesso As String = "", lNomeTabela As String = "", lMsgErro As String = ""
-        Dim lAtualizacaoConcluida As Short, lVlrTotal As Double
+        Dim lContador As Short, lVlrTotal As Double
         Dim lAltera As String = "", lInclui As String = "", lAbrePar As String = "", lFechaPar As String = ""
 
         With oProg
@@ -265,7 +265,7 @@ AtualizaBanco:
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
         lVlrTotal = 100  'query de verificacao
-        lAtualizacaoConcluida = 0
+        lContador = 0
         oProg.CR_SetProgresso("Verificação", CShort(lVlrTotal * 1))
         VB6Methods.DoEvents6()
 
@@ -325,8 +325,8 @@ AtualizaBanco:
             End If
         End If
 
-        lAtualizacaoConcluida = lAtualizacaoConcluida + 1
-        lTPos0 = oProg.CR_SetProgresso(lProcesso, CShort(lAtualizacaoConcluida * lVlrTotal))
+        lContador = lContador + 1
+        lTPos0 = oProg.CR_SetProgresso(lProcesso, CShort(lContador * lVlrTotal))
         VB6Methods.DoEvents6()
 
         If (PilhaDestino.Count = 0) Then
@@ -349,7 +349,7 @@ AtualizaBanco:
         On Error GoTo TrataErro
         Dim lSql As String = "", lTPos0 As Short, lTPos1 As Short
         Dim lProcesso As String = "", lNomeTabela As String = "", lMsgErro As String = ""
-        Dim lAtualizacaoConcluida As Short, lVlrTotal As Double
+        Dim lContador As Short, lVlrTotal As Double
         Dim lAltera As String = "", lInclui As String = "", lAbrePar As String = "", lFechaPar As String = ""
 
         With oProg
@@ -359,7 +359,7 @@ AtualizaBanco:
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
         lVlrTotal = 100 / 2  'query de verificacao
-        lAtualizacaoConcluida = 0
+        lContador = 0
         oProg.CR_SetProgresso("Verificação", CShort(lVlrTotal * 1))
         VB6Methods.DoEvents6()
 
@@ -424,8 +424,8 @@ AtualizaBanco:
             End If
         End If
 
-        lAtualizacaoConcluida = lAtualizacaoConcluida + 1
-        lTPos0 = oProg.CR_SetProgresso(lProcesso, CShort(lAtualizacaoConcluida * lVlrTotal))
+        lContador = lContador + 1
+        lTPos0 = oProg.CR_SetProgresso(lProcesso, CShort(lContador * lVlrTotal))
         VB6Methods.DoEvents6()
 
         If (PilhaDestino.Count = 0) Then
@@ -450,7 +450,7 @@ AtualizaBanco:
         On Error GoTo TrataErro
         Dim lSql As String = "", lTPos0 As Short, lTPos1 As Short
         Dim lProcesso As String = "", lNomeTabela As String = "", lMsgErro As String = ""
-        Dim lAtualizacaoConcluida As Short, lVlrTotal As Double
+        Dim lContador As Short, lVlrTotal As Double
         Dim lAltera As String = "", lInclui As String = "", lAbrePar As String = "", lFechaPar As String = ""
 
         With oProg
@@ -461,7 +461,7 @@ AtualizaBanco:
         End With
         ' A quarter per statement: the four statements report 25, 50, 75 and 100.
         lVlrTotal = 100 / 4  'query de verificacao
-        lAtualizacaoConcluida = 0
+        lContador = 0
         oProg.CR_SetProgresso("Verificação", CShort(lVlrTotal * 1))
         VB6Methods.DoEvents6()
 
@@ -572,8 +572,8 @@ AtualizaBanco:
             End If
         End If
 
-        lAtualizacaoConcluida = lAtualizacaoConcluida + 1
-        lTPos0 = oProg.CR_SetProgresso(lProcesso, CShort(lAtualizacaoConcluida * lVlrTotal))
+        lContador = lContador + 1
+        lTPos0 = oProg.CR_SetProgresso(lProcesso, CShort(lContador * lVlrTotal))
         VB6Methods.DoEvents6()
 
         If (PilhaDestino.Count = 0) Then

@@ -710,17 +710,17 @@ RetornaGoSub:
             End If
         End If
         
-        Dim mNomeTabela As String
-        Dim mNomeCampo As String
-        Dim mNomeIndex As String
-        Dim mNomeFieldsIndex As String
+        Dim mInclui As String
+        Dim mAltera As String
+        Dim mAbrePar As String
+        Dim mFechaPar As String
         
-        mNomeTabela = ""
-        mNomeCampo = ""
-        mNomeIndex = ""
-        mNomeFieldsIndex = ""
+        mInclui = ""
+        mAltera = ""
+        mAbrePar = ""
+        mFechaPar = ""
         
-        Call InicializaVariaveis(mNomeCampo, mNomeTabela, mNomeIndex, mNomeFieldsIndex)
+        Call InicializaVariaveis(mAltera, mInclui, mAbrePar, mFechaPar)
                 
         ' An existing table is left as is, and execution falls through to AtuVer.
         If Not fSeJaExisteTabela("CPA_SALVA_FILTROS") Then

@@ -16,9 +16,9 @@ Partial Module Pack2
         Dim sSQL As String = ""
         Dim sPROCESSO As String = ""
         Dim sTable As String = ""
-        Dim mIcone As Short
-        Dim mIconePorc As Double
-        Dim sAltQtdeTables As String = ""
+        Dim mContador As Short
+        Dim mPercPasso As Double
+        Dim sNomeTabela As String = ""
         Dim iAux1 As Short
         Dim iAux2 As Short
         Dim sMSGSysErr As String = ""
@@ -37,10 +37,10 @@ Partial Module Pack2
             .CR_iTituloProcesso = "Atualizando tabelas..."
         End With
 
-        mIconePorc = 100
-        mIcone = 0
+        mPercPasso = 100
+        mContador = 0
 
-        oProg.CR_SetProgresso("Verificação", mIconePorc * 1)
+        oProg.CR_SetProgresso("Verificação", mPercPasso * 1)
         VB6Methods.DoEvents6()
         ' Only when mClasseBD is 1 are tablespaces needed, because only then does the CREATE
         ' statement add TABLESPACE clauses. If either name is empty, the operator is asked for
@@ -349,15 +349,15 @@ Forward1_1:
                 iAux2 = InStr(sSQL, "(")
                 ' The text taken runs from the end of the CREATE prefix to the first opening parenthesis, and
                 ' Trim removes the surrounding spaces before the name is passed on.
-                sAltQtdeTables = Trim(Mid(sSQL, iAux1 + Len("CREATE " & mTableComplemento & " TABLE"), iAux2 - iAux1 - Len("CREATE " & mTableComplemento & " TABLE")))
-                sSetPermiteStrNula(sAltQtdeTables)
+                sNomeTabela = Trim(Mid(sSQL, iAux1 + Len("CREATE " & mTableComplemento & " TABLE"), iAux2 - iAux1 - Len("CREATE " & mTableComplemento & " TABLE")))
+                sSetPermiteStrNula(sNomeTabela)
             End If
         End If
 
-        mIcone = mIcone + 1
+        mContador = mContador + 1
         ' The progress call and DoEvents let the window repaint between statements, since no other
         ' point in the step yields to the message loop.
-        iAux1 = oProg.CR_SetProgresso(sPROCESSO, mIconePorc)
+        iAux1 = oProg.CR_SetProgresso(sPROCESSO, mPercPasso)
         VB6Methods.DoEvents6()
         GoTo Skip1_1
 

@@ -15,14 +15,14 @@ Partial Module Pack1
 		Dim lPilha As New Stack(Of Integer)
 		On Error GoTo fErro
 		
-		Dim lProcesso As String = ""
+		Dim lSQL As String = ""
 		Dim lNomeProcesso As String = ""
 		Dim lContador As Short
-		Dim lQtdeSteps As Double
+		Dim lPercPasso As Double
 		Dim lNomeFisico As String = ""
 		Dim p As Short
 		Dim q As Short
-		Dim lSQL As String = ""
+		Dim lMsgErro As String = ""
 		Dim lInclui As String = ""
 		Dim lAltera As String = ""
 		Dim lAbrePar As String = ""
@@ -35,12 +35,12 @@ Partial Module Pack1
 		
 		'INICIALIZA ALGUMAS VARIAVEIS
 		Const cStepsDif As Double = 100 / 8
-		lQtdeSteps = cStepsDif
+		lPercPasso = cStepsDif
 		
 		lContador = 0
 		
 		' INICIANDO BARRA
-		CRRotinas.oProg.CR_SetProgresso("Verificação", lQtdeSteps * 1)
+		CRRotinas.oProg.CR_SetProgresso("Verificação", lPercPasso * 1)
 		VBLibrary.VB6Methods.DoEvents6()
 		
 		' When mClasseBD is 1, both tablespace names are needed before any statement is built. If
@@ -61,9 +61,9 @@ Partial Module Pack1
 		'REM_CONTROLE_CALCULO
 		If fSeJaExisteColuna("REM_CONTROLE_CALCULO", "SelCodLotacao") Then
 			lNomeProcesso = "Alterando REM_CONTROLE_CALCULO"
-			lProcesso = "ALTER TABLE REM_CONTROLE_CALCULO" & lAltera & lAbrePar
-			lProcesso = lProcesso & "SelCodLotacao " & fTpDado(10, 50, False, 2)
-			lProcesso = lProcesso & lFechaPar
+			lSQL = "ALTER TABLE REM_CONTROLE_CALCULO" & lAltera & lAbrePar
+			lSQL = lSQL & "SelCodLotacao " & fTpDado(10, 50, False, 2)
+			lSQL = lSQL & lFechaPar
 			' Each step pushes the number of its return label and jumps to ExecutaProcesso. The
 			' Select Case at the end pops that number and jumps back to the check that follows.
 			lPilha.Push(1)
@@ -73,16 +73,16 @@ Partial Module Pack1
 Retorno1:
 		If Not fSeJaExisteTabela("DOCUMENTO_GRUPO") Then
 			lNomeProcesso = "Criando DOCUMENTO_GRUPO"
-			lProcesso = "CREATE " & mTableComplemento & " TABLE DOCUMENTO_GRUPO ("
-			lProcesso = lProcesso & "CodGrupo " & fTpDado(10, 10, True, 0)
-			lProcesso = lProcesso & "Denominacao " & fTpDado(10, 70, False, 0)
-			lProcesso = lProcesso & "Constraint PK_DOCCOLGRUPO "
-			lProcesso = lProcesso & "Primary Key(CodGrupo)"
+			lSQL = "CREATE " & mTableComplemento & " TABLE DOCUMENTO_GRUPO ("
+			lSQL = lSQL & "CodGrupo " & fTpDado(10, 10, True, 0)
+			lSQL = lSQL & "Denominacao " & fTpDado(10, 70, False, 0)
+			lSQL = lSQL & "Constraint PK_DOCCOLGRUPO "
+			lSQL = lSQL & "Primary Key(CodGrupo)"
 			If mClasseBD = 1 Then
-				lProcesso = lProcesso & " USING INDEX TABLESPACE " & gsTSINDEX
-				lProcesso = lProcesso & ") TABLESPACE " & gsTSDADOS
+				lSQL = lSQL & " USING INDEX TABLESPACE " & gsTSINDEX
+				lSQL = lSQL & ") TABLESPACE " & gsTSDADOS
 			Else
-				lProcesso = lProcesso & ")"
+				lSQL = lSQL & ")"
 			End If
 			
 			lPilha.Push(2)
@@ -93,19 +93,19 @@ Retorno1:
 Retorno2:
 		If Not fSeJaExisteTabela("DOCUMENTO_DETALHE") Then
 			lNomeProcesso = "Criando DOCUMENTO_DETALHE"
-			lProcesso = "CREATE " & mTableComplemento & " TABLE DOCUMENTO_DETALHE ("
-			lProcesso = lProcesso & "CodGrupo " & fTpDado(10, 10, True, 0)
-			lProcesso = lProcesso & "CodDocumento " & fTpDado(10, 10, True, 0)
-			lProcesso = lProcesso & "Denominacao " & fTpDado(10, 70, False, 0)
-			lProcesso = lProcesso & "CodIdentificacao " & fTpDado(10, 10, False, 0)
-			lProcesso = lProcesso & "Localizacao " & fTpDado(10, 250, False, 0)
-			lProcesso = lProcesso & "Constraint PK_DOCCOLDETALH "
-			lProcesso = lProcesso & "Primary Key(CodGrupo,CodDocumento)"
+			lSQL = "CREATE " & mTableComplemento & " TABLE DOCUMENTO_DETALHE ("
+			lSQL = lSQL & "CodGrupo " & fTpDado(10, 10, True, 0)
+			lSQL = lSQL & "CodDocumento " & fTpDado(10, 10, True, 0)
+			lSQL = lSQL & "Denominacao " & fTpDado(10, 70, False, 0)
+			lSQL = lSQL & "CodIdentificacao " & fTpDado(10, 10, False, 0)
+			lSQL = lSQL & "Localizacao " & fTpDado(10, 250, False, 0)
+			lSQL = lSQL & "Constraint PK_DOCCOLDETALH "
+			lSQL = lSQL & "Primary Key(CodGrupo,CodDocumento)"
 			If mClasseBD = 1 Then
-				lProcesso = lProcesso & " USING INDEX TABLESPACE " & gsTSINDEX
-				lProcesso = lProcesso & ") TABLESPACE " & gsTSDADOS
+				lSQL = lSQL & " USING INDEX TABLESPACE " & gsTSINDEX
+				lSQL = lSQL & ") TABLESPACE " & gsTSDADOS
 			Else
-				lProcesso = lProcesso & ")"
+				lSQL = lSQL & ")"
 			End If
 			
 			lPilha.Push(3)
@@ -116,17 +116,17 @@ Retorno2:
 Retorno3:
 		If Not fSeJaExisteTabela("DOCUMENTO_PARAMETROS") Then
 			lNomeProcesso = "Criando DOCUMENTO_PARAMETROS"
-			lProcesso = "CREATE " & mTableComplemento & " TABLE DOCUMENTO_PARAMETROS ("
-			lProcesso = lProcesso & "TipoArquivo " & fTpDado(10, 10, True, 0)
-			lProcesso = lProcesso & "Denominacao " & fTpDado(10, 70, False, 0)
-			lProcesso = lProcesso & "ProgramaVisualizador " & fTpDado(10, 250, False, 0)
-			lProcesso = lProcesso & "Constraint PK_DOCCOLPARAM "
-			lProcesso = lProcesso & "Primary Key(TipoArquivo)"
+			lSQL = "CREATE " & mTableComplemento & " TABLE DOCUMENTO_PARAMETROS ("
+			lSQL = lSQL & "TipoArquivo " & fTpDado(10, 10, True, 0)
+			lSQL = lSQL & "Denominacao " & fTpDado(10, 70, False, 0)
+			lSQL = lSQL & "ProgramaVisualizador " & fTpDado(10, 250, False, 0)
+			lSQL = lSQL & "Constraint PK_DOCCOLPARAM "
+			lSQL = lSQL & "Primary Key(TipoArquivo)"
 			If mClasseBD = 1 Then
-				lProcesso = lProcesso & " USING INDEX TABLESPACE " & gsTSINDEX
-				lProcesso = lProcesso & ") TABLESPACE " & gsTSDADOS
+				lSQL = lSQL & " USING INDEX TABLESPACE " & gsTSINDEX
+				lSQL = lSQL & ") TABLESPACE " & gsTSDADOS
 			Else
-				lProcesso = lProcesso & ")"
+				lSQL = lSQL & ")"
 			End If
 			lPilha.Push(4)
 			GoTo ExecutaProcesso
@@ -135,9 +135,9 @@ Retorno3:
 Retorno4:
 		If Not fSeJaExisteColuna("CES_CARGO", "IdCotaMenorAprendiz") Then
 			lNomeProcesso = "Alterando CES_CARGO"
-			lProcesso = "ALTER TABLE CES_CARGO" & lInclui & lAbrePar
-			lProcesso = lProcesso & "IdCotaMenorAprendiz " & fTpDado(3, 0, False, 4)
-			lProcesso = lProcesso & lFechaPar
+			lSQL = "ALTER TABLE CES_CARGO" & lInclui & lAbrePar
+			lSQL = lSQL & "IdCotaMenorAprendiz " & fTpDado(3, 0, False, 4)
+			lSQL = lSQL & lFechaPar
 			lPilha.Push(5)
 			GoTo ExecutaProcesso
 		End If
@@ -145,9 +145,9 @@ Retorno4:
 Retorno5:
 		If Not fSeJaExisteColuna("CES_CARGO", "IdCargo1") Then
 			lNomeProcesso = "Alterando CES_CARGO"
-			lProcesso = "ALTER TABLE CES_CARGO" & lInclui & lAbrePar
-			lProcesso = lProcesso & "IdCargo1 " & fTpDado(3, 0, False, 4)
-			lProcesso = lProcesso & lFechaPar
+			lSQL = "ALTER TABLE CES_CARGO" & lInclui & lAbrePar
+			lSQL = lSQL & "IdCargo1 " & fTpDado(3, 0, False, 4)
+			lSQL = lSQL & lFechaPar
 			lPilha.Push(6)
 			GoTo ExecutaProcesso
 		End If
@@ -155,9 +155,9 @@ Retorno5:
 Retorno6:
 		If Not fSeJaExisteColuna("CES_CARGO", "IdCargo2") Then
 			lNomeProcesso = "Alterando CES_CARGO"
-			lProcesso = "ALTER TABLE CES_CARGO" & lInclui & lAbrePar
-			lProcesso = lProcesso & "IdCargo2 " & fTpDado(3, 0, False, 4)
-			lProcesso = lProcesso & lFechaPar
+			lSQL = "ALTER TABLE CES_CARGO" & lInclui & lAbrePar
+			lSQL = lSQL & "IdCargo2 " & fTpDado(3, 0, False, 4)
+			lSQL = lSQL & lFechaPar
 			lPilha.Push(7)
 			GoTo ExecutaProcesso
 		End If
@@ -165,17 +165,17 @@ Retorno6:
 Retorno7:
 		If Not fSeJaExisteTabela("TPCONHEN") Then
 			lNomeProcesso = "Criando TPCONHEN"
-			lProcesso = "CREATE " & mTableComplemento & " TABLE TPCONHEN ("
-			lProcesso = lProcesso & "CodTipoConhecimento " & fTpDado(10, 10, True, 0)
-			lProcesso = lProcesso & "tceDenominacao " & fTpDado(10, 100, False, 0)
-			lProcesso = lProcesso & "tceReserva " & fTpDado(10, 20, False, 0)
-			lProcesso = lProcesso & "Constraint PK_TPCONHEN "
-			lProcesso = lProcesso & "Primary Key(CodTipoConhecimento)"
+			lSQL = "CREATE " & mTableComplemento & " TABLE TPCONHEN ("
+			lSQL = lSQL & "CodTipoConhecimento " & fTpDado(10, 10, True, 0)
+			lSQL = lSQL & "tceDenominacao " & fTpDado(10, 100, False, 0)
+			lSQL = lSQL & "tceReserva " & fTpDado(10, 20, False, 0)
+			lSQL = lSQL & "Constraint PK_TPCONHEN "
+			lSQL = lSQL & "Primary Key(CodTipoConhecimento)"
 			If mClasseBD = 1 Then
-				lProcesso = lProcesso & " USING INDEX TABLESPACE " & gsTSINDEX
-				lProcesso = lProcesso & ") TABLESPACE " & gsTSDADOS
+				lSQL = lSQL & " USING INDEX TABLESPACE " & gsTSINDEX
+				lSQL = lSQL & ") TABLESPACE " & gsTSDADOS
 			Else
-				lProcesso = lProcesso & ")"
+				lSQL = lSQL & ")"
 			End If
 			lPilha.Push(8)
 			GoTo ExecutaProcesso
@@ -192,15 +192,15 @@ Finaliza:
 fErro: 
 		' The message holds the error, the step name and the full statement so the failing SQL can
 		' be seen.
-		lSQL = "(" & Err.Number & ")-" & Err.Description & vbNewLine & "Processo: " & lNomeProcesso & vbNewLine & lProcesso
+		lMsgErro = "(" & Err.Number & ")-" & Err.Description & vbNewLine & "Processo: " & lNomeProcesso & vbNewLine & lSQL
 		
-		If VBLibrary.VB6Methods.MsgBox6(lSQL & "!Continua atualização?", vbYesNo, "Confirmação") = vbYes Then
+		If VBLibrary.VB6Methods.MsgBox6(lMsgErro & "!Continua atualização?", vbYesNo, "Confirmação") = vbYes Then
 			' Resume Next continues after the failing statement. A failed Execute therefore still
 			' counts the step and returns through the stack to the next check.
 			Resume Next
 		End If
 		
-		fSvcPack507 = lSQL
+		fSvcPack507 = lMsgErro
 		' Going through Finaliza makes sure CR_Termina runs on this path.
 		Resume Finaliza
 		
@@ -208,17 +208,17 @@ fErro:
 		'  INICIO ROTINA EXECUCAO
 		'**********************************************************************************
 ExecutaProcesso:
-		Call AtualizaPostgres(lProcesso)
+		Call AtualizaPostgres(lSQL)
 		
-		mHdlADO.Execute((lProcesso))
+		mHdlADO.Execute((lSQL))
 		
 		If mClasseBD = 0 Then
 			' Only CREATE TABLE statements match here. ALTER statements give p = 0 and are
 			' skipped.
-			p = InStr(lProcesso, "CREATE " & mTableComplemento & " TABLE")
+			p = InStr(lSQL, "CREATE " & mTableComplemento & " TABLE")
 			If p <> 0 Then
-				q = InStr(lProcesso, "(")
-				lNomeFisico = Trim(Mid(lProcesso, p + Len("CREATE " & mTableComplemento & " TABLE"), q - p - Len("CREATE " & mTableComplemento & " TABLE")))
+				q = InStr(lSQL, "(")
+				lNomeFisico = Trim(Mid(lSQL, p + Len("CREATE " & mTableComplemento & " TABLE"), q - p - Len("CREATE " & mTableComplemento & " TABLE")))
 				Call sSetPermiteStrNula(lNomeFisico)
 			End If
 		End If
@@ -226,7 +226,7 @@ ExecutaProcesso:
 		lContador = lContador + 1
 		' The bar grows by cStepsDif (100 / 8) for each executed step, so all eight steps reach
 		' 100.
-		p = CRRotinas.oProg.CR_SetProgresso((lNomeProcesso), lContador * lQtdeSteps)
+		p = CRRotinas.oProg.CR_SetProgresso((lNomeProcesso), lContador * lPercPasso)
 		VBLibrary.VB6Methods.DoEvents6()
 		
 RetornaProcesso:
