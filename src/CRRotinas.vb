@@ -479,7 +479,7 @@ L1:        sTpDado = "<desconhecido>"
                 Case 3, 4, 6, 7
                     ' Val keeps only the leading number, so "12abc" becomes 12 and non-numeric
                     ' text becomes 0.
-                    sVlrDefaultNumerico = "DEFAULT " & CStr(Val(pVal)) & " NOT NULL"
+                    sVlrDefaultNumerico = "DEFAULT " & Val(pVal) & " NOT NULL"
                 Case 8
                     sVlrDefaultNumerico = "DEFAULT NOW() NOT NULL"
                 Case 10, 12
@@ -493,7 +493,7 @@ L1:        sTpDado = "<desconhecido>"
 
             Select Case pTipo
                 Case 3, 4, 6, 7
-                    sVlrDefaultNumerico = "DEFAULT " & CStr(Val(pVal)) & " "
+                    sVlrDefaultNumerico = "DEFAULT " & Val(pVal) & " "
                 Case 8
                     sVlrDefaultNumerico = "DEFAULT CURRENT_TIMESTAMP"
                 Case 10, 12
@@ -506,7 +506,7 @@ L1:        sTpDado = "<desconhecido>"
 
             Select Case pTipo
                 Case 3, 4, 6, 7
-                    sVlrDefaultNumerico = "DEFAULT " & CStr(Val(pVal)) & " "
+                    sVlrDefaultNumerico = "DEFAULT " & Val(pVal) & " "
                 Case 8
                     sVlrDefaultNumerico = "DEFAULT getdate()"
                 Case 10, 12
@@ -519,7 +519,7 @@ L1:        sTpDado = "<desconhecido>"
 
             Select Case pTipo
                 Case 3, 4, 6, 7
-                    sVlrDefaultNumerico = "DEFAULT " & CStr(Val(pVal)) & " "
+                    sVlrDefaultNumerico = "DEFAULT " & Val(pVal) & " "
                 Case 8
                     sVlrDefaultNumerico = "DEFAULT CURRENT_TIMESTAMP"
                 Case 10, 12
@@ -531,7 +531,7 @@ L1:        sTpDado = "<desconhecido>"
 
             Select Case pTipo
                 Case 3, 4, 6, 7
-                    sVlrDefaultNumerico = " NOT NULL DEFAULT " & CStr(Val(pVal)) & " "
+                    sVlrDefaultNumerico = " NOT NULL DEFAULT " & Val(pVal) & " "
                 Case 8
                     sVlrDefaultNumerico = " NOT NULL DEFAULT CURRENT_DATE"
                 Case 10, 12
@@ -599,7 +599,7 @@ L1:        sVlrDefaultNumerico = "<desconhecido>"
         sSql = "SELECT parGloConteudoParam FROM PARAMETRO_GLOBAL WHERE parGloNroSequencial = " & pNroSequencial
 
         ' Only the first row is read. A missing row, a null value or any error gives "".
-        fRetornapParamGlobal = CStr(mHdlADO.Execute(sSql).Fields.Item("parGloConteudoParam").Value)
+        fRetornapParamGlobal = mHdlADO.Execute(sSql).Fields.Item("parGloConteudoParam").Value
 
 L0:        Exit Function
 L1:        fRetornapParamGlobal = ""
@@ -617,8 +617,8 @@ L1:        fRetornapParamGlobal = ""
             ' Only the text before and after the first "=" is used, and anything after a second
             ' "=" is dropped. Values go in verbatim, so strings must carry their own quotes. For
             ' example, {"A=1","B='x'"} gives "INSERT INTO T(A, B) VALUES(1, 'x')".
-            sCampos = sCampos & Trim(Split6(CStr(j), "=")(0)) & ", "
-            sValores = sValores & Trim(Split6(CStr(j), "=")(1)) & ", "
+            sCampos = sCampos & Trim(Split6(j, "=")(0)) & ", "
+            sValores = sValores & Trim(Split6(j, "=")(1)) & ", "
 
         Next
 

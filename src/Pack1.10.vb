@@ -128,7 +128,7 @@ ProcessaTry:
         End If
 
         lContador = lContador + 1
-        lIndice2 = CShort(oProg.CR_SetProgresso(sProcesso, lContador * liIncremento))
+        lIndice2 = oProg.CR_SetProgresso(sProcesso, lContador * liIncremento)
         VB6Methods.DoEvents6()
         ' An empty stack means there is nowhere to return to. Error 3 sends flow to TrataErro.
         If liErrStack.Count = 0 Then
@@ -266,7 +266,7 @@ ProcessaTry:
         End If
 
         lContador = lContador + 1
-        lIndice2 = CShort(oProg.CR_SetProgresso(sProcesso, lContador * liIncremento))
+        lIndice2 = oProg.CR_SetProgresso(sProcesso, lContador * liIncremento)
         VB6Methods.DoEvents6()
         ' An empty stack means there is nowhere to return to. Error 3 sends flow to TrataErro.
         If liErrStack.Count = 0 Then

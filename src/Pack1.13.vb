@@ -319,7 +319,7 @@ Trata_Erro:
 
     ' The message shows the error, the step name and the full SQL text so the user can decide
     ' whether the failure matters.
-    sText = "(" & CStr(Err.Number) & ")-" & Err.Description & vbNewLine & "Processo: " & sProcesso & vbNewLine & sSQL
+    sText = "(" & Err.Number & ")-" & Err.Description & vbNewLine & "Processo: " & sProcesso & vbNewLine & sSQL
 
     ' Yes resumes with the statement after the one that failed; when that was the Execute call,
     ' the step still advances the progress and returns through the stack.

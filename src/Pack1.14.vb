@@ -308,7 +308,7 @@ Fim:
 TrataErro:
         ' Builds "(number)-description", then the process name and the failing SQL, each on its
         ' own line.
-        sMsgErro = "(" & CStr(Err.Number) & ")-" & Err.Description
+        sMsgErro = "(" & Err.Number & ")-" & Err.Description
         sMsgErro = sMsgErro & vbNewLine & "Processo: " & sProcesso
         sMsgErro = sMsgErro & vbNewLine & sSQL
         Dim tempBoolean As Boolean

@@ -347,7 +347,7 @@ Rotina_Fim:
 Err_fSvcPack539:
         ' The text holds the error number and description, the step name and the full command. It
         ' is also the return value when the user stops.
-        sResult = "(" & CStr(Err.Number) & ")-" & Err.Description & vbNewLine & "Processo: " & sProcesso & vbNewLine & lExec
+        sResult = "(" & Err.Number & ")-" & Err.Description & vbNewLine & "Processo: " & sProcesso & vbNewLine & lExec
         ' Yes resumes at the statement after the one that failed. If Execute failed, that
         ' statement is still inside the shared block, so the pushed code is popped and the next
         ' step runs while the failed table stays as it was. No returns the message and closes the
@@ -504,7 +504,7 @@ Rotina_Fim:
         Exit Function
 
 Err_fSvcPack540:
-        sResult = "(" & CStr(Err.Number) & ")-" & Err.Description & vbNewLine & "Processo: " & sProcesso & vbNewLine & lExec
+        sResult = "(" & Err.Number & ")-" & Err.Description & vbNewLine & "Processo: " & sProcesso & vbNewLine & lExec
         ' As in fSvcPack539, Yes after a failed Execute continues inside the shared block and
         ' still reaches FimOK.
         If MsgBox6(sResult & "!Continua atualização?", MsgBoxStyle.YesNo, "Confirmação") = MsgBoxResult.Yes Then

@@ -137,7 +137,7 @@ PulaPasso0:
             End If
         End If
         iContador = iContador + 1
-        iPos1 = CShort(oProg.CR_SetProgresso(sProgName, CShort(iContador * iTotReg)))
+        iPos1 = oProg.CR_SetProgresso(sProgName, CShort(iContador * iTotReg))
         VBLibrary.VB6Methods.DoEvents6()
         GoTo Retorno
 
@@ -317,7 +317,7 @@ PulaPasso0:
             End If
         End If
         iContador = iContador + 1
-        iPos1 = CShort(oProg.CR_SetProgresso(sProgName, CShort(iContador * iTotReg)))
+        iPos1 = oProg.CR_SetProgresso(sProgName, CShort(iContador * iTotReg))
         VBLibrary.VB6Methods.DoEvents6()
         GoTo Retorno
 
@@ -462,7 +462,7 @@ PulaPasso0:
             End If
         End If
         iContador = iContador + 1
-        iPos1 = CShort(oProg.CR_SetProgresso(sProgName, CShort(iContador * iTotReg)))
+        iPos1 = oProg.CR_SetProgresso(sProgName, CShort(iContador * iTotReg))
         VBLibrary.VB6Methods.DoEvents6()
 
 ' Here PulaPasso0 falls through into Retorno instead of jumping to it.

@@ -182,7 +182,7 @@ SAIDA:
 ' the next step. No returns the message and goes to SAIDA, which closes the progress window.
 Trata_Erro: 
 		
-		wMsgErro = "(" & CStr(Err.Number) & ")-" & Err.Description & vbNewLine & "Processo: " & wProcesso & vbNewLine & wSQL
+		wMsgErro = "(" & Err.Number & ")-" & Err.Description & vbNewLine & "Processo: " & wProcesso & vbNewLine & wSQL
 		If MsgBox6(wMsgErro & "!Continua atualização?", vbYesNo, "Confirmação") = vbYes Then Resume Next
 		fSvcPack570 = wMsgErro
 		Resume SAIDA
@@ -308,7 +308,7 @@ SAIDA:
 		
 Trata_Erro: 
 		
-		wMsgErro = "(" & CStr(Err.Number) & ")-" & Err.Description & vbNewLine & "Processo: " & wProcesso & vbNewLine & wSQL
+		wMsgErro = "(" & Err.Number & ")-" & Err.Description & vbNewLine & "Processo: " & wProcesso & vbNewLine & wSQL
 		If MsgBox6(wMsgErro & "!Continua atualização?", vbYesNo, "Confirmação") = vbYes Then Resume Next
 		fSvcPack571 = wMsgErro
 		Resume SAIDA
@@ -395,7 +395,7 @@ SAIDA:
 		
 Trata_Erro: 
 		
-		wMsgErro = "(" & CStr(Err.Number) & ")-" & Err.Description & vbNewLine & "Processo: " & wProcesso & vbNewLine & wSQL
+		wMsgErro = "(" & Err.Number & ")-" & Err.Description & vbNewLine & "Processo: " & wProcesso & vbNewLine & wSQL
 		If MsgBox6(wMsgErro & "!Continua atualização?", vbYesNo, "Confirmação") = vbYes Then Resume Next
 		fSvcPack572 = wMsgErro
 		Resume SAIDA
@@ -470,7 +470,7 @@ SAIDA:
 		
 Trata_Erro: 
 		
-		wMsgErro = "(" & CStr(Err.Number) & ")-" & Err.Description & vbNewLine & "Processo: " & wProcesso
+		wMsgErro = "(" & Err.Number & ")-" & Err.Description & vbNewLine & "Processo: " & wProcesso
 		If MsgBox6(wMsgErro & "!Continua atualização?", vbYesNo, "Confirmação") = vbYes Then Resume Next
 		fSvcPack573 = wMsgErro
 		Resume SAIDA
@@ -523,7 +523,7 @@ SAIDA:
 		
 Trata_Erro: 
 		
-		wMsgErro = "(" & CStr(Err.Number) & ")-" & Err.Description & vbNewLine & "Processo: " & wProcesso
+		wMsgErro = "(" & Err.Number & ")-" & Err.Description & vbNewLine & "Processo: " & wProcesso
 		If MsgBox6(wMsgErro & "!Continua atualização?", vbYesNo, "Confirmação") = vbYes Then Resume Next
 		fSvcPack574 = wMsgErro
 		Resume SAIDA
@@ -577,7 +577,7 @@ SAIDA:
 		
 Trata_Erro: 
 		
-		wMsgErro = "(" & CStr(Err.Number) & ")-" & Err.Description & vbNewLine & "Processo: " & wProcesso
+		wMsgErro = "(" & Err.Number & ")-" & Err.Description & vbNewLine & "Processo: " & wProcesso
 		If MsgBox6(wMsgErro & "!Continua atualização?", vbYesNo, "Confirmação") = vbYes Then Resume Next
 		fSvcPack575 = wMsgErro
 		Resume SAIDA

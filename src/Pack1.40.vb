@@ -1431,7 +1431,7 @@ executaSQL:
 		nContador = nContador + 1
 		' nPos1 only receives the return value here. Nothing reads it before the next CREATE check
 		' overwrites it.
-		nPos1 = CShort(CRRotinas.oProg.CR_SetProgresso(vProc, nContador * nPercentual))
+		nPos1 = CRRotinas.oProg.CR_SetProgresso(vProc, nContador * nPercentual)
 		' Lets the form repaint the progress and process pending input between statements. Event
 		' handlers can run at this point while the upgrade is only partly done.
 		VB6Methods.DoEvents6()

@@ -120,7 +120,7 @@ Atualiza:
         lContador = lContador + 1
         ' Each executed statement reports lContador * lProgresso, so the second statement shows 2 *
         ' 100 = 200.
-        lPosA = CShort(oProg.CR_SetProgresso(sTitulo, lContador * lProgresso))
+        lPosA = oProg.CR_SetProgresso(sTitulo, lContador * lProgresso)
         ' This lets the progress window repaint between statements.
         VB6Methods.DoEvents6()
 
@@ -268,7 +268,7 @@ Atualiza:
         End If
 
         lContador = lContador + 1
-        lPosA = CShort(oProg.CR_SetProgresso(sTitulo, lContador * lProgresso))
+        lPosA = oProg.CR_SetProgresso(sTitulo, lContador * lProgresso)
         VB6Methods.DoEvents6()
 
         If lPilha.Count = 0 Then Err.Raise(3)
@@ -373,7 +373,7 @@ Atualiza:
         End If
 
         lContador = lContador + 1
-        lPosA = CShort(oProg.CR_SetProgresso(sTitulo, lContador * lProgresso))
+        lPosA = oProg.CR_SetProgresso(sTitulo, lContador * lProgresso)
         VB6Methods.DoEvents6()
 
         If lPilha.Count = 0 Then Err.Raise(3)
@@ -573,7 +573,7 @@ Atualiza:
         End If
 
         lContador = lContador + 1
-        lPosA = CShort(oProg.CR_SetProgresso(sTitulo, lContador * lProgresso))
+        lPosA = oProg.CR_SetProgresso(sTitulo, lContador * lProgresso)
         VB6Methods.DoEvents6()
 
         If lPilha.Count = 0 Then Err.Raise(3)

@@ -90,8 +90,8 @@ Erro_Converte:
 			' Competence is the year followed by the two-digit month of the contract start, so 15
 			' Mar 2019 gives "2019" & "03" = 201903.
 			vCompet = 0
-			vCompet = CInt(CStr(Year(CDate(vRs.Fields("pfuDtInicioContrato").Value))) & VB6Methods.Format6(Month(CDate(vRs.Fields("pfuDtInicioContrato").Value)), "0#", 0, 0))
-			vSQL = vSQL & "'," & CStr(vCompet)
+			vCompet = CInt(Year(CDate(vRs.Fields("pfuDtInicioContrato").Value)) & VB6Methods.Format6(Month(CDate(vRs.Fields("pfuDtInicioContrato").Value)), "0#", 0, 0))
+			vSQL = vSQL & "'," & vCompet
 			' CompetFinal 0, then Preponderante 1 and IdValido NULL, are fixed for every converted
 			' row.
 			vSQL = vSQL & ",0"
