@@ -660,7 +660,7 @@ L1:
             Case ePostgreSQL
                 ' ALTER COLUMN in PostgreSQL needs TYPE before the new type. Only names padded by
                 ' fTpDado are matched.
-                If CShort(InStr(sql, "ALTER COLUMN")) > 0 Then
+                If InStr(sql, "ALTER COLUMN") > 0 Then
                     sql = Replace(sql, " LO ", "TYPE LO")
                     sql = Replace(sql, " SMALLINT ", "TYPE SMALLINT")
                     sql = Replace(sql, " INTEGER ", "TYPE INTEGER")
@@ -670,14 +670,14 @@ L1:
                     sql = Replace(sql, " TEXT ", "TYPE TEXT")
                 End If
 
-                If CShort(InStr(sql, " ADD ")) Then
+                If InStr(sql, " ADD ") Then
                     ' When adding columns, each separator gets its own ADD, so "ADD a INT   ,   b
                     ' INT" becomes "ADD a INT, ADD b INT".
                     sql = Replace(sql, "   ,   ", ", ADD ")
                 End If
                 sql = Replace(sql, "   ,   ", ",")
             Case eSybase
-                If CShort(InStr(sql, "ALTER COLUMN")) > 0 Then
+                If InStr(sql, "ALTER COLUMN") > 0 Then
                     ' Removing COLUMN leaves Sybase's "ALTER col type" form.
                     sql = Replace(sql, "COLUMN", "")
                 End If
