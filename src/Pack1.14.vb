@@ -311,9 +311,7 @@ TrataErro:
         sMsgErro = "(" & Err.Number & ")-" & Err.Description
         sMsgErro = sMsgErro & vbNewLine & "Processo: " & sProcesso
         sMsgErro = sMsgErro & vbNewLine & sSQL
-        Dim tempBoolean As Boolean
-        tempBoolean = MsgBox6(sMsgErro & "!Continua atualização?", vbYesNo, "Confirmação") = vbYes
-        If tempBoolean Then
+        If MsgBox6(sMsgErro & "!Continua atualização?", vbYesNo, "Confirmação") = vbYes Then
             ' Resume Next continues after the statement that failed. When Execute fails, flow
             ' still reaches the stack pop, so the sequence moves on to the next table.
             Resume Next
