@@ -305,7 +305,7 @@ L9:
 
     ' Reached only when the last step returns to L9; an abort goes to Final and keeps the error
     ' text as the result.
-    oProg.CR_SetProgresso("Setando Versão", 100)
+    oProg.CR_SetProgresso("Setando Versão", MAX)
     fSvcPack509 = ""
 
 ' Both the success path and an abort after an error end the progress window here.
