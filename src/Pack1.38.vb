@@ -20,7 +20,7 @@ Partial Module Pack1
         Dim sSQL As String = ""
         Dim sProcesso As String = ""
         Dim sMsg As String = ""
-        ' Holds the resume points for the jumps to Continuar, Proximo and Update_Renamed. Each
+        ' Holds the resume points for the jumps to Continuar, Proximo and Update. Each
         ' Push is popped at Retornar before the next Push, so at most one entry is outstanding at
         ' a time.
         Dim Pilha As New Stack(Of Integer)
@@ -41,9 +41,9 @@ Partial Module Pack1
         Dim sAltera As String = ""
         Dim sAbrePar As String = ""
 
-        ' Every runtime error from here on goes to Erro_Renamed, which lets the user continue or
+        ' Every runtime error from here on goes to Erro, which lets the user continue or
         ' stop.
-        On Error GoTo Erro_Renamed
+        On Error GoTo Erro
 
         ' Fills the fragments that surround the column lists. Added columns come after sInclui and
         ' sAbrePar, changed columns come after sAltera and sAbrePar, and sFechaPar
@@ -1047,7 +1047,7 @@ L_43:
             Pilha.Push(44)
             GoTo Continuar
         Else
-            ' Every class except 0 saves the rows first, in Update_Renamed, and comes back at
+            ' Every class except 0 saves the rows first, in Update, and comes back at
             ' L_46.
             GoTo L_45
         End If
@@ -1062,16 +1062,16 @@ L_44:
         Pilha.Push(45)
         GoTo Continuar
 
-' Update_Renamed and Proximo both build their statements from sTabela. Nothing between here and
+' Update and Proximo both build their statements from sTabela. Nothing between here and
 ' L_49 changes it, so the copy-back still targets LOCALATG.
 L_45:
         sTabela = "LOCALATG"
 
         Pilha.Push(46)
-        GoTo Update_Renamed
+        GoTo Update
 
 L_46:
-        ' Class 1 kept LOCALATG in Update_Renamed and only deleted its rows, so its columns can be
+        ' Class 1 kept LOCALATG in Update and only deleted its rows, so its columns can be
         ' altered here. The rows are restored afterwards at L_49.
         If CRRotinas.mClasseBD = 1 Then
             sSQL = "ALTER TABLE LOCALATG" & sAltera & sAbrePar
@@ -1081,7 +1081,7 @@ L_46:
             Pilha.Push(47)
             GoTo Continuar
         Else
-            ' The remaining classes dropped LOCALATG in Update_Renamed, so the table has to be
+            ' The remaining classes dropped LOCALATG in Update, so the table has to be
             ' recreated before the rows can return.
             GoTo L_48
         End If
@@ -1984,7 +1984,7 @@ Terminar:
 
 ' An error in any statement of this function lands here, including errors from the helpers it
 ' calls. sProcesso and sSQL still hold whatever the last step set.
-Erro_Renamed:
+Erro:
         ' For example, error 5 while creating RBSOCIAL produces "(5)-" followed by the
         ' description, then "Processo: Criando RBSOCIAL", then the CREATE text, each on its own
         ' line.
@@ -2007,7 +2007,7 @@ Erro_Renamed:
 Continuar:
 
         ' Every statement run through Continuar is first handed to AtualizaPostgres, whatever the
-        ' server class. The copy statements in Proximo and Update_Renamed are not.
+        ' server class. The copy statements in Proximo and Update are not.
         CRRotinas.AtualizaPostgres(sSQL)
 
         CRRotinas.mHdlADO.Execute(sSQL)
@@ -2056,7 +2056,7 @@ Proximo:
 
 ' The copy table is named T_ followed by the table name, and it must not exist beforehand. If it
 ' does, the copy statement fails and the continue-or-stop prompt appears.
-Update_Renamed:
+Update:
 
         If CRRotinas.mClasseBD = 1 Then
             ' Class 1 copies into a new T_ table and then only deletes the original rows. The
@@ -2072,15 +2072,15 @@ Update_Renamed:
             CRRotinas.mHdlADO.Execute("DROP TABLE " & sTabela)
         End If
 
-        ' Update_Renamed has no jump of its own and falls straight through into Retornar.
+        ' Update has no jump of its own and falls straight through into Retornar.
         VBLibrary.VB6Methods.DoEvents6()
 
-' Continuar and Proximo jump here, and Update_Renamed falls through. The popped number decides
+' Continuar and Proximo jump here, and Update falls through. The popped number decides
 ' where the sequence goes next.
 Retornar:
-        ' Every jump to Continuar, Proximo or Update_Renamed comes right after a Push. An empty
+        ' Every jump to Continuar, Proximo or Update comes right after a Push. An empty
         ' stack here means some jump skipped its Push, so error 3 is raised and handled by
-        ' Erro_Renamed.
+        ' Erro.
         If Pilha.Count = 0 Then Err.Raise(3)
 
         ' Each popped number picks the step to resume, so every Push(N) needs a Case N. Most
