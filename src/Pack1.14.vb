@@ -324,7 +324,7 @@ ExecutaDDL:
         Call AtualizaPostgres(sSQL)
         mHdlADO.Execute(sSQL)
 
-        If mClasseBD = 0 Then 'ORACLE
+        If mClasseBD = 0 Then 'ACCESS
             ' This only matches statements built with the exact "CREATE " & mTableComplemento & "
             ' TABLE" prefix, so DROP statements skip sSetPermiteStrNula.
             lInStr = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")

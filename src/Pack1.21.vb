@@ -142,8 +142,8 @@ CRIA_9:
             lExec = lExec & "LimiteMetas " & fTpDado(3, 0, False, 0)
             lExec = lExec & "Constraint PK_AFGP "
             lExec = lExec & "Primary Key" & "(CodEmpresa, Edicao) "
-            ' Oracle (1) puts the key index and the table in the tablespaces chosen above. SQL
-            ' Server only closes the column list.
+            ' Oracle (1) puts the key index and the table in the tablespaces chosen above. Other
+            ' classes only close the column list.
             If mClasseBD = 1 Then ''ORACLE
                 lExec = lExec & " USING INDEX TABLESPACE " & gsTSINDEX
                 lExec = lExec & ") TABLESPACE " & gsTSDADOS
@@ -366,7 +366,7 @@ AtualizaPostgres_:
         ' AtualizaPostgres gets the command before it runs on mHdlADO. An error from either one
         ' goes to the handler with lExec still set.
         mHdlADO.Execute(lExec)
-        ' This runs only on SQL Server (mClasseBD = 0) and only for CREATE commands; drops skip
+        ' This runs only on Access (mClasseBD = 0) and only for CREATE commands; drops skip
         ' it. The table name is taken from the command text, starting after the CREATE prefix and
         ' ending before the first "(", trimmed, then passed to sSetPermiteStrNula.
         If mClasseBD = 0 Then

@@ -113,21 +113,21 @@ fErro:
                   "Processo: " & sProcesso & vbCrLf & _
                   sSQLCmd
         ' Yes resumes at the statement after the failing one. After a failed Execute, that is the
-        ' PostgreSQL permission step, and the function later returns "" as if the step had
+        ' Access permission step, and the function later returns "" as if the step had
         ' succeeded.
         If MsgBox6(sSQLErr & "!Continua atualização?", vbYesNo, "Confirmação") = vbYes Then Resume Next
         ' No stops the update and returns the error text instead of "".
         fSvcPack541 = sSQLErr : Resume Termina
 
 Continue_1:
-        ' This block is shared by every step: adapt the command, execute it, then for PostgreSQL
+        ' This block is shared by every step: adapt the command, execute it, then for Access
         ' set permissions on newly created tables.
         Call AtualizaPostgres(sSQLCmd)
         mHdlADO.Execute(sSQLCmd)
         ' Only a CREATE TABLE command matches the search, so ALTER steps never reach
         ' sSetPermiteStrNula.
         If mClasseBD = 0 Then
-            'ACERTAR PERMISSÕES DO POSTGRES
+            'ACERTAR PERMISSÕES DO ACCESS
             iPos = InStr(sSQLCmd, "CREATE " & mTableComplemento & " TABLE")
             If iPos <> 0 Then
                 iPosParentese = InStr(sSQLCmd, "(")
@@ -247,7 +247,7 @@ Continue_1:
         Call AtualizaPostgres(sSQLCmd)
         mHdlADO.Execute(sSQLCmd)
         If mClasseBD = 0 Then
-            'ACERTAR PERMISSÕES DO POSTGRES
+            'ACERTAR PERMISSÕES DO ACCESS
             iPos = InStr(sSQLCmd, "CREATE " & mTableComplemento & " TABLE")
             If iPos <> 0 Then
                 iPosParentese = InStr(sSQLCmd, "(")
@@ -360,7 +360,7 @@ Continue_1:
         Call AtualizaPostgres(sSQLCmd)
         mHdlADO.Execute(sSQLCmd)
         If mClasseBD = 0 Then
-            'ACERTAR PERMISSÕES DO POSTGRES
+            'ACERTAR PERMISSÕES DO ACCESS
             iPos = InStr(sSQLCmd, "CREATE " & mTableComplemento & " TABLE")
             If iPos <> 0 Then
                 iPosParentese = InStr(sSQLCmd, "(")
@@ -464,7 +464,7 @@ Continue_1:
         Call AtualizaPostgres(sSQLCmd)
         mHdlADO.Execute(sSQLCmd)
         If mClasseBD = 0 Then
-            'ACERTAR PERMISSÕES DO POSTGRES
+            'ACERTAR PERMISSÕES DO ACCESS
             iPos = InStr(sSQLCmd, "CREATE " & mTableComplemento & " TABLE")
             If iPos <> 0 Then
                 iPosParentese = InStr(sSQLCmd, "(")
@@ -566,7 +566,7 @@ Continue_1:
         Call AtualizaPostgres(sSQLCmd)
         mHdlADO.Execute(sSQLCmd)
         If mClasseBD = 0 Then
-            'ACERTAR PERMISSÕES DO POSTGRES
+            'ACERTAR PERMISSÕES DO ACCESS
             iPos = InStr(sSQLCmd, "CREATE " & mTableComplemento & " TABLE")
             If iPos <> 0 Then
                 iPosParentese = InStr(sSQLCmd, "(")
@@ -669,7 +669,7 @@ Continue_1:
         Call AtualizaPostgres(sSQLCmd)
         mHdlADO.Execute(sSQLCmd)
         If mClasseBD = 0 Then
-            'ACERTAR PERMISSÕES DO POSTGRES
+            'ACERTAR PERMISSÕES DO ACCESS
             iPos = InStr(sSQLCmd, "CREATE " & mTableComplemento & " TABLE")
             If iPos <> 0 Then
                 iPosParentese = InStr(sSQLCmd, "(")
