@@ -29,15 +29,15 @@ Partial Module Pack1
         Dim i1 As Short
         Dim i2 As Short
 
-        Dim wAltera As String = ""
+        Dim wAlt As String = ""
 
         Dim wNomeTabela As String = ""
         Dim wMsgErro As String = ""
         Dim wProcesso As String = ""
 
-        Dim wInclui As String = ""
-        Dim wAbrePar As String = ""
-        Dim wFechaPar As String = ""
+        Dim wInc As String = ""
+        Dim wAP As String = ""
+        Dim wFP As String = ""
 
         Dim wContador As Short
         Dim wPercPasso As Double
@@ -77,16 +77,16 @@ Partial Module Pack1
         End If
 
         '   Inicializando as variáveis
-        Call InicializaVariaveis(wAltera, wInclui, wAbrePar, wFechaPar)
+        Call InicializaVariaveis(wAlt, wInc, wAP, wFP)
 
         If Not fSeJaExisteColuna("TRN_CURSO", "crsValidade") Then
             wProcesso = "Alterando TRN_CURSO"
-            sSql = "ALTER TABLE TRN_CURSO" & wInclui &
-                   wAbrePar
+            sSql = "ALTER TABLE TRN_CURSO" & wInc &
+                   wAP
 
             sSql = sSql & "crsValidade " & fTpDado(4, 0, False, 4)
 
-            sSql = sSql & wFechaPar
+            sSql = sSql & wFP
 
             ' Each pushed code needs a matching Case in the Select at the end of AtualizaBanco.
             wPilha.Push(1)
@@ -186,15 +186,15 @@ AtualizaBanco:
         Dim i1 As Short
         Dim i2 As Short
 
-        Dim wAltera As String = ""
+        Dim wAlt As String = ""
 
         Dim wNomeTabela As String = ""
         Dim wMsgErro As String = ""
         Dim wProcesso As String = ""
 
-        Dim wInclui As String = ""
-        Dim wAbrePar As String = ""
-        Dim wFechaPar As String = ""
+        Dim wInc As String = ""
+        Dim wAP As String = ""
+        Dim wFP As String = ""
 
         Dim wContador As Short
         Dim wPercPasso As Double
@@ -227,7 +227,7 @@ AtualizaBanco:
         End If
 
         '   Inicializando as variáveis
-        Call InicializaVariaveis(wAltera, wInclui, wAbrePar, wFechaPar)
+        Call InicializaVariaveis(wAlt, wInc, wAP, wFP)
 
         '   CREATE TABLE CES_TIPO_APROVADOR (
         If Not fSeJaExisteTabela("CES_TIPO_APROVADOR") Then
@@ -261,8 +261,8 @@ Volta1:
         '   Alterar a tabela RGL_LOG_APROVACAO
         If Not fSeJaExisteColuna("RGL_LOG_APROVACAO", "UsuarioAprovador03") Then
             wProcesso = "Alterando RGL_LOG_APROVACAO"
-            sSql = "ALTER TABLE RGL_LOG_APROVACAO" & wInclui &
-                   wAbrePar
+            sSql = "ALTER TABLE RGL_LOG_APROVACAO" & wInc &
+                   wAP
             sSql = sSql & "UsuarioAprovador03 " & fTpDado(10, 15, False, 3)
             sSql = sSql & "LogPessoal0 " & fTpDado(10, 250, False, 3)
             sSql = sSql & "LogPessoal1 " & fTpDado(10, 250, False, 3)
@@ -275,7 +275,7 @@ Volta1:
             ' columns before it pass 3. Keep that pattern when adding columns.
             sSql = sSql & "AvalDesemp3 " & fTpDado(10, 250, False, 4)
 
-            sSql = sSql & wFechaPar
+            sSql = sSql & wFP
 
             wPilha.Push(2)
             GoTo AtualizaBanco
@@ -378,15 +378,15 @@ AtualizaBanco:
         Dim i1 As Short
         Dim i2 As Short
 
-        Dim wAltera As String = ""
+        Dim wAlt As String = ""
 
         Dim wNomeTabela As String = ""
         Dim wMsgErro As String = ""
         Dim wProcesso As String = ""
 
-        Dim wInclui As String = ""
-        Dim wAbrePar As String = ""
-        Dim wFechaPar As String = ""
+        Dim wInc As String = ""
+        Dim wAP As String = ""
+        Dim wFP As String = ""
 
         Dim wContador As Short
         Dim wPercPasso As Double
@@ -421,17 +421,17 @@ AtualizaBanco:
         End If
 
         '   Inicializando as variáveis
-        Call InicializaVariaveis(wAltera, wInclui, wAbrePar, wFechaPar)
+        Call InicializaVariaveis(wAlt, wInc, wAP, wFP)
 
         '   Alterar a tabela CRL_OUTRA_EXPERIENCIA
         If Not fSeJaExisteColuna("CRL_OUTRA_EXPERIENCIA", "Status") Then
             wProcesso = "Alterando CRL_OUTRA_EXPERIENCIA"
-            sSql = "ALTER TABLE CRL_OUTRA_EXPERIENCIA" & wInclui &
-                   wAbrePar
+            sSql = "ALTER TABLE CRL_OUTRA_EXPERIENCIA" & wInc &
+                   wAP
 
             sSql = sSql & "Status " & fTpDado(3, 0, False, 4)
 
-            sSql = sSql & wFechaPar
+            sSql = sSql & wFP
 
             wPilha.Push(1)
             GoTo AtualizaBanco
@@ -511,15 +511,15 @@ AtualizaBanco:
         Dim i1 As Short
         Dim i2 As Short
 
-        Dim wAltera As String = ""
+        Dim wAlt As String = ""
 
         Dim wNomeTabela As String = ""
         Dim wMsgErro As String = ""
         Dim wProcesso As String = ""
 
-        Dim wInclui As String = ""
-        Dim wAbrePar As String = ""
-        Dim wFechaPar As String = ""
+        Dim wInc As String = ""
+        Dim wAP As String = ""
+        Dim wFP As String = ""
 
         Dim wContador As Short
         Dim wPercPasso As Double
@@ -552,17 +552,17 @@ AtualizaBanco:
         End If
 
         '   Inicializando as variáveis
-        Call InicializaVariaveis(wAltera, wInclui, wAbrePar, wFechaPar)
+        Call InicializaVariaveis(wAlt, wInc, wAP, wFP)
 
         '   Alterar a tabela FIN_SERIEPAGTO
         If Not fSeJaExisteColuna("FIN_SERIEPAGTO", "CodAlternativo") Then
             wProcesso = "Alterando FIN_SERIEPAGTO"
-            sSql = "ALTER TABLE FIN_SERIEPAGTO" & wInclui &
-                   wAbrePar
+            sSql = "ALTER TABLE FIN_SERIEPAGTO" & wInc &
+                   wAP
 
             sSql = sSql & "CodAlternativo " & fTpDado(10, 50, False, 4)
 
-            sSql = sSql & wFechaPar
+            sSql = sSql & wFP
 
             wPilha.Push(1)
             GoTo AtualizaBanco
@@ -642,15 +642,15 @@ AtualizaBanco:
         Dim i1 As Short
         Dim i2 As Short
 
-        Dim wAltera As String = ""
+        Dim wAlt As String = ""
 
         Dim wNomeTabela As String = ""
         Dim wMsgErro As String = ""
         Dim wProcesso As String = ""
 
-        Dim wInclui As String = ""
-        Dim wAbrePar As String = ""
-        Dim wFechaPar As String = ""
+        Dim wInc As String = ""
+        Dim wAP As String = ""
+        Dim wFP As String = ""
 
         Dim wContador As Short
         Dim wPercPasso As Double
@@ -683,17 +683,17 @@ AtualizaBanco:
         End If
 
         '   Inicializando as variáveis
-        Call InicializaVariaveis(wAltera, wInclui, wAbrePar, wFechaPar)
+        Call InicializaVariaveis(wAlt, wInc, wAP, wFP)
 
         '   Alterar a tabela FIN_FORNECFIN
         If Not fSeJaExisteColuna("FIN_FORNECFIN", "CodAlternativo") Then
             wProcesso = "Alterando FIN_FORNECFIN"
-            sSql = "ALTER TABLE FIN_FORNECFIN" & wInclui &
-                   wAbrePar
+            sSql = "ALTER TABLE FIN_FORNECFIN" & wInc &
+                   wAP
 
             sSql = sSql & "CodAlternativo " & fTpDado(10, 50, False, 4)
 
-            sSql = sSql & wFechaPar
+            sSql = sSql & wFP
 
             wPilha.Push(1)
             GoTo AtualizaBanco
@@ -773,15 +773,15 @@ AtualizaBanco:
         Dim i1 As Short
         Dim i2 As Short
 
-        Dim wAltera As String = ""
+        Dim wAlt As String = ""
 
         Dim wNomeTabela As String = ""
         Dim wMsgErro As String = ""
         Dim wProcesso As String = ""
 
-        Dim wInclui As String = ""
-        Dim wAbrePar As String = ""
-        Dim wFechaPar As String = ""
+        Dim wInc As String = ""
+        Dim wAP As String = ""
+        Dim wFP As String = ""
 
         Dim wContador As Short
         Dim wPercPasso As Double
@@ -814,16 +814,16 @@ AtualizaBanco:
         End If
 
         '   Inicializando as variáveis
-        Call InicializaVariaveis(wAltera, wInclui, wAbrePar, wFechaPar)
+        Call InicializaVariaveis(wAlt, wInc, wAP, wFP)
 
         '   Alterar a tabela SAU_CIPA_ATIVIDADES
         If Not fSeJaExisteColuna("SAU_CIPA_ATIVIDADES", "csaCodPessoa") Then
             wProcesso = "Alterando SAU_CIPA_ATIVIDADES"
-            sSql = "ALTER TABLE SAU_CIPA_ATIVIDADES" & wInclui & wAbrePar
+            sSql = "ALTER TABLE SAU_CIPA_ATIVIDADES" & wInc & wAP
 
             sSql = sSql & "csaCodPessoa " & fTpDado(4, 0, False, 4)
 
-            sSql = sSql & wFechaPar
+            sSql = sSql & wFP
 
             wPilha.Push(1)
             GoTo AtualizaBanco

@@ -28,10 +28,10 @@ Partial Module Pack1
         Dim lContador As Short
         Dim liIncremento As Double
 
-        Dim sInclui As String = ""
-        Dim sAltera As String = ""
-        Dim sAbrePar As String = ""
-        Dim sFechaPar As String = ""
+        Dim sInc As String = ""
+        Dim sAlt As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -59,7 +59,7 @@ Partial Module Pack1
             End If
         End If
 
-        Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
         '</CR-SCHEMA>-------------------------
         If fSeJaExisteTabela("PROJETO_PESSOA_ATIV_HORAS") = True Then
             sProcesso = "Removendo PROJETO_PESSOA_ATIV_HORAS"
@@ -160,10 +160,10 @@ ProcessaTry:
         Dim lContador As Short
         Dim liIncremento As Double
 
-        Dim sInclui As String = ""
-        Dim sAltera As String = ""
-        Dim sAbrePar As String = ""
-        Dim sFechaPar As String = ""
+        Dim sInc As String = ""
+        Dim sAlt As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -187,7 +187,7 @@ ProcessaTry:
             End If
         End If
 
-        Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
         '</CR-SCHEMA>-------------------------
         If fSeJaExisteTabela("PESSOA_PREFERENCIA") = True Then
             sProcesso = "Removendo PESSOA_PREFERENCIA"

@@ -22,7 +22,7 @@ Partial Module Pack1
 		Dim dPerc As Double
 		
 		' In VB.NET all four variables are String, not only the last.
-		Dim sInclui, sFechaPar, sAbrePar, sAltera As String
+		Dim sInc, sFP, sAP, sAlt As String
 		
 		
 		sSQL = ""
@@ -61,20 +61,20 @@ Partial Module Pack1
 			End If
 		End If
 		
-		' Fills the ALTER fragments. sInclui and sAbrePar go between the table name and the first
-		' column, and sFechaPar closes the statement.
-		CRRotinas.InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
+		' Fills the ALTER fragments. sInc and sAP go between the table name and the first
+		' column, and sFP closes the statement.
+		CRRotinas.InicializaVariaveis(sAlt, sInc, sAP, sFP)
 		
 		If Not CRRotinas.fSeJaExisteColuna("PESSOA_FUNC", "pfuRequisVaga") Then
 			sEtapa = "Alterando PESSOA_FUNC"
 			
-			sSQL = "ALTER TABLE PESSOA_FUNC" & sInclui & sAbrePar
+			sSQL = "ALTER TABLE PESSOA_FUNC" & sInc & sAP
 			' The last argument of fTpDado follows the column's place in the list. It is 2 for a
 			' lone added column, 3 for each column of a group but the last, and 4 for the last.
 			' Inside CREATE TABLE it is 0, where the constraint clause follows. New columns must
 			' keep this pattern.
 			sSQL = sSQL & "pfuRequisVaga " & CRRotinas.fTpDado(3, 0, False, 2)
-			sSQL = sSQL & sFechaPar
+			sSQL = sSQL & sFP
 			
             Pilha.Push(1)
             GoTo fim
@@ -84,9 +84,9 @@ Partial Module Pack1
 		If Not CRRotinas.fSeJaExisteColuna("PESSOA_FUNC", "pfuDireitoBaixada") Then
 			sEtapa = "Alterando PESSOA_FUNC"
 			
-			sSQL = "ALTER TABLE PESSOA_FUNC" & sInclui & sAbrePar
+			sSQL = "ALTER TABLE PESSOA_FUNC" & sInc & sAP
 			sSQL = sSQL & "pfuDireitoBaixada " & CRRotinas.fTpDado(3, 0, False, 2)
-			sSQL = sSQL & sFechaPar
+			sSQL = sSQL & sFP
 			
             Pilha.Push(2)
             GoTo fim
@@ -96,9 +96,9 @@ Partial Module Pack1
 		If Not CRRotinas.fSeJaExisteColuna("PESSOA_FUNC", "pfuAlojar") Then
 			sEtapa = "Alterando PESSOA_FUNC"
 			
-			sSQL = "ALTER TABLE PESSOA_FUNC" & sInclui & sAbrePar
+			sSQL = "ALTER TABLE PESSOA_FUNC" & sInc & sAP
 			sSQL = sSQL & "pfuAlojar " & CRRotinas.fTpDado(3, 0, False, 2)
-			sSQL = sSQL & sFechaPar
+			sSQL = sSQL & sFP
 			
             Pilha.Push(3)
             GoTo fim
@@ -108,9 +108,9 @@ Partial Module Pack1
 		If Not CRRotinas.fSeJaExisteColuna("PESSOA_FUNC", "pfuTipoAlojamento") Then
 			sEtapa = "Alterando PESSOA_FUNC"
 			
-			sSQL = "ALTER TABLE PESSOA_FUNC" & sInclui & sAbrePar
+			sSQL = "ALTER TABLE PESSOA_FUNC" & sInc & sAP
 			sSQL = sSQL & "pfuTipoAlojamento " & CRRotinas.fTpDado(10, 10, False, 2)
-			sSQL = sSQL & sFechaPar
+			sSQL = sSQL & sFP
 			
             Pilha.Push(4)
             GoTo fim
@@ -120,9 +120,9 @@ Partial Module Pack1
 		If Not CRRotinas.fSeJaExisteColuna("PESSOA_FUNC", "pfuCodAlojamento") Then
 			sEtapa = "Alterando PESSOA_FUNC"
 			
-			sSQL = "ALTER TABLE PESSOA_FUNC" & sInclui & sAbrePar
+			sSQL = "ALTER TABLE PESSOA_FUNC" & sInc & sAP
 			sSQL = sSQL & "pfuCodAlojamento " & CRRotinas.fTpDado(10, 10, False, 2)
-			sSQL = sSQL & sFechaPar
+			sSQL = sSQL & sFP
 			
             Pilha.Push(5)
             GoTo fim
@@ -132,9 +132,9 @@ Partial Module Pack1
 		If Not CRRotinas.fSeJaExisteColuna("LOTE_INFO_ADM", "liaRequisVaga") Then
 			sEtapa = "Alterando LOTE_INFO_ADM"
 			
-			sSQL = "ALTER TABLE LOTE_INFO_ADM" & sInclui & sAbrePar
+			sSQL = "ALTER TABLE LOTE_INFO_ADM" & sInc & sAP
 			sSQL = sSQL & "liaRequisVaga " & CRRotinas.fTpDado(3, 0, False, 2)
-			sSQL = sSQL & sFechaPar
+			sSQL = sSQL & sFP
 			
             Pilha.Push(6)
             GoTo fim
@@ -144,9 +144,9 @@ Partial Module Pack1
 		If Not CRRotinas.fSeJaExisteColuna("LOTE_INFO_ADM", "liaDireitoBaixada") Then
 			sEtapa = "Alterando LOTE_INFO_ADM"
 			
-			sSQL = "ALTER TABLE LOTE_INFO_ADM" & sInclui & sAbrePar
+			sSQL = "ALTER TABLE LOTE_INFO_ADM" & sInc & sAP
 			sSQL = sSQL & "liaDireitoBaixada " & CRRotinas.fTpDado(3, 0, False, 2)
-			sSQL = sSQL & sFechaPar
+			sSQL = sSQL & sFP
 			
             Pilha.Push(7)
             GoTo fim
@@ -156,9 +156,9 @@ Partial Module Pack1
 		If Not CRRotinas.fSeJaExisteColuna("LOTE_INFO_ADM", "liaAlojar") Then
 			sEtapa = "Alterando LOTE_INFO_ADM"
 			
-			sSQL = "ALTER TABLE LOTE_INFO_ADM" & sInclui & sAbrePar
+			sSQL = "ALTER TABLE LOTE_INFO_ADM" & sInc & sAP
 			sSQL = sSQL & "liaAlojar " & CRRotinas.fTpDado(3, 0, False, 2)
-			sSQL = sSQL & sFechaPar
+			sSQL = sSQL & sFP
 			
             Pilha.Push(8)
             GoTo fim
@@ -168,9 +168,9 @@ Partial Module Pack1
 		If Not CRRotinas.fSeJaExisteColuna("LOTE_INFO_ADM", "liaTipoAlojamento") Then
 			sEtapa = "Alterando LOTE_INFO_ADM"
 			
-			sSQL = "ALTER TABLE LOTE_INFO_ADM" & sInclui & sAbrePar
+			sSQL = "ALTER TABLE LOTE_INFO_ADM" & sInc & sAP
 			sSQL = sSQL & "liaTipoAlojamento " & CRRotinas.fTpDado(10, 10, False, 2)
-			sSQL = sSQL & sFechaPar
+			sSQL = sSQL & sFP
 			
             Pilha.Push(9)
             GoTo fim
@@ -180,9 +180,9 @@ Partial Module Pack1
 		If Not CRRotinas.fSeJaExisteColuna("LOTE_INFO_ADM", "liaCodAlojamento") Then
 			sEtapa = "Alterando LOTE_INFO_ADM"
 			
-			sSQL = "ALTER TABLE LOTE_INFO_ADM" & sInclui & sAbrePar
+			sSQL = "ALTER TABLE LOTE_INFO_ADM" & sInc & sAP
 			sSQL = sSQL & "liaCodAlojamento " & CRRotinas.fTpDado(10, 10, False, 2)
-			sSQL = sSQL & sFechaPar
+			sSQL = sSQL & sFP
 			
             Pilha.Push(10)
             GoTo fim
@@ -195,7 +195,7 @@ Partial Module Pack1
 		If Not CRRotinas.fSeJaExisteColuna("RES_PROC_SELETIVO", "pslCodRequisitante") Then
 			sEtapa = "Alterando RES_PROC_SELETIVO"
 			
-			sSQL = "ALTER TABLE RES_PROC_SELETIVO" & sInclui & sAbrePar
+			sSQL = "ALTER TABLE RES_PROC_SELETIVO" & sInc & sAP
 			sSQL = sSQL & "pslCodRequisitante " & CRRotinas.fTpDado(4, 0, False, 3)
 			sSQL = sSQL & "pslPeriodo " & CRRotinas.fTpDado(3, 0, False, 3)
 			sSQL = sSQL & "pslTipoSalario " & CRRotinas.fTpDado(10, 1, False, 3)
@@ -206,7 +206,7 @@ Partial Module Pack1
 			sSQL = sSQL & "pslQtdeDisponivel " & CRRotinas.fTpDado(3, 0, False, 3)
 			sSQL = sSQL & "pslCandPreAdm " & CRRotinas.fTpDado(3, 0, False, 3)
 			sSQL = sSQL & "pslVagasDispCPreAdm " & CRRotinas.fTpDado(3, 0, False, 4)
-			sSQL = sSQL & sFechaPar
+			sSQL = sSQL & sFP
 			
             Pilha.Push(11)
             GoTo fim
@@ -218,7 +218,7 @@ Partial Module Pack1
 		If Not CRRotinas.fSeJaExisteColuna("PESSOA_CANDIDATO", "pcaCodProcSeletivo") Then
 			sEtapa = "Alterando PESSOA_CANDIDATO"
 			
-			sSQL = "ALTER TABLE PESSOA_CANDIDATO" & sInclui & sAbrePar
+			sSQL = "ALTER TABLE PESSOA_CANDIDATO" & sInc & sAP
 			sSQL = sSQL & "pcaCodProcSeletivo " & CRRotinas.fTpDado(10, 8, False, 3)
 			sSQL = sSQL & "pcaTipoSalario " & CRRotinas.fTpDado(10, 1, False, 3)
 			sSQL = sSQL & "pcaCodHorario " & CRRotinas.fTpDado(10, 8, False, 3)
@@ -278,7 +278,7 @@ Partial Module Pack1
 			sSQL = sSQL & "pcaObservacaoSolicIF8 " & CRRotinas.fTpDado(10, 250, False, 3)
 			sSQL = sSQL & "pcaObservacaoSolicIF9 " & CRRotinas.fTpDado(10, 250, False, 3)
 			sSQL = sSQL & "pcaObservacaoSolicIF10 " & CRRotinas.fTpDado(10, 250, False, 4)
-			sSQL = sSQL & sFechaPar
+			sSQL = sSQL & sFP
 			
             Pilha.Push(12)
             GoTo fim
@@ -555,9 +555,9 @@ Partial Module Pack1
 		If Not CRRotinas.fSeJaExisteColuna("PRESTADOR_BENEFICIO", "prsClinica") Then
 			sEtapa = "Alterando PRESTADOR_BENEFICIO"
 			
-			sSQL = "ALTER TABLE PRESTADOR_BENEFICIO" & sInclui & sAbrePar
+			sSQL = "ALTER TABLE PRESTADOR_BENEFICIO" & sInc & sAP
 			sSQL = sSQL & "prsClinica " & CRRotinas.fTpDado(3, 0, False, 2)
-			sSQL = sSQL & sFechaPar
+			sSQL = sSQL & sFP
 			
             Pilha.Push(22)
             GoTo fim
@@ -670,9 +670,9 @@ Partial Module Pack1
 		If Not CRRotinas.fSeJaExisteColuna("TRN_CURSO", "crsExigido") Then
 			sEtapa = "Alterando TRN_CURSO"
 			
-			sSQL = "ALTER TABLE TRN_CURSO" & sInclui & sAbrePar
+			sSQL = "ALTER TABLE TRN_CURSO" & sInc & sAP
 			sSQL = sSQL & "crsExigido " & CRRotinas.fTpDado(3, 0, False, 2)
-			sSQL = sSQL & sFechaPar
+			sSQL = sSQL & sFP
 			
             Pilha.Push(26)
             GoTo fim
@@ -685,9 +685,9 @@ Partial Module Pack1
 		If Not CRRotinas.fSeJaExisteColuna("TRN_CURSO", "crsTreinamento") Then
 			sEtapa = "Alterando TRN_CURSO"
 			
-			sSQL = "ALTER TABLE TRN_CURSO" & sInclui & sAbrePar
+			sSQL = "ALTER TABLE TRN_CURSO" & sInc & sAP
 			sSQL = sSQL & "crsTreinamento " & CRRotinas.fTpDado(3, 0, False, 2)
-			sSQL = sSQL & sFechaPar
+			sSQL = sSQL & sFP
 			
             Pilha.Push(27)
             GoTo fim

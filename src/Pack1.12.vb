@@ -26,10 +26,10 @@ Partial Module Pack1
         Dim lProcesso As String = ""
         Dim lContador As Short
         Dim lPercent As Double
-        Dim sInclui As String = ""
-        Dim sAbrePar As String = ""
-        Dim sAltera As String = ""
-        Dim sFechaPar As String = ""
+        Dim sInc As String = ""
+        Dim sAP As String = ""
+        Dim sAlt As String = ""
+        Dim sFP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -58,7 +58,7 @@ Partial Module Pack1
             End If
         End If
 
-        Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
 iBNF_TABELA_HEADER:
         '--- BNF_TABELA_HEADER
@@ -229,10 +229,10 @@ Prox_Comando:
         Dim lProcesso As String = ""
         Dim lContador As Short
         Dim lPercent As Double
-        Dim sInclui As String = ""
-        Dim sAbrePar As String = ""
-        Dim sAltera As String = ""
-        Dim sFechaPar As String = ""
+        Dim sInc As String = ""
+        Dim sAP As String = ""
+        Dim sAlt As String = ""
+        Dim sFP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -257,7 +257,7 @@ Prox_Comando:
             End If
         End If
 
-        Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
 iEML_CADASTRO_EMAIL:
         '--- EML_CADASTRO_EMAIL
@@ -472,10 +472,10 @@ Prox_Comando:
         Dim lProcesso As String = ""
         Dim lContador As Short
         Dim lPercent As Double
-        Dim sInclui As String = ""
-        Dim sAbrePar As String = ""
-        Dim sAltera As String = ""
-        Dim sFechaPar As String = ""
+        Dim sInc As String = ""
+        Dim sAP As String = ""
+        Dim sAlt As String = ""
+        Dim sFP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -501,7 +501,7 @@ Prox_Comando:
             End If
         End If
 
-        Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         '--- Incluindo registro
 iAlteraInteiro:

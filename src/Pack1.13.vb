@@ -19,7 +19,7 @@ On Error GoTo Trata_Erro
     Dim lLinCab As Short
     Dim lLenNome As Short
     Dim sNomeTable As String = ""
-    Dim mAltera As String = ""
+    Dim mAlt As String = ""
     Dim sProcesso As String = ""
     Dim iPasso As Short
     Dim sPasso As Double
@@ -33,9 +33,9 @@ On Error GoTo Trata_Erro
     Const MAX As Double = 100
 
     'Manutenção dos campos das tabelas do fluxo financeiro
-    Dim mInclui As String = ""
-    Dim mAbrePar As String = ""
-    Dim mFechaPar As String = ""
+    Dim mInc As String = ""
+    Dim mAP As String = ""
+    Dim mFP As String = ""
 
     oProg.CR_iAtivaGlobal = False
     oProg.CR_iPermiteInterromper = False
@@ -66,7 +66,7 @@ On Error GoTo Trata_Erro
 
     'Quadro 001 ---------------------------------------------------------------------------------------------------------------------------------------
 
-    Call InicializaVariaveis(mAltera, mInclui, mAbrePar, mFechaPar)
+    Call InicializaVariaveis(mAlt, mInc, mAP, mFP)
 
     ' The column check lets the update be run again without failing on a column that was already
     ' added.
@@ -76,8 +76,8 @@ On Error GoTo Trata_Erro
         sProcesso = "Alterando FIN_ESPECIE_PAGTO"
         ' The ALTER text is built from the fragments InicializaVariaveis fills in, so the same
         ' lines serve every database class.
-        sSQL = "ALTER TABLE FIN_ESPECIE_PAGTO" & mInclui & mAbrePar
-        sSQL = sSQL & "GeraHeader " & fTpDado(3, 0, False, 4) & mFechaPar
+        sSQL = "ALTER TABLE FIN_ESPECIE_PAGTO" & mInc & mAP
+        sSQL = sSQL & "GeraHeader " & fTpDado(3, 0, False, 4) & mFP
 
         ' The number pushed must match a Case in the Select below that jumps back to the label
         ' after this block.
@@ -89,8 +89,8 @@ L0:
     If Not fSeJaExisteColuna("FIN_ESPECIE_PAGTO", "UtilizaCalendario") Then
         'FIN_ESPECIE_PAGTO
         sProcesso = "Alterando FIN_ESPECIE_PAGTO"
-        sSQL = "ALTER TABLE FIN_ESPECIE_PAGTO" & mInclui & mAbrePar
-        sSQL = sSQL & "UtilizaCalendario " & fTpDado(3, 0, False, 4) & mFechaPar
+        sSQL = "ALTER TABLE FIN_ESPECIE_PAGTO" & mInc & mAP
+        sSQL = sSQL & "UtilizaCalendario " & fTpDado(3, 0, False, 4) & mFP
 
         StackProc.Push(2)
         GoTo Exec_Proc
@@ -295,8 +295,8 @@ L7:
     If Not fSeJaExisteColuna("FIN_ESPECIE_PAGTO", "CodFornecedor") Then
         'FIN_ESPECIE_PAGTO
         sProcesso = "Alterando FIN_ESPECIE_PAGTO"
-        sSQL = "ALTER TABLE FIN_ESPECIE_PAGTO" & mInclui & mAbrePar
-        sSQL = sSQL & "CodFornecedor " & fTpDado(10, 17, False, 2) & mFechaPar
+        sSQL = "ALTER TABLE FIN_ESPECIE_PAGTO" & mInc & mAP
+        sSQL = sSQL & "CodFornecedor " & fTpDado(10, 17, False, 2) & mFP
 
         StackProc.Push(9)
         GoTo Exec_Proc

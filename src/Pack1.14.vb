@@ -24,11 +24,11 @@ Partial Module Pack1
 
         Dim sProcesso As String
 
-        Dim sAltera As String
+        Dim sAlt As String
 
-        Dim sInclui As String
-        Dim sAbrePar As String
-        Dim sFechaPar As String
+        Dim sInc As String
+        Dim sAP As String
+        Dim sFP As String
 
         ' Holds the label number to jump back to once ExecutaDDL has run a statement. Every value
         ' pushed here needs a matching Case at the end of the function.
@@ -71,7 +71,7 @@ Partial Module Pack1
 
 
         '----------------------------------------------------------------------
-        Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         '----------------------------------------------------------------------
         If fSeJaExisteTabela("MOV_FINANCEIRO_HEADER") Then

@@ -42,10 +42,10 @@ Partial Module Pack1
 
         'PARÂMETROS PARA CONSTRUÇÃO DE SCRIPTS DE ALTERAÇÕES
         'PARA CADA TABELA ALTERADA
-        Dim sInclui As String = ""
-        Dim sAltera As String = ""
-        Dim sAbrePar As String = ""
-        Dim sFechaPar As String = ""
+        Dim sInc As String = ""
+        Dim sAlt As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         'ESPERA INICIAL
         With oProg
@@ -84,19 +84,19 @@ Partial Module Pack1
         End If
 
         'INICIALIZA VARIÁVEIS QUE SERÃO UTILIZADAS NESTE PACKAGE
-        InicializaVariaveis(sAltera, sInclui, sAbrePar, _
-                            sFechaPar)
+        InicializaVariaveis(sAlt, sInc, sAP, _
+                            sFP)
 
         ' Only ccuHabilitado is checked, although two columns are added. A database that already
         ' has ccuHabilitado skips the whole statement.
         If Not fSeJaExisteColuna("CENTRO_CUSTO", "ccuHabilitado") Then
             sLocalErr = "Alterando CENTRO_CUSTO"
-            strSQL = "ALTER TABLE CENTRO_CUSTO" & sInclui & sAbrePar
+            strSQL = "ALTER TABLE CENTRO_CUSTO" & sInc & sAP
             ' The final fTpDado argument is 3 on the first column and 4 on the last. The
             ' three-column ALTER of MOV_FINANCEIRO_HEADER follows the same pairing.
             strSQL = strSQL & "ccuCodPatrAfetacao " & fTpDado(10, 17, False, 3)
             strSQL = strSQL & "ccuHabilitado " & fTpDado(3, 0, False, 4)
-            strSQL = strSQL & sFechaPar
+            strSQL = strSQL & sFP
 
             GoSubStack.Push(1)
             GoTo ExecutaSQL
@@ -194,10 +194,10 @@ Retorno4:
             sLocalErr = "Alterando PESSOA_FUNC"
             ' The two PESSOA_FUNC columns are added by separate statements, each with its own
             ' check, so either one can be added without the other.
-            strSQL = "ALTER TABLE PESSOA_FUNC" & sInclui & sAbrePar
+            strSQL = "ALTER TABLE PESSOA_FUNC" & sInc & sAP
             ' ==============================================================================
             strSQL = strSQL & "pfuCodTime " & fTpDado(10, 17, False, 4)
-            strSQL = strSQL & sFechaPar
+            strSQL = strSQL & sFP
 
             GoSubStack.Push(5)
             GoTo ExecutaSQL
@@ -209,10 +209,10 @@ Retorno5:
         If Not fSeJaExisteColuna("PESSOA_FUNC", "pfuTipoCCorrente") Then
             ''=====================================================================================
             sLocalErr = "Alterando PESSOA_FUNC"
-            strSQL = "ALTER TABLE PESSOA_FUNC" & sInclui & sAbrePar
+            strSQL = "ALTER TABLE PESSOA_FUNC" & sInc & sAP
             ''=====================================================================================
             strSQL = strSQL & "pfuTipoCCorrente " & fTpDado(3, 0, False, 4)
-            strSQL = strSQL & sFechaPar
+            strSQL = strSQL & sFP
 
             GoSubStack.Push(6)
             GoTo ExecutaSQL
@@ -224,10 +224,10 @@ Retorno6:
         If Not fSeJaExisteColuna("FICHAFINANC_HEADER", "fihCodTime") Then
             ''=====================================================================================
             sLocalErr = "Alterando FICHAFINANC_HEADER"
-            strSQL = "ALTER TABLE FICHAFINANC_HEADER" & sInclui & sAbrePar
+            strSQL = "ALTER TABLE FICHAFINANC_HEADER" & sInc & sAP
             ''=====================================================================================
             strSQL = strSQL & "fihCodTime " & fTpDado(10, 17, False, 4)
-            strSQL = strSQL & sFechaPar
+            strSQL = strSQL & sFP
 
             GoSubStack.Push(7)
             GoTo ExecutaSQL
@@ -239,10 +239,10 @@ Retorno7:
         If Not fSeJaExisteColuna("FICHAFINANC_DETALHE", "finProcMovIntFin") Then
             ''=====================================================================================
             sLocalErr = "Alterando FICHAFINANC_DETALHE"
-            strSQL = "ALTER TABLE FICHAFINANC_DETALHE" & sInclui & sAbrePar
+            strSQL = "ALTER TABLE FICHAFINANC_DETALHE" & sInc & sAP
             ''=====================================================================================
             strSQL = strSQL & "finProcMovIntFin " & fTpDado(3, 0, False, 4)
-            strSQL = strSQL & sFechaPar
+            strSQL = strSQL & sFP
 
             GoSubStack.Push(8)
             GoTo ExecutaSQL
@@ -254,10 +254,10 @@ Retorno8:
         If Not fSeJaExisteColuna("SIS_USUARIO", "Email") Then
             ''=====================================================================================
             sLocalErr = "Alterando SIS_USUARIO"
-            strSQL = "ALTER TABLE SIS_USUARIO" & sInclui & sAbrePar
+            strSQL = "ALTER TABLE SIS_USUARIO" & sInc & sAP
             ''=====================================================================================
             strSQL = strSQL & "Email " & fTpDado(10, 70, False, 4)
-            strSQL = strSQL & sFechaPar
+            strSQL = strSQL & sFP
 
             GoSubStack.Push(9)
             GoTo ExecutaSQL
@@ -974,9 +974,9 @@ Retorno30:
             ' three-column ADD at Retorno31. Once ID_ANEXO_SIM_NAO_DOC exists, a rerun skips both.
             If Not fSeJaExisteColuna("MOV_FINANCEIRO_HEADER", "ID_ANEXO_SIM_NAO_DOC") Then
                 sLocalErr = "Alterando MOV_FINANCEIRO_HEADER"
-                strSQL = "ALTER TABLE MOV_FINANCEIRO_HEADER" & sAltera & sAbrePar
+                strSQL = "ALTER TABLE MOV_FINANCEIRO_HEADER" & sAlt & sAP
                 strSQL = strSQL & "ID_EMP_COD_FIN_CONTABIL " & fTpDado(10, 4, False, 2)
-                strSQL = strSQL & sFechaPar
+                strSQL = strSQL & sFP
 
                 GoSubStack.Push(31)
                 GoTo ExecutaSQL
@@ -989,11 +989,11 @@ Retorno30:
 ' Reached only by popping id 31, right after the MODIFY above has run. It adds the columns that
 ' the check at step 34 looks for.
 Retorno31:
-        strSQL = "ALTER TABLE MOV_FINANCEIRO_HEADER" & sInclui & sAbrePar
+        strSQL = "ALTER TABLE MOV_FINANCEIRO_HEADER" & sInc & sAP
         strSQL = strSQL & "ID_ANEXO_SIM_NAO_DOC " & fTpDado(10, 1, False, 3)
         strSQL = strSQL & "ID_SQPROCESSO " & fTpDado(10, 9, False, 3)
         strSQL = strSQL & "ID_SQREGISTRO " & fTpDado(10, 9, False, 4)
-        strSQL = strSQL & sFechaPar
+        strSQL = strSQL & sFP
 
         GoSubStack.Push(32)
         GoTo ExecutaSQL
@@ -1005,9 +1005,9 @@ Retorno32:
             ''35) TIPO DE ALTERAÇÃO: Alteração de campo em tabela existente
             ''    DESCRIÇÃO DA ALTERAÇÃO: alteração do campo ID_EMP_COD_FIN_CONTABIL na tabela MOV_FINANCEIRO_DETALHE
             sLocalErr = "Alterando MOV_FINANCEIRO_DETALHE"
-            strSQL = "ALTER TABLE MOV_FINANCEIRO_DETALHE" & sAltera & sAbrePar
+            strSQL = "ALTER TABLE MOV_FINANCEIRO_DETALHE" & sAlt & sAP
             strSQL = strSQL & "ID_EMP_COD_FIN_CONTABIL " & fTpDado(10, 4, False, 2)
-            strSQL = strSQL & sFechaPar
+            strSQL = strSQL & sFP
 
             GoSubStack.Push(33)
             GoTo ExecutaSQL
@@ -1020,10 +1020,10 @@ Retorno33:
             If Not fSeJaExisteColuna("FIN_ESPECIE_PAGTO", "IdAnexoSimNaoDoc") Then
                 ''=====================================================================================
                 sLocalErr = "Alterando FIN_ESPECIE_PAGTO"
-                strSQL = "ALTER TABLE FIN_ESPECIE_PAGTO" & sInclui & sAbrePar
+                strSQL = "ALTER TABLE FIN_ESPECIE_PAGTO" & sInc & sAP
                 ''=====================================================================================
                 strSQL = strSQL & "IdAnexoSimNaoDoc " & fTpDado(3, 0, False, 2)
-                strSQL = strSQL & sFechaPar
+                strSQL = strSQL & sFP
 
                 GoSubStack.Push(34)
                 GoTo ExecutaSQL

@@ -31,10 +31,10 @@ Partial Module Pack1
         Dim mERRO As String = ""
         Dim J As Short
         Dim mProgresso As Double
-        Dim mAltera As String = ""
-        Dim mInclui As String = ""
-        Dim mAbrePar As String = ""
-        Dim mFechaPar As String = ""
+        Dim mAlt As String = ""
+        Dim mInc As String = ""
+        Dim mAP As String = ""
+        Dim mFP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -60,10 +60,10 @@ Partial Module Pack1
             If gfTSStatus = False Then oProg.CR_Termina() : Return "Tablespaces não informadas!"
         End If
 
-        ' The ALTER steps below concatenate mInclui, mAbrePar and mFechaPar as they
+        ' The ALTER steps below concatenate mInc, mAP and mFP as they
         ' stand after this call. Nothing else in this function assigns them, so this call must
         ' stay ahead of the first step.
-        InicializaVariaveis(mAltera, mInclui, mAbrePar, mFechaPar)
+        InicializaVariaveis(mAlt, mInc, mAP, mFP)
 
         ' Every step has the same shape. It tests whether the object exists, builds the statement
         ' in mExecuta, pushes its number and jumps to Saida2. A step whose object is already there
@@ -412,13 +412,13 @@ PosFor15:
         ' created.
         If Not fSeJaExisteColuna("CPA_DISPOSITIVO", "CodFabricante") Then
             mObjeto = "Alterando CPA_DISPOSITIVO"
-            ' Each ALTER is framed by mInclui and mAbrePar before the new columns and
-            ' mFechaPar after them. The fourth fTpDado argument is nonzero only in these
+            ' Each ALTER is framed by mInc and mAP before the new columns and
+            ' mFP after them. The fourth fTpDado argument is nonzero only in these
             ' ALTER steps; every CREATE passes 0.
-            mExecuta = "ALTER TABLE CPA_DISPOSITIVO" & mInclui & mAbrePar
+            mExecuta = "ALTER TABLE CPA_DISPOSITIVO" & mInc & mAP
             mExecuta = mExecuta & "CodFabricante " & fTpDado(TpDAD.tpSmallInt, 0, False, 3)
             mExecuta = mExecuta & "NroFabricacaoREP " & fTpDado(TpDAD.tpChar, 17, False, 4)
-            mExecuta = mExecuta & mFechaPar
+            mExecuta = mExecuta & mFP
             hPILHA.Push(16)
             GoTo Saida2
         End If
@@ -777,9 +777,9 @@ PosFor31:
         ' step so the table is there to alter.
         If Not fSeJaExisteColuna("CPA_OCORRENCIA", "CausaExcecao") Then
             mObjeto = "Alterando CPA_OCORRENCIA"
-            mExecuta = "ALTER TABLE CPA_OCORRENCIA" & mInclui & mAbrePar
+            mExecuta = "ALTER TABLE CPA_OCORRENCIA" & mInc & mAP
             mExecuta = mExecuta & "CausaExcecao " & fTpDado(TpDAD.tpSmallInt, 0, False, 4)
-            mExecuta = mExecuta & mFechaPar
+            mExecuta = mExecuta & mFP
             mExecuta = mExecuta
             hPILHA.Push(32)
             GoTo Saida2
@@ -789,9 +789,9 @@ PosFor32:
         ' from before that column reach this ALTER.
         If Not fSeJaExisteColuna("CPA_HORARIO_JORNADA", "DispensaCalendario") Then
             mObjeto = "Alterando CPA_HORARIO_JORNADA"
-            mExecuta = "ALTER TABLE CPA_HORARIO_JORNADA" & mInclui & mAbrePar
+            mExecuta = "ALTER TABLE CPA_HORARIO_JORNADA" & mInc & mAP
             mExecuta = mExecuta & "DispensaCalendario " & fTpDado(TpDAD.tpSmallInt, 0, False, 4)
-            mExecuta = mExecuta & mFechaPar
+            mExecuta = mExecuta & mFP
             mExecuta = mExecuta
             hPILHA.Push(33)
             GoTo Saida2
@@ -801,9 +801,9 @@ PosFor33:
         ' older tables.
         If Not fSeJaExisteColuna("CPA_AFDT_TR2", "CodHorCJEF") Then
             mObjeto = "Alterando CPA_AFDT_TR2"
-            mExecuta = "ALTER TABLE CPA_AFDT_TR2" & mInclui & mAbrePar
+            mExecuta = "ALTER TABLE CPA_AFDT_TR2" & mInc & mAP
             mExecuta = mExecuta & "CodHorCJEF " & fTpDado(TpDAD.tpSmallInt, 0, False, 4)
-            mExecuta = mExecuta & mFechaPar
+            mExecuta = mExecuta & mFP
             mExecuta = mExecuta
             hPILHA.Push(34)
             GoTo Saida2
@@ -871,9 +871,9 @@ PosFor37:
         ' older tables.
         If Not fSeJaExisteColuna("CPA_AFD_TR3", "Desconsidera") Then
             mObjeto = "Alterando CPA_AFD_TR3"
-            mExecuta = "ALTER TABLE CPA_AFD_TR3" & mInclui & mAbrePar
+            mExecuta = "ALTER TABLE CPA_AFD_TR3" & mInc & mAP
             mExecuta = mExecuta & "Desconsidera " & fTpDado(TpDAD.tpSmallInt, 0, False, 2)
-            mExecuta = mExecuta & mFechaPar
+            mExecuta = mExecuta & mFP
             hPILHA.Push(38)
             GoTo Saida2
         End If
@@ -882,9 +882,9 @@ PosFor38:
         ' older tables.
         If Not fSeJaExisteColuna("CPA_IMAGEM_PONTO", "Ciclo") Then
             mObjeto = "Alterando CPA_IMAGEM_PONTO"
-            mExecuta = "ALTER TABLE CPA_IMAGEM_PONTO" & mInclui & mAbrePar
+            mExecuta = "ALTER TABLE CPA_IMAGEM_PONTO" & mInc & mAP
             mExecuta = mExecuta & "Ciclo " & fTpDado(TpDAD.tpSmallInt, 0, False, 2)
-            mExecuta = mExecuta & mFechaPar
+            mExecuta = mExecuta & mFP
             hPILHA.Push(39)
             GoTo Saida2
         End If
@@ -893,9 +893,9 @@ PosFor39:
         ' older tables.
         If Not fSeJaExisteColuna("CPA_PESSOA", "CarregadoREP") Then
             mObjeto = "Alterando CPA_PESSOA"
-            mExecuta = "ALTER TABLE CPA_PESSOA" & mInclui & mAbrePar
+            mExecuta = "ALTER TABLE CPA_PESSOA" & mInc & mAP
             mExecuta = mExecuta & "CarregadoREP " & fTpDado(TpDAD.tpSmallInt, 0, False, 2)
-            mExecuta = mExecuta & mFechaPar
+            mExecuta = mExecuta & mFP
             hPILHA.Push(40)
             GoTo Saida2
         End If
@@ -972,9 +972,9 @@ PosFor43:
         ' always runs, followed by the update at PosFor44.
         If Not fSeJaExisteColuna("CPA_OCORRENCIA", "VisNoPortal") Then
             mObjeto = "Alterando CPA_OCORRENCIA"
-            mExecuta = "ALTER TABLE CPA_OCORRENCIA" & mInclui & mAbrePar
+            mExecuta = "ALTER TABLE CPA_OCORRENCIA" & mInc & mAP
             mExecuta = mExecuta & "VisNoPortal " & fTpDado(TpDAD.tpSmallInt, 0, False, 2)
-            mExecuta = mExecuta & mFechaPar
+            mExecuta = mExecuta & mFP
             hPILHA.Push(44)
             GoTo Saida2
         Else

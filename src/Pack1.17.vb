@@ -21,10 +21,10 @@ Partial Module Pack1
         Dim vErro As String = ""
         Dim iPosProc As Short
         Dim f As Double
-        Dim sAltera As String = ""
-        Dim sInclui As String = ""
-        Dim sAbrePar As String = ""
-        Dim sFechaPar As String = ""
+        Dim sAlt As String = ""
+        Dim sInc As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -50,7 +50,7 @@ Partial Module Pack1
                 Return "Tablespaces não informadas!"
             End If
         End If
-        Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
         ' ------------------------------------------------------------------------------------------
         If fSeJaExisteTabela("CFF_IMAGEM_PONTO") Then
             vProcesso = "Removendo CFF_IMAGEM_PONTO"
@@ -219,10 +219,10 @@ AtualizaValorPadrao:
         Dim vErro As String = ""
         Dim iPosProc As Short
         Dim f As Double
-        Dim sAltera As String = ""
-        Dim sInclui As String = ""
-        Dim sAbrePar As String = ""
-        Dim sFechaPar As String = ""
+        Dim sAlt As String = ""
+        Dim sInc As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -243,19 +243,19 @@ AtualizaValorPadrao:
                 Return "Tablespaces não informadas!"
             End If
         End If
-        ' sAltera, sAbrePar and sFechaPar are concatenated into every ALTER below, so this
+        ' sAlt, sAP and sFP are concatenated into every ALTER below, so this
         ' call must come before the first step.
-        Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
         ' ------------------------------------------------------------------------------------------
         vProcesso = "Alterando SUBCONTR"
-        ' The column text sits between the table name plus the fragments and sFechaPar. The
+        ' The column text sits between the table name plus the fragments and sFP. The
         ' statement only makes sense once all three fragments are in place.
-        vSQL = "ALTER TABLE " & "SUBCONTR" & sAltera & sAbrePar & "cadDenominacao " & fTpDado(10, 100, False, 2) & sFechaPar
+        vSQL = "ALTER TABLE " & "SUBCONTR" & sAlt & sAP & "cadDenominacao " & fTpDado(10, 100, False, 2) & sFP
         vSvcPack.Push(1)
         GoTo AtualizaValorPadrao
 AtuSubContr:
         vProcesso = "Alterando CARACTERISTICA_DETALHE"
-        vSQL = "ALTER TABLE " & "CARACTERISTICA_DETALHE" & sAltera & sAbrePar & "cadDenominacao " & fTpDado(10, 100, False, 2) & sFechaPar
+        vSQL = "ALTER TABLE " & "CARACTERISTICA_DETALHE" & sAlt & sAP & "cadDenominacao " & fTpDado(10, 100, False, 2) & sFP
         vSvcPack.Push(2)
         GoTo AtualizaValorPadrao
 Fim528:
@@ -316,10 +316,10 @@ AtualizaValorPadrao:
         Dim vErro As String = ""
         Dim iPosProc As Short
         Dim f As Double
-        Dim sAltera As String = ""
-        Dim sInclui As String = ""
-        Dim sAbrePar As String = ""
-        Dim sFechaPar As String = ""
+        Dim sAlt As String = ""
+        Dim sInc As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -342,20 +342,20 @@ AtualizaValorPadrao:
         End If
         ' The fragments filled here are part of each ALTER statement below, so this call must stay
         ' ahead of them.
-        Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
         ' ------------------------------------------------------------------------------------------
         vProcesso = "Alterando RES_TPQUESTAO_TITCOL"
-        vSQL = "ALTER TABLE " & "RES_TPQUESTAO_TITCOL" & sAltera & sAbrePar & "etcTituloColuna " & fTpDado(10, 80, False, 2) & sFechaPar
+        vSQL = "ALTER TABLE " & "RES_TPQUESTAO_TITCOL" & sAlt & sAP & "etcTituloColuna " & fTpDado(10, 80, False, 2) & sFP
         vSvcPack.Push(1)
         GoTo AtualizaValorPadrao
 RAIS:
         vProcesso = "Alterando RAIS"
-        vSQL = "ALTER TABLE " & "RAIS" & sAltera & sAbrePar & "raiNome " & fTpDado(10, 52, False, 2) & sFechaPar
+        vSQL = "ALTER TABLE " & "RAIS" & sAlt & sAP & "raiNome " & fTpDado(10, 52, False, 2) & sFP
         vSvcPack.Push(2)
         GoTo AtualizaValorPadrao
 RES_ENTRDESL:
         vProcesso = "Alterando RES_ENTRDESL_TABIMP"
-        vSQL = "ALTER TABLE " & "RES_ENTRDESL_TABIMP" & sAltera & sAbrePar & "etiTituloColuna " & fTpDado(10, 80, False, 2) & sFechaPar
+        vSQL = "ALTER TABLE " & "RES_ENTRDESL_TABIMP" & sAlt & sAP & "etiTituloColuna " & fTpDado(10, 80, False, 2) & sFP
         vSvcPack.Push(3)
         GoTo AtualizaValorPadrao
 Fim529:
@@ -418,10 +418,10 @@ AtualizaValorPadrao:
         Dim vErro As String = ""
         Dim iPosProc As Short
         Dim f As Double
-        Dim sAltera As String = ""
-        Dim sInclui As String = ""
-        Dim sAbrePar As String = ""
-        Dim sFechaPar As String = ""
+        Dim sAlt As String = ""
+        Dim sInc As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -442,7 +442,7 @@ AtualizaValorPadrao:
                 Return "Tablespaces não informadas!"
             End If
         End If
-        Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
         ' ------------------------------------------------------------------------------------------
         If Not fSeJaExisteTabela("PROJETO_PESSOA_ATIV_LOTAC") Then
             vProcesso = "Criando PROJETO_PESSOA_ATIV_LOTAC"

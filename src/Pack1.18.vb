@@ -35,10 +35,10 @@ On Error GoTo TrataErro
     Dim psProcesso As String = ""
     Dim piContador As Short
     Dim pcPercProg As Double
-    Dim psInclui As String = ""
-    Dim psAltera As String = ""
-    Dim psFechaPar As String = ""
-    Dim psAbrePar As String = ""
+    Dim psInc As String = ""
+    Dim psAlt As String = ""
+    Dim psFP As String = ""
+    Dim psAP As String = ""
 
     With oProg
         ' The update cannot be interrupted from the progress window.
@@ -69,7 +69,7 @@ On Error GoTo TrataErro
 
     ' The ALTER statements are assembled from the four segment strings passed here, so this call
     ' must come before any step.
-    Call InicializaVariaveis(psAltera, psInclui, psAbrePar, psFechaPar)
+    Call InicializaVariaveis(psAlt, psInc, psAP, psFP)
 
     ' The table is dropped whenever it exists, so it is always recreated empty and any rows it
     ' held are lost.
@@ -176,10 +176,10 @@ On Error GoTo TrataErro
     Dim psProcesso As String = ""
     Dim piContador As Short
     Dim pcPercProg As Double
-    Dim psInclui As String = ""
-    Dim psAltera As String = ""
-    Dim psFechaPar As String = ""
-    Dim psAbrePar As String = ""
+    Dim psInc As String = ""
+    Dim psAlt As String = ""
+    Dim psFP As String = ""
+    Dim psAP As String = ""
 
     With oProg
         .CR_iAtivaGlobal = False
@@ -201,15 +201,15 @@ On Error GoTo TrataErro
         End If
     End If
 
-    Call InicializaVariaveis(psAltera, psInclui, psAbrePar, psFechaPar)
+    Call InicializaVariaveis(psAlt, psInc, psAP, psFP)
 
 
     ' Only the column's existence is checked, so the step runs once and is skipped on later runs.
     If Not fSeJaExisteColuna("BXD_BAIXADA", "DiasUteis") Then
         psProcesso = "Alterando BXD_BAIXADA"
-        vSQL = "ALTER TABLE BXD_BAIXADA" & psInclui & psAbrePar
+        vSQL = "ALTER TABLE BXD_BAIXADA" & psInc & psAP
         vSQL = vSQL & "DiasUteis " & fTpDado(tpDadoInteiro, 0, False, 2)
-        vSQL = vSQL & psFechaPar
+        vSQL = vSQL & psFP
         mModulo.Push(vbFunctionCode1)
         GoTo Msg
     End If
@@ -263,10 +263,10 @@ On Error GoTo TrataErro
     Dim psProcesso As String = ""
     Dim piContador As Short
     Dim pcPercProg As Double
-    Dim psInclui As String = ""
-    Dim psAltera As String = ""
-    Dim psFechaPar As String = ""
-    Dim psAbrePar As String = ""
+    Dim psInc As String = ""
+    Dim psAlt As String = ""
+    Dim psFP As String = ""
+    Dim psAP As String = ""
 
     With oProg
         .CR_iAtivaGlobal = False
@@ -291,13 +291,13 @@ On Error GoTo TrataErro
         End If
     End If
 
-    Call InicializaVariaveis(psAltera, psInclui, psAbrePar, psFechaPar)
+    Call InicializaVariaveis(psAlt, psInc, psAP, psFP)
 
     '*********************************
     'SBN 808980
     If Not fSeJaExisteColuna("CPJ_ADVOGADO", "Observacao1") Then
         psProcesso = "Alterando CPJ_ADVOGADO"
-        vSQL = "ALTER TABLE CPJ_ADVOGADO" & psInclui & psAbrePar
+        vSQL = "ALTER TABLE CPJ_ADVOGADO" & psInc & psAP
         ' The last column passes 4 as the fourth argument of fTpDado and the others pass 3. The
         ' same pattern holds in every multi-column ALTER in this function.
         vSQL = vSQL & "Observacao1 " & fTpDado(tpDadoCaracter, 250, False, 3)
@@ -310,7 +310,7 @@ On Error GoTo TrataErro
         vSQL = vSQL & "Observacao8 " & fTpDado(tpDadoCaracter, 250, False, 3)
         vSQL = vSQL & "Observacao9 " & fTpDado(tpDadoCaracter, 250, False, 3)
         vSQL = vSQL & "Observacao10 " & fTpDado(tpDadoCaracter, 250, False, 4)
-        vSQL = vSQL & psFechaPar
+        vSQL = vSQL & psFP
         mModulo.Push(vbFunctionCode1)
         GoTo Msg
     End If
@@ -318,7 +318,7 @@ On Error GoTo TrataErro
 Passo1:
     If Not fSeJaExisteColuna("CPJ_JUIZ", "Observacao1") Then
         psProcesso = "Alterando CPJ_JUIZ"
-        vSQL = "ALTER TABLE CPJ_JUIZ" & psInclui & psAbrePar
+        vSQL = "ALTER TABLE CPJ_JUIZ" & psInc & psAP
         vSQL = vSQL & "Observacao1 " & fTpDado(tpDadoCaracter, 250, False, 3)
         vSQL = vSQL & "Observacao2 " & fTpDado(tpDadoCaracter, 250, False, 3)
         vSQL = vSQL & "Observacao3 " & fTpDado(tpDadoCaracter, 250, False, 3)
@@ -329,7 +329,7 @@ Passo1:
         vSQL = vSQL & "Observacao8 " & fTpDado(tpDadoCaracter, 250, False, 3)
         vSQL = vSQL & "Observacao9 " & fTpDado(tpDadoCaracter, 250, False, 3)
         vSQL = vSQL & "Observacao10 " & fTpDado(tpDadoCaracter, 250, False, 4)
-        vSQL = vSQL & psFechaPar
+        vSQL = vSQL & psFP
         mModulo.Push(vbFunctionCode2)
         GoTo Msg
     End If
@@ -338,7 +338,7 @@ Passo2:
     ' Only CodInstancia is checked for the eleven columns added in this statement.
     If Not fSeJaExisteColuna("CPJ_TIPO_FASE", "CodInstancia") Then
         psProcesso = "Alterando CPJ_TIPO_FASE"
-        vSQL = "ALTER TABLE CPJ_TIPO_FASE" & psInclui & psAbrePar
+        vSQL = "ALTER TABLE CPJ_TIPO_FASE" & psInc & psAP
         vSQL = vSQL & "CodInstancia " & fTpDado(tpDadoCaracter, 10, False, 3)
         vSQL = vSQL & "Observacao1 " & fTpDado(tpDadoCaracter, 250, False, 3)
         vSQL = vSQL & "Observacao2 " & fTpDado(tpDadoCaracter, 250, False, 3)
@@ -350,7 +350,7 @@ Passo2:
         vSQL = vSQL & "Observacao8 " & fTpDado(tpDadoCaracter, 250, False, 3)
         vSQL = vSQL & "Observacao9 " & fTpDado(tpDadoCaracter, 250, False, 3)
         vSQL = vSQL & "Observacao10 " & fTpDado(tpDadoCaracter, 250, False, 4)
-        vSQL = vSQL & psFechaPar
+        vSQL = vSQL & psFP
         mModulo.Push(vbFunctionCode3)
         GoTo Msg
     End If
@@ -468,13 +468,13 @@ Passo8:
     ' TipoSituacao is the only column checked for the five added together.
     If Not fSeJaExisteColuna("CPJ_PROCESSO", "TipoSituacao") Then
         psProcesso = "Alterando CPJ_PROCESSO"
-        vSQL = "ALTER TABLE CPJ_PROCESSO" & psInclui & psAbrePar
+        vSQL = "ALTER TABLE CPJ_PROCESSO" & psInc & psAP
         vSQL = vSQL & "TipoSituacao " & fTpDado(tpDadoInteiro, 0, False, 3)
         vSQL = vSQL & "TipoProbabilidade " & fTpDado(tpDadoInteiro, 0, False, 3)
         vSQL = vSQL & "TipoIntegracao " & fTpDado(tpDadoInteiro, 0, False, 3)
         vSQL = vSQL & "EventoFuturo " & fTpDado(tpDadoInteiro, 0, False, 3)
         vSQL = vSQL & "ValorEstimPedido " & fTpDado(tpDadoDecimal, 0, False, 4)
-        vSQL = vSQL & psFechaPar
+        vSQL = vSQL & psFP
         mModulo.Push(vbFunctionCode9)
         GoTo Msg
     End If

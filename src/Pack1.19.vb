@@ -25,10 +25,10 @@ Partial Module Pack1
         Dim iContador As Short
         Dim dPercent As Double
 
-        Dim sInclui As String
-        Dim sAltera As String
-        Dim sFechaPar As String
-        Dim sAbrePar As String
+        Dim sInc As String
+        Dim sAlt As String
+        Dim sFP As String
+        Dim sAP As String
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -60,14 +60,14 @@ Partial Module Pack1
 
         ' Fills the database-specific fragments the statements below are built from. It must run
         ' before any sSql is assembled.
-        Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         If Not fSeJaExisteColuna("SELECAO_RESCISAO", "rscGeracaoGRRF") Then
 
             sProcesso = "Alterando SELECAO_RESCISAO"
-            sSql = "ALTER TABLE SELECAO_RESCISAO" & sInclui & sAbrePar
+            sSql = "ALTER TABLE SELECAO_RESCISAO" & sInc & sAP
             sSql = sSql & "rscGeracaoGRRF " & fTpDado(3, 0, False, 2)
-            sSql = sSql & sFechaPar
+            sSql = sSql & sFP
             ' The push must come before the GoTo. The 1 sends TrataSql back to label 1.
             lSeq.Push(1)
             GoTo TrataSql
@@ -156,10 +156,10 @@ TrataSql:
         Dim iContador As Short
         Dim dPercent As Double
 
-        Dim sInclui As String
-        Dim sAltera As String
-        Dim sFechaPar As String
-        Dim sAbrePar As String
+        Dim sInc As String
+        Dim sAlt As String
+        Dim sFP As String
+        Dim sAP As String
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -183,7 +183,7 @@ TrataSql:
             End If
         End If
 
-        Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         If Not fSeJaExisteTabela("EML_AVISO") Then
 
@@ -275,10 +275,10 @@ TrataSql:
         Dim iContador As Short
         Dim dPercent As Double
 
-        Dim sInclui As String
-        Dim sAltera As String
-        Dim sFechaPar As String
-        Dim sAbrePar As String
+        Dim sInc As String
+        Dim sAlt As String
+        Dim sFP As String
+        Dim sAP As String
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -302,7 +302,7 @@ TrataSql:
             End If
         End If
 
-        Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
 
         If Not fSeJaExisteTabela("CPA_INICIO_CICLO") Then
@@ -391,10 +391,10 @@ TrataSql:
         Dim iContador As Short
         Dim dPercent As Double
 
-        Dim sInclui As String
-        Dim sAltera As String
-        Dim sFechaPar As String
-        Dim sAbrePar As String
+        Dim sInc As String
+        Dim sAlt As String
+        Dim sFP As String
+        Dim sAP As String
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -418,7 +418,7 @@ TrataSql:
             End If
         End If
 
-        Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
 
         If Not fSeJaExisteTabela("CPA_REL_AUS") Then
@@ -506,10 +506,10 @@ TrataSql:
         Dim iContador As Short
         Dim dPercent As Double
 
-        Dim sInclui As String
-        Dim sAltera As String
-        Dim sFechaPar As String
-        Dim sAbrePar As String
+        Dim sInc As String
+        Dim sAlt As String
+        Dim sFP As String
+        Dim sAP As String
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -533,7 +533,7 @@ TrataSql:
             End If
         End If
 
-        Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         '-----------
         If Not fSeJaExisteTabela("CST_PESSOA_CPM") Then

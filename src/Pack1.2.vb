@@ -16,10 +16,10 @@ Partial Module Pack1
         Dim sNomeTabela As String = ""
         Dim lItem As Short
         Dim lPorcProgItem As Double
-        Dim sFechaPar As String = ""
-        Dim sAltera As String = ""
-        Dim sInclui As String = ""
-        Dim sAbrePar As String = ""
+        Dim sFP As String = ""
+        Dim sAlt As String = ""
+        Dim sInc As String = ""
+        Dim sAP As String = ""
         ' Serves as a return address. Each block pushes its own number before jumping to the
         ' shared execute code, which pops it to know where to resume. At most one entry is ever
         ' held, because every push is followed at once by the execute-and-pop.
@@ -31,7 +31,7 @@ Partial Module Pack1
         sSql = ""
         lPorcProgItem = 8
 
-        Call CRRotinas.InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
+        Call CRRotinas.InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
 ROTINA:
         ' Each block runs only when its table is absent, so running the step again creates just

@@ -20,10 +20,10 @@ Partial Module Pack1
         Dim sTableName As String = ""
 
         Dim dIncremento As Double, dProg As Short
-        Dim sInclui As String = ""
-        Dim sAltera As String = ""
-        Dim sAbrePar As String = ""
-        Dim sFechaPar As String = ""
+        Dim sInc As String = ""
+        Dim sAlt As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         With CRRotinas.oProg
             .CR_iAtivaGlobal = False
@@ -52,14 +52,14 @@ Partial Module Pack1
         End If
         ' The statements below are built from these four strings, so this call must come before
         ' the first step.
-        CRRotinas.InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
+        CRRotinas.InicializaVariaveis(sAlt, sInc, sAP, sFP)
         ' When the column already exists, nothing is pushed and control falls straight into
         ' Processa1.
         If Not (CRRotinas.fSeJaExisteColuna("BXD_BAIXADA_DET", "IdSelecao")) Then
             sProcesso = "Alterando BXD_BAIXADA_DET"
-            sSql = "ALTER TABLE BXD_BAIXADA_DET" & sInclui & sAbrePar
+            sSql = "ALTER TABLE BXD_BAIXADA_DET" & sInc & sAP
             sSql &= "IdSelecao " & CRRotinas.fTpDado(10, 20, False, 2)
-            sSql &= sFechaPar
+            sSql &= sFP
             oPilha.Push(1)
             GoTo Executa
         End If
@@ -68,12 +68,12 @@ Processa1:
         ' ends.
         If Not (CRRotinas.fSeJaExisteColuna("BXD_HIST_BAIXADA", "Observacao1")) Then
             sProcesso = "Alterando BXD_HIST_BAIXADA"
-            sSql = "ALTER TABLE BXD_HIST_BAIXADA" & sInclui & sAbrePar
+            sSql = "ALTER TABLE BXD_HIST_BAIXADA" & sInc & sAP
             sSql &= "Observacao1 " & CRRotinas.fTpDado(10, 250, False, 3)
             sSql &= "Observacao2 " & CRRotinas.fTpDado(10, 250, False, 3)
             sSql &= "Observacao3 " & CRRotinas.fTpDado(10, 250, False, 3)
             sSql &= "Observacao4 " & CRRotinas.fTpDado(10, 250, False, 4)
-            sSql &= sFechaPar
+            sSql &= sFP
             oPilha.Push(2)
         Else
             GoTo Processo10
@@ -145,10 +145,10 @@ Executa:
         Dim sTableName As String = ""
 
         Dim dIncremento As Double, dProg As Short
-        Dim sInclui As String = ""
-        Dim sAltera As String = ""
-        Dim sAbrePar As String = ""
-        Dim sFechaPar As String = ""
+        Dim sInc As String = ""
+        Dim sAlt As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         With CRRotinas.oProg
             .CR_iAtivaGlobal = False
@@ -170,13 +170,13 @@ Executa:
                 Return "Tablespaces não informadas!"
             End If
         End If
-        CRRotinas.InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
+        CRRotinas.InicializaVariaveis(sAlt, sInc, sAP, sFP)
         ' If the column exists, control falls through to Processo10 with nothing executed.
         If Not (CRRotinas.fSeJaExisteColuna("CONTA_CONTABIL", "ccoCodContabilManad")) Then
             sProcesso = "Alterando CONTA_CONTABIL"
-            sSql = "ALTER TABLE CONTA_CONTABIL" & sInclui & sAbrePar
+            sSql = "ALTER TABLE CONTA_CONTABIL" & sInc & sAP
             sSql &= "ccoCodContabilManad " & CRRotinas.fTpDado(10, 17, False, 2)
-            sSql &= sFechaPar
+            sSql &= sFP
             oPilha.Push(1)
             GoTo Executa
         End If
@@ -230,10 +230,10 @@ Executa:
         Dim sTableName As String = ""
 
         Dim dIncremento As Double, dProg As Short
-        Dim sInclui As String = ""
-        Dim sAltera As String = ""
-        Dim sAbrePar As String = ""
-        Dim sFechaPar As String = ""
+        Dim sInc As String = ""
+        Dim sAlt As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         With CRRotinas.oProg
             .CR_iAtivaGlobal = False
@@ -255,7 +255,7 @@ Executa:
                 Return "Tablespaces não informadas!"
             End If
         End If
-        CRRotinas.InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
+        CRRotinas.InicializaVariaveis(sAlt, sInc, sAP, sFP)
         If Not (CRRotinas.fSeJaExisteTabela("CST_RUBRICAS_SIECON")) Then
             sProcesso = "Criando CST_RUBRICAS_SIECON"
             sSql = "CREATE " & CRRotinas.mTableComplemento & " TABLE CST_RUBRICAS_SIECON ("
@@ -338,10 +338,10 @@ Executa:
         Dim sTableName As String = ""
 
         Dim dIncremento As Double, dProg As Short
-        Dim sInclui As String = ""
-        Dim sAltera As String = ""
-        Dim sAbrePar As String = ""
-        Dim sFechaPar As String = ""
+        Dim sInc As String = ""
+        Dim sAlt As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         With CRRotinas.oProg
             .CR_iAtivaGlobal = False
@@ -363,37 +363,37 @@ Executa:
                 Return "Tablespaces não informadas!"
             End If
         End If
-        CRRotinas.InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
+        CRRotinas.InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         'DEPENDENTE_SAL_FAMILIA - primeira parte
         sProcesso = "Alterando DEPENDENTE_SAL_FAMILIA"
-        ' These statements join sAltera where the add-column packs use sInclui. A failure here
+        ' These statements join sAlt where the add-column packs use sInc. A failure here
         ' goes to the user prompt like any other step.
-        sSql = "ALTER TABLE DEPENDENTE_SAL_FAMILIA" & sAltera & sAbrePar
+        sSql = "ALTER TABLE DEPENDENTE_SAL_FAMILIA" & sAlt & sAP
         sSql &= "dsfCartorio " & CRRotinas.fTpDado(10, 70, False, 2)
-        sSql &= sFechaPar
+        sSql &= sFP
         oPilha.Push(1)
         GoTo Executa
 Processa1:
         sProcesso = "Alterando DEPENDENTE_SAL_FAMILIA"
-        sSql = "ALTER TABLE DEPENDENTE_SAL_FAMILIA" & sAltera & sAbrePar
+        sSql = "ALTER TABLE DEPENDENTE_SAL_FAMILIA" & sAlt & sAP
         sSql &= "dsfNroRegistroDep " & CRRotinas.fTpDado(10, 70, False, 2)
-        sSql &= sFechaPar
+        sSql &= sFP
         oPilha.Push(2)
         GoTo Executa
 Processa2:
         sProcesso = "Alterando DEPENDENTE_SAL_FAMILIA"
-        sSql = "ALTER TABLE DEPENDENTE_SAL_FAMILIA" & sAltera & sAbrePar
+        sSql = "ALTER TABLE DEPENDENTE_SAL_FAMILIA" & sAlt & sAP
         sSql &= "dsfNroLivroRegistro " & CRRotinas.fTpDado(10, 70, False, 2)
-        sSql &= sFechaPar
+        sSql &= sFP
         oPilha.Push(3)
         GoTo Executa
 
 Processa3:
         sProcesso = "Alterando DEPENDENTE_SAL_FAMILIA"
-        sSql = "ALTER TABLE DEPENDENTE_SAL_FAMILIA" & sAltera & sAbrePar
+        sSql = "ALTER TABLE DEPENDENTE_SAL_FAMILIA" & sAlt & sAP
         sSql &= "dsfNroFolhaRegistro " & CRRotinas.fTpDado(10, 70, False, 2)
-        sSql &= sFechaPar
+        sSql &= sFP
         oPilha.Push(4)
         GoTo Executa
 Processa4:
@@ -401,9 +401,9 @@ Processa4:
         ' only when dsaCartorio exists; otherwise the pack ends at Processo10.
         If CRRotinas.fSeJaExisteColuna("DEPENDENTE_SAL_FAMILIA_ADM", "dsaCartorio") Then
             sProcesso = "Alterando DEPENDENTE_SAL_FAMILIA_ADM"
-            sSql = "ALTER TABLE DEPENDENTE_SAL_FAMILIA_ADM" & sAltera & sAbrePar
+            sSql = "ALTER TABLE DEPENDENTE_SAL_FAMILIA_ADM" & sAlt & sAP
             sSql &= "dsaCartorio " & CRRotinas.fTpDado(10, 70, False, 2)
-            sSql &= sFechaPar
+            sSql &= sFP
             oPilha.Push(5)
             GoTo Executa
         Else
@@ -412,25 +412,25 @@ Processa4:
 
 Processa5:
         sProcesso = "Alterando DEPENDENTE_SAL_FAMILIA_ADM"
-        sSql = "ALTER TABLE DEPENDENTE_SAL_FAMILIA_ADM" & sAltera & sAbrePar
+        sSql = "ALTER TABLE DEPENDENTE_SAL_FAMILIA_ADM" & sAlt & sAP
         sSql &= "dsaNroRegistroDep " & CRRotinas.fTpDado(10, 70, False, 2)
-        sSql &= sFechaPar
+        sSql &= sFP
         oPilha.Push(6)
         GoTo Executa
 
 Processa6:
         sProcesso = "Alterando DEPENDENTE_SAL_FAMILIA_ADM"
-        sSql = "ALTER TABLE DEPENDENTE_SAL_FAMILIA_ADM" & sAltera & sAbrePar
+        sSql = "ALTER TABLE DEPENDENTE_SAL_FAMILIA_ADM" & sAlt & sAP
         sSql &= "dsaNroLivroRegistro " & CRRotinas.fTpDado(10, 70, False, 2)
-        sSql &= sFechaPar
+        sSql &= sFP
         oPilha.Push(7)
         GoTo Executa
 
 Processa7:
         sProcesso = "Alterando DEPENDENTE_SAL_FAMILIA_ADM"
-        sSql = "ALTER TABLE DEPENDENTE_SAL_FAMILIA_ADM" & sAltera & sAbrePar
+        sSql = "ALTER TABLE DEPENDENTE_SAL_FAMILIA_ADM" & sAlt & sAP
         sSql &= "dsaNroFolhaRegistro " & CRRotinas.fTpDado(10, 70, False, 2)
-        sSql &= sFechaPar
+        sSql &= sFP
         oPilha.Push(8)
         GoTo Executa
 

@@ -25,10 +25,10 @@ Partial Module Pack1
         Dim sResult As String = ""
         Dim nCont As Short
         Dim nProg As Double
-        Dim sInclui As String = ""
-        Dim sAltera As String = ""
-        Dim sAbrePar As String = ""
-        Dim sFechaPar As String = ""
+        Dim sInc As String = ""
+        Dim sAlt As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -56,7 +56,7 @@ Partial Module Pack1
             End If
         End If
 
-        Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         ' All drops run before any create. AVD_META and the CORPO/TAB tables are dropped here and
         ' created again below with new columns. Each create runs only when its table is missing,
@@ -446,10 +446,10 @@ AtualizaPostgres_:
         Dim sResult As String = ""
         Dim nCont As Short
         Dim nProg As Double
-        Dim sInclui As String = ""
-        Dim sAltera As String = ""
-        Dim sAbrePar As String = ""
-        Dim sFechaPar As String = ""
+        Dim sInc As String = ""
+        Dim sAlt As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -476,7 +476,7 @@ AtualizaPostgres_:
             End If
         End If
 
-        Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         If Not fSeJaExisteTabela("CST_LOTACAO_SIECON") Then
             sProcesso = "Criando CST_LOTACAO_SIECON"

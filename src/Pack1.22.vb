@@ -31,10 +31,10 @@ Partial Module Pack1
         Dim vDoubleInc As Double
         Dim iInc As Short
 
-        Dim sAltera As String = ""
-        Dim sInclui As String = ""
-        Dim sAbrePar As String = ""
-        Dim sFechaPar As String = ""
+        Dim sAlt As String = ""
+        Dim sInc As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         ' Raised when Continue_1 is reached with nothing on cNiveis, that is, when no step pushed
         ' a return point. 3 is the VB runtime's "Return without GoSub" number.
@@ -66,7 +66,7 @@ Partial Module Pack1
         End If
 
         ' The ALTER pieces go unused in this step, but they are filled the same way in every pack.
-        Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         ' The existence check makes the step safe to rerun. On a second run, control falls
         ' straight through to Finaliza.
@@ -176,10 +176,10 @@ Continue_1:
         Dim vDoubleInc As Double
         Dim iInc As Short
 
-        Dim sAltera As String = ""
-        Dim sInclui As String = ""
-        Dim sAbrePar As String = ""
-        Dim sFechaPar As String = ""
+        Dim sAlt As String = ""
+        Dim sInc As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         Const mError As Integer = 3
 
@@ -203,7 +203,7 @@ Continue_1:
             End If
         End If
 
-        Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         ' If the table already exists, nothing is executed and the function returns "".
         If Not fSeJaExisteTabela("CES_QL_FILIAL_ENCARGO") Then
@@ -294,10 +294,10 @@ Continue_1:
         Dim vDoubleInc As Double
         Dim iInc As Short
 
-        Dim sAltera As String = ""
-        Dim sInclui As String = ""
-        Dim sAbrePar As String = ""
-        Dim sFechaPar As String = ""
+        Dim sAlt As String = ""
+        Dim sInc As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         Const mError As Integer = 3
 
@@ -321,13 +321,13 @@ Continue_1:
             End If
         End If
 
-        Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         If Not fSeJaExisteColuna("RGL_HORARIO", "Observacao1") Then
             sProcesso = "Alterando RGL_HORARIO"
             ' The column list is wrapped by the pieces InicializaVariaveis produced, so building
             ' it must stay after that call.
-            sSQLCmd = "ALTER TABLE RGL_HORARIO" & sInclui & sAbrePar
+            sSQLCmd = "ALTER TABLE RGL_HORARIO" & sInc & sAP
             sSQLCmd = sSQLCmd & "Observacao1 " & fTpDado(10, 250, False, 3)
             sSQLCmd = sSQLCmd & "Observacao2 " & fTpDado(10, 250, False, 3)
             sSQLCmd = sSQLCmd & "Observacao3 " & fTpDado(10, 250, False, 3)
@@ -336,7 +336,7 @@ Continue_1:
             ' Observacao6 alone passes 4 as the last fTpDado argument, where the others pass 3.
             ' Keep that pattern when adding or reordering columns.
             sSQLCmd = sSQLCmd & "Observacao6 " & fTpDado(10, 250, False, 4)
-            sSQLCmd = sSQLCmd & sFechaPar
+            sSQLCmd = sSQLCmd & sFP
             cNiveis.Push(1)
             GoTo Continue_1
         End If
@@ -406,10 +406,10 @@ Continue_1:
         Dim vDoubleInc As Double
         Dim iInc As Short
 
-        Dim sAltera As String = ""
-        Dim sInclui As String = ""
-        Dim sAbrePar As String = ""
-        Dim sFechaPar As String = ""
+        Dim sAlt As String = ""
+        Dim sInc As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         Const mError As Integer = 3
 
@@ -433,14 +433,14 @@ Continue_1:
             End If
         End If
 
-        Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         ' The check and the ALTER name the same column, so a rerun after success skips the step.
         If Not fSeJaExisteColuna("CPA_AFD_TR3", "Desconsidera") Then
             sProcesso = "Alterando CPA_AFD_TR3"
-            sSQLCmd = "ALTER TABLE CPA_AFD_TR3" & sInclui & sAbrePar
+            sSQLCmd = "ALTER TABLE CPA_AFD_TR3" & sInc & sAP
             sSQLCmd = sSQLCmd & "Desconsidera " & fTpDado(3, 0, False, 2)
-            sSQLCmd = sSQLCmd & sFechaPar
+            sSQLCmd = sSQLCmd & sFP
             cNiveis.Push(1)
             GoTo Continue_1
         End If
@@ -509,10 +509,10 @@ Continue_1:
         Dim vDoubleInc As Double
         Dim iInc As Short
 
-        Dim sAltera As String = ""
-        Dim sInclui As String = ""
-        Dim sAbrePar As String = ""
-        Dim sFechaPar As String = ""
+        Dim sAlt As String = ""
+        Dim sInc As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         Const mError As Integer = 3
 
@@ -536,13 +536,13 @@ Continue_1:
             End If
         End If
 
-        Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         If Not fSeJaExisteColuna("CPA_PESSOA", "CarregadoREP") Then
             sProcesso = "Alterando CPA_PESSOA"
-            sSQLCmd = "ALTER TABLE CPA_PESSOA" & sInclui & sAbrePar
+            sSQLCmd = "ALTER TABLE CPA_PESSOA" & sInc & sAP
             sSQLCmd = sSQLCmd & "CarregadoREP " & fTpDado(3, 0, False, 2)
-            sSQLCmd = sSQLCmd & sFechaPar
+            sSQLCmd = sSQLCmd & sFP
             cNiveis.Push(1)
             GoTo Continue_1
         End If
@@ -612,10 +612,10 @@ Continue_1:
         Dim vDoubleInc As Double
         Dim iInc As Short
 
-        Dim sAltera As String = ""
-        Dim sInclui As String = ""
-        Dim sAbrePar As String = ""
-        Dim sFechaPar As String = ""
+        Dim sAlt As String = ""
+        Dim sInc As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         Const mError As Integer = 3
 
@@ -639,13 +639,13 @@ Continue_1:
             End If
         End If
 
-        Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         If Not fSeJaExisteColuna("EXAME_MEDICO_PESSOA", "expDataVecto") Then
             sProcesso = "Alterando EXAME_MEDICO_PESSOA"
-            sSQLCmd = "ALTER TABLE EXAME_MEDICO_PESSOA" & sInclui & sAbrePar
+            sSQLCmd = "ALTER TABLE EXAME_MEDICO_PESSOA" & sInc & sAP
             sSQLCmd = sSQLCmd & "expDataVecto " & fTpDado(8, 0, False, 2)
-            sSQLCmd = sSQLCmd & sFechaPar
+            sSQLCmd = sSQLCmd & sFP
             cNiveis.Push(1)
             GoTo Continue_1
         End If

@@ -18,10 +18,10 @@ Partial Module Pack1
         Dim IQtd_Nao As Short
         Dim IncTot As Double
 
-        Dim mAltera As String
-        Dim mInclui As String
-        Dim mAbrePar As String
-        Dim mFechaPar As String
+        Dim mAlt As String
+        Dim mInc As String
+        Dim mAP As String
+        Dim mFP As String
 
         SQL$ = ""
         mTable$ = ""
@@ -56,16 +56,16 @@ Partial Module Pack1
         End If
 
         'inicializa
-        Call InicializaVariaveis(mAltera, mInclui, mAbrePar, mFechaPar)
+        Call InicializaVariaveis(mAlt, mInc, mAP, mFP)
 
         'Mais CR
         If Not fSeJaExisteColuna("SAU_PERFIL_PROF_CAT", "spcIdGer") Then
             mUltFunc$ = "Alterando SAU_PERFIL_PROF_CAT"
 
-            SQL$ = "ALTER TABLE SAU_PERFIL_PROF_CAT" & mInclui & mAbrePar
+            SQL$ = "ALTER TABLE SAU_PERFIL_PROF_CAT" & mInc & mAP
             SQL$ = SQL$ & "spcIdGer " & _
                                 fTpDado(3, 0, False, 2)
-            SQL$ = SQL$ & mFechaPar
+            SQL$ = SQL$ & mFP
             oStack.Push(1)
             GoTo Proxima_Operacao
         End If
@@ -76,10 +76,10 @@ Atualiza_553_2:
         If Not fSeJaExisteColuna("SAU_PERFIL_PROF_CARGOS", "sfpIdGer") Then
             mUltFunc$ = "Alterando SAU_PERFIL_PROF_CARGOS"
 
-            SQL$ = "ALTER TABLE SAU_PERFIL_PROF_CARGOS" & mInclui & mAbrePar
+            SQL$ = "ALTER TABLE SAU_PERFIL_PROF_CARGOS" & mInc & mAP
             SQL$ = SQL$ & "sfpIdGer " & _
                                 fTpDado(3, 0, False, 2)
-            SQL$ = SQL$ & mFechaPar
+            SQL$ = SQL$ & mFP
             oStack.Push(2)
             GoTo Proxima_Operacao
         End If
@@ -90,10 +90,10 @@ Atualiza_553_3:
         If Not fSeJaExisteColuna("SAU_PERFIL_PROF_DESCR", "sdpIdGer") Then
             mUltFunc$ = "Alterando SAU_PERFIL_PROF_DESCR"
 
-            SQL$ = "ALTER TABLE SAU_PERFIL_PROF_DESCR" & mInclui & mAbrePar
+            SQL$ = "ALTER TABLE SAU_PERFIL_PROF_DESCR" & mInc & mAP
             SQL$ = SQL$ & "sdpIdGer " & _
                                 fTpDado(3, 0, False, 2)
-            SQL$ = SQL$ & mFechaPar
+            SQL$ = SQL$ & mFP
             oStack.Push(3)
             GoTo Proxima_Operacao
         End If
@@ -104,10 +104,10 @@ Atualiza_553_4:
         If Not fSeJaExisteColuna("SAU_PERFIL_PROF_LOTAC", "spgIdGer") Then
             mUltFunc$ = "Alterando SAU_PERFIL_PROF_LOTAC"
 
-            SQL$ = "ALTER TABLE SAU_PERFIL_PROF_LOTAC" & mInclui & mAbrePar
+            SQL$ = "ALTER TABLE SAU_PERFIL_PROF_LOTAC" & mInc & mAP
             SQL$ = SQL$ & "spgIdGer " & _
                                 fTpDado(3, 0, False, 2)
-            SQL$ = SQL$ & mFechaPar
+            SQL$ = SQL$ & mFP
             oStack.Push(4)
             GoTo Proxima_Operacao
         End If
@@ -118,10 +118,10 @@ Atualiza_553_5:
         If Not fSeJaExisteColuna("SAU_PERFIL_PROF_EXPOS", "speIdGer") Then
             mUltFunc$ = "Alterando SAU_PERFIL_PROF_EXPOS"
 
-            SQL$ = "ALTER TABLE SAU_PERFIL_PROF_EXPOS" & mInclui & mAbrePar
+            SQL$ = "ALTER TABLE SAU_PERFIL_PROF_EXPOS" & mInc & mAP
             SQL$ = SQL$ & "speIdGer " & _
                                 fTpDado(3, 0, False, 2)
-            SQL$ = SQL$ & mFechaPar
+            SQL$ = SQL$ & mFP
             oStack.Push(5)
             GoTo Proxima_Operacao
         End If
@@ -132,10 +132,10 @@ Atualiza_553_6:
         If Not fSeJaExisteColuna("SAU_PERFIL_PROF_EXAMES", "spxIdGer") Then
             mUltFunc$ = "Alterando SAU_PERFIL_PROF_EXAMES"
 
-            SQL$ = "ALTER TABLE SAU_PERFIL_PROF_EXAMES" & mInclui & mAbrePar
+            SQL$ = "ALTER TABLE SAU_PERFIL_PROF_EXAMES" & mInc & mAP
             SQL$ = SQL$ & "spxIdGer " & _
                                 fTpDado(3, 0, False, 2)
-            SQL$ = SQL$ & mFechaPar
+            SQL$ = SQL$ & mFP
             oStack.Push(6)
             GoTo Proxima_Operacao
         End If
@@ -146,10 +146,10 @@ Atualiza_553_7:
         If Not fSeJaExisteColuna("SAU_PERFIL_PROF", "sppIdGer") Then
             mUltFunc$ = "Alterando SAU_PERFIL_PROF"
 
-            SQL$ = "ALTER TABLE SAU_PERFIL_PROF" & mInclui & mAbrePar
+            SQL$ = "ALTER TABLE SAU_PERFIL_PROF" & mInc & mAP
             SQL$ = SQL$ & "sppIdGer " & _
                                 fTpDado(3, 0, False, 2)
-            SQL$ = SQL$ & mFechaPar
+            SQL$ = SQL$ & mFP
             ' No jump is needed here because execution falls through Proxima_Operacao into the
             ' executor.
             oStack.Push(7)

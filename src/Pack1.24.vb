@@ -24,10 +24,10 @@ Partial Module Pack1
         Dim tMsgErro As String = ""
         Dim nTot As Short
 
-        Dim sAltera As String = ""
-        Dim sInclui As String = ""
-        Dim sAbrePar As String = ""
-        Dim sFechaPar As String = ""
+        Dim sAlt As String = ""
+        Dim sInc As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
 
         With oProg
@@ -53,14 +53,14 @@ Partial Module Pack1
             End If
         End If
 
-        ' Fills sInclui, sAbrePar and sFechaPar, which wrap the column list of every ALTER TABLE
+        ' Fills sInc, sAP and sFP, which wrap the column list of every ALTER TABLE
         ' below.
-        InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         '------------------------------- Verifica se a tabela SINDICATO já possui o campo sinForCalcMed13 --------------------------
         If fSeJaExisteColuna("SINDICATO", "sinForCalcMed13") = False Then
             tEtapa = "Alterando SINDICATO"
-            tSQL = "ALTER TABLE SINDICATO" & sInclui & sAbrePar
+            tSQL = "ALTER TABLE SINDICATO" & sInc & sAP
             ' The last argument of fTpDado is 3 on every column but the last, which uses 4. A
             ' single-column ALTER uses 2, and CREATE columns use 0. Keep this pattern when adding
             ' or moving columns.
@@ -76,7 +76,7 @@ Partial Module Pack1
             tSQL = tSQL & "sinForApurBaseAvPrv " & fTpDado(3, 0, False, 3)
             tSQL = tSQL & "sinQtdeMesesAvPrv " & fTpDado(3, 0, False, 3)
             tSQL = tSQL & "sinMaioresMesesAvPrv " & fTpDado(3, 0, False, 4)
-            tSQL = tSQL & sFechaPar
+            tSQL = tSQL & sFP
             ListaEtapas.Push(1)
             GoTo Atualiza
         End If
@@ -85,7 +85,7 @@ Partial Module Pack1
         '------------------------------- Verifica se a tabela SELECAO_RESCISAO já possui o campo rscForCalcMed13 --------------------------------
         If fSeJaExisteColuna("SELECAO_RESCISAO", "rscForCalcMed13") = False Then
             tEtapa = "Alterando SELECAO_RESCISAO"
-            tSQL = "ALTER TABLE SELECAO_RESCISAO" & sInclui & sAbrePar
+            tSQL = "ALTER TABLE SELECAO_RESCISAO" & sInc & sAP
             tSQL = tSQL & "rscForCalcMed13 " & fTpDado(3, 0, False, 3)
             tSQL = tSQL & "rscForApurBase13 " & fTpDado(3, 0, False, 3)
             tSQL = tSQL & "rscQtdeMeses13 " & fTpDado(3, 0, False, 3)
@@ -105,7 +105,7 @@ Partial Module Pack1
             tSQL = tSQL & "rscContrTempoParcial " & fTpDado(3, 0, False, 3)
             tSQL = tSQL & "rscTipoTrabUrbanoRural " & fTpDado(3, 0, False, 3)
             tSQL = tSQL & "rscSalMesAntPago " & fTpDado(3, 0, False, 4)
-            tSQL = tSQL & sFechaPar
+            tSQL = tSQL & sFP
             ListaEtapas.Push(2)
             GoTo Atualiza
         End If
@@ -114,9 +114,9 @@ Partial Module Pack1
         '------------------------------- Verifica se a tabela SELECAO_RESCISAO já possui o campo rscCausaRscHomologNet --------------------------------
         If fSeJaExisteColuna("SELECAO_RESCISAO", "rscCausaRscHomologNet") = False Then
             tEtapa = "Alterando SELECAO_RESCISAO"
-            tSQL = "ALTER TABLE SELECAO_RESCISAO" & sInclui & sAbrePar
+            tSQL = "ALTER TABLE SELECAO_RESCISAO" & sInc & sAP
             tSQL = tSQL & "rscCausaRscHomologNet " & fTpDado(10, 3, False, 2)
-            tSQL = tSQL & sFechaPar
+            tSQL = tSQL & sFP
             ListaEtapas.Push(3)
             GoTo Atualiza
         End If
@@ -125,9 +125,9 @@ Partial Module Pack1
         '------------------------------- Verifica se a tabela SELECAO_RESCISAO já possui o campo rscGeracaoHomologNet --------------------------------
         If fSeJaExisteColuna("SELECAO_RESCISAO", "rscGeracaoHomologNet") = False Then
             tEtapa = "Alterando SELECAO_RESCISAO"
-            tSQL = "ALTER TABLE SELECAO_RESCISAO" & sInclui & sAbrePar
+            tSQL = "ALTER TABLE SELECAO_RESCISAO" & sInc & sAP
             tSQL = tSQL & "rscGeracaoHomologNet " & fTpDado(3, 0, False, 2)
-            tSQL = tSQL & sFechaPar
+            tSQL = tSQL & sFP
             ListaEtapas.Push(4)
             GoTo Atualiza
         End If
@@ -136,9 +136,9 @@ Partial Module Pack1
         '------------------------------- Verifica se a tabela SELECAO_RESCISAO já possui o campo rscTipoContrTRCT --------------------------------
         If fSeJaExisteColuna("SELECAO_RESCISAO", "rscTipoContrTRCT") = False Then
             tEtapa = "Alterando SELECAO_RESCISAO"
-            tSQL = "ALTER TABLE SELECAO_RESCISAO" & sInclui & sAbrePar
+            tSQL = "ALTER TABLE SELECAO_RESCISAO" & sInc & sAP
             tSQL = tSQL & "rscTipoContrTRCT " & fTpDado(10, 2, False, 2)
-            tSQL = tSQL & sFechaPar
+            tSQL = tSQL & sFP
 
             ListaEtapas.Push(5)
             GoTo Atualiza
@@ -148,10 +148,10 @@ Partial Module Pack1
         '------------------------------- Verifica se a tabela TIPO_AFASTAMENTO já possui o campo tafCodHomologNet --------------------------------
         If fSeJaExisteColuna("TIPO_AFASTAMENTO", "tafCodHomologNet") = False Then
             tEtapa = "Alterando TIPO_AFASTAMENTO"
-            tSQL = "ALTER TABLE TIPO_AFASTAMENTO" & sInclui & sAbrePar
+            tSQL = "ALTER TABLE TIPO_AFASTAMENTO" & sInc & sAP
             tSQL = tSQL & "tafCodHomologNet " & fTpDado(10, 3, False, 3)
             tSQL = tSQL & "tafCodRetHomologNet " & fTpDado(10, 3, False, 4)
-            tSQL = tSQL & sFechaPar
+            tSQL = tSQL & sFP
 
             ListaEtapas.Push(6)
             GoTo Atualiza
@@ -345,10 +345,10 @@ Partial Module Pack1
         '------------------------------- Verifica se a tabela HIST_AFASTAMENTO já possui o campo hafCodHomologNet --------------------------------
         If fSeJaExisteColuna("HIST_AFASTAMENTO", "hafCodHomologNet") = False Then
             tEtapa = "Alterando HIST_AFASTAMENTO"
-            tSQL = "ALTER TABLE HIST_AFASTAMENTO" & sInclui & sAbrePar
+            tSQL = "ALTER TABLE HIST_AFASTAMENTO" & sInc & sAP
             tSQL = tSQL & "hafCodHomologNet " & fTpDado(10, 3, False, 3)
             tSQL = tSQL & "hafCodRetHomologNet " & fTpDado(10, 3, False, 4)
-            tSQL = tSQL & sFechaPar
+            tSQL = tSQL & sFP
 
             ListaEtapas.Push(13)
             GoTo Atualiza
@@ -358,9 +358,9 @@ Partial Module Pack1
         '------------------------------- Verifica se a tabela TIPOSAL já possui o campo cadTipoSalHmlg --------------------------------
         If fSeJaExisteColuna("TIPOSAL", "cadTipoSalHmlg") = False Then
             tEtapa = "Alterando TIPOSAL"
-            tSQL = "ALTER TABLE TIPOSAL" & sInclui & sAbrePar
+            tSQL = "ALTER TABLE TIPOSAL" & sInc & sAP
             tSQL = tSQL & "cadTipoSalHmlg " & fTpDado(10, 2, False, 2)
-            tSQL = tSQL & sFechaPar
+            tSQL = tSQL & sFP
             ListaEtapas.Push(14)
             GoTo Atualiza
         End If
@@ -474,10 +474,10 @@ Atualiza:
         Dim tMsgErro As String = ""
         Dim nTot As Short
 
-        Dim sAltera As String = ""
-        Dim sInclui As String = ""
-        Dim sAbrePar As String = ""
-        Dim sFechaPar As String = ""
+        Dim sAlt As String = ""
+        Dim sInc As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -502,7 +502,7 @@ Atualiza:
             End If
         End If
 
-        InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         '------------------------------- Verifica se existe a tabela SAU_CTL_EML_EXAME --------------------------------
         If fSeJaExisteTabela("SAU_CTL_EML_EXAME") = False Then

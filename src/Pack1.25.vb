@@ -21,10 +21,10 @@ Partial Module Pack1
         Dim iPos1     As Short
         Dim iPos2     As Short
         Dim sMsgErro   As String = ""
-        Dim sInclui As String = ""
-        Dim sAltera As String = ""
-        Dim sAbrePar As String = ""
-        Dim sFechaPar As String = ""
+        Dim sInc As String = ""
+        Dim sAlt As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         ' Inicializa valores do Objeto de Progresso
         With oProg
@@ -54,14 +54,14 @@ Partial Module Pack1
         End If
         ' Fills the four SQL fragments by reference, and the ALTER statements below are built from
         ' them.
-        InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
         sProgName = "Alterando HABILID"
         ' mClasseBD = 0 alters HABILID in place without a copy, and return point 1 leads straight
         ' to the end.
         If mClasseBD = 0 Then
-            sSql = "ALTER TABLE HABILID" & sAltera & sAbrePar
+            sSql = "ALTER TABLE HABILID" & sAlt & sAP
             sSql = sSql & "cadCodDetAssunto " & fTpDado(10, 8, False, 2)
-            sSql = sSql & sFechaPar
+            sSql = sSql & sFP
             pilha.Push(1)
             GoTo Executa0
         End If
@@ -74,9 +74,9 @@ Alterando0:
         ' For mClasseBD = 1 the table still exists but was emptied by the copy, so it is altered.
         ' Other engines dropped it and create it again with the full column list.
         If mClasseBD = 1 Then
-            sSql = "ALTER TABLE HABILID" & sAltera & sAbrePar
+            sSql = "ALTER TABLE HABILID" & sAlt & sAP
             sSql = sSql & "cadCodDetAssunto " & fTpDado(10, 8, False, 2)
-            sSql = sSql & sFechaPar
+            sSql = sSql & sFP
             pilha.Push(3)
         Else
             sProgName = "Recriando HABILID"
@@ -196,10 +196,10 @@ Retorno:
         Dim iPos1     As Short
         Dim iPos2     As Short
         Dim sMsgErro   As String = ""
-        Dim sInclui As String = ""
-        Dim sAltera As String = ""
-        Dim sAbrePar As String = ""
-        Dim sFechaPar As String = ""
+        Dim sInc As String = ""
+        Dim sAlt As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         ' Inicializa valores do Objeto de Progresso
         With oProg
@@ -222,7 +222,7 @@ Retorno:
                 Return "Tablespaces não informadas!"
             End If
         End If
-        InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
         sProgName = "Alterando DEPENDENTE"
         If mClasseBD <> 0 Then
             sTableNew = "DEPENDENTE"
@@ -370,10 +370,10 @@ Retorno:
         Dim iPos1     As Short
         Dim iPos2     As Short
         Dim sMsgErro   As String = ""
-        Dim sInclui As String = ""
-        Dim sAltera As String = ""
-        Dim sAbrePar As String = ""
-        Dim sFechaPar As String = ""
+        Dim sInc As String = ""
+        Dim sAlt As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         ' Inicializa valores do Objeto de Progresso
         With oProg
@@ -396,16 +396,16 @@ Retorno:
                 Return "Tablespaces não informadas!"
             End If
         End If
-        InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
         ' Only DescrSumaria4 is checked. All three columns are added in one statement, so they are
         ' expected to be present or missing together.
         If fSeJaExisteColuna("CES_CARGO_DESCRICAO", "DescrSumaria4") = False Then
             sProgName = "Alterando CES_CARGO_DESCRICAO"
-            sSql = "ALTER TABLE CES_CARGO_DESCRICAO" & sInclui & sAbrePar
+            sSql = "ALTER TABLE CES_CARGO_DESCRICAO" & sInc & sAP
             sSql = sSql & "DescrSumaria4 " & fTpDado(10, 250, False, 3)
             sSql = sSql & "DescrSumaria5 " & fTpDado(10, 250, False, 3)
             sSql = sSql & "DescrSumaria6 " & fTpDado(10, 250, False, 2)
-            sSql = sSql & sFechaPar
+            sSql = sSql & sFP
             pilha.Push(1)
             GoTo Executa0
         End If

@@ -21,10 +21,10 @@ Partial Module Pack1
         Dim sRetorno As String
         Dim iConta As Short
         Dim dQtAtual As Double
-        Dim sInclui As String
-        Dim sFechaPar As String
-        Dim sAbrePar As String
-        Dim sAltera As String
+        Dim sInc As String
+        Dim sFP As String
+        Dim sAP As String
+        Dim sAlt As String
 
         Dim oPilha As Stack(Of Integer) = New Stack(Of Integer)()
 
@@ -61,7 +61,7 @@ Partial Module Pack1
 
         End If
 
-        Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         ' Each step is guarded by an existence check, so running the update again skips what is
         ' already there.
@@ -118,9 +118,9 @@ Pilha2:
 
         If Not fSeJaExisteColuna("CES_CARGO_DESCRICAO", "Papel") Then
             sDescrOcorrencia = "Alterando CES_CARGO_DESCRICAO"
-            vSQL = "ALTER TABLE CES_CARGO_DESCRICAO" & sInclui & sAbrePar
+            vSQL = "ALTER TABLE CES_CARGO_DESCRICAO" & sInc & sAP
             vSQL = vSQL & "Papel " & fTpDado(mtVARCHAR, 80, False, 4)
-            vSQL = vSQL & sFechaPar
+            vSQL = vSQL & sFP
 
             oPilha.Push(3)
             GoTo ExecutaAtualizacao
@@ -194,7 +194,7 @@ ExecutaAtualizacao:
 
     ''' <summary>
     ''' Runs update 559. These two steps have no existence check, so they execute on every run and
-    ''' must be safe to repeat. They use sAltera rather than sInclui.
+    ''' must be safe to repeat. They use sAlt rather than sInc.
     ''' </summary>
     Public Function fSvcPack559() As String
 
@@ -206,10 +206,10 @@ ExecutaAtualizacao:
         Dim sRetorno As String
         Dim iConta As Short
         Dim dQtAtual As Double
-        Dim sInclui As String
-        Dim sFechaPar As String
-        Dim sAbrePar As String
-        Dim sAltera As String
+        Dim sInc As String
+        Dim sFP As String
+        Dim sAP As String
+        Dim sAlt As String
 
         Dim oPilha As Stack(Of Integer) = New Stack(Of Integer)()
 
@@ -240,22 +240,22 @@ ExecutaAtualizacao:
 
         End If
 
-        Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         ' sDescrOcorrencia is set before the statement is built, so the error message names the
         ' table being changed.
         sDescrOcorrencia = "Alterando TPCTTRCT"
-        vSQL = "ALTER TABLE TPCTTRCT" & sAltera & sAbrePar
+        vSQL = "ALTER TABLE TPCTTRCT" & sAlt & sAP
         vSQL = vSQL & "cadDenominacao " & fTpDado(mtVARCHAR, 100, False, 2)
-        vSQL = vSQL & sFechaPar
+        vSQL = vSQL & sFP
         oPilha.Push(1)
         GoTo ExecutaAtualizacao
 Pilha1:
 
         sDescrOcorrencia = "Alterando CARACTERISTICA_DETALHE"
-        vSQL = "ALTER TABLE CARACTERISTICA_DETALHE" & sAltera & sAbrePar
+        vSQL = "ALTER TABLE CARACTERISTICA_DETALHE" & sAlt & sAP
         vSQL = vSQL & "cadDenominacao " & fTpDado(mtVARCHAR, 100, False, 2)
-        vSQL = vSQL & sFechaPar
+        vSQL = vSQL & sFP
         oPilha.Push(2)
         GoTo ExecutaAtualizacao
 Pilha2:
@@ -326,10 +326,10 @@ ExecutaAtualizacao:
         Dim sRetorno As String
         Dim iConta As Short
         Dim dQtAtual As Double
-        Dim sInclui As String
-        Dim sFechaPar As String
-        Dim sAbrePar As String
-        Dim sAltera As String
+        Dim sInc As String
+        Dim sFP As String
+        Dim sAP As String
+        Dim sAlt As String
 
         Dim oPilha As Stack(Of Integer) = New Stack(Of Integer)()
 
@@ -360,17 +360,17 @@ ExecutaAtualizacao:
 
         End If
 
-        Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         ' If hafNomeMedico exists, the whole statement is skipped, including hafNroCRM and
         ' hafNomeClinica.
         If Not fSeJaExisteColuna("HIST_AFASTAMENTO", "hafNomeMedico") Then
             sDescrOcorrencia = "Alterando HIST_AFASTAMENTO"
-            vSQL = "ALTER TABLE HIST_AFASTAMENTO" & sInclui & sAbrePar
+            vSQL = "ALTER TABLE HIST_AFASTAMENTO" & sInc & sAP
             vSQL = vSQL & "hafNomeMedico " & fTpDado(mtVARCHAR, 40, False, 3)
             vSQL = vSQL & "hafNroCRM " & fTpDado(mtVARCHAR, 40, False, 3)
             vSQL = vSQL & "hafNomeClinica " & fTpDado(mtVARCHAR, 250, False, 2)
-            vSQL = vSQL & sFechaPar
+            vSQL = vSQL & sFP
 
             oPilha.Push(1)
             GoTo ExecutaAtualizacao
@@ -441,10 +441,10 @@ ExecutaAtualizacao:
         Dim sRetorno As String
         Dim iConta As Short
         Dim dQtAtual As Double
-        Dim sInclui As String
-        Dim sFechaPar As String
-        Dim sAbrePar As String
-        Dim sAltera As String
+        Dim sInc As String
+        Dim sFP As String
+        Dim sAP As String
+        Dim sAlt As String
 
         Dim oPilha As Stack(Of Integer) = New Stack(Of Integer)()
 
@@ -475,13 +475,13 @@ ExecutaAtualizacao:
 
         End If
 
-        Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         If Not fSeJaExisteColuna("CPJ_ADVOGADO", "Defende") Then
             sDescrOcorrencia = "Alterando CPJ_ADVOGADO"
-            vSQL = "ALTER TABLE CPJ_ADVOGADO" & sInclui & sAbrePar
+            vSQL = "ALTER TABLE CPJ_ADVOGADO" & sInc & sAP
             vSQL = vSQL & "Defende " & fTpDado(3, 0, False, 2)
-            vSQL = vSQL & sFechaPar
+            vSQL = vSQL & sFP
             oPilha.Push(1)
             GoTo ExecutaAtualizacao
 ' This label sits inside the If block, so it is reached only by returning from the ALTER above it.
@@ -497,9 +497,9 @@ Pilha2:
 
         If Not fSeJaExisteColuna("CPJ_JUIZ", "CodigoVara") Then
             sDescrOcorrencia = "Alterando CPJ_JUIZ"
-            vSQL = "ALTER TABLE CPJ_JUIZ" & sInclui & sAbrePar
+            vSQL = "ALTER TABLE CPJ_JUIZ" & sInc & sAP
             vSQL = vSQL & "CodigoVara " & fTpDado(4, 0, False, 2)
-            vSQL = vSQL & sFechaPar
+            vSQL = vSQL & sFP
             oPilha.Push(3)
             GoTo ExecutaAtualizacao
 Pilha3:
@@ -534,9 +534,9 @@ Pilha5:
 
         If Not fSeJaExisteColuna("CPJ_PROCESSO", "CodigoVara") Then
             sDescrOcorrencia = "Alterando CPJ_PROCESSO"
-            vSQL = "ALTER TABLE CPJ_PROCESSO" & sInclui & sAbrePar
+            vSQL = "ALTER TABLE CPJ_PROCESSO" & sInc & sAP
             vSQL = vSQL & "CodigoVara " & fTpDado(4, 0, False, 2)
-            vSQL = vSQL & sFechaPar
+            vSQL = vSQL & sFP
 
             oPilha.Push(6)
             GoTo ExecutaAtualizacao
@@ -548,11 +548,11 @@ Pilha6:
             GoTo ExecutaAtualizacao
 Pilha7:
 
-            ' VaraJunta is changed with sAltera only on the run that adds CodigoVara. Databases
+            ' VaraJunta is changed with sAlt only on the run that adds CodigoVara. Databases
             ' that already have CodigoVara skip this statement.
-            vSQL = "ALTER TABLE CPJ_PROCESSO" & sAltera & sAbrePar
+            vSQL = "ALTER TABLE CPJ_PROCESSO" & sAlt & sAP
             vSQL = vSQL & "VaraJunta " & fTpDado(mtVARCHAR, 250, False, 2)
-            vSQL = vSQL & sFechaPar
+            vSQL = vSQL & sFP
 
             oPilha.Push(8)
             GoTo ExecutaAtualizacao
@@ -563,10 +563,10 @@ Pilha8:
         ' and then set to 0 for existing rows.
         If Not fSeJaExisteColuna("FICHAFINANC_HEADER", "fihUltSituacao") Then
             sDescrOcorrencia = "Alterando FICHAFINANC_HEADER"
-            vSQL = "ALTER TABLE FICHAFINANC_HEADER" & sInclui & sAbrePar
+            vSQL = "ALTER TABLE FICHAFINANC_HEADER" & sInc & sAP
             vSQL = vSQL & "fihUltSituacao " & fTpDado(mtVARCHAR, 2, False)
             vSQL = vSQL & "fihProcMeioMagto " & fTpDado(3, 0, False, 2)
-            vSQL = vSQL & sFechaPar
+            vSQL = vSQL & sFP
 
             oPilha.Push(9)
             GoTo ExecutaAtualizacao

@@ -38,10 +38,10 @@ Partial Module Pack1
         Dim mstrerro As String = ""
         Dim viItem As Short
         Dim vdProgTotal As Double
-        Dim mAltera As String = ""
-        Dim mFechaPar As String = ""
-        Dim mInclui As String = ""
-        Dim mAbrePar As String = ""
+        Dim mAlt As String = ""
+        Dim mFP As String = ""
+        Dim mInc As String = ""
+        Dim mAP As String = ""
         Dim vUpdate As String = ""
         oProg.CR_iAtivaGlobal = False
         oProg.CR_iPermiteInterromper = False
@@ -62,21 +62,21 @@ Partial Module Pack1
                 Return "Tablespaces não informadas!"
             End If
         End If
-        ' InicializaVariaveis fills the masks that wrap every ALTER column list: mInclui and
-        ' mAbrePar go before the columns, and mFechaPar goes after them.
-        Call InicializaVariaveis(mAltera, mInclui, mAbrePar, mFechaPar)
+        ' InicializaVariaveis fills the masks that wrap every ALTER column list: mInc and
+        ' mAP go before the columns, and mFP goes after them.
+        Call InicializaVariaveis(mAlt, mInc, mAP, mFP)
         ' Only srsIdRadiacao is checked. If it exists, the other three columns are taken as
         ' present and execution falls through to Atualiza_Verificacao9.
         If Not fSeJaExisteColuna("SAU_CAD_RISCO", "srsIdRadiacao") Then
             mTabelaAtt = "Alterando SAU_CAD_RISCO"
-            vInstrucao = "ALTER TABLE SAU_CAD_RISCO" & mInclui & mAbrePar
+            vInstrucao = "ALTER TABLE SAU_CAD_RISCO" & mInc & mAP
             vInstrucao = vInstrucao & "srsIdRadiacao " & fTpDado(eTipo.Logico, 0, False, 3)
             vInstrucao = vInstrucao & "srsIdUmidade " & fTpDado(eTipo.Logico, 0, False, 3)
             vInstrucao = vInstrucao & "srsIdVibracao " & fTpDado(eTipo.Logico, 0, False, 3)
             ' In every ALTER list the last column passes 4 and the others pass 3; a lone column
             ' passes 2. Keep that pattern when adding or reordering columns.
             vInstrucao = vInstrucao & "srsIdPressao " & fTpDado(eTipo.Logico, 0, False, 4)
-            vInstrucao = vInstrucao & mFechaPar
+            vInstrucao = vInstrucao & mFP
             mPilha.Push(1)
             GoTo ProximoComando
         End If
@@ -85,7 +85,7 @@ Atualiza_Verificacao9:
         ' of these columns is left unchanged.
         If Not fSeJaExisteColuna("SAU_LOT_CARGO_RISCO", "slrGerDescricaoRisco1") Then
             mTabelaAtt = "Alterando SAU_LOT_CARGO_RISCO"
-            vInstrucao = "ALTER TABLE SAU_LOT_CARGO_RISCO" & mInclui & mAbrePar
+            vInstrucao = "ALTER TABLE SAU_LOT_CARGO_RISCO" & mInc & mAP
             vInstrucao = vInstrucao & "slrGerDescricaoRisco1 " & fTpDado(eTipo.Caracter, 250, False, 3)
             vInstrucao = vInstrucao & "slrGerDescricaoRisco2 " & fTpDado(eTipo.Caracter, 250, False, 3)
             vInstrucao = vInstrucao & "slrGerDescricaoRisco3 " & fTpDado(eTipo.Caracter, 250, False, 3)
@@ -119,7 +119,7 @@ Atualiza_Verificacao9:
             vInstrucao = vInstrucao & "slrGerNiveisMedidosMin " & fTpDado(eTipo.Moeda, 0, False, 3)
             vInstrucao = vInstrucao & "slrGerNiveisMedidosMax " & fTpDado(eTipo.Moeda, 0, False, 3)
             vInstrucao = vInstrucao & "slrGerGravidade " & fTpDado(eTipo.Logico, 0, False, 4)
-            vInstrucao = vInstrucao & mFechaPar
+            vInstrucao = vInstrucao & mFP
             mPilha.Push(2)
             GoTo ProximoComando
         Else
@@ -146,7 +146,7 @@ Atualiza_Verificacao12:
         ' through to Atualiza_Verificacao13.
         If Not fSeJaExisteColuna("EXAME_MEDICO_PESSOA", "expObservacao1") Then
             mTabelaAtt = "Alterando EXAME_MEDICO_PESSOA"
-            vInstrucao = "ALTER TABLE EXAME_MEDICO_PESSOA" & mInclui & mAbrePar
+            vInstrucao = "ALTER TABLE EXAME_MEDICO_PESSOA" & mInc & mAP
             vInstrucao = vInstrucao & "expObservacao1 " & fTpDado(eTipo.Caracter, 250, False, 3)
             vInstrucao = vInstrucao & "expObservacao2 " & fTpDado(eTipo.Caracter, 250, False, 3)
             vInstrucao = vInstrucao & "expObservacao3 " & fTpDado(eTipo.Caracter, 250, False, 3)
@@ -169,7 +169,7 @@ Atualiza_Verificacao12:
             vInstrucao = vInstrucao & "expObservacaoASO4 " & fTpDado(eTipo.Caracter, 250, False, 3)
             vInstrucao = vInstrucao & "expObservacaoASO5 " & fTpDado(eTipo.Caracter, 250, False, 3)
             vInstrucao = vInstrucao & "expObservacaoASO6 " & fTpDado(eTipo.Caracter, 250, False, 4)
-            vInstrucao = vInstrucao & mFechaPar
+            vInstrucao = vInstrucao & mFP
             mPilha.Push(5)
             GoTo ProximoComando
         End If
@@ -199,9 +199,9 @@ Atualiza_Verificacao13:
 Atualiza_Verificacao14:
         If Not fSeJaExisteColuna("EXAME_MEDICO", "exmExmAsoVincGHECargos") Then
             mTabelaAtt = "Alterando EXAME_MEDICO"
-            vInstrucao = "ALTER TABLE EXAME_MEDICO" & mInclui & mAbrePar
+            vInstrucao = "ALTER TABLE EXAME_MEDICO" & mInc & mAP
             vInstrucao = vInstrucao & "exmExmAsoVincGHECargos " & fTpDado(eTipo.Logico, 0, False, 2)
-            vInstrucao = vInstrucao & mFechaPar
+            vInstrucao = vInstrucao & mFP
             mPilha.Push(7)
             GoTo ProximoComando
         End If
@@ -330,10 +330,10 @@ GrvBaseCRFim:
         Dim mstrerro As String = ""
         Dim viItem As Short
         Dim vdProgTotal As Double
-        Dim mAltera As String = ""
-        Dim mFechaPar As String = ""
-        Dim mInclui As String = ""
-        Dim mAbrePar As String = ""
+        Dim mAlt As String = ""
+        Dim mFP As String = ""
+        Dim mInc As String = ""
+        Dim mAP As String = ""
         oProg.CR_iAtivaGlobal = False
         oProg.CR_iPermiteInterromper = False
         oProg.CR_iTituloJanela = "Atualização 563"
@@ -349,7 +349,7 @@ GrvBaseCRFim:
                 Return "Tablespaces não informadas!"
             End If
         End If
-        Call InicializaVariaveis(mAltera, mInclui, mAbrePar, mFechaPar)
+        Call InicializaVariaveis(mAlt, mInc, mAP, mFP)
         ' Only one statement ever runs here. A new table already includes lctReferenciaLancamento,
         ' and the ALTER only adds that column to an existing table. Both codes lead to
         ' SaidaRotina.
@@ -377,9 +377,9 @@ GrvBaseCRFim:
             mPilha.Push(1)
         ElseIf Not fSeJaExisteColuna("LANCAMENTO_CONTABIL_COMPL", "lctReferenciaLancamento") Then
             mTabelaAtt = "Alterando LANCAMENTO_CONTABIL_COMPL"
-            vInstrucao = "ALTER TABLE LANCAMENTO_CONTABIL_COMPL" & mInclui & mAbrePar
+            vInstrucao = "ALTER TABLE LANCAMENTO_CONTABIL_COMPL" & mInc & mAP
             vInstrucao = vInstrucao & "lctReferenciaLancamento " & fTpDado(eTipo.Moeda, 0, False, 2)
-            vInstrucao = vInstrucao & mFechaPar
+            vInstrucao = vInstrucao & mFP
             mPilha.Push(2)
         Else
             GoTo SaidaRotina
@@ -442,10 +442,10 @@ GrvBaseCRFim:
         Dim mstrerro As String = ""
         Dim viItem As Short
         Dim vdProgTotal As Double
-        Dim mAltera As String = ""
-        Dim mFechaPar As String = ""
-        Dim mInclui As String = ""
-        Dim mAbrePar As String = ""
+        Dim mAlt As String = ""
+        Dim mFP As String = ""
+        Dim mInc As String = ""
+        Dim mAP As String = ""
         oProg.CR_iAtivaGlobal = False
         oProg.CR_iPermiteInterromper = False
         oProg.CR_iTituloJanela = "Atualização 564"
@@ -461,7 +461,7 @@ GrvBaseCRFim:
                 Return "Tablespaces não informadas!"
             End If
         End If
-        Call InicializaVariaveis(mAltera, mInclui, mAbrePar, mFechaPar)
+        Call InicializaVariaveis(mAlt, mInc, mAP, mFP)
         ' An existing WEB_AVALDESEMP_PARAMETRO is always dropped, so this update discards its
         ' rows. Code 1 then returns to Atualiza_Verificacao10 to recreate it.
         If fSeJaExisteTabela("WEB_AVALDESEMP_PARAMETRO") Then

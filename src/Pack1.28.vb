@@ -18,10 +18,10 @@ Partial Module Pack1
         Dim mMsg As String = "" 'Msg de retorno
         Dim iCont As Short 'Controle de barra de progresso
         Dim sProg As Double 'Controle da barra de progresso
-        Dim vInclui As String = "" 'CONVERSAO
-        Dim vAltera As String = "" 'CONVERSAO
-        Dim vAbrePar As String = "" 'CONVERSAO
-        Dim vFechaPar As String = "" 'CONVERSAO
+        Dim vInc As String = "" 'CONVERSAO
+        Dim vAlt As String = "" 'CONVERSAO
+        Dim vAP As String = "" 'CONVERSAO
+        Dim vFP As String = "" 'CONVERSAO
 
         'Métodos-----------------------
         With oProg
@@ -52,8 +52,8 @@ Partial Module Pack1
             End If
         End If
 
-        ' This must run before any step that concatenates vAltera, vInclui, vAbrePar or vFechaPar into its SQL.
-        InicializaVariaveis(vAltera, vInclui, vAbrePar, vFechaPar)
+        ' This must run before any step that concatenates vAlt, vInc, vAP or vFP into its SQL.
+        InicializaVariaveis(vAlt, vInc, vAP, vFP)
 
         'Criação da tabela CST_DISCIPLINA - Retrocompatibilidade
         If Not fSeJaExisteTabela("CST_DISCIPLINA") Then
@@ -174,10 +174,10 @@ Proximo:
         Dim mMsg As String = "" 'Msg de retorno
         Dim iCont As Short 'Controle de barra de progresso
         Dim sProg As Double 'Controle da barra de progresso
-        Dim vInclui As String = "" 'CONVERSAO
-        Dim vAltera As String = "" 'CONVERSAO
-        Dim vAbrePar As String = "" 'CONVERSAO
-        Dim vFechaPar As String = "" 'CONVERSAO
+        Dim vInc As String = "" 'CONVERSAO
+        Dim vAlt As String = "" 'CONVERSAO
+        Dim vAP As String = "" 'CONVERSAO
+        Dim vFP As String = "" 'CONVERSAO
 
         'Métodos-----------------------
         With oProg
@@ -205,7 +205,7 @@ Proximo:
             End If
         End If
 
-        InicializaVariaveis(vAltera, vInclui, vAbrePar, vFechaPar)
+        InicializaVariaveis(vAlt, vInc, vAP, vFP)
 
         '==============================================================================================================
         'CES_QL_VAGA_OCUPACAO
@@ -355,9 +355,9 @@ idxOK3:
             msg1 = "Alterando RES_PROC_SELETIVO"
             ' This statement is built from the pieces InicializaVariaveis filled in, so that call
             ' must stay ahead of this step.
-            mSQL = "ALTER TABLE RES_PROC_SELETIVO" & vInclui & vAbrePar
+            mSQL = "ALTER TABLE RES_PROC_SELETIVO" & vInc & vAP
             mSQL = mSQL & "pslVincRequisVaga " & fTpDado(3, 0, False, 2)
-            mSQL = mSQL & vFechaPar
+            mSQL = mSQL & vFP
             ' Ids 1 to 6 are pushed in order of the steps. Renumbering them requires matching
             ' changes in the Select Case at Proximo.
             mPilha.Push(5)

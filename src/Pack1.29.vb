@@ -36,10 +36,10 @@ Partial Module Pack1
         Dim iProgresso As Short
         Dim nPasso As Double
 
-        Dim sAltera As String = ""
-        Dim sInclui As String = ""
-        Dim sAbrePar As String = ""
-        Dim sFechaPar As String = ""
+        Dim sAlt As String = ""
+        Dim sInc As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -69,7 +69,7 @@ Partial Module Pack1
         End If
 
 
-        Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         ' Existence is judged by the first key column, not by the table name. The column named
         ' here must match the one in the CREATE below, or every run would try to create the table
@@ -376,10 +376,10 @@ Continua_Pack:
         Dim iProgresso As Short
         Dim nPasso As Double
 
-        Dim sAltera As String = ""
-        Dim sInclui As String = ""
-        Dim sAbrePar As String = ""
-        Dim sFechaPar As String = ""
+        Dim sAlt As String = ""
+        Dim sInc As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -404,7 +404,7 @@ Continua_Pack:
             End If
         End If
 
-        Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         ' Here existence is checked by table name, so the name in each check must match the name
         ' in its CREATE.

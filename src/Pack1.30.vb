@@ -17,10 +17,10 @@ Partial Module Pack1
 		Dim sMsgErro As String = ""
 		Dim iRef As Short
 		Dim iVlr As Double
-		Dim sInclui As String = ""
-		Dim sAltera As String = ""
-		Dim sAbrePar As String = ""
-		Dim sFechaPar As String = ""
+		Dim sInc As String = ""
+		Dim sAlt As String = ""
+		Dim sAP As String = ""
+		Dim sFP As String = ""
 
 		Dim oRs As ADODB.Recordset
 
@@ -52,7 +52,7 @@ Partial Module Pack1
 			End If
 		End If
 
-		InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
+		InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
 		' The primary key gains columns, so the table is copied to T_CPA_OCORRENCIA, dropped,
 		' recreated and refilled rather than altered.
@@ -224,9 +224,9 @@ VerificaDispEmpLotac:
 		' work already done.
 		If Not fSeJaExisteColuna("CPA_DISPOSITIVO", "CodEmpLotac") Then
 			sProcesso = "Alterando CPA_DISPOSITIVO"
-			sSQL = "ALTER TABLE CPA_DISPOSITIVO" & sInclui & sAbrePar
+			sSQL = "ALTER TABLE CPA_DISPOSITIVO" & sInc & sAP
 			sSQL = sSQL & "CodEmpLotac " & fTpDado(10, 3, False, 2)
-			sSQL = sSQL & sFechaPar
+			sSQL = sSQL & sFP
 			pilhaRetorno.Push(6)
 			GoTo ExecutaSQL
 		End If
@@ -234,9 +234,9 @@ VerificaDispEmpLotac:
 VerificaDispLotacao:
 		If Not fSeJaExisteColuna("CPA_DISPOSITIVO", "CodLotacao") Then
 			sProcesso = "Alterando CPA_DISPOSITIVO"
-			sSQL = "ALTER TABLE CPA_DISPOSITIVO" & sInclui & sAbrePar
+			sSQL = "ALTER TABLE CPA_DISPOSITIVO" & sInc & sAP
 			sSQL = sSQL & "CodLotacao " & fTpDado(10, 17, False, 2)
-			sSQL = sSQL & sFechaPar
+			sSQL = sSQL & sFP
 			pilhaRetorno.Push(7)
 			GoTo ExecutaSQL
 		End If
@@ -244,9 +244,9 @@ VerificaDispLotacao:
 VerificaAfd:
 		If Not fSeJaExisteColuna("CPA_AFD_TR3", "NroFabricaREP") Then
 			sProcesso = "Alterando CPA_AFD_TR3"
-			sSQL = "ALTER TABLE CPA_AFD_TR3" & sInclui & sAbrePar
+			sSQL = "ALTER TABLE CPA_AFD_TR3" & sInc & sAP
 			sSQL = sSQL & "NroFabricaREP " & fTpDado(10, 17, False, 2)
-			sSQL = sSQL & sFechaPar
+			sSQL = sSQL & sFP
 			pilhaRetorno.Push(8)
 			GoTo ExecutaSQL
 		End If
@@ -254,9 +254,9 @@ VerificaAfd:
 VerificaImagemLotacao:
 		If Not fSeJaExisteColuna("CPA_IMAGEM_PONTO", "CodLotacao") Then
 			sProcesso = "Alterando CPA_IMAGEM_PONTO"
-			sSQL = "ALTER TABLE CPA_IMAGEM_PONTO" & sInclui & sAbrePar
+			sSQL = "ALTER TABLE CPA_IMAGEM_PONTO" & sInc & sAP
 			sSQL = sSQL & "CodLotacao " & fTpDado(10, 17, False, 2)
-			sSQL = sSQL & sFechaPar
+			sSQL = sSQL & sFP
 			pilhaRetorno.Push(9)
 			GoTo ExecutaSQL
 		End If
@@ -264,9 +264,9 @@ VerificaImagemLotacao:
 VerificaImagemEmpLotac:
 		If Not fSeJaExisteColuna("CPA_IMAGEM_PONTO", "CodEmpLotac") Then
 			sProcesso = "Alterando CPA_IMAGEM_PONTO"
-			sSQL = "ALTER TABLE CPA_IMAGEM_PONTO" & sInclui & sAbrePar
+			sSQL = "ALTER TABLE CPA_IMAGEM_PONTO" & sInc & sAP
 			sSQL = sSQL & "CodEmpLotac " & fTpDado(10, 3, False, 2)
-			sSQL = sSQL & sFechaPar
+			sSQL = sSQL & sFP
 			pilhaRetorno.Push(10)
 			GoTo ExecutaSQL
 		End If

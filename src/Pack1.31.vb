@@ -25,10 +25,10 @@ Partial Module Pack1
 		Dim wTabTemp As String
 		Dim mContador As Short
 		Dim mPercentual As Double
-		Dim mInclui As String
-		Dim mAbrePar As String
-		Dim mAltera As String
-		Dim mFechaPar As String
+		Dim mInc As String
+		Dim mAP As String
+		Dim mAlt As String
+		Dim mFP As String
 		
 		With oProg
 			.CR_iAtivaGlobal = False
@@ -54,7 +54,7 @@ Partial Module Pack1
 				Exit Function
 			End If
 		End If
-		Call InicializaVariaveis(mAltera, mInclui, mAbrePar, mFechaPar)
+		Call InicializaVariaveis(mAlt, mInc, mAP, mFP)
 		
 		'Projeto questões laboral - Pendência 216 - Criar tabela de requisição de vagas
 		If Not fSeJaExisteTabela("CES_QL_VAGA") Then
@@ -153,9 +153,9 @@ Proximo_Passo_2:
 			wProcesso = "Alterando RES_PROC_SELETIVO"
 			' The ALTER prefix and suffix come from InicializaVariaveis, so the same text works
 			' for each database class.
-			wSQL = "ALTER TABLE RES_PROC_SELETIVO" & mInclui & mAbrePar
+			wSQL = "ALTER TABLE RES_PROC_SELETIVO" & mInc & mAP
 			wSQL = wSQL & "pslVincRequisVaga " & fTpDado(3, 0, False, 2)
-			wSQL = wSQL & mFechaPar
+			wSQL = wSQL & mFP
 			pilha567.Push(3)
 			GoTo proximo_passo
 		End If
@@ -164,9 +164,9 @@ Proximo_Passo_3:
 		'Projeto questões laboral - Pendência 216
 		If Not fSeJaExisteColuna("RES_PROC_SELETIVO", "pslCodPessoaConsResp") Then
 			wProcesso = "Alterando RES_PROC_SELETIVO"
-			wSQL = "ALTER TABLE RES_PROC_SELETIVO" & mInclui & mAbrePar
+			wSQL = "ALTER TABLE RES_PROC_SELETIVO" & mInc & mAP
 			wSQL = wSQL & "pslCodPessoaConsResp " & fTpDado(4, 0, False, 2)
-			wSQL = wSQL & mFechaPar
+			wSQL = wSQL & mFP
 			pilha567.Push(4)
 			GoTo proximo_passo
 		End If
@@ -249,10 +249,10 @@ proximo_passo:
 		Dim wTabTemp As String
 		Dim mContador As Short
 		Dim mPercentual As Double
-		Dim mInclui As String
-		Dim mAbrePar As String
-		Dim mAltera As String
-		Dim mFechaPar As String
+		Dim mInc As String
+		Dim mAP As String
+		Dim mAlt As String
+		Dim mFP As String
 		
 		With oProg
 			.CR_iAtivaGlobal = False
@@ -277,12 +277,12 @@ proximo_passo:
 			End If
 		End If
 		
-		Call InicializaVariaveis(mAltera, mInclui, mAbrePar, mFechaPar)
+		Call InicializaVariaveis(mAlt, mInc, mAP, mFP)
 		
 		'Projeto questões laboral - Deve se inserir as 7 novas descrições ao cadastro de curso.
 		If Not fSeJaExisteColuna("TRN_CURSO", "crsDescricao5") Then
 			wProcesso = "Alterando TRN_CURSO"
-			wSQL = "ALTER TABLE TRN_CURSO" & mInclui & mAbrePar
+			wSQL = "ALTER TABLE TRN_CURSO" & mInc & mAP
 			wSQL = wSQL & "crsDescricao5 " & fTpDado(10, 250, False, 3)
 			wSQL = wSQL & "crsDescricao6 " & fTpDado(10, 250, False, 3)
 			wSQL = wSQL & "crsDescricao7 " & fTpDado(10, 250, False, 3)
@@ -292,7 +292,7 @@ proximo_passo:
 			' The last column passes 4 to fTpDado where the others pass 3. Keep that pattern when
 			' adding or reordering columns.
 			wSQL = wSQL & "crsDescricao11 " & fTpDado(10, 250, False, 4)
-			wSQL = wSQL & mFechaPar
+			wSQL = wSQL & mFP
 			' Must match Case 1 below, which resumes at Proximo_Passo_1.
 			pilha568.Push(1)
 			GoTo proximo_passo
@@ -357,10 +357,10 @@ proximo_passo:
 		Dim wTabTemp As String
 		Dim mContador As Short
 		Dim mPercentual As Double
-		Dim mInclui As String
-		Dim mAbrePar As String
-		Dim mAltera As String
-		Dim mFechaPar As String
+		Dim mInc As String
+		Dim mAP As String
+		Dim mAlt As String
+		Dim mFP As String
 		
 		With oProg
 			.CR_iAtivaGlobal = False
@@ -385,7 +385,7 @@ proximo_passo:
 			End If
 		End If
 		
-		Call InicializaVariaveis(mAltera, mInclui, mAbrePar, mFechaPar)
+		Call InicializaVariaveis(mAlt, mInc, mAP, mFP)
 		
 		fSvcPack572 = ""
 		
@@ -434,10 +434,10 @@ proximo_passo:
 		
 		Dim wMsgErro As String
 		Dim wProcesso As String
-		Dim mInclui As String
-		Dim mAbrePar As String
-		Dim mAltera As String
-		Dim mFechaPar As String
+		Dim mInc As String
+		Dim mAP As String
+		Dim mAlt As String
+		Dim mFP As String
 		
 		With oProg
 			.CR_iAtivaGlobal = False
@@ -460,7 +460,7 @@ proximo_passo:
 			End If
 		End If
 		
-		Call InicializaVariaveis(mAltera, mInclui, mAbrePar, mFechaPar)
+		Call InicializaVariaveis(mAlt, mInc, mAP, mFP)
 		
 		fSvcPack573 = ""
 		
@@ -487,10 +487,10 @@ Trata_Erro:
 		
 		Dim wMsgErro As String
 		Dim wProcesso As String
-		Dim mInclui As String
-		Dim mAbrePar As String
-		Dim mAltera As String
-		Dim mFechaPar As String
+		Dim mInc As String
+		Dim mAP As String
+		Dim mAlt As String
+		Dim mFP As String
 		
 		With oProg
 			.CR_iAtivaGlobal = False
@@ -513,7 +513,7 @@ Trata_Erro:
 			End If
 		End If
 		
-		Call InicializaVariaveis(mAltera, mInclui, mAbrePar, mFechaPar)
+		Call InicializaVariaveis(mAlt, mInc, mAP, mFP)
 		
 		fSvcPack574 = ""
 		
@@ -541,10 +541,10 @@ Trata_Erro:
 		
 		Dim wMsgErro As String
 		Dim wProcesso As String
-		Dim mInclui As String
-		Dim mAbrePar As String
-		Dim mAltera As String
-		Dim mFechaPar As String
+		Dim mInc As String
+		Dim mAP As String
+		Dim mAlt As String
+		Dim mFP As String
 		
 		With oProg
 			.CR_iAtivaGlobal = False
@@ -567,7 +567,7 @@ Trata_Erro:
 			End If
 		End If
 		
-		Call InicializaVariaveis(mAltera, mInclui, mAbrePar, mFechaPar)
+		Call InicializaVariaveis(mAlt, mInc, mAP, mFP)
 		
 		fSvcPack575 = ""
 		

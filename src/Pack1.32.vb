@@ -20,10 +20,10 @@ Partial Module Pack1
 		
 		Dim dPercentual As Double
 		
-		Dim mAbrePar As String
-		Dim mInclui As String
-		Dim mFechaPar As String
-		Dim mAltera As String
+		Dim mAP As String
+		Dim mInc As String
+		Dim mFP As String
+		Dim mAlt As String
 		
 		Dim mTextoColumnNotNull As String
 		
@@ -61,7 +61,7 @@ Partial Module Pack1
 			End If
 		End If
 		
-        InicializaVariaveis(mAltera, mInclui, mAbrePar, mFechaPar)
+        InicializaVariaveis(mAlt, mInc, mAP, mFP)
         
         '''' PM_CLI_BANCO_HORAS_WD
         If Not fSeJaExisteTabela("BANCO_HORAS_WD") Then
@@ -179,10 +179,10 @@ proximo_comando:
 
         Dim dPercentual As Double
 
-        Dim mAbrePar As String
-        Dim mInclui As String
-        Dim mFechaPar As String
-        Dim mAltera As String
+        Dim mAP As String
+        Dim mInc As String
+        Dim mFP As String
+        Dim mAlt As String
 
         Dim mTextoColumnNotNull As String
 
@@ -220,14 +220,14 @@ proximo_comando:
 
         ' TipoHorario is added through the texts prepared here, so this call must come before the
         ' ALTER text is built.
-        InicializaVariaveis(mAltera, mInclui, mAbrePar, mFechaPar)
+        InicializaVariaveis(mAlt, mInc, mAP, mFP)
 
         ''''TabelaHist_RGL59
         If Not fSeJaExisteColuna("RGL_HISTORICO_HORARIO", "TipoHorario") Then
             vPrompt = "Alterando RGL_HISTORICO_HORARIO"
-            sSQL = "ALTER TABLE RGL_HISTORICO_HORARIO" & mInclui & mAbrePar
+            sSQL = "ALTER TABLE RGL_HISTORICO_HORARIO" & mInc & mAP
             sSQL = sSQL & "TipoHorario " & fTpDado(3, 0, False, 2)
-            sSQL = sSQL & mFechaPar
+            sSQL = sSQL & mFP
             ' Pushed before the jump, so the pop after execution comes back to L0 and the copy
             ' loop.
             oPilha.Push(1)
@@ -320,10 +320,10 @@ proximo_comando:
 
         Dim dPercentual As Double
 
-        Dim mAbrePar As String
-        Dim mInclui As String
-        Dim mFechaPar As String
-        Dim mAltera As String
+        Dim mAP As String
+        Dim mInc As String
+        Dim mFP As String
+        Dim mAlt As String
 
         Dim mTextoColumnNotNull As String
 
@@ -361,12 +361,12 @@ proximo_comando:
 
         ' The TRN_CURSO columns are added through the texts prepared here, so this call must come
         ' before the ALTER text is built.
-        InicializaVariaveis(mAltera, mInclui, mAbrePar, mFechaPar)
+        InicializaVariaveis(mAlt, mInc, mAP, mFP)
 
         'TabelaTRN_CURSO
         If Not fSeJaExisteColuna("TRN_CURSO", "crsDescricao5") Then
             vPrompt = "Alterando TRN_CURSO"
-            sSQL = "ALTER TABLE TRN_CURSO" & mInclui & mAbrePar
+            sSQL = "ALTER TABLE TRN_CURSO" & mInc & mAP
             ' crsDescricao5 to crsDescricao10 share the same last argument; crsDescricao11 passes
             ' 4 instead.
             sSQL = sSQL & "crsDescricao5 " & fTpDado(10, 250, False, 3)
@@ -376,7 +376,7 @@ proximo_comando:
             sSQL = sSQL & "crsDescricao9 " & fTpDado(10, 250, False, 3)
             sSQL = sSQL & "crsDescricao10 " & fTpDado(10, 250, False, 3)
             sSQL = sSQL & "crsDescricao11 " & fTpDado(10, 250, False, 4)
-            sSQL = sSQL & mFechaPar
+            sSQL = sSQL & mFP
             oPilha.Push(1)
             GoTo proximo_comando
             'Resume da alteração_TRN_CURSO

@@ -28,10 +28,10 @@ Dim sMsgSistema As String = ""
 Dim sProcesso As String = ""
 Dim iSeq As Short
 Dim nInc As Double
-Dim sAltera As String = ""
-Dim sFechaPar As String = ""
-Dim sAbrePar As String = ""
-Dim sInclui As String = ""
+Dim sAlt As String = ""
+Dim sFP As String = ""
+Dim sAP As String = ""
+Dim sInc As String = ""
 
 
 With oProg
@@ -63,15 +63,15 @@ If (mClasseBD = 1) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
 End If
 ' Aqui a parte de código das atualizações nas tabelas
 ' Selecionando variaveis para o tipo de conexao
-Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
+Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 '-------------------------------------------------------------------------------
 ' Rotina: MANUTENCAO DO BANCO - ATUALIZAÇÕES RELEASE 579
 '-------------------------------------------------------------------------------
 If Not fSeJaExisteColuna("DEPENDENTE", "depDataExcAssMedDirf") Then
     sProcesso = "Alterando DEPENDENTE"
-    sComando = "ALTER TABLE DEPENDENTE" & sInclui & sAbrePar
+    sComando = "ALTER TABLE DEPENDENTE" & sInc & sAP
     sComando = sComando & "depDataExcAssMedDirf " & fTpDado(8, 0, False, 2)
-    sComando = sComando & sFechaPar
+    sComando = sComando & sFP
     oPilha.Push(1)
     GoTo ExecutaComando
 End If
@@ -152,10 +152,10 @@ Dim sMsgSistema As String = ""
 Dim sProcesso As String = ""
 Dim iSeq As Short
 Dim nInc As Double
-Dim sAltera As String = ""
-Dim sFechaPar As String = ""
-Dim sAbrePar As String = ""
-Dim sInclui As String = ""
+Dim sAlt As String = ""
+Dim sFP As String = ""
+Dim sAP As String = ""
+Dim sInc As String = ""
 
 
 With oProg
@@ -183,15 +183,15 @@ If (mClasseBD = 1) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
 End If
 ' Aqui a parte de código das atualizações nas tabelas
 ' Selecionando variaveis para o tipo de conexao
-Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
+Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 '-------------------------------------------------------------------------------
 ' Rotina: MANUTENCAO DO BANCO - ATUALIZAÇÕES RELEASE 590
 '-------------------------------------------------------------------------------
 If Not fSeJaExisteColuna("PESSOA_FISICA", "pfiEstabilidadePCD") Then
     sProcesso = "Alterando PESSOA_FISICA"
-    sComando = "ALTER TABLE PESSOA_FISICA" & sInclui & sAbrePar
+    sComando = "ALTER TABLE PESSOA_FISICA" & sInc & sAP
     sComando = sComando & "pfiEstabilidadePCD " & fTpDado(8, 0, False, 2)
-    sComando = sComando & sFechaPar
+    sComando = sComando & sFP
     ' 1 leads to Rotina_Erro, the normal end.
     oPilha.Push(1)
     GoTo ExecutaComando
@@ -261,10 +261,10 @@ Dim sMsgSistema As String = ""
 Dim sProcesso As String = ""
 Dim iSeq As Short
 Dim nInc As Double
-Dim sAltera As String = ""
-Dim sFechaPar As String = ""
-Dim sAbrePar As String = ""
-Dim sInclui As String = ""
+Dim sAlt As String = ""
+Dim sFP As String = ""
+Dim sAP As String = ""
+Dim sInc As String = ""
 
 
 With oProg
@@ -292,7 +292,7 @@ If (mClasseBD = 1) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
 End If
 ' Aqui a parte de código das atualizações nas tabelas
 ' Selecionando variaveis para o tipo de conexao
-Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
+Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 '-------------------------------------------------------------------------------
 ' Rotina: MANUTENCAO DO BANCO - ATUALIZAÇÕES RELEASE 580
 '-------------------------------------------------------------------------------
@@ -585,10 +585,10 @@ Dim sMsgSistema As String = ""
 Dim sProcesso As String = ""
 Dim iSeq As Short
 Dim nInc As Double
-Dim sAltera As String = ""
-Dim sFechaPar As String = ""
-Dim sAbrePar As String = ""
-Dim sInclui As String = ""
+Dim sAlt As String = ""
+Dim sFP As String = ""
+Dim sAP As String = ""
+Dim sInc As String = ""
 
 
 With oProg
@@ -616,7 +616,7 @@ If (mClasseBD = 1) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
 End If
 ' Aqui a parte de código das atualizações nas tabelas
 ' Selecionando variaveis para o tipo de conexao
-Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
+Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 '-------------------------------------------------------------------------------
 ' Rotina: MANUTENCAO DO BANCO - ATUALIZAÇÕES RELEASE 581
 '-------------------------------------------------------------------------------

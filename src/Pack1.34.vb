@@ -26,10 +26,10 @@ Partial Module Pack1
         Dim stbBase As String = ""
         Dim sMsgErr As String = ""
         Dim nPrg As Short, nQtdPrg As Double
-        Dim sInclui As String = ""
-        Dim sAltera As String = ""
-        Dim sAbrePar As String = ""
-        Dim sFechaPar As String = ""
+        Dim sInc As String = ""
+        Dim sAlt As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         'Inicializa objetos
         With oProg
@@ -68,7 +68,7 @@ Partial Module Pack1
             End If
         End If
         '------------------------------------------------------------------------
-        Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         'Organização de Eventos - GLPI 5136 - Criação da tabela BANCO
         '----------------------------------------------------------------------
@@ -524,10 +524,10 @@ Fim1:
         Dim stbBase As String = ""
         Dim sMsgErr As String = ""
         Dim nPrg As Short, nQtdPrg As Double
-        Dim sInclui As String = ""
-        Dim sAltera As String = ""
-        Dim sAbrePar As String = ""
-        Dim sFechaPar As String = ""
+        Dim sInc As String = ""
+        Dim sAlt As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         'Inicializa objetos
         With oProg
@@ -555,7 +555,7 @@ Fim1:
             End If
         End If
         '------------------------------------------------------------------------
-        Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         'Organização de Eventos - GLPI 5137 - Criação da tabela WEB_ANOT
         '----------------------------------------------------------------------
@@ -739,10 +739,10 @@ Fim1:
         Dim stbBase As String = ""
         Dim sMsgErr As String = ""
         Dim nPrg As Short, nQtdPrg As Double
-        Dim sInclui As String = ""
-        Dim sAltera As String = ""
-        Dim sAbrePar As String = ""
-        Dim sFechaPar As String = ""
+        Dim sInc As String = ""
+        Dim sAlt As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         'Inicializa objetos
         With oProg
@@ -770,7 +770,7 @@ Fim1:
             End If
         End If
         '------------------------------------------------------------------------
-        Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         'Organização de Eventos - GLPI 4832 - Criação da tabela ESTRUTURA_CHEFIAS
         '----------------------------------------------------------------------
@@ -907,10 +907,10 @@ Fim1:
         Dim stbBase As String = ""
         Dim sMsgErr As String = ""
         Dim nPrg As Short, nQtdPrg As Double
-        Dim sInclui As String = ""
-        Dim sAltera As String = ""
-        Dim sAbrePar As String = ""
-        Dim sFechaPar As String = ""
+        Dim sInc As String = ""
+        Dim sAlt As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         'Inicializa objetos
         With oProg
@@ -938,7 +938,7 @@ Fim1:
             End If
         End If
         '------------------------------------------------------------------------
-        Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         'Organização de Eventos - GLPI 6156 - Criação da tabela HIST_LOTACAO_COMPLEMENTO
         '----------------------------------------------------------------------

@@ -25,10 +25,10 @@ Partial Module Pack1
         Dim sNomeTabela As String = ""
         Dim iItemCont As Short
         Dim iTotal As Double
-        Dim sInclui As String = ""
-        Dim sAltera As String = ""
-        Dim sFechaPar As String = ""
-        Dim sAbrePar As String = ""
+        Dim sInc As String = ""
+        Dim sAlt As String = ""
+        Dim sFP As String = ""
+        Dim sAP As String = ""
 
 
         ' The progress form stays open until CR_Termina at fim, which both success and a refused
@@ -59,7 +59,7 @@ Partial Module Pack1
             End If
         End If
 
-        InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         'Alteração
         If Not fSeJaExisteColuna("CST_VINCTRANSF", "CodLotacaoOrigem") Then
@@ -182,10 +182,10 @@ Proximo:
         Dim sNomeTabela As String = ""
         Dim iItemCont As Short
         Dim iTotal As Double
-        Dim sInclui As String = ""
-        Dim sAltera As String = ""
-        Dim sFechaPar As String = ""
-        Dim sAbrePar As String = ""
+        Dim sInc As String = ""
+        Dim sAlt As String = ""
+        Dim sFP As String = ""
+        Dim sAP As String = ""
 
 
         With oProg
@@ -209,20 +209,20 @@ Proximo:
             End If
         End If
 
-        InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         'Alteração
         If Not fSeJaExisteColuna("FICHAFINANC_HEADER", "fihUltSituacao") Then
             sMsg = "Alterando FICHAFINANC_HEADER"
-            ' sInclui, sAbrePar and sFechaPar come from InicializaVariaveis and frame the column
+            ' sInc, sAP and sFP come from InicializaVariaveis and frame the column
             ' list in the form the current database expects. Every ALTER in this module uses all
             ' three.
-            sSQL = "ALTER TABLE FICHAFINANC_HEADER" & sInclui & sAbrePar
+            sSQL = "ALTER TABLE FICHAFINANC_HEADER" & sInc & sAP
             'gi 511 msg 522
             sSQL = sSQL & "fihUltSituacao " & fTpDado(taTexto, 2)
             'gi 511 msg 523
             sSQL = sSQL & "fihProcMeioMagto " & fTpDado(taShort, 0, False, 2)
-            sSQL = sSQL & sFechaPar
+            sSQL = sSQL & sFP
             tStack.Push(1)
             GoTo executa
         Else
@@ -306,10 +306,10 @@ Proximo:
         Dim sNomeTabela As String = ""
         Dim iItemCont As Short
         Dim iTotal As Double
-        Dim sInclui As String = ""
-        Dim sAltera As String = ""
-        Dim sFechaPar As String = ""
-        Dim sAbrePar As String = ""
+        Dim sInc As String = ""
+        Dim sAlt As String = ""
+        Dim sFP As String = ""
+        Dim sAP As String = ""
 
 
         With oProg
@@ -333,7 +333,7 @@ Proximo:
             End If
         End If
 
-        InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         'Tabela
         If Not fSeJaExisteTabela("INTFUNPONTO") Then
@@ -487,13 +487,13 @@ proximo4:
             ' The create steps come first so that on a new database the tables exist before the
             ' filial columns are added in the same run.
             sMsg = "Alterando INTFUNPONTO"
-            sSQL = "ALTER TABLE INTFUNPONTO" & sInclui & sAbrePar
+            sSQL = "ALTER TABLE INTFUNPONTO" & sInc & sAP
 
             ' The name checked above and the name added here must match. Otherwise the ALTER is
             ' tried on every run and fails on the existing column.
             sSQL = sSQL & "INTFUN_CD_FILIAL " & fTpDado(taTexto, 5, False, 4)
 
-            sSQL = sSQL & sFechaPar
+            sSQL = sSQL & sFP
             tStack.Push(5)
             GoTo executa
         End If
@@ -502,11 +502,11 @@ proximo5:
         'Alteração
         If Not fSeJaExisteColuna("INTFUNPONTO_ESP", "INTFUN_CD_FILIAL") Then
             sMsg = "Alterando INTFUNPONTO_ESP"
-            sSQL = "ALTER TABLE INTFUNPONTO_ESP" & sInclui & sAbrePar
+            sSQL = "ALTER TABLE INTFUNPONTO_ESP" & sInc & sAP
 
             sSQL = sSQL & "INTFUN_CD_FILIAL " & fTpDado(taTexto, 5, False, 4)
 
-            sSQL = sSQL & sFechaPar
+            sSQL = sSQL & sFP
             tStack.Push(6)
             GoTo executa
         End If
@@ -515,11 +515,11 @@ proximo6:
         'Alteração
         If Not fSeJaExisteColuna("INTFUAPONTO", "INTFUA_CD_FILIAL") Then
             sMsg = "Alterando INTFUAPONTO"
-            sSQL = "ALTER TABLE INTFUAPONTO" & sInclui & sAbrePar
+            sSQL = "ALTER TABLE INTFUAPONTO" & sInc & sAP
 
             sSQL = sSQL & "INTFUA_CD_FILIAL " & fTpDado(taTexto, 5, False, 4)
 
-            sSQL = sSQL & sFechaPar
+            sSQL = sSQL & sFP
             tStack.Push(7)
             GoTo executa
         End If
@@ -528,11 +528,11 @@ proximo7:
         'Alteração
         If Not fSeJaExisteColuna("INTFUAPONTO_ESP", "INTFUA_CD_FILIAL") Then
             sMsg = "Alterando INTFUAPONTO_ESP"
-            sSQL = "ALTER TABLE INTFUAPONTO_ESP" & sInclui & sAbrePar
+            sSQL = "ALTER TABLE INTFUAPONTO_ESP" & sInc & sAP
 
             sSQL = sSQL & "INTFUA_CD_FILIAL " & fTpDado(taTexto, 5, False, 4)
 
-            sSQL = sSQL & sFechaPar
+            sSQL = sSQL & sFP
             ' No GoTo is needed here because execution falls through into executa.
             tStack.Push(8)
         Else

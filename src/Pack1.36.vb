@@ -30,7 +30,7 @@ Partial Module Pack1
         Dim lAcerto As Double
         Dim sCmdDelete As String
 
-        Dim sInclui As String, sAltera As String, sAbrePar As String, sFechaPar As String
+        Dim sInc As String, sAlt As String, sAP As String, sFP As String
 
         Dim SvcPackPilha As New Stack(Of Integer)
 
@@ -72,7 +72,7 @@ Partial Module Pack1
         End If
 
         'Determina caracterísitcas da SQL
-        Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         'Criando TPCUSTAC
         If fSeJaExisteTabela("TPCUSTAC") = False Then   '*** 1
@@ -215,7 +215,7 @@ PróximoPasso:
         Dim lAcerto As Double
         Dim sCmdDelete As String
 
-        Dim sInclui As String, sAltera As String, sAbrePar As String, sFechaPar As String
+        Dim sInc As String, sAlt As String, sAP As String, sFP As String
 
         Dim SvcPackPilha As New Stack(Of Integer)
 
@@ -253,18 +253,18 @@ PróximoPasso:
         End If
 
         'Determina caracterísitcas da SQL
-        Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         ' The column is added only when it is missing, so running this pack again does not alter
         ' the table twice.
         If fSeJaExisteColuna("CES_QL_VAGA", "CodRequisitante") = False Then   '*** 1
             sEtapa = "Alterando CES_QL_VAGA"
 
-            ' sInclui, sAbrePar and sFechaPar are filled by InicializaVariaveis, so that call must stay
+            ' sInc, sAP and sFP are filled by InicializaVariaveis, so that call must stay
             ' before this statement is built.
-            sSQL = "ALTER TABLE CES_QL_VAGA" & sInclui & sAbrePar
+            sSQL = "ALTER TABLE CES_QL_VAGA" & sInc & sAP
             sSQL = sSQL & "CodRequisitante " & fTpDado(4, 0, False, 2)
-            sSQL = sSQL & sFechaPar
+            sSQL = sSQL & sFP
             SvcPackPilha.Push(1)
             GoTo AlterandoTabela
         End If
@@ -349,7 +349,7 @@ PróximoPasso:
         Dim lAcerto As Double
         Dim sCmdDelete As String
 
-        Dim sInclui As String, sAltera As String, sAbrePar As String, sFechaPar As String
+        Dim sInc As String, sAlt As String, sAP As String, sFP As String
 
         Dim SvcPackPilha As New Stack(Of Integer)
 
@@ -387,7 +387,7 @@ PróximoPasso:
         End If
 
         'Determina caracterísitcas da SQL
-        Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         If fSeJaExisteTabela("WEB_MENU_FAVORITOS") = False Then   '*** 1
             sEtapa = "Criando WEB_MENU_FAVORITOS"

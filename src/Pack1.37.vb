@@ -23,7 +23,7 @@ Partial Module Pack1
         nIt = 100 / 78
         Dim lSecurity As Boolean
 
-        Dim sFechaPar As String
+        Dim sFP As String
         ' Serves as the return address for the shared ExecutarSQL block. Each step pushes exactly
         ' one value and then jumps there. The value is popped right after the statement runs, so
         ' the stack never holds more than one entry.
@@ -35,18 +35,18 @@ Partial Module Pack1
 
         sSQL = ""
 
-        Dim sInclui As String
-        Dim sAbrePar As String
-        Dim sAltera As String
+        Dim sInc As String
+        Dim sAP As String
+        Dim sAlt As String
 
-        sAltera = ""
+        sAlt = ""
 
-        sInclui = ""
-        sAbrePar = ""
+        sInc = ""
+        sAP = ""
         lSecurity = False
-        ' sInclui, sAbrePar and sFechaPar are glued around every ALTER TABLE column addition below,
+        ' sInc, sAP and sFP are glued around every ALTER TABLE column addition below,
         ' so this call has to stay ahead of the first step.
-        Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         If Not fSeJaExisteTabela("ESO_S1200_REMUN") Then
 
@@ -243,11 +243,11 @@ Partial Module Pack1
             ' The index IX1_S1200RREC built at label 53 is on CodEmpresa and dtPgto, so this
             ' column has to exist before the rebuild.
             sProcesso = "Alterando ESO_S1200_REMUN_REC"
-            sSQL = "ALTER TABLE ESO_S1200_REMUN_REC" & sInclui & sAbrePar
+            sSQL = "ALTER TABLE ESO_S1200_REMUN_REC" & sInc & sAP
             ' Column additions pass 4 as the last fTpDado argument, where the CREATE statements
             ' pass 0. New ALTER steps should follow the same pattern.
             sSQL = sSQL & "dtPgto " & fTpDado(8, 0, False, 4)
-            sSQL = sSQL & sFechaPar
+            sSQL = sSQL & sFP
 
             p_nNivel.Push(5)
             GoTo ExecutarSQL
@@ -257,9 +257,9 @@ Partial Module Pack1
             ' MatrESocial is added separately from dtPgto, so a table that already has one of them
             ' still gets the other.
             sProcesso = "Alterando ESO_S1200_REMUN_REC"
-            sSQL = "ALTER TABLE ESO_S1200_REMUN_REC" & sInclui & sAbrePar
+            sSQL = "ALTER TABLE ESO_S1200_REMUN_REC" & sInc & sAP
             sSQL = sSQL & "MatrESocial " & fTpDado(10, 30, False, 4)
-            sSQL = sSQL & sFechaPar
+            sSQL = sSQL & sFP
 
             p_nNivel.Push(6)
             GoTo ExecutarSQL
@@ -552,9 +552,9 @@ Partial Module Pack1
             ' The index IX1_S1200RRECPA rebuilt at label 55 covers this column, so it must be
             ' added before that point.
             sProcesso = "Alterando ESO_S1200_REMUN_REC_PA"
-            sSQL = "ALTER TABLE ESO_S1200_REMUN_REC_PA" & sInclui & sAbrePar
+            sSQL = "ALTER TABLE ESO_S1200_REMUN_REC_PA" & sInc & sAP
             sSQL = sSQL & "dtPgto " & fTpDado(8, 0, False, 4)
-            sSQL = sSQL & sFechaPar
+            sSQL = sSQL & sFP
 
             p_nNivel.Push(19)
             GoTo ExecutarSQL
@@ -562,9 +562,9 @@ Partial Module Pack1
 
 19:     If Not fSeJaExisteColuna("ESO_S1200_REMUN_REC_PA", "MatrESocial") Then
             sProcesso = "Alterando ESO_S1200_REMUN_REC_PA"
-            sSQL = "ALTER TABLE ESO_S1200_REMUN_REC_PA" & sInclui & sAbrePar
+            sSQL = "ALTER TABLE ESO_S1200_REMUN_REC_PA" & sInc & sAP
             sSQL = sSQL & "MatrESocial " & fTpDado(10, 30, False, 4)
-            sSQL = sSQL & sFechaPar
+            sSQL = sSQL & sFP
 
             p_nNivel.Push(20)
             GoTo ExecutarSQL
@@ -896,9 +896,9 @@ Partial Module Pack1
 29:     If Not fSeJaExisteColuna("ESO_S1202_RMRPPS_REC", "dtPgto") Then
             sProcesso = "Alterando ESO_S1202_RMRPPS_REC"
             ' The index IX1_S1202RREC rebuilt at label 57 covers this column.
-            sSQL = "ALTER TABLE ESO_S1202_RMRPPS_REC" & sInclui & sAbrePar
+            sSQL = "ALTER TABLE ESO_S1202_RMRPPS_REC" & sInc & sAP
             sSQL = sSQL & "dtPgto " & fTpDado(8, 0, False, 4)
-            sSQL = sSQL & sFechaPar
+            sSQL = sSQL & sFP
 
             p_nNivel.Push(30)
             GoTo ExecutarSQL
@@ -906,9 +906,9 @@ Partial Module Pack1
 
 30:     If Not fSeJaExisteColuna("ESO_S1202_RMRPPS_REC", "MatrESocial") Then
             sProcesso = "Alterando ESO_S1202_RMRPPS_REC"
-            sSQL = "ALTER TABLE ESO_S1202_RMRPPS_REC" & sInclui & sAbrePar
+            sSQL = "ALTER TABLE ESO_S1202_RMRPPS_REC" & sInc & sAP
             sSQL = sSQL & "MatrESocial " & fTpDado(10, 30, False, 4)
-            sSQL = sSQL & sFechaPar
+            sSQL = sSQL & sFP
 
             p_nNivel.Push(31)
             GoTo ExecutarSQL
@@ -1131,9 +1131,9 @@ Partial Module Pack1
 40:     If Not fSeJaExisteColuna("ESO_S1202_RMRPPS_REC_PA", "dtPgto") Then
             sProcesso = "Alterando ESO_S1202_RMRPPS_REC_PA"
             ' The index IX1_S1202RRECPA rebuilt at label 59 covers this column.
-            sSQL = "ALTER TABLE ESO_S1202_RMRPPS_REC_PA" & sInclui & sAbrePar
+            sSQL = "ALTER TABLE ESO_S1202_RMRPPS_REC_PA" & sInc & sAP
             sSQL = sSQL & "dtPgto " & fTpDado(8, 0, False, 4)
-            sSQL = sSQL & sFechaPar
+            sSQL = sSQL & sFP
 
             p_nNivel.Push(41)
             GoTo ExecutarSQL
@@ -1141,9 +1141,9 @@ Partial Module Pack1
 
 41:     If Not fSeJaExisteColuna("ESO_S1202_RMRPPS_REC_PA", "MatrESocial") Then
             sProcesso = "Alterando ESO_S1202_RMRPPS_REC_PA"
-            sSQL = "ALTER TABLE ESO_S1202_RMRPPS_REC_PA" & sInclui & sAbrePar
+            sSQL = "ALTER TABLE ESO_S1202_RMRPPS_REC_PA" & sInc & sAP
             sSQL = sSQL & "MatrESocial " & fTpDado(10, 30, False, 4)
-            sSQL = sSQL & sFechaPar
+            sSQL = sSQL & sFP
 
             p_nNivel.Push(42)
             GoTo ExecutarSQL

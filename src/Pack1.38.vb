@@ -35,20 +35,20 @@ Partial Module Pack1
         ' Holds the table name cut back out of a CREATE statement inside Continuar.
         Dim sTabAux As String = ""
 
-        Dim sInclui As String = ""
-        Dim sFechaPar As String = ""
+        Dim sInc As String = ""
+        Dim sFP As String = ""
 
-        Dim sAltera As String = ""
-        Dim sAbrePar As String = ""
+        Dim sAlt As String = ""
+        Dim sAP As String = ""
 
         ' Every runtime error from here on goes to Erro, which lets the user continue or
         ' stop.
         On Error GoTo Erro
 
-        ' Fills the fragments that surround the column lists. Added columns come after sInclui and
-        ' sAbrePar, changed columns come after sAltera and sAbrePar, and sFechaPar
+        ' Fills the fragments that surround the column lists. Added columns come after sInc and
+        ' sAP, changed columns come after sAlt and sAP, and sFP
         ' closes both kinds.
-        CRRotinas.InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
+        CRRotinas.InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         ' Creation steps run only when the table is missing, so a second run skips them. A table
         ' that already exists is left as it is, even if its columns differ from this definition.
@@ -155,8 +155,8 @@ L_4:
         ' present and skipped.
         If Not CRRotinas.fSeJaExisteColuna("RUBRICA", "rubESNatRub") Then
             sProcesso = "Alterando RUBRICA"
-            ' Added columns follow sInclui and sAbrePar, and sFechaPar ends the list.
-            sSQL = "ALTER TABLE RUBRICA" & sInclui & sAbrePar
+            ' Added columns follow sInc and sAP, and sFP ends the list.
+            sSQL = "ALTER TABLE RUBRICA" & sInc & sAP
             ' In each ADD list every column except the last passes 3 to fTpDado, and the last
             ' passes 4. Keep that when adding, removing or reordering columns.
             sSQL = sSQL & "rubESNatRub " & CRRotinas.fTpDado(4, 0, False, 3)
@@ -169,7 +169,7 @@ L_4:
             sSQL = sSQL & "rubESRepFerias " & CRRotinas.fTpDado(3, 0, False, 3)
             sSQL = sSQL & "rubESRepResc " & CRRotinas.fTpDado(3, 0, False, 3)
             sSQL = sSQL & "rubESFator " & CRRotinas.fTpDado(7, 0, False, 4)
-            sSQL = sSQL & sFechaPar
+            sSQL = sSQL & sFP
 
             Pilha.Push(5)
             GoTo Continuar
@@ -212,12 +212,12 @@ L_6:
         ' skipped together with it.
         If Not CRRotinas.fSeJaExisteColuna("FILIAL", "filCodTipoLogradouro") Then
             sProcesso = "Alterando FILIAL"
-            sSQL = "ALTER TABLE FILIAL" & sInclui & sAbrePar
+            sSQL = "ALTER TABLE FILIAL" & sInc & sAP
             sSQL = sSQL & "filCodTipoLogradouro " & CRRotinas.fTpDado(10, 2, False, 3)
             sSQL = sSQL & "filTipoLogradouro " & CRRotinas.fTpDado(10, 20, False, 3)
             sSQL = sSQL & "filCNONumero " & CRRotinas.fTpDado(10, 20, False, 3)
             sSQL = sSQL & "filCAEPFNumero " & CRRotinas.fTpDado(10, 20, False, 4)
-            sSQL = sSQL & sFechaPar
+            sSQL = sSQL & sFP
 
             Pilha.Push(7)
             GoTo Continuar
@@ -229,7 +229,7 @@ L_7:
         ' exist.
         If Not CRRotinas.fSeJaExisteColuna("GPRS", "grpIndentificador") Then
             sProcesso = "Alterando GPRS"
-            sSQL = "ALTER TABLE GPRS" & sInclui & sAbrePar
+            sSQL = "ALTER TABLE GPRS" & sInc & sAP
             sSQL = sSQL & "grpIndentificador " & CRRotinas.fTpDado(3, 0, False, 3)
             sSQL = sSQL & "grpCodTipoLogradouro " & CRRotinas.fTpDado(10, 2, False, 3)
             sSQL = sSQL & "grpTipoLogradouro " & CRRotinas.fTpDado(10, 20, False, 3)
@@ -247,7 +247,7 @@ L_7:
             sSQL = sSQL & "grpESTipoEmpresaTomador " & CRRotinas.fTpDado(3, 0, False, 3)
             sSQL = sSQL & "grpAliqFAPOPP " & CRRotinas.fTpDado(7, 0, False, 3)
             sSQL = sSQL & "grpAliqTerceiros " & CRRotinas.fTpDado(7, 0, False, 4)
-            sSQL = sSQL & sFechaPar
+            sSQL = sSQL & sFP
 
             Pilha.Push(8)
             GoTo Continuar
@@ -258,9 +258,9 @@ L_8:
         ' receives this column.
         If Not CRRotinas.fSeJaExisteColuna("GPRS", "grpNroFilial") Then
             sProcesso = "Alterando GPRS"
-            sSQL = "ALTER TABLE GPRS" & sInclui & sAbrePar
+            sSQL = "ALTER TABLE GPRS" & sInc & sAP
             sSQL = sSQL & "grpNroFilial " & CRRotinas.fTpDado(3, 0, False, 4)
-            sSQL = sSQL & sFechaPar
+            sSQL = sSQL & sFP
 
             Pilha.Push(9)
             GoTo Continuar
@@ -270,11 +270,11 @@ L_9:
         ' Only ESTipoJornada is checked. The two columns added with it depend on the same check.
         If Not CRRotinas.fSeJaExisteColuna("RGL_HORARIO", "ESTipoJornada") Then
             sProcesso = "Alterando RGL_HORARIO"
-            sSQL = "ALTER TABLE RGL_HORARIO" & sInclui & sAbrePar
+            sSQL = "ALTER TABLE RGL_HORARIO" & sInc & sAP
             sSQL = sSQL & "ESTipoJornada " & CRRotinas.fTpDado(3, 0, False, 3)
             sSQL = sSQL & "ESTipoEscala " & CRRotinas.fTpDado(3, 0, False, 3)
             sSQL = sSQL & "ESTipoIntervalo " & CRRotinas.fTpDado(3, 0, False, 4)
-            sSQL = sSQL & sFechaPar
+            sSQL = sSQL & sFP
 
             Pilha.Push(10)
             GoTo Continuar
@@ -684,12 +684,12 @@ L_19:
         End If
 
 L_20:
-        ' Runs on every pass with no existence check. A changed existing column uses sAltera
-        ' and mode 2, while added columns use sInclui and modes 3 and 4.
+        ' Runs on every pass with no existence check. A changed existing column uses sAlt
+        ' and mode 2, while added columns use sInc and modes 3 and 4.
         sProcesso = "Alterando TIPO_PESSOA"
-        sSQL = "ALTER TABLE TIPO_PESSOA" & sAltera & sAbrePar
+        sSQL = "ALTER TABLE TIPO_PESSOA" & sAlt & sAP
         sSQL = sSQL & "tppDenominacao " & CRRotinas.fTpDado(10, 50, False, 2)
-        sSQL = sSQL & sFechaPar
+        sSQL = sSQL & sFP
 
         Pilha.Push(21)
         GoTo Continuar
@@ -698,14 +698,14 @@ L_21:
         ' Only tppESTipoCategoria is checked. The other five columns travel with it.
         If Not CRRotinas.fSeJaExisteColuna("TIPO_PESSOA", "tppESTipoCategoria") Then
             sProcesso = "Alterando TIPO_PESSOA"
-            sSQL = "ALTER TABLE TIPO_PESSOA" & sInclui & sAbrePar
+            sSQL = "ALTER TABLE TIPO_PESSOA" & sInc & sAP
             sSQL = sSQL & "tppESTipoCategoria " & CRRotinas.fTpDado(3, 0, False, 3)
             sSQL = sSQL & "tppESTipoVinculo " & CRRotinas.fTpDado(3, 0, False, 3)
             sSQL = sSQL & "tppESParticipaESocial " & CRRotinas.fTpDado(3, 0, False, 3)
             sSQL = sSQL & "tppESTpRegimeTrab " & CRRotinas.fTpDado(3, 0, False, 3)
             sSQL = sSQL & "tppESTpRegimePrev " & CRRotinas.fTpDado(3, 0, False, 3)
             sSQL = sSQL & "tppESNatAtividade " & CRRotinas.fTpDado(3, 0, False, 4)
-            sSQL = sSQL & sFechaPar
+            sSQL = sSQL & sFP
 
             Pilha.Push(22)
             GoTo Continuar
@@ -715,10 +715,10 @@ L_22:
         ' Only pclESTpAcordo is checked, so pclESDtAcordo is added or skipped together with it.
         If Not CRRotinas.fSeJaExisteColuna("PARAMCALC", "pclESTpAcordo") Then
             sProcesso = "Alterando PARAMCALC"
-            sSQL = "ALTER TABLE PARAMCALC" & sInclui & sAbrePar
+            sSQL = "ALTER TABLE PARAMCALC" & sInc & sAP
             sSQL = sSQL & "pclESTpAcordo " & CRRotinas.fTpDado(3, 0, False, 3)
             sSQL = sSQL & "pclESDtAcordo " & CRRotinas.fTpDado(8, 0, False, 4)
-            sSQL = sSQL & sFechaPar
+            sSQL = sSQL & sFP
 
             Pilha.Push(23)
             GoTo Continuar
@@ -771,9 +771,9 @@ L_24:
 L_25:
         If Not CRRotinas.fSeJaExisteColuna("TIPO_MOVIMENTACAO", "tpmCodESocial") Then
             sProcesso = "Alterando TIPO_MOVIMENTACAO"
-            sSQL = "ALTER TABLE TIPO_MOVIMENTACAO" & sInclui & sAbrePar
+            sSQL = "ALTER TABLE TIPO_MOVIMENTACAO" & sInc & sAP
             sSQL = sSQL & "tpmCodESocial " & CRRotinas.fTpDado(10, 2, False, 4)
-            sSQL = sSQL & sFechaPar
+            sSQL = sSQL & sFP
 
             Pilha.Push(26)
             GoTo Continuar
@@ -782,9 +782,9 @@ L_25:
 L_26:
         If Not CRRotinas.fSeJaExisteColuna("HIST_MOVIMENTACAO", "hmvCodMovimESocial") Then
             sProcesso = "Alterando HIST_MOVIMENTACAO"
-            sSQL = "ALTER TABLE HIST_MOVIMENTACAO" & sInclui & sAbrePar
+            sSQL = "ALTER TABLE HIST_MOVIMENTACAO" & sInc & sAP
             sSQL = sSQL & "hmvCodMovimESocial " & CRRotinas.fTpDado(10, 2, False, 4)
-            sSQL = sSQL & sFechaPar
+            sSQL = sSQL & sFP
 
             Pilha.Push(27)
             GoTo Continuar
@@ -793,7 +793,7 @@ L_26:
 L_27:
         If Not CRRotinas.fSeJaExisteColuna("SELECAO_RESCISAO", "rscESCausaRscESocial") Then
             sProcesso = "Alterando SELECAO_RESCISAO"
-            sSQL = "ALTER TABLE SELECAO_RESCISAO" & sInclui & sAbrePar
+            sSQL = "ALTER TABLE SELECAO_RESCISAO" & sInc & sAP
             sSQL = sSQL & "rscESCausaRscESocial " & CRRotinas.fTpDado(10, 2, False, 3)
             sSQL = sSQL & "rscESTpAvisoPrevio " & CRRotinas.fTpDado(3, 0, False, 3)
             sSQL = sSQL & "rscESTpAvisoPrevioObs " & CRRotinas.fTpDado(10, 255, False, 3)
@@ -807,7 +807,7 @@ L_27:
             sSQL = sSQL & "rscESMotivoCancelamentoObs " & CRRotinas.fTpDado(10, 255, False, 3)
             sSQL = sSQL & "rscESNrInscricaoSucessao " & CRRotinas.fTpDado(10, 20, False, 3)
             sSQL = sSQL & "rscESSucessaoObs " & CRRotinas.fTpDado(10, 255, False, 4)
-            sSQL = sSQL & sFechaPar
+            sSQL = sSQL & sFP
 
             Pilha.Push(28)
             GoTo Continuar
@@ -816,22 +816,22 @@ L_27:
 L_28:
         If Not CRRotinas.fSeJaExisteColuna("TIPOFOLHA", "tflESTpFolhaESocial") Then
             sProcesso = "Alterando TIPOFOLHA"
-            sSQL = "ALTER TABLE TIPOFOLHA" & sInclui & sAbrePar
+            sSQL = "ALTER TABLE TIPOFOLHA" & sInc & sAP
             sSQL = sSQL & "tflESTpFolhaESocial " & CRRotinas.fTpDado(3, 0, False, 4)
-            sSQL = sSQL & sFechaPar
+            sSQL = sSQL & sFP
 
             Pilha.Push(29)
             GoTo Continuar
         End If
 
 L_29:
-        ' The statement text keeps a space before sInclui, which differs from the other ALTER
+        ' The statement text keeps a space before sInc, which differs from the other ALTER
         ' steps.
         If Not CRRotinas.fSeJaExisteColuna("ESTCIVIL", "cadCodRAIS") Then
             sProcesso = "Alterando ESTCIVIL"
-            sSQL = "ALTER TABLE ESTCIVIL " & sInclui & sAbrePar
+            sSQL = "ALTER TABLE ESTCIVIL " & sInc & sAP
             sSQL = sSQL & "cadCodRAIS " & CRRotinas.fTpDado(10, 2, False, 4)
-            sSQL = sSQL & sFechaPar
+            sSQL = sSQL & sFP
 
             Pilha.Push(30)
             GoTo Continuar
@@ -841,9 +841,9 @@ L_30:
         ' Unconditional, like every mode 2 change. It runs on every pass and must succeed when the
         ' column already has the new width.
         sProcesso = "Alterando CARACTERISTICA_DETALHE"
-        sSQL = "ALTER TABLE CARACTERISTICA_DETALHE" & sAltera & sAbrePar
+        sSQL = "ALTER TABLE CARACTERISTICA_DETALHE" & sAlt & sAP
         sSQL = sSQL & "cadCodRAIS " & CRRotinas.fTpDado(10, 10, False, 2)
-        sSQL = sSQL & sFechaPar
+        sSQL = sSQL & sFP
 
         Pilha.Push(31)
         GoTo Continuar
@@ -851,9 +851,9 @@ L_30:
 L_31:
         If Not CRRotinas.fSeJaExisteColuna("NACIONAL", "cadCodRAIS") Then
             sProcesso = "Alterando NACIONAL"
-            sSQL = "ALTER TABLE NACIONAL " & sInclui & sAbrePar
+            sSQL = "ALTER TABLE NACIONAL " & sInc & sAP
             sSQL = sSQL & "cadCodRAIS " & CRRotinas.fTpDado(10, 5, False, 4)
-            sSQL = sSQL & sFechaPar
+            sSQL = sSQL & sFP
 
             Pilha.Push(32)
             GoTo Continuar
@@ -904,9 +904,9 @@ L_33:
 L_34:
         If Not CRRotinas.fSeJaExisteColuna("TIPO_DEPEND", "tdpESTpDepESocial") Then
             sProcesso = "Alterando TIPO_DEPEND"
-            sSQL = "ALTER TABLE TIPO_DEPEND" & sInclui & sAbrePar
+            sSQL = "ALTER TABLE TIPO_DEPEND" & sInc & sAP
             sSQL = sSQL & "tdpESTpDepESocial " & CRRotinas.fTpDado(10, 2, False, 4)
-            sSQL = sSQL & sFechaPar
+            sSQL = sSQL & sFP
 
             Pilha.Push(35)
             GoTo Continuar
@@ -915,11 +915,11 @@ L_34:
 L_35:
         If Not CRRotinas.fSeJaExisteColuna("DEPENDENTE", "depESTpDepESocial") Then
             sProcesso = "Alterando DEPENDENTE"
-            sSQL = "ALTER TABLE DEPENDENTE" & sInclui & sAbrePar
+            sSQL = "ALTER TABLE DEPENDENTE" & sInc & sAP
             sSQL = sSQL & "depESTpDepESocial " & CRRotinas.fTpDado(10, 2, False, 3)
             sSQL = sSQL & "depESRICOrgaoEmissor " & CRRotinas.fTpDado(10, 30, False, 3)
             sSQL = sSQL & "depESRICDtExpedicao " & CRRotinas.fTpDado(8, 0, False, 4)
-            sSQL = sSQL & sFechaPar
+            sSQL = sSQL & sFP
 
             Pilha.Push(36)
             GoTo Continuar
@@ -928,9 +928,9 @@ L_35:
 L_36:
         If Not CRRotinas.fSeJaExisteColuna("CATEGTRA", "cadCodRAIS") Then
             sProcesso = "Alterando CATEGTRA"
-            sSQL = "ALTER TABLE CATEGTRA" & sInclui & sAbrePar
+            sSQL = "ALTER TABLE CATEGTRA" & sInc & sAP
             sSQL = sSQL & "cadCodRAIS " & CRRotinas.fTpDado(10, 3, False, 4)
-            sSQL = sSQL & sFechaPar
+            sSQL = sSQL & sFP
 
             Pilha.Push(37)
             GoTo Continuar
@@ -960,9 +960,9 @@ L_37:
 L_38:
         If Not CRRotinas.fSeJaExisteColuna("TABOCOR", "cadCodRAIS") Then
             sProcesso = "Alterando TABOCOR"
-            sSQL = "ALTER TABLE TABOCOR" & sInclui & sAbrePar
+            sSQL = "ALTER TABLE TABOCOR" & sInc & sAP
             sSQL = sSQL & "cadCodRAIS " & CRRotinas.fTpDado(10, 2, False, 4)
-            sSQL = sSQL & sFechaPar
+            sSQL = sSQL & sFP
 
             Pilha.Push(39)
             GoTo Continuar
@@ -992,9 +992,9 @@ L_39:
 L_40:
         If Not CRRotinas.fSeJaExisteColuna("TIPOSAL", "cadTipoSalESocial") Then
             sProcesso = "Alterando TIPOSAL"
-            sSQL = "ALTER TABLE TIPOSAL" & sInclui & sAbrePar
+            sSQL = "ALTER TABLE TIPOSAL" & sInc & sAP
             sSQL = sSQL & "cadTipoSalESocial " & CRRotinas.fTpDado(10, 2, False, 4)
-            sSQL = sSQL & sFechaPar
+            sSQL = sSQL & sFP
 
             Pilha.Push(41)
             GoTo Continuar
@@ -1003,9 +1003,9 @@ L_40:
 L_41:
         If Not CRRotinas.fSeJaExisteColuna("TIPCONTR", "cadCodTipoContrESocial") Then
             sProcesso = "Alterando TIPCONTR"
-            sSQL = "ALTER TABLE TIPCONTR" & sInclui & sAbrePar
+            sSQL = "ALTER TABLE TIPCONTR" & sInc & sAP
             sSQL = sSQL & "cadCodTipoContrESocial " & CRRotinas.fTpDado(10, 2, False, 4)
-            sSQL = sSQL & sFechaPar
+            sSQL = sSQL & sFP
 
             Pilha.Push(42)
             GoTo Continuar
@@ -1040,9 +1040,9 @@ L_43:
         ' alters it and copies the rows back. Every other class saves the rows, drops the table,
         ' recreates it with the wider columns at L_48 and then copies back.
         If CRRotinas.mClasseBD = 0 Then
-            sSQL = "ALTER TABLE LOCALATG" & sAltera & sAbrePar
+            sSQL = "ALTER TABLE LOCALATG" & sAlt & sAP
             sSQL = sSQL & "cadCodDetAssunto " & CRRotinas.fTpDado(10, 10, False, 2)
-            sSQL = sSQL & sFechaPar
+            sSQL = sSQL & sFP
 
             Pilha.Push(44)
             GoTo Continuar
@@ -1055,9 +1055,9 @@ L_43:
 ' Reached only on class 0. It keeps sProcesso from L_43, so an error here is reported as Alterando
 ' LOCALATG together with the cadDenominacao statement.
 L_44:
-        sSQL = "ALTER TABLE LOCALATG" & sAltera & sAbrePar
+        sSQL = "ALTER TABLE LOCALATG" & sAlt & sAP
         sSQL = sSQL & "cadDenominacao " & CRRotinas.fTpDado(10, 100, False, 2)
-        sSQL = sSQL & sFechaPar
+        sSQL = sSQL & sFP
 
         Pilha.Push(45)
         GoTo Continuar
@@ -1074,9 +1074,9 @@ L_46:
         ' Class 1 kept LOCALATG in Update and only deleted its rows, so its columns can be
         ' altered here. The rows are restored afterwards at L_49.
         If CRRotinas.mClasseBD = 1 Then
-            sSQL = "ALTER TABLE LOCALATG" & sAltera & sAbrePar
+            sSQL = "ALTER TABLE LOCALATG" & sAlt & sAP
             sSQL = sSQL & "cadCodDetAssunto " & CRRotinas.fTpDado(10, 10, False, 2)
-            sSQL = sSQL & sFechaPar
+            sSQL = sSQL & sFP
 
             Pilha.Push(47)
             GoTo Continuar
@@ -1087,9 +1087,9 @@ L_46:
         End If
 
 L_47:
-        sSQL = "ALTER TABLE LOCALATG" & sAltera & sAbrePar
+        sSQL = "ALTER TABLE LOCALATG" & sAlt & sAP
         sSQL = sSQL & "cadDenominacao " & CRRotinas.fTpDado(10, 100, False, 2)
-        sSQL = sSQL & sFechaPar
+        sSQL = sSQL & sFP
 
         Pilha.Push(48)
         GoTo Continuar
@@ -1127,18 +1127,18 @@ L_49:
 L_50:
         ' AGCAUAC and AGCAUDC are each changed unconditionally, one statement per table.
         sProcesso = "Alterando AGCAUAC"
-        sSQL = "ALTER TABLE AGCAUAC" & sAltera & sAbrePar
+        sSQL = "ALTER TABLE AGCAUAC" & sAlt & sAP
         sSQL = sSQL & "cadDenominacao " & CRRotinas.fTpDado(10, 100, False, 2)
-        sSQL = sSQL & sFechaPar
+        sSQL = sSQL & sFP
 
         Pilha.Push(51)
         GoTo Continuar
 
 L_51:
         sProcesso = "Alterando AGCAUDC"
-        sSQL = "ALTER TABLE AGCAUDC" & sAltera & sAbrePar
+        sSQL = "ALTER TABLE AGCAUDC" & sAlt & sAP
         sSQL = sSQL & "cadDenominacao " & CRRotinas.fTpDado(10, 100, False, 2)
-        sSQL = sSQL & sFechaPar
+        sSQL = sSQL & sFP
 
         Pilha.Push(52)
         GoTo Continuar
@@ -1148,9 +1148,9 @@ L_52:
         ' is created.
         If Not CRRotinas.fSeJaExisteColuna("PARECMED", "cadCodRAIS") Then
             sProcesso = "Alterando PARECMED"
-            sSQL = "ALTER TABLE PARECMED" & sInclui & sAbrePar
+            sSQL = "ALTER TABLE PARECMED" & sInc & sAP
             sSQL = sSQL & "cadCodRAIS " & CRRotinas.fTpDado(10, 2, False, 4)
-            sSQL = sSQL & sFechaPar
+            sSQL = sSQL & sFP
 
             Pilha.Push(53)
             GoTo Continuar
@@ -1182,9 +1182,9 @@ L_54:
         ' Only srsCodAgente is checked and added, as a single-column batch.
         If Not CRRotinas.fSeJaExisteColuna("SAU_CAD_RISCO", "srsCodAgente") Then
             sProcesso = "Alterando SAU_CAD_RISCO"
-            sSQL = "ALTER TABLE SAU_CAD_RISCO" & sInclui & sAbrePar
+            sSQL = "ALTER TABLE SAU_CAD_RISCO" & sInc & sAP
             sSQL = sSQL & "srsCodAgente " & CRRotinas.fTpDado(10, 10, False, 4)
-            sSQL = sSQL & sFechaPar
+            sSQL = sSQL & sFP
 
             Pilha.Push(55)
             GoTo Continuar
@@ -1195,10 +1195,10 @@ L_55:
         ' it.
         If Not CRRotinas.fSeJaExisteColuna("EXAME_MEDICO", "exmExameNaoIntASO") Then
             sProcesso = "Alterando EXAME_MEDICO"
-            sSQL = "ALTER TABLE EXAME_MEDICO" & sInclui & sAbrePar
+            sSQL = "ALTER TABLE EXAME_MEDICO" & sInc & sAP
             sSQL = sSQL & "exmExameNaoIntASO " & CRRotinas.fTpDado(3, 0, False, 3)
             sSQL = sSQL & "exmExameNaoIntPPP " & CRRotinas.fTpDado(3, 0, False, 4)
-            sSQL = sSQL & sFechaPar
+            sSQL = sSQL & sFP
 
             Pilha.Push(56)
             GoTo Continuar
@@ -1207,9 +1207,9 @@ L_55:
 L_56:
         If Not CRRotinas.fSeJaExisteColuna("SAU_ASO", "asoESDtAso") Then
             sProcesso = "Alterando SAU_ASO"
-            sSQL = "ALTER TABLE SAU_ASO" & sInclui & sAbrePar
+            sSQL = "ALTER TABLE SAU_ASO" & sInc & sAP
             sSQL = sSQL & "asoESDtAso " & CRRotinas.fTpDado(8, 0, False, 4)
-            sSQL = sSQL & sFechaPar
+            sSQL = sSQL & sFP
 
             Pilha.Push(57)
             GoTo Continuar
@@ -1220,7 +1220,7 @@ L_57:
         ' first.
         If Not CRRotinas.fSeJaExisteColuna("SAU_CONSULTA", "cslMotivo1") Then
             sProcesso = "Alterando SAU_CONSULTA"
-            sSQL = "ALTER TABLE SAU_CONSULTA" & sInclui & sAbrePar
+            sSQL = "ALTER TABLE SAU_CONSULTA" & sInc & sAP
             sSQL = sSQL & "cslESCodCNES " & CRRotinas.fTpDado(10, 20, False, 3)
             sSQL = sSQL & "cslMotivo1 " & CRRotinas.fTpDado(10, 250, False, 3)
             sSQL = sSQL & "cslMotivo2 " & CRRotinas.fTpDado(10, 250, False, 3)
@@ -1238,7 +1238,7 @@ L_57:
             sSQL = sSQL & "cslObservacao1 " & CRRotinas.fTpDado(10, 250, False, 3)
             sSQL = sSQL & "cslObservacao2 " & CRRotinas.fTpDado(10, 250, False, 3)
             sSQL = sSQL & "cslObservacao3 " & CRRotinas.fTpDado(10, 250, False, 4)
-            sSQL = sSQL & sFechaPar
+            sSQL = sSQL & sFP
 
             Pilha.Push(58)
             GoTo Continuar
@@ -1247,9 +1247,9 @@ L_57:
 L_58:
         If Not CRRotinas.fSeJaExisteColuna("SAU_MEDICO", "smdUfCRM") Then
             sProcesso = "Alterando SAU_MEDICO"
-            sSQL = "ALTER TABLE SAU_MEDICO" & sInclui & sAbrePar
+            sSQL = "ALTER TABLE SAU_MEDICO" & sInc & sAP
             sSQL = sSQL & "smdUfCRM " & CRRotinas.fTpDado(10, 2, False, 4)
-            sSQL = sSQL & sFechaPar
+            sSQL = sSQL & sFP
 
             Pilha.Push(59)
             GoTo Continuar
@@ -1323,9 +1323,9 @@ L_61:
 L_62:
         ' Unconditional. It runs on every pass before the column batch below.
         sProcesso = "Alterando TIPO_AFASTAMENTO"
-        sSQL = "ALTER TABLE TIPO_AFASTAMENTO" & sAltera & sAbrePar
+        sSQL = "ALTER TABLE TIPO_AFASTAMENTO" & sAlt & sAP
         sSQL = sSQL & "tafDenominacao " & CRRotinas.fTpDado(10, 50, False, 2)
-        sSQL = sSQL & sFechaPar
+        sSQL = sSQL & sFP
 
         Pilha.Push(63)
         GoTo Continuar
@@ -1335,13 +1335,13 @@ L_63:
         ' skipped when it exists.
         If Not CRRotinas.fSeJaExisteColuna("TIPO_AFASTAMENTO", "tafIndEstabilidade") Then
             sProcesso = "Alterando TIPO_AFASTAMENTO"
-            sSQL = "ALTER TABLE TIPO_AFASTAMENTO" & sInclui & sAbrePar
+            sSQL = "ALTER TABLE TIPO_AFASTAMENTO" & sInc & sAP
             sSQL = sSQL & "tafESIntegraESocial " & CRRotinas.fTpDado(3, 0, False, 3)
             sSQL = sSQL & "tafESCodESocial " & CRRotinas.fTpDado(10, 2, False, 3)
             sSQL = sSQL & "tafESCodRetESocial " & CRRotinas.fTpDado(10, 2, False, 3)
             sSQL = sSQL & "tafESContemplaCAT " & CRRotinas.fTpDado(3, 0, False, 3)
             sSQL = sSQL & "tafIndEstabilidade " & CRRotinas.fTpDado(3, 0, False, 4)
-            sSQL = sSQL & sFechaPar
+            sSQL = sSQL & sFP
 
             Pilha.Push(64)
             GoTo Continuar
@@ -1350,9 +1350,9 @@ L_63:
 L_64:
         If Not CRRotinas.fSeJaExisteColuna("RGL_TIPOOCORR_DISCIPLINAR", "todESIntegraESocial") Then
             sProcesso = "Alterando RGL_TIPOOCORR_DISCIPLINAR"
-            sSQL = "ALTER TABLE RGL_TIPOOCORR_DISCIPLINAR" & sInclui & sAbrePar
+            sSQL = "ALTER TABLE RGL_TIPOOCORR_DISCIPLINAR" & sInc & sAP
             sSQL = sSQL & "todESIntegraESocial " & CRRotinas.fTpDado(3, 0, False, 4)
-            sSQL = sSQL & sFechaPar
+            sSQL = sSQL & sFP
 
             Pilha.Push(65)
             GoTo Continuar
@@ -1361,9 +1361,9 @@ L_64:
 L_65:
         If Not CRRotinas.fSeJaExisteColuna("RGL_HISTORICO_DISCIPLINAR", "hdcESIntegraESocial") Then
             sProcesso = "Alterando RGL_HISTORICO_DISCIPLINAR"
-            sSQL = "ALTER TABLE RGL_HISTORICO_DISCIPLINAR" & sInclui & sAbrePar
+            sSQL = "ALTER TABLE RGL_HISTORICO_DISCIPLINAR" & sInc & sAP
             sSQL = sSQL & "hdcESIntegraESocial " & CRRotinas.fTpDado(3, 0, False, 4)
-            sSQL = sSQL & sFechaPar
+            sSQL = sSQL & sFP
 
             Pilha.Push(66)
             GoTo Continuar
@@ -1373,13 +1373,13 @@ L_66:
         ' Only pfuESIndMV is checked. The five PESSOA_FUNC columns depend on it together.
         If Not CRRotinas.fSeJaExisteColuna("PESSOA_FUNC", "pfuESIndMV") Then
             sProcesso = "Alterando PESSOA_FUNC"
-            sSQL = "ALTER TABLE PESSOA_FUNC" & sInclui & sAbrePar
+            sSQL = "ALTER TABLE PESSOA_FUNC" & sInc & sAP
             sSQL = sSQL & "pfuESIndMV " & CRRotinas.fTpDado(3, 0, False, 3)
             sSQL = sSQL & "pfuESIndSimples " & CRRotinas.fTpDado(3, 0, False, 3)
             sSQL = sSQL & "pfuESCodCateg " & CRRotinas.fTpDado(10, 3, False, 3)
             sSQL = sSQL & "pfuESGrauExp " & CRRotinas.fTpDado(3, 0, False, 3)
             sSQL = sSQL & "pfuESTpContaBancaria " & CRRotinas.fTpDado(3, 0, False, 4)
-            sSQL = sSQL & sFechaPar
+            sSQL = sSQL & sFP
 
             Pilha.Push(67)
             GoTo Continuar
@@ -1390,7 +1390,7 @@ L_67:
         ' internship and reinstatement columns, is added or skipped as one statement.
         If Not CRRotinas.fSeJaExisteColuna("PESSOA_FIS_FUNC", "pffESTpAdmissao") Then
             sProcesso = "Alterando PESSOA_FIS_FUNC"
-            sSQL = "ALTER TABLE PESSOA_FIS_FUNC" & sInclui & sAbrePar
+            sSQL = "ALTER TABLE PESSOA_FIS_FUNC" & sInc & sAP
             sSQL = sSQL & "pffESTpAdmissao " & CRRotinas.fTpDado(3, 0, False, 3)
             sSQL = sSQL & "pffESIndAdmissao " & CRRotinas.fTpDado(3, 0, False, 3)
             sSQL = sSQL & "pffESIndPrimeiroEmprego " & CRRotinas.fTpDado(3, 0, False, 3)
@@ -1433,7 +1433,7 @@ L_67:
             sSQL = sSQL & "pffESReintNrLeiAnistia " & CRRotinas.fTpDado(10, 30, False, 3)
             sSQL = sSQL & "pffESReintDtEfeito " & CRRotinas.fTpDado(8, 0, False, 3)
             sSQL = sSQL & "pffESReintDtEfeitoRetorno " & CRRotinas.fTpDado(8, 0, False, 4)
-            sSQL = sSQL & sFechaPar
+            sSQL = sSQL & sFP
 
             Pilha.Push(68)
             GoTo Continuar
@@ -1444,7 +1444,7 @@ L_68:
         ' exists.
         If Not CRRotinas.fSeJaExisteColuna("FICHAFINANC_HEADER", "fihESIndMV") Then
             sProcesso = "Alterando FICHAFINANC_HEADER"
-            sSQL = "ALTER TABLE FICHAFINANC_HEADER" & sInclui & sAbrePar
+            sSQL = "ALTER TABLE FICHAFINANC_HEADER" & sInc & sAP
             sSQL = sSQL & "fihESIndMV " & CRRotinas.fTpDado(3, 0, False, 3)
             sSQL = sSQL & "fihESIndSimples " & CRRotinas.fTpDado(3, 0, False, 3)
             sSQL = sSQL & "fihESCodCateg " & CRRotinas.fTpDado(10, 3, False, 3)
@@ -1469,7 +1469,7 @@ L_68:
             sSQL = sSQL & "fihESGrauExpOrig " & CRRotinas.fTpDado(3, 0, False, 3)
             sSQL = sSQL & "fihESTpInscricaoOrig " & CRRotinas.fTpDado(3, 0, False, 3)
             sSQL = sSQL & "fihESNrInscricaoOrig " & CRRotinas.fTpDado(10, 20, False, 4)
-            sSQL = sSQL & sFechaPar
+            sSQL = sSQL & sFP
 
             Pilha.Push(69)
             GoTo Continuar
@@ -1540,7 +1540,7 @@ L_71:
         ' on it.
         If Not CRRotinas.fSeJaExisteColuna("PESSOA_FISICA", "pfiESNascCodMunicipio") Then
             sProcesso = "Alterando PESSOA_FISICA"
-            sSQL = "ALTER TABLE PESSOA_FISICA" & sInclui & sAbrePar
+            sSQL = "ALTER TABLE PESSOA_FISICA" & sInc & sAP
             sSQL = sSQL & "pfiESNascCodMunicipio " & CRRotinas.fTpDado(10, 20, False, 3)
             sSQL = sSQL & "pfiESNascCodPaisNascto " & CRRotinas.fTpDado(10, 10, False, 3)
             sSQL = sSQL & "pfiESRICOrgaoEmissor " & CRRotinas.fTpDado(10, 30, False, 3)
@@ -1560,7 +1560,7 @@ L_71:
             sSQL = sSQL & "pfiESDeficDeAuditiva " & CRRotinas.fTpDado(3, 0, False, 3)
             sSQL = sSQL & "pfiESDeficReabilitado " & CRRotinas.fTpDado(3, 0, False, 3)
             sSQL = sSQL & "pfiESDeficObservacao " & CRRotinas.fTpDado(10, 255, False, 4)
-            sSQL = sSQL & sFechaPar
+            sSQL = sSQL & sFP
 
             Pilha.Push(72)
             GoTo Continuar
@@ -1569,9 +1569,9 @@ L_71:
 L_72:
         ' Unconditional change to an existing column. It runs on every pass after the batch above.
         sProcesso = "Alterando PESSOA_FISICA"
-        sSQL = "ALTER TABLE PESSOA_FISICA" & sAltera & sAbrePar
+        sSQL = "ALTER TABLE PESSOA_FISICA" & sAlt & sAP
         sSQL = sSQL & "pfiProfisSiglaConselho " & CRRotinas.fTpDado(10, 20, False, 2)
-        sSQL = sSQL & sFechaPar
+        sSQL = sSQL & sFP
 
         Pilha.Push(73)
         GoTo Continuar
@@ -1581,7 +1581,7 @@ L_73:
         ' skipped together with it.
         If Not CRRotinas.fSeJaExisteColuna("PESSOA_PESS", "pesESEndTpLogradouro") Then
             sProcesso = "Alterando PESSOA_PESS"
-            sSQL = "ALTER TABLE PESSOA_PESS" & sInclui & sAbrePar
+            sSQL = "ALTER TABLE PESSOA_PESS" & sInc & sAP
             sSQL = sSQL & "pesESEndTpLogradouro " & CRRotinas.fTpDado(10, 2, False, 3)
             sSQL = sSQL & "pesESEndCodMunicipio " & CRRotinas.fTpDado(10, 20, False, 3)
             sSQL = sSQL & "pesESExtPaisResidencia " & CRRotinas.fTpDado(10, 10, False, 3)
@@ -1592,7 +1592,7 @@ L_73:
             sSQL = sSQL & "pesESExtBairro " & CRRotinas.fTpDado(10, 50, False, 3)
             sSQL = sSQL & "pesESExtNomeCidade " & CRRotinas.fTpDado(10, 50, False, 3)
             sSQL = sSQL & "pesESExtCodPostal " & CRRotinas.fTpDado(10, 20, False, 4)
-            sSQL = sSQL & sFechaPar
+            sSQL = sSQL & sFP
 
             Pilha.Push(74)
             GoTo Continuar
@@ -1603,7 +1603,7 @@ L_74:
         ' columns, runs as a single statement.
         If Not CRRotinas.fSeJaExisteColuna("HIST_ACIDTRAB_DOENCA_OCUP", "hacESIndCatParcial") Then
             sProcesso = "Alterando HIST_ACIDTRAB_DOENCA_OCUP"
-            sSQL = "ALTER TABLE HIST_ACIDTRAB_DOENCA_OCUP" & sInclui & sAbrePar
+            sSQL = "ALTER TABLE HIST_ACIDTRAB_DOENCA_OCUP" & sInc & sAP
 
             sSQL = sSQL & "hacESIndCatParcial " & CRRotinas.fTpDado(3, 0, False, 3)
             sSQL = sSQL & "hacESCodSitGeradora " & CRRotinas.fTpDado(10, 10, False, 3)
@@ -1685,7 +1685,7 @@ L_74:
             sSQL = sSQL & "hacAgCauDoe1 " & CRRotinas.fTpDado(10, 250, False, 3)
             sSQL = sSQL & "hacAgCauDoe2 " & CRRotinas.fTpDado(10, 250, False, 3)
             sSQL = sSQL & "hacAgCauDoe3 " & CRRotinas.fTpDado(10, 250, False, 4)
-            sSQL = sSQL & sFechaPar
+            sSQL = sSQL & sFP
 
             Pilha.Push(75)
             GoTo Continuar
@@ -1695,58 +1695,58 @@ L_75:
         ' Each widening below is a separate statement and step, and they all share this sProcesso.
         ' In an error message, the SQL text is what shows which column failed.
         sProcesso = "Alterando HIST_ACIDTRAB_DOENCA_OCUP"
-        sSQL = "ALTER TABLE HIST_ACIDTRAB_DOENCA_OCUP" & sAltera & sAbrePar
+        sSQL = "ALTER TABLE HIST_ACIDTRAB_DOENCA_OCUP" & sAlt & sAP
         sSQL = sSQL & "hacMunicipioAcid " & CRRotinas.fTpDado(10, 80, False, 2)
-        sSQL = sSQL & sFechaPar
+        sSQL = sSQL & sFP
 
         Pilha.Push(76)
         GoTo Continuar
 L_76:
-        sSQL = "ALTER TABLE HIST_ACIDTRAB_DOENCA_OCUP" & sAltera & sAbrePar
+        sSQL = "ALTER TABLE HIST_ACIDTRAB_DOENCA_OCUP" & sAlt & sAP
         sSQL = sSQL & "hacEspLocAcid " & CRRotinas.fTpDado(10, 100, False, 2)
-        sSQL = sSQL & sFechaPar
+        sSQL = sSQL & sFP
 
         Pilha.Push(77)
         GoTo Continuar
 L_77:
-        sSQL = "ALTER TABLE HIST_ACIDTRAB_DOENCA_OCUP" & sAltera & sAbrePar
+        sSQL = "ALTER TABLE HIST_ACIDTRAB_DOENCA_OCUP" & sAlt & sAP
         sSQL = sSQL & "hacTestem1Nome " & CRRotinas.fTpDado(10, 80, False, 2)
-        sSQL = sSQL & sFechaPar
+        sSQL = sSQL & sFP
 
         Pilha.Push(78)
         GoTo Continuar
 L_78:
-        sSQL = "ALTER TABLE HIST_ACIDTRAB_DOENCA_OCUP" & sAltera & sAbrePar
+        sSQL = "ALTER TABLE HIST_ACIDTRAB_DOENCA_OCUP" & sAlt & sAP
         sSQL = sSQL & "hacTestem2Nome " & CRRotinas.fTpDado(10, 80, False, 2)
-        sSQL = sSQL & sFechaPar
+        sSQL = sSQL & sFP
 
         Pilha.Push(79)
         GoTo Continuar
 L_79:
-        sSQL = "ALTER TABLE HIST_ACIDTRAB_DOENCA_OCUP" & sAltera & sAbrePar
+        sSQL = "ALTER TABLE HIST_ACIDTRAB_DOENCA_OCUP" & sAlt & sAP
         sSQL = sSQL & "hacTestem1Rua " & CRRotinas.fTpDado(10, 80, False, 2)
-        sSQL = sSQL & sFechaPar
+        sSQL = sSQL & sFP
 
         Pilha.Push(80)
         GoTo Continuar
 L_80:
-        sSQL = "ALTER TABLE HIST_ACIDTRAB_DOENCA_OCUP" & sAltera & sAbrePar
+        sSQL = "ALTER TABLE HIST_ACIDTRAB_DOENCA_OCUP" & sAlt & sAP
         sSQL = sSQL & "hacTestem2Rua " & CRRotinas.fTpDado(10, 80, False, 2)
-        sSQL = sSQL & sFechaPar
+        sSQL = sSQL & sFP
 
         Pilha.Push(81)
         GoTo Continuar
 L_81:
-        sSQL = "ALTER TABLE HIST_ACIDTRAB_DOENCA_OCUP" & sAltera & sAbrePar
+        sSQL = "ALTER TABLE HIST_ACIDTRAB_DOENCA_OCUP" & sAlt & sAP
         sSQL = sSQL & "hacAgCauAcid " & CRRotinas.fTpDado(10, 250, False, 2)
-        sSQL = sSQL & sFechaPar
+        sSQL = sSQL & sFP
 
         Pilha.Push(82)
         GoTo Continuar
 L_82:
-        sSQL = "ALTER TABLE HIST_ACIDTRAB_DOENCA_OCUP" & sAltera & sAbrePar
+        sSQL = "ALTER TABLE HIST_ACIDTRAB_DOENCA_OCUP" & sAlt & sAP
         sSQL = sSQL & "hacAgCauDoe " & CRRotinas.fTpDado(10, 250, False, 2)
-        sSQL = sSQL & sFechaPar
+        sSQL = sSQL & sFP
 
         Pilha.Push(83)
         GoTo Continuar
@@ -1851,7 +1851,7 @@ L_87:
         ' depends on it.
         If Not CRRotinas.fSeJaExisteColuna("HIST_AFASTAMENTO", "hafESTpAcidenteTransito") Then
             sProcesso = "Alterando HIST_AFASTAMENTO"
-            sSQL = "ALTER TABLE HIST_AFASTAMENTO" & sInclui & sAbrePar
+            sSQL = "ALTER TABLE HIST_AFASTAMENTO" & sInc & sAP
             sSQL = sSQL & "hafESTpAcidenteTransito " & CRRotinas.fTpDado(3, 0, False, 3)
             sSQL = sSQL & "hafESQtdDiasAfastamento " & CRRotinas.fTpDado(3, 0, False, 3)
             sSQL = sSQL & "hafESCodMedico " & CRRotinas.fTpDado(4, 0, False, 3)
@@ -1871,7 +1871,7 @@ L_87:
             sSQL = sSQL & "hafESDtAltMotivo " & CRRotinas.fTpDado(8, 0, False, 3)
             sSQL = sSQL & "hafESCodMotivoAnterior " & CRRotinas.fTpDado(10, 2, False, 3)
             sSQL = sSQL & "hafESIndEfeitoRetroativo " & CRRotinas.fTpDado(3, 0, False, 4)
-            sSQL = sSQL & sFechaPar
+            sSQL = sSQL & sFP
 
             Pilha.Push(88)
             GoTo Continuar
@@ -1882,14 +1882,14 @@ L_88:
         ' travel with it.
         If Not CRRotinas.fSeJaExisteColuna("SAU_CIPA_MEMBRO", "cipESDataIniEstabilidade") Then
             sProcesso = "Alterando SAU_CIPA_MEMBRO"
-            sSQL = "ALTER TABLE SAU_CIPA_MEMBRO" & sInclui & sAbrePar
+            sSQL = "ALTER TABLE SAU_CIPA_MEMBRO" & sInc & sAP
             sSQL = sSQL & "cipESDataIniEstabilidade " & CRRotinas.fTpDado(8, 0, False, 3)
             sSQL = sSQL & "cipESObservacao1 " & CRRotinas.fTpDado(10, 250, False, 3)
             sSQL = sSQL & "cipESObservacao2 " & CRRotinas.fTpDado(10, 250, False, 3)
             sSQL = sSQL & "cipESObservacao3 " & CRRotinas.fTpDado(10, 250, False, 3)
             sSQL = sSQL & "cipESObservacao4 " & CRRotinas.fTpDado(10, 250, False, 3)
             sSQL = sSQL & "cipESIndEstabilidade " & CRRotinas.fTpDado(3, 0, False, 4)
-            sSQL = sSQL & sFechaPar
+            sSQL = sSQL & sFP
 
             Pilha.Push(89)
             GoTo Continuar
@@ -1898,9 +1898,9 @@ L_88:
 L_89:
         If Not CRRotinas.fSeJaExisteColuna("SAU_LOT_CARGO_RISCO", "slrESTpCondicao") Then
             sProcesso = "Alterando SAU_LOT_CARGO_RISCO"
-            sSQL = "ALTER TABLE SAU_LOT_CARGO_RISCO" & sInclui & sAbrePar
+            sSQL = "ALTER TABLE SAU_LOT_CARGO_RISCO" & sInc & sAP
             sSQL = sSQL & "slrESTpCondicao " & CRRotinas.fTpDado(3, 0, False, 4)
-            sSQL = sSQL & sFechaPar
+            sSQL = sSQL & sFP
 
             Pilha.Push(90)
             GoTo Continuar
@@ -1910,13 +1910,13 @@ L_90:
         ' together.
         If Not CRRotinas.fSeJaExisteColuna("EQUIPAMENTO", "eqiESReqEPIMedProtecao") Then
             sProcesso = "Alterando EQUIPAMENTO"
-            sSQL = "ALTER TABLE EQUIPAMENTO" & sInclui & sAbrePar
+            sSQL = "ALTER TABLE EQUIPAMENTO" & sInc & sAP
             sSQL = sSQL & "eqiESReqEPIMedProtecao " & CRRotinas.fTpDado(3, 0, False, 3)
             sSQL = sSQL & "eqiESReqEPICodFuncionamento " & CRRotinas.fTpDado(3, 0, False, 3)
             sSQL = sSQL & "eqiESReqEPIPrazoValidade " & CRRotinas.fTpDado(3, 0, False, 3)
             sSQL = sSQL & "eqiESReqEPIPeriodoTroca " & CRRotinas.fTpDado(3, 0, False, 3)
             sSQL = sSQL & "eqiESReqEPIHigienizacao " & CRRotinas.fTpDado(3, 0, False, 4)
-            sSQL = sSQL & sFechaPar
+            sSQL = sSQL & sFP
 
             Pilha.Push(91)
             GoTo Continuar
@@ -1925,10 +1925,10 @@ L_91:
         ' Only hcgESCodCateg is checked, so hcgESGrauExp is added or skipped with it.
         If Not CRRotinas.fSeJaExisteColuna("HIST_COD_GFIP", "hcgESCodCateg") Then
             sProcesso = "Alterando HIST_COD_GFIP"
-            sSQL = "ALTER TABLE HIST_COD_GFIP" & sInclui & sAbrePar
+            sSQL = "ALTER TABLE HIST_COD_GFIP" & sInc & sAP
             sSQL = sSQL & "hcgESCodCateg " & CRRotinas.fTpDado(10, 3, False, 3)
             sSQL = sSQL & "hcgESGrauExp " & CRRotinas.fTpDado(3, 0, False, 4)
-            sSQL = sSQL & sFechaPar
+            sSQL = sSQL & sFP
 
             Pilha.Push(92)
             GoTo Continuar

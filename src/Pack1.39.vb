@@ -25,15 +25,15 @@ Partial Module Pack1
         Dim IncIndice As Short = 10, TFinal As Double
         TFinal = 100 / 76
 
-        Dim mInclui As String = ""
-        Dim mAltera As String = ""
-        Dim mAbrePar As String = ""
-        Dim mFechaPar As String = ""
+        Dim mInc As String = ""
+        Dim mAlt As String = ""
+        Dim mAP As String = ""
+        Dim mFP As String = ""
 
         ' Fills the fragments used by every ALTER below. The pattern is the table name, then
-        ' mInclui (or mAltera), then mAbrePar, then the column list, then
-        ' mFechaPar.
-        InicializaVariaveis(mAltera, mInclui, mAbrePar, mFechaPar)
+        ' mInc (or mAlt), then mAP, then the column list, then
+        ' mFP.
+        InicializaVariaveis(mAlt, mInc, mAP, mFP)
 
         If Not fSeJaExisteTabela("PARAMETRO_ESOCIAL_FIL_SHOUSE") Then
             Processo = "Criando PARAMETRO_ESOCIAL_FIL_SHOUSE"
@@ -170,11 +170,11 @@ Partial Module Pack1
         'Alterando CARACTERISTICA_DETALHE
         Processo = "Alterando CARACTERISTICA_DETALHE"
         ' No existence check, so this ALTER runs every time the function runs. It uses
-        ' mAltera and passes 2 as the final fTpDado argument, unlike the guarded column
+        ' mAlt and passes 2 as the final fTpDado argument, unlike the guarded column
         ' additions. Keep it repeatable.
-        Stm = "ALTER TABLE CARACTERISTICA_DETALHE" & mAltera & mAbrePar
+        Stm = "ALTER TABLE CARACTERISTICA_DETALHE" & mAlt & mAP
         Stm = Stm & "cadDenominacao " & fTpDado(10, 250, False, 2)
-        Stm = Stm & mFechaPar
+        Stm = Stm & mFP
         Pilha.Push(6)
         GoTo AtualizaBanco
 
@@ -186,21 +186,21 @@ Partial Module Pack1
         ' checked column.
         If Not fSeJaExisteColuna("RUBRICA", "rubESInformativa") Then
             Processo = "Alterando RUBRICA"
-            Stm = "ALTER TABLE RUBRICA" & mInclui & mAbrePar
+            Stm = "ALTER TABLE RUBRICA" & mInc & mAP
             'Ajuste finais do eSocial, optamos por deixar só o informatvo
             Stm = Stm & "rubESInformativa " & fTpDado(3, 0, False, 3)
             ' In every ALTER list, the last column passes 4 as the final fTpDado argument and
             ' every earlier column passes 3. A single-column addition passes only 4. Keep this
             ' when adding, removing or reordering columns.
             Stm = Stm & "rubESObservacao " & fTpDado(10, 255, False, 4)
-            Stm = Stm & mFechaPar
+            Stm = Stm & mFP
             Pilha.Push(7)
             GoTo AtualizaBanco
         End If
         Label6:
         If Not fSeJaExisteColuna("CES_CARGO", "ESacumCargo") Then
             Processo = "Alterando CES_CARGO"
-            Stm = "ALTER TABLE CES_CARGO" & mInclui & mAbrePar
+            Stm = "ALTER TABLE CES_CARGO" & mInc & mAP
             Stm = Stm & "ESindCargoPublico " & fTpDado(3, 0, False, 3)
             Stm = Stm & "ESacumCargo " & fTpDado(3, 0, False, 3)
             Stm = Stm & "EScontagemEsp " & fTpDado(3, 0, False, 3)
@@ -208,18 +208,18 @@ Partial Module Pack1
             Stm = Stm & "ESnrLei " & fTpDado(10, 50, False, 3)
             Stm = Stm & "ESdtLei " & fTpDado(8, 0, False, 3)
             Stm = Stm & "ESsitCargo " & fTpDado(3, 0, False, 4)
-            Stm = Stm & mFechaPar
+            Stm = Stm & mFP
             Pilha.Push(8)
             GoTo AtualizaBanco
         End If
         Label7:
         If Not fSeJaExisteColuna("RGL_HORARIO", "ESperHorFlexivel") Then
             Processo = "Alterando RGL_HORARIO"
-            Stm = "ALTER TABLE RGL_HORARIO" & mInclui & mAbrePar
+            Stm = "ALTER TABLE RGL_HORARIO" & mInc & mAP
             Stm = Stm & "ESperHorFlexivel " & fTpDado(3, 0, False, 3)
             Stm = Stm & "ESdurJornada " & fTpDado(3, 0, False, 3)
             Stm = Stm & "EStpRegJor " & fTpDado(3, 0, False, 4)
-            Stm = Stm & mFechaPar
+            Stm = Stm & mFP
             Pilha.Push(9)
             GoTo AtualizaBanco
         End If
@@ -227,7 +227,7 @@ Partial Module Pack1
         ' The check uses only the first of the many columns this statement adds.
         If Not fSeJaExisteColuna("RGL_HORARIO_DIA", "ESTpIntervFx5Ini") Then
             Processo = "Alterando RGL_HORARIO_DIA"
-            Stm = "ALTER TABLE RGL_HORARIO_DIA" & mInclui & mAbrePar
+            Stm = "ALTER TABLE RGL_HORARIO_DIA" & mInc & mAP
             Stm = Stm & "ESTpIntervFx5Ini " & fTpDado(10, 4, False, 3)
             Stm = Stm & "ESTpIntervFx5Fim " & fTpDado(10, 4, False, 3)
             Stm = Stm & "ESTpIntervFx6Ini " & fTpDado(10, 4, False, 3)
@@ -264,16 +264,16 @@ Partial Module Pack1
             Stm = Stm & "ESTipoIntervalo8 " & fTpDado(3, 0, False, 3)
             Stm = Stm & "ESTipoIntervalo9 " & fTpDado(3, 0, False, 3)
             Stm = Stm & "ESTipoIntervalo10 " & fTpDado(3, 0, False, 4)
-            Stm = Stm & mFechaPar
+            Stm = Stm & mFP
             Pilha.Push(10)
             GoTo AtualizaBanco
         End If
         Label9:
         If Not fSeJaExisteColuna("LOTACAO", "lotCodLotacaoReduzido") Then
             Processo = "Alterando LOTACAO"
-            Stm = "ALTER TABLE LOTACAO" & mInclui & mAbrePar
+            Stm = "ALTER TABLE LOTACAO" & mInc & mAP
             Stm = Stm & "lotCodLotacaoReduzido " & fTpDado(10, 17, False, 4)
-            Stm = Stm & mFechaPar
+            Stm = Stm & mFP
             Pilha.Push(11)
             GoTo AtualizaBanco
         Else
@@ -292,40 +292,40 @@ Partial Module Pack1
         Label11:
         If Not fSeJaExisteColuna("SAU_CAD_RISCO", "srsCodAgenteInsPerPen") Then
             Processo = "Alterando SAU_CAD_RISCO"
-            Stm = "ALTER TABLE SAU_CAD_RISCO" & mInclui & mAbrePar
+            Stm = "ALTER TABLE SAU_CAD_RISCO" & mInc & mAP
             Stm = Stm & "srsCodAgenteInsPerPen " & fTpDado(10, 10, False, 3)
             Stm = Stm & "srsCodAgenteAposEsp " & fTpDado(10, 10, False, 4)
-            Stm = Stm & mFechaPar
+            Stm = Stm & mFP
             Pilha.Push(12)
             GoTo AtualizaBanco
         End If
         Label13:
         If Not fSeJaExisteColuna("SAU_LOT_CARGO_RISCO", "slrGerEpiNaoUsado") Then
             Processo = "Alterando SAU_LOT_CARGO_RISCO"
-            Stm = "ALTER TABLE SAU_LOT_CARGO_RISCO" & mInclui & mAbrePar
+            Stm = "ALTER TABLE SAU_LOT_CARGO_RISCO" & mInc & mAP
             Stm = Stm & "slrGerEpiNaoUsado " & fTpDado(3, 0, False, 3)
             Stm = Stm & "slrGerRiscoIntESocial " & fTpDado(3, 0, False, 3)
             Stm = Stm & "slrGerLocalAmbiente " & fTpDado(3, 0, False, 3)
             Stm = Stm & "slrGerCodGpsVinculada " & fTpDado(3, 0, False, 4)
-            Stm = Stm & mFechaPar
+            Stm = Stm & mFP
             Pilha.Push(13)
             GoTo AtualizaBanco
         End If
         Label17:
         If Not fSeJaExisteColuna("PESSOA_PESS", "pesESResidExterior") Then
             Processo = "Alterando PESSOA_PESS"
-            Stm = "ALTER TABLE PESSOA_PESS" & mInclui & mAbrePar
+            Stm = "ALTER TABLE PESSOA_PESS" & mInc & mAP
             Stm = Stm & "pesESResidExterior " & fTpDado(3, 0, False, 4)
-            Stm = Stm & mFechaPar
+            Stm = Stm & mFP
             Pilha.Push(14)
             GoTo AtualizaBanco
         End If
         Label18:
         If Not fSeJaExisteColuna("TIPO_DEPEND", "tdpTipoDepDIRFESocial") Then
             Processo = "Alterando TIPO_DEPEND"
-            Stm = "ALTER TABLE TIPO_DEPEND" & mInclui & mAbrePar
+            Stm = "ALTER TABLE TIPO_DEPEND" & mInc & mAP
             Stm = Stm & "tdpTipoDepDIRFESocial " & fTpDado(10, 2, False, 4)
-            Stm = Stm & mFechaPar
+            Stm = Stm & mFP
             Pilha.Push(15)
             GoTo AtualizaBanco
         End If
@@ -709,9 +709,9 @@ Partial Module Pack1
 
         If Not fSeJaExisteColuna("GRATIF_VALOR", "gvlIdFuncaoConfESocial") Then
             Processo = "Alterando GRATIF_VALOR"
-            Stm = "ALTER TABLE GRATIF_VALOR" & mInclui & mAbrePar
+            Stm = "ALTER TABLE GRATIF_VALOR" & mInc & mAP
             Stm = Stm & "gvlIdFuncaoConfESocial " & fTpDado(3, 2, False, 4)
-            Stm = Stm & mFechaPar
+            Stm = Stm & mFP
             Pilha.Push(54)
             GoTo AtualizaBanco
         End If
@@ -719,11 +719,11 @@ Partial Module Pack1
         Label5C:
         If Not fSeJaExisteColuna("PESSOA_FISICA", "pfiESCNHEstadoEmissor") Then
             Processo = "Alterando PESSOA_FISICA"
-            Stm = "ALTER TABLE PESSOA_FISICA" & mInclui & mAbrePar
+            Stm = "ALTER TABLE PESSOA_FISICA" & mInc & mAP
             Stm = Stm & "pfiESCNHEstadoEmissor " & fTpDado(10, 2, False, 3)
             Stm = Stm & "pfiESCNHDtPrimHabilitacao " & fTpDado(8, 0, False, 3)
             Stm = Stm & "pfiESEstrClassifCond " & fTpDado(3, 0, False, 4)
-            Stm = Stm & mFechaPar
+            Stm = Stm & mFP
             Pilha.Push(55)
             GoTo AtualizaBanco
         End If
@@ -731,11 +731,11 @@ Partial Module Pack1
         Label7C:
         If Not fSeJaExisteColuna("DEPENDENTE", "depESDepPrevid") Then
             Processo = "Alterando DEPENDENTE"
-            Stm = "ALTER TABLE DEPENDENTE" & mInclui & mAbrePar
+            Stm = "ALTER TABLE DEPENDENTE" & mInc & mAP
             Stm = Stm & "depESDepPrevid " & fTpDado(3, 0, False, 3)
             Stm = Stm & "depESDepPrevidPermanente " & fTpDado(3, 0, False, 3)
             Stm = Stm & "depESDepPrevidIdadeLim " & fTpDado(3, 0, False, 4)
-            Stm = Stm & mFechaPar
+            Stm = Stm & mFP
             Pilha.Push(56)
             GoTo AtualizaBanco
         End If
@@ -743,10 +743,10 @@ Partial Module Pack1
         Label7D:
         If Not fSeJaExisteColuna("LOTE_INFO_ADM", "liaESReintIndPagtoJuizo") Then
             Processo = "Alterando LOTE_INFO_ADM"
-            Stm = "ALTER TABLE LOTE_INFO_ADM" & mInclui & mAbrePar
+            Stm = "ALTER TABLE LOTE_INFO_ADM" & mInc & mAP
             Stm = Stm & "liaESCodSindReprCateg " & fTpDado(10, 3, False, 3)
             Stm = Stm & "liaESReintIndPagtoJuizo " & fTpDado(3, 0, False, 4)
-            Stm = Stm & mFechaPar
+            Stm = Stm & mFP
             Pilha.Push(57)
             GoTo AtualizaBanco
         End If
@@ -754,7 +754,7 @@ Partial Module Pack1
         Label7E:
         If Not fSeJaExisteColuna("PESSOA_FIS_FUNC", "pffESReintPagtoJuizo") Then
             Processo = "Alterando PESSOA_FIS_FUNC"
-            Stm = "ALTER TABLE PESSOA_FIS_FUNC" & mInclui & mAbrePar
+            Stm = "ALTER TABLE PESSOA_FIS_FUNC" & mInc & mAP
             Stm = Stm & "pffESCodSindReprCateg " & fTpDado(10, 3, False, 3)
             Stm = Stm & "pffESReintPagtoJuizo " & fTpDado(3, 0, False, 3)
             Stm = Stm & "pffESIndProvim " & fTpDado(3, 0, False, 3)
@@ -763,7 +763,7 @@ Partial Module Pack1
             Stm = Stm & "pffESDtPosse " & fTpDado(8, 0, False, 3)
             Stm = Stm & "pffESDtExercicio " & fTpDado(8, 0, False, 3)
             Stm = Stm & "pffESCECategOrigem " & fTpDado(10, 3, False, 4)
-            Stm = Stm & mFechaPar
+            Stm = Stm & mFP
             Pilha.Push(58)
             GoTo AtualizaBanco
         End If
@@ -771,9 +771,9 @@ Partial Module Pack1
         Label7F:
         If Not fSeJaExisteColuna("SELECAO_RESCISAO", "rscESDtFimQuarentena") Then
             Processo = "Alterando SELECAO_RESCISAO"
-            Stm = "ALTER TABLE SELECAO_RESCISAO" & mInclui & mAbrePar
+            Stm = "ALTER TABLE SELECAO_RESCISAO" & mInc & mAP
             Stm = Stm & "rscESDtFimQuarentena " & fTpDado(8, 0, False, 4)
-            Stm = Stm & mFechaPar
+            Stm = Stm & mFP
             Pilha.Push(59)
             GoTo AtualizaBanco
         End If
@@ -781,14 +781,14 @@ Partial Module Pack1
         Label7G:
         If Not fSeJaExisteColuna("HIST_ACIDTRAB_DOENCA_OCUP", "hacESTpRegistrador") Then
             Processo = "Alterando HIST_ACIDTRAB_DOENCA_OCUP"
-            Stm = "ALTER TABLE HIST_ACIDTRAB_DOENCA_OCUP" & mInclui & mAbrePar
+            Stm = "ALTER TABLE HIST_ACIDTRAB_DOENCA_OCUP" & mInc & mAP
             Stm = Stm & "hacESTpRegistrador " & fTpDado(3, 0, False, 3)
             Stm = Stm & "hacESTpInscricaoRgCat " & fTpDado(3, 0, False, 3)
             Stm = Stm & "hacESNrInscricaoRgCat " & fTpDado(10, 10, False, 3)
             Stm = Stm & "hacESIniciativaCAT " & fTpDado(3, 0, False, 3)
             Stm = Stm & "hacESObservacaoCAT " & fTpDado(10, 255, False, 3)
             Stm = Stm & "hacESLateralidade " & fTpDado(3, 0, False, 4)
-            Stm = Stm & mFechaPar
+            Stm = Stm & mFP
             Pilha.Push(60)
             GoTo AtualizaBanco
         End If
@@ -796,11 +796,11 @@ Partial Module Pack1
         Label7H:
         If Not fSeJaExisteColuna("SAU_CONSULTA", "cslDescComplLesao") Then
             Processo = "Alterando SAU_CONSULTA"
-            Stm = "ALTER TABLE SAU_CONSULTA" & mInclui & mAbrePar
+            Stm = "ALTER TABLE SAU_CONSULTA" & mInc & mAP
             Stm = Stm & "cslDescComplLesao " & fTpDado(10, 250, False, 3)
             Stm = Stm & "cslCNESTelefone " & fTpDado(10, 100, False, 3)
             Stm = Stm & "cslCNESEmail " & fTpDado(10, 100, False, 4)
-            Stm = Stm & mFechaPar
+            Stm = Stm & mFP
             Pilha.Push(61)
             GoTo AtualizaBanco
         End If
@@ -808,9 +808,9 @@ Partial Module Pack1
         Label7I:
         If Not fSeJaExisteColuna("SAU_MEDICO", "smdTpProfis") Then
             Processo = "Alterando SAU_MEDICO"
-            Stm = "ALTER TABLE SAU_MEDICO" & mInclui & mAbrePar
+            Stm = "ALTER TABLE SAU_MEDICO" & mInc & mAP
             Stm = Stm & "smdTpProfis " & fTpDado(3, 0, False, 4)
-            Stm = Stm & mFechaPar
+            Stm = Stm & mFP
             Pilha.Push(62)
             GoTo AtualizaBanco
         End If
@@ -818,30 +818,30 @@ Partial Module Pack1
         Label7J:
         If Not fSeJaExisteColuna("EXAME_MEDICO_PESSOA", "expESProcRealizado") Then
             Processo = "Alterando EXAME_MEDICO_PESSOA"
-            Stm = "ALTER TABLE EXAME_MEDICO_PESSOA" & mInclui & mAbrePar
+            Stm = "ALTER TABLE EXAME_MEDICO_PESSOA" & mInc & mAP
             Stm = Stm & "expESProcRealizado " & fTpDado(10, 10, False, 4)
-            Stm = Stm & mFechaPar
+            Stm = Stm & mFP
             Pilha.Push(63)
             GoTo AtualizaBanco
         End If
 
         Label7K:
         Processo = "Alterando REGINTERNO"
-        ' Unconditional like the CARACTERISTICA_DETALHE step. It uses mAltera and runs on
+        ' Unconditional like the CARACTERISTICA_DETALHE step. It uses mAlt and runs on
         ' every execution.
-        Stm = "ALTER TABLE REGINTERNO" & mAltera & mAbrePar
+        Stm = "ALTER TABLE REGINTERNO" & mAlt & mAP
         Stm = Stm & "rgiDescricao " & fTpDado(10, 50, False, 2)
-        Stm = Stm & mFechaPar
+        Stm = Stm & mFP
         Pilha.Push(64)
         GoTo AtualizaBanco
 
         Label7L:
         If Not fSeJaExisteColuna("HIST_AFASTAMENTO", "hafCodESocial") Then
             Processo = "Alterando HIST_AFASTAMENTO"
-            Stm = "ALTER TABLE HIST_AFASTAMENTO" & mInclui & mAbrePar
+            Stm = "ALTER TABLE HIST_AFASTAMENTO" & mInc & mAP
             Stm = Stm & "hafCodESocial " & fTpDado(10, 3, False, 3)
             Stm = Stm & "hafCodESocialRet " & fTpDado(10, 3, False, 4)
-            Stm = Stm & mFechaPar
+            Stm = Stm & mFP
             Pilha.Push(65)
             GoTo AtualizaBanco
         End If
@@ -852,9 +852,9 @@ Partial Module Pack1
         ' jumps straight to AtualizaVers without executing anything.
         If Not fSeJaExisteColuna("TBPAISES", "cadCodRAIS") Then
             Processo = "Alterando TBPAISES"
-            Stm = "ALTER TABLE TBPAISES " & mInclui & mAbrePar
+            Stm = "ALTER TABLE TBPAISES " & mInc & mAP
             Stm = Stm & "cadCodRAIS " & fTpDado(10, 5, False, 4)
-            Stm = Stm & mFechaPar
+            Stm = Stm & mFP
             Pilha.Push(66)
         Else
             GoTo AtualizaVers

@@ -34,10 +34,10 @@ Partial Module Pack1
         Dim vPos As Short
         Dim vPIniPrim As Short
 
-        Dim vAltera As String = ""
-        Dim vAbrePar As String = ""
-        Dim vInclui As String = ""
-        Dim vFechaPar As String = ""
+        Dim vAlt As String = ""
+        Dim vAP As String = ""
+        Dim vInc As String = ""
+        Dim vFP As String = ""
 
         Dim vErro As String = ""
 
@@ -74,13 +74,13 @@ Partial Module Pack1
         End If
 
         'Obtém o valores dos destaques para o SQL, no arquivo de configuração.
-        InicializaVariaveis(vAltera, vInclui, vAbrePar, vFechaPar)
+        InicializaVariaveis(vAlt, vInc, vAP, vFP)
 
         ' Only eqiLimAereo025 is tested, so the whole group counts as present or absent. That
         ' column must stay in the ALTER, or a rerun would try to add the group again.
         If Not fSeJaExisteColuna("EQUIPAMENTO", "eqiLimAereo025") Then
             vDescrFase = "Alterando EQUIPAMENTO"
-            vSql = "ALTER TABLE EQUIPAMENTO" & vInclui & vAbrePar
+            vSql = "ALTER TABLE EQUIPAMENTO" & vInc & vAP
             vSql = vSql & "eqiLimAereo025 " & fTpDado(3, 0, False, 3)
             vSql = vSql & "eqiLimAereo05 " & fTpDado(3, 0, False, 3)
             vSql = vSql & "eqiLimAereo10 " & fTpDado(3, 0, False, 3)
@@ -103,7 +103,7 @@ Partial Module Pack1
             ' The last column of each ALTER passes 4 to fTpDado where the others pass 3. Keep that
             ' pattern when appending columns.
             vSql = vSql & "eqiLimOsseo160 " & fTpDado(3, 0, False, 4)
-            vSql = vSql & vFechaPar
+            vSql = vSql & vFP
             ' Returns control to label 1 once the statement has run.
             vFaseAtu.Push(1)
             GoTo NEXT_COMANDO
@@ -113,7 +113,7 @@ Partial Module Pack1
         ' As above, only seaODLimAereo120 decides whether the whole group is added.
         If Not fSeJaExisteColuna("SAU_EXAME_AUDIOMETRICO", "seaODLimAereo120") Then
             vDescrFase = "Alterando SAU_EXAME_AUDIOMETRICO"
-            vSql = "ALTER TABLE SAU_EXAME_AUDIOMETRICO" & vInclui & vAbrePar
+            vSql = "ALTER TABLE SAU_EXAME_AUDIOMETRICO" & vInc & vAP
             vSql = vSql & "seaODLimAereo120 " & fTpDado(3, 0, False, 3)
             vSql = vSql & "seaODLimAereo160 " & fTpDado(3, 0, False, 3)
             vSql = vSql & "seaODLimOsseo120 " & fTpDado(3, 0, False, 3)
@@ -203,7 +203,7 @@ Partial Module Pack1
             vSql = vSql & "seaOELimOsseoA80 " & fTpDado(3, 0, False, 3)
             vSql = vSql & "seaOELimOsseoA120 " & fTpDado(3, 0, False, 3)
             vSql = vSql & "seaOELimOsseoA160 " & fTpDado(3, 0, False, 4)
-            vSql = vSql & vFechaPar
+            vSql = vSql & vFP
             vFaseAtu.Push(2)
             GoTo NEXT_COMANDO
 
@@ -212,9 +212,9 @@ Partial Module Pack1
         ' A single-column step, so a rerun skips it only when eveHorasEvento exists.
         If Not fSeJaExisteColuna("TRN_EVENTO", "eveHorasEvento") Then
             vDescrFase = "Alterando TRN_EVENTO"
-            vSql = "ALTER TABLE TRN_EVENTO" & vInclui & vAbrePar
+            vSql = "ALTER TABLE TRN_EVENTO" & vInc & vAP
             vSql = vSql & "eveHorasEvento " & fTpDado(7, 0, False, 4)
-            vSql = vSql & vFechaPar
+            vSql = vSql & vFP
             vFaseAtu.Push(3)
             GoTo NEXT_COMANDO
 
@@ -337,10 +337,10 @@ RETORNA_COMANDO:
         Dim vPos As Short
         Dim vPIniPrim As Short
 
-        Dim vAltera As String = ""
-        Dim vAbrePar As String = ""
-        Dim vInclui As String = ""
-        Dim vFechaPar As String = ""
+        Dim vAlt As String = ""
+        Dim vAP As String = ""
+        Dim vInc As String = ""
+        Dim vFP As String = ""
 
         Dim vErro As String = ""
 
@@ -372,14 +372,14 @@ RETORNA_COMANDO:
         End If
 
         'Obtém o valores dos destaques para o SQL, no arquivo de configuração.
-        InicializaVariaveis(vAltera, vInclui, vAbrePar, vFechaPar)
+        InicializaVariaveis(vAlt, vInc, vAP, vFP)
 
         'Pacote 4
         If Not fSeJaExisteColuna("PESSOA_FUNC", "pfuCodTime") Then
             vDescrFase = "Alterando PESSOA_FUNC"
-            vSql = "ALTER TABLE PESSOA_FUNC" & vInclui & vAbrePar
+            vSql = "ALTER TABLE PESSOA_FUNC" & vInc & vAP
             vSql = vSql & "pfuCodTime " & fTpDado(10, 17, False, 4)
-            vSql = vSql & vFechaPar
+            vSql = vSql & vFP
             vFaseAtu.Push(1)
             GoTo NEXT_COMANDO
 
@@ -389,9 +389,9 @@ RETORNA_COMANDO:
         ' missing.
         If Not fSeJaExisteColuna("PESSOA_FUNC", "pfuTipoCCorrente") Then
             vDescrFase = "Alterando PESSOA_FUNC"
-            vSql = "ALTER TABLE PESSOA_FUNC" & vInclui & vAbrePar
+            vSql = "ALTER TABLE PESSOA_FUNC" & vInc & vAP
             vSql = vSql & "pfuTipoCCorrente " & fTpDado(3, 0, False, 4)
-            vSql = vSql & vFechaPar
+            vSql = vSql & vFP
             vFaseAtu.Push(2)
             GoTo NEXT_COMANDO
 
@@ -399,9 +399,9 @@ RETORNA_COMANDO:
 2:
         If Not fSeJaExisteColuna("PESSOA_FUNC", "pfuIDFuncionario") Then
             vDescrFase = "Alterando PESSOA_FUNC"
-            vSql = "ALTER TABLE PESSOA_FUNC" & vInclui & vAbrePar
+            vSql = "ALTER TABLE PESSOA_FUNC" & vInc & vAP
             vSql = vSql & "pfuIDFuncionario " & fTpDado(10, 20, False, 4)
-            vSql = vSql & vFechaPar
+            vSql = vSql & vFP
             vSql = vSql
             vFaseAtu.Push(3)
             GoTo NEXT_COMANDO
@@ -410,9 +410,9 @@ RETORNA_COMANDO:
 3:
         If Not fSeJaExisteColuna("PESSOA_FUNC", "pfuIDFuncionarioData") Then
             vDescrFase = "Alterando PESSOA_FUNC"
-            vSql = "ALTER TABLE PESSOA_FUNC" & vInclui & vAbrePar
+            vSql = "ALTER TABLE PESSOA_FUNC" & vInc & vAP
             vSql = vSql & "pfuIDFuncionarioData " & fTpDado(8, 0, False, 4)
-            vSql = vSql & vFechaPar
+            vSql = vSql & vFP
             vSql = vSql
             vFaseAtu.Push(4)
             GoTo NEXT_COMANDO

@@ -33,14 +33,14 @@ Partial Module Pack1
 		Dim nTabela As String = ""
 		Dim vMsgErro As String = ""
 
-		Dim vInclui As String = ""
-		Dim vAltera As String = ""
-		Dim vAbrePar As String = ""
-		Dim vFechaPar As String = ""
+		Dim vInc As String = ""
+		Dim vAlt As String = ""
+		Dim vAP As String = ""
+		Dim vFP As String = ""
 
 
 		' The four strings are passed in here. Only the ALTER at L19 reads them afterwards.
-		CRRotinas.InicializaVariaveis(vAltera, vInclui, vAbrePar, vFechaPar)
+		CRRotinas.InicializaVariaveis(vAlt, vInc, vAP, vFP)
 
 
 		' The tables up to S1080 are keyed by DataGeracao, HoraGeracao, CodEmpresa and NroFilial,
@@ -1351,15 +1351,15 @@ L19:
 
 		' This runs only when idEventoContr already exists. That includes a table created earlier
 		' in this run, since the CREATE above lists that column. The words around the column name
-		' come from vAltera, vAbrePar and vFechaPar, which InicializaVariaveis filled at
+		' come from vAlt, vAP and vFP, which InicializaVariaveis filled at
 		' the start, so the exact statement depends on that routine.
 		If CRRotinas.fSeJaExisteColuna("ESO_CAD_TRABALHADOR", "idEventoContr") Then
 			vProc = "Alterando ESO_CAD_TRABALHADOR"
-			nSQL = "ALTER TABLE ESO_CAD_TRABALHADOR" & vAltera & vAbrePar
+			nSQL = "ALTER TABLE ESO_CAD_TRABALHADOR" & vAlt & vAP
 			' This is the only call that passes a fourth argument to fTpDado; every CREATE line
 			' uses the three-argument form.
 			nSQL = nSQL & "idEventoContr " & CRRotinas.fTpDado(10, 30, False, 2)
-			nSQL = nSQL & vFechaPar
+			nSQL = nSQL & vFP
 			' No GoTo follows: proximo is the next label, so control falls into executaSQL. Code
 			' placed between End If and proximo would run on this path only, because the Else
 			' branch jumps straight to compacto.

@@ -30,10 +30,10 @@ Partial Module Pack1
         ' CREATE steps and the first DROP assign it.
         Dim sMotivo As String = ""
 
-        Dim sAltera As String = ""
-        Dim sInclui As String = ""
-        Dim sAbrePar As String = ""
-        Dim sFechaPar As String = ""
+        Dim sAlt As String = ""
+        Dim sInc As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         ' VB.NET has no GoSub, so this stack stands in for it. Each step pushes the number of the
         ' label to resume at and jumps to MDml. MDml pops that number and jumps back. Every push
@@ -41,7 +41,7 @@ Partial Module Pack1
         Dim Pilha As New Stack(Of Integer)
 
 
-        Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         ' This check is the reverse of the others. The table is rebuilt when it still has
         ' indSegmento, because the CREATE below leaves that column out. Dropping it discards its

@@ -12,7 +12,7 @@ Partial Module Pack1
 		Dim StrErr As String = ""
 		Dim TTMov, CtaV, CtaT As Short
 		Dim Prog As Double
-		Dim sAltera As String = "", sInclui As String = "", sAbrePar As String = "", sFechaPar As String = ""
+		Dim sAlt As String = "", sInc As String = "", sAP As String = "", sFP As String = ""
         Dim Stack As New Stack(Of Integer)
         ' Any failure in a step, including a failed SQL execute, lands in ErrorHandler, which lets
         ' the user choose to continue or stop.
@@ -40,7 +40,7 @@ Partial Module Pack1
 		End If
 		' These fragments are filled here and placed around each column definition to build the
 		' ALTER TABLE statements below.
-		CRRotinas.InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
+		CRRotinas.InicializaVariaveis(sAlt, sInc, sAP, sFP)
 		' Checking for a key column lets the update run again without recreating a table that
 		' already exists.
 		If Not fSeJaExisteColuna("ENCARGOS", "cadCodDetAssunto") Then
@@ -126,9 +126,9 @@ L5:
 L6:
         If Not fSeJaExisteColuna("PESSOA_CANDIDATO", "pcaFonteRecrutamento") Then
 			sTask = "Alterando PESSOA_CANDIDATO"
-			xSql = "ALTER TABLE PESSOA_CANDIDATO" & sInclui & sAbrePar
+			xSql = "ALTER TABLE PESSOA_CANDIDATO" & sInc & sAP
 			xSql = xSql & "pcaFonteRecrutamento " & fTpDado(10, 10, False, 4)
-			xSql = xSql & sFechaPar
+			xSql = xSql & sFP
 			xSql = xSql
             Stack.Push(8)
             GoTo AtualizaBase
@@ -136,9 +136,9 @@ L7:
         End If
         If Not fSeJaExisteColuna("PESSOA_CANDIDATO", "pcaObservacao1") Then
             sTask = "Alterando PESSOA_CANDIDATO"
-            xSql = "ALTER TABLE PESSOA_CANDIDATO" & sInclui & sAbrePar
+            xSql = "ALTER TABLE PESSOA_CANDIDATO" & sInc & sAP
             xSql = xSql & "pcaObservacao1 " & fTpDado(10, 255, False, 4)
-            xSql = xSql & sFechaPar
+            xSql = xSql & sFP
             xSql = xSql
             Stack.Push(9)
             GoTo AtualizaBase
@@ -146,9 +146,9 @@ L8:
         End If
         If Not fSeJaExisteColuna("PESSOA_CANDIDATO", "pcaObservacao2") Then
             sTask = "Alterando PESSOA_CANDIDATO"
-            xSql = "ALTER TABLE PESSOA_CANDIDATO" & sInclui & sAbrePar
+            xSql = "ALTER TABLE PESSOA_CANDIDATO" & sInc & sAP
             xSql = xSql & "pcaObservacao2 " & fTpDado(10, 255, False, 4)
-            xSql = xSql & sFechaPar
+            xSql = xSql & sFP
             xSql = xSql
             Stack.Push(10)
             GoTo AtualizaBase
@@ -156,9 +156,9 @@ L9:
         End If
         If Not fSeJaExisteColuna("PESSOA_CANDIDATO", "pcaObservacao3") Then
             sTask = "Alterando PESSOA_CANDIDATO"
-            xSql = "ALTER TABLE PESSOA_CANDIDATO" & sInclui & sAbrePar
+            xSql = "ALTER TABLE PESSOA_CANDIDATO" & sInc & sAP
             xSql = xSql & "pcaObservacao3 " & fTpDado(10, 255, False, 4)
-            xSql = xSql & sFechaPar
+            xSql = xSql & sFP
             xSql = xSql
             Stack.Push(11)
             GoTo AtualizaBase
@@ -166,9 +166,9 @@ L10:
         End If
         If Not fSeJaExisteColuna("PESSOA_FUNC", "pfuObservacao1") Then
             sTask = "Alterando PESSOA_FUNC"
-            xSql = "ALTER TABLE PESSOA_FUNC" & sInclui & sAbrePar
+            xSql = "ALTER TABLE PESSOA_FUNC" & sInc & sAP
             xSql = xSql & "pfuObservacao1 " & fTpDado(10, 255, False, 4)
-            xSql = xSql & sFechaPar
+            xSql = xSql & sFP
             xSql = xSql
             Stack.Push(12)
             GoTo AtualizaBase
@@ -176,9 +176,9 @@ L11:
         End If
         If Not fSeJaExisteColuna("PESSOA_FUNC", "pfuObservacao2") Then
             sTask = "Alterando PESSOA_FUNC"
-            xSql = "ALTER TABLE PESSOA_FUNC" & sInclui & sAbrePar
+            xSql = "ALTER TABLE PESSOA_FUNC" & sInc & sAP
             xSql = xSql & "pfuObservacao2 " & fTpDado(10, 255, False, 4)
-            xSql = xSql & sFechaPar
+            xSql = xSql & sFP
             xSql = xSql
             Stack.Push(13)
             GoTo AtualizaBase
@@ -186,9 +186,9 @@ L12:
         End If
         If Not fSeJaExisteColuna("PESSOA_FUNC", "pfuObservacao3") Then
             sTask = "Alterando PESSOA_FUNC"
-            xSql = "ALTER TABLE PESSOA_FUNC" & sInclui & sAbrePar
+            xSql = "ALTER TABLE PESSOA_FUNC" & sInc & sAP
             xSql = xSql & "pfuObservacao3 " & fTpDado(10, 255, False, 4)
-            xSql = xSql & sFechaPar
+            xSql = xSql & sFP
             xSql = xSql
             Stack.Push(14)
             GoTo AtualizaBase

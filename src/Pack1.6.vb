@@ -24,10 +24,10 @@ Partial Module Pack1
     Dim iPasso     As Int16
     Dim dPassoProg As Double
     
-    Dim sInclui As String: sInclui = ""
-    Dim sAltera As String: sAltera = ""
-    Dim sAbrePar As String: sAbrePar = ""
-    Dim sFechaPar As String: sFechaPar = ""
+    Dim sInc As String: sInc = ""
+    Dim sAlt As String: sAlt = ""
+    Dim sAP As String: sAP = ""
+    Dim sFP As String: sFP = ""
     
     With oProg
       .CR_iAtivaGlobal = False
@@ -56,9 +56,9 @@ Partial Module Pack1
       End If
     End If
     
-    ' sAltera, sInclui, sAbrePar and sFechaPar are filled here. Missing columns use sInclui with fTpDado
-    ' mode 4. Existing columns use sAltera with mode 2.
-    Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
+    ' sAlt, sInc, sAP and sFP are filled here. Missing columns use sInc with fTpDado
+    ' mode 4. Existing columns use sAlt with mode 2.
+    Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
     
     If Not fSeJaExisteTabela("LOTE_INFO_ADM") Then
       sProcesso = "Criando LOTE_INFO_ADM"
@@ -138,9 +138,9 @@ Partial Module Pack1
     ' 2) is reapplied each time the pack runs.
     If fSeJaExisteColuna("LOTE_INFO_ADM", "liaDenomLote") Then
       sProcesso = "Alterando LOTE_INFO_ADM"
-      sSQL = "ALTER TABLE LOTE_INFO_ADM" & sAltera & sAbrePar
+      sSQL = "ALTER TABLE LOTE_INFO_ADM" & sAlt & sAP
       sSQL = sSQL & "liaDenomLote " & fTpDado(10, 70, False, 2)
-      sSQL = sSQL & sFechaPar
+      sSQL = sSQL & sFP
       oStack.Push(2)
       GoTo AtualizaPostgreSQL
     End If
@@ -149,9 +149,9 @@ CodTipoBenef:
 
     If Not fSeJaExisteColuna("LOTE_INFO_ADM", "liaTipoBeneficiario") Then
       sProcesso = "Alterando LOTE_INFO_ADM"
-      sSQL = "ALTER TABLE LOTE_INFO_ADM" & sInclui & sAbrePar
+      sSQL = "ALTER TABLE LOTE_INFO_ADM" & sInc & sAP
       sSQL = sSQL & "liaTipoBeneficiario " & fTpDado(10, 2, False, 4)
-      sSQL = sSQL & sFechaPar
+      sSQL = sSQL & sFP
       oStack.Push(3)
       GoTo AtualizaPostgreSQL
     End If
@@ -160,9 +160,9 @@ CodDtTermProrrog:
 
     If Not fSeJaExisteColuna("LOTE_INFO_ADM", "liaDtTermProrrogContr") Then
       sProcesso = "Alterando LOTE_INFO_ADM"
-      sSQL = "ALTER TABLE LOTE_INFO_ADM" & sInclui & sAbrePar
+      sSQL = "ALTER TABLE LOTE_INFO_ADM" & sInc & sAP
       sSQL = sSQL & "liaDtTermProrrogContr " & fTpDado(8, 0, False, 4)
-      sSQL = sSQL & sFechaPar
+      sSQL = sSQL & sFP
       oStack.Push(4)
       GoTo AtualizaPostgreSQL
     End If
@@ -171,9 +171,9 @@ CodCodTime:
 
     If Not fSeJaExisteColuna("LOTE_INFO_ADM", "liaCodTime") Then
       sProcesso = "Alterando LOTE_INFO_ADM"
-      sSQL = "ALTER TABLE LOTE_INFO_ADM" & sInclui & sAbrePar
+      sSQL = "ALTER TABLE LOTE_INFO_ADM" & sInc & sAP
       sSQL = sSQL & "liaCodTime " & fTpDado(10, 17, False, 4)
-      sSQL = sSQL & sFechaPar
+      sSQL = sSQL & sFP
       oStack.Push(5)
       GoTo AtualizaPostgreSQL
     End If
@@ -236,9 +236,9 @@ CodCampoUsuario:
     ' This step is reached only when CAMPO_USUARIO_ADM already existed. It reapplies the cuaString
     ' definition on every run.
     sProcesso = "Alterando CAMPO_USUARIO_ADM"
-    sSQL = "ALTER TABLE CAMPO_USUARIO_ADM" & sAltera & sAbrePar
+    sSQL = "ALTER TABLE CAMPO_USUARIO_ADM" & sAlt & sAP
     sSQL = sSQL & "cuaString " & fTpDado(10, 250, False, 2)
-    sSQL = sSQL & sFechaPar
+    sSQL = sSQL & sFP
     
     oStack.Push(8)
     GoTo AtualizaPostgreSQL
@@ -389,10 +389,10 @@ AtualizaPostgreSQL:
     Dim iPasso     As Int16
     Dim dPassoProg As Double
     
-    Dim sInclui As String: sInclui = ""
-    Dim sAltera As String: sAltera = ""
-    Dim sAbrePar As String: sAbrePar = ""
-    Dim sFechaPar As String: sFechaPar = ""
+    Dim sInc As String: sInc = ""
+    Dim sAlt As String: sAlt = ""
+    Dim sAP As String: sAP = ""
+    Dim sFP As String: sFP = ""
     
     With oProg
       .CR_iAtivaGlobal = False
@@ -417,7 +417,7 @@ AtualizaPostgreSQL:
       End If
     End If
     
-    Call InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
+    Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
     
     If Not fSeJaExisteTabela("DOCUMENTO_GRUPO") Then
       sProcesso = "Criando DOCUMENTO_GRUPO"

@@ -27,10 +27,10 @@ Public Function fSvcPack511() As String
     Dim MsgErro As String = ""
     Dim Passo As Short
     Dim PercPasso As Double
-    Dim strInclui As String = ""
-    Dim strAltera As String = ""
-    Dim strAbrePar As String = ""
-    Dim strFechaPar As String = ""
+    Dim strInc As String = ""
+    Dim strAlt As String = ""
+    Dim strAP As String = ""
+    Dim strFP As String = ""
     
     With oProg
         .CR_iAtivaGlobal = CR_iNao
@@ -60,7 +60,7 @@ Public Function fSvcPack511() As String
     End If
     
     'inicializando variaveis
-    InicializaVariaveis(strAltera, strInclui, strAbrePar, strFechaPar)
+    InicializaVariaveis(strAlt, strInc, strAP, strFP)
     
         
     '-----
@@ -126,11 +126,11 @@ Tiporn:
     '-----
     If Not fSeJaExisteColuna("TRN_CURSO", "crsFormaTreinamento") Then
         Processo = "Alterando TRN_CURSO"
-        Sql = "ALTER TABLE TRN_CURSO" & strInclui & strAbrePar
+        Sql = "ALTER TABLE TRN_CURSO" & strInc & strAP
         Sql = Sql & "crsFormaTreinamento " & fTpDado(10, 10, CR_iNao, 3)
         Sql = Sql & "crsMetodoTreinamento " & fTpDado(10, 10, CR_iNao, 3)
         Sql = Sql & "crsTipoTreinamento " & fTpDado(10, 10, CR_iNao, 4)
-        Sql = Sql & strFechaPar
+        Sql = Sql & strFP
         
         Pilha.Push(4)
         GoTo ExecutarInstrucao
@@ -140,9 +140,9 @@ TrnCrs:
     '-----
     If fSeJaExisteColuna("TRN_INSTRUTOR", "itrEndEMail") Then
         Processo = "Alterando TRN_INSTRUTOR"
-        Sql = "ALTER TABLE TRN_INSTRUTOR" & strAltera & strAbrePar
+        Sql = "ALTER TABLE TRN_INSTRUTOR" & strAlt & strAP
         Sql = Sql & "itrEndEMail " & fTpDado(10, 100, CR_iNao, 2)
-        Sql = Sql & strFechaPar
+        Sql = Sql & strFP
         
         Pilha.Push(5)
         GoTo ExecutarInstrucao
@@ -152,9 +152,9 @@ TrnInstr:
     '-----
     If fSeJaExisteColuna("TRN_INSTRUTOR", "itrEndInternet") Then
         Processo = "Alterando TRN_INSTRUTOR"
-        Sql = "ALTER TABLE TRN_INSTRUTOR" & strAltera & strAbrePar
+        Sql = "ALTER TABLE TRN_INSTRUTOR" & strAlt & strAP
         Sql = Sql & "itrEndInternet " & fTpDado(10, 100, CR_iNao, 2)
-        Sql = Sql & strFechaPar
+        Sql = Sql & strFP
         
         Pilha.Push(6)
         GoTo ExecutarInstrucao
@@ -164,9 +164,9 @@ TrnInstr1:
     '-----
     If Not fSeJaExisteColuna("RES_PROC_SELETIVO", "pslTotalVagas") Then
         Processo = "Alterando RES_PROC_SELETIVO"
-        Sql = "ALTER TABLE RES_PROC_SELETIVO" & strInclui & strAbrePar
+        Sql = "ALTER TABLE RES_PROC_SELETIVO" & strInc & strAP
         Sql = Sql & "pslTotalVagas " & fTpDado(CR_cNumeroIN, 0, CR_iNao, 4)
-        Sql = Sql & strFechaPar
+        Sql = Sql & strFP
         Sql = Sql
         Pilha.Push(7)
         GoTo ExecutarInstrucao
@@ -176,9 +176,9 @@ ResProSel:
     '-----
     If Not fSeJaExisteColuna("PESSOA_CANDIDATO", "pcaNotaConcurso") Then
         Processo = "Alterando PESSOA_CANDIDATO"
-        Sql = "ALTER TABLE PESSOA_CANDIDATO" & strInclui & strAbrePar
+        Sql = "ALTER TABLE PESSOA_CANDIDATO" & strInc & strAP
         Sql = Sql & "pcaNotaConcurso " & fTpDado(CR_cNumeroFL, 0, CR_iNao, 4)
-        Sql = Sql & strFechaPar
+        Sql = Sql & strFP
         Sql = Sql
         Pilha.Push(8)
         GoTo ExecutarInstrucao
@@ -263,10 +263,10 @@ Public Function fSvcPack512() As String
     Dim MsgErro As String = ""
     Dim Passo As Short
     Dim PercPasso As Double
-    Dim strInclui As String = ""
-    Dim strAltera As String = ""
-    Dim strAbrePar As String = ""
-    Dim strFechaPar As String = ""
+    Dim strInc As String = ""
+    Dim strAlt As String = ""
+    Dim strAP As String = ""
+    Dim strFP As String = ""
     
     With oProg
         .CR_iAtivaGlobal = CR_iNao
@@ -293,7 +293,7 @@ Public Function fSvcPack512() As String
     End If
     
     'inicializando variaveis
-    InicializaVariaveis(strAltera, strInclui, strAbrePar, strFechaPar)
+    InicializaVariaveis(strAlt, strInc, strAP, strFP)
     
     ' This is the only step in this update; Case 1 below goes straight to Setar_versao.
     If Not fSeJaExisteTabela("CES_LOTACAO_LOCAL") Then
@@ -376,10 +376,10 @@ Public Function fSvcPack513() As String
     Dim MsgErro As String = ""
     Dim Passo As Short
     Dim PercPasso As Double
-    Dim strInclui As String = ""
-    Dim strAltera As String = ""
-    Dim strAbrePar As String = ""
-    Dim strFechaPar As String = ""
+    Dim strInc As String = ""
+    Dim strAlt As String = ""
+    Dim strAP As String = ""
+    Dim strFP As String = ""
     
     With oProg
         .CR_iAtivaGlobal = CR_iNao
@@ -406,7 +406,7 @@ Public Function fSvcPack513() As String
     End If
     
     'inicializando variaveis
-    InicializaVariaveis(strAltera, strInclui, strAbrePar, strFechaPar)
+    InicializaVariaveis(strAlt, strInc, strAP, strFP)
     
     '------------------------------------------------------------------------------------
     '--alteração em lotação
@@ -497,9 +497,9 @@ fazerconv:
 equalotac:
     If Not fSeJaExisteColuna("LOTACAO", "lotVincProjeto") Then
         Processo = "Alterando LOTACAO"
-        Sql = "ALTER TABLE LOTACAO" & strInclui & strAbrePar
+        Sql = "ALTER TABLE LOTACAO" & strInc & strAP
         Sql = Sql & "lotVincProjeto " & fTpDado(CR_cNumeroIN, 0, CR_iNao, 4)
-        Sql = Sql & strFechaPar
+        Sql = Sql & strFP
         
         Pilha.Push(5)
         GoTo ExecutarInstrucao

@@ -17,10 +17,10 @@ Partial Module Pack1
         'Variaveis genericas para atualizaçao de QUALQUER tabela.
         Dim lContador As Int16
         Dim lProgresso As Double
-        Dim sFechaPar As String = ""
-        Dim sInclui As String = ""
-        Dim sAltera As String = ""
-        Dim sAbrePar As String = ""
+        Dim sFP As String = ""
+        Dim sInc As String = ""
+        Dim sAlt As String = ""
+        Dim sAP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -50,9 +50,9 @@ Partial Module Pack1
             End If
         End If
 
-        ' This must run before any ALTER text is built, because each ALTER concatenates sInclui,
-        ' sAbrePar and sFechaPar.
-        InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
+        ' This must run before any ALTER text is built, because each ALTER concatenates sInc,
+        ' sAP and sFP.
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         'ALTERACOES TABELA DEPENDENTE
 
@@ -62,14 +62,14 @@ Partial Module Pack1
             ' skipped, so all columns in one statement count as applied together. This guard is
             ' what lets the update be rerun.
             sTitulo = "Alterando DEPENDENTE"
-            lsSql = "ALTER TABLE DEPENDENTE" & sInclui & sAbrePar
+            lsSql = "ALTER TABLE DEPENDENTE" & sInc & sAP
             ' In every ALTER here the final column passes 4 as the last argument and the others
             ' pass 3. Keep that pattern when adding or reordering columns.
             lsSql = lsSql & "depDINumero " & fTpDado(10, 20, False, 3)
             lsSql = lsSql & "depDIDtEmissao " & fTpDado(8, 0, False, 3)
             lsSql = lsSql & "depDIOrgaoEmissor " & fTpDado(10, 10, False, 3)
             lsSql = lsSql & "depDIEstado " & fTpDado(10, 2, False, 4)
-            lsSql = lsSql & sFechaPar
+            lsSql = lsSql & sFP
 
             lPilha.Push(1)
 
@@ -149,10 +149,10 @@ Atualiza:
         'Variaveis genericas para atualizaçao de QUALQUER tabela.
         Dim lContador As Int16
         Dim lProgresso As Double
-        Dim sFechaPar As String = ""
-        Dim sInclui As String = ""
-        Dim sAltera As String = ""
-        Dim sAbrePar As String = ""
+        Dim sFP As String = ""
+        Dim sInc As String = ""
+        Dim sAlt As String = ""
+        Dim sAP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -179,7 +179,7 @@ Atualiza:
             End If
         End If
 
-        InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         'TRABALHANDO BASE PARA ACRECENTAR TABELA
 
@@ -293,10 +293,10 @@ Atualiza:
         'Variaveis genericas para atualizaçao de QUALQUER tabela.
         Dim lContador As Int16
         Dim lProgresso As Double
-        Dim sFechaPar As String = ""
-        Dim sInclui As String = ""
-        Dim sAltera As String = ""
-        Dim sAbrePar As String = ""
+        Dim sFP As String = ""
+        Dim sInc As String = ""
+        Dim sAlt As String = ""
+        Dim sAP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -323,17 +323,17 @@ Atualiza:
             End If
         End If
 
-        InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         If Not fSeJaExisteColuna("TRN_CURSO", "crsObservacao1") Then
 
             sTitulo = "Alterando TRN_CURSO"
-            lsSql = "ALTER TABLE TRN_CURSO" & sInclui & sAbrePar
+            lsSql = "ALTER TABLE TRN_CURSO" & sInc & sAP
             lsSql = lsSql & "crsObservacao1 " & fTpDado(10, 250, False, 3)
             lsSql = lsSql & "crsObservacao2 " & fTpDado(10, 250, False, 3)
             lsSql = lsSql & "crsObservacao3 " & fTpDado(10, 250, False, 3)
             lsSql = lsSql & "crsObservacao4 " & fTpDado(10, 250, False, 4)
-            lsSql = lsSql & sFechaPar
+            lsSql = lsSql & sFP
 
             lPilha.Push(1)
 
@@ -399,10 +399,10 @@ Atualiza:
         'Variaveis genericas para atualizaçao de QUALQUER tabela.
         Dim lContador As Int16
         Dim lProgresso As Double
-        Dim sFechaPar As String = ""
-        Dim sInclui As String = ""
-        Dim sAltera As String = ""
-        Dim sAbrePar As String = ""
+        Dim sFP As String = ""
+        Dim sInc As String = ""
+        Dim sAlt As String = ""
+        Dim sAP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -429,14 +429,14 @@ Atualiza:
             End If
         End If
 
-        InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         'adicionar coluna nas tabela TERMO_RESC_HEADER
         If Not fSeJaExisteColuna("TERMO_RESC_HEADER", "trhPensaoAlimFGTS") Then
             sTitulo = "Alterando TERMO_RESC_HEADER"
-            lsSql = "ALTER TABLE TERMO_RESC_HEADER" & sInclui & sAbrePar
+            lsSql = "ALTER TABLE TERMO_RESC_HEADER" & sInc & sAP
             lsSql = lsSql & "trhPensaoAlimFGTS " & fTpDado(7, 0, False, 4)
-            lsSql = lsSql & sFechaPar
+            lsSql = lsSql & sFP
             ' Each following step repeats the same pattern: check one column or table, build the
             ' statement, push its own label number and jump.
             lPilha.Push(1)
@@ -445,18 +445,18 @@ Atualiza:
 AtualReg1:
         If Not fSeJaExisteColuna("SINDICATO", "sinCodigoSindical") Then
             sTitulo = "Alterando SINDICATO"
-            lsSql = "ALTER TABLE SINDICATO" & sInclui & sAbrePar
+            lsSql = "ALTER TABLE SINDICATO" & sInc & sAP
             lsSql = lsSql & "sinCodigoSindical " & fTpDado(10, 20, False, 4)
-            lsSql = lsSql & sFechaPar
+            lsSql = lsSql & sFP
             lPilha.Push(2)
             GoTo Atualiza
         End If
 AtualReg2:
         If Not fSeJaExisteColuna("TIPCONTR", "cadCodTipoContrTRCT") Then
             sTitulo = "Alterando TIPCONTR"
-            lsSql = "ALTER TABLE TIPCONTR" & sInclui & sAbrePar
+            lsSql = "ALTER TABLE TIPCONTR" & sInc & sAP
             lsSql = lsSql & "cadCodTipoContrTRCT " & fTpDado(10, 2, False, 4)
-            lsSql = lsSql & sFechaPar
+            lsSql = lsSql & sFP
             lPilha.Push(3)
             GoTo Atualiza
         End If
@@ -482,14 +482,14 @@ AtualReg4:
 
         If Not fSeJaExisteColuna("TERMO_RESC_DETALHE", "trdCodRubrica3") Then
             sTitulo = "Alterando TERMO_RESC_DETALHE"
-            lsSql = "ALTER TABLE TERMO_RESC_DETALHE" & sInclui & sAbrePar
+            lsSql = "ALTER TABLE TERMO_RESC_DETALHE" & sInc & sAP
             lsSql = lsSql & "trdCodRubrica3 " & fTpDado(3, 0, False, 3)
             lsSql = lsSql & "trdReferencia3 " & fTpDado(7, 0, False, 3)
             lsSql = lsSql & "trdValor3 " & fTpDado(7, 0, False, 3)
             lsSql = lsSql & "trdDenRubrica1 " & fTpDado(10, 70, False, 3)
             lsSql = lsSql & "trdDenRubrica2 " & fTpDado(10, 70, False, 3)
             lsSql = lsSql & "trdDenRubrica3 " & fTpDado(10, 70, False, 4)
-            lsSql = lsSql & sFechaPar
+            lsSql = lsSql & sFP
             lPilha.Push(5)
             GoTo Atualiza
         End If
@@ -523,10 +523,10 @@ AtualReg6:
 
         If Not fSeJaExisteColuna("PESSOA_FUNC", "pffSiglaPessoa") Then
             sTitulo = "Alterando PESSOA_FUNC"
-            lsSql = "ALTER TABLE PESSOA_FUNC" & sInclui & sAbrePar
+            lsSql = "ALTER TABLE PESSOA_FUNC" & sInc & sAP
             lsSql = lsSql & "pffSiglaPessoa " & fTpDado(10, 10, False, 3)
             lsSql = lsSql & "pffIdTimeSheet " & fTpDado(4, 0, False, 4)
-            lsSql = lsSql & sFechaPar
+            lsSql = lsSql & sFP
             lPilha.Push(7)
             GoTo Atualiza
         End If
@@ -534,9 +534,9 @@ AtualReg7:
 
         If Not fSeJaExisteColuna("RGL_GRUPO_HORARIO", "CHTimeSheet") Then
             sTitulo = "Alterando RGL_GRUPO_HORARIO"
-            lsSql = "ALTER TABLE RGL_GRUPO_HORARIO" & sInclui & sAbrePar
+            lsSql = "ALTER TABLE RGL_GRUPO_HORARIO" & sInc & sAP
             lsSql = lsSql & "CHTimeSheet " & fTpDado(7, 0, False, 4)
-            lsSql = lsSql & sFechaPar
+            lsSql = lsSql & sFP
             lPilha.Push(8)
             GoTo Atualiza
         End If

@@ -12,7 +12,7 @@ Partial Module Pack1
         Dim lSql As String = "", lTPos0 As Short, lTPos1 As Short
         Dim lProcesso As String = "", lNomeTabela As String = "", lMsgErro As String = ""
         Dim lContador As Short, lVlrTotal As Double
-        Dim lAltera As String = "", lInclui As String = "", lAbrePar As String = "", lFechaPar As String = ""
+        Dim lAlt As String = "", lInc As String = "", lAP As String = "", lFP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -36,22 +36,22 @@ Partial Module Pack1
         End If
 
         'inicializa variaveis
-        InicializaVariaveis(lAltera, lInclui, lAbrePar, lFechaPar)
+        InicializaVariaveis(lAlt, lInc, lAP, lFP)
 
         If (Not fSeJaExisteColuna("TRN_EVENTO", "eveDuracaoEvento")) Then
             lProcesso = "Alterando TRN_EVENTO"
-            lSql = "ALTER TABLE TRN_EVENTO" & lInclui & lAbrePar
+            lSql = "ALTER TABLE TRN_EVENTO" & lInc & lAP
             lSql = lSql & "eveDuracaoEvento " & fTpDado(10, 4, False, 4)
-            lSql = lSql & lFechaPar
+            lSql = lSql & lFP
             ' PilhaDestino works as a return address. Each step pushes an id and jumps to
             ' AtualizaBanco, which pops the id to choose the next step. Both ids here lead to
             ' Final, so the branch only decides which SQL runs.
             PilhaDestino.Push(1)
         Else
             lProcesso = "Alterando TRN_EVENTO"
-            lSql = "ALTER TABLE TRN_EVENTO" & lAltera & lAbrePar
+            lSql = "ALTER TABLE TRN_EVENTO" & lAlt & lAP
             lSql = lSql & "eveDuracaoEvento " & fTpDado(10, 5, False, 2)
-            lSql = lSql & lFechaPar
+            lSql = lSql & lFP
             PilhaDestino.Push(2)
         End If
         GoTo AtualizaBanco
@@ -128,7 +128,7 @@ AtualizaBanco:
         Dim lSql As String = "", lTPos0 As Short, lTPos1 As Short
         Dim lProcesso As String = "", lNomeTabela As String = "", lMsgErro As String = ""
         Dim lContador As Short, lVlrTotal As Double
-        Dim lAltera As String = "", lInclui As String = "", lAbrePar As String = "", lFechaPar As String = ""
+        Dim lAlt As String = "", lInc As String = "", lAP As String = "", lFP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -152,7 +152,7 @@ AtualizaBanco:
         End If
 
         'inicializa variaveis
-        InicializaVariaveis(lAltera, lInclui, lAbrePar, lFechaPar)
+        InicializaVariaveis(lAlt, lInc, lAP, lFP)
 
         ' The CodEmpresa column check stands in for a table existence test. If the column is
         ' present, the CREATE is skipped and control falls through to CriaGrupoVinc.
@@ -256,7 +256,7 @@ AtualizaBanco:
         Dim lSql As String = "", lTPos0 As Short, lTPos1 As Short
         Dim lProcesso As String = "", lNomeTabela As String = "", lMsgErro As String = ""
         Dim lContador As Short, lVlrTotal As Double
-        Dim lAltera As String = "", lInclui As String = "", lAbrePar As String = "", lFechaPar As String = ""
+        Dim lAlt As String = "", lInc As String = "", lAP As String = "", lFP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -280,15 +280,15 @@ AtualizaBanco:
         End If
 
         'inicializa variaveis
-        InicializaVariaveis(lAltera, lInclui, lAbrePar, lFechaPar)
+        InicializaVariaveis(lAlt, lInc, lAP, lFP)
 
         ' The column is altered only when it already exists. Otherwise nothing runs and the
         ' function still returns an empty string.
         If (fSeJaExisteColuna("REM_CONTROLE_CALCULO", "SelCodLotacao")) Then
             lProcesso = "Alterando REM_CONTROLE_CALCULO"
-            lSql = "ALTER TABLE REM_CONTROLE_CALCULO" & lAltera & lAbrePar
+            lSql = "ALTER TABLE REM_CONTROLE_CALCULO" & lAlt & lAP
             lSql = lSql & "SelCodLotacao " & fTpDado(10, 50, False, 2)
-            lSql = lSql & lFechaPar
+            lSql = lSql & lFP
 
             PilhaDestino.Push(1)
         Else
@@ -350,7 +350,7 @@ AtualizaBanco:
         Dim lSql As String = "", lTPos0 As Short, lTPos1 As Short
         Dim lProcesso As String = "", lNomeTabela As String = "", lMsgErro As String = ""
         Dim lContador As Short, lVlrTotal As Double
-        Dim lAltera As String = "", lInclui As String = "", lAbrePar As String = "", lFechaPar As String = ""
+        Dim lAlt As String = "", lInc As String = "", lAP As String = "", lFP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -374,13 +374,13 @@ AtualizaBanco:
         End If
 
         'inicializa variaveis
-        InicializaVariaveis(lAltera, lInclui, lAbrePar, lFechaPar)
+        InicializaVariaveis(lAlt, lInc, lAP, lFP)
 
         ' Both ALTER statements run on every call, with no existence check first.
         lProcesso = "Alterando RAIS"
-        lSql = "ALTER TABLE RAIS" & lAltera & lAbrePar
+        lSql = "ALTER TABLE RAIS" & lAlt & lAP
         lSql = lSql & "raiNome " & fTpDado(10, 52, False, 2)
-        lSql = lSql & lFechaPar
+        lSql = lSql & lFP
         PilhaDestino.Push(1)
         GoTo AtualizaBanco
 
@@ -388,9 +388,9 @@ AtualizaBanco:
 ' user.
 AlteraTpAdm:
         lProcesso = "Alterando RAIS"
-        lSql = "ALTER TABLE RAIS" & lAltera & lAbrePar
+        lSql = "ALTER TABLE RAIS" & lAlt & lAP
         lSql = lSql & "raiTpAdm " & fTpDado(10, 2, False, 2)
-        lSql = lSql & lFechaPar
+        lSql = lSql & lFP
         PilhaDestino.Push(2)
 
         GoTo AtualizaBanco
@@ -451,7 +451,7 @@ AtualizaBanco:
         Dim lSql As String = "", lTPos0 As Short, lTPos1 As Short
         Dim lProcesso As String = "", lNomeTabela As String = "", lMsgErro As String = ""
         Dim lContador As Short, lVlrTotal As Double
-        Dim lAltera As String = "", lInclui As String = "", lAbrePar As String = "", lFechaPar As String = ""
+        Dim lAlt As String = "", lInc As String = "", lAP As String = "", lFP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -476,7 +476,7 @@ AtualizaBanco:
         End If
 
         'inicializa variaveis
-        InicializaVariaveis(lAltera, lInclui, lAbrePar, lFechaPar)
+        InicializaVariaveis(lAlt, lInc, lAP, lFP)
 
         ' The table is dropped whenever it exists and is then created again below, so its rows are
         ' lost on every run.

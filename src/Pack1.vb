@@ -69,10 +69,10 @@ Partial Module Pack1
         Dim Cont As Short
         Dim Perc As Double
 
-        Dim sInclui As String
-        Dim sAbrePar As String
-        Dim sAltera As String
-        Dim sFechaPar As String
+        Dim sInc As String
+        Dim sAP As String
+        Dim sAlt As String
+        Dim sFP As String
 
         On Error GoTo TrataErro
 
@@ -101,7 +101,7 @@ Partial Module Pack1
             End If
         End If
 
-        InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         ' Each table is created only if it is absent, so rerunning the update skips finished
         ' tables. An existing table is never altered to match these definitions.
@@ -336,10 +336,10 @@ TrataErro:
         Dim Cont As Short
         Dim Perc As Double
 
-        Dim sInclui As String
-        Dim sAbrePar As String
-        Dim sAltera As String
-        Dim sFechaPar As String
+        Dim sInc As String
+        Dim sAP As String
+        Dim sAlt As String
+        Dim sFP As String
 
         On Error GoTo TrataErro
 
@@ -366,19 +366,19 @@ TrataErro:
             End If
         End If
 
-        InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         ' Checking for the column first lets the update run again without trying to add DiaVencto
         ' twice.
         If Not fSeJaExisteColuna("CST_RUBRICAS_SIECON", "DiaVencto") Then
             sProcesso = "Alterando CST_RUBRICAS_SIECON"
-            ' sInclui, sAbrePar and sFechaPar come from InicializaVariaveis and frame the added
+            ' sInc, sAP and sFP come from InicializaVariaveis and frame the added
             ' column. This is why InicializaVariaveis must run before this statement is built.
-            Sql = "ALTER TABLE CST_RUBRICAS_SIECON" & sInclui & sAbrePar
+            Sql = "ALTER TABLE CST_RUBRICAS_SIECON" & sInc & sAP
             ' Unlike the CREATE statements, which pass 0, this column is passed
             ' TpObrigatoriedade.Complemento as its last fTpDado argument.
             Sql = Sql & "DiaVencto " & fTpDado(10, 2, False, TpObrigatoriedade.Complemento)
-            Sql = Sql & sFechaPar
+            Sql = Sql & sFP
             Executa(Sql, sTabAux, Cont, sProcesso, Perc, 1)
         End If
 

@@ -710,17 +710,17 @@ RetornaGoSub:
             End If
         End If
         
-        Dim mInclui As String
-        Dim mAltera As String
-        Dim mAbrePar As String
-        Dim mFechaPar As String
+        Dim mInc As String
+        Dim mAlt As String
+        Dim mAP As String
+        Dim mFP As String
         
-        mInclui = ""
-        mAltera = ""
-        mAbrePar = ""
-        mFechaPar = ""
+        mInc = ""
+        mAlt = ""
+        mAP = ""
+        mFP = ""
         
-        Call InicializaVariaveis(mAltera, mInclui, mAbrePar, mFechaPar)
+        Call InicializaVariaveis(mAlt, mInc, mAP, mFP)
                 
         ' An existing table is left as is, and execution falls through to AtuVer.
         If Not fSeJaExisteTabela("CPA_SALVA_FILTROS") Then

@@ -22,10 +22,10 @@ Partial Module Pack2
         Dim iAux1 As Short
         Dim iAux2 As Short
         Dim sMSGSysErr As String = ""
-        Dim sInclui As String = ""
-        Dim sAltera As String = ""
-        Dim sAbrePar As String = ""
-        Dim sFechaPar As String = ""
+        Dim sInc As String = ""
+        Dim sAlt As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
 
         With oProg
@@ -55,7 +55,7 @@ Partial Module Pack2
             End If
         End If
 
-        CRRotinas.InicializaVariaveis(sAltera, sInclui, sAbrePar, sFechaPar)
+        CRRotinas.InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
 
         ' The drop runs only when DIRF exists, so a database without it goes straight to the

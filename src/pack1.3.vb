@@ -23,10 +23,10 @@ Partial Module Pack1
 		Dim p As Short
 		Dim q As Short
 		Dim lMsgErro As String = ""
-		Dim lInclui As String = ""
-		Dim lAltera As String = ""
-		Dim lAbrePar As String = ""
-		Dim lFechaPar As String = ""
+		Dim lInc As String = ""
+		Dim lAlt As String = ""
+		Dim lAP As String = ""
+		Dim lFP As String = ""
 		
 		CRRotinas.oProg.CR_iAtivaGlobal = False 
 		CRRotinas.oProg.CR_iPermiteInterromper = False
@@ -56,14 +56,14 @@ Partial Module Pack1
 			End If
 		End If
 		
-		Call InicializaVariaveis(lAltera, lInclui, lAbrePar, lFechaPar)
+		Call InicializaVariaveis(lAlt, lInc, lAP, lFP)
 		
 		'REM_CONTROLE_CALCULO
 		If fSeJaExisteColuna("REM_CONTROLE_CALCULO", "SelCodLotacao") Then
 			lNomeProcesso = "Alterando REM_CONTROLE_CALCULO"
-			lSQL = "ALTER TABLE REM_CONTROLE_CALCULO" & lAltera & lAbrePar
+			lSQL = "ALTER TABLE REM_CONTROLE_CALCULO" & lAlt & lAP
 			lSQL = lSQL & "SelCodLotacao " & fTpDado(10, 50, False, 2)
-			lSQL = lSQL & lFechaPar
+			lSQL = lSQL & lFP
 			' Each step pushes the number of its return label and jumps to ExecutaProcesso. The
 			' Select Case at the end pops that number and jumps back to the check that follows.
 			lPilha.Push(1)
@@ -135,9 +135,9 @@ Retorno3:
 Retorno4:
 		If Not fSeJaExisteColuna("CES_CARGO", "IdCotaMenorAprendiz") Then
 			lNomeProcesso = "Alterando CES_CARGO"
-			lSQL = "ALTER TABLE CES_CARGO" & lInclui & lAbrePar
+			lSQL = "ALTER TABLE CES_CARGO" & lInc & lAP
 			lSQL = lSQL & "IdCotaMenorAprendiz " & fTpDado(3, 0, False, 4)
-			lSQL = lSQL & lFechaPar
+			lSQL = lSQL & lFP
 			lPilha.Push(5)
 			GoTo ExecutaProcesso
 		End If
@@ -145,9 +145,9 @@ Retorno4:
 Retorno5:
 		If Not fSeJaExisteColuna("CES_CARGO", "IdCargo1") Then
 			lNomeProcesso = "Alterando CES_CARGO"
-			lSQL = "ALTER TABLE CES_CARGO" & lInclui & lAbrePar
+			lSQL = "ALTER TABLE CES_CARGO" & lInc & lAP
 			lSQL = lSQL & "IdCargo1 " & fTpDado(3, 0, False, 4)
-			lSQL = lSQL & lFechaPar
+			lSQL = lSQL & lFP
 			lPilha.Push(6)
 			GoTo ExecutaProcesso
 		End If
@@ -155,9 +155,9 @@ Retorno5:
 Retorno6:
 		If Not fSeJaExisteColuna("CES_CARGO", "IdCargo2") Then
 			lNomeProcesso = "Alterando CES_CARGO"
-			lSQL = "ALTER TABLE CES_CARGO" & lInclui & lAbrePar
+			lSQL = "ALTER TABLE CES_CARGO" & lInc & lAP
 			lSQL = lSQL & "IdCargo2 " & fTpDado(3, 0, False, 4)
-			lSQL = lSQL & lFechaPar
+			lSQL = lSQL & lFP
 			lPilha.Push(7)
 			GoTo ExecutaProcesso
 		End If
