@@ -23,7 +23,7 @@ Partial Module Pack1
 
         ' Holds return codes for the shared AtualizaBanco block. Push a code and jump there; the
         ' block pops the code and jumps back to the matching VoltaN label.
-        Dim wPilha As New Stack(Of Integer)
+        Dim wPilhaRetorno As New Stack(Of Integer)
         Dim sSql As String = ""
 
         Dim i1 As Short
@@ -89,7 +89,7 @@ Partial Module Pack1
             sSql = sSql & wFP
 
             ' Each pushed code needs a matching Case in the Select at the end of AtualizaBanco.
-            wPilha.Push(1)
+            wPilhaRetorno.Push(1)
             GoTo AtualizaBanco
 Volta1:
 
@@ -151,7 +151,7 @@ AtualizaBanco:
 
         VB6Methods.DoEvents6()
 
-        If wPilha.Count = 0 Then
+        If wPilhaRetorno.Count = 0 Then
             ' Arriving here with no pending code means the block was entered without a push. Error
             ' 3 sends that case to Erro instead of falling through.
             Err.Raise(3)
@@ -159,7 +159,7 @@ AtualizaBanco:
 
         ' A code with no matching Case falls to the Exit Function below, which leaves without
         ' passing through INFO.
-        Select Case (wPilha.Pop())
+        Select Case (wPilhaRetorno.Pop())
 
             Case 1
                 GoTo Volta1
@@ -180,7 +180,7 @@ AtualizaBanco:
         ' Same return rule as fSvcPack668.
         On Error GoTo Erro
 
-        Dim wPilha As New Stack(Of Integer)
+        Dim wPilhaRetorno As New Stack(Of Integer)
         Dim sSql As String = ""
 
         Dim i1 As Short
@@ -252,7 +252,7 @@ AtualizaBanco:
                 sSql = sSql & ")"
             End If
 
-            wPilha.Push(1)
+            wPilhaRetorno.Push(1)
             GoTo AtualizaBanco
 Volta1:
 
@@ -277,7 +277,7 @@ Volta1:
 
             sSql = sSql & wFP
 
-            wPilha.Push(2)
+            wPilhaRetorno.Push(2)
             GoTo AtualizaBanco
 Volta2:
 
@@ -288,7 +288,7 @@ Volta2:
         ' below from adding a second 'NVLIDIOM' row.
         sSql = "DELETE FROM CARACTERISTICA_HEADER WHERE cahCodAssunto='NVLIDIOM'"
 
-        wPilha.Push(3)
+        wPilhaRetorno.Push(3)
         GoTo AtualizaBanco
 Volta3:
 
@@ -296,7 +296,7 @@ Volta3:
         ' these four columns in this order.
         sSql = "INSERT INTO CARACTERISTICA_HEADER VALUES ('NVLIDIOM','Nível do Idioma',1,NULL)"
 
-        wPilha.Push(4)
+        wPilhaRetorno.Push(4)
         GoTo AtualizaBanco
 Volta4:
 
@@ -341,12 +341,12 @@ AtualizaBanco:
 
         VB6Methods.DoEvents6()
 
-        If wPilha.Count = 0 Then
+        If wPilhaRetorno.Count = 0 Then
             Err.Raise(3)
         End If
 
         ' Codes 1 to 4 match the four pushes above. A new step needs a new code, label and Case.
-        Select Case (wPilha.Pop())
+        Select Case (wPilhaRetorno.Pop())
 
             Case 1
                 GoTo Volta1
@@ -372,7 +372,7 @@ AtualizaBanco:
         ' as fSvcPack668.
         On Error GoTo Erro
 
-        Dim wPilha As New Stack(Of Integer)
+        Dim wPilhaRetorno As New Stack(Of Integer)
         Dim sSql As String = ""
 
         Dim i1 As Short
@@ -433,7 +433,7 @@ AtualizaBanco:
 
             sSql = sSql & wFP
 
-            wPilha.Push(1)
+            wPilhaRetorno.Push(1)
             GoTo AtualizaBanco
 Volta1:
 
@@ -481,11 +481,11 @@ AtualizaBanco:
 
         VB6Methods.DoEvents6()
 
-        If wPilha.Count = 0 Then
+        If wPilhaRetorno.Count = 0 Then
             Err.Raise(3)
         End If
 
-        Select Case (wPilha.Pop())
+        Select Case (wPilhaRetorno.Pop())
 
             Case 1
                 GoTo Volta1
@@ -505,7 +505,7 @@ AtualizaBanco:
         ' as fSvcPack668.
         On Error GoTo Erro
 
-        Dim wPilha As New Stack(Of Integer)
+        Dim wPilhaRetorno As New Stack(Of Integer)
         Dim sSql As String = ""
 
         Dim i1 As Short
@@ -564,7 +564,7 @@ AtualizaBanco:
 
             sSql = sSql & wFP
 
-            wPilha.Push(1)
+            wPilhaRetorno.Push(1)
             GoTo AtualizaBanco
 Volta1:
 
@@ -612,11 +612,11 @@ AtualizaBanco:
 
         VB6Methods.DoEvents6()
 
-        If wPilha.Count = 0 Then
+        If wPilhaRetorno.Count = 0 Then
             Err.Raise(3)
         End If
 
-        Select Case (wPilha.Pop())
+        Select Case (wPilhaRetorno.Pop())
 
             Case 1
                 GoTo Volta1
@@ -636,7 +636,7 @@ AtualizaBanco:
         ' as fSvcPack668.
         On Error GoTo Erro
 
-        Dim wPilha As New Stack(Of Integer)
+        Dim wPilhaRetorno As New Stack(Of Integer)
         Dim sSql As String = ""
 
         Dim i1 As Short
@@ -695,7 +695,7 @@ AtualizaBanco:
 
             sSql = sSql & wFP
 
-            wPilha.Push(1)
+            wPilhaRetorno.Push(1)
             GoTo AtualizaBanco
 Volta1:
 
@@ -743,11 +743,11 @@ AtualizaBanco:
 
         VB6Methods.DoEvents6()
 
-        If wPilha.Count = 0 Then
+        If wPilhaRetorno.Count = 0 Then
             Err.Raise(3)
         End If
 
-        Select Case (wPilha.Pop())
+        Select Case (wPilhaRetorno.Pop())
 
             Case 1
                 GoTo Volta1
@@ -767,7 +767,7 @@ AtualizaBanco:
         ' rule as fSvcPack668.
         On Error GoTo Erro
 
-        Dim wPilha As New Stack(Of Integer)
+        Dim wPilhaRetorno As New Stack(Of Integer)
         Dim sSql As String = ""
 
         Dim i1 As Short
@@ -825,7 +825,7 @@ AtualizaBanco:
 
             sSql = sSql & wFP
 
-            wPilha.Push(1)
+            wPilhaRetorno.Push(1)
             GoTo AtualizaBanco
 Volta1:
 
@@ -873,11 +873,11 @@ AtualizaBanco:
 
         VB6Methods.DoEvents6()
 
-        If wPilha.Count = 0 Then
+        If wPilhaRetorno.Count = 0 Then
             Err.Raise(3)
         End If
 
-        Select Case (wPilha.Pop())
+        Select Case (wPilhaRetorno.Pop())
 
             Case 1
                 GoTo Volta1

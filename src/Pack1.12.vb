@@ -12,7 +12,7 @@ Partial Module Pack1
         ' Return stack for the shared Prox_Comando block. Each step pushes a code before jumping
         ' there, and Prox_Comando pops it to decide where to continue. Each visit must push
         ' exactly one code.
-        Dim Pilha As New Stack(Of Integer)
+        Dim PilhaRetorno As New Stack(Of Integer)
 
         ' Any failure goes to Trata_Erro. Resume Next there continues with the statement after the
         ' failing one, so a failed Execute still pops the stack and the update moves on.
@@ -66,7 +66,7 @@ iBNF_TABELA_HEADER:
             lProcesso = "Removendo BNF_TABELA_HEADER"
             lSql = "DROP TABLE BNF_TABELA_HEADER"
             ' Code 1 makes Prox_Comando return to the CREATE step after the DROP runs.
-            Pilha.Push(1)
+            PilhaRetorno.Push(1)
             GoTo L_Tabela
         End If
 
@@ -95,7 +95,7 @@ iCriaBNF_TABELA_HEADER:
             lSql = lSql & ")"
         End If
 
-        Pilha.Push(2)
+        PilhaRetorno.Push(2)
         GoTo L_Tabela
 
         '--- BNF_TABELA_FAIXA
@@ -103,7 +103,7 @@ iBNF_TABELA_FAIXA:
         If fSeJaExisteTabela("BNF_TABELA_FAIXA") Then
             lProcesso = "Removendo BNF_TABELA_FAIXA"
             lSql = "DROP TABLE BNF_TABELA_FAIXA"
-            Pilha.Push(3)
+            PilhaRetorno.Push(3)
             GoTo L_Tabela
         End If
 
@@ -140,7 +140,7 @@ iCriaBNF_TABELA_FAIXA:
 
         ' There is no GoTo here. Execution falls through L_Tabela into Prox_Comando, and code 4
         ' then leads to Final.
-        Pilha.Push(4)
+        PilhaRetorno.Push(4)
 
 L_Tabela:
         GoTo Prox_Comando
@@ -190,13 +190,13 @@ Prox_Comando:
 
         ' An empty stack means Prox_Comando was entered without a return code. VB error 3 is
         ' "Return without GoSub", which matches the stack's GoSub-like role.
-        If Pilha.Count = 0 Then
+        If PilhaRetorno.Count = 0 Then
             Err.Raise(3)
         End If
 
         ' Each case must match a Push code above. Adding a step needs a new code here, or that
         ' step's return is lost.
-        Select Case Pilha.Pop()
+        Select Case PilhaRetorno.Pop()
             Case 1
                 GoTo iCriaBNF_TABELA_HEADER
             Case 2
@@ -217,7 +217,7 @@ Prox_Comando:
     ''' </summary>
     Public Function fSvcPack523() As String
 
-        Dim Pilha As New Stack(Of Integer)
+        Dim PilhaRetorno As New Stack(Of Integer)
 
         On Error GoTo Trata_Erro
 
@@ -264,7 +264,7 @@ iEML_CADASTRO_EMAIL:
         If fSeJaExisteTabela("EML_CADASTRO_EMAIL") Then
             lProcesso = "Removendo EML_CADASTRO_EMAIL"
             lSql = "DROP TABLE EML_CADASTRO_EMAIL"
-            Pilha.Push(1)
+            PilhaRetorno.Push(1)
             GoTo L_Tabela
         End If
 
@@ -307,7 +307,7 @@ iCriaEML_CADASTRO_EMAIL:
 
             ' Code 2 continues with EML_EMAIL_CORPORATIVO. The pairs 1/2, 3/4 and 5/6 serve the
             ' drop and create steps of each table.
-            Pilha.Push(2)
+            PilhaRetorno.Push(2)
             GoTo L_Tabela
         End If
 
@@ -316,7 +316,7 @@ iEML_EMAIL_CORPORATIVO:
         If fSeJaExisteTabela("EML_EMAIL_CORPORATIVO") Then
             lProcesso = "Removendo EML_EMAIL_CORPORATIVO"
             lSql = "DROP TABLE EML_EMAIL_CORPORATIVO"
-            Pilha.Push(3)
+            PilhaRetorno.Push(3)
             GoTo L_Tabela
         End If
 
@@ -340,7 +340,7 @@ iCriaEML_EMAIL_CORPORATIVO:
             Else
                 lSql = lSql & ")"
             End If
-            Pilha.Push(4)
+            PilhaRetorno.Push(4)
             GoTo L_Tabela
         End If
 
@@ -349,7 +349,7 @@ iEML_SERVIDOR_EMAIL:
         If fSeJaExisteTabela("EML_SERVIDOR_EMAIL") Then
             lProcesso = "Removendo EML_SERVIDOR_EMAIL"
             lSql = "DROP TABLE EML_SERVIDOR_EMAIL"
-            Pilha.Push(5)
+            PilhaRetorno.Push(5)
             GoTo L_Tabela
         End If
 
@@ -379,7 +379,7 @@ iCriaEML_SERVIDOR_EMAIL:
                 lSql = lSql & ")"
             End If
 
-            Pilha.Push(6)
+            PilhaRetorno.Push(6)
             GoTo L_Tabela
         End If
         ' This is reached only when the last CREATE is skipped. It still ends through Final, so
@@ -431,11 +431,11 @@ Prox_Comando:
         lIniTable = oProg.CR_SetProgresso(lProcesso, lContador * lPercent)
         DoEvents6()
 
-        If Pilha.Count = 0 Then
+        If PilhaRetorno.Count = 0 Then
             Err.Raise(3)
         End If
 
-        Select Case Pilha.Pop()
+        Select Case PilhaRetorno.Pop()
             Case 1
                 GoTo iCriaEML_CADASTRO_EMAIL
             Case 2
@@ -460,7 +460,7 @@ Prox_Comando:
     ''' </summary>
     Public Function fSvcPack510() As String
 
-        Dim Pilha As New Stack(Of Integer)
+        Dim PilhaRetorno As New Stack(Of Integer)
 
         On Error GoTo Trata_Erro
 
@@ -531,7 +531,7 @@ iAlteraInteiro:
         lSql = lSql & " VALUES ('002',0,'05',0,103443,5027,'Joana Prado Ferreira',1 ,'1', NULL)"
 
         ' Code 1 sends Prox_Comando to Final after the INSERT.
-        Pilha.Push(1)
+        PilhaRetorno.Push(1)
         GoTo Prox_Comando
 
 Final:
@@ -577,11 +577,11 @@ Prox_Comando:
         lIniTable = oProg.CR_SetProgresso(lProcesso, lContador * lPercent)
         DoEvents6()
 
-        If Pilha.Count = 0 Then
+        If PilhaRetorno.Count = 0 Then
             Err.Raise(3)
         End If
 
-        Select Case Pilha.Pop()
+        Select Case PilhaRetorno.Pop()
             Case 1
                 GoTo Final
         End Select

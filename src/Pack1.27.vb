@@ -26,7 +26,7 @@ Partial Module Pack1
         '---------------------------------------------------------------------------------------
         ' procedure : fSvcPack562
         '---------------------------------------------------------------------------------------
-        Dim mPilha As New Stack(Of Integer)
+        Dim mPilhaRetorno As New Stack(Of Integer)
         ' The handler is set before anything runs, so a failure in any check or statement reaches
         ' Err_Executar and the continue prompt.
         On Error GoTo Err_Executar
@@ -77,7 +77,7 @@ Partial Module Pack1
             ' passes 2. Keep that pattern when adding or reordering columns.
             vInstrucao = vInstrucao & "srsIdPressao " & fTpDado(eTipo.Logico, 0, False, 4)
             vInstrucao = vInstrucao & mFP
-            mPilha.Push(1)
+            mPilhaRetorno.Push(1)
             GoTo ProximoComando
         End If
 Atualiza_Verificacao9:
@@ -120,7 +120,7 @@ Atualiza_Verificacao9:
             vInstrucao = vInstrucao & "slrGerNiveisMedidosMax " & fTpDado(eTipo.Moeda, 0, False, 3)
             vInstrucao = vInstrucao & "slrGerGravidade " & fTpDado(eTipo.Logico, 0, False, 4)
             vInstrucao = vInstrucao & mFP
-            mPilha.Push(2)
+            mPilhaRetorno.Push(2)
             GoTo ProximoComando
         Else
             ' When the slrGer columns already exist, Atualiza_Verificacao11 is skipped. So
@@ -135,10 +135,10 @@ Atualiza_Verificacao11:
         ' still show "Alterando SAU_LOT_CARGO_RISCO".
         If vUpdate = "CST0080" Then
             vInstrucao = "UPDATE SAU_LOT_CARGO_RISCO SET slrGerRiscoIntASO = 1"
-            mPilha.Push(3)
+            mPilhaRetorno.Push(3)
         Else
             vInstrucao = "UPDATE SAU_LOT_CARGO_RISCO SET slrGerRiscoIntASO = 0"
-            mPilha.Push(4)
+            mPilhaRetorno.Push(4)
         End If
         GoTo ProximoComando
 Atualiza_Verificacao12:
@@ -170,7 +170,7 @@ Atualiza_Verificacao12:
             vInstrucao = vInstrucao & "expObservacaoASO5 " & fTpDado(eTipo.Caracter, 250, False, 3)
             vInstrucao = vInstrucao & "expObservacaoASO6 " & fTpDado(eTipo.Caracter, 250, False, 4)
             vInstrucao = vInstrucao & mFP
-            mPilha.Push(5)
+            mPilhaRetorno.Push(5)
             GoTo ProximoComando
         End If
 Atualiza_Verificacao13:
@@ -193,7 +193,7 @@ Atualiza_Verificacao13:
             Else
                 vInstrucao = vInstrucao & ")"
             End If
-            mPilha.Push(6)
+            mPilhaRetorno.Push(6)
             GoTo ProximoComando
         End If
 Atualiza_Verificacao14:
@@ -202,7 +202,7 @@ Atualiza_Verificacao14:
             vInstrucao = "ALTER TABLE EXAME_MEDICO" & mInc & mAP
             vInstrucao = vInstrucao & "exmExmAsoVincGHECargos " & fTpDado(eTipo.Logico, 0, False, 2)
             vInstrucao = vInstrucao & mFP
-            mPilha.Push(7)
+            mPilhaRetorno.Push(7)
             GoTo ProximoComando
         End If
 Atualiza_Verificacao17:
@@ -223,7 +223,7 @@ Atualiza_Verificacao17:
             Else
                 vInstrucao = vInstrucao & ")"
             End If
-            mPilha.Push(8)
+            mPilhaRetorno.Push(8)
             GoTo ProximoComando
         End If
 Atualiza_Verificacao18:
@@ -244,7 +244,7 @@ Atualiza_Verificacao18:
             Else
                 vInstrucao = vInstrucao & ")"
             End If
-            mPilha.Push(9)
+            mPilhaRetorno.Push(9)
         Else
             ' When SAU_CONS_EXAMES already exists, nothing remains to run. Otherwise code 9 is
             ' pushed and the flow falls into ProximoComando.
@@ -295,11 +295,11 @@ GrvBaseCRFim:
         viPos1 = oProg.CR_SetProgresso(mTabelaAtt, viItem * vdProgTotal) : DoEvents6()
         ' A statement that runs without a pushed code raises error 3 here, so it lands in
         ' Err_Executar instead of reaching the Select.
-        If mPilha.Count = 0 Then Err.Raise(3)
+        If mPilhaRetorno.Count = 0 Then Err.Raise(3)
         ' The popped code records which step just ran and picks the next check. Each block pushes
         ' exactly one code before reaching GrvBaseCRS. Codes 3 and 4 differ only in which UPDATE
         ' ran, and both continue at Atualiza_Verificacao12.
-        Select Case mPilha.Pop
+        Select Case mPilhaRetorno.Pop
             Case 1 : GoTo Atualiza_Verificacao9
             Case 2 : GoTo Atualiza_Verificacao11
             Case 3 : GoTo Atualiza_Verificacao12
@@ -320,7 +320,7 @@ GrvBaseCRFim:
         '---------------------------------------------------------------------------------------
         ' procedure : fSvcPack563
         '---------------------------------------------------------------------------------------
-        Dim mPilha As New Stack(Of Integer)
+        Dim mPilhaRetorno As New Stack(Of Integer)
         On Error GoTo Err_Executar
         Dim vInstrucao As String = "" 'Instrução SQL utilizada na atualização
         Dim viPos1 As Short
@@ -374,13 +374,13 @@ GrvBaseCRFim:
             Else
                 vInstrucao = vInstrucao & ")"
             End If
-            mPilha.Push(1)
+            mPilhaRetorno.Push(1)
         ElseIf Not fSeJaExisteColuna("LANCAMENTO_CONTABIL_COMPL", "lctReferenciaLancamento") Then
             mTabelaAtt = "Alterando LANCAMENTO_CONTABIL_COMPL"
             vInstrucao = "ALTER TABLE LANCAMENTO_CONTABIL_COMPL" & mInc & mAP
             vInstrucao = vInstrucao & "lctReferenciaLancamento " & fTpDado(eTipo.Moeda, 0, False, 2)
             vInstrucao = vInstrucao & mFP
-            mPilha.Push(2)
+            mPilhaRetorno.Push(2)
         Else
             GoTo SaidaRotina
         End If
@@ -415,10 +415,10 @@ GrvBaseCRCriaComentarioOracle:
 GrvBaseCRFim:
         viItem = viItem + 1
         viPos1 = oProg.CR_SetProgresso(mTabelaAtt, viItem * vdProgTotal) : DoEvents6()
-        If mPilha.Count = 0 Then Err.Raise(3)
+        If mPilhaRetorno.Count = 0 Then Err.Raise(3)
         ' Both codes end the routine. The Pop still has to run so that an empty stack is caught by
         ' the check above.
-        Select Case mPilha.Pop
+        Select Case mPilhaRetorno.Pop
             Case 1 : GoTo SaidaRotina
             Case 2 : GoTo SaidaRotina
         End Select
@@ -432,7 +432,7 @@ GrvBaseCRFim:
         '---------------------------------------------------------------------------------------
         ' procedure : fSvcPack564
         '---------------------------------------------------------------------------------------
-        Dim mPilha As New Stack(Of Integer)
+        Dim mPilhaRetorno As New Stack(Of Integer)
         On Error GoTo Err_Executar
         Dim vInstrucao As String = "" 'Instrução SQL utilizada na atualização
         Dim viPos1 As Short
@@ -467,7 +467,7 @@ GrvBaseCRFim:
         If fSeJaExisteTabela("WEB_AVALDESEMP_PARAMETRO") Then
             mTabelaAtt = "Removendo WEB_AVALDESEMP_PARAMETRO"
             vInstrucao = "DROP TABLE WEB_AVALDESEMP_PARAMETRO "
-            mPilha.Push(1)
+            mPilhaRetorno.Push(1)
             GoTo ProximoComando
         End If
 Atualiza_Verificacao10:
@@ -490,7 +490,7 @@ Atualiza_Verificacao10:
             Else
                 vInstrucao = vInstrucao & ")"
             End If
-            mPilha.Push(2)
+            mPilhaRetorno.Push(2)
         Else
             GoTo SaidaRotina
         End If
@@ -525,8 +525,8 @@ GrvBaseCRCriaComentarioOracle:
 GrvBaseCRFim:
         viItem = viItem + 1
         viPos1 = oProg.CR_SetProgresso(mTabelaAtt, viItem * vdProgTotal) : DoEvents6()
-        If mPilha.Count = 0 Then Err.Raise(3)
-        Select Case mPilha.Pop
+        If mPilhaRetorno.Count = 0 Then Err.Raise(3)
+        Select Case mPilhaRetorno.Pop
             Case 1 : GoTo Atualiza_Verificacao10
             Case 2 : GoTo SaidaRotina
         End Select

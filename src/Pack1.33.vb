@@ -16,7 +16,7 @@ Partial Module Pack1
 ' Stack of return points used in place of GoSub/Return. Each step pushes the number of the step to
 ' continue with and jumps to ExecutaComando. The Select after the command pops that number, so the
 ' stack never holds more than one entry.
-Dim oPilha As New Stack(Of Integer)
+Dim PilhaRetorno As New Stack(Of Integer)
 
 On Error GoTo TrataErro
 
@@ -72,7 +72,7 @@ If Not fSeJaExisteColuna("DEPENDENTE", "depDataExcAssMedDirf") Then
     sComando = "ALTER TABLE DEPENDENTE" & sInc & sAP
     sComando = sComando & "depDataExcAssMedDirf " & fTpDado(8, 0, False, 2)
     sComando = sComando & sFP
-    oPilha.Push(1)
+    PilhaRetorno.Push(1)
     GoTo ExecutaComando
 End If
 
@@ -123,12 +123,12 @@ ExecutaComando:
     iPos1 = oProg.CR_SetProgresso(sProcesso, CShort(iSeq * nInc))
     VB6Methods.DoEvents6()
 ExecutaAposComando:
-    If oPilha.Count = 0 Then
+    If PilhaRetorno.Count = 0 Then
         ' Reaching here with nothing pushed raises error 3 into TrataErro. Every jump to
         ' ExecutaComando must push first.
         Err.Raise(3)
     End If
-    Select Case oPilha.Pop
+    Select Case PilhaRetorno.Pop
             Case 1: GoTo Rotina_Erro
     End Select
 End Function
@@ -140,7 +140,7 @@ End Function
 	''' fSvcPack579.
 	''' </summary>
 	Public Function fSvcPack590() As String
-Dim oPilha As New Stack(Of Integer)
+Dim PilhaRetorno As New Stack(Of Integer)
 
 On Error GoTo TrataErro
 
@@ -193,7 +193,7 @@ If Not fSeJaExisteColuna("PESSOA_FISICA", "pfiEstabilidadePCD") Then
     sComando = sComando & "pfiEstabilidadePCD " & fTpDado(8, 0, False, 2)
     sComando = sComando & sFP
     ' 1 leads to Rotina_Erro, the normal end.
-    oPilha.Push(1)
+    PilhaRetorno.Push(1)
     GoTo ExecutaComando
 End If
 
@@ -233,10 +233,10 @@ ExecutaComando:
     iPos1 = oProg.CR_SetProgresso(sProcesso, CShort(iSeq * nInc))
     VB6Methods.DoEvents6()
 ExecutaAposComando:
-    If oPilha.Count = 0 Then
+    If PilhaRetorno.Count = 0 Then
         Err.Raise(3)
     End If
-    Select Case oPilha.Pop
+    Select Case PilhaRetorno.Pop
             Case 1: GoTo Rotina_Erro
     End Select
 End Function
@@ -248,7 +248,7 @@ End Function
 	''' has the same return values as fSvcPack579.
 	''' </summary>
 	Public Function fSvcPack580() As String
-Dim oPilha As New Stack(Of Integer)
+Dim PilhaRetorno As New Stack(Of Integer)
 
 On Error GoTo TrataErro
 
@@ -299,7 +299,7 @@ Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 If fSeJaExisteTabela("AVD_CONCEITO_AVALIACAO") Then
     sProcesso = "Excluindo AVD_CONCEITO_AVALIACAO"
     sComando = "DROP TABLE AVD_CONCEITO_AVALIACAO "
-    oPilha.Push(1)
+    PilhaRetorno.Push(1)
     GoTo ExecutaComando
 End If
 
@@ -322,7 +322,7 @@ If Not fSeJaExisteTabela("AVD_CONCEITO_AVALIACAO") Then
     Else
         sComando = sComando & ")"
     End If
-    oPilha.Push(2)
+    PilhaRetorno.Push(2)
     GoTo ExecutaComando
 Else
     GoTo Rotina_Erro
@@ -343,7 +343,7 @@ InsereTabela1_SQL1:
     ' Text values are literal SQL, so a quote inside a description would have to be doubled.
     sComando = sComando & "'Ruim: Não atende as expectativas.'"
     sComando = sComando & ")"
-    oPilha.Push(3)
+    PilhaRetorno.Push(3)
     GoTo ExecutaComando
 
 
@@ -358,7 +358,7 @@ InsereTabela1_SQL2:
     sComando = sComando & "2,"
     sComando = sComando & "'Regular: Atende as expectativas parcialmente.'"
     sComando = sComando & ")"
-    oPilha.Push(4)
+    PilhaRetorno.Push(4)
     GoTo ExecutaComando
 
 
@@ -373,7 +373,7 @@ InsereTabela1_SQL3:
     sComando = sComando & "3,"
     sComando = sComando & "'Bom: Atende as expectativas.'"
     sComando = sComando & ")"
-    oPilha.Push(5)
+    PilhaRetorno.Push(5)
     GoTo ExecutaComando
 
 
@@ -388,7 +388,7 @@ InsereTabela1_SQL4:
     sComando = sComando & "4,"
     sComando = sComando & "'Ótimo: Atende as expectativas plenamente.'"
     sComando = sComando & ")"
-    oPilha.Push(6)
+    PilhaRetorno.Push(6)
     GoTo ExecutaComando
 
 
@@ -403,7 +403,7 @@ InsereTabela1_SQL5:
     sComando = sComando & "5,"
     sComando = sComando & "'Excelente: Supera as expectativas.'"
     sComando = sComando & ")"
-    oPilha.Push(7)
+    PilhaRetorno.Push(7)
     GoTo ExecutaComando
 
 
@@ -418,7 +418,7 @@ InsereTabela1_SQL6:
     sComando = sComando & "6,"
     sComando = sComando & "''"
     sComando = sComando & ")"
-    oPilha.Push(8)
+    PilhaRetorno.Push(8)
     GoTo ExecutaComando
 
 
@@ -433,7 +433,7 @@ InsereTabela1_SQL7:
     sComando = sComando & "7,"
     sComando = sComando & "''"
     sComando = sComando & ")"
-    oPilha.Push(9)
+    PilhaRetorno.Push(9)
     GoTo ExecutaComando
 
 
@@ -448,7 +448,7 @@ InsereTabela1_SQL8:
     sComando = sComando & "8,"
     sComando = sComando & "''"
     sComando = sComando & ")"
-    oPilha.Push(10)
+    PilhaRetorno.Push(10)
     GoTo ExecutaComando
 
 
@@ -463,7 +463,7 @@ InsereTabela1_SQL9:
     sComando = sComando & "9,"
     sComando = sComando & "''"
     sComando = sComando & ")"
-    oPilha.Push(11)
+    PilhaRetorno.Push(11)
     GoTo ExecutaComando
 
 
@@ -504,7 +504,7 @@ If rsADO.EOF Then
     sComando = sComando & "0,"
     sComando = sComando & "'1111'"
     sComando = sComando & ")"
-    oPilha.Push(12)
+    PilhaRetorno.Push(12)
     GoTo ExecutaComando
 End If
 rsADO.Close()
@@ -544,13 +544,13 @@ ExecutaComando:
     iPos1 = oProg.CR_SetProgresso(sProcesso, CShort(iSeq * nInc))
     VB6Methods.DoEvents6()
 ExecutaAposComando:
-    If oPilha.Count = 0 Then
+    If PilhaRetorno.Count = 0 Then
         Err.Raise(3)
     End If
     ' Each pushed number selects the step after the one just run: 1 through 11 walk create,
     ' inserts 1 to 9 and Seguranca in order, and 12 ends. A new step needs its own number here and
     ' a push before its jump.
-    Select Case oPilha.Pop
+    Select Case PilhaRetorno.Pop
             Case 1: GoTo CriaTabela1
             Case 2: GoTo InsereTabela1_SQL1
             Case 3: GoTo InsereTabela1_SQL2
@@ -573,7 +573,7 @@ End Function
 	''' return values as fSvcPack579.
 	''' </summary>
 	Public Function fSvcPack581() As String
-Dim oPilha As New Stack(Of Integer)
+Dim PilhaRetorno As New Stack(Of Integer)
 
 On Error GoTo TrataErro
 
@@ -640,7 +640,7 @@ If Not fSeJaExisteTabela("SAU_POS_ACIDENTE_TRABALHO") Then
     Else
         sComando = sComando & ")"
     End If
-    oPilha.Push(1)
+    PilhaRetorno.Push(1)
     GoTo ExecutaComando
 End If
 
@@ -680,10 +680,10 @@ ExecutaComando:
     iPos1 = oProg.CR_SetProgresso(sProcesso, CShort(iSeq * nInc))
     VB6Methods.DoEvents6()
 ExecutaAposComando:
-    If oPilha.Count = 0 Then
+    If PilhaRetorno.Count = 0 Then
         Err.Raise(3)
     End If
-    Select Case oPilha.Pop
+    Select Case PilhaRetorno.Pop
             Case 1: GoTo Rotina_Erro
     End Select
 End Function

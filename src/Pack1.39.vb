@@ -4,7 +4,7 @@ Imports VBLibrary.VB6Methods
 Partial Module Pack1
     ''' <summary>
     ''' Runs each schema change as a separate step. A step builds Stm, pushes a numeric token onto
-    ''' Pilha, and jumps to Continua. Continua executes the statement, updates progress, pops the
+    ''' PilhaRetorno, and jumps to Continua. Continua executes the statement, updates progress, pops the
     ''' token and jumps to the next step. Steps whose check finds the change already done fall
     ''' through to the next label without executing anything, so the function can be run again on an
     ''' already upgraded database. Returns "" on success, or the error text if the user stops at an
@@ -19,7 +19,7 @@ Partial Module Pack1
         Dim MsgErro As String = ""
         ' Holds the token of the step to resume after Continua runs a statement. It never holds
         ' more than one entry at a time.
-        Dim Pilha As New Stack(Of Integer)
+        Dim PilhaRetorno As New Stack(Of Integer)
         ' IncIndice starts at 10 and grows by one per executed statement. Skipped steps do not
         ' advance it.
         Dim IncIndice As Short = 10, TFinal As Double
@@ -67,7 +67,7 @@ Partial Module Pack1
             ' the user chooses to continue. Resume Next then carries on through Continua, pops
             ' this token and moves to the next step. Every step must push its own token before
             ' going to AtualizaBanco.
-            Pilha.Push(1)
+            PilhaRetorno.Push(1)
             GoTo AtualizaBanco
         End If
         Label0:
@@ -91,7 +91,7 @@ Partial Module Pack1
             Else
                 Stm = Stm & ")"
             End If
-            Pilha.Push(2)
+            PilhaRetorno.Push(2)
             GoTo AtualizaBanco
         End If
         Label1:
@@ -115,7 +115,7 @@ Partial Module Pack1
             Else
                 Stm = Stm & ")"
             End If
-            Pilha.Push(3)
+            PilhaRetorno.Push(3)
             GoTo AtualizaBanco
         End If
         Label2:
@@ -140,7 +140,7 @@ Partial Module Pack1
             Else
                 Stm = Stm & ")"
             End If
-            Pilha.Push(4)
+            PilhaRetorno.Push(4)
             GoTo AtualizaBanco
         End If
 
@@ -162,7 +162,7 @@ Partial Module Pack1
             Else
                 Stm = Stm & ")"
             End If
-            Pilha.Push(5)
+            PilhaRetorno.Push(5)
             GoTo AtualizaBanco
         End If
 
@@ -175,7 +175,7 @@ Partial Module Pack1
         Stm = "ALTER TABLE CARACTERISTICA_DETALHE" & mAlt & mAP
         Stm = Stm & "cadDenominacao " & fTpDado(10, 250, False, 2)
         Stm = Stm & mFP
-        Pilha.Push(6)
+        PilhaRetorno.Push(6)
         GoTo AtualizaBanco
 
 
@@ -194,7 +194,7 @@ Partial Module Pack1
             ' when adding, removing or reordering columns.
             Stm = Stm & "rubESObservacao " & fTpDado(10, 255, False, 4)
             Stm = Stm & mFP
-            Pilha.Push(7)
+            PilhaRetorno.Push(7)
             GoTo AtualizaBanco
         End If
         Label6:
@@ -209,7 +209,7 @@ Partial Module Pack1
             Stm = Stm & "ESdtLei " & fTpDado(8, 0, False, 3)
             Stm = Stm & "ESsitCargo " & fTpDado(3, 0, False, 4)
             Stm = Stm & mFP
-            Pilha.Push(8)
+            PilhaRetorno.Push(8)
             GoTo AtualizaBanco
         End If
         Label7:
@@ -220,7 +220,7 @@ Partial Module Pack1
             Stm = Stm & "ESdurJornada " & fTpDado(3, 0, False, 3)
             Stm = Stm & "EStpRegJor " & fTpDado(3, 0, False, 4)
             Stm = Stm & mFP
-            Pilha.Push(9)
+            PilhaRetorno.Push(9)
             GoTo AtualizaBanco
         End If
         Label8:
@@ -265,7 +265,7 @@ Partial Module Pack1
             Stm = Stm & "ESTipoIntervalo9 " & fTpDado(3, 0, False, 3)
             Stm = Stm & "ESTipoIntervalo10 " & fTpDado(3, 0, False, 4)
             Stm = Stm & mFP
-            Pilha.Push(10)
+            PilhaRetorno.Push(10)
             GoTo AtualizaBanco
         End If
         Label9:
@@ -274,7 +274,7 @@ Partial Module Pack1
             Stm = "ALTER TABLE LOTACAO" & mInc & mAP
             Stm = Stm & "lotCodLotacaoReduzido " & fTpDado(10, 17, False, 4)
             Stm = Stm & mFP
-            Pilha.Push(11)
+            PilhaRetorno.Push(11)
             GoTo AtualizaBanco
         Else
             ' If the column already exists, the jump skips Label10, so fTrasfColLotacaoReduzido
@@ -296,7 +296,7 @@ Partial Module Pack1
             Stm = Stm & "srsCodAgenteInsPerPen " & fTpDado(10, 10, False, 3)
             Stm = Stm & "srsCodAgenteAposEsp " & fTpDado(10, 10, False, 4)
             Stm = Stm & mFP
-            Pilha.Push(12)
+            PilhaRetorno.Push(12)
             GoTo AtualizaBanco
         End If
         Label13:
@@ -308,7 +308,7 @@ Partial Module Pack1
             Stm = Stm & "slrGerLocalAmbiente " & fTpDado(3, 0, False, 3)
             Stm = Stm & "slrGerCodGpsVinculada " & fTpDado(3, 0, False, 4)
             Stm = Stm & mFP
-            Pilha.Push(13)
+            PilhaRetorno.Push(13)
             GoTo AtualizaBanco
         End If
         Label17:
@@ -317,7 +317,7 @@ Partial Module Pack1
             Stm = "ALTER TABLE PESSOA_PESS" & mInc & mAP
             Stm = Stm & "pesESResidExterior " & fTpDado(3, 0, False, 4)
             Stm = Stm & mFP
-            Pilha.Push(14)
+            PilhaRetorno.Push(14)
             GoTo AtualizaBanco
         End If
         Label18:
@@ -326,7 +326,7 @@ Partial Module Pack1
             Stm = "ALTER TABLE TIPO_DEPEND" & mInc & mAP
             Stm = Stm & "tdpTipoDepDIRFESocial " & fTpDado(10, 2, False, 4)
             Stm = Stm & mFP
-            Pilha.Push(15)
+            PilhaRetorno.Push(15)
             GoTo AtualizaBanco
         End If
         Label23:
@@ -352,7 +352,7 @@ Partial Module Pack1
             Else
                 Stm = Stm & ")"
             End If
-            Pilha.Push(16)
+            PilhaRetorno.Push(16)
             GoTo AtualizaBanco
         End If
 
@@ -363,7 +363,7 @@ Partial Module Pack1
         If fSeJaExisteTabela("ESO_GPS_AQS_PRODUCAO") AndAlso Not fSeJaExisteColuna("ESO_GPS_AQS_PRODUCAO", "espVrCPNRet") Then
             'Refazendo a tabela incluindo os campos notificado e retido
             Stm = "DROP TABLE ESO_GPS_AQS_PRODUCAO"
-            Pilha.Push(17)
+            PilhaRetorno.Push(17)
             GoTo AtualizaBanco
         End If
 
@@ -400,7 +400,7 @@ Partial Module Pack1
             Else
                 Stm = Stm & ")"
             End If
-            Pilha.Push(18)
+            PilhaRetorno.Push(18)
             GoTo AtualizaBanco
         End If
 
@@ -410,7 +410,7 @@ Partial Module Pack1
         If fSeJaExisteTabela("ESO_GPS_COM_PRODUCAO") AndAlso Not fSeJaExisteColuna("ESO_GPS_COM_PRODUCAO", "espNrProcJud") Then
             'Refazendo a tabela incluindo os campos de processos judiciais
             Stm = "DROP TABLE ESO_GPS_COM_PRODUCAO"
-            Pilha.Push(19)
+            PilhaRetorno.Push(19)
             GoTo AtualizaBanco
         End If
 
@@ -440,7 +440,7 @@ Partial Module Pack1
             Else
                 Stm = Stm & ")"
             End If
-            Pilha.Push(20)
+            PilhaRetorno.Push(20)
             GoTo AtualizaBanco
         End If
 
@@ -449,224 +449,224 @@ Partial Module Pack1
         ' do not set Processo, so progress and error text show the previous step's Processo value.
         If fSeJaExisteTabela("ESO_GPS_COMPLEMENTO") Then
             Stm = "DROP TABLE ESO_GPS_COMPLEMENTO"
-            Pilha.Push(21)
+            PilhaRetorno.Push(21)
             GoTo AtualizaBanco
         End If
 
         Label3B:
         If fSeJaExisteTabela("ESO_GPS_ESPETAC_DESP_DESP_MO") Then
             Stm = "DROP TABLE ESO_GPS_ESPETAC_DESP_DESP_MO"
-            Pilha.Push(22)
+            PilhaRetorno.Push(22)
             GoTo AtualizaBanco
         End If
 
         Label3C:
         If fSeJaExisteTabela("ESO_GPS_ESPETAC_DESP_DESPESAS") Then
             Stm = "DROP TABLE ESO_GPS_ESPETAC_DESP_DESPESAS"
-            Pilha.Push(23)
+            PilhaRetorno.Push(23)
             GoTo AtualizaBanco
         End If
 
         Label3D:
         If fSeJaExisteTabela("ESO_GPS_ESPETAC_DESP_INGRESSOS") Then
             Stm = "DROP TABLE ESO_GPS_ESPETAC_DESP_INGRESSOS"
-            Pilha.Push(24)
+            PilhaRetorno.Push(24)
             GoTo AtualizaBanco
         End If
 
         Label3E:
         If fSeJaExisteTabela("ESO_GPS_ESPETAC_DESP_OUTR_REC") Then
             Stm = "DROP TABLE ESO_GPS_ESPETAC_DESP_OUTR_REC"
-            Pilha.Push(25)
+            PilhaRetorno.Push(25)
             GoTo AtualizaBanco
         End If
 
         Label3F:
         If fSeJaExisteTabela("ESO_GPS_ESPETAC_DESP_REC_INGR") Then
             Stm = "DROP TABLE ESO_GPS_ESPETAC_DESP_REC_INGR"
-            Pilha.Push(26)
+            PilhaRetorno.Push(26)
             GoTo AtualizaBanco
         End If
 
         Label3G:
         If fSeJaExisteTabela("ESO_GPS_ESPETAC_DESPORT") Then
             Stm = "DROP TABLE ESO_GPS_ESPETAC_DESPORT"
-            Pilha.Push(27)
+            PilhaRetorno.Push(27)
             GoTo AtualizaBanco
         End If
 
         Label3H:
         If fSeJaExisteTabela("ESO_GPS_REC_REC_CLUBE") Then
             Stm = "DROP TABLE ESO_GPS_REC_REC_CLUBE"
-            Pilha.Push(28)
+            PilhaRetorno.Push(28)
             GoTo AtualizaBanco
         End If
 
         Label3I:
         If fSeJaExisteTabela("ESO_GPS_REC_REP_CLUBE") Then
             Stm = "DROP TABLE ESO_GPS_REC_REP_CLUBE"
-            Pilha.Push(29)
+            PilhaRetorno.Push(29)
             GoTo AtualizaBanco
         End If
 
         Label3J:
         If fSeJaExisteTabela("ESO_GPS_SERV_PREST_COOP") Then
             Stm = "DROP TABLE ESO_GPS_SERV_PREST_COOP"
-            Pilha.Push(30)
+            PilhaRetorno.Push(30)
             GoTo AtualizaBanco
         End If
 
         Label3K:
         If fSeJaExisteTabela("ESO_GPS_SERV_PRESTADOS") Then
             Stm = "DROP TABLE ESO_GPS_SERV_PRESTADOS"
-            Pilha.Push(31)
+            PilhaRetorno.Push(31)
             GoTo AtualizaBanco
         End If
 
         Label3L:
         If fSeJaExisteTabela("ESO_GPS_SERV_PRESTADOS_ITEM_NF") Then
             Stm = "DROP TABLE ESO_GPS_SERV_PRESTADOS_ITEM_NF"
-            Pilha.Push(32)
+            PilhaRetorno.Push(32)
             GoTo AtualizaBanco
         End If
 
         Label3M:
         If fSeJaExisteTabela("ESO_GPS_SERV_TOM_COOP") Then
             Stm = "DROP TABLE ESO_GPS_SERV_TOM_COOP"
-            Pilha.Push(33)
+            PilhaRetorno.Push(33)
             GoTo AtualizaBanco
         End If
 
         Label3N:
         If fSeJaExisteTabela("ESO_GPS_SERV_TOMADOS") Then
             Stm = "DROP TABLE ESO_GPS_SERV_TOMADOS"
-            Pilha.Push(34)
+            PilhaRetorno.Push(34)
             GoTo AtualizaBanco
         End If
 
         Label3O:
         If fSeJaExisteTabela("ESO_GPS_SERV_TOMADOS_ITEM_NF") Then
             Stm = "DROP TABLE ESO_GPS_SERV_TOMADOS_ITEM_NF"
-            Pilha.Push(35)
+            PilhaRetorno.Push(35)
             GoTo AtualizaBanco
         End If
 
         Label3P:
         If fSeJaExisteTabela("ESO_S1060_TAB_ESTABELECIMENTO") Then
             Stm = "DROP TABLE ESO_S1060_TAB_ESTABELECIMENTO"
-            Pilha.Push(36)
+            PilhaRetorno.Push(36)
             GoTo AtualizaBanco
         End If
 
         Label3Q:
         If fSeJaExisteTabela("ESO_S1100_MENSAL_ABERTURA") Then
             Stm = "DROP TABLE ESO_S1100_MENSAL_ABERTURA"
-            Pilha.Push(37)
+            PilhaRetorno.Push(37)
             GoTo AtualizaBanco
         End If
 
         Label3R:
         If fSeJaExisteTabela("ESO_S1310_MENSAL_SERV_TOM") Then
             Stm = "DROP TABLE ESO_S1310_MENSAL_SERV_TOM"
-            Pilha.Push(38)
+            PilhaRetorno.Push(38)
             GoTo AtualizaBanco
         End If
 
         Label3S:
         If fSeJaExisteTabela("ESO_S1310_MENSAL_SERV_TOM_NF") Then
             Stm = "DROP TABLE ESO_S1310_MENSAL_SERV_TOM_NF"
-            Pilha.Push(39)
+            PilhaRetorno.Push(39)
             GoTo AtualizaBanco
         End If
 
         Label3T:
         If fSeJaExisteTabela("ESO_S1320_MENSAL_SERV_PREST") Then
             Stm = "DROP TABLE ESO_S1320_MENSAL_SERV_PREST"
-            Pilha.Push(40)
+            PilhaRetorno.Push(40)
             GoTo AtualizaBanco
         End If
 
         Label3U:
         If fSeJaExisteTabela("ESO_S1320_MENSAL_SERV_PREST_NF") Then
             Stm = "DROP TABLE ESO_S1320_MENSAL_SERV_PREST_NF"
-            Pilha.Push(41)
+            PilhaRetorno.Push(41)
             GoTo AtualizaBanco
         End If
 
         Label4A:
         If fSeJaExisteTabela("ESO_S1330_MENSAL_SERV_TOM_COOP") Then
             Stm = "DROP TABLE ESO_S1330_MENSAL_SERV_TOM_COOP"
-            Pilha.Push(42)
+            PilhaRetorno.Push(42)
             GoTo AtualizaBanco
         End If
 
         Label4B:
         If fSeJaExisteTabela("ESO_S1340_MENSAL_SRV_PRST_COOP") Then
             Stm = "DROP TABLE ESO_S1340_MENSAL_SRV_PRST_COOP"
-            Pilha.Push(43)
+            PilhaRetorno.Push(43)
             GoTo AtualizaBanco
         End If
 
         Label4C:
         If fSeJaExisteTabela("ESO_S1370_MENSAL_RECURSO_CLUBE") Then
             Stm = "DROP TABLE ESO_S1370_MENSAL_RECURSO_CLUBE"
-            Pilha.Push(44)
+            PilhaRetorno.Push(44)
             GoTo AtualizaBanco
         End If
 
         Label4D:
         If fSeJaExisteTabela("ESO_S1380_MENSAL_INF_DESON") Then
             Stm = "DROP TABLE ESO_S1380_MENSAL_INF_DESON"
-            Pilha.Push(45)
+            PilhaRetorno.Push(45)
             GoTo AtualizaBanco
         End If
 
         Label4E:
         If fSeJaExisteTabela("ESO_S1390_MENSAL_ATIV_CONC") Then
             Stm = "DROP TABLE ESO_S1390_MENSAL_ATIV_CONC"
-            Pilha.Push(46)
+            PilhaRetorno.Push(46)
             GoTo AtualizaBanco
         End If
 
         Label4F:
         If fSeJaExisteTabela("ESO_S1800_ESP_DESPOR_DESP_MO") Then
             Stm = "DROP TABLE ESO_S1800_ESP_DESPOR_DESP_MO"
-            Pilha.Push(47)
+            PilhaRetorno.Push(47)
             GoTo AtualizaBanco
         End If
 
         Label4G:
         If fSeJaExisteTabela("ESO_S1800_ESP_DESPOR_DESPESAS") Then
             Stm = "DROP TABLE ESO_S1800_ESP_DESPOR_DESPESAS"
-            Pilha.Push(48)
+            PilhaRetorno.Push(48)
             GoTo AtualizaBanco
         End If
 
         Label4H:
         If fSeJaExisteTabela("ESO_S1800_ESP_DESPOR_INGRESSOS") Then
             Stm = "DROP TABLE ESO_S1800_ESP_DESPOR_INGRESSOS"
-            Pilha.Push(49)
+            PilhaRetorno.Push(49)
             GoTo AtualizaBanco
         End If
 
         Label4I:
         If fSeJaExisteTabela("ESO_S1800_ESP_DESPOR_OUTR_REC") Then
             Stm = "DROP TABLE ESO_S1800_ESP_DESPOR_OUTR_REC"
-            Pilha.Push(50)
+            PilhaRetorno.Push(50)
             GoTo AtualizaBanco
         End If
 
         Label4J:
         If fSeJaExisteTabela("ESO_S1800_ESP_DESPOR_REC_INGR") Then
             Stm = "DROP TABLE ESO_S1800_ESP_DESPOR_REC_INGR"
-            Pilha.Push(51)
+            PilhaRetorno.Push(51)
             GoTo AtualizaBanco
         End If
 
         Label4K:
         If fSeJaExisteTabela("ESO_S1800_ESP_DESPORTIVO") Then
             Stm = "DROP TABLE ESO_S1800_ESP_DESPORTIVO"
-            Pilha.Push(52)
+            PilhaRetorno.Push(52)
             GoTo AtualizaBanco
         End If
 
@@ -692,7 +692,7 @@ Partial Module Pack1
             Else
                 Stm = Stm & ")"
             End If
-            Pilha.Push(53)
+            PilhaRetorno.Push(53)
             GoTo AtualizaBanco
         End If
 
@@ -712,7 +712,7 @@ Partial Module Pack1
             Stm = "ALTER TABLE GRATIF_VALOR" & mInc & mAP
             Stm = Stm & "gvlIdFuncaoConfESocial " & fTpDado(3, 2, False, 4)
             Stm = Stm & mFP
-            Pilha.Push(54)
+            PilhaRetorno.Push(54)
             GoTo AtualizaBanco
         End If
 
@@ -724,7 +724,7 @@ Partial Module Pack1
             Stm = Stm & "pfiESCNHDtPrimHabilitacao " & fTpDado(8, 0, False, 3)
             Stm = Stm & "pfiESEstrClassifCond " & fTpDado(3, 0, False, 4)
             Stm = Stm & mFP
-            Pilha.Push(55)
+            PilhaRetorno.Push(55)
             GoTo AtualizaBanco
         End If
 
@@ -736,7 +736,7 @@ Partial Module Pack1
             Stm = Stm & "depESDepPrevidPermanente " & fTpDado(3, 0, False, 3)
             Stm = Stm & "depESDepPrevidIdadeLim " & fTpDado(3, 0, False, 4)
             Stm = Stm & mFP
-            Pilha.Push(56)
+            PilhaRetorno.Push(56)
             GoTo AtualizaBanco
         End If
 
@@ -747,7 +747,7 @@ Partial Module Pack1
             Stm = Stm & "liaESCodSindReprCateg " & fTpDado(10, 3, False, 3)
             Stm = Stm & "liaESReintIndPagtoJuizo " & fTpDado(3, 0, False, 4)
             Stm = Stm & mFP
-            Pilha.Push(57)
+            PilhaRetorno.Push(57)
             GoTo AtualizaBanco
         End If
 
@@ -764,7 +764,7 @@ Partial Module Pack1
             Stm = Stm & "pffESDtExercicio " & fTpDado(8, 0, False, 3)
             Stm = Stm & "pffESCECategOrigem " & fTpDado(10, 3, False, 4)
             Stm = Stm & mFP
-            Pilha.Push(58)
+            PilhaRetorno.Push(58)
             GoTo AtualizaBanco
         End If
 
@@ -774,7 +774,7 @@ Partial Module Pack1
             Stm = "ALTER TABLE SELECAO_RESCISAO" & mInc & mAP
             Stm = Stm & "rscESDtFimQuarentena " & fTpDado(8, 0, False, 4)
             Stm = Stm & mFP
-            Pilha.Push(59)
+            PilhaRetorno.Push(59)
             GoTo AtualizaBanco
         End If
 
@@ -789,7 +789,7 @@ Partial Module Pack1
             Stm = Stm & "hacESObservacaoCAT " & fTpDado(10, 255, False, 3)
             Stm = Stm & "hacESLateralidade " & fTpDado(3, 0, False, 4)
             Stm = Stm & mFP
-            Pilha.Push(60)
+            PilhaRetorno.Push(60)
             GoTo AtualizaBanco
         End If
 
@@ -801,7 +801,7 @@ Partial Module Pack1
             Stm = Stm & "cslCNESTelefone " & fTpDado(10, 100, False, 3)
             Stm = Stm & "cslCNESEmail " & fTpDado(10, 100, False, 4)
             Stm = Stm & mFP
-            Pilha.Push(61)
+            PilhaRetorno.Push(61)
             GoTo AtualizaBanco
         End If
 
@@ -811,7 +811,7 @@ Partial Module Pack1
             Stm = "ALTER TABLE SAU_MEDICO" & mInc & mAP
             Stm = Stm & "smdTpProfis " & fTpDado(3, 0, False, 4)
             Stm = Stm & mFP
-            Pilha.Push(62)
+            PilhaRetorno.Push(62)
             GoTo AtualizaBanco
         End If
 
@@ -821,7 +821,7 @@ Partial Module Pack1
             Stm = "ALTER TABLE EXAME_MEDICO_PESSOA" & mInc & mAP
             Stm = Stm & "expESProcRealizado " & fTpDado(10, 10, False, 4)
             Stm = Stm & mFP
-            Pilha.Push(63)
+            PilhaRetorno.Push(63)
             GoTo AtualizaBanco
         End If
 
@@ -832,7 +832,7 @@ Partial Module Pack1
         Stm = "ALTER TABLE REGINTERNO" & mAlt & mAP
         Stm = Stm & "rgiDescricao " & fTpDado(10, 50, False, 2)
         Stm = Stm & mFP
-        Pilha.Push(64)
+        PilhaRetorno.Push(64)
         GoTo AtualizaBanco
 
         Label7L:
@@ -842,7 +842,7 @@ Partial Module Pack1
             Stm = Stm & "hafCodESocial " & fTpDado(10, 3, False, 3)
             Stm = Stm & "hafCodESocialRet " & fTpDado(10, 3, False, 4)
             Stm = Stm & mFP
-            Pilha.Push(65)
+            PilhaRetorno.Push(65)
             GoTo AtualizaBanco
         End If
 
@@ -855,7 +855,7 @@ Partial Module Pack1
             Stm = "ALTER TABLE TBPAISES " & mInc & mAP
             Stm = Stm & "cadCodRAIS " & fTpDado(10, 5, False, 4)
             Stm = Stm & mFP
-            Pilha.Push(66)
+            PilhaRetorno.Push(66)
         Else
             GoTo AtualizaVers
         End If
@@ -929,7 +929,7 @@ Partial Module Pack1
 
         ' At most one token is waiting at any time. If control reaches here with none, the raised
         ' error sends it to TrataErro instead of popping an empty stack.
-        If Pilha.Count = 0 Then
+        If PilhaRetorno.Count = 0 Then
             Err.Raise(3)
         End If
 
@@ -937,7 +937,7 @@ Partial Module Pack1
         ' example, SAU_CAD_RISCO pushes 12, which leads to Label13. Label names are not in token
         ' order and several numbers are skipped. A new step needs an unused token, a push before
         ' its jump, and a Case here pointing to the label after it.
-        Select Case Pilha.Pop()
+        Select Case PilhaRetorno.Pop()
             Case 1 : GoTo Label0
             Case 2 : GoTo Label1
             Case 3 : GoTo Label2

@@ -38,7 +38,7 @@ Partial Module Pack1
         ' VB.NET has no GoSub, so this stack stands in for it. Each step pushes the number of the
         ' label to resume at and jumps to MDml. MDml pops that number and jumps back. Every push
         ' is followed by exactly one pop, so the stack never holds more than one entry.
-        Dim Pilha As New Stack(Of Integer)
+        Dim PilhaRetorno As New Stack(Of Integer)
 
 
         Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
@@ -53,7 +53,7 @@ Partial Module Pack1
                 ' Number n resumes at label MLinha n, and 31 resumes at MUpdtVersao. A new step
                 ' needs its own number, its own label and its own Case in MDml, all in the same
                 ' order.
-                Pilha.Push(1)
+                PilhaRetorno.Push(1)
                 GoTo MDml
             End If
 
@@ -138,7 +138,7 @@ MLinha1:
                 sSQL = sSQL & ")"
             End If
             ' Pushing 2 makes MDml come back at the next table, not at this CREATE.
-            Pilha.Push(2)
+            PilhaRetorno.Push(2)
             GoTo MDml
         End If
 
@@ -169,7 +169,7 @@ MLinha2:
             Else
                 sSQL = sSQL & ")"
             End If
-            Pilha.Push(3)
+            PilhaRetorno.Push(3)
             GoTo MDml
         End If
 
@@ -195,7 +195,7 @@ MLinha3:
             Else
                 sSQL = sSQL & ")"
             End If
-            Pilha.Push(4)
+            PilhaRetorno.Push(4)
             GoTo MDml
         End If
 
@@ -223,7 +223,7 @@ MLinha4:
             Else
                 sSQL = sSQL & ")"
             End If
-            Pilha.Push(5)
+            PilhaRetorno.Push(5)
             GoTo MDml
         End If
 
@@ -233,7 +233,7 @@ MLinha5:
             ' Rebuilt when tpCaepf is missing; the CREATE below includes it.
             If (Not fSeJaExisteColuna("ESO_S1005_TAB_ESTABELECIMENTO", "tpCaepf")) Then
                 sSQL = "DROP TABLE ESO_S1005_TAB_ESTABELECIMENTO"
-                Pilha.Push(6)
+                PilhaRetorno.Push(6)
                 GoTo MDml
             End If
         End If
@@ -293,7 +293,7 @@ MLinha6:
             Else
                 sSQL = sSQL & ")"
             End If
-            Pilha.Push(7)
+            PilhaRetorno.Push(7)
             GoTo MDml
         End If
 
@@ -318,7 +318,7 @@ MLinha7:
             Else
                 sSQL = sSQL & ")"
             End If
-            Pilha.Push(8)
+            PilhaRetorno.Push(8)
             GoTo MDml
         End If
 
@@ -330,7 +330,7 @@ MLinha8:
             ' includes it.
             If (Not fSeJaExisteColuna("ESO_S1010_TAB_RUBRICA", "nroRecibo")) Then
                 sSQL = "DROP TABLE ESO_S1010_TAB_RUBRICA"
-                Pilha.Push(9)
+                PilhaRetorno.Push(9)
                 GoTo MDml
             End If
         End If
@@ -396,7 +396,7 @@ MLinha9:
             Else
                 sSQL = sSQL & ")"
             End If
-            Pilha.Push(10)
+            PilhaRetorno.Push(10)
             GoTo MDml
         End If
 
@@ -405,7 +405,7 @@ MLinha10:
         If fSeJaExisteTabela("ESO_S1030_TAB_CARGO") Then
             If (Not fSeJaExisteColuna("ESO_S1030_TAB_CARGO", "nroRecibo")) Then
                 sSQL = "DROP TABLE ESO_S1030_TAB_CARGO"
-                Pilha.Push(11)
+                PilhaRetorno.Push(11)
                 GoTo MDml
             End If
         End If
@@ -457,7 +457,7 @@ MLinha11:
             Else
                 sSQL = sSQL & ")"
             End If
-            Pilha.Push(12)
+            PilhaRetorno.Push(12)
             GoTo MDml
         End If
 
@@ -466,7 +466,7 @@ MLinha12:
         If fSeJaExisteTabela("ESO_S1060_TAB_AMB_TRABALHO") Then
             If (Not fSeJaExisteColuna("ESO_S1060_TAB_AMB_TRABALHO", "nroRecibo")) Then
                 sSQL = "DROP TABLE ESO_S1060_TAB_AMB_TRABALHO"
-                Pilha.Push(13)
+                PilhaRetorno.Push(13)
                 GoTo MDml
             End If
         End If
@@ -520,7 +520,7 @@ MLinha13:
             Else
                 sSQL = sSQL & ")"
             End If
-            Pilha.Push(14)
+            PilhaRetorno.Push(14)
             GoTo MDml
         End If
 
@@ -529,7 +529,7 @@ MLinha14:
         If fSeJaExisteTabela("ESO_S1070_TAB_PROCESSO") Then
             If (Not fSeJaExisteColuna("ESO_S1070_TAB_PROCESSO", "nroRecibo")) Then
                 sSQL = "DROP TABLE ESO_S1070_TAB_PROCESSO"
-                Pilha.Push(15)
+                PilhaRetorno.Push(15)
                 GoTo MDml
             End If
         End If
@@ -579,7 +579,7 @@ MLinha15:
             Else
                 sSQL = sSQL & ")"
             End If
-            Pilha.Push(16)
+            PilhaRetorno.Push(16)
             GoTo MDml
         End If
 
@@ -588,7 +588,7 @@ MLinha16:
         If fSeJaExisteTabela("ESO_S1080_TAB_OPERPORTUARIO") Then
             If (Not fSeJaExisteColuna("ESO_S1080_TAB_OPERPORTUARIO", "nroRecibo")) Then
                 sSQL = "DROP TABLE ESO_S1080_TAB_OPERPORTUARIO"
-                Pilha.Push(17)
+                PilhaRetorno.Push(17)
                 GoTo MDml
             End If
         End If
@@ -635,7 +635,7 @@ MLinha17:
             Else
                 sSQL = sSQL & ")"
             End If
-            Pilha.Push(18)
+            PilhaRetorno.Push(18)
             GoTo MDml
         End If
 
@@ -644,7 +644,7 @@ MLinha18:
         If fSeJaExisteTabela("ESO_S1020_TAB_LOTACAO") Then
             If (Not fSeJaExisteColuna("ESO_S1020_TAB_LOTACAO", "nroRecibo")) Then
                 sSQL = "DROP TABLE ESO_S1020_TAB_LOTACAO"
-                Pilha.Push(19)
+                PilhaRetorno.Push(19)
                 GoTo MDml
             End If
         End If
@@ -698,7 +698,7 @@ MLinha19:
             Else
                 sSQL = sSQL & ")"
             End If
-            Pilha.Push(20)
+            PilhaRetorno.Push(20)
             GoTo MDml
         End If
 
@@ -707,7 +707,7 @@ MLinha20:
         If fSeJaExisteTabela("ESO_S1050_TAB_HORARIO") Then
             If (Not fSeJaExisteColuna("ESO_S1050_TAB_HORARIO", "nroRecibo")) Then
                 sSQL = "DROP TABLE ESO_S1050_TAB_HORARIO"
-                Pilha.Push(21)
+                PilhaRetorno.Push(21)
                 GoTo MDml
             End If
         End If
@@ -800,7 +800,7 @@ MLinha21:
             Else
                 sSQL = sSQL & ")"
             End If
-            Pilha.Push(22)
+            PilhaRetorno.Push(22)
             GoTo MDml
         End If
 
@@ -843,7 +843,7 @@ MLinha22:
             Else
                 sSQL = sSQL & ")"
             End If
-            Pilha.Push(23)
+            PilhaRetorno.Push(23)
             GoTo MDml
         End If
 
@@ -868,7 +868,7 @@ MLinha23:
             Else
                 sSQL = sSQL & ")"
             End If
-            Pilha.Push(24)
+            PilhaRetorno.Push(24)
             GoTo MDml
         End If
 
@@ -879,7 +879,7 @@ MLinha24:
             ' table leaves ESO_CAD_TRABALHADOR_DEP in place, since that table has its own check.
             If (Not fSeJaExisteColuna("ESO_CAD_TRABALHADOR", "CodMotAfast")) Then
                 sSQL = "DROP TABLE ESO_CAD_TRABALHADOR"
-                Pilha.Push(25)
+                PilhaRetorno.Push(25)
                 GoTo MDml
             End If
         End If
@@ -1090,7 +1090,7 @@ MLinha25:
             Else
                 sSQL = sSQL & ")"
             End If
-            Pilha.Push(26)
+            PilhaRetorno.Push(26)
             GoTo MDml
         End If
 
@@ -1100,7 +1100,7 @@ MLinha26:
             ' Rebuilt when depRPPS is missing; the CREATE below includes it.
             If (Not fSeJaExisteColuna("ESO_CAD_TRABALHADOR_DEP", "depRPPS")) Then
                 sSQL = "DROP TABLE ESO_CAD_TRABALHADOR_DEP"
-                Pilha.Push(27)
+                PilhaRetorno.Push(27)
                 GoTo MDml
             End If
         End If
@@ -1137,7 +1137,7 @@ MLinha27:
             Else
                 sSQL = sSQL & ")"
             End If
-            Pilha.Push(28)
+            PilhaRetorno.Push(28)
             GoTo MDml
         End If
 
@@ -1147,7 +1147,7 @@ MLinha28:
         'Efetua a exclusão (ESO_CAD_TRABALHADOR_ASO)
         If fSeJaExisteTabela("ESO_CAD_TRABALHADOR_ASO") Then
             sSQL = "DROP TABLE ESO_CAD_TRABALHADOR_ASO"
-            Pilha.Push(29)
+            PilhaRetorno.Push(29)
             GoTo MDml
         End If
 
@@ -1155,7 +1155,7 @@ MLinha29:
         ' 2806 - Efetua a exclusão (ESO_CAD_TRABALHADOR_ATIV)
         If fSeJaExisteTabela("ESO_CAD_TRABALHADOR_ATIV") Then
             sSQL = "DROP TABLE ESO_CAD_TRABALHADOR_ATIV"
-            Pilha.Push(30)
+            PilhaRetorno.Push(30)
             GoTo MDml
         End If
 
@@ -1163,7 +1163,7 @@ MLinha30:
         ' 2806 - Efetua a exclusão (ESO_CAD_TRABALHADOR_ATIV_SEQL)
         If fSeJaExisteTabela("ESO_CAD_TRABALHADOR_ATIV_SEQL") Then
             sSQL = "DROP TABLE ESO_CAD_TRABALHADOR_ATIV_SEQL"
-            Pilha.Push(31)
+            PilhaRetorno.Push(31)
             GoTo MDml
         End If
 
@@ -1230,12 +1230,12 @@ MDml:
 
         ' An empty stack means MDml was reached without a push. Raising error 3 sends that case to
         ' Trata_Erro rather than calling Pop on an empty stack, which would throw.
-        If Pilha.Count = 0 Then
+        If PilhaRetorno.Count = 0 Then
             Err.Raise(3)
         End If
 
         ' Each number returns to the label right after the step that pushed it.
-        Select Case Pilha.Pop()
+        Select Case PilhaRetorno.Pop()
             Case 1
                 GoTo MLinha1
             Case 2

@@ -5,7 +5,7 @@ Partial Module Pack1
     Public Function fSvcPack515() As String
 
         'Atualização #515
-        Dim lPilha As Stack(Of Integer) = New Stack(Of Integer)
+        Dim lPilhaRetorno As Stack(Of Integer) = New Stack(Of Integer)
 
         On Error GoTo Erro_Default
 
@@ -71,7 +71,7 @@ Partial Module Pack1
             lsSql = lsSql & "depDIEstado " & fTpDado(10, 2, False, 4)
             lsSql = lsSql & sFP
 
-            lPilha.Push(1)
+            lPilhaRetorno.Push(1)
 
             GoTo Atualiza
         End If
@@ -126,11 +126,11 @@ Atualiza:
 
         ' An empty stack means Atualiza was reached without a pushed return point. Error 3 is the
         ' VB "Return without GoSub" number and goes to Erro_Default.
-        If lPilha.Count = 0 Then Err.Raise(3)
+        If lPilhaRetorno.Count = 0 Then Err.Raise(3)
 
         ' Every number pushed above needs a Case here. A number with no Case falls out of the
         ' Select to End Function, which skips CR_Termina and the return value.
-        Select Case lPilha.Pop()
+        Select Case lPilhaRetorno.Pop()
             Case 1 : GoTo AtualReg
         End Select
 
@@ -139,7 +139,7 @@ Atualiza:
     Public Function fSvcPack517() As String
 
         'Atualização #517
-        Dim lPilha As Stack(Of Integer) = New Stack(Of Integer)
+        Dim lPilhaRetorno As Stack(Of Integer) = New Stack(Of Integer)
         On Error GoTo Erro_Default
         Dim lsSql As String = ""
         Dim lPosA, lPosB As Int16
@@ -188,7 +188,7 @@ Atualiza:
             ' Any existing RATEIO_PROJETO_ATIV is dropped along with its rows, so every run of
             ' this update recreates the table empty.
             lsSql = "DROP TABLE RATEIO_PROJETO_ATIV"
-            lPilha.Push(1)
+            lPilhaRetorno.Push(1)
             GoTo Atualiza
         End If
 AtualReg1:
@@ -228,7 +228,7 @@ AtualReg1:
             End If
 
             ' AtualReg2 goes straight to the version step.
-            lPilha.Push(2)
+            lPilhaRetorno.Push(2)
             GoTo Atualiza
 
         End If
@@ -271,9 +271,9 @@ Atualiza:
         lPosA = oProg.CR_SetProgresso(sTitulo, lContador * lProgresso)
         VB6Methods.DoEvents6()
 
-        If lPilha.Count = 0 Then Err.Raise(3)
+        If lPilhaRetorno.Count = 0 Then Err.Raise(3)
 
-        Select Case lPilha.Pop()
+        Select Case lPilhaRetorno.Pop()
             Case 1 : GoTo AtualReg1
             Case 2 : GoTo AtualReg2
         End Select
@@ -283,7 +283,7 @@ Atualiza:
     Public Function fSvcPack518() As String
 
         'Atualização #518
-        Dim lPilha As Stack(Of Integer) = New Stack(Of Integer)
+        Dim lPilhaRetorno As Stack(Of Integer) = New Stack(Of Integer)
         On Error GoTo Erro_Default
         Dim lsSql As String = ""
         Dim lPosA, lPosB As Int16
@@ -335,7 +335,7 @@ Atualiza:
             lsSql = lsSql & "crsObservacao4 " & fTpDado(10, 250, False, 4)
             lsSql = lsSql & sFP
 
-            lPilha.Push(1)
+            lPilhaRetorno.Push(1)
 
             GoTo Atualiza
         End If
@@ -376,9 +376,9 @@ Atualiza:
         lPosA = oProg.CR_SetProgresso(sTitulo, lContador * lProgresso)
         VB6Methods.DoEvents6()
 
-        If lPilha.Count = 0 Then Err.Raise(3)
+        If lPilhaRetorno.Count = 0 Then Err.Raise(3)
 
-        Select Case lPilha.Pop()
+        Select Case lPilhaRetorno.Pop()
             Case 1 : GoTo AtualReg1
         End Select
 
@@ -387,7 +387,7 @@ Atualiza:
     Public Function fSvcPack516() As String
 
         'Atualização #516
-        Dim lPilha As Stack(Of Integer) = New Stack(Of Integer)
+        Dim lPilhaRetorno As Stack(Of Integer) = New Stack(Of Integer)
 
         On Error GoTo Erro_Default
 
@@ -439,7 +439,7 @@ Atualiza:
             lsSql = lsSql & sFP
             ' Each following step repeats the same pattern: check one column or table, build the
             ' statement, push its own label number and jump.
-            lPilha.Push(1)
+            lPilhaRetorno.Push(1)
             GoTo Atualiza
         End If
 AtualReg1:
@@ -448,7 +448,7 @@ AtualReg1:
             lsSql = "ALTER TABLE SINDICATO" & sInc & sAP
             lsSql = lsSql & "sinCodigoSindical " & fTpDado(10, 20, False, 4)
             lsSql = lsSql & sFP
-            lPilha.Push(2)
+            lPilhaRetorno.Push(2)
             GoTo Atualiza
         End If
 AtualReg2:
@@ -457,7 +457,7 @@ AtualReg2:
             lsSql = "ALTER TABLE TIPCONTR" & sInc & sAP
             lsSql = lsSql & "cadCodTipoContrTRCT " & fTpDado(10, 2, False, 4)
             lsSql = lsSql & sFP
-            lPilha.Push(3)
+            lPilhaRetorno.Push(3)
             GoTo Atualiza
         End If
 AtualReg3:
@@ -475,7 +475,7 @@ AtualReg3:
             Else
                 lsSql += ")"
             End If
-            lPilha.Push(4)
+            lPilhaRetorno.Push(4)
             GoTo Atualiza
         End If
 AtualReg4:
@@ -490,7 +490,7 @@ AtualReg4:
             lsSql = lsSql & "trdDenRubrica2 " & fTpDado(10, 70, False, 3)
             lsSql = lsSql & "trdDenRubrica3 " & fTpDado(10, 70, False, 4)
             lsSql = lsSql & sFP
-            lPilha.Push(5)
+            lPilhaRetorno.Push(5)
             GoTo Atualiza
         End If
 AtualReg5:
@@ -516,7 +516,7 @@ AtualReg5:
             Else
                 lsSql += ")"
             End If
-            lPilha.Push(6)
+            lPilhaRetorno.Push(6)
             GoTo Atualiza
         End If
 AtualReg6:
@@ -527,7 +527,7 @@ AtualReg6:
             lsSql = lsSql & "pffSiglaPessoa " & fTpDado(10, 10, False, 3)
             lsSql = lsSql & "pffIdTimeSheet " & fTpDado(4, 0, False, 4)
             lsSql = lsSql & sFP
-            lPilha.Push(7)
+            lPilhaRetorno.Push(7)
             GoTo Atualiza
         End If
 AtualReg7:
@@ -537,7 +537,7 @@ AtualReg7:
             lsSql = "ALTER TABLE RGL_GRUPO_HORARIO" & sInc & sAP
             lsSql = lsSql & "CHTimeSheet " & fTpDado(7, 0, False, 4)
             lsSql = lsSql & sFP
-            lPilha.Push(8)
+            lPilhaRetorno.Push(8)
             GoTo Atualiza
         End If
 AtualReg8:
@@ -576,11 +576,11 @@ Atualiza:
         lPosA = oProg.CR_SetProgresso(sTitulo, lContador * lProgresso)
         VB6Methods.DoEvents6()
 
-        If lPilha.Count = 0 Then Err.Raise(3)
+        If lPilhaRetorno.Count = 0 Then Err.Raise(3)
 
         ' Push n always returns to AtualRegn. Keep the pushed numbers, the labels and these cases
         ' matched when a step is added.
-        Select Case lPilha.Pop()
+        Select Case lPilhaRetorno.Pop()
             Case 1 : GoTo AtualReg1
             Case 2 : GoTo AtualReg2
             Case 3 : GoTo AtualReg3
