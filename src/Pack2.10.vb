@@ -26,8 +26,8 @@ Partial Module Pack2
 		Dim sMsgErro As String = ""
 		Dim sCriaCampo As String = ""
 		Dim sAlteraCampo As String = ""
-		Dim sAbre As String = ""
-		Dim sFecha As String = ""
+		Dim sAP As String = ""
+		Dim sFP As String = ""
 		
 		With oProg
 			.CR_iAtivaGlobal = False
@@ -58,17 +58,17 @@ Partial Module Pack2
 		End If
 		
 		' The four fragments are filled once and reused by every ALTER below. Statements are built
-		' as ALTER TABLE name, then sCriaCampo or sAlteraCampo, then sAbre, then the
-		' column, then sFecha.
-		Call InicializaVariaveis(sAlteraCampo, sCriaCampo, sAbre, sFecha)
+		' as ALTER TABLE name, then sCriaCampo or sAlteraCampo, then sAP, then the
+		' column, then sFP.
+		Call InicializaVariaveis(sAlteraCampo, sCriaCampo, sAP, sFP)
 		
 		sEtapa = "Alterando RES_TPQUESTAO_TITCOL"
 		' This step has no existence check and uses sAlteraCampo, which changes an existing column
 		' instead of adding one. It runs on every execution of the pack, so the table and column
 		' must already exist.
-		sSql = "ALTER TABLE RES_TPQUESTAO_TITCOL" & sAlteraCampo & sAbre
+		sSql = "ALTER TABLE RES_TPQUESTAO_TITCOL" & sAlteraCampo & sAP
 		sSql = sSql & "etcTituloColuna " & fTpDado(10, 80, False, 2)
-		sSql = sSql & sFecha
+		sSql = sSql & sFP
 		' A skipped step pushes nothing and falls through to the next label. So the numbers on the
 		' stack only ever come from statements that were built and sent to Proximo.
 		FileList.Push(1)
@@ -78,9 +78,9 @@ AlteraRais:
 		sEtapa = "Alterando RAIS"
 		' Like the previous step, this runs every time and relies on raiNome already being
 		' present.
-		sSql = "ALTER TABLE RAIS" & sAlteraCampo & sAbre
+		sSql = "ALTER TABLE RAIS" & sAlteraCampo & sAP
 		sSql = sSql & "raiNome " & fTpDado(10, 52, False, 2)
-		sSql = sSql & sFecha
+		sSql = sSql & sFP
 		FileList.Push(2)
 		GoTo Proximo
 		
@@ -89,9 +89,9 @@ AlteraEntrDeslQuestao:
 		' skipped when the column is found, so running the pack again does not re-add it.
 		If fSeJaExisteColuna("RES_ENTRDESL_QUESTAO", "eqsTexto1") = False Then
 			sEtapa = "Alterando RES_ENTRDESL_QUESTAO"
-			sSql = "ALTER TABLE RES_ENTRDESL_QUESTAO" & sCriaCampo & sAbre
+			sSql = "ALTER TABLE RES_ENTRDESL_QUESTAO" & sCriaCampo & sAP
 			sSql = sSql & "eqsTexto1 " & fTpDado(10, 250, False, 2)
-			sSql = sSql & sFecha
+			sSql = sSql & sFP
 			FileList.Push(3)
 			GoTo Proximo
 		End If
@@ -224,9 +224,9 @@ CriaPessoaPreferencia:
 AlteraPrestadorHabilitado: 
 		If fSeJaExisteColuna("PRESTADOR_BENEFICIO", "prsHabilitado") = False Then
 			sEtapa = "Alterando PRESTADOR_BENEFICIO"
-			sSql = "ALTER TABLE PRESTADOR_BENEFICIO" & sCriaCampo & sAbre
+			sSql = "ALTER TABLE PRESTADOR_BENEFICIO" & sCriaCampo & sAP
 			sSql = sSql & "prsHabilitado " & fTpDado(3, 0, False, 2)
-			sSql = sSql & sFecha
+			sSql = sSql & sFP
 			FileList.Push(8)
 			GoTo Proximo
 		End If
@@ -234,9 +234,9 @@ AlteraPrestadorHabilitado:
 AlteraPrestadorTipoFornec: 
 		If fSeJaExisteColuna("PRESTADOR_BENEFICIO", "prsTipoFornecedor") = False Then
 			sEtapa = "Alterando PRESTADOR_BENEFICIO"
-			sSql = "ALTER TABLE PRESTADOR_BENEFICIO" & sCriaCampo & sAbre
+			sSql = "ALTER TABLE PRESTADOR_BENEFICIO" & sCriaCampo & sAP
 			sSql = sSql & "prsTipoFornecedor " & fTpDado(10, 8, False, 2)
-			sSql = sSql & sFecha
+			sSql = sSql & sFP
 			FileList.Push(9)
 			GoTo Proximo
 		End If
@@ -244,9 +244,9 @@ AlteraPrestadorTipoFornec:
 AlteraSindicato: 
 		If fSeJaExisteColuna("SINDICATO", "sinHabilitado") = False Then
 			sEtapa = "Alterando SINDICATO"
-			sSql = "ALTER TABLE SINDICATO" & sCriaCampo & sAbre
+			sSql = "ALTER TABLE SINDICATO" & sCriaCampo & sAP
 			sSql = sSql & "sinHabilitado " & fTpDado(3, 0, False, 2)
-			sSql = sSql & sFecha
+			sSql = sSql & sFP
 			FileList.Push(10)
 			GoTo Proximo
 		End If
@@ -254,9 +254,9 @@ AlteraSindicato:
 AlteraTipoPlano: 
 		If fSeJaExisteColuna("TIPO_PLANO", "tplHabilitado") = False Then
 			sEtapa = "Alterando TIPO_PLANO"
-			sSql = "ALTER TABLE TIPO_PLANO" & sCriaCampo & sAbre
+			sSql = "ALTER TABLE TIPO_PLANO" & sCriaCampo & sAP
 			sSql = sSql & "tplHabilitado " & fTpDado(3, 0, False, 2)
-			sSql = sSql & sFecha
+			sSql = sSql & sFP
 			FileList.Push(11)
 			GoTo Proximo
 		End If
@@ -283,9 +283,9 @@ CriaTpFornec:
 AlteraFuncRequisVaga: 
 		If fSeJaExisteColuna("PESSOA_FUNC", "pfuRequisVaga") = False Then
 			sEtapa = "Alterando PESSOA_FUNC"
-			sSql = "ALTER TABLE PESSOA_FUNC" & sCriaCampo & sAbre
+			sSql = "ALTER TABLE PESSOA_FUNC" & sCriaCampo & sAP
 			sSql = sSql & "pfuRequisVaga " & fTpDado(3, 0, False, 2)
-			sSql = sSql & sFecha
+			sSql = sSql & sFP
 			FileList.Push(13)
 			GoTo Proximo
 		End If
@@ -293,9 +293,9 @@ AlteraFuncRequisVaga:
 AlteraFuncDireitoBaixada: 
 		If fSeJaExisteColuna("PESSOA_FUNC", "pfuDireitoBaixada") = False Then
 			sEtapa = "Alterando PESSOA_FUNC"
-			sSql = "ALTER TABLE PESSOA_FUNC" & sCriaCampo & sAbre
+			sSql = "ALTER TABLE PESSOA_FUNC" & sCriaCampo & sAP
 			sSql = sSql & "pfuDireitoBaixada " & fTpDado(3, 0, False, 2)
-			sSql = sSql & sFecha
+			sSql = sSql & sFP
 			FileList.Push(14)
 			GoTo Proximo
 		End If
@@ -303,9 +303,9 @@ AlteraFuncDireitoBaixada:
 AlteraFuncAlojar: 
 		If fSeJaExisteColuna("PESSOA_FUNC", "pfuAlojar") = False Then
 			sEtapa = "Alterando PESSOA_FUNC"
-			sSql = "ALTER TABLE PESSOA_FUNC" & sCriaCampo & sAbre
+			sSql = "ALTER TABLE PESSOA_FUNC" & sCriaCampo & sAP
 			sSql = sSql & "pfuAlojar " & fTpDado(3, 0, False, 2)
-			sSql = sSql & sFecha
+			sSql = sSql & sFP
 			FileList.Push(15)
 			GoTo Proximo
 		End If
@@ -313,9 +313,9 @@ AlteraFuncAlojar:
 AlteraFuncTipoAlojamento: 
 		If fSeJaExisteColuna("PESSOA_FUNC", "pfuTipoAlojamento") = False Then
 			sEtapa = "Alterando PESSOA_FUNC"
-			sSql = "ALTER TABLE PESSOA_FUNC" & sCriaCampo & sAbre
+			sSql = "ALTER TABLE PESSOA_FUNC" & sCriaCampo & sAP
 			sSql = sSql & "pfuTipoAlojamento " & fTpDado(10, 10, False, 2)
-			sSql = sSql & sFecha
+			sSql = sSql & sFP
 			FileList.Push(16)
 			GoTo Proximo
 		End If
@@ -323,9 +323,9 @@ AlteraFuncTipoAlojamento:
 AlteraFuncCodAlojamento: 
 		If fSeJaExisteColuna("PESSOA_FUNC", "pfuCodAlojamento") = False Then
 			sEtapa = "Alterando PESSOA_FUNC"
-			sSql = "ALTER TABLE PESSOA_FUNC" & sCriaCampo & sAbre
+			sSql = "ALTER TABLE PESSOA_FUNC" & sCriaCampo & sAP
 			sSql = sSql & "pfuCodAlojamento " & fTpDado(10, 10, False, 2)
-			sSql = sSql & sFecha
+			sSql = sSql & sFP
 			FileList.Push(17)
 			GoTo Proximo
 		End If
@@ -333,9 +333,9 @@ AlteraFuncCodAlojamento:
 AlteraLoteRequisVaga: 
 		If fSeJaExisteColuna("LOTE_INFO_ADM", "liaRequisVaga") = False Then
 			sEtapa = "Alterando LOTE_INFO_ADM"
-			sSql = "ALTER TABLE LOTE_INFO_ADM" & sCriaCampo & sAbre
+			sSql = "ALTER TABLE LOTE_INFO_ADM" & sCriaCampo & sAP
 			sSql = sSql & "liaRequisVaga " & fTpDado(3, 0, False, 2)
-			sSql = sSql & sFecha
+			sSql = sSql & sFP
 			FileList.Push(18)
 			GoTo Proximo
 		End If
@@ -343,9 +343,9 @@ AlteraLoteRequisVaga:
 AlteraLoteDireitoBaixada: 
 		If fSeJaExisteColuna("LOTE_INFO_ADM", "liaDireitoBaixada") = False Then
 			sEtapa = "Alterando LOTE_INFO_ADM"
-			sSql = "ALTER TABLE LOTE_INFO_ADM" & sCriaCampo & sAbre
+			sSql = "ALTER TABLE LOTE_INFO_ADM" & sCriaCampo & sAP
 			sSql = sSql & "liaDireitoBaixada " & fTpDado(3, 0, False, 2)
-			sSql = sSql & sFecha
+			sSql = sSql & sFP
 			FileList.Push(19)
 			GoTo Proximo
 		End If
@@ -353,9 +353,9 @@ AlteraLoteDireitoBaixada:
 AlteraLoteAlojar: 
 		If fSeJaExisteColuna("LOTE_INFO_ADM", "liaAlojar") = False Then
 			sEtapa = "Alterando LOTE_INFO_ADM"
-			sSql = "ALTER TABLE LOTE_INFO_ADM" & sCriaCampo & sAbre
+			sSql = "ALTER TABLE LOTE_INFO_ADM" & sCriaCampo & sAP
 			sSql = sSql & "liaAlojar " & fTpDado(3, 0, False, 2)
-			sSql = sSql & sFecha
+			sSql = sSql & sFP
 			FileList.Push(20)
 			GoTo Proximo
 		End If
@@ -363,9 +363,9 @@ AlteraLoteAlojar:
 AlteraLoteTipoAlojamento: 
 		If fSeJaExisteColuna("LOTE_INFO_ADM", "liaTipoAlojamento") = False Then
 			sEtapa = "Alterando LOTE_INFO_ADM"
-			sSql = "ALTER TABLE LOTE_INFO_ADM" & sCriaCampo & sAbre
+			sSql = "ALTER TABLE LOTE_INFO_ADM" & sCriaCampo & sAP
 			sSql = sSql & "liaTipoAlojamento " & fTpDado(10, 10, False, 2)
-			sSql = sSql & sFecha
+			sSql = sSql & sFP
 			FileList.Push(21)
 			GoTo Proximo
 		End If
@@ -373,9 +373,9 @@ AlteraLoteTipoAlojamento:
 AlteraLoteCodAlojamento: 
 		If fSeJaExisteColuna("LOTE_INFO_ADM", "liaCodAlojamento") = False Then
 			sEtapa = "Alterando LOTE_INFO_ADM"
-			sSql = "ALTER TABLE LOTE_INFO_ADM" & sCriaCampo & sAbre
+			sSql = "ALTER TABLE LOTE_INFO_ADM" & sCriaCampo & sAP
 			sSql = sSql & "liaCodAlojamento " & fTpDado(10, 10, False, 2)
-			sSql = sSql & sFecha
+			sSql = sSql & sFP
 			FileList.Push(22)
 			GoTo Proximo
 		End If
@@ -385,7 +385,7 @@ AlteraProcSeletivo:
 		' columns in one statement.
 		If fSeJaExisteColuna("RES_PROC_SELETIVO", "pslCodRequisitante") = False Then
 			sEtapa = "Alterando RES_PROC_SELETIVO"
-			sSql = "ALTER TABLE RES_PROC_SELETIVO" & sCriaCampo & sAbre
+			sSql = "ALTER TABLE RES_PROC_SELETIVO" & sCriaCampo & sAP
 			sSql = sSql & "pslCodRequisitante " & fTpDado(4, 0, False, 3)
 			sSql = sSql & "pslPeriodo " & fTpDado(3, 0, False, 3)
 			sSql = sSql & "pslTipoSalario " & fTpDado(10, 1, False, 3)
@@ -398,7 +398,7 @@ AlteraProcSeletivo:
 			' In a multi-column ALTER every column passes 3 as the last argument, and only the
 			' final column passes 4. Keep that pattern when adding or reordering columns.
 			sSql = sSql & "pslVagasDispCPreAdm " & fTpDado(3, 0, False, 4)
-			sSql = sSql & sFecha
+			sSql = sSql & sFP
 			FileList.Push(23)
 			GoTo Proximo
 		End If
@@ -409,7 +409,7 @@ AlteraPessoaCandidato:
 		' will not reach databases that already have the first one.
 		If fSeJaExisteColuna("PESSOA_CANDIDATO", "pcaCodProcSeletivo") = False Then
 			sEtapa = "Alterando PESSOA_CANDIDATO"
-			sSql = "ALTER TABLE PESSOA_CANDIDATO" & sCriaCampo & sAbre
+			sSql = "ALTER TABLE PESSOA_CANDIDATO" & sCriaCampo & sAP
 			sSql = sSql & "pcaCodProcSeletivo " & fTpDado(10, 8, False, 3)
 			sSql = sSql & "pcaTipoSalario " & fTpDado(10, 1, False, 3)
 			sSql = sSql & "pcaCodHorario " & fTpDado(10, 8, False, 3)
@@ -470,7 +470,7 @@ AlteraPessoaCandidato:
 			sSql = sSql & "pcaObservacaoSolicIF9 " & fTpDado(10, 250, False, 3)
 			' This is the final column of the statement, so it passes 4 while the others pass 3.
 			sSql = sSql & "pcaObservacaoSolicIF10 " & fTpDado(10, 250, False, 4)
-			sSql = sSql & sFecha
+			sSql = sSql & sFP
 			FileList.Push(24)
 			GoTo Proximo
 		End If
@@ -732,9 +732,9 @@ CriaBxdMunicipio:
 AlteraPrestadorClinica: 
 		If fSeJaExisteColuna("PRESTADOR_BENEFICIO", "prsClinica") = False Then
 			sEtapa = "Alterando PRESTADOR_BENEFICIO"
-			sSql = "ALTER TABLE PRESTADOR_BENEFICIO" & sCriaCampo & sAbre
+			sSql = "ALTER TABLE PRESTADOR_BENEFICIO" & sCriaCampo & sAP
 			sSql = sSql & "prsClinica " & fTpDado(3, 0, False, 2)
-			sSql = sSql & sFecha
+			sSql = sSql & sFP
 			FileList.Push(34)
 			GoTo Proximo
 		End If
@@ -844,9 +844,9 @@ CriaVincAlojamento:
 AlteraCursoExigido: 
 		If fSeJaExisteColuna("TRN_CURSO", "crsExigido") = False Then
 			sEtapa = "Alterando TRN_CURSO"
-			sSql = "ALTER TABLE TRN_CURSO" & sCriaCampo & sAbre
+			sSql = "ALTER TABLE TRN_CURSO" & sCriaCampo & sAP
 			sSql = sSql & "crsExigido " & fTpDado(3, 0, False, 2)
-			sSql = sSql & sFecha
+			sSql = sSql & sFP
 			FileList.Push(38)
 			GoTo Proximo
 		End If
@@ -854,9 +854,9 @@ AlteraCursoExigido:
 AlteraCursoTreinamento: 
 		If fSeJaExisteColuna("TRN_CURSO", "crsTreinamento") = False Then
 			sEtapa = "Alterando TRN_CURSO"
-			sSql = "ALTER TABLE TRN_CURSO" & sCriaCampo & sAbre
+			sSql = "ALTER TABLE TRN_CURSO" & sCriaCampo & sAP
 			sSql = sSql & "crsTreinamento " & fTpDado(3, 0, False, 2)
-			sSql = sSql & sFecha
+			sSql = sSql & sFP
 			FileList.Push(39)
 			GoTo Proximo
 		End If
@@ -864,9 +864,9 @@ AlteraCursoTreinamento:
 AlteraFuncSubContratado: 
 		If fSeJaExisteColuna("PESSOA_FUNC", "pfuCodSubContratado") = False Then
 			sEtapa = "Alterando PESSOA_FUNC"
-			sSql = "ALTER TABLE PESSOA_FUNC" & sCriaCampo & sAbre
+			sSql = "ALTER TABLE PESSOA_FUNC" & sCriaCampo & sAP
 			sSql = sSql & "pfuCodSubContratado " & fTpDado(10, 10, False, 2)
-			sSql = sSql & sFecha
+			sSql = sSql & sFP
 			FileList.Push(40)
 			GoTo Proximo
 		End If
@@ -874,9 +874,9 @@ AlteraFuncSubContratado:
 AlteraLoteSubContratado: 
 		If fSeJaExisteColuna("LOTE_INFO_ADM", "liaCodSubContratado") = False Then
 			sEtapa = "Alterando LOTE_INFO_ADM"
-			sSql = "ALTER TABLE LOTE_INFO_ADM" & sCriaCampo & sAbre
+			sSql = "ALTER TABLE LOTE_INFO_ADM" & sCriaCampo & sAP
 			sSql = sSql & "liaCodSubContratado " & fTpDado(10, 10, False, 2)
-			sSql = sSql & sFecha
+			sSql = sSql & sFP
 			FileList.Push(41)
 			GoTo Proximo
 		End If
@@ -904,17 +904,17 @@ CriaSubContr:
 ' steps.
 AlteraCaracteristicaDetalhe: 
 		sEtapa = "Alterando CARACTERISTICA_DETALHE"
-		sSql = "ALTER TABLE CARACTERISTICA_DETALHE" & sAlteraCampo & sAbre
+		sSql = "ALTER TABLE CARACTERISTICA_DETALHE" & sAlteraCampo & sAP
 		sSql = sSql & "cadDenominacao " & fTpDado(10, 100, False, 2)
-		sSql = sSql & sFecha
+		sSql = sSql & sFP
 		FileList.Push(43)
 		GoTo Proximo
 		
 AlteraEntrDeslTabImp: 
 		sEtapa = "Alterando RES_ENTRDESL_TABIMP"
-		sSql = "ALTER TABLE RES_ENTRDESL_TABIMP" & sAlteraCampo & sAbre
+		sSql = "ALTER TABLE RES_ENTRDESL_TABIMP" & sAlteraCampo & sAP
 		sSql = sSql & "etiTituloColuna " & fTpDado(10, 80, False, 2)
-		sSql = sSql & sFecha
+		sSql = sSql & sFP
 		FileList.Push(44)
 		GoTo Proximo
 		

@@ -29,10 +29,10 @@ Partial Module Pack2
 
         Dim vErro As String = ""
 
-        Dim sAdiciona As String = ""
-        Dim sModifica As String = ""
-        Dim sAbre As String = ""
-        Dim sFecha As String = ""
+        Dim sInc As String = ""
+        Dim sAlt As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
 
         With oProg
@@ -66,32 +66,32 @@ Partial Module Pack2
             End If
         End If
 
-        ' The fragments are filled once here. sModifica is used only to change columns that already
-        ' exist, and sAdiciona only to add guarded new columns. sAbre and sFecha wrap every column list.
-        Call InicializaVariaveis(sModifica, sAdiciona, sAbre, sFecha)
+        ' The fragments are filled once here. sAlt is used only to change columns that already
+        ' exist, and sInc only to add guarded new columns. sAP and sFP wrap every column list.
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         ' Widening steps have no existence check.
         vProcesso = "Alterando PESSOA_PESS"
-        vSQL = "ALTER TABLE PESSOA_PESS" & sModifica & sAbre
+        vSQL = "ALTER TABLE PESSOA_PESS" & sAlt & sAP
         ' Single-column ALTERs pass 2 as the last argument of fTpDado.
         vSQL = vSQL & "pesEndComplem " & fTpDado(10, 50, False, 2)
-        vSQL = vSQL & sFecha
+        vSQL = vSQL & sFP
         ' The push must come before the GoTo. A push placed after it would never run, and Retorno
         ' would pop the wrong label.
         pilhaRetorno.Push(1)
         GoTo ExecutaSQL
 Ret1:
         vProcesso = "Alterando TRN_TPQUESTAO_TITCOL"
-        vSQL = "ALTER TABLE TRN_TPQUESTAO_TITCOL" & sModifica & sAbre
+        vSQL = "ALTER TABLE TRN_TPQUESTAO_TITCOL" & sAlt & sAP
         vSQL = vSQL & "titTituloColuna " & fTpDado(10, 80, False, 2)
-        vSQL = vSQL & sFecha
+        vSQL = vSQL & sFP
         pilhaRetorno.Push(2)
         GoTo ExecutaSQL
 Ret2:
         vProcesso = "Alterando TRN_AVALREACAO_QUESTAO"
-        vSQL = "ALTER TABLE TRN_AVALREACAO_QUESTAO" & sModifica & sAbre
+        vSQL = "ALTER TABLE TRN_AVALREACAO_QUESTAO" & sAlt & sAP
         vSQL = vSQL & "qarTexto " & fTpDado(10, 250, False, 2)
-        vSQL = vSQL & sFecha
+        vSQL = vSQL & sFP
         pilhaRetorno.Push(3)
         GoTo ExecutaSQL
 Ret3:
@@ -99,41 +99,41 @@ Ret3:
         ' label.
         If Not fSeJaExisteColuna("TRN_AVALREACAO_QUESTAO", "qarTexto1") Then
             vProcesso = "Alterando TRN_AVALREACAO_QUESTAO"
-            vSQL = "ALTER TABLE TRN_AVALREACAO_QUESTAO" & sAdiciona & sAbre
+            vSQL = "ALTER TABLE TRN_AVALREACAO_QUESTAO" & sInc & sAP
             vSQL = vSQL & "qarTexto1 " & fTpDado(10, 250, False, 2)
-            vSQL = vSQL & sFecha
+            vSQL = vSQL & sFP
             pilhaRetorno.Push(4)
             GoTo ExecutaSQL
         End If
 Ret4:
         vProcesso = "Alterando TRN_AVALREACAO_TABIMP"
-        vSQL = "ALTER TABLE TRN_AVALREACAO_TABIMP" & sModifica & sAbre
+        vSQL = "ALTER TABLE TRN_AVALREACAO_TABIMP" & sAlt & sAP
         vSQL = vSQL & "atiTituloColuna " & fTpDado(10, 80, False, 2)
-        vSQL = vSQL & sFecha
+        vSQL = vSQL & sFP
         pilhaRetorno.Push(5)
         GoTo ExecutaSQL
 Ret5:
         If Not fSeJaExisteColuna("BXD_BAIXADA", "DiasUteis") Then
             vProcesso = "Alterando BXD_BAIXADA"
-            vSQL = "ALTER TABLE BXD_BAIXADA" & sAdiciona & sAbre
+            vSQL = "ALTER TABLE BXD_BAIXADA" & sInc & sAP
             vSQL = vSQL & "DiasUteis " & fTpDado(3, 0, False, 2)
-            vSQL = vSQL & sFecha
+            vSQL = vSQL & sFP
             pilhaRetorno.Push(6)
             GoTo ExecutaSQL
         End If
 Ret6:
         If Not fSeJaExisteColuna("SELECAO_RESCISAO", "rscGeracaoGRRF") Then
             vProcesso = "Alterando SELECAO_RESCISAO"
-            vSQL = "ALTER TABLE SELECAO_RESCISAO" & sAdiciona & sAbre
+            vSQL = "ALTER TABLE SELECAO_RESCISAO" & sInc & sAP
             vSQL = vSQL & "rscGeracaoGRRF " & fTpDado(3, 0, False, 2)
-            vSQL = vSQL & sFecha
+            vSQL = vSQL & sFP
             pilhaRetorno.Push(7)
             GoTo ExecutaSQL
         End If
 Ret7:
         If Not fSeJaExisteColuna("CPJ_ADVOGADO", "Observacao1") Then
             vProcesso = "Alterando CPJ_ADVOGADO"
-            vSQL = "ALTER TABLE CPJ_ADVOGADO" & sAdiciona & sAbre
+            vSQL = "ALTER TABLE CPJ_ADVOGADO" & sInc & sAP
             ' In a multi-column ALTER, every column but the last passes 3 and the last passes 4.
             ' Keep this pattern when inserting or removing a column.
             vSQL = vSQL & "Observacao1 " & fTpDado(10, 250, False, 3)
@@ -146,14 +146,14 @@ Ret7:
             vSQL = vSQL & "Observacao8 " & fTpDado(10, 250, False, 3)
             vSQL = vSQL & "Observacao9 " & fTpDado(10, 250, False, 3)
             vSQL = vSQL & "Observacao10 " & fTpDado(10, 250, False, 4)
-            vSQL = vSQL & sFecha
+            vSQL = vSQL & sFP
             pilhaRetorno.Push(8)
             GoTo ExecutaSQL
         End If
 Ret8:
         If Not fSeJaExisteColuna("CPJ_JUIZ", "Observacao1") Then
             vProcesso = "Alterando CPJ_JUIZ"
-            vSQL = "ALTER TABLE CPJ_JUIZ" & sAdiciona & sAbre
+            vSQL = "ALTER TABLE CPJ_JUIZ" & sInc & sAP
             vSQL = vSQL & "Observacao1 " & fTpDado(10, 250, False, 3)
             vSQL = vSQL & "Observacao2 " & fTpDado(10, 250, False, 3)
             vSQL = vSQL & "Observacao3 " & fTpDado(10, 250, False, 3)
@@ -164,7 +164,7 @@ Ret8:
             vSQL = vSQL & "Observacao8 " & fTpDado(10, 250, False, 3)
             vSQL = vSQL & "Observacao9 " & fTpDado(10, 250, False, 3)
             vSQL = vSQL & "Observacao10 " & fTpDado(10, 250, False, 4)
-            vSQL = vSQL & sFecha
+            vSQL = vSQL & sFP
             pilhaRetorno.Push(9)
             GoTo ExecutaSQL
         End If
@@ -173,7 +173,7 @@ Ret9:
         ' all.
         If Not fSeJaExisteColuna("CPJ_TIPO_FASE", "CodInstancia") Then
             vProcesso = "Alterando CPJ_TIPO_FASE"
-            vSQL = "ALTER TABLE CPJ_TIPO_FASE" & sAdiciona & sAbre
+            vSQL = "ALTER TABLE CPJ_TIPO_FASE" & sInc & sAP
             vSQL = vSQL & "CodInstancia " & fTpDado(10, 10, False, 3)
             vSQL = vSQL & "Observacao1 " & fTpDado(10, 250, False, 3)
             vSQL = vSQL & "Observacao2 " & fTpDado(10, 250, False, 3)
@@ -185,7 +185,7 @@ Ret9:
             vSQL = vSQL & "Observacao8 " & fTpDado(10, 250, False, 3)
             vSQL = vSQL & "Observacao9 " & fTpDado(10, 250, False, 3)
             vSQL = vSQL & "Observacao10 " & fTpDado(10, 250, False, 4)
-            vSQL = vSQL & sFecha
+            vSQL = vSQL & sFP
             pilhaRetorno.Push(10)
             GoTo ExecutaSQL
         End If
@@ -298,13 +298,13 @@ Ret14:
 Ret15:
         If Not fSeJaExisteColuna("CPJ_PROCESSO", "TipoSituacao") Then
             vProcesso = "Alterando CPJ_PROCESSO"
-            vSQL = "ALTER TABLE CPJ_PROCESSO" & sAdiciona & sAbre
+            vSQL = "ALTER TABLE CPJ_PROCESSO" & sInc & sAP
             vSQL = vSQL & "TipoSituacao " & fTpDado(3, 0, False, 3)
             vSQL = vSQL & "TipoProbabilidade " & fTpDado(3, 0, False, 3)
             vSQL = vSQL & "TipoIntegracao " & fTpDado(3, 0, False, 3)
             vSQL = vSQL & "EventoFuturo " & fTpDado(3, 0, False, 3)
             vSQL = vSQL & "ValorEstimPedido " & fTpDado(7, 0, False, 4)
-            vSQL = vSQL & sFecha
+            vSQL = vSQL & sFP
             pilhaRetorno.Push(16)
             GoTo ExecutaSQL
         End If
@@ -351,39 +351,39 @@ Ret17:
 Ret18:
         If Not fSeJaExisteColuna("CAD_MUNICIPIO", "CodMunIBGE") Then
             vProcesso = "Alterando CAD_MUNICIPIO"
-            vSQL = "ALTER TABLE CAD_MUNICIPIO" & sAdiciona & sAbre
+            vSQL = "ALTER TABLE CAD_MUNICIPIO" & sInc & sAP
             vSQL = vSQL & "CodMunIBGE " & fTpDado(10, 20, False, 2)
-            vSQL = vSQL & sFecha
+            vSQL = vSQL & sFP
             pilhaRetorno.Push(19)
             GoTo ExecutaSQL
         End If
 Ret19:
         If Not fSeJaExisteColuna("BXD_BAIXADA_DET", "IdSelecao") Then
             vProcesso = "Alterando BXD_BAIXADA_DET"
-            vSQL = "ALTER TABLE BXD_BAIXADA_DET" & sAdiciona & sAbre
+            vSQL = "ALTER TABLE BXD_BAIXADA_DET" & sInc & sAP
             vSQL = vSQL & "IdSelecao " & fTpDado(10, 20, False, 2)
-            vSQL = vSQL & sFecha
+            vSQL = vSQL & sFP
             pilhaRetorno.Push(20)
             GoTo ExecutaSQL
         End If
 Ret20:
         If Not fSeJaExisteColuna("BXD_HIST_BAIXADA", "Observacao1") Then
             vProcesso = "Alterando BXD_HIST_BAIXADA"
-            vSQL = "ALTER TABLE BXD_HIST_BAIXADA" & sAdiciona & sAbre
+            vSQL = "ALTER TABLE BXD_HIST_BAIXADA" & sInc & sAP
             vSQL = vSQL & "Observacao1 " & fTpDado(10, 250, False, 3)
             vSQL = vSQL & "Observacao2 " & fTpDado(10, 250, False, 3)
             vSQL = vSQL & "Observacao3 " & fTpDado(10, 250, False, 3)
             vSQL = vSQL & "Observacao4 " & fTpDado(10, 250, False, 4)
-            vSQL = vSQL & sFecha
+            vSQL = vSQL & sFP
             pilhaRetorno.Push(21)
             GoTo ExecutaSQL
         End If
 Ret21:
         If Not fSeJaExisteColuna("CONTA_CONTABIL", "ccoCodContabilManad") Then
             vProcesso = "Alterando CONTA_CONTABIL"
-            vSQL = "ALTER TABLE CONTA_CONTABIL" & sAdiciona & sAbre
+            vSQL = "ALTER TABLE CONTA_CONTABIL" & sInc & sAP
             vSQL = vSQL & "ccoCodContabilManad " & fTpDado(10, 17, False, 2)
-            vSQL = vSQL & sFecha
+            vSQL = vSQL & sFP
             pilhaRetorno.Push(22)
             GoTo ExecutaSQL
         End If

@@ -24,10 +24,10 @@ Partial Module Pack2
         Dim mTotTabelas As Double
         Dim sNomeTabela As String = ""
         Dim iPosParentese As Short, iPosTexto As Short
-        Dim wModifica As String = ""
-        Dim wAdiciona As String = ""
-        Dim wAbre As String = ""
-        Dim wFecha As String = ""
+        Dim wAlt As String = ""
+        Dim wInc As String = ""
+        Dim wAP As String = ""
+        Dim wFP As String = ""
 
         CRRotinas.oProg.CR_iAtivaGlobal = False 'Ativando barra de progresso sem execução de função 
         CRRotinas.oProg.CR_iPermiteInterromper = False
@@ -54,7 +54,7 @@ Partial Module Pack2
 
         ' The literals filled here wrap every ALTER TABLE below, so this call must come before the
         ' first statement is built.
-        Call InicializaVariaveis(wModifica, wAdiciona, wAbre, wFecha)
+        Call InicializaVariaveis(wAlt, wInc, wAP, wFP)
 
         'Correções
         'Criação tabela CES_QL_LOTAC_ENCARGO
@@ -86,36 +86,36 @@ Instrucao_ok:
         'dependente_sal_familia, dependente_sal_familia_adm
         'dsfCartorio
         sProcesso = "Alterando DEPENDENTE_SAL_FAMILIA"
-        sSQL = "ALTER TABLE DEPENDENTE_SAL_FAMILIA" & wModifica & wAbre
+        sSQL = "ALTER TABLE DEPENDENTE_SAL_FAMILIA" & wAlt & wAP
         sSQL = sSQL & "dsfCartorio " & fTpDado(10, 70, False, 2)
-        sSQL = sSQL & wFecha
+        sSQL = sSQL & wFP
         mOrdemInstrucao.Push(2)
         GoTo Instrucao_Authorized
 
 Instrucao_ok1:
         'dsfNroRegistroDep
         sProcesso = "Alterando DEPENDENTE_SAL_FAMILIA"
-        sSQL = "ALTER TABLE DEPENDENTE_SAL_FAMILIA" & wModifica & wAbre
+        sSQL = "ALTER TABLE DEPENDENTE_SAL_FAMILIA" & wAlt & wAP
         sSQL = sSQL & "dsfNroRegistroDep " & fTpDado(10, 70, False, 2)
-        sSQL = sSQL & wFecha
+        sSQL = sSQL & wFP
         mOrdemInstrucao.Push(3)
         GoTo Instrucao_Authorized
 
 Instrucao_ok2:
         'dsfNroLivroRegistro
         sProcesso = "Alterando DEPENDENTE_SAL_FAMILIA"
-        sSQL = "ALTER TABLE DEPENDENTE_SAL_FAMILIA" & wModifica & wAbre
+        sSQL = "ALTER TABLE DEPENDENTE_SAL_FAMILIA" & wAlt & wAP
         sSQL = sSQL & "dsfNroLivroRegistro " & fTpDado(10, 70, False, 2)
-        sSQL = sSQL & wFecha
+        sSQL = sSQL & wFP
         mOrdemInstrucao.Push(4)
         GoTo Instrucao_Authorized
 
 Instrucao_ok3:
         'dsfNroFolhaRegistro
         sProcesso = "Alterando DEPENDENTE_SAL_FAMILIA"
-        sSQL = "ALTER TABLE DEPENDENTE_SAL_FAMILIA" & wModifica & wAbre
+        sSQL = "ALTER TABLE DEPENDENTE_SAL_FAMILIA" & wAlt & wAP
         sSQL = sSQL & "dsfNroFolhaRegistro " & fTpDado(10, 70, False, 2)
-        sSQL = sSQL & wFecha
+        sSQL = sSQL & wFP
         mOrdemInstrucao.Push(5)
         GoTo Instrucao_Authorized
 
@@ -123,9 +123,9 @@ Instrucao_ok4:
         'dsaCartorio
         If fSeJaExisteColuna("DEPENDENTE_SAL_FAMILIA_ADM", "dsaCartorio") Then
             sProcesso = "Alterando DEPENDENTE_SAL_FAMILIA_ADM"
-            sSQL = "ALTER TABLE DEPENDENTE_SAL_FAMILIA_ADM" & wModifica & wAbre
+            sSQL = "ALTER TABLE DEPENDENTE_SAL_FAMILIA_ADM" & wAlt & wAP
             sSQL = sSQL & "dsaCartorio " & fTpDado(10, 70, False, 2)
-            sSQL = sSQL & wFecha
+            sSQL = sSQL & wFP
             mOrdemInstrucao.Push(6)
             GoTo Instrucao_Authorized
         Else
@@ -135,27 +135,27 @@ Instrucao_ok4:
 Instrucao_ok5:
         'dsaNroRegistroDep
         sProcesso = "Alterando DEPENDENTE_SAL_FAMILIA_ADM"
-        sSQL = "ALTER TABLE DEPENDENTE_SAL_FAMILIA_ADM" & wModifica & wAbre
+        sSQL = "ALTER TABLE DEPENDENTE_SAL_FAMILIA_ADM" & wAlt & wAP
         sSQL = sSQL & "dsaNroRegistroDep " & fTpDado(10, 70, False, 2)
-        sSQL = sSQL & wFecha
+        sSQL = sSQL & wFP
         mOrdemInstrucao.Push(7)
         GoTo Instrucao_Authorized
 
 Instrucao_ok6:
         'dsaNroLivroRegistro
         sProcesso = "Alterando DEPENDENTE_SAL_FAMILIA_ADM"
-        sSQL = "ALTER TABLE DEPENDENTE_SAL_FAMILIA_ADM" & wModifica & wAbre
+        sSQL = "ALTER TABLE DEPENDENTE_SAL_FAMILIA_ADM" & wAlt & wAP
         sSQL = sSQL & "dsaNroLivroRegistro " & fTpDado(10, 70, False, 2)
-        sSQL = sSQL & wFecha
+        sSQL = sSQL & wFP
         mOrdemInstrucao.Push(8)
         GoTo Instrucao_Authorized
 
 Instrucao_ok7:
         'dsaNroFolhaRegistro
         sProcesso = "Alterando DEPENDENTE_SAL_FAMILIA_ADM"
-        sSQL = "ALTER TABLE DEPENDENTE_SAL_FAMILIA_ADM" & wModifica & wAbre
+        sSQL = "ALTER TABLE DEPENDENTE_SAL_FAMILIA_ADM" & wAlt & wAP
         sSQL = sSQL & "dsaNroFolhaRegistro " & fTpDado(10, 70, False, 2)
-        sSQL = sSQL & wFecha
+        sSQL = sSQL & wFP
         mOrdemInstrucao.Push(9)
         GoTo Instrucao_Authorized
 
@@ -163,9 +163,9 @@ Instrucao_ok8:
         'COMPR_REND_PAGOS
         'cprNomeSubGrupo
         sProcesso = "Alterando COMPR_REND_PAGOS"
-        sSQL = "ALTER TABLE COMPR_REND_PAGOS" & wModifica & wAbre
+        sSQL = "ALTER TABLE COMPR_REND_PAGOS" & wAlt & wAP
         sSQL = sSQL & "cprNomeSubGrupo " & fTpDado(10, 120, False, 2)
-        sSQL = sSQL & wFecha
+        sSQL = sSQL & wFP
         mOrdemInstrucao.Push(10)
         GoTo Instrucao_Authorized
 
@@ -198,14 +198,14 @@ Instrucao_ok10:
         'Observacao
         If fSeJaExisteColuna("RGL_HORARIO", "Observacao1") = False Then
             sProcesso = "Alterando RGL_HORARIO"
-            sSQL = "ALTER TABLE RGL_HORARIO" & wAdiciona & wAbre
+            sSQL = "ALTER TABLE RGL_HORARIO" & wInc & wAP
             sSQL = sSQL & "Observacao1 " & fTpDado(10, 250, False, 3)
             sSQL = sSQL & "Observacao2 " & fTpDado(10, 250, False, 3)
             sSQL = sSQL & "Observacao3 " & fTpDado(10, 250, False, 3)
             sSQL = sSQL & "Observacao4 " & fTpDado(10, 250, False, 3)
             sSQL = sSQL & "Observacao5 " & fTpDado(10, 250, False, 3)
             sSQL = sSQL & "Observacao6 " & fTpDado(10, 250, False, 4)
-            sSQL = sSQL & wFecha
+            sSQL = sSQL & wFP
             mOrdemInstrucao.Push(12)
             GoTo Instrucao_Authorized
         End If
@@ -214,9 +214,9 @@ Instrucao_ok11:
         'RAIS
         'raiTpAdm - Tipo do trabalhador: Administradores 30 ou 31
         sProcesso = "Alterando RAIS"
-        sSQL = "ALTER TABLE RAIS" & wModifica & wAbre
+        sSQL = "ALTER TABLE RAIS" & wAlt & wAP
         sSQL = sSQL & "raiTpAdm " & fTpDado(10, 2, False, 2)
-        sSQL = sSQL & wFecha
+        sSQL = sSQL & wFP
         mOrdemInstrucao.Push(13)
         GoTo Instrucao_Authorized
 

@@ -17,7 +17,7 @@ Partial Module Pack2
         Dim shVar As Short, dbPercent As Double
         Dim stTabela As String = ""
         Dim shPos As Short, shPos1 As Short
-        Dim stErro As String = "", stAdiciona As String = "", stModifica As String = "", stAbre As String = "", stFecha As String = ""
+        Dim stErro As String = "", stInc As String = "", stAlt As String = "", stAP As String = "", stFP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -43,63 +43,63 @@ Partial Module Pack2
             End If
         End If
 
-        ' In this function, stModifica goes in front of changes to existing columns and
-        ' stAdiciona goes in front of new columns.
-        InicializaVariaveis(stModifica, stAdiciona, stAbre, stFecha)
+        ' In this function, stAlt goes in front of changes to existing columns and
+        ' stInc goes in front of new columns.
+        InicializaVariaveis(stAlt, stInc, stAP, stFP)
 
         stProc = "Alterando PARAMETRO_GLOBAL"
-        stSQL = "ALTER TABLE PARAMETRO_GLOBAL" & stModifica & stAbre
+        stSQL = "ALTER TABLE PARAMETRO_GLOBAL" & stAlt & stAP
         stSQL = stSQL & "parGloNomeParametro " & fTpDado(10, 70, False, 2)
-        stSQL = stSQL & stFecha
+        stSQL = stSQL & stFP
         stl.Push(1)
         GoTo EnvioSQL
 Retorno1:
         stProc = "Alterando PARAMETRO_GLOBAL"
-        stSQL = "ALTER TABLE PARAMETRO_GLOBAL" & stModifica & stAbre
+        stSQL = "ALTER TABLE PARAMETRO_GLOBAL" & stAlt & stAP
         stSQL = stSQL & "parGloConteudoParam " & fTpDado(10, 250, False, 2)
-        stSQL = stSQL & stFecha
+        stSQL = stSQL & stFP
         stl.Push(2)
         GoTo EnvioSQL
 Retorno2:
         stProc = "Alterando PARAMETRO_EMPRESA"
-        stSQL = "ALTER TABLE PARAMETRO_EMPRESA" & stModifica & stAbre
+        stSQL = "ALTER TABLE PARAMETRO_EMPRESA" & stAlt & stAP
         stSQL = stSQL & "parEmpNomeParametro " & fTpDado(10, 70, False, 2)
-        stSQL = stSQL & stFecha
+        stSQL = stSQL & stFP
         stl.Push(3)
         GoTo EnvioSQL
 Retorno3:
         stProc = "Alterando PARAMETRO_EMPRESA"
-        stSQL = "ALTER TABLE PARAMETRO_EMPRESA" & stModifica & stAbre
+        stSQL = "ALTER TABLE PARAMETRO_EMPRESA" & stAlt & stAP
         stSQL = stSQL & "parEmpConteudoParam " & fTpDado(10, 250, False, 2)
-        stSQL = stSQL & stFecha
+        stSQL = stSQL & stFP
         stl.Push(4)
         GoTo EnvioSQL
 Retorno4:
         stProc = "Alterando PARAMETRO_FILIAL"
-        stSQL = "ALTER TABLE PARAMETRO_FILIAL" & stModifica & stAbre
+        stSQL = "ALTER TABLE PARAMETRO_FILIAL" & stAlt & stAP
         stSQL = stSQL & "parFilNomeParametro " & fTpDado(10, 70, False, 2)
-        stSQL = stSQL & stFecha
+        stSQL = stSQL & stFP
         stl.Push(5)
         GoTo EnvioSQL
 Retorno5:
         stProc = "Alterando PARAMETRO_FILIAL"
-        stSQL = "ALTER TABLE PARAMETRO_FILIAL" & stModifica & stAbre
+        stSQL = "ALTER TABLE PARAMETRO_FILIAL" & stAlt & stAP
         stSQL = stSQL & "parFilConteudoParam " & fTpDado(10, 250, False, 2)
-        stSQL = stSQL & stFecha
+        stSQL = stSQL & stFP
         stl.Push(6)
         GoTo EnvioSQL
 Retorno6:
         stProc = "Alterando PARAMETRO_GRPS"
-        stSQL = "ALTER TABLE PARAMETRO_GRPS" & stModifica & stAbre
+        stSQL = "ALTER TABLE PARAMETRO_GRPS" & stAlt & stAP
         stSQL = stSQL & "parGrpNomeParametro " & fTpDado(10, 70, False, 2)
-        stSQL = stSQL & stFecha
+        stSQL = stSQL & stFP
         stl.Push(7)
         GoTo EnvioSQL
 Retorno7:
         stProc = "Alterando PARAMETRO_GRPS"
-        stSQL = "ALTER TABLE PARAMETRO_GRPS" & stModifica & stAbre
+        stSQL = "ALTER TABLE PARAMETRO_GRPS" & stAlt & stAP
         stSQL = stSQL & "parGrpConteudoParametro " & fTpDado(10, 250, False, 2)
-        stSQL = stSQL & stFecha
+        stSQL = stSQL & stFP
         stl.Push(8)
         GoTo EnvioSQL
 Retorno8:
@@ -107,63 +107,63 @@ Retorno8:
         ' duplicate column.
         If Not fSeJaExisteColuna("EXAME_MEDICO_PESSOA", "expDataVecto") Then
             stProc = "Alterando EXAME_MEDICO_PESSOA"
-            stSQL = "ALTER TABLE EXAME_MEDICO_PESSOA" & stAdiciona & stAbre
+            stSQL = "ALTER TABLE EXAME_MEDICO_PESSOA" & stInc & stAP
             stSQL = stSQL & "expDataVecto " & fTpDado(8, 0, False, 2)
-            stSQL = stSQL & stFecha
+            stSQL = stSQL & stFP
             stl.Push(9)
             GoTo EnvioSQL
         End If
 Retorno9:
         If Not fSeJaExisteColuna("PESSOA_FISICA", "pfiNroCartNacSaude") Then
             stProc = "Alterando PESSOA_FISICA"
-            stSQL = "ALTER TABLE PESSOA_FISICA" & stAdiciona & stAbre
+            stSQL = "ALTER TABLE PESSOA_FISICA" & stInc & stAP
             stSQL = stSQL & "pfiNroCartNacSaude " & fTpDado(10, 20, False, 2)
-            stSQL = stSQL & stFecha
+            stSQL = stSQL & stFP
             stl.Push(10)
             GoTo EnvioSQL
         End If
 Retorno10:
         If Not fSeJaExisteColuna("PESSOA_FISICA", "pfiNroDeclNascVivo") Then
             stProc = "Alterando PESSOA_FISICA"
-            stSQL = "ALTER TABLE PESSOA_FISICA" & stAdiciona & stAbre
+            stSQL = "ALTER TABLE PESSOA_FISICA" & stInc & stAP
             stSQL = stSQL & "pfiNroDeclNascVivo " & fTpDado(10, 20, False, 2)
-            stSQL = stSQL & stFecha
+            stSQL = stSQL & stFP
             stl.Push(11)
             GoTo EnvioSQL
         End If
 Retorno11:
         If Not fSeJaExisteColuna("PESSOA_FISICA", "pfiNroRegIdentCivil") Then
             stProc = "Alterando PESSOA_FISICA"
-            stSQL = "ALTER TABLE PESSOA_FISICA" & stAdiciona & stAbre
+            stSQL = "ALTER TABLE PESSOA_FISICA" & stInc & stAP
             stSQL = stSQL & "pfiNroRegIdentCivil " & fTpDado(10, 20, False, 2)
-            stSQL = stSQL & stFecha
+            stSQL = stSQL & stFP
             stl.Push(12)
             GoTo EnvioSQL
         End If
 Retorno12:
         If Not fSeJaExisteColuna("DEPENDENTE", "depNroCartNacSaude") Then
             stProc = "Alterando DEPENDENTE"
-            stSQL = "ALTER TABLE DEPENDENTE" & stAdiciona & stAbre
+            stSQL = "ALTER TABLE DEPENDENTE" & stInc & stAP
             stSQL = stSQL & "depNroCartNacSaude " & fTpDado(10, 20, False, 2)
-            stSQL = stSQL & stFecha
+            stSQL = stSQL & stFP
             stl.Push(13)
             GoTo EnvioSQL
         End If
 Retorno13:
         If Not fSeJaExisteColuna("DEPENDENTE", "depNroDeclNascVivo") Then
             stProc = "Alterando DEPENDENTE"
-            stSQL = "ALTER TABLE DEPENDENTE" & stAdiciona & stAbre
+            stSQL = "ALTER TABLE DEPENDENTE" & stInc & stAP
             stSQL = stSQL & "depNroDeclNascVivo " & fTpDado(10, 20, False, 2)
-            stSQL = stSQL & stFecha
+            stSQL = stSQL & stFP
             stl.Push(14)
             GoTo EnvioSQL
         End If
 Retorno14:
         If Not fSeJaExisteColuna("DEPENDENTE", "depNroRegIdentCivil") Then
             stProc = "Alterando DEPENDENTE"
-            stSQL = "ALTER TABLE DEPENDENTE" & stAdiciona & stAbre
+            stSQL = "ALTER TABLE DEPENDENTE" & stInc & stAP
             stSQL = stSQL & "depNroRegIdentCivil " & fTpDado(10, 20, False, 2)
-            stSQL = stSQL & stFecha
+            stSQL = stSQL & stFP
             stl.Push(15)
             GoTo EnvioSQL
         End If
@@ -172,9 +172,9 @@ Retorno15:
         ' all of them are skipped and the run goes straight to Retorno19.
         If fSeJaExisteColuna("DEPENDENTE_SAL_FAMILIA_ADM", "dsaCartorio") Then
             stProc = "Alterando DEPENDENTE_SAL_FAMILIA_ADM"
-            stSQL = "ALTER TABLE DEPENDENTE_SAL_FAMILIA_ADM" & stModifica & stAbre
+            stSQL = "ALTER TABLE DEPENDENTE_SAL_FAMILIA_ADM" & stAlt & stAP
             stSQL = stSQL & "dsaCartorio " & fTpDado(10, 70, False, 2)
-            stSQL = stSQL & stFecha
+            stSQL = stSQL & stFP
             stl.Push(16)
             GoTo EnvioSQL
         Else
@@ -184,49 +184,49 @@ Retorno15:
 ' too.
 Retorno16:
         stProc = "Alterando DEPENDENTE_SAL_FAMILIA_ADM"
-        stSQL = "ALTER TABLE DEPENDENTE_SAL_FAMILIA_ADM" & stModifica & stAbre
+        stSQL = "ALTER TABLE DEPENDENTE_SAL_FAMILIA_ADM" & stAlt & stAP
         stSQL = stSQL & "dsaNroRegistroDep " & fTpDado(10, 70, False, 2)
-        stSQL = stSQL & stFecha
+        stSQL = stSQL & stFP
         stl.Push(17)
         GoTo EnvioSQL
 Retorno17:
         stProc = "Alterando DEPENDENTE_SAL_FAMILIA_ADM"
-        stSQL = "ALTER TABLE DEPENDENTE_SAL_FAMILIA_ADM" & stModifica & stAbre
+        stSQL = "ALTER TABLE DEPENDENTE_SAL_FAMILIA_ADM" & stAlt & stAP
         stSQL = stSQL & "dsaNroLivroRegistro " & fTpDado(10, 70, False, 2)
-        stSQL = stSQL & stFecha
+        stSQL = stSQL & stFP
         stl.Push(18)
         GoTo EnvioSQL
 Retorno18:
         stProc = "Alterando DEPENDENTE_SAL_FAMILIA_ADM"
-        stSQL = "ALTER TABLE DEPENDENTE_SAL_FAMILIA_ADM" & stModifica & stAbre
+        stSQL = "ALTER TABLE DEPENDENTE_SAL_FAMILIA_ADM" & stAlt & stAP
         stSQL = stSQL & "dsaNroFolhaRegistro " & fTpDado(10, 70, False, 2)
-        stSQL = stSQL & stFecha
+        stSQL = stSQL & stFP
         stl.Push(19)
         GoTo EnvioSQL
 Retorno19:
         If Not fSeJaExisteColuna("BNF_HIST_INDIV", "bhiNroFaixaEsp") Then
             stProc = "Alterando BNF_HIST_INDIV"
-            stSQL = "ALTER TABLE BNF_HIST_INDIV" & stAdiciona & stAbre
+            stSQL = "ALTER TABLE BNF_HIST_INDIV" & stInc & stAP
             stSQL = stSQL & "bhiNroFaixaEsp " & fTpDado(3, 0, False, 2)
-            stSQL = stSQL & stFecha
+            stSQL = stSQL & stFP
             stl.Push(20)
             GoTo EnvioSQL
         End If
 Retorno20:
         If Not fSeJaExisteColuna("BNF_HIST_INDIV", "bhiTipoBeneficiario") Then
             stProc = "Alterando BNF_HIST_INDIV"
-            stSQL = "ALTER TABLE BNF_HIST_INDIV" & stAdiciona & stAbre
+            stSQL = "ALTER TABLE BNF_HIST_INDIV" & stInc & stAP
             stSQL = stSQL & "bhiTipoBeneficiario " & fTpDado(10, 2, False, 2)
-            stSQL = stSQL & stFecha
+            stSQL = stSQL & stFP
             stl.Push(21)
             GoTo EnvioSQL
         End If
 Retorno21:
         If Not fSeJaExisteColuna("BNF_HIST_INDIV", "bhiEnquadramento") Then
             stProc = "Alterando BNF_HIST_INDIV"
-            stSQL = "ALTER TABLE BNF_HIST_INDIV" & stAdiciona & stAbre
+            stSQL = "ALTER TABLE BNF_HIST_INDIV" & stInc & stAP
             stSQL = stSQL & "bhiEnquadramento " & fTpDado(3, 0, False, 2)
-            stSQL = stSQL & stFecha
+            stSQL = stSQL & stFP
             stl.Push(22)
             GoTo EnvioSQL
         End If

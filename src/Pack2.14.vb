@@ -28,10 +28,10 @@ Partial Module Pack2
 		Dim lInstr As Short
 		Dim lInstrf As Short
 		Dim lMsg As String = ""
-		Dim lAdiciona As String = ""
-		Dim lModifica As String = ""
-		Dim lAbre As String = ""
-		Dim lFecha As String = ""
+		Dim lInc As String = ""
+		Dim lAlt As String = ""
+		Dim lAP As String = ""
+		Dim lFP As String = ""
 
 		oProg.CR_iAtivaGlobal = False
 		oProg.CR_iPermiteInterromper = False
@@ -61,15 +61,15 @@ Partial Module Pack2
 		
 		' Fills in the ADD and MODIFY keywords and the opening and closing fragments for the
 		' current database. It must run before the first ALTER. The table name is joined to
-		' lAdiciona directly, so that fragment carries its own leading space.
-		Call InicializaVariaveis(lModifica, lAdiciona, lAbre, lFecha)
+		' lInc directly, so that fragment carries its own leading space.
+		Call InicializaVariaveis(lAlt, lInc, lAP, lFP)
     	
 		'*************** SAU_PERFIL_PROF_CAT
 		If fSeJaExisteColuna("SAU_PERFIL_PROF_CAT", "spcIdGer") = False Then
 			lProcesso = "Alterando SAU_PERFIL_PROF_CAT"
-			lSQLExec = "ALTER TABLE SAU_PERFIL_PROF_CAT" & lAdiciona & lAbre
+			lSQLExec = "ALTER TABLE SAU_PERFIL_PROF_CAT" & lInc & lAP
 			lSQLExec = lSQLExec & "spcIdGer " & fTpDado(3, 0, False, 2)
-			lSQLExec = lSQLExec & lFecha
+			lSQLExec = lSQLExec & lFP
 			' Every step follows this pattern: push a number that has a matching Case in L0, and
 			' place the label of the same number right after the End If, so the skip path and the
 			' return path both land there.
@@ -79,54 +79,54 @@ L1:
 		'*************** SAU_PERFIL_PROF_CARGOS
 		If fSeJaExisteColuna("SAU_PERFIL_PROF_CARGOS", "sfpIdGer") = False Then
 			lProcesso = "Alterando SAU_PERFIL_PROF_CARGOS"
-			lSQLExec = "ALTER TABLE SAU_PERFIL_PROF_CARGOS" & lAdiciona & lAbre
+			lSQLExec = "ALTER TABLE SAU_PERFIL_PROF_CARGOS" & lInc & lAP
 			lSQLExec = lSQLExec & "sfpIdGer " & fTpDado(3, 0, False, 2)
-			lSQLExec = lSQLExec & lFecha
+			lSQLExec = lSQLExec & lFP
 			lA.Push(2) : GoTo L0Executar
 		End If
 L2:
 		'*************** SAU_PERFIL_PROF_DESCR
 		If fSeJaExisteColuna("SAU_PERFIL_PROF_DESCR", "sdpIdGer") = False Then
 			lProcesso = "Alterando SAU_PERFIL_PROF_DESCR"
-			lSQLExec = "ALTER TABLE SAU_PERFIL_PROF_DESCR" & lAdiciona & lAbre
+			lSQLExec = "ALTER TABLE SAU_PERFIL_PROF_DESCR" & lInc & lAP
 			lSQLExec = lSQLExec & "sdpIdGer " & fTpDado(3, 0, False, 2)
-			lSQLExec = lSQLExec & lFecha
+			lSQLExec = lSQLExec & lFP
 			lA.Push(3) : GoTo L0Executar
 		End If
 L3:
 		'*************** SAU_PERFIL_PROF_LOTAC
 		If fSeJaExisteColuna("SAU_PERFIL_PROF_LOTAC", "spgIdGer") = False Then
 			lProcesso = "Alterando SAU_PERFIL_PROF_LOTAC"
-			lSQLExec = "ALTER TABLE SAU_PERFIL_PROF_LOTAC" & lAdiciona & lAbre
+			lSQLExec = "ALTER TABLE SAU_PERFIL_PROF_LOTAC" & lInc & lAP
 			lSQLExec = lSQLExec & "spgIdGer " & fTpDado(3, 0, False, 2)
-			lSQLExec = lSQLExec & lFecha
+			lSQLExec = lSQLExec & lFP
 			lA.Push(4) : GoTo L0Executar
 		End If
 L4:
 		'*************** SAU_PERFIL_PROF_EXPOS
 		If fSeJaExisteColuna("SAU_PERFIL_PROF_EXPOS", "speIdGer") = False Then
 			lProcesso = "Alterando SAU_PERFIL_PROF_EXPOS"
-			lSQLExec = "ALTER TABLE SAU_PERFIL_PROF_EXPOS" & lAdiciona & lAbre
+			lSQLExec = "ALTER TABLE SAU_PERFIL_PROF_EXPOS" & lInc & lAP
 			lSQLExec = lSQLExec & "speIdGer " & fTpDado(3, 0, False, 2)
-			lSQLExec = lSQLExec & lFecha
+			lSQLExec = lSQLExec & lFP
 			lA.Push(5) : GoTo L0Executar
 		End If
 L5:
 		'*************** SAU_PERFIL_PROF_EXAMES
 		If fSeJaExisteColuna("SAU_PERFIL_PROF_EXAMES", "spxIdGer") = False Then
 			lProcesso = "Alterando SAU_PERFIL_PROF_EXAMES"
-			lSQLExec = "ALTER TABLE SAU_PERFIL_PROF_EXAMES" & lAdiciona & lAbre
+			lSQLExec = "ALTER TABLE SAU_PERFIL_PROF_EXAMES" & lInc & lAP
 			lSQLExec = lSQLExec & "spxIdGer " & fTpDado(3, 0, False, 2)
-			lSQLExec = lSQLExec & lFecha
+			lSQLExec = lSQLExec & lFP
 			lA.Push(6) : GoTo L0Executar
 		End If
 L6:
 		'*************** SAU_PERFIL_PROF
 		If fSeJaExisteColuna("SAU_PERFIL_PROF", "sppIdGer") = False Then
 			lProcesso = "Alterando SAU_PERFIL_PROF"
-			lSQLExec = "ALTER TABLE SAU_PERFIL_PROF" & lAdiciona & lAbre
+			lSQLExec = "ALTER TABLE SAU_PERFIL_PROF" & lInc & lAP
 			lSQLExec = lSQLExec & "sppIdGer " & fTpDado(3, 0, False, 2)
-			lSQLExec = lSQLExec & lFecha
+			lSQLExec = lSQLExec & lFP
 			lA.Push(7) : GoTo L0Executar
 		End If
 L7:
@@ -135,27 +135,27 @@ L7:
 			' Only the first new column is checked, so all the columns in this statement are
 			' treated as present if that one exists.
 			lProcesso = "Alterando CES_CARGO_DESCRICAO"
-			lSQLExec = "ALTER TABLE CES_CARGO_DESCRICAO" & lAdiciona & lAbre
+			lSQLExec = "ALTER TABLE CES_CARGO_DESCRICAO" & lInc & lAP
 			' In a multi-column ALTER, every column except the last passes 3 as the last argument
 			' of fTpDado, and the last passes 2 or 4. Keep this pattern when adding or reordering
 			' columns.
 			lSQLExec = lSQLExec & "DescrSumaria4 " & fTpDado(10, 250, False, 3)
 			lSQLExec = lSQLExec & "DescrSumaria5 " & fTpDado(10, 250, False, 3)
 			lSQLExec = lSQLExec & "DescrSumaria6 " & fTpDado(10, 250, False, 2)
-			lSQLExec = lSQLExec & lFecha
+			lSQLExec = lSQLExec & lFP
 			lA.Push(8) : GoTo L0Executar
 		End If
 L8:
 		'*************** CRL_EXPERIENCIA
 		If fSeJaExisteColuna("CRL_EXPERIENCIA", "Observacao1") = False Then
 			lProcesso = "Alterando CRL_EXPERIENCIA"
-			lSQLExec = "ALTER TABLE CRL_EXPERIENCIA" & lAdiciona & lAbre
+			lSQLExec = "ALTER TABLE CRL_EXPERIENCIA" & lInc & lAP
 			lSQLExec = lSQLExec & "Observacao1 " & fTpDado(10, 250, False, 3)
 			lSQLExec = lSQLExec & "Observacao2 " & fTpDado(10, 250, False, 3)
 			lSQLExec = lSQLExec & "Observacao3 " & fTpDado(10, 250, False, 3)
 			lSQLExec = lSQLExec & "Observacao4 " & fTpDado(10, 250, False, 3)
 			lSQLExec = lSQLExec & "Observacao5 " & fTpDado(10, 250, False, 2)
-			lSQLExec = lSQLExec & lFecha
+			lSQLExec = lSQLExec & lFP
 			lA.Push(9) : GoTo L0Executar
 		End If
 L9:
@@ -207,7 +207,7 @@ L11:
 		'***************** SINDICATO
 		If fSeJaExisteColuna("SINDICATO", "sinForCalcMed13") = False Then
 			lProcesso = "Alterando SINDICATO"
-			lSQLExec = "ALTER TABLE SINDICATO" & lAdiciona & lAbre
+			lSQLExec = "ALTER TABLE SINDICATO" & lInc & lAP
 			lSQLExec = lSQLExec & "sinForCalcMed13 " & fTpDado(3, 0, False, 3)
 			lSQLExec = lSQLExec & "sinForApurBase13 " & fTpDado(3, 0, False, 3)
 			lSQLExec = lSQLExec & "sinQtdeMeses13 " & fTpDado(3, 0, False, 3)
@@ -220,14 +220,14 @@ L11:
 			lSQLExec = lSQLExec & "sinForApurBaseAvPrv " & fTpDado(3, 0, False, 3)
 			lSQLExec = lSQLExec & "sinQtdeMesesAvPrv " & fTpDado(3, 0, False, 3)
 			lSQLExec = lSQLExec & "sinMaioresMesesAvPrv " & fTpDado(3, 0, False, 4)
-			lSQLExec = lSQLExec & lFecha
+			lSQLExec = lSQLExec & lFP
 			lA.Push(12) : GoTo L0Executar
 		End If
 L12:
 		'*************** SELECAO_RESCISAO
 		If fSeJaExisteColuna("SELECAO_RESCISAO", "rscForCalcMed13") = False Then
 			lProcesso = "Alterando SELECAO_RESCISAO"
-			lSQLExec = "ALTER TABLE SELECAO_RESCISAO" & lAdiciona & lAbre
+			lSQLExec = "ALTER TABLE SELECAO_RESCISAO" & lInc & lAP
 			lSQLExec = lSQLExec & "rscForCalcMed13 " & fTpDado(3, 0, False, 3)
 			lSQLExec = lSQLExec & "rscForApurBase13 " & fTpDado(3, 0, False, 3)
 			lSQLExec = lSQLExec & "rscQtdeMeses13 " & fTpDado(3, 0, False, 3)
@@ -247,7 +247,7 @@ L12:
 			lSQLExec = lSQLExec & "rscContrTempoParcial " & fTpDado(3, 0, False, 3)
 			lSQLExec = lSQLExec & "rscTipoTrabUrbanoRural " & fTpDado(3, 0, False, 3)
 			lSQLExec = lSQLExec & "rscSalMesAntPago " & fTpDado(3, 0, False, 4)
-			lSQLExec = lSQLExec & lFecha
+			lSQLExec = lSQLExec & lFP
 			lA.Push(13) : GoTo L0Executar
 		End If
 L13:
@@ -255,35 +255,35 @@ L13:
 		' when the earlier group already exists.
 		If fSeJaExisteColuna("SELECAO_RESCISAO", "rscCausaRscHomologNet") = False Then
 			lProcesso = "Alterando SELECAO_RESCISAO"
-			lSQLExec = "ALTER TABLE SELECAO_RESCISAO" & lAdiciona & lAbre
+			lSQLExec = "ALTER TABLE SELECAO_RESCISAO" & lInc & lAP
 			lSQLExec = lSQLExec & "rscCausaRscHomologNet " & fTpDado(10, 3, False, 2)
-			lSQLExec = lSQLExec & lFecha
+			lSQLExec = lSQLExec & lFP
 			lA.Push(14) : GoTo L0Executar
 		End If
 L14:
 		If fSeJaExisteColuna("SELECAO_RESCISAO", "rscGeracaoHomologNet") = False Then
 			lProcesso = "Alterando SELECAO_RESCISAO"
-			lSQLExec = "ALTER TABLE SELECAO_RESCISAO" & lAdiciona & lAbre
+			lSQLExec = "ALTER TABLE SELECAO_RESCISAO" & lInc & lAP
 			lSQLExec = lSQLExec & "rscGeracaoHomologNet " & fTpDado(3, 0, False, 2)
-			lSQLExec = lSQLExec & lFecha
+			lSQLExec = lSQLExec & lFP
 			lA.Push(15) : GoTo L0Executar
 		End If
 L15:
 		If fSeJaExisteColuna("SELECAO_RESCISAO", "rscTipoContrTRCT") = False Then
 			lProcesso = "Alterando SELECAO_RESCISAO"
-			lSQLExec = "ALTER TABLE SELECAO_RESCISAO" & lAdiciona & lAbre
+			lSQLExec = "ALTER TABLE SELECAO_RESCISAO" & lInc & lAP
 			lSQLExec = lSQLExec & "rscTipoContrTRCT " & fTpDado(10, 2, False, 2)
-			lSQLExec = lSQLExec & lFecha
+			lSQLExec = lSQLExec & lFP
 			lA.Push(16) : GoTo L0Executar
 		End If
 L16:
 		'***************** TIPO_AFASTAMENTO
 		If fSeJaExisteColuna("TIPO_AFASTAMENTO", "tafCodHomologNet") = False Then
 			lProcesso = "Alterando TIPO_AFASTAMENTO"
-			lSQLExec = "ALTER TABLE TIPO_AFASTAMENTO" & lAdiciona & lAbre
+			lSQLExec = "ALTER TABLE TIPO_AFASTAMENTO" & lInc & lAP
 			lSQLExec = lSQLExec & "tafCodHomologNet " & fTpDado(10, 3, False, 3)
 			lSQLExec = lSQLExec & "tafCodRetHomologNet " & fTpDado(10, 3, False, 4)
-			lSQLExec = lSQLExec & lFecha
+			lSQLExec = lSQLExec & lFP
 			lA.Push(17) : GoTo L0Executar
 		End If
 L17:
@@ -452,19 +452,19 @@ L23:
 		'**************** HIST_AFASTAMENTO
 		If fSeJaExisteColuna("HIST_AFASTAMENTO", "hafCodHomologNet") = False Then
 			lProcesso = "Alterando HIST_AFASTAMENTO"
-			lSQLExec = "ALTER TABLE HIST_AFASTAMENTO" & lAdiciona & lAbre
+			lSQLExec = "ALTER TABLE HIST_AFASTAMENTO" & lInc & lAP
 			lSQLExec = lSQLExec & "hafCodHomologNet " & fTpDado(10, 3, False, 3)
 			lSQLExec = lSQLExec & "hafCodRetHomologNet " & fTpDado(10, 3, False, 4)
-			lSQLExec = lSQLExec & lFecha
+			lSQLExec = lSQLExec & lFP
 			lA.Push(24) : GoTo L0Executar
 		End If
 L24:
 		'*************** TIPOSAL
 		If fSeJaExisteColuna("TIPOSAL", "cadTipoSalHmlg") = False Then
 			lProcesso = "Alterando TIPOSAL"
-			lSQLExec = "ALTER TABLE TIPOSAL" & lAdiciona & lAbre
+			lSQLExec = "ALTER TABLE TIPOSAL" & lInc & lAP
 			lSQLExec = lSQLExec & "cadTipoSalHmlg " & fTpDado(10, 2, False, 2)
-			lSQLExec = lSQLExec & lFecha
+			lSQLExec = lSQLExec & lFP
 			lA.Push(25) : GoTo L0Executar
 		End If
 L25:
@@ -472,23 +472,23 @@ L25:
 		lProcesso = "Alterando TPCTTRCT"
 		' This step has no existence check. It runs on every execution and reapplies the column
 		' definition through the MODIFY fragment.
-		lSQLExec = "ALTER TABLE TPCTTRCT" & lModifica & lAbre
+		lSQLExec = "ALTER TABLE TPCTTRCT" & lAlt & lAP
 		lSQLExec = lSQLExec & "cadDenominacao " & fTpDado(10, 100, False, 2)
-		lSQLExec = lSQLExec & lFecha
+		lSQLExec = lSQLExec & lFP
 		lA.Push(26) : GoTo L0Executar
 L26:
 		lProcesso = "Alterando CARACTERISTICA_DETALHE"
-		lSQLExec = "ALTER TABLE CARACTERISTICA_DETALHE" & lModifica & lAbre
+		lSQLExec = "ALTER TABLE CARACTERISTICA_DETALHE" & lAlt & lAP
 		lSQLExec = lSQLExec & "cadDenominacao " & fTpDado(10, 100, False, 2)
-		lSQLExec = lSQLExec & lFecha
+		lSQLExec = lSQLExec & lFP
 		lA.Push(27) : GoTo L0Executar
 L27:
 		'*************** CES_CARGO_DESCRICAO
 		If fSeJaExisteColuna("CES_CARGO_DESCRICAO", "Papel") = False Then
 			lProcesso = "Alterando CES_CARGO_DESCRICAO"
-			lSQLExec = "ALTER TABLE CES_CARGO_DESCRICAO" & lAdiciona & lAbre
+			lSQLExec = "ALTER TABLE CES_CARGO_DESCRICAO" & lInc & lAP
 			lSQLExec = lSQLExec & "Papel " & fTpDado(10, 80, False, 4)
-			lSQLExec = lSQLExec & lFecha
+			lSQLExec = lSQLExec & lFP
 			lA.Push(28) : GoTo L0Executar
 		End If
 L28:

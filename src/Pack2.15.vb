@@ -6,8 +6,8 @@ Partial Module Pack2
         Dim objPilha As New Stack(Of Integer)
         On Error GoTo ErrorHandler
         Dim ssql As String = "", spos As Short, tpos As Short
-        Dim sTableName As String = "", sAbre As String = ""
-        Dim sFecha As String = ""
+        Dim sTableName As String = "", sAP As String = ""
+        Dim sFP As String = ""
         Dim sProcesso As String = "", sMsg As String = ""
         Dim iProx As Short
         Dim nPercent As Double
@@ -21,9 +21,9 @@ Partial Module Pack2
         Dim sqlConstraintCK(0) As String
         Dim sqlIndexCreat(0) As String
         Dim sqlViewCreat(0) As String
-        Dim sModifica As String = ""
+        Dim sAlt As String = ""
         Dim sMensagem As String = ""
-        Dim sAdiciona As String = ""
+        Dim sInc As String = ""
 
 
         With oProg
@@ -50,7 +50,7 @@ Partial Module Pack2
             End If
         End If
 
-        InicializaVariaveis(sModifica, sAdiciona, sAbre, sFecha)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
         '------------------------------------------------------------------------------------------------------
         ssql = "INSERT INTO TIPO_AFASTAMENTO("
         ssql = ssql & "tafTipoAfastamento,"
@@ -159,8 +159,8 @@ ExecutaSQL:
         Dim objPilha As New Stack(Of Integer)
         On Error GoTo ErrorHandler
         Dim ssql As String = "", spos As Short, tpos As Short
-        Dim sTableName As String = "", sAbre As String = ""
-        Dim sFecha As String = ""
+        Dim sTableName As String = "", sAP As String = ""
+        Dim sFP As String = ""
         Dim sProcesso As String = "", sMsg As String = ""
         Dim iProx As Short
         Dim nPercent As Double
@@ -174,9 +174,9 @@ ExecutaSQL:
         Dim sqlConstraintCK(0) As String
         Dim sqlIndexCreat(0) As String
         Dim sqlViewCreat(0) As String
-        Dim sModifica As String = ""
+        Dim sAlt As String = ""
         Dim sMensagem As String = ""
-        Dim sAdiciona As String = ""
+        Dim sInc As String = ""
 
 
         With oProg
@@ -201,7 +201,7 @@ ExecutaSQL:
             End If
         End If
 
-        InicializaVariaveis(sModifica, sAdiciona, sAbre, sFecha)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
         '------------------------------------------------------------------------------------------------------
         ssql = "INSERT INTO TIPO_AFASTAMENTO("
         ssql = ssql & "tafTipoAfastamento,"

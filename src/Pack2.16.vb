@@ -28,10 +28,10 @@ Partial Module Pack2
         Dim mContaChar As Short
         Dim mPercent As Double
 
-        Dim mAdiciona As String = ""
-        Dim mModifica As String = ""
-        Dim mAbre As String = ""
-        Dim mFecha As String = ""
+        Dim mInc As String = ""
+        Dim mAlt As String = ""
+        Dim mAP As String = ""
+        Dim mFP As String = ""
 
         With CRRotinas.oProg
             .CR_iAtivaGlobal = False
@@ -66,7 +66,7 @@ Partial Module Pack2
 
         ' The four fragments passed here are concatenated into every ALTER below, so this call
         ' must come before the first step builds its text.
-        Call InicializaVariaveis(mModifica, mAdiciona, mAbre, mFecha)
+        Call InicializaVariaveis(mAlt, mInc, mAP, mFP)
 
         ' This checks for a table left by an earlier layout. If RUBRICA_ESOCIAL_PROCESSOS exists
         ' without the numbered process columns, it is dropped and rebuilt rather than altered.
@@ -224,7 +224,7 @@ Processo2:
         ' unchanged by this step.
         If Not fSeJaExisteColuna("RUBRICA", "rubESAlimFator") Then
             nErr = "Alterando RUBRICA"
-            mSQL = "ALTER TABLE RUBRICA" & mAdiciona & mAbre
+            mSQL = "ALTER TABLE RUBRICA" & mInc & mAP
             ' In each multi-column ALTER here, the final column passes 4 as fTpDado's fourth
             ' argument and the earlier ones pass 3. Appending a column changes which line carries
             ' the 4.
@@ -234,7 +234,7 @@ Processo2:
             mSQL = mSQL & "rubESCompEvento " & fTpDado(3, 0, , 3)                                                       'Competência do evento
             mSQL = mSQL & "rubESRefDivCHDia " & fTpDado(3, 0, , 4)                                                      'Indicador referência para divisão cálculo do horas por dia
 
-            mSQL = mSQL & mFecha
+            mSQL = mSQL & mFP
             mPosOldProc.Push(3)
             GoTo SaidaErroExecuta
         End If
@@ -244,9 +244,9 @@ Processo3:
         ' HSTSALAR further down. Each table has its own existence check.
         If Not fSeJaExisteColuna("TPEQUIP", "cadCodRAIS") Then
             nErr = "Alterando TPEQUIP"
-            mSQL = "ALTER TABLE TPEQUIP " & mAdiciona & mAbre
+            mSQL = "ALTER TABLE TPEQUIP " & mInc & mAP
             mSQL = mSQL & "cadCodRAIS " & fTpDado(10, 2, , 4)
-            mSQL = mSQL & mFecha
+            mSQL = mSQL & mFP
             mPosOldProc.Push(4)
             GoTo SaidaErroExecuta
         End If
@@ -257,14 +257,14 @@ Processo4:
         ' SAU_LOT_CARGO_RISCO_EQUIP_PESS at Processo25.
         If Not fSeJaExisteColuna("SAU_LOT_CARGO_RISCO_EQUIP", "sreESReqEPIMedProtecao") Then
             nErr = "Alterando SAU_LOT_CARGO_RISCO_EQUIP"
-            mSQL = "ALTER TABLE SAU_LOT_CARGO_RISCO_EQUIP" & mAdiciona & mAbre
+            mSQL = "ALTER TABLE SAU_LOT_CARGO_RISCO_EQUIP" & mInc & mAP
             mSQL = mSQL & "sreESReqEPIMedProtecao " & fTpDado(3, 0, , 3)
             mSQL = mSQL & "sreESReqEPICodFuncionamento " & fTpDado(3, 0, , 3)
             mSQL = mSQL & "sreESReqEPIPrazoValidade " & fTpDado(3, 0, , 3)
             mSQL = mSQL & "sreESReqEPIPeriodoTroca " & fTpDado(3, 0, , 3)
             mSQL = mSQL & "sreESReqEPIHigienizacao " & fTpDado(3, 0, , 3)
             mSQL = mSQL & "sreESEficaciaEpiEpc " & fTpDado(3, 0, , 4)
-            mSQL = mSQL & mFecha
+            mSQL = mSQL & mFP
             mPosOldProc.Push(5)
             GoTo SaidaErroExecuta
         End If
@@ -274,7 +274,7 @@ Processo5:
         ' per-person table created at Processo24.
         If Not fSeJaExisteColuna("SAU_LOT_CARGO_RISCO", "slrGerDescrAmbiente1") Then
             nErr = "Alterando SAU_LOT_CARGO_RISCO"
-            mSQL = "ALTER TABLE SAU_LOT_CARGO_RISCO" & mAdiciona & mAbre
+            mSQL = "ALTER TABLE SAU_LOT_CARGO_RISCO" & mInc & mAP
 
             mSQL = mSQL & "slrGerDescrAmbiente1 " & fTpDado(10, 250, False, 3)
             mSQL = mSQL & "slrGerDescrAmbiente2 " & fTpDado(10, 250, False, 3)
@@ -284,7 +284,7 @@ Processo5:
             mSQL = mSQL & "slrInsalubridade " & fTpDado(3, 0, , 3)
             mSQL = mSQL & "slrPericulosidade " & fTpDado(3, 0, , 3)
             mSQL = mSQL & "slrAposEspecial " & fTpDado(3, 0, , 4)
-            mSQL = mSQL & mFecha
+            mSQL = mSQL & mFP
             mPosOldProc.Push(6)
             GoTo SaidaErroExecuta
         End If
@@ -292,13 +292,13 @@ Processo5:
 Processo6:
         If Not fSeJaExisteColuna("SAU_CAD_RISCO", "srsInsalubridade") Then
             nErr = "Alterando SAU_CAD_RISCO"
-            mSQL = "ALTER TABLE SAU_CAD_RISCO" & mAdiciona & mAbre
+            mSQL = "ALTER TABLE SAU_CAD_RISCO" & mInc & mAP
 
             mSQL = mSQL & "srsInsalubridade " & fTpDado(3, 0, , 3)
             mSQL = mSQL & "srsPericulosidade " & fTpDado(3, 0, , 3)
             mSQL = mSQL & "srsAposEspecial " & fTpDado(3, 0, , 3)
             mSQL = mSQL & "srsIdCalorFrio " & fTpDado(3, 0, , 4)
-            mSQL = mSQL & mFecha
+            mSQL = mSQL & mFP
             mPosOldProc.Push(7)
             GoTo SaidaErroExecuta
         End If
@@ -306,11 +306,11 @@ Processo6:
 Processo7:
         If Not fSeJaExisteColuna("EXAME_MEDICO_PESSOA", "expObsProcMedTerap") Then
             nErr = "Alterando EXAME_MEDICO_PESSOA"
-            mSQL = "ALTER TABLE EXAME_MEDICO_PESSOA" & mAdiciona & mAbre
+            mSQL = "ALTER TABLE EXAME_MEDICO_PESSOA" & mInc & mAP
 
             'EXAME_MEDICO_PESSOA alteração
             mSQL = mSQL & "expObsProcMedTerap " & fTpDado(10, 250, , 4)
-            mSQL = mSQL & mFecha
+            mSQL = mSQL & mFP
             mPosOldProc.Push(8)
             GoTo SaidaErroExecuta
         End If
@@ -342,10 +342,10 @@ Processo8:
 Processo9:
         If Not fSeJaExisteColuna("SAU_MEDICO", "smdEspMedica") Then
             nErr = "Alterando SAU_MEDICO"
-            mSQL = "ALTER TABLE SAU_MEDICO" & mAdiciona & mAbre
+            mSQL = "ALTER TABLE SAU_MEDICO" & mInc & mAP
 
             mSQL = mSQL & "smdEspMedica " & fTpDado(10, 10, , 4)
-            mSQL = mSQL & mFecha
+            mSQL = mSQL & mFP
             mPosOldProc.Push(10)
             GoTo SaidaErroExecuta
         End If
@@ -419,9 +419,9 @@ Processo12:
 Processo13:
         If Not fSeJaExisteColuna("LOCACID", "cadCodRAIS") Then
             nErr = "Alterando LOCACID"
-            mSQL = "ALTER TABLE LOCACID " & mAdiciona & mAbre
+            mSQL = "ALTER TABLE LOCACID " & mInc & mAP
             mSQL = mSQL & "cadCodRAIS " & fTpDado(10, 2, , 4)
-            mSQL = mSQL & mFecha
+            mSQL = mSQL & mFP
             mPosOldProc.Push(14)
             GoTo SaidaErroExecuta
         End If
@@ -431,11 +431,11 @@ Processo14:
         ' the statement runs on every call of this function.
         If fSeJaExisteColuna("LOCACID", "cadDenominacao") Then
             nErr = "Alterando LOCACID"
-            ' mModifica is used here in place of mAdiciona because the column already exists and
+            ' mAlt is used here in place of mInc because the column already exists and
             ' is being changed, not added.
-            mSQL = "ALTER TABLE LOCACID" & mModifica & mAbre
+            mSQL = "ALTER TABLE LOCACID" & mAlt & mAP
             mSQL = mSQL & "cadDenominacao " & fTpDado(10, 100, , 2)
-            mSQL = mSQL & mFecha
+            mSQL = mSQL & mFP
             mPosOldProc.Push(15)
             GoTo SaidaErroExecuta
         End If
@@ -443,11 +443,11 @@ Processo15:
 
         If Not fSeJaExisteColuna("HIST_ACIDTRAB_DOENCA_OCUP", "hacEspecifTipoAcidente") Then
             nErr = "Alterando HIST_ACIDTRAB_DOENCA_OCUP"
-            mSQL = "ALTER TABLE HIST_ACIDTRAB_DOENCA_OCUP" & mAdiciona & mAbre
+            mSQL = "ALTER TABLE HIST_ACIDTRAB_DOENCA_OCUP" & mInc & mAP
             mSQL = mSQL & "hacEspecifTipoAcidente " & fTpDado(10, 10, , 3)
             mSQL = mSQL & "hacCodPaisAcidente " & fTpDado(10, 10, , 3)
             mSQL = mSQL & "hacCodPostalAcidente " & fTpDado(10, 20, , 4)
-            mSQL = mSQL & mFecha
+            mSQL = mSQL & mFP
             mPosOldProc.Push(16)
             GoTo SaidaErroExecuta
         End If
@@ -457,11 +457,11 @@ Processo16:
         ' already has hafESOrigemAltMotivo still receives hafESIntegraESocial at Processo17.
         If Not fSeJaExisteColuna("HIST_AFASTAMENTO", "hafESOrigemAltMotivo") Then
             nErr = "Alterando HIST_AFASTAMENTO"
-            mSQL = "ALTER TABLE HIST_AFASTAMENTO" & mAdiciona & mAbre
+            mSQL = "ALTER TABLE HIST_AFASTAMENTO" & mInc & mAP
 
             mSQL = mSQL & "hafESOrigemAltMotivo " & fTpDado(3, 0, , 3)
             mSQL = mSQL & "hafESNroProcessoAlt " & fTpDado(10, 20, , 4)
-            mSQL = mSQL & mFecha
+            mSQL = mSQL & mFP
 
             mPosOldProc.Push(17)
             GoTo SaidaErroExecuta
@@ -470,10 +470,10 @@ Processo16:
 Processo17:
         If Not fSeJaExisteColuna("HIST_AFASTAMENTO", "hafESIntegraESocial") Then
             nErr = "Alterando HIST_AFASTAMENTO"
-            mSQL = "ALTER TABLE HIST_AFASTAMENTO" & mAdiciona & mAbre
+            mSQL = "ALTER TABLE HIST_AFASTAMENTO" & mInc & mAP
 
             mSQL = mSQL & "hafESIntegraESocial " & fTpDado(3, 0, , 4)
-            mSQL = mSQL & mFecha
+            mSQL = mSQL & mFP
 
             mPosOldProc.Push(18)
             GoTo SaidaErroExecuta
@@ -483,11 +483,11 @@ Processo18:
 
         If Not fSeJaExisteColuna("DEPENDENTE", "depESPlanPrivSaude") Then
             nErr = "Alterando DEPENDENTE"
-            mSQL = "ALTER TABLE DEPENDENTE" & mAdiciona & mAbre
+            mSQL = "ALTER TABLE DEPENDENTE" & mInc & mAP
 
             mSQL = mSQL & "depESPlanPrivSaude " & fTpDado(3, 0, , 3)
             mSQL = mSQL & "depESIncapFisicaMental " & fTpDado(3, 0, , 4)
-            mSQL = mSQL & mFecha
+            mSQL = mSQL & mFP
             mPosOldProc.Push(19)
             GoTo SaidaErroExecuta
         End If
@@ -498,10 +498,10 @@ Processo19:
         ' independently of the other.
         If Not fSeJaExisteColuna("PESSOA_FISICA", "pfiNomeSocial") Then
             nErr = "Alterando PESSOA_FISICA"
-            mSQL = "ALTER TABLE PESSOA_FISICA" & mAdiciona & mAbre
+            mSQL = "ALTER TABLE PESSOA_FISICA" & mInc & mAP
 
             mSQL = mSQL & "pfiNomeSocial " & fTpDado(10, 70, , 4)
-            mSQL = mSQL & mFecha
+            mSQL = mSQL & mFP
             mPosOldProc.Push(20)
             GoTo SaidaErroExecuta
         End If
@@ -510,9 +510,9 @@ Processo20:
 
         If Not fSeJaExisteColuna("PESSOA_FISICA", "pfiCodSindCategProf") Then
             nErr = "Alterando PESSOA_FISICA"
-            mSQL = "ALTER TABLE PESSOA_FISICA" & mAdiciona & mAbre
+            mSQL = "ALTER TABLE PESSOA_FISICA" & mInc & mAP
             mSQL = mSQL & "pfiCodSindCategProf " & fTpDado(10, 3, , 4)
-            mSQL = mSQL & mFecha
+            mSQL = mSQL & mFP
             mPosOldProc.Push(21)
             GoTo SaidaErroExecuta
         End If
@@ -522,7 +522,7 @@ Processo21:
         ' with it.
         If Not fSeJaExisteColuna("PESSOA_FIS_FUNC", "pffESJustifContr1") Then
             nErr = "Alterando PESSOA_FIS_FUNC"
-            mSQL = "ALTER TABLE PESSOA_FIS_FUNC" & mAdiciona & mAbre
+            mSQL = "ALTER TABLE PESSOA_FIS_FUNC" & mInc & mAP
             mSQL = mSQL & "pffESJustifContr1 " & fTpDado(10, 250, , 3)
             mSQL = mSQL & "pffESJustifContr2 " & fTpDado(10, 250, , 3)
             mSQL = mSQL & "pffESJustifContr3 " & fTpDado(10, 250, , 3)
@@ -544,7 +544,7 @@ Processo21:
             mSQL = mSQL & "pffESJustifProrrogContr2 " & fTpDado(10, 250, , 3)
             mSQL = mSQL & "pffESJustifProrrogContr3 " & fTpDado(10, 250, , 3)
             mSQL = mSQL & "pffESJustifProrrogContr4 " & fTpDado(10, 250, , 4)
-            mSQL = mSQL & mFecha
+            mSQL = mSQL & mFP
             mPosOldProc.Push(22)
             GoTo SaidaErroExecuta
         End If
@@ -553,9 +553,9 @@ Processo22:
 
         If Not fSeJaExisteColuna("HSTSALAR", "cadCodRAIS") Then
             nErr = "Alterando HSTSALAR"
-            mSQL = "ALTER TABLE HSTSALAR " & mAdiciona & mAbre
+            mSQL = "ALTER TABLE HSTSALAR " & mInc & mAP
             mSQL = mSQL & "cadCodRAIS " & fTpDado(10, 2, , 4)
-            mSQL = mSQL & mFecha
+            mSQL = mSQL & mFP
             mPosOldProc.Push(23)
             GoTo SaidaErroExecuta
         End If
@@ -564,9 +564,9 @@ Processo23:
 
         If Not fSeJaExisteColuna("FICHAFINANC_HEADER", "fihCodSindCategProf") Then
             nErr = "Alterando FICHAFINANC_HEADER"
-            mSQL = "ALTER TABLE FICHAFINANC_HEADER" & mAdiciona & mAbre
+            mSQL = "ALTER TABLE FICHAFINANC_HEADER" & mInc & mAP
             mSQL = mSQL & "fihCodSindCategProf " & fTpDado(10, 3, , 4)
-            mSQL = mSQL & mFecha
+            mSQL = mSQL & mFP
             mPosOldProc.Push(24)
             GoTo SaidaErroExecuta
         End If
@@ -673,10 +673,10 @@ Processo25:
 Processo26:
         If Not fSeJaExisteColuna("TIPOFOLHA", "tflRegPrev") Then
             nErr = "Alterando TIPOFOLHA"
-            mSQL = "ALTER TABLE TIPOFOLHA" & mAdiciona & mAbre
+            mSQL = "ALTER TABLE TIPOFOLHA" & mInc & mAP
             mSQL = mSQL & "tflRegPrev " & fTpDado(3, 0, , 3)
             mSQL = mSQL & "tflTipoBenPrev " & fTpDado(10, 10, , 4)
-            mSQL = mSQL & mFecha
+            mSQL = mSQL & mFP
             mPosOldProc.Push(27)
             GoTo SaidaErroExecuta
         End If
@@ -716,10 +716,10 @@ Processo27:
 Processo28:
         If Not fSeJaExisteColuna("SAU_EXM_COMPL_QI", "sq1TipoMonitBiologica") Then
             nErr = "Alterando SAU_EXM_COMPL_QI"
-            mSQL = "ALTER TABLE SAU_EXM_COMPL_QI" & mAdiciona & mAbre
+            mSQL = "ALTER TABLE SAU_EXM_COMPL_QI" & mInc & mAP
             mSQL = mSQL & "sq1TipoMonitBiologica " & fTpDado(3, 0, , 3)
             mSQL = mSQL & "sq1CodProcedimento " & fTpDado(10, 10, , 4)
-            mSQL = mSQL & mFecha
+            mSQL = mSQL & mFP
             mPosOldProc.Push(29)
             GoTo SaidaErroExecuta
         End If
@@ -823,9 +823,9 @@ Processo32:
         If fSeJaExisteTabela("ESO_PROCESSO_ESOCIAL") Then
             If Not fSeJaExisteColuna("ESO_PROCESSO_ESOCIAL", "eprCodSusp") Then
                 nErr = "Alterando ESO_PROCESSO_ESOCIAL"
-                mSQL = "ALTER TABLE ESO_PROCESSO_ESOCIAL" & mAdiciona & mAbre
+                mSQL = "ALTER TABLE ESO_PROCESSO_ESOCIAL" & mInc & mAP
                 mSQL = mSQL & "eprCodSusp " & fTpDado(10, 20, , 2)
-                mSQL = mSQL & mFecha
+                mSQL = mSQL & mFP
                 mPosOldProc.Push(33)
                 GoTo SaidaErroExecuta
             End If
@@ -835,9 +835,9 @@ Processo33:
         If fSeJaExisteTabela("ESO_PROCESSO_ESOCIAL") Then
             If Not fSeJaExisteColuna("ESO_PROCESSO_ESOCIAL", "eprIndMatProc") Then
                 nErr = "Alterando ESO_PROCESSO_ESOCIAL"
-                mSQL = "ALTER TABLE ESO_PROCESSO_ESOCIAL" & mAdiciona & mAbre
+                mSQL = "ALTER TABLE ESO_PROCESSO_ESOCIAL" & mInc & mAP
                 mSQL = mSQL & "eprIndMatProc " & fTpDado(3, 0, , 2)
-                mSQL = mSQL & mFecha
+                mSQL = mSQL & mFP
                 mPosOldProc.Push(34)
                 GoTo SaidaErroExecuta
             End If
@@ -900,7 +900,7 @@ Processo36:
         ' group.
         If Not fSeJaExisteColuna("PARAMCALC", "pclESDtEfAcConv") Then
             nErr = "Alterando PARAMCALC"
-            mSQL = "ALTER TABLE PARAMCALC" & mAdiciona & mAbre
+            mSQL = "ALTER TABLE PARAMCALC" & mInc & mAP
             mSQL = mSQL & "pclESDtEfAcConv " & fTpDado(8, , , 3)
             mSQL = mSQL & "pclESDscAcConv " & fTpDado(10, 255, , 3)
             mSQL = mSQL & "pclESDtLei " & fTpDado(8, 0, , 3)
@@ -912,7 +912,7 @@ Processo36:
             mSQL = mSQL & "pclESInicVigenciaCons " & fTpDado(8, , , 3)
             mSQL = mSQL & "pclESCaracFolhaCons " & fTpDado(3, , , 3)
             mSQL = mSQL & "pclESValidFolhaCons " & fTpDado(3, , , 4)
-            mSQL = mSQL & mFecha
+            mSQL = mSQL & mFP
             mPosOldProc.Push(37)
             GoTo SaidaErroExecuta
         End If
@@ -920,13 +920,13 @@ Processo36:
 Processo37:
         If Not fSeJaExisteColuna("FICHAFINANC_HEADER", "fihESDtEfAcConv") Then
             nErr = "Alterando FICHAFINANC_HEADER"
-            mSQL = "ALTER TABLE FICHAFINANC_HEADER" & mAdiciona & mAbre
+            mSQL = "ALTER TABLE FICHAFINANC_HEADER" & mInc & mAP
             mSQL = mSQL & "fihESDtEfAcConv " & fTpDado(8, , , 3)
             mSQL = mSQL & "fihESDscAcConv " & fTpDado(10, 255, , 3)
             mSQL = mSQL & "fihESDtLei " & fTpDado(8, 0, , 3)
             mSQL = mSQL & "fihESNrLei " & fTpDado(10, 30, , 3)
             mSQL = mSQL & "fihESDtEfLei " & fTpDado(8, 0, , 4)
-            mSQL = mSQL & mFecha
+            mSQL = mSQL & mFP
             mPosOldProc.Push(38)
             GoTo SaidaErroExecuta
         End If
@@ -934,9 +934,9 @@ Processo37:
 Processo38:
         If Not fSeJaExisteColuna("SELECAO_RESCISAO", "rscESIndCumprAvPrevio") Then
             nErr = "Alterando SELECAO_RESCISAO"
-            mSQL = "ALTER TABLE SELECAO_RESCISAO" & mAdiciona & mAbre
+            mSQL = "ALTER TABLE SELECAO_RESCISAO" & mInc & mAP
             mSQL = mSQL & "rscESIndCumprAvPrevio " & fTpDado(3, 0, , 2)
-            mSQL = mSQL & mFecha
+            mSQL = mSQL & mFP
             mPosOldProc.Push(39)
             GoTo SaidaErroExecuta
         End If
@@ -945,14 +945,14 @@ Processo39:
 
         If Not fSeJaExisteColuna("PESSOA_FIS_FUNC", "pffESProcJudFGTS") Then
             nErr = "Alterando PESSOA_FIS_FUNC"
-            mSQL = "ALTER TABLE PESSOA_FIS_FUNC" & mAdiciona & mAbre
+            mSQL = "ALTER TABLE PESSOA_FIS_FUNC" & mInc & mAP
 
             mSQL = mSQL & "pffESProcJudFGTS " & fTpDado(3, 0, , 3)
             mSQL = mSQL & "pffESProcJudFGTSNro " & fTpDado(10, 30, , 3)
             mSQL = mSQL & "pffESProcJudCSind " & fTpDado(3, 0, , 3)
             mSQL = mSQL & "pffESProcJudCSindNro " & fTpDado(10, 30, , 4)
 
-            mSQL = mSQL & mFecha
+            mSQL = mSQL & mFP
             mPosOldProc.Push(40)
             GoTo SaidaErroExecuta
         End If

@@ -24,11 +24,11 @@ Partial Module Pack2
 		Dim mNomeTabela As String
 		Dim nStep As Short
 		Dim nPctStep As Double
-		Dim l_Modifica As String
-		Dim l_Adiciona As String
+		Dim l_Alt As String
+		Dim l_Inc As String
 		Dim l_Auxiliar As String
-		Dim l_Abre As String
-		Dim l_Fecha As String
+		Dim l_AP As String
+		Dim l_FP As String
 		
 		
 		' Every failure below lands in LerErro, including failures in the existence checks and in
@@ -71,9 +71,9 @@ Partial Module Pack2
 			End If
 		End If
 		
-		' The four pieces are filled here and wrap every ALTER below. l_Adiciona is used
-		' for adding columns. l_Modifica is used only for changing an existing column.
-		Call InicializaVariaveis(l_Modifica, l_Adiciona, l_Abre, l_Fecha)
+		' The four pieces are filled here and wrap every ALTER below. l_Inc is used
+		' for adding columns. l_Alt is used only for changing an existing column.
+		Call InicializaVariaveis(l_Alt, l_Inc, l_AP, l_FP)
 		
 		' An existing table without rubESTipoProcesso1INSS has the older layout. It is dropped and
 		' rebuilt in full, which discards any rows it held. Push 1 returns to LerTabela_1, so the
@@ -213,7 +213,7 @@ LerTabela_2:
 		' block counts as present once this column exists.
 		If Not fSeJaExisteColuna("RUBRICA", "rubESAlimFator") Then
 			mNomeTabela = "Alterando RUBRICA"
-			l_CRSql = "ALTER TABLE RUBRICA" & l_Adiciona & l_Abre
+			l_CRSql = "ALTER TABLE RUBRICA" & l_Inc & l_AP
 			' Inside an ALTER block, every column except the last passes 3 and the last passes 4.
 			' Keep that pattern when adding or reordering columns.
 			l_CRSql = l_CRSql & "rubESAlimFator " & fTpDado(DT_INTEIRO, 0, False, 3)
@@ -221,7 +221,7 @@ LerTabela_2:
 			l_CRSql = l_CRSql & "rubESAlimVlUnit " & fTpDado(DT_INTEIRO, 0, False, 3)
 			l_CRSql = l_CRSql & "rubESCompEvento " & fTpDado(DT_INTEIRO, 0, False, 3)
 			l_CRSql = l_CRSql & "rubESRefDivCHDia " & fTpDado(DT_INTEIRO, 0, False, 4)
-			l_CRSql = l_CRSql & l_Fecha
+			l_CRSql = l_CRSql & l_FP
 			IrParaErro.Push(3)
 			GoTo ExecutaSql
 		End If
@@ -230,9 +230,9 @@ LerTabela_3:
 		' listed is the one tested.
 		If Not fSeJaExisteColuna("TPEQUIP", "cadCodRAIS") Then
 			mNomeTabela = "Alterando TPEQUIP"
-			l_CRSql = "ALTER TABLE TPEQUIP " & l_Adiciona & l_Abre
+			l_CRSql = "ALTER TABLE TPEQUIP " & l_Inc & l_AP
 			l_CRSql = l_CRSql & "cadCodRAIS " & fTpDado(DT_TEXTO, 2, False, 4)
-			l_CRSql = l_CRSql & l_Fecha
+			l_CRSql = l_CRSql & l_FP
 			IrParaErro.Push(4)
 			GoTo ExecutaSql
 		End If
@@ -240,14 +240,14 @@ LerTabela_4:
 		
 		If Not fSeJaExisteColuna("SAU_LOT_CARGO_RISCO_EQUIP", "sreESReqEPIMedProtecao") Then
 			mNomeTabela = "Alterando SAU_LOT_CARGO_RISCO_EQUIP"
-			l_CRSql = "ALTER TABLE SAU_LOT_CARGO_RISCO_EQUIP" & l_Adiciona & l_Abre
+			l_CRSql = "ALTER TABLE SAU_LOT_CARGO_RISCO_EQUIP" & l_Inc & l_AP
 			l_CRSql = l_CRSql & "sreESReqEPIMedProtecao " & fTpDado(DT_INTEIRO, 0, False, 3)
 			l_CRSql = l_CRSql & "sreESReqEPICodFuncionamento " & fTpDado(DT_INTEIRO, 0, False, 3)
 			l_CRSql = l_CRSql & "sreESReqEPIPrazoValidade " & fTpDado(DT_INTEIRO, 0, False, 3)
 			l_CRSql = l_CRSql & "sreESReqEPIPeriodoTroca " & fTpDado(DT_INTEIRO, 0, False, 3)
 			l_CRSql = l_CRSql & "sreESReqEPIHigienizacao " & fTpDado(DT_INTEIRO, 0, False, 3)
 			l_CRSql = l_CRSql & "sreESEficaciaEpiEpc " & fTpDado(DT_INTEIRO, 0, False, 4)
-			l_CRSql = l_CRSql & l_Fecha
+			l_CRSql = l_CRSql & l_FP
 			
 			IrParaErro.Push(5)
 			GoTo ExecutaSql
@@ -255,7 +255,7 @@ LerTabela_4:
 LerTabela_5: 
 		If Not fSeJaExisteColuna("SAU_LOT_CARGO_RISCO", "slrGerDescrAmbiente1") Then
 			mNomeTabela = "Alterando SAU_LOT_CARGO_RISCO"
-			l_CRSql = "ALTER TABLE SAU_LOT_CARGO_RISCO" & l_Adiciona & l_Abre
+			l_CRSql = "ALTER TABLE SAU_LOT_CARGO_RISCO" & l_Inc & l_AP
 			l_CRSql = l_CRSql & "slrGerDescrAmbiente1 " & fTpDado(DT_TEXTO, 250, False, 3)
 			l_CRSql = l_CRSql & "slrGerDescrAmbiente2 " & fTpDado(DT_TEXTO, 250, False, 3)
 			l_CRSql = l_CRSql & "slrGerDescrAmbiente3 " & fTpDado(DT_TEXTO, 250, False, 3)
@@ -263,28 +263,28 @@ LerTabela_5:
 			l_CRSql = l_CRSql & "slrInsalubridade " & fTpDado(DT_INTEIRO, 0, False, 3)
 			l_CRSql = l_CRSql & "slrPericulosidade " & fTpDado(DT_INTEIRO, 0, False, 3)
 			l_CRSql = l_CRSql & "slrAposEspecial " & fTpDado(DT_INTEIRO, 0, False, 4)
-			l_CRSql = l_CRSql & l_Fecha
+			l_CRSql = l_CRSql & l_FP
 			IrParaErro.Push(6)
 			GoTo ExecutaSql
 		End If
 LerTabela_6: 
 		If Not fSeJaExisteColuna("SAU_CAD_RISCO", "srsInsalubridade") Then
 			mNomeTabela = "Alterando SAU_CAD_RISCO"
-			l_CRSql = "ALTER TABLE SAU_CAD_RISCO" & l_Adiciona & l_Abre
+			l_CRSql = "ALTER TABLE SAU_CAD_RISCO" & l_Inc & l_AP
 			l_CRSql = l_CRSql & "srsInsalubridade " & fTpDado(DT_INTEIRO, 0, False, 3)
 			l_CRSql = l_CRSql & "srsPericulosidade " & fTpDado(DT_INTEIRO, 0, False, 3)
 			l_CRSql = l_CRSql & "srsAposEspecial " & fTpDado(DT_INTEIRO, 0, False, 3)
 			l_CRSql = l_CRSql & "srsIdCalorFrio " & fTpDado(DT_INTEIRO, 0, False, 4)
-			l_CRSql = l_CRSql & l_Fecha
+			l_CRSql = l_CRSql & l_FP
 			IrParaErro.Push(7)
 			GoTo ExecutaSql
 		End If
 LerTabela_7: 
 		If Not fSeJaExisteColuna("EXAME_MEDICO_PESSOA", "expObsProcMedTerap") Then
 			mNomeTabela = "Alterando EXAME_MEDICO_PESSOA"
-			l_CRSql = "ALTER TABLE EXAME_MEDICO_PESSOA" & l_Adiciona & l_Abre
+			l_CRSql = "ALTER TABLE EXAME_MEDICO_PESSOA" & l_Inc & l_AP
 			l_CRSql = l_CRSql & "expObsProcMedTerap " & fTpDado(DT_TEXTO, 250, False, 4)
-			l_CRSql = l_CRSql & l_Fecha
+			l_CRSql = l_CRSql & l_FP
 			l_CRSql = l_CRSql
 			IrParaErro.Push(8)
 			GoTo ExecutaSql
@@ -316,9 +316,9 @@ LerTabela_8:
 LerTabela_9: 
 		If Not fSeJaExisteColuna("SAU_MEDICO", "smdEspMedica") Then
 			mNomeTabela = "Alterando SAU_MEDICO"
-			l_CRSql = "ALTER TABLE SAU_MEDICO" & l_Adiciona & l_Abre
+			l_CRSql = "ALTER TABLE SAU_MEDICO" & l_Inc & l_AP
 			l_CRSql = l_CRSql & "smdEspMedica " & fTpDado(DT_TEXTO, 10, False, 4)
-			l_CRSql = l_CRSql & l_Fecha
+			l_CRSql = l_CRSql & l_FP
 			IrParaErro.Push(10)
 			GoTo ExecutaSql
 		End If
@@ -393,9 +393,9 @@ LerTabela_11B:
 LerTabela_12: 
 		If Not fSeJaExisteColuna("LOCACID", "cadCodRAIS") Then
 			mNomeTabela = "Alterando LOCACID"
-			l_CRSql = "ALTER TABLE LOCACID " & l_Adiciona & l_Abre
+			l_CRSql = "ALTER TABLE LOCACID " & l_Inc & l_AP
 			l_CRSql = l_CRSql & "cadCodRAIS " & fTpDado(DT_TEXTO, 2, False, 4)
-			l_CRSql = l_CRSql & l_Fecha
+			l_CRSql = l_CRSql & l_FP
 			IrParaErro.Push(14)
 			GoTo ExecutaSql
 		End If
@@ -404,9 +404,9 @@ LerTabela_13:
 		' run of this update. The statement has to be one that can be repeated.
 		If fSeJaExisteColuna("LOCACID", "cadDenominacao") Then
 			mNomeTabela = "Alterando LOCACID"
-			l_CRSql = "ALTER TABLE LOCACID" & l_Modifica & l_Abre
+			l_CRSql = "ALTER TABLE LOCACID" & l_Alt & l_AP
 			l_CRSql = l_CRSql & "cadDenominacao " & fTpDado(DT_TEXTO, 100, False, 2)
-			l_CRSql = l_CRSql & l_Fecha
+			l_CRSql = l_CRSql & l_FP
 			IrParaErro.Push(15)
 			GoTo ExecutaSql
 		End If
@@ -415,32 +415,32 @@ LerTabela_14:
 		' LerTabela_15.
 		If Not fSeJaExisteColuna("HIST_ACIDTRAB_DOENCA_OCUP", "hacEspecifTipoAcidente") Then
 			mNomeTabela = "Alterando HIST_ACIDTRAB_DOENCA_OCUP"
-			l_CRSql = "ALTER TABLE HIST_ACIDTRAB_DOENCA_OCUP" & l_Adiciona & l_Abre
+			l_CRSql = "ALTER TABLE HIST_ACIDTRAB_DOENCA_OCUP" & l_Inc & l_AP
 			l_CRSql = l_CRSql & "hacEspecifTipoAcidente " & fTpDado(DT_TEXTO, 10, False, 3)
 			l_CRSql = l_CRSql & "hacCodPaisAcidente " & fTpDado(DT_TEXTO, 10, False, 3)
 			l_CRSql = l_CRSql & "hacCodPostalAcidente " & fTpDado(DT_TEXTO, 20, False, 4)
-			l_CRSql = l_CRSql & l_Fecha
+			l_CRSql = l_CRSql & l_FP
 			IrParaErro.Push(16)
 			GoTo ExecutaSql
 		End If
 LerTabela_15: 
 		If Not fSeJaExisteColuna("HIST_AFASTAMENTO", "hafESOrigemAltMotivo") Then
 			mNomeTabela = "Alterando HIST_AFASTAMENTO"
-			l_CRSql = "ALTER TABLE HIST_AFASTAMENTO" & l_Adiciona & l_Abre
+			l_CRSql = "ALTER TABLE HIST_AFASTAMENTO" & l_Inc & l_AP
 			l_CRSql = l_CRSql & "hafESOrigemAltMotivo " & fTpDado(DT_INTEIRO, 0, False, 3)
 			l_CRSql = l_CRSql & "hafESNroProcessoAlt " & fTpDado(DT_TEXTO, 20, False, 3)
 			l_CRSql = l_CRSql & "hafESIntegraESocial " & fTpDado(DT_INTEIRO, 0, False, 4)
-			l_CRSql = l_CRSql & l_Fecha
+			l_CRSql = l_CRSql & l_FP
 			IrParaErro.Push(17)
 			GoTo ExecutaSql
 		End If
 LerTabela_16: 
 		If Not fSeJaExisteColuna("DEPENDENTE", "depESPlanPrivSaude") Then
 			mNomeTabela = "Alterando DEPENDENTE"
-			l_CRSql = "ALTER TABLE DEPENDENTE" & l_Adiciona & l_Abre
+			l_CRSql = "ALTER TABLE DEPENDENTE" & l_Inc & l_AP
 			l_CRSql = l_CRSql & "depESPlanPrivSaude " & fTpDado(DT_INTEIRO, 0, False, 3)
 			l_CRSql = l_CRSql & "depESIncapFisicaMental " & fTpDado(DT_INTEIRO, 0, False, 4)
-			l_CRSql = l_CRSql & l_Fecha
+			l_CRSql = l_CRSql & l_FP
 			l_CRSql = l_CRSql
 			IrParaErro.Push(18)
 			GoTo ExecutaSql
@@ -449,10 +449,10 @@ LerTabela_17:
 		
 		If Not fSeJaExisteColuna("PESSOA_FISICA", "pfiNomeSocial") Then
 			mNomeTabela = "Alterando PESSOA_FISICA"
-			l_CRSql = "ALTER TABLE PESSOA_FISICA" & l_Adiciona & l_Abre
+			l_CRSql = "ALTER TABLE PESSOA_FISICA" & l_Inc & l_AP
 			l_CRSql = l_CRSql & "pfiNomeSocial " & fTpDado(DT_TEXTO, 70, False, 3)
 			l_CRSql = l_CRSql & "pfiCodSindCategProf " & fTpDado(DT_TEXTO, 3, False, 4)
-			l_CRSql = l_CRSql & l_Fecha
+			l_CRSql = l_CRSql & l_FP
 			
 			IrParaErro.Push(19)
 			GoTo ExecutaSql
@@ -460,7 +460,7 @@ LerTabela_17:
 LerTabela_18: 
 		If Not fSeJaExisteColuna("PESSOA_FIS_FUNC", "pffESJustifContr1") Then
 			mNomeTabela = "Alterando PESSOA_FIS_FUNC"
-			l_CRSql = "ALTER TABLE PESSOA_FIS_FUNC" & l_Adiciona & l_Abre
+			l_CRSql = "ALTER TABLE PESSOA_FIS_FUNC" & l_Inc & l_AP
 			l_CRSql = l_CRSql & "pffESJustifContr1 " & fTpDado(DT_TEXTO, 250, False, 3)
 			l_CRSql = l_CRSql & "pffESJustifContr2 " & fTpDado(DT_TEXTO, 250, False, 3)
 			l_CRSql = l_CRSql & "pffESJustifContr3 " & fTpDado(DT_TEXTO, 250, False, 3)
@@ -477,25 +477,25 @@ LerTabela_18:
 			l_CRSql = l_CRSql & "pffESJustifProrrogContr2 " & fTpDado(DT_TEXTO, 250, False, 3)
 			l_CRSql = l_CRSql & "pffESJustifProrrogContr3 " & fTpDado(DT_TEXTO, 250, False, 3)
 			l_CRSql = l_CRSql & "pffESJustifProrrogContr4 " & fTpDado(DT_TEXTO, 250, False, 4)
-			l_CRSql = l_CRSql & l_Fecha
+			l_CRSql = l_CRSql & l_FP
 			IrParaErro.Push(20)
 			GoTo ExecutaSql
 		End If
 LerTabela_19: 
 		If Not fSeJaExisteColuna("HSTSALAR", "cadCodRAIS") Then
 			mNomeTabela = "Alterando TPEQUIP"
-			l_CRSql = "ALTER TABLE HSTSALAR " & l_Adiciona & l_Abre
+			l_CRSql = "ALTER TABLE HSTSALAR " & l_Inc & l_AP
 			l_CRSql = l_CRSql & "cadCodRAIS " & fTpDado(DT_TEXTO, 2, False, 4)
-			l_CRSql = l_CRSql & l_Fecha
+			l_CRSql = l_CRSql & l_FP
 			IrParaErro.Push(21)
 			GoTo ExecutaSql
 		End If
 LerTabela_20: 
 		If Not fSeJaExisteColuna("FICHAFINANC_HEADER", "fihCodSindCategProf") Then
 			mNomeTabela = "Alterando FICHAFINANC_HEADER"
-			l_CRSql = "ALTER TABLE FICHAFINANC_HEADER" & l_Adiciona & l_Abre
+			l_CRSql = "ALTER TABLE FICHAFINANC_HEADER" & l_Inc & l_AP
 			l_CRSql = l_CRSql & "fihCodSindCategProf " & fTpDado(DT_TEXTO, 3, False, 4)
-			l_CRSql = l_CRSql & l_Fecha
+			l_CRSql = l_CRSql & l_FP
 			IrParaErro.Push(22)
 			GoTo ExecutaSql
 		End If
@@ -595,10 +595,10 @@ LerTabela_22:
 LerTabela_23: 
 		If Not fSeJaExisteColuna("TIPOFOLHA", "tflRegPrev") Then
 			mNomeTabela = "Alterando TIPOFOLHA"
-			l_CRSql = "ALTER TABLE TIPOFOLHA" & l_Adiciona & l_Abre
+			l_CRSql = "ALTER TABLE TIPOFOLHA" & l_Inc & l_AP
 			l_CRSql = l_CRSql & "tflRegPrev " & fTpDado(DT_INTEIRO, 0, False, 3)
 			l_CRSql = l_CRSql & "tflTipoBenPrev " & fTpDado(DT_TEXTO, 10, False, 4)
-			l_CRSql = l_CRSql & l_Fecha
+			l_CRSql = l_CRSql & l_FP
 			
 			IrParaErro.Push(25)
 			GoTo ExecutaSql
@@ -636,10 +636,10 @@ LerTabela_24:
 LerTabela_25: 
 		If Not fSeJaExisteColuna("SAU_EXM_COMPL_QI", "sq1TipoMonitBiologica") Then
 			mNomeTabela = "Alterando SAU_EXM_COMPL_QI"
-			l_CRSql = "ALTER TABLE SAU_EXM_COMPL_QI" & l_Adiciona & l_Abre
+			l_CRSql = "ALTER TABLE SAU_EXM_COMPL_QI" & l_Inc & l_AP
 			l_CRSql = l_CRSql & "sq1TipoMonitBiologica " & fTpDado(DT_INTEIRO, 0, False, 3)
 			l_CRSql = l_CRSql & "sq1CodProcedimento " & fTpDado(DT_TEXTO, 10, False, 4)
-			l_CRSql = l_CRSql & l_Fecha
+			l_CRSql = l_CRSql & l_FP
 			
 			IrParaErro.Push(27)
 			GoTo ExecutaSql
@@ -734,9 +734,9 @@ LerTabela_29:
 		If fSeJaExisteTabela("ESO_PROCESSO_ESOCIAL") Then
 			If Not fSeJaExisteColuna("ESO_PROCESSO_ESOCIAL", "eprCodSusp") Then
 				mNomeTabela = "Alterando ESO_PROCESSO_ESOCIAL"
-				l_CRSql = "ALTER TABLE ESO_PROCESSO_ESOCIAL" & l_Adiciona & l_Abre
+				l_CRSql = "ALTER TABLE ESO_PROCESSO_ESOCIAL" & l_Inc & l_AP
 				l_CRSql = l_CRSql & "eprCodSusp " & fTpDado(DT_TEXTO, 20, False, 2)
-				l_CRSql = l_CRSql & l_Fecha
+				l_CRSql = l_CRSql & l_FP
 				
 				IrParaErro.Push(31)
 				GoTo ExecutaSql
@@ -746,9 +746,9 @@ LerTabela_30:
 		If fSeJaExisteTabela("ESO_PROCESSO_ESOCIAL") Then
 			If Not fSeJaExisteColuna("ESO_PROCESSO_ESOCIAL", "eprIndMatProc") Then
 				mNomeTabela = "Alterando ESO_PROCESSO_ESOCIAL"
-				l_CRSql = "ALTER TABLE ESO_PROCESSO_ESOCIAL" & l_Adiciona & l_Abre
+				l_CRSql = "ALTER TABLE ESO_PROCESSO_ESOCIAL" & l_Inc & l_AP
 				l_CRSql = l_CRSql & "eprIndMatProc " & fTpDado(DT_INTEIRO, 0, False, 2)
-				l_CRSql = l_CRSql & l_Fecha
+				l_CRSql = l_CRSql & l_FP
 				
 				IrParaErro.Push(32)
 				GoTo ExecutaSql
@@ -805,7 +805,7 @@ LerTabela_32:
 LerTabela_33: 
 		If Not fSeJaExisteColuna("PARAMCALC", "pclESDtEfAcConv") Then
 			mNomeTabela = "Alterando PARAMCALC"
-			l_CRSql = "ALTER TABLE PARAMCALC" & l_Adiciona & l_Abre
+			l_CRSql = "ALTER TABLE PARAMCALC" & l_Inc & l_AP
 			l_CRSql = l_CRSql & "pclESDtEfAcConv " & fTpDado(DT_DATA_HORA, 0, False, 3)
 			l_CRSql = l_CRSql & "pclESDscAcConv " & fTpDado(DT_TEXTO, 255, False, 3)
 			l_CRSql = l_CRSql & "pclESDtLei " & fTpDado(DT_DATA_HORA, 0, False, 3)
@@ -816,7 +816,7 @@ LerTabela_33:
 			l_CRSql = l_CRSql & "pclESInicVigenciaCons " & fTpDado(DT_DATA_HORA, 0, False, 3)
 			l_CRSql = l_CRSql & "pclESCaracFolhaCons " & fTpDado(DT_INTEIRO, 0, False, 3)
 			l_CRSql = l_CRSql & "pclESValidFolhaCons " & fTpDado(DT_INTEIRO, 0, False, 4)
-			l_CRSql = l_CRSql & l_Fecha
+			l_CRSql = l_CRSql & l_FP
 			
 			IrParaErro.Push(35)
 			GoTo ExecutaSql
@@ -826,9 +826,9 @@ LerTabela_34:
 		' so the A to D updates always follow phase 1.
 		If Not fSeJaExisteColuna("SELECAO_RESCISAO", "rscESIndCumprAvPrevio") Then
 			mNomeTabela = "Alterando SELECAO_RESCISAO"
-			l_CRSql = "ALTER TABLE SELECAO_RESCISAO" & l_Adiciona & l_Abre
+			l_CRSql = "ALTER TABLE SELECAO_RESCISAO" & l_Inc & l_AP
 			l_CRSql = l_CRSql & "rscESIndCumprAvPrevio " & fTpDado(DT_INTEIRO, 0, False, 2)
-			l_CRSql = l_CRSql & l_Fecha
+			l_CRSql = l_CRSql & l_FP
 			IrParaErro.Push(36)
 			GoTo ExecutaSql
 		Else

@@ -40,10 +40,10 @@ Partial Module Pack2
         ' this update can run), so the value stays within 100.
         Dim dProperc As Double
 
-        Dim sModifica As String = ""
-        Dim sAdiciona As String = ""
-        Dim sAbre As String = ""
-        Dim sFecha As String = ""
+        Dim sAlt As String = ""
+        Dim sInc As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
         Dim sEstrutTab As String
 
         sSQL = ""
@@ -80,7 +80,7 @@ Partial Module Pack2
             End If
         End If
 
-        InicializaVariaveis(sModifica, sAdiciona, sAbre, sFecha)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         ' The presence of ESO_S1000_TAB_EMPR_ALIQENT marks the old S1000 layout. All four tables
         ' are dropped and their rows are discarded. Only EMPREGADOR and SHOUSE are recreated

@@ -26,10 +26,10 @@ Partial Module Pack2
         ' vPercAtual is the progress added per executed statement, and vQtdProc counts the
         ' statements run so far.
         Dim vPercAtual As Double, vQtdProc As Int16
-        Dim vModifica As String = ""
-        Dim vAdiciona As String = ""
-        Dim vAbre As String = ""
-        Dim vFecha As String = ""
+        Dim vAlt As String = ""
+        Dim vInc As String = ""
+        Dim vAP As String = ""
+        Dim vFP As String = ""
         ' Error text shown in the prompt and, when the user stops, returned to the caller.
         Dim vError As String = ""
 
@@ -68,16 +68,16 @@ Partial Module Pack2
                 Return "Tablespaces não informadas!"
             End If
         End If
-        ' Must run before the ALTER below, which splices vAdiciona, vAbre and vFecha into its
+        ' Must run before the ALTER below, which splices vInc, vAP and vFP into its
         ' text.
-        InicializaVariaveis(vModifica, vAdiciona, vAbre, vFecha)
+        InicializaVariaveis(vAlt, vInc, vAP, vFP)
 
         'S1200
         If Not fSeJaExisteColuna("FICHAFINANC_HEADER", "fihESDtEfAcConv") Then
             ' fihESDtEfAcConv stands in for all five columns. They are added in one ALTER, so if
             ' it exists the others are taken to exist too and the whole step is skipped.
             vTabela = "Alterando FICHAFINANC_HEADER"
-            vSQLCmd = "ALTER TABLE FICHAFINANC_HEADER" & vAdiciona & vAbre
+            vSQLCmd = "ALTER TABLE FICHAFINANC_HEADER" & vInc & vAP
             ' The last fTpDado argument is 3 for every column but the last, which gets 4. Keep
             ' that pattern when adding a column to this ALTER.
             vSQLCmd = vSQLCmd & "fihESDtEfAcConv " & fTpDado(8, 0, False, 3)
@@ -85,8 +85,8 @@ Partial Module Pack2
             vSQLCmd = vSQLCmd & "fihESDtLei " & fTpDado(8, 0, False, 3)
             vSQLCmd = vSQLCmd & "fihESNrLei " & fTpDado(10, 30, False, 3)
             vSQLCmd = vSQLCmd & "fihESDtEfLei " & fTpDado(8, 0, False, 4)
-            ' vFecha is appended after the last column, completing the ALTER text.
-            vSQLCmd = vSQLCmd & vFecha
+            ' vFP is appended after the last column, completing the ALTER text.
+            vSQLCmd = vSQLCmd & vFP
 
             ' Push 1 resumes at S749B_1. Only S749B_400 executes vSQLCmd, so a step that builds a
             ' statement without this jump never runs it.

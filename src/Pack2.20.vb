@@ -29,10 +29,10 @@ Partial Module Pack2
         Dim mMsgErro As String = ""
         Dim mProgValor As Int16
         Dim mProgDelta As Double
-        Dim mAdiciona As String = ""
-        Dim mModifica As String = ""
-        Dim mAbre As String = ""
-        Dim mFecha As String = ""
+        Dim mInc As String = ""
+        Dim mAlt As String = ""
+        Dim mAP As String = ""
+        Dim mFP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -59,7 +59,7 @@ Partial Module Pack2
             End If
         End If
 
-        InicializaVariaveis(mModifica, mAdiciona, mAbre, mFecha)
+        InicializaVariaveis(mAlt, mInc, mAP, mFP)
 
         '******************
         'eSocial

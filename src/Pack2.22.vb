@@ -11,7 +11,7 @@ Partial Module Pack2
         Dim SqlRetorno As New Stack(Of Integer)
         Dim Sql As String = "", sProcesso As String = ""
         Dim ScriptUp As String = "", Cont As Short, Perc As Double
-        Dim sModifica As String = "", sAdiciona As String = "", sAbre As String = "", sFecha As String = ""
+        Dim sAlt As String = "", sInc As String = "", sAP As String = "", sFP As String = ""
         Dim i As Integer, sTabela As String = ""
 
         ' Any run-time error from here on, including one raised inside Executa, jumps to
@@ -47,7 +47,7 @@ Partial Module Pack2
             End If
         End If
 
-        CRRotinas.InicializaVariaveis(sModifica, sAdiciona, sAbre, sFecha)
+        CRRotinas.InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         ' The upper bound must equal the number of branches below. An index without a branch would
         ' keep the previous sTabela and delete from it again. To add a table, add an ElseIf and

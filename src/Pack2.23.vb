@@ -16,17 +16,17 @@ Partial Module Pack2
         On Error GoTo vbErro
 
         Dim sSQL As String = ""
-        Dim sFecha As String = ""
+        Dim sFP As String = ""
 
         Dim sNomeProcesso As String = ""
         Dim sMensagem As String = ""
 
         Dim i As Int32
         Dim iPercent As Double
-        Dim sAbre As String = ""
+        Dim sAP As String = ""
         Dim sMensErro As String = ""
-        Dim sAdiciona As String = ""
-        Dim sModifica As String = ""
+        Dim sInc As String = ""
+        Dim sAlt As String = ""
         Dim sTabelaPai As String = ""
 
         With CRRotinas.oProg
@@ -54,7 +54,7 @@ Partial Module Pack2
             End If
         End If
 
-        CRRotinas.InicializaVariaveis(sModifica, sAdiciona, sAbre, sFecha)
+        CRRotinas.InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         Dim iTabela As Integer = 1
 

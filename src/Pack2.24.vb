@@ -327,10 +327,10 @@ Sql_Exec:
         Dim sTableNome As String = ""
 
         'Inicializações do SQL dos campos (MSSQLSERVER)
-        Dim sModifica As String = ""
-        Dim sAdiciona As String = ""
-        Dim sAbre As String = ""
-        Dim sFecha As String = ""
+        Dim sAlt As String = ""
+        Dim sInc As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         oProg.CR_iAtivaGlobal = False
         oProg.CR_iPermiteInterromper = False
@@ -360,12 +360,12 @@ Sql_Exec:
 
 
         'Inicialização de Variaveis nas Packages
-        InicializaVariaveis(sModifica, sAdiciona, sAbre, sFecha)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
-        ' The statement is put together as table name, then sModifica and sAbre, then column
-        ' name and type, then sFecha. Changing that order breaks the generated SQL.
-        sSql = "ALTER TABLE ESO_S1280_INFO_COMPL_PERIODIC" & sModifica & sAbre
-        sSql = sSql & "verProc " & fTpDado(10, 20, False, 2) & sFecha
+        ' The statement is put together as table name, then sAlt and sAP, then column
+        ' name and type, then sFP. Changing that order breaks the generated SQL.
+        sSql = "ALTER TABLE ESO_S1280_INFO_COMPL_PERIODIC" & sAlt & sAP
+        sSql = sSql & "verProc " & fTpDado(10, 20, False, 2) & sFP
         oGoSub.Push(1)
         GoTo Sql_Exec
 
@@ -455,10 +455,10 @@ Sql_Exec:
         Dim sTableNome As String = ""
 
         'Inicializações do SQL dos campos (MSSQLSERVER)
-        Dim sModifica As String = ""
-        Dim sAdiciona As String = ""
-        Dim sAbre As String = ""
-        Dim sFecha As String = ""
+        Dim sAlt As String = ""
+        Dim sInc As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
 
         oProg.CR_iAtivaGlobal = False
@@ -490,7 +490,7 @@ Sql_Exec:
 
 
         'Inicialização de Variaveis nas Packages
-        InicializaVariaveis(sModifica, sAdiciona, sAbre, sFecha)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
 
         'Alteração de tabelas (Inclusão de coluna)
@@ -498,8 +498,8 @@ Sql_Exec:
 
             sProcesso = "Alterando PESSOA_FIS_FUNC"
 
-            sSql = "ALTER TABLE PESSOA_FIS_FUNC" & sModifica & sAbre
-            sSql = sSql & "pffESMatriculaAnterior " & fTpDado(10, 50, False, 2) & sFecha
+            sSql = "ALTER TABLE PESSOA_FIS_FUNC" & sAlt & sAP
+            sSql = sSql & "pffESMatriculaAnterior " & fTpDado(10, 50, False, 2) & sFP
             oGoSub.Push(1)
             GoTo Sql_Exec
         End If
@@ -508,8 +508,8 @@ Retorno_1:
 
             sProcesso = "Alterando PESSOA_FIS_FUNC"
 
-            sSql = "ALTER TABLE PESSOA_FIS_FUNC" & sModifica & sAbre
-            sSql = sSql & "pffESMatriculaCedente " & fTpDado(10, 50, False, 2) & sFecha
+            sSql = "ALTER TABLE PESSOA_FIS_FUNC" & sAlt & sAP
+            sSql = sSql & "pffESMatriculaCedente " & fTpDado(10, 50, False, 2) & sFP
             oGoSub.Push(2)
             GoTo Sql_Exec
         End If
@@ -518,8 +518,8 @@ Retorno_2:
 
             sProcesso = "Alterando PESSOA_FIS_FUNC"
 
-            sSql = "ALTER TABLE PESSOA_FIS_FUNC" & sModifica & sAbre
-            sSql = sSql & "pffESMSMatricOrigem " & fTpDado(10, 50, False, 2) & sFecha
+            sSql = "ALTER TABLE PESSOA_FIS_FUNC" & sAlt & sAP
+            sSql = sSql & "pffESMSMatricOrigem " & fTpDado(10, 50, False, 2) & sFP
             oGoSub.Push(3)
             GoTo Sql_Exec
         End If
@@ -528,8 +528,8 @@ Retorno_3:
 
             sProcesso = "Alterando PESSOA_FIS_FUNC"
 
-            sSql = "ALTER TABLE PESSOA_FIS_FUNC" & sModifica & sAbre
-            sSql = sSql & "pffESmatricTrabSubstituido " & fTpDado(10, 50, False, 2) & sFecha
+            sSql = "ALTER TABLE PESSOA_FIS_FUNC" & sAlt & sAP
+            sSql = sSql & "pffESmatricTrabSubstituido " & fTpDado(10, 50, False, 2) & sFP
             oGoSub.Push(4)
             GoTo Sql_Exec
         End If

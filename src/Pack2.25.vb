@@ -23,7 +23,7 @@ Partial Module Pack2
         Dim sNomeTabela As String = ""
         Dim iPos1 As Short, iPos2 As Short
         Dim sMsg As String = ""
-        Dim sAdiciona As String = "", sModifica As String = "", sAbre As String = "", sFecha As String = ""
+        Dim sInc As String = "", sAlt As String = "", sAP As String = "", sFP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -50,9 +50,9 @@ Partial Module Pack2
             End If
         End If
 
-        ' The ALTER statements below are framed by sAdiciona, sAbre and sFecha as left
+        ' The ALTER statements below are framed by sInc, sAP and sFP as left
         ' by this call.
-        InicializaVariaveis(sModifica, sAdiciona, sAbre, sFecha)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         ' The check on pclESSindAcordo alone stands for the whole first batch, so a rerun after it
         ' was applied goes straight to RET_1. A column added to this batch would never reach
@@ -60,9 +60,9 @@ Partial Module Pack2
         If Not fSeJaExisteColuna("PARAMCALC", "pclESSindAcordo") Then
             ' tabela PARAMCALC
             sProcesso = "Alterando PARAMCALC"
-            sSQL = "ALTER TABLE PARAMCALC" & sAdiciona & sAbre
+            sSQL = "ALTER TABLE PARAMCALC" & sInc & sAP
             ' Every column passes 3 as the last argument except the last one in the statement,
-            ' which passes 4 just before sFecha. Keep the 4 on whichever column ends the list.
+            ' which passes 4 just before sFP. Keep the 4 on whichever column ends the list.
             sSQL = sSQL & "pclESSindAcordo " & fTpDado(10, 3, False, 3)
             sSQL = sSQL & "pclESCodFolhaCons1 " & fTpDado(10, 4, False, 3)
             sSQL = sSQL & "pclESDataCompetenciaCons1 " & fTpDado(4, 0, False, 3)
@@ -94,7 +94,7 @@ Partial Module Pack2
             sSQL = sSQL & "pclEScompAcConv2 " & fTpDado(10, 7, False, 3)
             sSQL = sSQL & "pclESremunSuc2 " & fTpDado(3, 0, False, 3)
             sSQL = sSQL & "pclESSindAcordo2 " & fTpDado(10, 3, False, 4)
-            sSQL = sSQL & sFecha
+            sSQL = sSQL & sFP
             gosub_stack.Push(1) : GoTo ATUALIZATABELA
         End If
 
@@ -106,7 +106,7 @@ RET_1:  'ja existe coluna pclESSindAcordo
         If Not fSeJaExisteColuna("PARAMCALC", "pclESCodFolhaCons3") Then
             'tabela PARAMCALC segunda parte
             sProcesso = "Alterando PARAMCALC"
-            sSQL = "ALTER TABLE PARAMCALC" & sAdiciona & sAbre
+            sSQL = "ALTER TABLE PARAMCALC" & sInc & sAP
             sSQL = sSQL & "pclESCodFolhaCons3 " & fTpDado(10, 4, False, 3)
             sSQL = sSQL & "pclESDataCompetenciaCons3 " & fTpDado(4, 0, False, 3)
             sSQL = sSQL & "pclESInicVigenciaCons3 " & fTpDado(8, 0, False, 3)
@@ -212,7 +212,7 @@ RET_1:  'ja existe coluna pclESSindAcordo
             sSQL = sSQL & "pclEScompAcConv9 " & fTpDado(10, 7, False, 3)
             sSQL = sSQL & "pclESremunSuc9 " & fTpDado(3, 0, False, 3)
             sSQL = sSQL & "pclESSindAcordo9 " & fTpDado(10, 3, False, 4)
-            sSQL = sSQL & sFecha
+            sSQL = sSQL & sFP
             gosub_stack.Push(2) : GoTo ATUALIZATABELA
         End If
 

@@ -30,10 +30,10 @@ Partial Module Pack2
         Dim liInstr2 As Short
         Dim liContador As Short
 
-        Dim lsModifica As String = ""
-        Dim lsAdiciona As String = ""
-        Dim lsAbre As String = ""
-        Dim lsFecha As String = ""
+        Dim lsAlt As String = ""
+        Dim lsInc As String = ""
+        Dim lsAP As String = ""
+        Dim lsFP As String = ""
 
 
         lsSQL = ""
@@ -67,7 +67,7 @@ Partial Module Pack2
 
         ' Fills the ALTER fragments. This must come before steps 003 and 004, which
         ' concatenate them.
-        InicializaVariaveis(lsModifica, lsAdiciona, lsAbre, lsFecha)
+        InicializaVariaveis(lsAlt, lsInc, lsAP, lsFP)
 
         ' Each step is skipped when its table or column already exists, so a rerun only
         ' performs what is still missing.
@@ -170,9 +170,9 @@ L_fSvcPack814_003:
         ' Column added only when absent. The same check guards step 004.
         If Not fSeJaExisteColuna("SAU_LOT_CARGO_RISCO_EQUIP_PESS", "sreESReqEPIManutencao") Then
             vPasso = "Alterando SAU_LOT_CARGO_RISCO_EQUIP_PESS"
-            lsSQL = "ALTER TABLE SAU_LOT_CARGO_RISCO_EQUIP_PESS" & lsAdiciona & lsAbre
+            lsSQL = "ALTER TABLE SAU_LOT_CARGO_RISCO_EQUIP_PESS" & lsInc & lsAP
             lsSQL = lsSQL & "sreESReqEPIManutencao " & fTpDado(3, 0, False, 4)
-            lsSQL = lsSQL & lsFecha
+            lsSQL = lsSQL & lsFP
 
             hStak.Push(4)
             GoTo Fim_SWITCH_Passos_814
@@ -181,9 +181,9 @@ L_fSvcPack814_003:
 L_fSvcPack814_004:
         If Not fSeJaExisteColuna("SAU_LOT_CARGO_RISCO_EQUIP_PESS", "sreESReqEPIUsoIninterrupto") Then
             vPasso = "Alterando SAU_LOT_CARGO_RISCO_EQUIP_PESS"
-            lsSQL = "ALTER TABLE SAU_LOT_CARGO_RISCO_EQUIP_PESS" & lsAdiciona & lsAbre
+            lsSQL = "ALTER TABLE SAU_LOT_CARGO_RISCO_EQUIP_PESS" & lsInc & lsAP
             lsSQL = lsSQL & "sreESReqEPIUsoIninterrupto " & fTpDado(3, 0, False, 4)
-            lsSQL = lsSQL & lsFecha
+            lsSQL = lsSQL & lsFP
 
             hStak.Push(5)
             GoTo Fim_SWITCH_Passos_814
@@ -308,10 +308,10 @@ L_SWITCH_Passos_814:
         Dim liInStr As Short
         Dim liInstr2 As Short
         Dim liContador As Short
-        Dim lsModifica As String = ""
-        Dim lsAdiciona As String = ""
-        Dim lsAbre As String = ""
-        Dim lsFecha As String = ""
+        Dim lsAlt As String = ""
+        Dim lsInc As String = ""
+        Dim lsAP As String = ""
+        Dim lsFP As String = ""
 
         lsSQL = ""
         vPasso = ""
@@ -339,7 +339,7 @@ L_SWITCH_Passos_814:
             End If
         End If
 
-        InicializaVariaveis(lsModifica, lsAdiciona, lsAbre, lsFecha)
+        InicializaVariaveis(lsAlt, lsInc, lsAP, lsFP)
 
         ' IDX_IntSST is created only right after this table is created. When the table already
         ' exists, the Else skips both the table and the index.
@@ -547,10 +547,10 @@ L_SWITCH_Passos_815:
         Dim liInStr As Short
         Dim liInstr2 As Short
         Dim liContador As Short
-        Dim lsModifica As String = ""
-        Dim lsAdiciona As String = ""
-        Dim lsAbre As String = ""
-        Dim lsFecha As String = ""
+        Dim lsAlt As String = ""
+        Dim lsInc As String = ""
+        Dim lsAP As String = ""
+        Dim lsFP As String = ""
 
         lsSQL = ""
         vPasso = ""
@@ -578,15 +578,15 @@ L_SWITCH_Passos_815:
             End If
         End If
 
-        InicializaVariaveis(lsModifica, lsAdiciona, lsAbre, lsFecha)
+        InicializaVariaveis(lsAlt, lsInc, lsAP, lsFP)
 
         ' The column is added only when absent. Like the ALTER steps of 814, it passes 4 as
         ' the last fTpDado argument and is wrapped in the InicializaVariaveis fragments.
         If Not fSeJaExisteColuna("HIST_AFASTAMENTO", "hafESDescrSitExerc") Then
             vPasso = "Alterando HIST_AFASTAMENTO"
-            lsSQL = "ALTER TABLE HIST_AFASTAMENTO" & lsAdiciona & lsAbre
+            lsSQL = "ALTER TABLE HIST_AFASTAMENTO" & lsInc & lsAP
             lsSQL = lsSQL & "hafESDescrSitExerc " & fTpDado(10, 255, False, 4)
-            lsSQL = lsSQL & lsFecha
+            lsSQL = lsSQL & lsFP
             hStak.Push(1)
             GoTo Fim_SWITCH_Passos_816
         End If

@@ -28,11 +28,11 @@ Partial Module Pack2
         Dim sNomeTabela As String = ""
         Dim iFimW As Int16
         Dim iPosParentese As Int16
-        Dim sAdiciona As String = ""
+        Dim sInc As String = ""
         Dim sAviso As String = ""
-        Dim sFecha As String = ""
-        Dim sAbre As String = ""
-        Dim sModifica As String = ""
+        Dim sFP As String = ""
+        Dim sAP As String = ""
+        Dim sAlt As String = ""
 
         With oProg
             .CR_iAtivaGlobal = 0
@@ -60,7 +60,7 @@ Partial Module Pack2
             End If
         End If
 
-        CRRotinas.InicializaVariaveis(sModifica, sAdiciona, sAbre, sFecha)
+        CRRotinas.InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         ' Each table is created only when it is missing, so a rerun after a partial failure
         ' creates only what is still absent. An existing table is left as it is, even if its

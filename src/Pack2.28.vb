@@ -19,7 +19,7 @@ Partial Module Pack2
         Dim vTemp As String
         Dim iRegLidos, iError As Short
         Dim vPos1, vPos2 As Short
-        Dim vDesTabela, vModifica, vAdiciona, vAbre, vFecha As String
+        Dim vDesTabela, vAlt, vInc, vAP, vFP As String
         Dim vPercInc As Double
 
         Dim vStackDet As Stack(Of Integer) = New Stack(Of Integer)
@@ -56,15 +56,15 @@ Partial Module Pack2
             End If
         End If
 
-        InicializaVariaveis(vModifica, vAdiciona, vAbre, vFecha)
+        InicializaVariaveis(vAlt, vInc, vAP, vFP)
 
         ' Each ALTER is guarded by a column check so the pack can run again without failing on
         ' columns that already exist.
         If Not fSeJaExisteColuna("CRL_CURSO", "indTreinAnt") Then
             vProcessando = "Alterando CRL_CURSO"
-            vSQL = "ALTER TABLE CRL_CURSO" & vAdiciona & vAbre
+            vSQL = "ALTER TABLE CRL_CURSO" & vInc & vAP
             vSQL = vSQL & "indTreinAnt " & fTpDado(10, 1, False, 4)
-            vSQL = vSQL & vFecha
+            vSQL = vSQL & vFP
             ' Each Push followed by GoTo TrataDet works like GoSub: the number pushed is where
             ' TrataDet jumps back to.
             vStackDet.Push(1)
@@ -74,9 +74,9 @@ ContDet1:
 
         If Not fSeJaExisteColuna("TREINAM_NR", "tnrindTreinAnt") Then
             vProcessando = "Alterando TREINAM_NR"
-            vSQL = "ALTER TABLE TREINAM_NR" & vAdiciona & vAbre
+            vSQL = "ALTER TABLE TREINAM_NR" & vInc & vAP
             vSQL = vSQL & "tnrindTreinAnt " & fTpDado(10, 1, False, 4)
-            vSQL = vSQL & vFecha
+            vSQL = vSQL & vFP
             vStackDet.Push(2)
             GoTo TrataDet
 ContDet2:
@@ -84,9 +84,9 @@ ContDet2:
 
         If Not fSeJaExisteColuna("ESO_S2245_TREI_CAP", "indTreinAnt") Then
             vProcessando = "Alterando ESO_S2245_TREI_CAP"
-            vSQL = "ALTER TABLE ESO_S2245_TREI_CAP" & vAdiciona & vAbre
+            vSQL = "ALTER TABLE ESO_S2245_TREI_CAP" & vInc & vAP
             vSQL = vSQL & "indTreinAnt " & fTpDado(10, 1, False, 4)
-            vSQL = vSQL & vFecha
+            vSQL = vSQL & vFP
             vStackDet.Push(3)
             GoTo TrataDet
 ContDet3:
@@ -95,14 +95,14 @@ ContDet3:
         ' Only dscFatRisc1 is checked. If it exists, the other three are not added.
         If Not fSeJaExisteColuna("ESO_COND_AMB_TRAB_RISCO", "dscFatRisc1") Then
             vProcessando = "Alterando ESO_COND_AMB_TRAB_RISCO"
-            vSQL = "ALTER TABLE ESO_COND_AMB_TRAB_RISCO" & vAdiciona & vAbre
+            vSQL = "ALTER TABLE ESO_COND_AMB_TRAB_RISCO" & vInc & vAP
             ' fTpDado gets 3 for every column that is followed by another and 4 for the last one,
-            ' before vFecha ends the statement.
+            ' before vFP ends the statement.
             vSQL = vSQL & "dscFatRisc1 " & fTpDado(10, 250, False, 3)
             vSQL = vSQL & "dscFatRisc2 " & fTpDado(10, 250, False, 3)
             vSQL = vSQL & "dscFatRisc3 " & fTpDado(10, 250, False, 3)
             vSQL = vSQL & "dscFatRisc4 " & fTpDado(10, 250, False, 4)
-            vSQL = vSQL & vFecha
+            vSQL = vSQL & vFP
             vStackDet.Push(4)
             GoTo TrataDet
 ContDet4:
@@ -110,12 +110,12 @@ ContDet4:
 
         If Not fSeJaExisteColuna("ESO_SAU_LOT_CARGO_RISCO", "emrdscFatRisc1") Then
             vProcessando = "Alterando ESO_SAU_LOT_CARGO_RISCO"
-            vSQL = "ALTER TABLE ESO_SAU_LOT_CARGO_RISCO" & vAdiciona & vAbre
+            vSQL = "ALTER TABLE ESO_SAU_LOT_CARGO_RISCO" & vInc & vAP
             vSQL = vSQL & "emrdscFatRisc1 " & fTpDado(10, 250, False, 3)
             vSQL = vSQL & "emrdscFatRisc2 " & fTpDado(10, 250, False, 3)
             vSQL = vSQL & "emrdscFatRisc3 " & fTpDado(10, 250, False, 3)
             vSQL = vSQL & "emrdscFatRisc4 " & fTpDado(10, 250, False, 4)
-            vSQL = vSQL & vFecha
+            vSQL = vSQL & vFP
             vStackDet.Push(5)
             GoTo TrataDet
 ContDet5:
@@ -203,7 +203,7 @@ TrataDet:
         Dim vTemp As String
         Dim iRegLidos, iError As Short
         Dim vPos1, vPos2 As Short
-        Dim vDesTabela, vModifica, vAdiciona, vAbre, vFecha As String
+        Dim vDesTabela, vAlt, vInc, vAP, vFP As String
         Dim vPercInc As Double
         Dim oRS5 As Recordset
         Dim vStackDet As Stack(Of Integer) = New Stack(Of Integer)
@@ -238,15 +238,15 @@ TrataDet:
             End If
         End If
 
-        InicializaVariaveis(vModifica, vAdiciona, vAbre, vFecha)
+        InicializaVariaveis(vAlt, vInc, vAP, vFP)
 
         If Not fSeJaExisteColuna("CPJ_PROCESSO", "ValorDepRecursais") Then
             vProcessando = "Alterando CPJ_PROCESSO"
             vSQL = "ALTER TABLE CPJ_PROCESSO" _
-                 & vAdiciona & vAbre
+                 & vInc & vAP
             vSQL = vSQL & "ValorDepRecursais " _
                         & fTpDado(7, 0, False, 4)
-            vSQL = vSQL & vFecha
+            vSQL = vSQL & vFP
             vStackDet.Push(1)
             GoTo TrataDet
 ContDet1:
@@ -327,7 +327,7 @@ TrataDet:
         Dim vTemp As String
         Dim iRegLidos, iError As Short
         Dim vPos1, vPos2 As Short
-        Dim vDesTabela, vModifica, vAdiciona, vAbre, vFecha As String
+        Dim vDesTabela, vAlt, vInc, vAP, vFP As String
         Dim vPercInc As Double
         Dim vStackDet As Stack(Of Integer) = New Stack(Of Integer)
 
@@ -361,7 +361,7 @@ TrataDet:
             End If
         End If
 
-        InicializaVariaveis(vModifica, vAdiciona, vAbre, vFecha)
+        InicializaVariaveis(vAlt, vInc, vAP, vFP)
 
         '   **************************************************
         '   ** Alterações Tabela ESO_S1010_TAB_RUBRICA      **
@@ -370,7 +370,7 @@ TrataDet:
         If Not fSeJaExisteColuna("ESO_S1010_TAB_RUBRICA", "tpProcessoCP7") Then
             vProcessando = "Alterando ESO_S1010_TAB_RUBRICA"
             vSQL = "ALTER TABLE ESO_S1010_TAB_RUBRICA" _
-                 & vAdiciona & vAbre
+                 & vInc & vAP
             vSQL = vSQL & "tpProcessoCP7 " _
                         & fTpDado(10, 1, False, 3)
             vSQL = vSQL & "nrProcessoCP7 " _
@@ -379,7 +379,7 @@ TrataDet:
                         & fTpDado(10, 20, False, 3)
             vSQL = vSQL & "extDecisaoCP7 " _
                         & fTpDado(3, 0, False, 4)
-            vSQL = vSQL & vFecha
+            vSQL = vSQL & vFP
             vStackDet.Push(1)
             GoTo TrataDet
 ContDet1:

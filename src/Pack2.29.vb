@@ -14,10 +14,10 @@ Partial Module Pack2
         Dim iErro As Short
         Dim dPercentual As Double
         
-        Dim sAdiciona As String = ""
-        Dim sModifica As String = ""
-        Dim sAbre As String = ""
-        Dim sFecha As String = ""
+        Dim sInc As String = ""
+        Dim sAlt As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
         Dim rsAux As ADODB.Recordset
         Dim bFalhaCopia As Boolean = False
         
@@ -50,7 +50,7 @@ Partial Module Pack2
             End If
         End If
         
-        InicializaVariaveis(sModifica, sAdiciona, sAbre, sFecha)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
         
         ' ELEARNING_SESSAO - Inicio
         If Not fSeJaExisteTabela("ELEARNING_SESSAO") Then
@@ -248,13 +248,13 @@ Partial Module Pack2
         ' Alterando TRN_CURSO - Inicio
         If Not fSeJaExisteColuna("TRN_CURSO", "TentativasProvaFinal") Then
             sProcesso = "Alterando TRN_CURSO"
-            sSQL = "ALTER TABLE TRN_CURSO" & sAdiciona & sAbre
+            sSQL = "ALTER TABLE TRN_CURSO" & sInc & sAP
             sSQL = sSQL & "CursoOnline " & fTpDado(3, , False, 3)
             sSQL = sSQL & "ProvaFinal " & fTpDado(3, , False, 3)
             sSQL = sSQL & "TentativasProvaFinal " & fTpDado(3, , False, 3)
             sSQL = sSQL & "TempoProvaFinal " & fTpDado(3, , False, 3)
             sSQL = sSQL & "NotaProvaFinal " & fTpDado(10, 2, False, 2)
-            sSQL = sSQL & sFecha
+            sSQL = sSQL & sFP
             Call Executa(sSQL, sDescricao, iErro, sProcesso, dPercentual, 100)
         End If
         ' --- Fim
@@ -351,10 +351,10 @@ TrataErro:
         Dim iInicio, iFim As Short
         Dim sErro As String = ""
         
-        Dim sAdiciona As String = ""
-        Dim sModifica As String = ""
-        Dim sAbre As String = ""
-        Dim sFecha As String = ""
+        Dim sInc As String = ""
+        Dim sAlt As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         Dim Stack_Versao820 As New Stack(Of Integer)
 
@@ -383,15 +383,15 @@ TrataErro:
             End If
         End If
 
-        InicializaVariaveis(sModifica, sAdiciona, sAbre, sFecha)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         ' ValorDepRecursais is the step-1 marker. The statement is only built here; it runs in
         ' Proximo_Passo.
         If Not fSeJaExisteColuna("CPJ_PROCESSO", "ValorDepRecursais") Then
             sProcesso = "Alterando CPJ_PROCESSO"
-            sSQL = "ALTER TABLE CPJ_PROCESSO" & sAdiciona & sAbre
+            sSQL = "ALTER TABLE CPJ_PROCESSO" & sInc & sAP
             sSQL = sSQL & "ValorDepRecursais " & fTpDado(7, , False, 4)
-            sSQL = sSQL & sFecha
+            sSQL = sSQL & sFP
             Stack_Versao820.Push(1)
             GoTo Proximo_Passo
         End If
@@ -401,9 +401,9 @@ TrataErro:
 AlterarEsoS1000:
         If Not fSeJaExisteColuna("ESO_S1000_TAB_EMPREGADOR", "indPorte") Then
             sProcesso = "Alterando ESO_S1000_TAB_EMPREGADOR"
-            sSQL = "ALTER TABLE ESO_S1000_TAB_EMPREGADOR" & sAdiciona & sAbre
+            sSQL = "ALTER TABLE ESO_S1000_TAB_EMPREGADOR" & sInc & sAP
             sSQL = sSQL & "indPorte " & fTpDado(10, 1, False, 4)
-            sSQL = sSQL & sFecha
+            sSQL = sSQL & sFP
             Stack_Versao820.Push(2)
             GoTo Proximo_Passo
         End If

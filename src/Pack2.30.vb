@@ -19,9 +19,9 @@ Partial Module Pack2
 
         Dim sSQL As String, Processo As String, mIndice As Short
         Dim sOwner As String, sTabela As String, mInicio As Short, mFim As Short
-        Dim SQL_CMD As String, SQL_PK As String, SQL_FK As String, SQL_CONST As String, SQL_ADICIONA As String
+        Dim SQL_CMD As String, SQL_PK As String, SQL_FK As String, SQL_CONST As String, SQL_INC As String
         Dim sW As String, sCamp As String, sValor As String, sTabelaOrig As String, fPassoAPasso As Boolean
-        Dim SQL_ERRO As String, ErrSQL As String, Ouvidor As String, SQL_MODIFICA As String, SQL_ABRE As String, SQL_FECHA As String
+        Dim SQL_ERRO As String, ErrSQL As String, Ouvidor As String, SQL_ALT As String, SQL_AP As String, SQL_FP As String
 
         Dim i As Short, f As Short, mIncr As Double
         Dim vPilha As New Stack(Of Integer)
@@ -32,7 +32,7 @@ Partial Module Pack2
         SQL_ERRO = "" : ErrSQL = ""
         SQL_CMD = "" : SQL_PK = "" : SQL_FK = "" : sW = "" : SQL_CONST = ""
         sOwner = "" : sTabela = "" : sCamp = "" : sValor = "" : sTabelaOrig = ""
-        Ouvidor = "" : SQL_MODIFICA = "" : SQL_ABRE = "" : SQL_ADICIONA = "" : SQL_FECHA = ""
+        Ouvidor = "" : SQL_ALT = "" : SQL_AP = "" : SQL_INC = "" : SQL_FP = ""
 
         'Setar Objeto de Progresso Geral
         With oProg
@@ -63,7 +63,7 @@ Partial Module Pack2
         End If
 
         'Inicializacao de variaveis
-        Call InicializaVariaveis(SQL_MODIFICA, SQL_ADICIONA, SQL_ABRE, SQL_FECHA)
+        Call InicializaVariaveis(SQL_ALT, SQL_INC, SQL_AP, SQL_FP)
 
         '***************************************************************************************
         'Início do roteiro
@@ -72,11 +72,11 @@ Partial Module Pack2
         'Criacao do campo tpProcessoCPRP8
         If Not fSeJaExisteColuna("ESO_S1010_TAB_RUBRICA", "tpProcessoCPRP8") Then
             Processo = "Alterando ESO_S1010_TAB_RUBRICA"
-            sSQL = "ALTER TABLE " & "ESO_S1010_TAB_RUBRICA" & SQL_ADICIONA & SQL_ABRE
+            sSQL = "ALTER TABLE " & "ESO_S1010_TAB_RUBRICA" & SQL_INC & SQL_AP
             ' The final argument of fTpDado is 4 for the last column of an ALTER and 3 for the
             ' columns before it, as in every ALTER here. Keep that pattern when adding columns.
             sSQL = sSQL & "tpProcessoCPRP8 " & fTpDado(10, 1, False, 4)
-            sSQL = sSQL & SQL_FECHA
+            sSQL = sSQL & SQL_FP
             vPilha.Push(1)
             GoTo PROXIMO_CMD
         End If
@@ -87,9 +87,9 @@ ROTINA_1:
         'Criacao do campo nrProcessoCPRP10
         If Not fSeJaExisteColuna("ESO_S1010_TAB_RUBRICA", "nrProcessoCPRP10") Then
             Processo = "Alterando ESO_S1010_TAB_RUBRICA"
-            sSQL = "ALTER TABLE " & "ESO_S1010_TAB_RUBRICA" & SQL_ADICIONA & SQL_ABRE
+            sSQL = "ALTER TABLE " & "ESO_S1010_TAB_RUBRICA" & SQL_INC & SQL_AP
             sSQL = sSQL & "nrProcessoCPRP10 " & fTpDado(10, 50, False, 4)
-            sSQL = sSQL & SQL_FECHA
+            sSQL = sSQL & SQL_FP
             vPilha.Push(2)
             GoTo PROXIMO_CMD
         End If
@@ -200,9 +200,9 @@ PROX_PASSO:
 
         Dim sSQL As String, Processo As String, mIndice As Short
         Dim sOwner As String, sTabela As String, mInicio As Short, mFim As Short
-        Dim SQL_CMD As String, SQL_PK As String, SQL_FK As String, SQL_CONST As String, SQL_ADICIONA As String
+        Dim SQL_CMD As String, SQL_PK As String, SQL_FK As String, SQL_CONST As String, SQL_INC As String
         Dim sW As String, sCamp As String, sValor As String, sTabelaOrig As String, fPassoAPasso As Boolean
-        Dim SQL_ERRO As String, ErrSQL As String, Ouvidor As String, SQL_MODIFICA As String, SQL_ABRE As String, SQL_FECHA As String
+        Dim SQL_ERRO As String, ErrSQL As String, Ouvidor As String, SQL_ALT As String, SQL_AP As String, SQL_FP As String
 
         Dim i As Short, f As Short, mIncr As Double
         Dim vPilha As New Stack(Of Integer)
@@ -213,7 +213,7 @@ PROX_PASSO:
         SQL_ERRO = "" : ErrSQL = ""
         SQL_CMD = "" : SQL_PK = "" : SQL_FK = "" : sW = "" : SQL_CONST = ""
         sOwner = "" : sTabela = "" : sCamp = "" : sValor = "" : sTabelaOrig = ""
-        Ouvidor = "" : SQL_MODIFICA = "" : SQL_ABRE = "" : SQL_ADICIONA = "" : SQL_FECHA = ""
+        Ouvidor = "" : SQL_ALT = "" : SQL_AP = "" : SQL_INC = "" : SQL_FP = ""
 
         'Setar Objeto de Progresso Geral
         With oProg
@@ -240,7 +240,7 @@ PROX_PASSO:
         End If
 
         'Inicializacao de variaveis
-        Call InicializaVariaveis(SQL_MODIFICA, SQL_ADICIONA, SQL_ABRE, SQL_FECHA)
+        Call InicializaVariaveis(SQL_ALT, SQL_INC, SQL_AP, SQL_FP)
 
         '***************************************************************************************
         'Início do roteiro
@@ -249,9 +249,9 @@ PROX_PASSO:
         ''Criacao do Campo CnoObra
         If Not fSeJaExisteColuna("ESO_S5011_CSCC", "cnoObra") Then
             Processo = "Alterando ESO_S5011_CSCC"
-            sSQL = "ALTER TABLE " & "ESO_S5011_CSCC" & SQL_ADICIONA & SQL_ABRE
+            sSQL = "ALTER TABLE " & "ESO_S5011_CSCC" & SQL_INC & SQL_AP
             sSQL = sSQL & "cnoObra " & fTpDado(10, 20, False, 4)
-            sSQL = sSQL & SQL_FECHA
+            sSQL = sSQL & SQL_FP
             vPilha.Push(1)
             GoTo PROXIMO_CMD
         End If
@@ -359,9 +359,9 @@ PROX_PASSO:
 
         Dim sSQL As String, Processo As String, mIndice As Short
         Dim sOwner As String, sTabela As String, mInicio As Short, mFim As Short
-        Dim SQL_CMD As String, SQL_PK As String, SQL_FK As String, SQL_CONST As String, SQL_ADICIONA As String
+        Dim SQL_CMD As String, SQL_PK As String, SQL_FK As String, SQL_CONST As String, SQL_INC As String
         Dim sW As String, sCamp As String, sValor As String, sTabelaOrig As String, fPassoAPasso As Boolean
-        Dim SQL_ERRO As String, ErrSQL As String, Ouvidor As String, SQL_MODIFICA As String, SQL_ABRE As String, SQL_FECHA As String
+        Dim SQL_ERRO As String, ErrSQL As String, Ouvidor As String, SQL_ALT As String, SQL_AP As String, SQL_FP As String
 
         Dim i As Short, f As Short, mIncr As Double
         Dim vPilha As New Stack(Of Integer)
@@ -372,7 +372,7 @@ PROX_PASSO:
         SQL_ERRO = "" : ErrSQL = ""
         SQL_CMD = "" : SQL_PK = "" : SQL_FK = "" : sW = "" : SQL_CONST = ""
         sOwner = "" : sTabela = "" : sCamp = "" : sValor = "" : sTabelaOrig = ""
-        Ouvidor = "" : SQL_MODIFICA = "" : SQL_ABRE = "" : SQL_ADICIONA = "" : SQL_FECHA = ""
+        Ouvidor = "" : SQL_ALT = "" : SQL_AP = "" : SQL_INC = "" : SQL_FP = ""
 
         'Setar Objeto de Progresso Geral
         With oProg
@@ -399,7 +399,7 @@ PROX_PASSO:
         End If
 
         'Inicializacao de variaveis
-        Call InicializaVariaveis(SQL_MODIFICA, SQL_ADICIONA, SQL_ABRE, SQL_FECHA)
+        Call InicializaVariaveis(SQL_ALT, SQL_INC, SQL_AP, SQL_FP)
 
         '***************************************************************************************
         'Início do roteiro
@@ -410,11 +410,11 @@ PROX_PASSO:
             Processo = "Alterando RUBRICA"
             ' Only rubRubDepara is checked. If it exists none of the three columns is added, so
             ' the three must stay in one ALTER.
-            sSQL = "ALTER TABLE " & "RUBRICA" & SQL_ADICIONA & SQL_ABRE
+            sSQL = "ALTER TABLE " & "RUBRICA" & SQL_INC & SQL_AP
             sSQL = sSQL & "rubRubDepara " & fTpDado(4, 0, False, 3)
             sSQL = sSQL & "rubCodRubProv " & fTpDado(3, 0, False, 3)
             sSQL = sSQL & "rubCodRubDesc " & fTpDado(3, 0, False, 4)
-            sSQL = sSQL & SQL_FECHA
+            sSQL = sSQL & SQL_FP
             vPilha.Push(1)
             GoTo PROXIMO_CMD
         End If
@@ -516,9 +516,9 @@ PROX_PASSO:
 
         Dim sSQL As String, Processo As String, mIndice As Short
         Dim sOwner As String, sTabela As String, mInicio As Short, mFim As Short
-        Dim SQL_CMD As String, SQL_PK As String, SQL_FK As String, SQL_CONST As String, SQL_ADICIONA As String
+        Dim SQL_CMD As String, SQL_PK As String, SQL_FK As String, SQL_CONST As String, SQL_INC As String
         Dim sW As String, sCamp As String, sValor As String, sTabelaOrig As String, fPassoAPasso As Boolean
-        Dim SQL_ERRO As String, ErrSQL As String, Ouvidor As String, SQL_MODIFICA As String, SQL_ABRE As String, SQL_FECHA As String
+        Dim SQL_ERRO As String, ErrSQL As String, Ouvidor As String, SQL_ALT As String, SQL_AP As String, SQL_FP As String
 
         Dim i As Short, f As Short, mIncr As Double
         Dim vPilha As New Stack(Of Integer)
@@ -529,7 +529,7 @@ PROX_PASSO:
         SQL_ERRO = "" : ErrSQL = ""
         SQL_CMD = "" : SQL_PK = "" : SQL_FK = "" : sW = "" : SQL_CONST = ""
         sOwner = "" : sTabela = "" : sCamp = "" : sValor = "" : sTabelaOrig = ""
-        Ouvidor = "" : SQL_MODIFICA = "" : SQL_ABRE = "" : SQL_ADICIONA = "" : SQL_FECHA = ""
+        Ouvidor = "" : SQL_ALT = "" : SQL_AP = "" : SQL_INC = "" : SQL_FP = ""
 
         'Setar Objeto de Progresso Geral
         With oProg
@@ -556,7 +556,7 @@ PROX_PASSO:
         End If
 
         'Inicializacao de variaveis
-        Call InicializaVariaveis(SQL_MODIFICA, SQL_ADICIONA, SQL_ABRE, SQL_FECHA)
+        Call InicializaVariaveis(SQL_ALT, SQL_INC, SQL_AP, SQL_FP)
 
         '***************************************************************************************
         'Início do roteiro
@@ -565,11 +565,11 @@ PROX_PASSO:
         'Criacao dos campos rubRubDepara, rubCodRubProv, rubCodRubDesc
         If Not fSeJaExisteColuna("RUBRICA", "rubRubDepara") Then
             Processo = "Alterando RUBRICA"
-            sSQL = "ALTER TABLE " & "RUBRICA" & SQL_ADICIONA & SQL_ABRE
+            sSQL = "ALTER TABLE " & "RUBRICA" & SQL_INC & SQL_AP
             sSQL = sSQL & "rubRubDepara " & fTpDado(4, 0, False, 3)
             sSQL = sSQL & "rubCodRubProv " & fTpDado(3, 0, False, 3)
             sSQL = sSQL & "rubCodRubDesc " & fTpDado(3, 0, False, 4)
-            sSQL = sSQL & SQL_FECHA
+            sSQL = sSQL & SQL_FP
             vPilha.Push(1)
             GoTo PROXIMO_CMD
         End If
@@ -673,9 +673,9 @@ PROX_PASSO:
 
         Dim sSQL As String, Processo As String, mIndice As Short
         Dim sOwner As String, sTabela As String, mInicio As Short, mFim As Short
-        Dim SQL_CMD As String, SQL_PK As String, SQL_FK As String, SQL_CONST As String, SQL_ADICIONA As String
+        Dim SQL_CMD As String, SQL_PK As String, SQL_FK As String, SQL_CONST As String, SQL_INC As String
         Dim sW As String, sCamp As String, sValor As String, sTabelaOrig As String, fPassoAPasso As Boolean
-        Dim SQL_ERRO As String, ErrSQL As String, Ouvidor As String, SQL_MODIFICA As String, SQL_ABRE As String, SQL_FECHA As String
+        Dim SQL_ERRO As String, ErrSQL As String, Ouvidor As String, SQL_ALT As String, SQL_AP As String, SQL_FP As String
 
         Dim i As Short, f As Short, mIncr As Double
         Dim vPilha As New Stack(Of Integer)
@@ -686,7 +686,7 @@ PROX_PASSO:
         SQL_ERRO = "" : ErrSQL = ""
         SQL_CMD = "" : SQL_PK = "" : SQL_FK = "" : sW = "" : SQL_CONST = ""
         sOwner = "" : sTabela = "" : sCamp = "" : sValor = "" : sTabelaOrig = ""
-        Ouvidor = "" : SQL_MODIFICA = "" : SQL_ABRE = "" : SQL_ADICIONA = "" : SQL_FECHA = ""
+        Ouvidor = "" : SQL_ALT = "" : SQL_AP = "" : SQL_INC = "" : SQL_FP = ""
 
         'Setar Objeto de Progresso Geral
         With oProg
@@ -713,7 +713,7 @@ PROX_PASSO:
         End If
 
         'Inicializacao de variaveis
-        Call InicializaVariaveis(SQL_MODIFICA, SQL_ADICIONA, SQL_ABRE, SQL_FECHA)
+        Call InicializaVariaveis(SQL_ALT, SQL_INC, SQL_AP, SQL_FP)
 
         '***************************************************************************************
         'Início do roteiro
@@ -722,9 +722,9 @@ PROX_PASSO:
         'Criacao do Campo CnoObra
         If Not fSeJaExisteColuna("ESO_S5011_CSCC", "cnoObra") Then
             Processo = "Alterando ESO_S5011_CSCC"
-            sSQL = "ALTER TABLE " & "ESO_S5011_CSCC" & SQL_ADICIONA & SQL_ABRE
+            sSQL = "ALTER TABLE " & "ESO_S5011_CSCC" & SQL_INC & SQL_AP
             sSQL = sSQL & "cnoObra " & fTpDado(10, 20, False, 4)
-            sSQL = sSQL & SQL_FECHA
+            sSQL = sSQL & SQL_FP
             vPilha.Push(1)
             GoTo PROXIMO_CMD
         End If
@@ -737,7 +737,7 @@ ROTINA_1:
             Processo = "Alterando ESO_S5011_CSCC"
             ' Only vrBcCp00VA is checked, and its presence skips all eight columns. They must
             ' therefore be added together in this one ALTER.
-            sSQL = "ALTER TABLE " & "ESO_S5011_CSCC" & SQL_ADICIONA & SQL_ABRE
+            sSQL = "ALTER TABLE " & "ESO_S5011_CSCC" & SQL_INC & SQL_AP
             sSQL = sSQL & "vrBcCp00VA " & fTpDado(7, 0, False, 3)
             sSQL = sSQL & "vrBcCp15VA " & fTpDado(7, 0, False, 3)
             sSQL = sSQL & "vrBcCp20VA " & fTpDado(7, 0, False, 3)
@@ -746,7 +746,7 @@ ROTINA_1:
             sSQL = sSQL & "vrSuspBcCp15VA " & fTpDado(7, 0, False, 3)
             sSQL = sSQL & "vrSuspBcCp20VA " & fTpDado(7, 0, False, 3)
             sSQL = sSQL & "vrSuspBcCp25VA " & fTpDado(7, 0, False, 4)
-            sSQL = sSQL & SQL_FECHA
+            sSQL = sSQL & SQL_FP
             vPilha.Push(2)
             GoTo PROXIMO_CMD
         End If

@@ -19,11 +19,11 @@ Partial Module Pack2
         Dim iPosTab As Short, iPosPar As Short
         Dim stLinha As String
 
-        Dim sModifica As String, sLF As String
-        Dim sAdiciona As String
+        Dim sAlt As String, sLF As String
+        Dim sInc As String
         Dim sDelimitadorOFF As String
-        Dim sAbre As String
-        Dim sFecha As String
+        Dim sAP As String
+        Dim sFP As String
 
         With CRRotinas.oProg
             .CR_iAtivaGlobal = False
@@ -52,13 +52,13 @@ Partial Module Pack2
 
         ' Fills the delimiter and terminator strings that wrap the column list of the ALTER. It
         ' must run before sSQL is built.
-        CRRotinas.InicializaVariaveis(sModifica, sAdiciona, sAbre, sFecha)
+        CRRotinas.InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         If CRRotinas.fSeJaExisteColuna("BANCO_CONTA_DEBITO", "NroRazaoCtSal") = False Then
             sProcesso = "Alterando BANCO_CONTA_DEBITO"
-            sSQL = "ALTER TABLE BANCO_CONTA_DEBITO" & sAdiciona & sAbre
+            sSQL = "ALTER TABLE BANCO_CONTA_DEBITO" & sInc & sAP
             sSQL = sSQL & "NroRazaoCtSal " & CRRotinas.fTpDado(10, 20, False, 4)
-            sSQL = sSQL & sFecha
+            sSQL = sSQL & sFP
             ' Pushed only when the column is missing. When the column already exists, the flow
             ' falls straight into DELETE_ANTES, so the control record is still rewritten.
             Retorno.Push(1)
@@ -175,11 +175,11 @@ ATUALIZA_DEPOIS:
         Dim iPosTab As Short, iPosPar As Short
         Dim stLinha As String
 
-        Dim sModifica As String, sLF As String
-        Dim sAdiciona As String
+        Dim sAlt As String, sLF As String
+        Dim sInc As String
         Dim sDelimitadorOFF As String
-        Dim sAbre As String
-        Dim sFecha As String
+        Dim sAP As String
+        Dim sFP As String
 
         With CRRotinas.oProg
             .CR_iAtivaGlobal = False
@@ -203,18 +203,18 @@ ATUALIZA_DEPOIS:
             End If
         End If
 
-        CRRotinas.InicializaVariaveis(sModifica, sAdiciona, sAbre, sFecha)
+        CRRotinas.InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         ' Only infinssperRef is tested. If it exists, the ALTER adding all four columns is
         ' skipped.
         If CRRotinas.fSeJaExisteColuna("ESO_S5001_BASETRAB", "infinssperRef") = False Then
             sProcesso = "Alterando ESO_S5001_BASETRAB"
-            sSQL = "ALTER TABLE ESO_S5001_BASETRAB" & sAdiciona & sAbre
+            sSQL = "ALTER TABLE ESO_S5001_BASETRAB" & sInc & sAP
             sSQL = sSQL & "infinssperRef " & CRRotinas.fTpDado(10, 7, False, 3)
             sSQL = sSQL & "infinssind13 " & CRRotinas.fTpDado(3, 0, False, 3)
             sSQL = sSQL & "infinsstpValor " & CRRotinas.fTpDado(3, 0, False, 3)
             sSQL = sSQL & "infinssvrPerRef " & CRRotinas.fTpDado(7, 0, False, 4)
-            sSQL = sSQL & sFecha
+            sSQL = sSQL & sFP
             Retorno.Push(1)
             GoTo Finaliza_Atualizacao
         End If
@@ -309,11 +309,11 @@ ATUALIZA_DEPOIS:
         Dim iPosTab As Short, iPosPar As Short
         Dim stLinha As String
 
-        Dim sModifica As String, sLF As String
-        Dim sAdiciona As String
+        Dim sAlt As String, sLF As String
+        Dim sInc As String
         Dim sDelimitadorOFF As String
-        Dim sAbre As String
-        Dim sFecha As String
+        Dim sAP As String
+        Dim sFP As String
 
         With CRRotinas.oProg
             .CR_iAtivaGlobal = False
@@ -337,13 +337,13 @@ ATUALIZA_DEPOIS:
             End If
         End If
 
-        CRRotinas.InicializaVariaveis(sModifica, sAdiciona, sAbre, sFecha)
+        CRRotinas.InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         If CRRotinas.fSeJaExisteColuna("ESO_PROCESSO_ESOCIAL", "eprIndMatProc") = False Then
             sProcesso = "Alterando ESO_PROCESSO_ESOCIAL"
-            sSQL = "ALTER TABLE ESO_PROCESSO_ESOCIAL" & sAdiciona & sAbre
+            sSQL = "ALTER TABLE ESO_PROCESSO_ESOCIAL" & sInc & sAP
             sSQL = sSQL & "eprIndMatProc " & CRRotinas.fTpDado(3, 0, False, 4)
-            sSQL = sSQL & sFecha
+            sSQL = sSQL & sFP
             Retorno.Push(1)
             GoTo Finaliza_Atualizacao
         End If
@@ -440,11 +440,11 @@ ATUALIZA_DEPOIS:
         Dim iPosTab As Short, iPosPar As Short
         Dim stLinha As String
 
-        Dim sModifica As String, sLF As String
-        Dim sAdiciona As String
+        Dim sAlt As String, sLF As String
+        Dim sInc As String
         Dim sDelimitadorOFF As String
-        Dim sAbre As String
-        Dim sFecha As String
+        Dim sAP As String
+        Dim sFP As String
 
         With CRRotinas.oProg
             .CR_iAtivaGlobal = False
@@ -471,13 +471,13 @@ ATUALIZA_DEPOIS:
             End If
         End If
 
-        CRRotinas.InicializaVariaveis(sModifica, sAdiciona, sAbre, sFecha)
+        CRRotinas.InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         If CRRotinas.fSeJaExisteColuna("EMPRESA", "empChave") = False Then
             sProcesso = "Alterando EMPRESA"
-            sSQL = "ALTER TABLE EMPRESA" & sAdiciona & sAbre
+            sSQL = "ALTER TABLE EMPRESA" & sInc & sAP
             sSQL = sSQL & "empChave " & CRRotinas.fTpDado(10, 250, False, 4)
-            sSQL = sSQL & sFecha
+            sSQL = sSQL & sFP
             Retorno.Push(1)
             GoTo Finaliza_Atualizacao
         End If

@@ -9,7 +9,7 @@ Partial Module Pack2
     ''' </summary>
     Function fSvcPack808() As String
         Dim sSql As String = ""
-        Dim sAdiciona As String = "", sModifica As String = "", sAbre As String = "", sFecha As String = "", sTabela As String = ""
+        Dim sInc As String = "", sAlt As String = "", sAP As String = "", sFP As String = "", sTabela As String = ""
         ' Holds the step to resume after Executar. Each step pushes one value before jumping
         ' there, so the stack never holds more than one entry.
         Dim stlSql As New Stack(Of Int32)
@@ -50,9 +50,9 @@ Partial Module Pack2
             End If
         End If
 
-        ' Fills sAdiciona, sAbre and sFecha, which wrap the column list of every ALTER below, so
+        ' Fills sInc, sAP and sFP, which wrap the column list of every ALTER below, so
         ' it must run before the first ALTER is built.
-        Call InicializaVariaveis(sModifica, sAdiciona, sAbre, sFecha)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         '-*- Inicia tratamento para todos bancos
         If Not fSeJaExisteTabela("ESO_S5003_FGTS_TRAB") Then
@@ -168,34 +168,34 @@ VL3:
         ' next label.
         If Not fSeJaExisteColuna("ESO_S1000_TAB_EMPREGADOR", "indOpcCP") Then
             sMensagem = "Alterando ESO_S1000_TAB_EMPREGADOR"
-            sSql = "ALTER TABLE ESO_S1000_TAB_EMPREGADOR" & sAdiciona & sAbre
+            sSql = "ALTER TABLE ESO_S1000_TAB_EMPREGADOR" & sInc & sAP
             sSql = sSql & "indOpcCP " & fTpDado(3, 0, False, 4)
-            sSql = sSql & sFecha
+            sSql = sSql & sFP
             stlSql.Push(5)
             GoTo Executar
         End If
 VL4:
         If Not fSeJaExisteColuna("ESO_S1060_TAB_AMB_TRABALHO", "nmAmb") Then
             sMensagem = "Alterando ESO_S1060_TAB_AMB_TRABALHO"
-            sSql = "ALTER TABLE ESO_S1060_TAB_AMB_TRABALHO" & sAdiciona & sAbre
+            sSql = "ALTER TABLE ESO_S1060_TAB_AMB_TRABALHO" & sInc & sAP
             sSql = sSql & "nmAmb " & fTpDado(10, 100, False, 4)
-            sSql = sSql & sFecha
+            sSql = sSql & sFP
             stlSql.Push(6)
             GoTo Executar
         End If
 VL5:
         If Not fSeJaExisteColuna("ESO_S1200_REMUN", "tpInscAnt") Then
             sMensagem = "Alterando ESO_S1200_REMUN"
-            sSql = "ALTER TABLE ESO_S1200_REMUN" & sAdiciona & sAbre
+            sSql = "ALTER TABLE ESO_S1200_REMUN" & sInc & sAP
             sSql = sSql & "tpInscAnt " & fTpDado(3, 0, False, 4)
-            sSql = sSql & sFecha
+            sSql = sSql & sFP
             stlSql.Push(7)
             GoTo Executar
         End If
 VL6:
         If Not fSeJaExisteColuna("ESO_S1250_MENSAL_AQS_PRODUCAO", "indOpcCP") Then
             sMensagem = "Alterando ESO_S1250_MENSAL_AQS_PRODUCAO"
-            sSql = "ALTER TABLE ESO_S1250_MENSAL_AQS_PRODUCAO" & sAdiciona & sAbre
+            sSql = "ALTER TABLE ESO_S1250_MENSAL_AQS_PRODUCAO" & sInc & sAP
             ' Every column here but the last passes 3 as the final fTpDado argument, and the last
             ' passes 4, as in the other multi-column ALTER steps.
             sSql = sSql & "indOpcCP " & fTpDado(3, 0, False, 3)                                '179
@@ -204,39 +204,39 @@ VL6:
             sSql = sSql & "JvrCPNRet " & fTpDado(7, 0, False, 3)                                '182
             sSql = sSql & "JvrRatNRet " & fTpDado(7, 0, False, 3)                                '183
             sSql = sSql & "JvrSenarNRet " & fTpDado(7, 0, False, 4)                                '184
-            sSql = sSql & sFecha
+            sSql = sSql & sFP
             stlSql.Push(8)
             GoTo Executar
         End If
 VL7:
         If Not fSeJaExisteColuna("ESO_CAD_TRABALHADOR", "objDet") Then
             sMensagem = "Alterando ESO_CAD_TRABALHADOR"
-            sSql = "ALTER TABLE ESO_CAD_TRABALHADOR" & sAdiciona & sAbre
+            sSql = "ALTER TABLE ESO_CAD_TRABALHADOR" & sInc & sAP
             sSql = sSql & "objDet " & fTpDado(10, 255, False, 3)                          '292
             sSql = sSql & "tpInscAnt " & fTpDado(3, 0, False, 3)
             sSql = sSql & "cpfAntMD " & fTpDado(10, 20, False, 3)
             sSql = sSql & "matricAntMD " & fTpDado(10, 50, False, 3)                            '295
             sSql = sSql & "dtAltCPFMD " & fTpDado(8, 0, False, 3)
             sSql = sSql & "observacaoMD " & fTpDado(10, 255, False, 4)                          '297
-            sSql = sSql & sFecha
+            sSql = sSql & sFP
             stlSql.Push(9)
             GoTo Executar
         End If
 VL8:
         If Not fSeJaExisteColuna("ESO_ACID_TRABALHO", "tpLograd") Then
             sMensagem = "Alterando ESO_ACID_TRABALHO"
-            sSql = "ALTER TABLE ESO_ACID_TRABALHO" & sAdiciona & sAbre
+            sSql = "ALTER TABLE ESO_ACID_TRABALHO" & sInc & sAP
             sSql = sSql & "tpLograd " & fTpDado(10, 4, False, 4)
-            sSql = sSql & sFecha
+            sSql = sSql & sFP
             stlSql.Push(10)
             GoTo Executar
         End If
 VL9:
         If Not fSeJaExisteColuna("ESO_EXAME_TOX_TRAB", "indRecusa") Then
             sMensagem = "Alterando ESO_EXAME_TOX_TRAB"
-            sSql = "ALTER TABLE ESO_EXAME_TOX_TRAB" & sAdiciona & sAbre
+            sSql = "ALTER TABLE ESO_EXAME_TOX_TRAB" & sInc & sAP
             sSql = sSql & "indRecusa " & fTpDado(10, 1, False, 4)
-            sSql = sSql & sFecha
+            sSql = sSql & sFP
             stlSql.Push(11)
             GoTo Executar
         End If
@@ -244,9 +244,9 @@ VL9:
 VL10:
         If Not fSeJaExisteColuna("ESO_S2245_TREI_CAP_PROF", "nacProf") Then
             sMensagem = "Alterando ESO_S2245_TREI_CAP_PROF"
-            sSql = "ALTER TABLE ESO_S2245_TREI_CAP_PROF" & sAdiciona & sAbre
+            sSql = "ALTER TABLE ESO_S2245_TREI_CAP_PROF" & sInc & sAP
             sSql = sSql & "nacProf " & fTpDado(3, 0, False, 4)
-            sSql = sSql & sFecha
+            sSql = sSql & sFP
             stlSql.Push(12)
             GoTo Executar
         End If
@@ -254,21 +254,21 @@ VL11:
         ' The test is on novoCPF, but tpInscSuc is added in the same statement.
         If Not fSeJaExisteColuna("ESO_S2299_REMUN", "novoCPF") Then
             sMensagem = "Alterando ESO_S2299_REMUN"
-            sSql = "ALTER TABLE ESO_S2299_REMUN" & sAdiciona & sAbre
+            sSql = "ALTER TABLE ESO_S2299_REMUN" & sInc & sAP
             sSql = sSql & "tpInscSuc " & fTpDado(3, 0, False, 3)                '349
             sSql = sSql & "novoCPF " & fTpDado(10, 20, False, 4)                '350
-            sSql = sSql & sFecha
+            sSql = sSql & sFP
             stlSql.Push(13)
             GoTo Executar
         End If
 VL12:
         If Not fSeJaExisteColuna("ESO_S2399_REMUN", "pensAlim") Then
             sMensagem = "Alterando ESO_S2399_REMUN"
-            sSql = "ALTER TABLE ESO_S2399_REMUN" & sAdiciona & sAbre
+            sSql = "ALTER TABLE ESO_S2399_REMUN" & sInc & sAP
             sSql = sSql & "pensAlim " & fTpDado(3, 0, False, 3)
             sSql = sSql & "percAliment " & fTpDado(7, 0, False, 3)
             sSql = sSql & "vrAlim " & fTpDado(7, 0, False, 4)
-            sSql = sSql & sFecha
+            sSql = sSql & sFP
             stlSql.Push(14)
             GoTo Executar
         End If
@@ -277,16 +277,16 @@ VL13:
         ' gets novoCPF.
         If Not fSeJaExisteColuna("ESO_S2399_REMUN", "novoCPF") Then
             sMensagem = "Alterando ESO_S2399_REMUN"
-            sSql = "ALTER TABLE ESO_S2399_REMUN" & sAdiciona & sAbre
+            sSql = "ALTER TABLE ESO_S2399_REMUN" & sInc & sAP
             sSql = sSql & "novoCPF " & fTpDado(10, 20, False, 4)
-            sSql = sSql & sFecha
+            sSql = sSql & sFP
             stlSql.Push(15)
             GoTo Executar
         End If
 VL14:
         If Not fSeJaExisteColuna("SAU_LOT_CARGO_RISCO", "slrGerDescrAmbiente25") Then
             sMensagem = "Alterando SAU_LOT_CARGO_RISCO"
-            sSql = "ALTER TABLE SAU_LOT_CARGO_RISCO" & sAdiciona & sAbre
+            sSql = "ALTER TABLE SAU_LOT_CARGO_RISCO" & sInc & sAP
             sSql = sSql & "slrGerDescrAmbiente25 " & fTpDado(10, 250, False, 3)
             sSql = sSql & "slrGerDescrAmbiente26 " & fTpDado(10, 250, False, 3)
             sSql = sSql & "slrGerDescrAmbiente27 " & fTpDado(10, 250, False, 3)
@@ -296,14 +296,14 @@ VL14:
             sSql = sSql & "slrGerDescrAmbiente31 " & fTpDado(10, 250, False, 3)
             sSql = sSql & "slrGerDescrAmbiente32 " & fTpDado(10, 250, False, 3)
             sSql = sSql & "slrGerNomeAmbiente " & fTpDado(10, 100, False, 4)
-            sSql = sSql & sFecha
+            sSql = sSql & sFP
             stlSql.Push(16)
             GoTo Executar
         End If
 VL15:
         If Not fSeJaExisteColuna("ESO_SAU_LOT_CARGO_RISCO", "emrDescrAmbiente24") Then
             sMensagem = "Alterando ESO_SAU_LOT_CARGO_RISCO"
-            sSql = "ALTER TABLE ESO_SAU_LOT_CARGO_RISCO" & sAdiciona & sAbre
+            sSql = "ALTER TABLE ESO_SAU_LOT_CARGO_RISCO" & sInc & sAP
             sSql = sSql & "emrDescrAmbiente24 " & fTpDado(10, 250, False, 3)
             sSql = sSql & "emrDescrAmbiente25 " & fTpDado(10, 250, False, 3)
             sSql = sSql & "emrDescrAmbiente26 " & fTpDado(10, 250, False, 3)
@@ -313,14 +313,14 @@ VL15:
             sSql = sSql & "emrDescrAmbiente30 " & fTpDado(10, 250, False, 3)
             sSql = sSql & "emrDescrAmbiente31 " & fTpDado(10, 250, False, 3)
             sSql = sSql & "emrNomeAmbiente " & fTpDado(10, 100, False, 4)
-            sSql = sSql & sFecha
+            sSql = sSql & sFP
             stlSql.Push(17)
             GoTo Executar
         End If
 VL16:
         If Not fSeJaExisteColuna("ESO_S1060_TAB_AMB_TRABALHO", "DescrAmbiente24") Then
             sMensagem = "Alterando ESO_S1060_TAB_AMB_TRABALHO"
-            sSql = "ALTER TABLE ESO_S1060_TAB_AMB_TRABALHO" & sAdiciona & sAbre
+            sSql = "ALTER TABLE ESO_S1060_TAB_AMB_TRABALHO" & sInc & sAP
             sSql = sSql & "DescrAmbiente24 " & fTpDado(10, 250, False, 3)
             sSql = sSql & "DescrAmbiente25 " & fTpDado(10, 250, False, 3)
             sSql = sSql & "DescrAmbiente26 " & fTpDado(10, 250, False, 3)
@@ -329,20 +329,20 @@ VL16:
             sSql = sSql & "DescrAmbiente29 " & fTpDado(10, 250, False, 3)
             sSql = sSql & "DescrAmbiente30 " & fTpDado(10, 250, False, 3)
             sSql = sSql & "DescrAmbiente31 " & fTpDado(10, 250, False, 4)
-            sSql = sSql & sFecha
+            sSql = sSql & sFP
             stlSql.Push(18)
             GoTo Executar
         End If
 VL17:
         If Not fSeJaExisteColuna("ESO_GPS_AQS_PRODUCAO", "espindOpcCP") Then
             sMensagem = "Alterando ESO_GPS_AQS_PRODUCAO"
-            sSql = "ALTER TABLE ESO_GPS_AQS_PRODUCAO" & sAdiciona & sAbre
+            sSql = "ALTER TABLE ESO_GPS_AQS_PRODUCAO" & sInc & sAP
             sSql = sSql & "espindOpcCP " & fTpDado(3, 0, False, 3)
             sSql = sSql & "espJNrProcJud " & fTpDado(10, 20, False, 3)
             sSql = sSql & "espJVrCPNRet " & fTpDado(7, 0, False, 3)
             sSql = sSql & "espJVrRatNRet " & fTpDado(7, 0, False, 3)
             sSql = sSql & "espJVrSenarNRet " & fTpDado(7, 0, False, 4)
-            sSql = sSql & sFecha
+            sSql = sSql & sFP
             stlSql.Push(19)
             GoTo Executar
         End If
@@ -369,40 +369,40 @@ VL18:
 VL19:
         If Not fSeJaExisteColuna("PESSOA_FUNC", "pfuESCodMotCtrPrazo") Then
             sMensagem = "Alterando PESSOA_FUNC"
-            sSql = "ALTER TABLE PESSOA_FUNC" & sAdiciona & sAbre
+            sSql = "ALTER TABLE PESSOA_FUNC" & sInc & sAP
             sSql = sSql & "pfuESCodMotCtrPrazo " & fTpDado(10, 10, False, 3)
             sSql = sSql & "pfuESDesMotCtrPrazo " & fTpDado(10, 255, False, 4)
-            sSql = sSql & sFecha
+            sSql = sSql & sFP
             stlSql.Push(21)
             GoTo Executar
         End If
 VL20:
         If Not fSeJaExisteColuna("PESSOA_FIS_FUNC", "pffEScpfAntMdCpf") Then
             sMensagem = "Alterando PESSOA_FIS_FUNC"
-            sSql = "ALTER TABLE PESSOA_FIS_FUNC" & sAdiciona & sAbre
+            sSql = "ALTER TABLE PESSOA_FIS_FUNC" & sInc & sAP
             sSql = sSql & "pffEScpfAntMdCpf " & fTpDado(10, 20, False, 3)
             sSql = sSql & "pffESmatricAntMdCpf " & fTpDado(10, 50, False, 3)
             sSql = sSql & "pffESdtAltCPFMdCpf " & fTpDado(8, 0, False, 3)
             sSql = sSql & "pffESobservacaoMdCpf " & fTpDado(10, 255, False, 4)
-            sSql = sSql & sFecha
+            sSql = sSql & sFP
             stlSql.Push(22)
             GoTo Executar
         End If
 VL21:
         If Not fSeJaExisteColuna("RGL_HIST_EXM_CAGED", "rheIndRecusa") Then
             sMensagem = "Alterando RGL_HIST_EXM_CAGED"
-            sSql = "ALTER TABLE RGL_HIST_EXM_CAGED" & sAdiciona & sAbre
+            sSql = "ALTER TABLE RGL_HIST_EXM_CAGED" & sInc & sAP
             sSql = sSql & "rheIndRecusa " & fTpDado(3, 0, False, 2)
-            sSql = sSql & sFecha
+            sSql = sSql & sFP
             stlSql.Push(23)
             GoTo Executar
         End If
 VL22:
         If Not fSeJaExisteColuna("TRN_INSTRUTOR", "itrNacProf") Then
             sMensagem = "Alterando TRN_INSTRUTOR"
-            sSql = "ALTER TABLE TRN_INSTRUTOR" & sAdiciona & sAbre
+            sSql = "ALTER TABLE TRN_INSTRUTOR" & sInc & sAP
             sSql = sSql & "itrNacProf " & fTpDado(3, 0, False, 4)
-            sSql = sSql & sFecha
+            sSql = sSql & sFP
             stlSql.Push(24)
             GoTo Executar
         End If

@@ -33,10 +33,10 @@ Partial Module Pack2
         ' one number before jumping to TerminaTransacao, which pops it, so the stack never holds
         ' more than one entry.
         Dim Comando As New Stack(Of Integer)
-        Dim sModifica As String = ""
-        Dim sAbre As String = ""
-        Dim sAdiciona As String = ""
-        Dim sFecha As String = ""
+        Dim sAlt As String = ""
+        Dim sAP As String = ""
+        Dim sInc As String = ""
+        Dim sFP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -67,7 +67,7 @@ Partial Module Pack2
 
         ' Fills the four ALTER fragments for the current database. They must be set before the
         ' first ALTER step builds its statement.
-        InicializaVariaveis(sModifica, sAdiciona, sAbre, sFecha)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         ' Dropped whenever present; no column layout is tested.
         If fSeJaExisteTabela("GPS_PROGPLNDOC") Then
@@ -95,11 +95,11 @@ Retorno2:
             ' In every ALTER here the last fTpDado argument is 3 for each column but the final one
             ' and 4 for the final one. A new column keeps that pattern: 4 on the last position, 3
             ' elsewhere.
-            sSql = "ALTER TABLE SAU_LOT_CARGO_RISCO" & sAdiciona & sAbre
+            sSql = "ALTER TABLE SAU_LOT_CARGO_RISCO" & sInc & sAP
             sSql = sSql & "slrPrestServTercTpInscr " & fTpDado(Tinteger, 0, False, 3)
             sSql = sSql & "slrPrestServTercNrInscr " & fTpDado(Talfa, 20, False, 3)
             sSql = sSql & "slrGerLimiteTolerancia " & fTpDado(Tnumerico, 0, False, 4)
-            sSql = sSql & sFecha
+            sSql = sSql & sFP
             Comando.Push(3)
             GoTo TerminaTransacao
         End If
@@ -107,9 +107,9 @@ Retorno2:
 Retorno3:
         If Not fSeJaExisteColuna("SAU_LOT_CARGO_RISCO_EQUIP", "sreESReqEPIUsoIninterrupto") Then
             esComentario = "Alterando SAU_LOT_CARGO_RISCO_EQUIP"
-            sSql = "ALTER TABLE SAU_LOT_CARGO_RISCO_EQUIP" & sAdiciona & sAbre
+            sSql = "ALTER TABLE SAU_LOT_CARGO_RISCO_EQUIP" & sInc & sAP
             sSql = sSql & "sreESReqEPIUsoIninterrupto " & fTpDado(Tinteger, 0, False, 4)
-            sSql = sSql & sFecha
+            sSql = sSql & sFP
             Comando.Push(4)
             GoTo TerminaTransacao
         End If
@@ -117,9 +117,9 @@ Retorno3:
 Retorno4:
         If Not fSeJaExisteColuna("SAU_LOT_CARGO_RISCO_EQUIP_PESS", "sreESReqEPIUsoIninterrupto") Then
             esComentario = "Alterando SAU_LOT_CARGO_RISCO_EQUIP_PESS"
-            sSql = "ALTER TABLE SAU_LOT_CARGO_RISCO_EQUIP_PESS" & sAdiciona & sAbre
+            sSql = "ALTER TABLE SAU_LOT_CARGO_RISCO_EQUIP_PESS" & sInc & sAP
             sSql = sSql & "sreESReqEPIUsoIninterrupto " & fTpDado(Tinteger, 0, False, 4)
-            sSql = sSql & sFecha
+            sSql = sSql & sFP
             Comando.Push(5)
             GoTo TerminaTransacao
         End If
@@ -127,9 +127,9 @@ Retorno4:
 Retorno5:
         If Not fSeJaExisteColuna("EMPRESA", "empChave") Then
             esComentario = "Alterando EMPRESA"
-            sSql = "ALTER TABLE EMPRESA" & sAdiciona & sAbre
+            sSql = "ALTER TABLE EMPRESA" & sInc & sAP
             sSql = sSql & "empChave " & fTpDado(Talfa, 250, False, 4)
-            sSql = sSql & sFecha
+            sSql = sSql & sFP
             Comando.Push(6)
             GoTo TerminaTransacao
         End If
@@ -244,11 +244,11 @@ Retorno9:
         If Not fSeJaExisteColuna("ESO_SAU_LOT_CARGO_RISCO", "emrGerLimiteTolerancia") Then
             esComentario = "Alterando ESO_SAU_LOT_CARGO_RISCO"
 
-            sSql = "ALTER TABLE ESO_SAU_LOT_CARGO_RISCO" & sAdiciona & sAbre
+            sSql = "ALTER TABLE ESO_SAU_LOT_CARGO_RISCO" & sInc & sAP
             sSql = sSql & "emrGerLimiteTolerancia " & fTpDado(Tnumerico, 0, False, 3)
             sSql = sSql & "emrcodLotacaoAmbiente " & fTpDado(Talfa, 30, False, 3)
             sSql = sSql & "emrIntConcVlrDbl " & fTpDado(Tnumerico, 0, False, 4)
-            sSql = sSql & sFecha
+            sSql = sSql & sFP
 
             Comando.Push(10)
             GoTo TerminaTransacao
@@ -258,9 +258,9 @@ Retorno10:
         If Not fSeJaExisteColuna("ESO_SAU_LOT_CARGO_RISCO", "emrEficaciaEpc") Then
             esComentario = "Alterando ESO_SAU_LOT_CARGO_RISCO"
 
-            sSql = "ALTER TABLE ESO_SAU_LOT_CARGO_RISCO" & sAdiciona & sAbre
+            sSql = "ALTER TABLE ESO_SAU_LOT_CARGO_RISCO" & sInc & sAP
             sSql = sSql & "emrEficaciaEpc " & fTpDado(Talfa, 1, False, 4)
-            sSql = sSql & sFecha
+            sSql = sSql & sFP
 
             Comando.Push(11)
             GoTo TerminaTransacao
@@ -270,9 +270,9 @@ Retorno11:
         If Not fSeJaExisteColuna("ESO_SAU_LOT_CARGO_RISCO_EPI", "emeESReqEPIUsoIninterrupto") Then
             esComentario = "Alterando ESO_SAU_LOT_CARGO_RISCO_EPI"
 
-            sSql = "ALTER TABLE ESO_SAU_LOT_CARGO_RISCO_EPI" & sAdiciona & sAbre
+            sSql = "ALTER TABLE ESO_SAU_LOT_CARGO_RISCO_EPI" & sInc & sAP
             sSql = sSql & "emeESReqEPIUsoIninterrupto " & fTpDado(Tinteger, 0, False, 4)
-            sSql = sSql & sFecha
+            sSql = sSql & sFP
             Comando.Push(12)
             GoTo TerminaTransacao
         End If
@@ -281,12 +281,12 @@ Retorno12:
         If Not fSeJaExisteColuna("ESO_SAU_LOT_CARGO_RISCO_EPI", "emeESdscEpi1") Then
 
             esComentario = "Alterando ESO_SAU_LOT_CARGO_RISCO_EPI"
-            sSql = "ALTER TABLE ESO_SAU_LOT_CARGO_RISCO_EPI" & sAdiciona & sAbre
+            sSql = "ALTER TABLE ESO_SAU_LOT_CARGO_RISCO_EPI" & sInc & sAP
             sSql = sSql & "emeESdscEpi1 " & fTpDado(Talfa, 250, False, 3)
             sSql = sSql & "emeESdscEpi2 " & fTpDado(Talfa, 250, False, 3)
             sSql = sSql & "emeESdscEpi3 " & fTpDado(Talfa, 250, False, 3)
             sSql = sSql & "emeESdscEpi4 " & fTpDado(Talfa, 250, False, 4)
-            sSql = sSql & sFecha
+            sSql = sSql & sFP
 
             Comando.Push(13)
             GoTo TerminaTransacao
@@ -761,10 +761,10 @@ Retorno27:
 
             esComentario = "Alterando ESO_CAD_TRABALHADOR_DEP"
 
-            sSql = "ALTER TABLE ESO_CAD_TRABALHADOR_DEP" & sAdiciona & sAbre
+            sSql = "ALTER TABLE ESO_CAD_TRABALHADOR_DEP" & sInc & sAP
             sSql = sSql & "sexoDep " & fTpDado(Talfa, 1, False, 3)
             sSql = sSql & "depFinsPrev " & fTpDado(Talfa, 1, False, 4)
-            sSql = sSql & sFecha
+            sSql = sSql & sFP
             Comando.Push(28)
             GoTo TerminaTransacao
         End If
@@ -774,7 +774,7 @@ Retorno28:
 
             esComentario = "Alterando ESO_CAD_TRABALHADOR"
 
-            sSql = "ALTER TABLE ESO_CAD_TRABALHADOR" & sAdiciona & sAbre
+            sSql = "ALTER TABLE ESO_CAD_TRABALHADOR" & sInc & sAP
             sSql = sSql & "dtIngSvPub " & fTpDado(Tdata, 0, False, 3)
             sSql = sSql & "indTetoRGPS " & fTpDado(Talfa, 1, False, 3)
             sSql = sSql & "indAbonoPerm " & fTpDado(Talfa, 1, False, 3)
@@ -784,7 +784,7 @@ Retorno28:
             sSql = sSql & "dtIngrCargo " & fTpDado(Tdata, 0, False, 3)
             sSql = sSql & "dtIniCessao " & fTpDado(Tdata, 0, False, 3)
             sSql = sSql & "indRemunCargo " & fTpDado(Talfa, 1, False, 4)
-            sSql = sSql & sFecha
+            sSql = sSql & sFP
             Comando.Push(29)
             GoTo TerminaTransacao
         End If

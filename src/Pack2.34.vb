@@ -17,10 +17,10 @@ Partial Module Pack2
         Dim ldPercGer As Double = 100 / 3
         Dim liPerc As Short = 0
 
-        Dim lsAdiciona As String = ""
-        Dim lsModifica As String = ""
-        Dim lsAbre As String = ""
-        Dim lsFecha As String = ""
+        Dim lsInc As String = ""
+        Dim lsAlt As String = ""
+        Dim lsAP As String = ""
+        Dim lsFP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -45,7 +45,7 @@ Partial Module Pack2
             End If
         End If
 
-        InicializaVariaveis(lsModifica, lsAdiciona, lsAbre, lsFecha)
+        InicializaVariaveis(lsAlt, lsInc, lsAP, lsFP)
 
         'PESSOAS
         If Not fSeJaExisteTabela("WEB_CPA_GPS") Then

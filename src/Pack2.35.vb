@@ -44,10 +44,10 @@ Partial Module Pack2
         ' resulting values.
         Dim dProgIncremento As Double
 
-        Dim vgsModifica As String = ""
-        Dim vgsAdiciona As String = ""
-        Dim vgsAbre As String = ""
-        Dim vgsFecha As String = ""
+        Dim vgsAlt As String = ""
+        Dim vgsInc As String = ""
+        Dim vgsAP As String = ""
+        Dim vgsFP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -78,7 +78,7 @@ Partial Module Pack2
             End If
         End If
 
-        InicializaVariaveis(vgsModifica, vgsAdiciona, vgsAbre, vgsFecha)
+        InicializaVariaveis(vgsAlt, vgsInc, vgsAP, vgsFP)
 
         ' The S1000 tables are dropped only when ESO_S1000_TAB_EMPR_ALIQENT exists. The four DROPs
         ' below run in sequence without checking the other three tables. If any of them is

@@ -51,20 +51,20 @@ Partial Module Pack2
 		sMsg = ""
 		
 		'Local String
-		Dim sAdiciona As String
-		sAdiciona = ""
+		Dim sInc As String
+		sInc = ""
 		
 		'Local String
-		Dim sModifica As String
-		sModifica = ""
+		Dim sAlt As String
+		sAlt = ""
 		
 		'Local String
-		Dim sAbre As String
-		sAbre = ""
+		Dim sAP As String
+		sAP = ""
 		
 		'Local String
-		Dim sFecha As String
-		sFecha = ""
+		Dim sFP As String
+		sFP = ""
 		
 		' These progress settings are applied before anything runs. With CR_iPermiteInterromper
 		' False the run offers no interrupt option.
@@ -100,20 +100,20 @@ Partial Module Pack2
 			End If
 		End If
 		
-		' Fills the four text pieces used to build every ALTER TABLE below. sModifica goes with
-		' column changes, sAdiciona with column additions, and sAbre and sFecha surround the column
+		' Fills the four text pieces used to build every ALTER TABLE below. sAlt goes with
+		' column changes, sInc with column additions, and sAP and sFP surround the column
 		' list.
-		CRRotinas.InicializaVariaveis(sModifica, sAdiciona, sAbre, sFecha)
+		CRRotinas.InicializaVariaveis(sAlt, sInc, sAP, sFP)
 		
 		'---------------------------------------------------------------------------------------------------------------------
 		' 20 Alterando TPCTTRCT
 		'
 		sNomeEvento = "Alterando TPCTTRCT"
 		' This column change has no existence check and is issued on every run of the pack.
-		sCmd = "ALTER TABLE TPCTTRCT" & sModifica & sAbre
+		sCmd = "ALTER TABLE TPCTTRCT" & sAlt & sAP
 		' Modificando a coluna 'cadDenominacao' em 'TPCTTRCT'
 		sCmd = sCmd & "cadDenominacao " & fTpDado(10, 100, False, 2)
-		sCmd = sCmd & sFecha
+		sCmd = sCmd & sFP
 		' The number pushed must match a Case in the dispatch at Retorno. Here it returns to
 		' Pular1, just past this step.
 		sPassos.Push(1)
@@ -125,10 +125,10 @@ Partial Module Pack2
 Pular1: 
 		' Like step 1, this column change runs unconditionally on every run.
 		sNomeEvento = "Alterando CARACTERISTICA_DETALHE"
-		sCmd = "ALTER TABLE CARACTERISTICA_DETALHE" & sModifica & sAbre
+		sCmd = "ALTER TABLE CARACTERISTICA_DETALHE" & sAlt & sAP
 		' Modificando a coluna 'cadDenominacao' em 'CARACTERISTICA_DETALHE'
 		sCmd = sCmd & "cadDenominacao " & fTpDado(10, 100, False, 2)
-		sCmd = sCmd & sFecha
+		sCmd = sCmd & sFP
 		sPassos.Push(2)
 		GoTo Proximo1
 		
@@ -140,16 +140,16 @@ Pular2:
 		' ALTER is skipped. If it is missing, all three are added in one statement.
 		If Not fSeJaExisteColuna("HIST_AFASTAMENTO", "hafNomeMedico") Then
 			sNomeEvento = "Alterando HIST_AFASTAMENTO"
-			' sAdiciona, not sModifica, marks this as an addition of columns rather than a change to an
+			' sInc, not sAlt, marks this as an addition of columns rather than a change to an
 			' existing one.
-			sCmd = "ALTER TABLE HIST_AFASTAMENTO" & sAdiciona & sAbre
+			sCmd = "ALTER TABLE HIST_AFASTAMENTO" & sInc & sAP
 			' Adicionando a coluna 'hafNomeMedico' em 'HIST_AFASTAMENTO'
 			sCmd = sCmd & "hafNomeMedico " & fTpDado(10, 40, False, 3)
 			' Adicionando a coluna 'hafNroCRM' em 'HIST_AFASTAMENTO'
 			sCmd = sCmd & "hafNroCRM " & fTpDado(10, 40, False, 3)
 			' Adicionando a coluna 'hafNomeClinica' em 'HIST_AFASTAMENTO'
 			sCmd = sCmd & "hafNomeClinica " & fTpDado(10, 250, False, 2)
-			sCmd = sCmd & sFecha
+			sCmd = sCmd & sFP
 			sPassos.Push(3)
 			GoTo Proximo1
 		End If
@@ -163,10 +163,10 @@ Pular3:
 		' overwritten.
 		If Not fSeJaExisteColuna("CPJ_ADVOGADO", "Defende") Then
 			sNomeEvento = "Alterando CPJ_ADVOGADO"
-			sCmd = "ALTER TABLE CPJ_ADVOGADO" & sAdiciona & sAbre
+			sCmd = "ALTER TABLE CPJ_ADVOGADO" & sInc & sAP
 			' Adicionando a coluna 'Defende' em 'CPJ_ADVOGADO'
 			sCmd = sCmd & "Defende " & fTpDado(3, 0, False, 2)
-			sCmd = sCmd & sFecha
+			sCmd = sCmd & sFP
 			sPassos.Push(4)
 			GoTo Proximo1
 		Else
@@ -190,7 +190,7 @@ Pular5:
 		' added.
 		If Not fSeJaExisteColuna("CPJ_ADVOGADO", "DINumero") Then
 			sNomeEvento = "Alterando CPJ_ADVOGADO"
-			sCmd = "ALTER TABLE CPJ_ADVOGADO" & sAdiciona & sAbre
+			sCmd = "ALTER TABLE CPJ_ADVOGADO" & sInc & sAP
 			' Adicionando a coluna 'DINumero' em 'CPJ_ADVOGADO'
 			sCmd = sCmd & "DINumero " & fTpDado(10, 20, False, 0)
 			' Adicionando a coluna 'DIDtEmissao' em 'CPJ_ADVOGADO'
@@ -205,7 +205,7 @@ Pular5:
 			sCmd = sCmd & "Nacionalidade " & fTpDado(10, 3, False, 0)
 			' Adicionando a coluna 'EstadoCivil' em 'CPJ_ADVOGADO'
 			sCmd = sCmd & "EstadoCivil " & fTpDado(10, 2, False, 4)
-			sCmd = sCmd & sFecha
+			sCmd = sCmd & sFP
 			sPassos.Push(6)
 			GoTo Proximo1
 		End If
@@ -218,10 +218,10 @@ Pular6:
 		' control goes to Pular8 and the UPDATE at Pular7 is skipped.
 		If Not fSeJaExisteColuna("CPJ_JUIZ", "CodigoVara") Then
 			sNomeEvento = "Alterando CPJ_JUIZ"
-			sCmd = "ALTER TABLE CPJ_JUIZ" & sAdiciona & sAbre
+			sCmd = "ALTER TABLE CPJ_JUIZ" & sInc & sAP
 			' Adicionando a coluna 'CodigoVara' em 'CPJ_JUIZ'
 			sCmd = sCmd & "CodigoVara " & fTpDado(4, 0, False, 2)
-			sCmd = sCmd & sFecha
+			sCmd = sCmd & sFP
 			sPassos.Push(7)
 			GoTo Proximo1
 		Else
@@ -272,10 +272,10 @@ Pular9:
 		' backfill at Pular10 and the VaraJunta change at Pular11.
 		If Not fSeJaExisteColuna("CPJ_PROCESSO", "CodigoVara") Then
 			sNomeEvento = "Alterando CPJ_PROCESSO"
-			sCmd = "ALTER TABLE CPJ_PROCESSO" & sAdiciona & sAbre
+			sCmd = "ALTER TABLE CPJ_PROCESSO" & sInc & sAP
 			' Adicionando a coluna 'CodigoVara' em 'CPJ_PROCESSO'
 			sCmd = sCmd & "CodigoVara " & fTpDado(4, 0, False, 2)
-			sCmd = sCmd & sFecha
+			sCmd = sCmd & sFP
 			sPassos.Push(10)
 			GoTo Proximo1
 		Else
@@ -290,12 +290,12 @@ Pular10:
 		GoTo Proximo1
 		
 ' This step is reached only after the CodigoVara backfill in the same run. It changes the existing
-' VaraJunta column through sModifica.
+' VaraJunta column through sAlt.
 Pular11: 
-		sCmd = "ALTER TABLE CPJ_PROCESSO" & sModifica & sAbre
+		sCmd = "ALTER TABLE CPJ_PROCESSO" & sAlt & sAP
 		' Modificando a coluna 'VaraJunta' em 'CPJ_PROCESSO'
 		sCmd = sCmd & "VaraJunta " & fTpDado(10, 250, False, 2)
-		sCmd = sCmd & sFecha
+		sCmd = sCmd & sFP
 		sPassos.Push(12)
 		GoTo Proximo1
 		
@@ -306,12 +306,12 @@ Pular12:
 		' Only CodPreposto is checked. CodOutorgante is added together with it or not at all.
 		If Not fSeJaExisteColuna("CPJ_PROCESSO", "CodPreposto") Then
 			sNomeEvento = "Alterando CPJ_PROCESSO"
-			sCmd = "ALTER TABLE CPJ_PROCESSO" & sAdiciona & sAbre
+			sCmd = "ALTER TABLE CPJ_PROCESSO" & sInc & sAP
 			' Adicionando a coluna 'CodPreposto' em 'CPJ_PROCESSO'
 			sCmd = sCmd & "CodPreposto " & fTpDado(4, 0, False, 0)
 			' Adicionando a coluna 'CodOutorgante' em 'CPJ_PROCESSO'
 			sCmd = sCmd & "CodOutorgante " & fTpDado(4, 0, False, 4)
-			sCmd = sCmd & sFecha
+			sCmd = sCmd & sFP
 			sPassos.Push(13)
 			GoTo Proximo1
 		End If
@@ -400,7 +400,7 @@ Pular15:
 		' are added.
 		If Not fSeJaExisteColuna("CPJ_PROCESSO_RECTE", "RazaoSocial") Then
 			sNomeEvento = "Alterando CPJ_PROCESSO_RECTE"
-			sCmd = "ALTER TABLE CPJ_PROCESSO_RECTE" & sAdiciona & sAbre
+			sCmd = "ALTER TABLE CPJ_PROCESSO_RECTE" & sInc & sAP
 			' Adicionando a coluna 'RazaoSocial' em 'CPJ_PROCESSO_RECTE'
 			sCmd = sCmd & "RazaoSocial " & fTpDado(10, 70, False, 0)
 			' Adicionando a coluna 'CNPJ' em 'CPJ_PROCESSO_RECTE'
@@ -419,7 +419,7 @@ Pular15:
 			sCmd = sCmd & "EndEstado " & fTpDado(10, 2, False, 0)
 			' Adicionando a coluna 'EndCEP' em 'CPJ_PROCESSO_RECTE'
 			sCmd = sCmd & "EndCEP " & fTpDado(10, 8, False, 4)
-			sCmd = sCmd & sFecha
+			sCmd = sCmd & sFP
 			sPassos.Push(16)
 			GoTo Proximo1
 		End If
@@ -432,12 +432,12 @@ Pular16:
 		' run that adds both columns.
 		If Not fSeJaExisteColuna("FICHAFINANC_HEADER", "fihUltSituacao") Then
 			sNomeEvento = "Alterando FICHAFINANC_HEADER"
-			sCmd = "ALTER TABLE FICHAFINANC_HEADER" & sAdiciona & sAbre
+			sCmd = "ALTER TABLE FICHAFINANC_HEADER" & sInc & sAP
 			' Adicionando a coluna 'fihUltSituacao' em 'FICHAFINANC_HEADER'
 			sCmd = sCmd & "fihUltSituacao " & fTpDado(10, 2, False, 0)
 			' Adicionando a coluna 'fihProcMeioMagto' em 'FICHAFINANC_HEADER'
 			sCmd = sCmd & "fihProcMeioMagto " & fTpDado(3, 0, False, 2)
-			sCmd = sCmd & sFecha
+			sCmd = sCmd & sFP
 			sPassos.Push(17)
 			GoTo Proximo1
 		Else
@@ -487,7 +487,7 @@ Pular19:
 		' statement.
 		If Not fSeJaExisteColuna("SAU_CAD_RISCO", "srsIdRadiacao") Then
 			sNomeEvento = "Alterando SAU_CAD_RISCO"
-			sCmd = "ALTER TABLE SAU_CAD_RISCO" & sAdiciona & sAbre
+			sCmd = "ALTER TABLE SAU_CAD_RISCO" & sInc & sAP
 			' Adicionando a coluna 'srsIdRadiacao' em 'SAU_CAD_RISCO'
 			sCmd = sCmd & "srsIdRadiacao " & fTpDado(3, 0, False, 3)
 			' Adicionando a coluna 'srsIdUmidade' em 'SAU_CAD_RISCO'
@@ -496,7 +496,7 @@ Pular19:
 			sCmd = sCmd & "srsIdVibracao " & fTpDado(3, 0, False, 3)
 			' Adicionando a coluna 'srsIdPressao' em 'SAU_CAD_RISCO'
 			sCmd = sCmd & "srsIdPressao " & fTpDado(3, 0, False, 4)
-			sCmd = sCmd & sFecha
+			sCmd = sCmd & sFP
 			sPassos.Push(20)
 			GoTo Proximo1
 		End If
@@ -509,7 +509,7 @@ Pular20:
 		' added.
 		If Not fSeJaExisteColuna("SAU_LOT_CARGO_RISCO", "slrGerDescricaoRisco1") Then
 			sNomeEvento = "Alterando SAU_LOT_CARGO_RISCO"
-			sCmd = "ALTER TABLE SAU_LOT_CARGO_RISCO" & sAdiciona & sAbre
+			sCmd = "ALTER TABLE SAU_LOT_CARGO_RISCO" & sInc & sAP
 			' Adicionando a coluna 'slrGerDescricaoRisco1' em 'SAU_LOT_CARGO_RISCO'
 			sCmd = sCmd & "slrGerDescricaoRisco1 " & fTpDado(10, 250, False, 3)
 			' Adicionando a coluna 'slrGerDescricaoRisco2' em 'SAU_LOT_CARGO_RISCO'
@@ -576,7 +576,7 @@ Pular20:
 			sCmd = sCmd & "slrGerNiveisMedidosMax " & fTpDado(7, 0, False, 3)
 			' Adicionando a coluna 'slrGerGravidade' em 'SAU_LOT_CARGO_RISCO'
 			sCmd = sCmd & "slrGerGravidade " & fTpDado(3, 0, False, 4)
-			sCmd = sCmd & sFecha
+			sCmd = sCmd & sFP
 			sPassos.Push(21)
 			GoTo Proximo1
 		End If
@@ -588,7 +588,7 @@ Pular21:
 		' Presence of expObservacao1 alone decides whether all 22 columns in this list are added.
 		If Not fSeJaExisteColuna("EXAME_MEDICO_PESSOA", "expObservacao1") Then
 			sNomeEvento = "Alterando EXAME_MEDICO_PESSOA"
-			sCmd = "ALTER TABLE EXAME_MEDICO_PESSOA" & sAdiciona & sAbre
+			sCmd = "ALTER TABLE EXAME_MEDICO_PESSOA" & sInc & sAP
 			' Adicionando a coluna 'expObservacao1' em 'EXAME_MEDICO_PESSOA'
 			sCmd = sCmd & "expObservacao1 " & fTpDado(10, 250, False, 3)
 			' Adicionando a coluna 'expObservacao2' em 'EXAME_MEDICO_PESSOA'
@@ -633,7 +633,7 @@ Pular21:
 			sCmd = sCmd & "expObservacaoASO5 " & fTpDado(10, 250, False, 3)
 			' Adicionando a coluna 'expObservacaoASO6' em 'EXAME_MEDICO_PESSOA'
 			sCmd = sCmd & "expObservacaoASO6 " & fTpDado(10, 250, False, 4)
-			sCmd = sCmd & sFecha
+			sCmd = sCmd & sFP
 			sPassos.Push(22)
 			GoTo Proximo1
 		End If
@@ -670,10 +670,10 @@ Pular23:
 		' A single column is added, and the check and the ALTER name the same column.
 		If Not fSeJaExisteColuna("EXAME_MEDICO", "exmExmAsoVincGHECargos") Then
 			sNomeEvento = "Alterando EXAME_MEDICO"
-			sCmd = "ALTER TABLE EXAME_MEDICO" & sAdiciona & sAbre
+			sCmd = "ALTER TABLE EXAME_MEDICO" & sInc & sAP
 			' Adicionando a coluna 'exmExmAsoVincGHECargos' em 'EXAME_MEDICO'
 			sCmd = sCmd & "exmExmAsoVincGHECargos " & fTpDado(3, 0, False, 2)
-			sCmd = sCmd & sFecha
+			sCmd = sCmd & sFP
 			sPassos.Push(24)
 			GoTo Proximo1
 		End If
@@ -961,10 +961,10 @@ Pular34:
 		' lctReferenciaLancamento to older copies of the table that lack it.
 		If Not fSeJaExisteColuna("LANCAMENTO_CONTABIL_COMPL", "lctReferenciaLancamento") Then
 			sNomeEvento = "Alterando LANCAMENTO_CONTABIL_COMPL"
-			sCmd = "ALTER TABLE LANCAMENTO_CONTABIL_COMPL" & sAdiciona & sAbre
+			sCmd = "ALTER TABLE LANCAMENTO_CONTABIL_COMPL" & sInc & sAP
 			' Adicionando a coluna 'lctReferenciaLancamento' em 'LANCAMENTO_CONTABIL_COMPL'
 			sCmd = sCmd & "lctReferenciaLancamento " & fTpDado(7, 0, False, 2)
-			sCmd = sCmd & sFecha
+			sCmd = sCmd & sFP
 			sPassos.Push(36)
 			GoTo Proximo1
 		End If
@@ -1140,10 +1140,10 @@ Pular39:
 Pular40: 
 		If Not fSeJaExisteColuna("RES_PROC_SELETIVO", "pslVincRequisVaga") Then
 			sNomeEvento = "Alterando RES_PROC_SELETIVO"
-			sCmd = "ALTER TABLE RES_PROC_SELETIVO" & sAdiciona & sAbre
+			sCmd = "ALTER TABLE RES_PROC_SELETIVO" & sInc & sAP
 			' Adicionando a coluna 'pslVincRequisVaga' em 'RES_PROC_SELETIVO'
 			sCmd = sCmd & "pslVincRequisVaga " & fTpDado(3, 0, False, 2)
-			sCmd = sCmd & sFecha
+			sCmd = sCmd & sFP
 			sPassos.Push(41)
 			GoTo Proximo1
 		End If
@@ -1154,10 +1154,10 @@ Pular40:
 Pular41: 
 		If Not fSeJaExisteColuna("RES_PROC_SELETIVO", "pslCodPessoaConsResp") Then
 			sNomeEvento = "Alterando RES_PROC_SELETIVO"
-			sCmd = "ALTER TABLE RES_PROC_SELETIVO" & sAdiciona & sAbre
+			sCmd = "ALTER TABLE RES_PROC_SELETIVO" & sInc & sAP
 			' Adicionando a coluna 'pslCodPessoaConsResp' em 'RES_PROC_SELETIVO'
 			sCmd = sCmd & "pslCodPessoaConsResp " & fTpDado(4, 0, False, 2)
-			sCmd = sCmd & sFecha
+			sCmd = sCmd & sFP
 			sPassos.Push(42)
 			GoTo Proximo1
 		End If
@@ -1306,7 +1306,7 @@ Pular47:
 		' same statement or not at all.
 		If Not fSeJaExisteColuna("TRN_CURSO", "crsDescricao5") Then
 			sNomeEvento = "Alterando TRN_CURSO"
-			sCmd = "ALTER TABLE TRN_CURSO" & sAdiciona & sAbre
+			sCmd = "ALTER TABLE TRN_CURSO" & sInc & sAP
 			' Adicionando a coluna 'crsDescricao5' em 'TRN_CURSO'
 			sCmd = sCmd & "crsDescricao5 " & fTpDado(10, 250, False, 3)
 			' Adicionando a coluna 'crsDescricao6' em 'TRN_CURSO'
@@ -1321,7 +1321,7 @@ Pular47:
 			sCmd = sCmd & "crsDescricao10 " & fTpDado(10, 250, False, 3)
 			' Adicionando a coluna 'crsDescricao11' em 'TRN_CURSO'
 			sCmd = sCmd & "crsDescricao11 " & fTpDado(10, 250, False, 4)
-			sCmd = sCmd & sFecha
+			sCmd = sCmd & sFP
 			sPassos.Push(48)
 			GoTo Proximo1
 		End If
@@ -1332,10 +1332,10 @@ Pular47:
 Pular48: 
 		If Not fSeJaExisteColuna("SELECAO_RESCISAO", "rscInformacaoCaixa") Then
 			sNomeEvento = "Alterando SELECAO_RESCISAO"
-			sCmd = "ALTER TABLE SELECAO_RESCISAO" & sAdiciona & sAbre
+			sCmd = "ALTER TABLE SELECAO_RESCISAO" & sInc & sAP
 			' Adicionando a coluna 'rscInformacaoCaixa' em 'SELECAO_RESCISAO'
 			sCmd = sCmd & "rscInformacaoCaixa " & fTpDado(10, 250, False, 2)
-			sCmd = sCmd & sFecha
+			sCmd = sCmd & sFP
 			sPassos.Push(49)
 			GoTo Proximo1
 		End If
@@ -1347,10 +1347,10 @@ Pular49:
 		' This change to sinNomeSindicato has no existence check and runs on every run, before
 		' step 50 adds the stability columns.
 		sNomeEvento = "Alterando SINDICATO"
-		sCmd = "ALTER TABLE SINDICATO" & sModifica & sAbre
+		sCmd = "ALTER TABLE SINDICATO" & sAlt & sAP
 		' Modificando a coluna 'sinNomeSindicato' em 'SINDICATO'
 		sCmd = sCmd & "sinNomeSindicato " & fTpDado(10, 70, False, 2)
-		sCmd = sCmd & sFecha
+		sCmd = sCmd & sFP
 		sPassos.Push(50)
 		GoTo Proximo1
 		
@@ -1361,7 +1361,7 @@ Pular50:
 		' Only sinEstabilServMilitar is checked. All six stability columns are added together.
 		If Not fSeJaExisteColuna("SINDICATO", "sinEstabilServMilitar") Then
 			sNomeEvento = "Alterando SINDICATO"
-			sCmd = "ALTER TABLE SINDICATO" & sAdiciona & sAbre
+			sCmd = "ALTER TABLE SINDICATO" & sInc & sAP
 			' Adicionando a coluna 'sinEstabilServMilitar' em 'SINDICATO'
 			sCmd = sCmd & "sinEstabilServMilitar " & fTpDado(3, 0, False, 3)
 			' Adicionando a coluna 'sinEstabilAfastPrevidenciario' em 'SINDICATO'
@@ -1374,7 +1374,7 @@ Pular50:
 			sCmd = sCmd & "sinEstabilOutroAfast2 " & fTpDado(3, 0, False, 3)
 			' Adicionando a coluna 'sinEstabilOutroAfast3' em 'SINDICATO'
 			sCmd = sCmd & "sinEstabilOutroAfast3 " & fTpDado(3, 0, False, 4)
-			sCmd = sCmd & sFecha
+			sCmd = sCmd & sFP
 			sPassos.Push(51)
 			GoTo Proximo1
 		End If
@@ -1385,10 +1385,10 @@ Pular50:
 Pular51: 
 		If Not fSeJaExisteColuna("REM_CONTROLE_CALCULO", "SelRegional") Then
 			sNomeEvento = "Alterando REM_CONTROLE_CALCULO"
-			sCmd = "ALTER TABLE REM_CONTROLE_CALCULO" & sAdiciona & sAbre
+			sCmd = "ALTER TABLE REM_CONTROLE_CALCULO" & sInc & sAP
 			' Adicionando a coluna 'SelRegional' em 'REM_CONTROLE_CALCULO'
 			sCmd = sCmd & "SelRegional " & fTpDado(10, 10, False, 2)
-			sCmd = sCmd & sFecha
+			sCmd = sCmd & sFP
 			sPassos.Push(52)
 			GoTo Proximo1
 		End If
@@ -1399,10 +1399,10 @@ Pular51:
 Pular52: 
 		If Not fSeJaExisteColuna("PESSOA_FUNC", "pfuCodPessoaSupervAdic") Then
 			sNomeEvento = "Alterando PESSOA_FUNC"
-			sCmd = "ALTER TABLE PESSOA_FUNC" & sAdiciona & sAbre
+			sCmd = "ALTER TABLE PESSOA_FUNC" & sInc & sAP
 			' Adicionando a coluna 'pfuCodPessoaSupervAdic' em 'PESSOA_FUNC'
 			sCmd = sCmd & "pfuCodPessoaSupervAdic " & fTpDado(4, 0, False, 2)
-			sCmd = sCmd & sFecha
+			sCmd = sCmd & sFP
 			sPassos.Push(53)
 			GoTo Proximo1
 		End If
@@ -1655,10 +1655,10 @@ Pular61:
 Pular62: 
 		If Not fSeJaExisteColuna("DEPENDENTE", "depDataExcAssMedDirf") Then
 			sNomeEvento = "Alterando DEPENDENTE"
-			sCmd = "ALTER TABLE DEPENDENTE" & sAdiciona & sAbre
+			sCmd = "ALTER TABLE DEPENDENTE" & sInc & sAP
 			' Adicionando a coluna 'depDataExcAssMedDirf' em 'DEPENDENTE'
 			sCmd = sCmd & "depDataExcAssMedDirf " & fTpDado(8, 0, False, 2)
-			sCmd = sCmd & sFecha
+			sCmd = sCmd & sFP
 			sPassos.Push(63)
 			GoTo Proximo1
 		End If
@@ -2078,10 +2078,10 @@ Pular81:
 			' here and the three-column addition at Pular82.
 			If Not fSeJaExisteColuna("MOV_FINANCEIRO_HEADER", "ID_ANEXO_SIM_NAO_DOC") Then
 				sNomeEvento = "Alterando MOV_FINANCEIRO_HEADER"
-				sCmd = "ALTER TABLE MOV_FINANCEIRO_HEADER" & sModifica & sAbre
+				sCmd = "ALTER TABLE MOV_FINANCEIRO_HEADER" & sAlt & sAP
 				' Modificando a coluna 'ID_EMP_COD_FIN_CONTABIL' em 'MOV_FINANCEIRO_HEADER'
 				sCmd = sCmd & "ID_EMP_COD_FIN_CONTABIL " & fTpDado(10, 4, False, 2)
-				sCmd = sCmd & sFecha
+				sCmd = sCmd & sFP
 				sPassos.Push(82)
 				GoTo Proximo1
 			Else
@@ -2094,14 +2094,14 @@ Pular81:
 		
 ' This step is reached only through the pop of step 82, after the column change in the same run.
 Pular82: 
-		sCmd = "ALTER TABLE MOV_FINANCEIRO_HEADER" & sAdiciona & sAbre
+		sCmd = "ALTER TABLE MOV_FINANCEIRO_HEADER" & sInc & sAP
 		' Adicionando a coluna 'ID_ANEXO_SIM_NAO_DOC' em 'MOV_FINANCEIRO_HEADER'
 		sCmd = sCmd & "ID_ANEXO_SIM_NAO_DOC " & fTpDado(10, 1, False, 3)
 		' Adicionando a coluna 'ID_SQPROCESSO' em 'MOV_FINANCEIRO_HEADER'
 		sCmd = sCmd & "ID_SQPROCESSO " & fTpDado(10, 9, False, 3)
 		' Adicionando a coluna 'ID_SQREGISTRO' em 'MOV_FINANCEIRO_HEADER'
 		sCmd = sCmd & "ID_SQREGISTRO " & fTpDado(10, 9, False, 4)
-		sCmd = sCmd & sFecha
+		sCmd = sCmd & sFP
 		sPassos.Push(83)
 		GoTo Proximo1
 		
@@ -2113,10 +2113,10 @@ Pular83:
 		' check.
 		If fSeJaExisteTabela("MOV_FINANCEIRO_DETALHE") Then
 			sNomeEvento = "Alterando MOV_FINANCEIRO_DETALHE"
-			sCmd = "ALTER TABLE MOV_FINANCEIRO_DETALHE" & sModifica & sAbre
+			sCmd = "ALTER TABLE MOV_FINANCEIRO_DETALHE" & sAlt & sAP
 			' Modificando a coluna 'ID_EMP_COD_FIN_CONTABIL' em 'MOV_FINANCEIRO_DETALHE'
 			sCmd = sCmd & "ID_EMP_COD_FIN_CONTABIL " & fTpDado(10, 4, False, 2)
-			sCmd = sCmd & sFecha
+			sCmd = sCmd & sFP
 			sPassos.Push(84)
 			GoTo Proximo1
 		End If
@@ -2130,10 +2130,10 @@ Pular84:
 		If fSeJaExisteTabela("FIN_ESPECIE_PAGTO") Then
 			If Not fSeJaExisteColuna("FIN_ESPECIE_PAGTO", "IdAnexoSimNaoDoc") Then
 				sNomeEvento = "Alterando FIN_ESPECIE_PAGTO"
-				sCmd = "ALTER TABLE FIN_ESPECIE_PAGTO" & sAdiciona & sAbre
+				sCmd = "ALTER TABLE FIN_ESPECIE_PAGTO" & sInc & sAP
 				' Adicionando a coluna 'IdAnexoSimNaoDoc' em 'FIN_ESPECIE_PAGTO'
 				sCmd = sCmd & "IdAnexoSimNaoDoc " & fTpDado(3, 0, False, 2)
-				sCmd = sCmd & sFecha
+				sCmd = sCmd & sFP
 				sPassos.Push(85)
 				GoTo Proximo1
 			End If

@@ -26,10 +26,10 @@ Partial Module Pack2
 
         Dim bAtualizaProgresso As Boolean
 
-        Dim sModifica As String = ""
-        Dim sAdiciona As String = ""
-        Dim sAbre As String = ""
-        Dim sFecha As String = ""
+        Dim sAlt As String = ""
+        Dim sInc As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         Dim nPosTMP As Short
         Dim nTamTMP As Short
@@ -77,18 +77,18 @@ Partial Module Pack2
 
         End If
 
-        InicializaVariaveis(sModifica, sAdiciona, sAbre, sFecha)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         ' Every structural step first checks for its table or column. When the object exists,
         ' nothing is executed and control falls to the next label, so a rerun only adds what is
         ' missing.
         If fSeJaExisteColuna("PESSOA_FISICA", "pfiEstabilidadePCD") = False Then
             sNomeTabela = "Alterando PESSOA_FISICA"
-            sExecuta = "ALTER TABLE PESSOA_FISICA" & sAdiciona & sAbre
+            sExecuta = "ALTER TABLE PESSOA_FISICA" & sInc & sAP
             ' In every ALTER list here, the last column passes 4 as the fourth fTpDado argument
             ' and earlier columns pass 3. This single column passes 2.
             sExecuta = sExecuta & "pfiEstabilidadePCD " & fTpDado(8, 0, , 2)
-            sExecuta = sExecuta & sFecha
+            sExecuta = sExecuta & sFP
             exit_select.Push(1)
             GoTo Cmd_Executa
         End If
@@ -220,10 +220,10 @@ Case_04:
 Case_05:
         If fSeJaExisteColuna("WEB_AVALDESEMP_PARAMETRO", "DataFim") = False Then
             sNomeTabela = "Alterando WEB_AVALDESEMP_PARAMETRO"
-            sExecuta = "ALTER TABLE WEB_AVALDESEMP_PARAMETRO" & sAdiciona & sAbre
+            sExecuta = "ALTER TABLE WEB_AVALDESEMP_PARAMETRO" & sInc & sAP
             sExecuta = sExecuta & "DataFim " & fTpDado(8, 0, , 3)
             sExecuta = sExecuta & "DataAntecedencia " & fTpDado(8, 0, , 4)
-            sExecuta = sExecuta & sFecha
+            sExecuta = sExecuta & sFP
             exit_select.Push(6)
             GoTo Cmd_Executa
         Else
@@ -364,10 +364,10 @@ Case_14:
 Case_15:
         If fSeJaExisteColuna("FICHAFINANC_DETALHE_BENEF", "finCodigoIdentificacao") = False Then
             sNomeTabela = "Alterando FICHAFINANC_DETALHE_BENEF"
-            sExecuta = "ALTER TABLE FICHAFINANC_DETALHE_BENEF" & sAdiciona & sAbre
+            sExecuta = "ALTER TABLE FICHAFINANC_DETALHE_BENEF" & sInc & sAP
             sExecuta = sExecuta & "finCodigoIdentificacao " & fTpDado(10, 10, , 3)
             sExecuta = sExecuta & "finCodigoIdentificacaoTipo " & fTpDado(3, 0, , 4)
-            sExecuta = sExecuta & sFecha
+            sExecuta = sExecuta & sFP
             exit_select.Push(15)
             GoTo Cmd_Executa
         Else
@@ -522,7 +522,7 @@ Case_22:
 Case_23:
         If fSeJaExisteColuna("SIS_PERFIL", "Desabilitado") = False Then
             sNomeTabela = "Alterando SIS_PERFIL"
-            sExecuta = "ALTER TABLE SIS_PERFIL" & sAdiciona & sAbre
+            sExecuta = "ALTER TABLE SIS_PERFIL" & sInc & sAP
             sExecuta = sExecuta & "Desabilitado " & fTpDado(3, 0, , 3)
             sExecuta = sExecuta & "Descricao " & fTpDado(10, 250, , 3)
             sExecuta = sExecuta & "Descricao1 " & fTpDado(10, 250, , 3)
@@ -534,7 +534,7 @@ Case_23:
             sExecuta = sExecuta & "Descricao7 " & fTpDado(10, 250, , 3)
             sExecuta = sExecuta & "Descricao8 " & fTpDado(10, 250, , 3)
             sExecuta = sExecuta & "Descricao9 " & fTpDado(10, 250, , 4)
-            sExecuta = sExecuta & sFecha
+            sExecuta = sExecuta & sFP
             exit_select.Push(22)
             GoTo Cmd_Executa
         End If
@@ -651,9 +651,9 @@ Case_25:
 Case_26:
         If fSeJaExisteColuna("PROGRAMACAO_FERIAS", "prfDataFimEstabilidade") = False Then
             sNomeTabela = "Alterando PROGRAMACAO_FERIAS"
-            sExecuta = "ALTER TABLE PROGRAMACAO_FERIAS" & sAdiciona & sAbre
+            sExecuta = "ALTER TABLE PROGRAMACAO_FERIAS" & sInc & sAP
             sExecuta = sExecuta & "prfDataFimEstabilidade " & fTpDado(8, 0, , 4)
-            sExecuta = sExecuta & sFecha
+            sExecuta = sExecuta & sFP
             exit_select.Push(25)
             GoTo Cmd_Executa
         Else
@@ -683,9 +683,9 @@ Case_29:
 
         If fSeJaExisteColuna("BNF_OPCAO_PESSOA", "bopDataInclusaoBenef") = False Then
             sNomeTabela = "Alterando BNF_OPCAO_PESSOA"
-            sExecuta = "ALTER TABLE BNF_OPCAO_PESSOA" & sAdiciona & sAbre
+            sExecuta = "ALTER TABLE BNF_OPCAO_PESSOA" & sInc & sAP
             sExecuta = sExecuta & "bopDataInclusaoBenef " & fTpDado(8, 0, , 4)
-            sExecuta = sExecuta & sFecha
+            sExecuta = sExecuta & sFP
 
             exit_select.Push(28)
             GoTo Cmd_Executa
@@ -703,9 +703,9 @@ Case_30:
 
         If fSeJaExisteColuna("BNF_HIST_INDIV", "bhiDataInclusaoBenef") = False Then
             sNomeTabela = "Alterando BNF_HIST_INDIV"
-            sExecuta = "ALTER TABLE BNF_HIST_INDIV" & sAdiciona & sAbre
+            sExecuta = "ALTER TABLE BNF_HIST_INDIV" & sInc & sAP
             sExecuta = sExecuta & "bhiDataInclusaoBenef " & fTpDado(8, 0, , 4)
-            sExecuta = sExecuta & sFecha
+            sExecuta = sExecuta & sFP
 
             exit_select.Push(29)
             GoTo Cmd_Executa
@@ -768,10 +768,10 @@ Case_34:
 
         If fSeJaExisteColuna("RUBRICA_FIXA", "rfxDataDesconto") = False Then
             sNomeTabela = "Alterando RUBRICA_FIXA"
-            sExecuta = "ALTER TABLE RUBRICA_FIXA" & sAdiciona & sAbre
+            sExecuta = "ALTER TABLE RUBRICA_FIXA" & sInc & sAP
             sExecuta = sExecuta & "rfxDataDesconto " & fTpDado(8, 0, , 3)
             sExecuta = sExecuta & "rfxDataPagamento " & fTpDado(8, 0, , 4)
-            sExecuta = sExecuta & sFecha
+            sExecuta = sExecuta & sFP
             exit_select.Push(33)
             GoTo Cmd_Executa
         Else

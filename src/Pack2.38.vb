@@ -34,10 +34,10 @@ Partial Module Pack2
         Dim iPos As Short
         Dim iPosP As Short
         Dim sMsgErro As String = ""
-        Dim sAdiciona As String = ""
-        Dim sModifica As String = ""
-        Dim sAbre As String = ""
-        Dim sFecha As String = ""
+        Dim sInc As String = ""
+        Dim sAlt As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -76,9 +76,9 @@ Partial Module Pack2
             End If
         End If
 
-        ' Fills sModifica, sAdiciona, sAbre and sFecha, which every ALTER below wraps around its
+        ' Fills sAlt, sInc, sAP and sFP, which every ALTER below wraps around its
         ' column list. It must run before the first step.
-        InicializaVariaveis(sModifica, sAdiciona, sAbre, sFecha)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         ' Only the first new column of the group is checked, and the group is added or skipped as
         ' a whole. A later column for this table therefore gets its own step, as
@@ -87,7 +87,7 @@ Partial Module Pack2
 
             sTabela = "Alterando PESSOA_FIS_FUNC"
 
-            DefTable = "ALTER TABLE PESSOA_FIS_FUNC" & sAdiciona & sAbre
+            DefTable = "ALTER TABLE PESSOA_FIS_FUNC" & sInc & sAP
 
             ' No separator is added between column definitions, so each fTpDado result has to end
             ' its own definition. In these multi-column ALTER lists, the last argument is 3 for
@@ -99,7 +99,7 @@ Partial Module Pack2
             DefTable = DefTable & "pffESindSuspExigibilidade " & fTpDado(3, 0, False, 3)
             DefTable = DefTable & "pffESdtLaudoMolestia " & fTpDado(8, 0, False, 4)
 
-            DefTable = DefTable & sFecha
+            DefTable = DefTable & sFP
 
             stk.Push(1)
             GoTo ExecutaComando
@@ -111,11 +111,11 @@ AssertResume1:
 
             sTabela = "Alterando CES_QL_VAGA"
 
-            DefTable = "ALTER TABLE CES_QL_VAGA" & sAdiciona & sAbre
+            DefTable = "ALTER TABLE CES_QL_VAGA" & sInc & sAP
 
             DefTable = DefTable & "CodRequisitante " & fTpDado(4, 0, False, 2)
 
-            DefTable = DefTable & sFecha
+            DefTable = DefTable & sFP
 
             stk.Push(2)
             GoTo ExecutaComando
@@ -189,11 +189,11 @@ AssertResume3:
 
             sTabela = "Alterando PARAMCALC"
 
-            DefTable = "ALTER TABLE PARAMCALC" & sModifica & sAbre
+            DefTable = "ALTER TABLE PARAMCALC" & sAlt & sAP
 
             DefTable = DefTable & "pclESDtAcordo " & fTpDado(8, 0, False, 2)
 
-            DefTable = DefTable & sFecha
+            DefTable = DefTable & sFP
 
             stk.Push(4)
             GoTo ExecutaComando
@@ -317,11 +317,11 @@ AssertResume7:
 
             sTabela = "Alterando CES_QL_VAGA_OCUPACAO"
 
-            DefTable = "ALTER TABLE CES_QL_VAGA_OCUPACAO" & sAdiciona & sAbre
+            DefTable = "ALTER TABLE CES_QL_VAGA_OCUPACAO" & sInc & sAP
 
             DefTable = DefTable & "NroRequisicao " & fTpDado(4, 0, False, 4)
 
-            DefTable = DefTable & sFecha
+            DefTable = DefTable & sFP
 
             stk.Push(8)
             GoTo ExecutaComando
@@ -655,7 +655,7 @@ AssertResume20:
 
             sTabela = "Alterando PESSOA_CANDIDATO"
 
-            DefTable = "ALTER TABLE PESSOA_CANDIDATO" & sAdiciona & sAbre
+            DefTable = "ALTER TABLE PESSOA_CANDIDATO" & sInc & sAP
 
             DefTable = DefTable & "pcaPossuiCarro " & fTpDado(3, 0, False, 3)
             DefTable = DefTable & "pcaPossuiMoto " & fTpDado(3, 0, False, 3)
@@ -665,7 +665,7 @@ AssertResume20:
             DefTable = DefTable & "pcaHabRegulMoto " & fTpDado(3, 0, False, 4)
 
 
-            DefTable = DefTable & sFecha
+            DefTable = DefTable & sFP
 
             stk.Push(21)
             GoTo ExecutaComando
@@ -676,13 +676,13 @@ AssertResume21:
 
             sTabela = "Alterando EXAME_MEDICO"
 
-            DefTable = "ALTER TABLE EXAME_MEDICO" & sAdiciona & sAbre
+            DefTable = "ALTER TABLE EXAME_MEDICO" & sInc & sAP
 
             DefTable = DefTable & "exmExmMedCplMenor18 " & fTpDado(3, 0, False, 3)
             DefTable = DefTable & "exmExmMedCpl18a45 " & fTpDado(3, 0, False, 3)
             DefTable = DefTable & "exmExmMedCplMaior45 " & fTpDado(3, 0, False, 4)
 
-            DefTable = DefTable & sFecha
+            DefTable = DefTable & sFP
 
             stk.Push(22)
             GoTo ExecutaComando
@@ -693,13 +693,13 @@ AssertResume22:
 
             sTabela = "Alterando SAU_LOT_CARGO_EXAME"
 
-            DefTable = "ALTER TABLE SAU_LOT_CARGO_EXAME" & sAdiciona & sAbre
+            DefTable = "ALTER TABLE SAU_LOT_CARGO_EXAME" & sInc & sAP
 
             DefTable = DefTable & "sleExmMedCplMenor18 " & fTpDado(3, 0, False, 3)
             DefTable = DefTable & "sleExmMedCpl18a45 " & fTpDado(3, 0, False, 3)
             DefTable = DefTable & "sleExmMedCplMaior45 " & fTpDado(3, 0, False, 4)
 
-            DefTable = DefTable & sFecha
+            DefTable = DefTable & sFP
 
             stk.Push(23)
             GoTo ExecutaComando
@@ -710,13 +710,13 @@ AssertResume23:
 
             sTabela = "Alterando SAU_EXAME_INDIV"
 
-            DefTable = "ALTER TABLE SAU_EXAME_INDIV" & sAdiciona & sAbre
+            DefTable = "ALTER TABLE SAU_EXAME_INDIV" & sInc & sAP
 
             DefTable = DefTable & "seiExmMedCplMenor18 " & fTpDado(3, 0, False, 3)
             DefTable = DefTable & "seiExmMedCpl18a45 " & fTpDado(3, 0, False, 3)
             DefTable = DefTable & "seiExmMedCplMaior45 " & fTpDado(3, 0, False, 4)
 
-            DefTable = DefTable & sFecha
+            DefTable = DefTable & sFP
 
             stk.Push(24)
             GoTo ExecutaComando
@@ -762,12 +762,12 @@ AssertResume25:
 
             sTabela = "Alterando RGL_LOG_APROVACAO"
 
-            DefTable = "ALTER TABLE RGL_LOG_APROVACAO" & sAdiciona & sAbre
+            DefTable = "ALTER TABLE RGL_LOG_APROVACAO" & sInc & sAP
 
             DefTable = DefTable & "UsuarioAprovador01 " & fTpDado(10, 15, False, 3)
             DefTable = DefTable & "UsuarioAprovador02 " & fTpDado(10, 15, False, 4)
 
-            DefTable = DefTable & sFecha
+            DefTable = DefTable & sFP
 
             stk.Push(26)
             GoTo ExecutaComando
@@ -958,11 +958,11 @@ AssertResume32:
 
             sTabela = "Alterando WEB_AVALDESEMP_PARAMETRO"
 
-            DefTable = "ALTER TABLE WEB_AVALDESEMP_PARAMETRO" & sAdiciona & sAbre
+            DefTable = "ALTER TABLE WEB_AVALDESEMP_PARAMETRO" & sInc & sAP
 
             DefTable = DefTable & "TempoIndeterminado " & fTpDado(3, 0, False, 4)
 
-            DefTable = DefTable & sFecha
+            DefTable = DefTable & sFP
 
             stk.Push(33)
             GoTo ExecutaComando
@@ -973,12 +973,12 @@ AssertResume33:
 
             sTabela = "Alterando PESSOA_FIS_FUNC"
 
-            DefTable = "ALTER TABLE PESSOA_FIS_FUNC" & sAdiciona & sAbre
+            DefTable = "ALTER TABLE PESSOA_FIS_FUNC" & sInc & sAP
 
             DefTable = DefTable & "pffCAGEDSegDesemprego " & fTpDado(3, 0, False, 3)
             DefTable = DefTable & "pffCAGEDDtRegistro " & fTpDado(8, 0, False, 4)
 
-            DefTable = DefTable & sFecha
+            DefTable = DefTable & sFP
 
             stk.Push(34)
             GoTo ExecutaComando
@@ -990,13 +990,13 @@ AssertResume34:
 
             sTabela = "Alterando PESSOA_FISICA"
 
-            DefTable = "ALTER TABLE PESSOA_FISICA" & sAdiciona & sAbre
+            DefTable = "ALTER TABLE PESSOA_FISICA" & sInc & sAP
 
             DefTable = DefTable & "pfiMobilityId " & fTpDado(3, 0, False, 3)
             DefTable = DefTable & "pfiMobilityInicio " & fTpDado(8, 0, False, 3)
             DefTable = DefTable & "pfiMobilityFinal " & fTpDado(8, 0, False, 4)
 
-            DefTable = DefTable & sFecha
+            DefTable = DefTable & sFP
 
             stk.Push(35)
             GoTo ExecutaComando
@@ -1008,14 +1008,14 @@ AssertResume35:
 
             sTabela = "Alterando PESSOA_FUNC"
 
-            DefTable = "ALTER TABLE PESSOA_FUNC" & sAdiciona & sAbre
+            DefTable = "ALTER TABLE PESSOA_FUNC" & sInc & sAP
 
             DefTable = DefTable & "pfuExpCodBancoPgto " & fTpDado(10, 8, False, 3)
             DefTable = DefTable & "pfuExpNroDigCCorrente " & fTpDado(10, 20, False, 3)
             DefTable = DefTable & "pfuMandTimeRep " & fTpDado(3, 0, False, 3)
             DefTable = DefTable & "pfuBranch " & fTpDado(3, 0, False, 4)
 
-            DefTable = DefTable & sFecha
+            DefTable = DefTable & sFP
 
             stk.Push(36)
             GoTo ExecutaComando
@@ -1065,10 +1065,10 @@ AssertResume37:
 
             sTabela = "Alterando CES_CARGO"
 
-            DefTable = "ALTER TABLE CES_CARGO" & sAdiciona & sAbre
+            DefTable = "ALTER TABLE CES_CARGO" & sInc & sAP
             DefTable = DefTable & "IdSecretaria " & fTpDado(3, 0, False, 4)
 
-            DefTable = DefTable & sFecha
+            DefTable = DefTable & sFP
 
             stk.Push(38)
             GoTo ExecutaComando
@@ -1079,11 +1079,11 @@ AssertResume38:
 
             sTabela = "Alterando PESSOA_FUNC"
 
-            DefTable = "ALTER TABLE PESSOA_FUNC" & sAdiciona & sAbre
+            DefTable = "ALTER TABLE PESSOA_FUNC" & sInc & sAP
 
             DefTable = DefTable & "pfuCodSecretaria1 " & fTpDado(4, 0, False, 4)
 
-            DefTable = DefTable & sFecha
+            DefTable = DefTable & sFP
 
             stk.Push(39)
             GoTo ExecutaComando
@@ -1096,11 +1096,11 @@ AssertResume39:
 
             sTabela = "Alterando PESSOA_FUNC"
 
-            DefTable = "ALTER TABLE PESSOA_FUNC" & sAdiciona & sAbre
+            DefTable = "ALTER TABLE PESSOA_FUNC" & sInc & sAP
 
             DefTable = DefTable & "pfuCodSecretaria2 " & fTpDado(4, 0, False, 4)
 
-            DefTable = DefTable & sFecha
+            DefTable = DefTable & sFP
 
             stk.Push(40)
             GoTo ExecutaComando

@@ -24,10 +24,10 @@ Module Pack2
 		Dim iPos As Short
 		Dim iPosFecha As Short
 		Dim sMsgErro As String = ""
-		Dim sAdiciona As String = ""
-		Dim sModifica As String = ""
-		Dim sAbre As String = ""
-		Dim sFecha As String = ""
+		Dim sInc As String = ""
+		Dim sAlt As String = ""
+		Dim sAP As String = ""
+		Dim sFP As String = ""
 		
 		' The progress window is set up without global activation or interruption before any
 		' statement runs.
@@ -57,26 +57,26 @@ Module Pack2
 			End If
 		End If
 		
-		' sAdiciona, sAbre and sFecha are filled here and reused by every ALTER below. An ALTER is the
-		' table name, then sAdiciona & sAbre, then the column list, then sFecha.
-		CRRotinas.InicializaVariaveis(sModifica, sAdiciona, sAbre, sFecha)
+		' sInc, sAP and sFP are filled here and reused by every ALTER below. An ALTER is the
+		' table name, then sInc & sAP, then the column list, then sFP.
+		CRRotinas.InicializaVariaveis(sAlt, sInc, sAP, sFP)
 		
 		If Not CRRotinas.fSeJaExisteColuna("CRL_FORMACAO_ESCOLAR", "SitValidade") Then
 			sAcao = "Alterando CRL_FORMACAO_ESCOLAR"
-			sSQL = "ALTER TABLE CRL_FORMACAO_ESCOLAR" & sAdiciona & sAbre
+			sSQL = "ALTER TABLE CRL_FORMACAO_ESCOLAR" & sInc & sAP
 			' In ALTER column lists the last fTpDado argument is 3 on every column except the
 			' final one, which takes 4. A column appended after the current last one must switch
 			' that 4 to 3.
 			sSQL = sSQL & "SitValidade " & CRRotinas.fTpDado(3, 0, False, 4)
-			sSQL = sSQL & sFecha
+			sSQL = sSQL & sFP
 			mErrStack.Push(1) : GoTo GravaSQL
 		End If
 Ret1:
 		If Not CRRotinas.fSeJaExisteColuna("PESSOA_FUNC", "pfuActingManager") Then
 			sAcao = "Alterando PESSOA_FUNC"
-			sSQL = "ALTER TABLE PESSOA_FUNC" & sAdiciona & sAbre
+			sSQL = "ALTER TABLE PESSOA_FUNC" & sInc & sAP
 			sSQL = sSQL & "pfuActingManager " & CRRotinas.fTpDado(3, 0, False, 4)
-			sSQL = sSQL & sFecha
+			sSQL = sSQL & sFP
 			mErrStack.Push(2) : GoTo GravaSQL
 		End If
 Ret2:
@@ -170,9 +170,9 @@ Ret6:
 		' that row names CRL_CONHEC_ESPECIF and CodTPConhen.
 		If Not CRRotinas.fSeJaExisteColuna("CRL_CONHEC_ESPECIF", "CodTPConhen") Then
 			sAcao = "Alterando CRL_CONHEC_ESPECIF"
-			sSQL = "ALTER TABLE CRL_CONHEC_ESPECIF" & sAdiciona & sAbre
+			sSQL = "ALTER TABLE CRL_CONHEC_ESPECIF" & sInc & sAP
 			sSQL = sSQL & "CodTPConhen " & CRRotinas.fTpDado(10, 10, False, 4)
-			sSQL = sSQL & sFecha
+			sSQL = sSQL & sFP
 			mErrStack.Push(7) : GoTo GravaSQL
 		End If
 Ret7:
@@ -269,13 +269,13 @@ Ret19:
 		' table holding only some of them is not completed here.
 		If Not CRRotinas.fSeJaExisteColuna("PESSOA_FISICA", "pfiMobilityJob") Then
 			sAcao = "Alterando PESSOA_FISICA"
-			sSQL = "ALTER TABLE PESSOA_FISICA" & sAdiciona & sAbre
+			sSQL = "ALTER TABLE PESSOA_FISICA" & sInc & sAP
 			sSQL = sSQL & "pfiMobilityJob " & CRRotinas.fTpDado(10, 100, False, 3)
 			sSQL = sSQL & "pfiMobilityPrograma " & CRRotinas.fTpDado(10, 100, False, 3)
 			sSQL = sSQL & "pfiMobilityHome " & CRRotinas.fTpDado(10, 100, False, 3)
 			sSQL = sSQL & "pfiMobilityProgr1 " & CRRotinas.fTpDado(8, 0, False, 3)
 			sSQL = sSQL & "pfiMobilityProgr2 " & CRRotinas.fTpDado(8, 0, False, 4)
-			sSQL = sSQL & sFecha
+			sSQL = sSQL & sFP
 			mErrStack.Push(20) : GoTo GravaSQL
 		End If
 Ret20:
@@ -283,9 +283,9 @@ Ret20:
 		' columns above were already present.
 		If Not CRRotinas.fSeJaExisteColuna("PESSOA_FISICA", "pfiMobilityEmailHome") Then
 			sAcao = "Alterando PESSOA_FISICA"
-			sSQL = "ALTER TABLE PESSOA_FISICA" & sAdiciona & sAbre
+			sSQL = "ALTER TABLE PESSOA_FISICA" & sInc & sAP
 			sSQL = sSQL & "pfiMobilityEmailHome " & CRRotinas.fTpDado(10, 100, False, 4)
-			sSQL = sSQL & sFecha
+			sSQL = sSQL & sFP
 			mErrStack.Push(21) : GoTo GravaSQL
 		End If
 Ret21:
@@ -316,9 +316,9 @@ Ret22:
 		' nothing. If step 7 failed and the user continued, it tries the ALTER again.
 		If Not CRRotinas.fSeJaExisteColuna("CRL_CONHEC_ESPECIF", "CodTPConhen") Then
 			sAcao = "Alterando CRL_CONHEC_ESPECIF"
-			sSQL = "ALTER TABLE CRL_CONHEC_ESPECIF" & sAdiciona & sAbre
+			sSQL = "ALTER TABLE CRL_CONHEC_ESPECIF" & sInc & sAP
 			sSQL = sSQL & "CodTPConhen " & CRRotinas.fTpDado(10, 10, False, 4)
-			sSQL = sSQL & sFecha
+			sSQL = sSQL & sFP
 			mErrStack.Push(23) : GoTo GravaSQL
 		End If
 Ret23:
@@ -358,41 +358,41 @@ Ret27:
 Ret28:
 		If Not CRRotinas.fSeJaExisteColuna("CES_CARGO", "CES_CARGO") Then
 			sAcao = "Alterando CES_CARGO"
-			sSQL = "ALTER TABLE CES_CARGO" & sAdiciona & sAbre
+			sSQL = "ALTER TABLE CES_CARGO" & sInc & sAP
 			sSQL = sSQL & "CES_CARGO " & CRRotinas.fTpDado(3, 0, False, 4)
-			sSQL = sSQL & sFecha
+			sSQL = sSQL & sFP
 			mErrStack.Push(29) : GoTo GravaSQL
 		End If
 Ret29:
 		If Not CRRotinas.fSeJaExisteColuna("CES_CARGO", "IdSecretaria") Then
 			sAcao = "Alterando CES_CARGO"
-			sSQL = "ALTER TABLE CES_CARGO" & sAdiciona & sAbre
+			sSQL = "ALTER TABLE CES_CARGO" & sInc & sAP
 			sSQL = sSQL & "IdSecretaria " & CRRotinas.fTpDado(3, 0, False, 4)
-			sSQL = sSQL & sFecha
+			sSQL = sSQL & sFP
 			mErrStack.Push(30) : GoTo GravaSQL
 		End If
 Ret30:
 		If Not CRRotinas.fSeJaExisteColuna("PESSOA_FUNC", "pfuCodSecretaria1") Then
 			sAcao = "Alterando PESSOA_FUNC"
-			sSQL = "ALTER TABLE PESSOA_FUNC" & sAdiciona & sAbre
+			sSQL = "ALTER TABLE PESSOA_FUNC" & sInc & sAP
 			sSQL = sSQL & "pfuCodSecretaria1 " & CRRotinas.fTpDado(4, 0, False, 4)
-			sSQL = sSQL & sFecha
+			sSQL = sSQL & sFP
 			mErrStack.Push(31) : GoTo GravaSQL
 		End If
 Ret31:
 		If Not CRRotinas.fSeJaExisteColuna("PESSOA_FUNC", "pfuCodSecretaria2") Then
 			sAcao = "Alterando PESSOA_FUNC"
-			sSQL = "ALTER TABLE PESSOA_FUNC" & sAdiciona & sAbre
+			sSQL = "ALTER TABLE PESSOA_FUNC" & sInc & sAP
 			sSQL = sSQL & "pfuCodSecretaria2 " & CRRotinas.fTpDado(4, 0, False, 4)
-			sSQL = sSQL & sFecha
+			sSQL = sSQL & sFP
 			mErrStack.Push(32) : GoTo GravaSQL
 		End If
 Ret32:
 		If Not CRRotinas.fSeJaExisteColuna("PESSOA_FUNC", "pfuCodContratoGPS") Then
 			sAcao = "Alterando PESSOA_FUNC"
-			sSQL = "ALTER TABLE PESSOA_FUNC" & sAdiciona & sAbre
+			sSQL = "ALTER TABLE PESSOA_FUNC" & sInc & sAP
 			sSQL = sSQL & "pfuCodContratoGPS " & CRRotinas.fTpDado(10, 17, False, 4)
-			sSQL = sSQL & sFecha
+			sSQL = sSQL & sFP
 			mErrStack.Push(33) : GoTo GravaSQL
 		End If
 Ret33:
@@ -418,7 +418,7 @@ Ret33:
 Ret34:
 		If Not CRRotinas.fSeJaExisteColuna("WEB_PESSOA_ENDERECO", "ESEndTpLogradouro") Then
 			sAcao = "Alterando WEB_PESSOA_ENDERECO"
-			sSQL = "ALTER TABLE WEB_PESSOA_ENDERECO" & sAdiciona & sAbre
+			sSQL = "ALTER TABLE WEB_PESSOA_ENDERECO" & sInc & sAP
 			sSQL = sSQL & "ESEndTpLogradouro " & CRRotinas.fTpDado(10, 2, False, 3)
 			' Only ESEndTpLogradouro is tested. All ten address columns are added together or not
 			' at all.
@@ -431,7 +431,7 @@ Ret34:
 			sSQL = sSQL & "ESExtBairro " & CRRotinas.fTpDado(10, 50, False, 3)
 			sSQL = sSQL & "ESExtNomeCidade " & CRRotinas.fTpDado(10, 50, False, 3)
 			sSQL = sSQL & "ESExtCodPostal " & CRRotinas.fTpDado(10, 20, False, 4)
-			sSQL = sSQL & sFecha
+			sSQL = sSQL & sFP
 			mErrStack.Push(35) : GoTo GravaSQL
 		End If
 Ret35:
@@ -492,21 +492,21 @@ Ret38:
 		' cipCodAnteriorCIPA alone decides whether all three SAU_CIPA columns are added.
 		If Not CRRotinas.fSeJaExisteColuna("SAU_CIPA", "cipCodAnteriorCIPA") Then
 			sAcao = "Alterando SAU_CIPA"
-			sSQL = "ALTER TABLE SAU_CIPA" & sAdiciona & sAbre
+			sSQL = "ALTER TABLE SAU_CIPA" & sInc & sAP
 			sSQL = sSQL & "cipCodAnteriorCIPA " & CRRotinas.fTpDado(10, 8, False, 3)
 			sSQL = sSQL & "cipVotosBrancos " & CRRotinas.fTpDado(4, 0, False, 3)
 			sSQL = sSQL & "cipVotosNulos " & CRRotinas.fTpDado(4, 0, False, 4)
-			sSQL = sSQL & sFecha
+			sSQL = sSQL & sFP
 			mErrStack.Push(39) : GoTo GravaSQL
 		End If
 Ret39:
 		' cipVotos alone decides whether both SAU_CIPA_MEMBRO columns are added.
 		If Not CRRotinas.fSeJaExisteColuna("SAU_CIPA_MEMBRO", "cipVotos") Then
 			sAcao = "Alterando SAU_CIPA_MEMBRO"
-			sSQL = "ALTER TABLE SAU_CIPA_MEMBRO" & sAdiciona & sAbre
+			sSQL = "ALTER TABLE SAU_CIPA_MEMBRO" & sInc & sAP
 			sSQL = sSQL & "cipVotos " & CRRotinas.fTpDado(4, 0, False, 3)
 			sSQL = sSQL & "cipSituacao " & CRRotinas.fTpDado(3, 0, False, 4)
-			sSQL = sSQL & sFecha
+			sSQL = sSQL & sFP
 			mErrStack.Push(40) : GoTo GravaSQL
 		End If
 Ret40:
@@ -720,33 +720,33 @@ Ret48:
 Ret49:
 		If Not CRRotinas.fSeJaExisteColuna("SAU_CIPA", "cipDataVotacao") Then
 			sAcao = "Alterando SAU_CIPA"
-			sSQL = "ALTER TABLE SAU_CIPA" & sAdiciona & sAbre
+			sSQL = "ALTER TABLE SAU_CIPA" & sInc & sAP
 			sSQL = sSQL & "cipDataVotacao " & CRRotinas.fTpDado(8, 0, False, 4)
-			sSQL = sSQL & sFecha
+			sSQL = sSQL & sFP
 			mErrStack.Push(50) : GoTo GravaSQL
 		End If
 Ret50:
 		If Not CRRotinas.fSeJaExisteColuna("SAU_CIPA_MEMBRO", "cipNroSeq") Then
 			sAcao = "Alterando SAU_CIPA_MEMBRO"
-			sSQL = "ALTER TABLE SAU_CIPA_MEMBRO" & sAdiciona & sAbre
+			sSQL = "ALTER TABLE SAU_CIPA_MEMBRO" & sInc & sAP
 			sSQL = sSQL & "cipNroSeq " & CRRotinas.fTpDado(4, 0, False, 4)
-			sSQL = sSQL & sFecha
+			sSQL = sSQL & sFP
 			mErrStack.Push(51) : GoTo GravaSQL
 		End If
 Ret51:
 		If Not CRRotinas.fSeJaExisteColuna("CARGOCIP", "cadCodRAIS") Then
 			sAcao = "Alterando CARGOCIP"
-			sSQL = "ALTER TABLE CARGOCIP " & sAdiciona & sAbre
+			sSQL = "ALTER TABLE CARGOCIP " & sInc & sAP
 			sSQL = sSQL & "cadCodRAIS " & CRRotinas.fTpDado(10, 2, False, 4)
-			sSQL = sSQL & sFecha
+			sSQL = sSQL & sFP
 			mErrStack.Push(52) : GoTo GravaSQL
 		End If
 Ret52:
 		If Not CRRotinas.fSeJaExisteColuna("CPJ_ADVOGADO", "Telefone") Then
 			sAcao = "Alterando CPJ_ADVOGADO"
-			sSQL = "ALTER TABLE CPJ_ADVOGADO" & sAdiciona & sAbre
+			sSQL = "ALTER TABLE CPJ_ADVOGADO" & sInc & sAP
 			sSQL = sSQL & "Telefone " & CRRotinas.fTpDado(10, 15, False, 4)
-			sSQL = sSQL & sFecha
+			sSQL = sSQL & sFP
 			mErrStack.Push(53) : GoTo GravaSQL
 		End If
 Ret53:
@@ -754,33 +754,33 @@ Ret53:
 		' CodRegiao and GrauRisco are not added either.
 		If Not CRRotinas.fSeJaExisteColuna("CPJ_PROCESSO", "Provisao") Then
 			sAcao = "Alterando CPJ_PROCESSO"
-			sSQL = "ALTER TABLE CPJ_PROCESSO" & sAdiciona & sAbre
+			sSQL = "ALTER TABLE CPJ_PROCESSO" & sInc & sAP
 			sSQL = sSQL & "CodComarca " & CRRotinas.fTpDado(3, 0, False, 3)
 			sSQL = sSQL & "CodRegiao " & CRRotinas.fTpDado(3, 0, False, 3)
 			sSQL = sSQL & "Provisao " & CRRotinas.fTpDado(7, 0, False, 3)
 			sSQL = sSQL & "GrauRisco " & CRRotinas.fTpDado(7, 0, False, 4)
-			sSQL = sSQL & sFecha
+			sSQL = sSQL & sFP
 			mErrStack.Push(54) : GoTo GravaSQL
 		End If
 Ret54:
 		If Not CRRotinas.fSeJaExisteColuna("CPJ_PROCESSO", "TipoCnjTst") Then
 			sAcao = "Alterando CPJ_PROCESSO"
-			sSQL = "ALTER TABLE CPJ_PROCESSO" & sAdiciona & sAbre
+			sSQL = "ALTER TABLE CPJ_PROCESSO" & sInc & sAP
 			sSQL = sSQL & "TipoCnjTst " & CRRotinas.fTpDado(3, 0, False, 4)
-			sSQL = sSQL & sFecha
+			sSQL = sSQL & sFP
 			mErrStack.Push(55) : GoTo GravaSQL
 		End If
 Ret55:
 		' Email1 alone decides whether all five e-mail columns are added.
 		If Not CRRotinas.fSeJaExisteColuna("CPJ_PROCESSO", "Email1") Then
 			sAcao = "Alterando CPJ_PROCESSO"
-			sSQL = "ALTER TABLE CPJ_PROCESSO" & sAdiciona & sAbre
+			sSQL = "ALTER TABLE CPJ_PROCESSO" & sInc & sAP
 			sSQL = sSQL & "Email1 " & CRRotinas.fTpDado(10, 100, False, 3)
 			sSQL = sSQL & "Email2 " & CRRotinas.fTpDado(10, 100, False, 3)
 			sSQL = sSQL & "Email3 " & CRRotinas.fTpDado(10, 100, False, 3)
 			sSQL = sSQL & "Email4 " & CRRotinas.fTpDado(10, 100, False, 3)
 			sSQL = sSQL & "Email5 " & CRRotinas.fTpDado(10, 100, False, 4)
-			sSQL = sSQL & sFecha
+			sSQL = sSQL & sFP
 			mErrStack.Push(56) : GoTo GravaSQL
 		End If
 Ret56:
@@ -890,14 +890,14 @@ Ret62:
 		' Observacao1 alone decides whether all six observation columns are added.
 		If Not CRRotinas.fSeJaExisteColuna("CPJ_FASE_AUDIENCIA", "Observacao1") Then
 			sAcao = "Alterando CPJ_FASE_AUDIENCIA"
-			sSQL = "ALTER TABLE CPJ_FASE_AUDIENCIA" & sAdiciona & sAbre
+			sSQL = "ALTER TABLE CPJ_FASE_AUDIENCIA" & sInc & sAP
 			sSQL = sSQL & "Observacao1 " & CRRotinas.fTpDado(10, 250, False, 3)
 			sSQL = sSQL & "Observacao2 " & CRRotinas.fTpDado(10, 250, False, 3)
 			sSQL = sSQL & "Observacao3 " & CRRotinas.fTpDado(10, 250, False, 3)
 			sSQL = sSQL & "Observacao4 " & CRRotinas.fTpDado(10, 250, False, 3)
 			sSQL = sSQL & "Observacao5 " & CRRotinas.fTpDado(10, 250, False, 3)
 			sSQL = sSQL & "Observacao6 " & CRRotinas.fTpDado(10, 250, False, 4)
-			sSQL = sSQL & sFecha
+			sSQL = sSQL & sFP
 			mErrStack.Push(63) : GoTo GravaSQL
 		End If
 Ret63:
@@ -932,19 +932,19 @@ Ret69:
 		End If
 		If Not CRRotinas.fSeJaExisteColuna("CES_CARGO", "IdJobId") Then
 			sAcao = "Alterando CES_CARGO"
-			sSQL = "ALTER TABLE CES_CARGO" & sAdiciona & sAbre
+			sSQL = "ALTER TABLE CES_CARGO" & sInc & sAP
 			sSQL = sSQL & "IdJobId " & CRRotinas.fTpDado(3, 0, False, 4)
-			sSQL = sSQL & sFecha
+			sSQL = sSQL & sFP
 			mErrStack.Push(70) : GoTo GravaSQL
 		End If
 Ret70:
 		' pesGpid alone decides whether pesSapid is added too.
 		If Not CRRotinas.fSeJaExisteColuna("PESSOA_PESS", "pesGpid") Then
 			sAcao = "Alterando PESSOA_PESS"
-			sSQL = "ALTER TABLE PESSOA_PESS" & sAdiciona & sAbre
+			sSQL = "ALTER TABLE PESSOA_PESS" & sInc & sAP
 			sSQL = sSQL & "pesGpid " & CRRotinas.fTpDado(10, 50, False, 3)
 			sSQL = sSQL & "pesSapid " & CRRotinas.fTpDado(10, 50, False, 4)
-			sSQL = sSQL & sFecha
+			sSQL = sSQL & sFP
 			mErrStack.Push(71) : GoTo GravaSQL
 		End If
 Ret71:
@@ -967,7 +967,7 @@ Ret72:
 		' This repeats step 35. It only does work if that ALTER failed and the run was continued.
 		If Not CRRotinas.fSeJaExisteColuna("WEB_PESSOA_ENDERECO", "ESEndTpLogradouro") Then
 			sAcao = "Alterando WEB_PESSOA_ENDERECO"
-			sSQL = "ALTER TABLE WEB_PESSOA_ENDERECO" & sAdiciona & sAbre
+			sSQL = "ALTER TABLE WEB_PESSOA_ENDERECO" & sInc & sAP
 			sSQL = sSQL & "ESEndTpLogradouro " & CRRotinas.fTpDado(10, 2, False, 3)
 			sSQL = sSQL & "ESEndCodMunicipio " & CRRotinas.fTpDado(10, 20, False, 3)
 			sSQL = sSQL & "ESExtPaisResidencia " & CRRotinas.fTpDado(10, 10, False, 3)
@@ -978,7 +978,7 @@ Ret72:
 			sSQL = sSQL & "ESExtBairro " & CRRotinas.fTpDado(10, 50, False, 3)
 			sSQL = sSQL & "ESExtNomeCidade " & CRRotinas.fTpDado(10, 50, False, 3)
 			sSQL = sSQL & "ESExtCodPostal " & CRRotinas.fTpDado(10, 20, False, 4)
-			sSQL = sSQL & sFecha
+			sSQL = sSQL & sFP
 			mErrStack.Push(73) : GoTo GravaSQL
 		End If
 Ret73:

@@ -14,10 +14,10 @@ Partial Module Pack2
         Dim iTem As Short
         Dim iPosParentese As Short
         Dim sMensagem As String = ""
-        Dim sAdiciona As String = ""
-        Dim sModifica As String = ""
-        Dim sAbre As String = ""
-        Dim sFecha As String = ""
+        Dim sInc As String = ""
+        Dim sAlt As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -43,7 +43,7 @@ Partial Module Pack2
             End If
         End If
 
-        InicializaVariaveis(sModifica, sAdiciona, sAbre, sFecha)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
         ' Every step first checks for a column it adds. A rerun after a partial update skips what
         ' already exists.
         If Not fSeJaExisteColuna("SIS_USUARIO_ESTACAO", "Codigo") Then
@@ -85,7 +85,7 @@ LBL1:
 LBL2:
         If Not fSeJaExisteColuna("SIS_USUARIO", "SenhaValidadeMinima") Then
             sProcesso = "Alterando SIS_USUARIO"
-            sStmt = "ALTER TABLE SIS_USUARIO" & sAdiciona & sAbre
+            sStmt = "ALTER TABLE SIS_USUARIO" & sInc & sAP
             sStmt = sStmt & "SenhaValidadeMinima " & fTpDado(3, 0, False, 3)
             sStmt = sStmt & "TipoUsuario " & fTpDado(3, 0, False, 3)
             sStmt = sStmt & "DataAcessoAnt " & fTpDado(8, 0, False, 3)
@@ -98,23 +98,23 @@ LBL2:
             ' The last column of each ALTER list passes 4 where the others pass 3. A new column
             ' added at the end must take over the 4.
             sStmt = sStmt & "TentativasSemSucessoAtu " & fTpDado(3, 0, False, 4)
-            sStmt = sStmt & sFecha
+            sStmt = sStmt & sFP
             pilhaRetorno.Push(3)
             GoTo LtemComando
         End If
 LBL3:
         If Not fSeJaExisteColuna("SIS_PERFIL", "TipoPerfil") Then
             sProcesso = "Alterando SIS_PERFIL"
-            sStmt = "ALTER TABLE SIS_PERFIL" & sAdiciona & sAbre
+            sStmt = "ALTER TABLE SIS_PERFIL" & sInc & sAP
             sStmt = sStmt & "TipoPerfil " & fTpDado(3, 0, False, 4)
-            sStmt = sStmt & sFecha
+            sStmt = sStmt & sFP
             pilhaRetorno.Push(4)
             GoTo LtemComando
         End If
 LBL4:
         If Not fSeJaExisteColuna("SIS_ADMIN", "DataAcessoAnt") Then
             sProcesso = "Alterando SIS_ADMIN"
-            sStmt = "ALTER TABLE SIS_ADMIN" & sAdiciona & sAbre
+            sStmt = "ALTER TABLE SIS_ADMIN" & sInc & sAP
             sStmt = sStmt & "DataAcessoAnt " & fTpDado(8, 0, False, 3)
             sStmt = sStmt & "HoraAcessoAnt " & fTpDado(10, 8, False, 3)
             sStmt = sStmt & "EstacaoAcessoAnt " & fTpDado(10, 60, False, 3)
@@ -123,7 +123,7 @@ LBL4:
             sStmt = sStmt & "HoraAcessoAtu " & fTpDado(10, 8, False, 3)
             sStmt = sStmt & "EstacaoAcessoAtu " & fTpDado(10, 60, False, 3)
             sStmt = sStmt & "TentativasSemSucessoAtu " & fTpDado(3, 0, False, 4)
-            sStmt = sStmt & sFecha
+            sStmt = sStmt & sFP
             pilhaRetorno.Push(5)
             GoTo LtemComando
         End If

@@ -22,10 +22,10 @@ Partial Module Pack2
 		Dim sMsgErro As String = ""
 		
 		'** Variáveis para montar "INSERT" e "CREATE"
-		Dim sAdiciona As String = ""
-		Dim sModifica As String = ""
-		Dim sAbre As String = ""
-		Dim sFecha As String = ""
+		Dim sInc As String = ""
+		Dim sAlt As String = ""
+		Dim sAP As String = ""
+		Dim sFP As String = ""
 		
 		oProg.CR_iAtivaGlobal = False
 		oProg.CR_iPermiteInterromper = False
@@ -50,17 +50,17 @@ Partial Module Pack2
 		End If
 		
 		' Fills the clause pieces that wrap the column lists of the ALTER TABLE statements below.
-		Call InicializaVariaveis(sModifica, sAdiciona, sAbre, sFecha)
+		Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 		
 		'** 5.5 / BD vs. 36 / Inclusão de campos para indicar se o funcionário possui carro
 		If fSeJaExisteColuna("PESSOA_FUNC", "pfuPossuiCarro") = False Then
 			sProcesso = "Alterando PESSOA_FUNC"
-			sSQL = "ALTER TABLE " & "PESSOA_FUNC" & sAdiciona & sAbre
+			sSQL = "ALTER TABLE " & "PESSOA_FUNC" & sInc & sAP
 			sSQL = sSQL & "pfuPossuiCarro " & fTpDado(3, 0, False, 3)
 			sSQL = sSQL & "pfuDtInicioCarro " & fTpDado(8, 10, False, 3)
 			sSQL = sSQL & "pfuDtFimCarro " & fTpDado(8, 10, False, 3)
 			sSQL = sSQL & "pfuValorReembolsoCarro " & fTpDado(7, 0, False, 4)
-			sSQL = sSQL & sFecha
+			sSQL = sSQL & sFP
 			pilhaGoSub.Push(1)
 			GoTo Atualizacao
 		End If
@@ -69,9 +69,9 @@ Partial Module Pack2
 ProxPasso_01: 
 		If fSeJaExisteColuna("PESSOA_PESS", "pesUserPwdTemp") = False Then
 			sProcesso = "Alterando PESSOA_PESS"
-			sSQL = "ALTER TABLE " & "PESSOA_PESS" & sAdiciona & sAbre
+			sSQL = "ALTER TABLE " & "PESSOA_PESS" & sInc & sAP
 			sSQL = sSQL & "pesUserPwdTemp " & fTpDado(10, 25, False, 4)
-			sSQL = sSQL & sFecha
+			sSQL = sSQL & sFP
 			pilhaGoSub.Push(2)
 			GoTo Atualizacao
 		End If
@@ -119,10 +119,10 @@ ProxPasso_03:
 ProxPasso_04: 
 		If fSeJaExisteColuna("DEPENDENTE", "depIdFalecimento") = False Then
 			sProcesso = "Alterando DEPENDENTE"
-			sSQL = "ALTER TABLE " & "DEPENDENTE" & sAdiciona & sAbre
+			sSQL = "ALTER TABLE " & "DEPENDENTE" & sInc & sAP
 			sSQL = sSQL & "depIdFalecimento " & fTpDado(3, 0, False, 3)
 			sSQL = sSQL & "depDtFalecimento " & fTpDado(8, 0, False, 4)
-			sSQL = sSQL & sFecha
+			sSQL = sSQL & sFP
 			sSQL = sSQL & ""
 			pilhaGoSub.Push(5)
 			GoTo Atualizacao
@@ -133,9 +133,9 @@ ProxPasso_05:
 		If fSeJaExisteTabela("RGL_HISTORICO_HORARIO") = True Then
 			If fSeJaExisteColuna("RGL_HISTORICO_HORARIO", "Status") = False Then
 				sProcesso = "Alterando RGL_HISTORICO_HORARIO"
-				sSQL = "ALTER TABLE " & "RGL_HISTORICO_HORARIO" & sAdiciona & sAbre
+				sSQL = "ALTER TABLE " & "RGL_HISTORICO_HORARIO" & sInc & sAP
 				sSQL = sSQL & "Status " & fTpDado(3, 0, False, 4)
-				sSQL = sSQL & sFecha
+				sSQL = sSQL & sFP
 				sSQL = sSQL & ""
 				pilhaGoSub.Push(6)
 				GoTo Atualizacao
@@ -146,9 +146,9 @@ ProxPasso_05:
 ProxPasso_06: 
 		If fSeJaExisteColuna("TRN_CURSO", "crsValidade") = False Then
 			sProcesso = "Alterando TRN_CURSO"
-			sSQL = "ALTER TABLE " & "TRN_CURSO" & sAdiciona & sAbre
+			sSQL = "ALTER TABLE " & "TRN_CURSO" & sInc & sAP
 			sSQL = sSQL & "crsValidade " & fTpDado(4, 0, False, 4)
-			sSQL = sSQL & sFecha
+			sSQL = sSQL & sFP
 			pilhaGoSub.Push(7)
 			GoTo Atualizacao
 		End If
@@ -237,9 +237,9 @@ ProxPasso_09:
 ProxPasso_10: 
 		If fSeJaExisteColuna("CRL_OUTRA_EXPERIENCIA", "Status") = False Then
 			sProcesso = "Alterando CRL_OUTRA_EXPERIENCIA"
-			sSQL = "ALTER TABLE " & "CRL_OUTRA_EXPERIENCIA" & sAdiciona & sAbre
+			sSQL = "ALTER TABLE " & "CRL_OUTRA_EXPERIENCIA" & sInc & sAP
 			sSQL = sSQL & "Status " & fTpDado(3, 0, False, 4)
-			sSQL = sSQL & sFecha
+			sSQL = sSQL & sFP
 			pilhaGoSub.Push(11)
 			GoTo Atualizacao
 		End If
@@ -249,9 +249,9 @@ ProxPasso_11:
 		If fSeJaExisteTabela("FIN_SERIEPAGTO") = True Then
 			If fSeJaExisteColuna("FIN_SERIEPAGTO", "CodAlternativo") = False Then
 				sProcesso = "Alterando FIN_SERIEPAGTO"
-				sSQL = "ALTER TABLE " & "FIN_SERIEPAGTO" & sAdiciona & sAbre
+				sSQL = "ALTER TABLE " & "FIN_SERIEPAGTO" & sInc & sAP
 				sSQL = sSQL & "CodAlternativo " & fTpDado(10, 50, False, 4)
-				sSQL = sSQL & sFecha
+				sSQL = sSQL & sFP
 				pilhaGoSub.Push(12)
 				GoTo Atualizacao
 			End If

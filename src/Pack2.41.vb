@@ -28,8 +28,8 @@ Partial Module Pack2
         Dim iCol As Short, Progresso As Double
         Dim Ini As Short, Fim As Short
         Dim mMsg As String = ""
-        Dim mCmdSQL As String = "", mAbre As String = ""
-        Dim mAdiciona As String = "", mModifica As String = "", mFecha As String = ""
+        Dim mCmdSQL As String = "", mAP As String = ""
+        Dim mInc As String = "", mAlt As String = "", mFP As String = ""
 
         ' Interruption is disabled, so the user cannot stop the sequence midway through the
         ' progress window.
@@ -60,7 +60,7 @@ Partial Module Pack2
 
         ' The ALTER statements below splice in these four fragments, so this call must come before
         ' any of them.
-        CRRotinas.InicializaVariaveis(mModifica, mAdiciona, mAbre, mFecha)
+        CRRotinas.InicializaVariaveis(mAlt, mInc, mAP, mFP)
 
 
         ' Table and column existence is checked at run time, before each statement is built. The
@@ -80,9 +80,9 @@ Retorno27:
 
         If Not CRRotinas.fSeJaExisteColuna("PESSOA_FISICA", "pfiEscaninho") Then
             mProcesso = "Alterando PESSOA_FISICA"
-            mCmdSQL = "ALTER TABLE PESSOA_FISICA" & mAdiciona & mAbre
+            mCmdSQL = "ALTER TABLE PESSOA_FISICA" & mInc & mAP
             mCmdSQL = mCmdSQL & "pfiEscaninho " & CRRotinas.fTpDado(mTpString, 20, False, CR_nUltimaColunaAdd)
-            mCmdSQL = mCmdSQL & mFecha
+            mCmdSQL = mCmdSQL & mFP
             PilhaRetorno.Push(1)
             GoTo Executa
         End If
@@ -113,9 +113,9 @@ Retorno2:
 
         If Not CRRotinas.fSeJaExisteColuna("PESSOA_FIS_FUNC", "pffPerAquisitivoLP") Then
             mProcesso = "Alterando PESSOA_FIS_FUNC"
-            mCmdSQL = "ALTER TABLE PESSOA_FIS_FUNC" & mAdiciona & mAbre
+            mCmdSQL = "ALTER TABLE PESSOA_FIS_FUNC" & mInc & mAP
             mCmdSQL = mCmdSQL & "pffPerAquisitivoLP " & CRRotinas.fTpDado(mTpDate, 0, False, CR_nUltimaColunaAdd)
-            mCmdSQL = mCmdSQL & mFecha
+            mCmdSQL = mCmdSQL & mFP
             PilhaRetorno.Push(3)
             GoTo Executa
         End If
@@ -125,11 +125,11 @@ Retorno3:
         ' exists, the whole group is skipped.
         If Not CRRotinas.fSeJaExisteColuna("PROGRAMACAO_FERIAS", "prfAdtoCompetIniDesc") Then
             mProcesso = "Alterando PROGRAMACAO_FERIAS"
-            mCmdSQL = "ALTER TABLE PROGRAMACAO_FERIAS" & mAdiciona & mAbre
+            mCmdSQL = "ALTER TABLE PROGRAMACAO_FERIAS" & mInc & mAP
             mCmdSQL = mCmdSQL & "prfAdtoSalario " & CRRotinas.fTpDado(mTpSmallInt, 0, False, CR_nColunaAdd)
             mCmdSQL = mCmdSQL & "prfAdtoNroParcelasDesc " & CRRotinas.fTpDado(mTpSmallInt, 0, False, CR_nColunaAdd)
             mCmdSQL = mCmdSQL & "prfAdtoCompetIniDesc " & CRRotinas.fTpDado(mTpInteger, 0, False, CR_nUltimaColunaAdd)
-            mCmdSQL = mCmdSQL & mFecha
+            mCmdSQL = mCmdSQL & mFP
             PilhaRetorno.Push(4)
             GoTo Executa
         End If
@@ -240,9 +240,9 @@ Retorno7:
 
         If Not CRRotinas.fSeJaExisteColuna("PESSOA_FISICA", "pfiRacaCor") Then
             mProcesso = "Alterando PESSOA_FISICA"
-            mCmdSQL = "ALTER TABLE PESSOA_FISICA" & mAdiciona & mAbre
+            mCmdSQL = "ALTER TABLE PESSOA_FISICA" & mInc & mAP
             mCmdSQL = mCmdSQL & "pfiRacaCor " & CRRotinas.fTpDado(mTpString, 20, False, CR_nUltimaColunaAdd)
-            mCmdSQL = mCmdSQL & mFecha
+            mCmdSQL = mCmdSQL & mFP
             PilhaRetorno.Push(8)
             GoTo Executa
         End If
@@ -314,9 +314,9 @@ Retorno10:
         ' ElegivelFuncConf is the only column added, so it is also the last one.
         If Not CRRotinas.fSeJaExisteColuna("CES_CARGO", "ElegivelFuncConf") Then
             mProcesso = "Alterando CES_CARGO"
-            mCmdSQL = "ALTER TABLE CES_CARGO" & mAdiciona & mAbre
+            mCmdSQL = "ALTER TABLE CES_CARGO" & mInc & mAP
             mCmdSQL = mCmdSQL & "ElegivelFuncConf " & CRRotinas.fTpDado(mTpSmallInt, 0, False, CR_nUltimaColunaAdd)
-            mCmdSQL = mCmdSQL & mFecha
+            mCmdSQL = mCmdSQL & mFP
             PilhaRetorno.Push(11)
             GoTo Executa
         End If
@@ -325,7 +325,7 @@ Retorno11:
         ' skipped together.
         If Not CRRotinas.fSeJaExisteColuna("GRATIF_PESSOA", "gpsAtoDesignacao") Then
             mProcesso = "Alterando GRATIF_PESSOA"
-            mCmdSQL = "ALTER TABLE GRATIF_PESSOA" & mAdiciona & mAbre
+            mCmdSQL = "ALTER TABLE GRATIF_PESSOA" & mInc & mAP
             mCmdSQL = mCmdSQL & "gpsAtoDesignacao " & CRRotinas.fTpDado(mTpString, 50, False, CR_nColunaAdd)
             mCmdSQL = mCmdSQL & "gpsAtoDispensa " & CRRotinas.fTpDado(mTpString, 50, False, CR_nColunaAdd)
             mCmdSQL = mCmdSQL & "gpsAtoIncorporacao " & CRRotinas.fTpDado(mTpString, 50, False, CR_nColunaAdd)
@@ -334,16 +334,16 @@ Retorno11:
             mCmdSQL = mCmdSQL & "gpsDataFimFuncConf " & CRRotinas.fTpDado(mTpDate, 0, False, CR_nColunaAdd)
             mCmdSQL = mCmdSQL & "gpsDataIncorporacao " & CRRotinas.fTpDado(mTpDate, 0, False, CR_nColunaAdd)
             mCmdSQL = mCmdSQL & "gpsValorIncorporacao " & CRRotinas.fTpDado(mTpDecimal, 0, False, CR_nUltimaColunaAdd)
-            mCmdSQL = mCmdSQL & mFecha
+            mCmdSQL = mCmdSQL & mFP
             PilhaRetorno.Push(12)
             GoTo Executa
         End If
 Retorno12:
         If Not CRRotinas.fSeJaExisteColuna("PESSOA_FUNC", "pfuCodPessoaSubstituto") Then
             mProcesso = "Alterando PESSOA_FUNC"
-            mCmdSQL = "ALTER TABLE PESSOA_FUNC" & mAdiciona & mAbre
+            mCmdSQL = "ALTER TABLE PESSOA_FUNC" & mInc & mAP
             mCmdSQL = mCmdSQL & "pfuCodPessoaSubstituto " & CRRotinas.fTpDado(mTpInteger, 0, False, CR_nUltimaColunaAdd)
-            mCmdSQL = mCmdSQL & mFecha
+            mCmdSQL = mCmdSQL & mFP
             PilhaRetorno.Push(13)
             GoTo Executa
         End If
@@ -353,9 +353,9 @@ Retorno13:
         If CRRotinas.fSeJaExisteTabela("FIN_FORNECFIN") Then
             If Not CRRotinas.fSeJaExisteColuna("FIN_FORNECFIN", "CodAlternativo") Then
                 mProcesso = "Alterando FIN_FORNECFIN"
-                mCmdSQL = "ALTER TABLE FIN_FORNECFIN" & mAdiciona & mAbre
+                mCmdSQL = "ALTER TABLE FIN_FORNECFIN" & mInc & mAP
                 mCmdSQL = mCmdSQL & "CodAlternativo " & CRRotinas.fTpDado(mTpString, 50, False, CR_nUltimaColunaAdd)
-                mCmdSQL = mCmdSQL & mFecha
+                mCmdSQL = mCmdSQL & mFP
                 PilhaRetorno.Push(14)
                 GoTo Executa
             End If
@@ -364,9 +364,9 @@ Retorno14:
 
         If Not CRRotinas.fSeJaExisteColuna("SAU_CIPA_ATIVIDADES", "csaCodPessoa") Then
             mProcesso = "Alterando SAU_CIPA_ATIVIDADES"
-            mCmdSQL = "ALTER TABLE SAU_CIPA_ATIVIDADES" & mAdiciona & mAbre
+            mCmdSQL = "ALTER TABLE SAU_CIPA_ATIVIDADES" & mInc & mAP
             mCmdSQL = mCmdSQL & "csaCodPessoa " & CRRotinas.fTpDado(mTpInteger, 0, False, CR_nUltimaColunaAdd)
-            mCmdSQL = mCmdSQL & mFecha
+            mCmdSQL = mCmdSQL & mFP
             PilhaRetorno.Push(15)
             GoTo Executa
         End If
@@ -392,9 +392,9 @@ Retorno15:
 Retorno16:
         If Not CRRotinas.fSeJaExisteColuna("FOLHA_RESUMO", "CodLotacaoRel") Then
             mProcesso = "Alterando FOLHA_RESUMO"
-            mCmdSQL = "ALTER TABLE FOLHA_RESUMO" & mAdiciona & mAbre
+            mCmdSQL = "ALTER TABLE FOLHA_RESUMO" & mInc & mAP
             mCmdSQL = mCmdSQL & "CodLotacaoRel " & CRRotinas.fTpDado(mTpString, 17, False, CR_nUltimaColunaAdd)
-            mCmdSQL = mCmdSQL & mFecha
+            mCmdSQL = mCmdSQL & mFP
             PilhaRetorno.Push(17)
             GoTo Executa
         End If
@@ -412,12 +412,12 @@ Retorno18:
 Retorno19:
         If Not CRRotinas.fSeJaExisteColuna("HIST_LOTACAO", "hltNroDocumento") Then
             mProcesso = "Alterando HIST_LOTACAO"
-            mCmdSQL = "ALTER TABLE HIST_LOTACAO" & mAdiciona & mAbre
+            mCmdSQL = "ALTER TABLE HIST_LOTACAO" & mInc & mAP
             mCmdSQL = mCmdSQL & "hltNroDocumento " & CRRotinas.fTpDado(mTpString, 40, False, CR_nColunaAdd)
             mCmdSQL = mCmdSQL & "hltTipoDocumento " & CRRotinas.fTpDado(mTpString, 3, False, CR_nColunaAdd)
             mCmdSQL = mCmdSQL & "hltDataDocumento " & CRRotinas.fTpDado(mTpDate, 0, False, CR_nColunaAdd)
             mCmdSQL = mCmdSQL & "hltObservacaoDocumento " & CRRotinas.fTpDado(mTpString, 250, False, CR_nUltimaColunaAdd)
-            mCmdSQL = mCmdSQL & mFecha
+            mCmdSQL = mCmdSQL & mFP
             PilhaRetorno.Push(20)
             GoTo Executa
         End If
@@ -425,12 +425,12 @@ Retorno20:
 
         If Not CRRotinas.fSeJaExisteColuna("HIST_MOVIMENTACAO", "hmvNroDocumento") Then
             mProcesso = "Alterando HIST_MOVIMENTACAO"
-            mCmdSQL = "ALTER TABLE HIST_MOVIMENTACAO" & mAdiciona & mAbre
+            mCmdSQL = "ALTER TABLE HIST_MOVIMENTACAO" & mInc & mAP
             mCmdSQL = mCmdSQL & "hmvNroDocumento " & CRRotinas.fTpDado(mTpString, 40, False, CR_nColunaAdd)
             mCmdSQL = mCmdSQL & "hmvTipoDocumento " & CRRotinas.fTpDado(mTpString, 3, False, CR_nColunaAdd)
             mCmdSQL = mCmdSQL & "hmvDataDocumento " & CRRotinas.fTpDado(mTpDate, 0, False, CR_nColunaAdd)
             mCmdSQL = mCmdSQL & "hmvObservacaoDocumento " & CRRotinas.fTpDado(mTpString, 250, False, CR_nUltimaColunaAdd)
-            mCmdSQL = mCmdSQL & mFecha
+            mCmdSQL = mCmdSQL & mFP
             PilhaRetorno.Push(21)
             GoTo Executa
         End If
@@ -439,24 +439,24 @@ Retorno21:
 
         If Not CRRotinas.fSeJaExisteColuna("RGL_HISTORICO_SALARIAL", "NroDocumento") Then
             mProcesso = "Alterando RGL_HISTORICO_SALARIAL"
-            mCmdSQL = "ALTER TABLE RGL_HISTORICO_SALARIAL" & mAdiciona & mAbre
+            mCmdSQL = "ALTER TABLE RGL_HISTORICO_SALARIAL" & mInc & mAP
             mCmdSQL = mCmdSQL & "NroDocumento " & CRRotinas.fTpDado(mTpString, 40, False, CR_nColunaAdd)
             mCmdSQL = mCmdSQL & "TipoDocumento " & CRRotinas.fTpDado(mTpString, 3, False, CR_nColunaAdd)
             mCmdSQL = mCmdSQL & "DataDocumento " & CRRotinas.fTpDado(mTpDate, 0, False, CR_nColunaAdd)
             mCmdSQL = mCmdSQL & "ObservacaoDocumento " & CRRotinas.fTpDado(mTpString, 250, False, CR_nUltimaColunaAdd)
-            mCmdSQL = mCmdSQL & mFecha
+            mCmdSQL = mCmdSQL & mFP
             PilhaRetorno.Push(22)
             GoTo Executa
         End If
 Retorno22:
         If Not CRRotinas.fSeJaExisteColuna("RGL_HISTORICO_HORARIO", "NroDocumento") Then
             mProcesso = "Alterando RGL_HISTORICO_HORARIO"
-            mCmdSQL = "ALTER TABLE RGL_HISTORICO_HORARIO" & mAdiciona & mAbre
+            mCmdSQL = "ALTER TABLE RGL_HISTORICO_HORARIO" & mInc & mAP
             mCmdSQL = mCmdSQL & "NroDocumento " & CRRotinas.fTpDado(mTpString, 40, False, CR_nColunaAdd)
             mCmdSQL = mCmdSQL & "TipoDocumento " & CRRotinas.fTpDado(mTpString, 3, False, CR_nColunaAdd)
             mCmdSQL = mCmdSQL & "DataDocumento " & CRRotinas.fTpDado(mTpDate, 0, False, CR_nColunaAdd)
             mCmdSQL = mCmdSQL & "ObservacaoDocumento " & CRRotinas.fTpDado(mTpString, 250, False, CR_nUltimaColunaAdd)
-            mCmdSQL = mCmdSQL & mFecha
+            mCmdSQL = mCmdSQL & mFP
             PilhaRetorno.Push(23)
             GoTo Executa
         End If
@@ -465,9 +465,9 @@ Retorno23:
 
         If Not CRRotinas.fSeJaExisteColuna("TRN_CURSO", "crsHabilitado") Then
             mProcesso = "Alterando TRN_CURSO"
-            mCmdSQL = "ALTER TABLE TRN_CURSO" & mAdiciona & mAbre
+            mCmdSQL = "ALTER TABLE TRN_CURSO" & mInc & mAP
             mCmdSQL = mCmdSQL & "crsHabilitado " & CRRotinas.fTpDado(mTpSmallInt, 0, False, CR_nUltimaColunaAdd)
-            mCmdSQL = mCmdSQL & mFecha
+            mCmdSQL = mCmdSQL & mFP
 
             PilhaRetorno.Push(24)
             GoTo Executa

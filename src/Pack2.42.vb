@@ -16,7 +16,7 @@ Partial Module Pack2
         On Error GoTo PegaErro
 
         Dim sTxtErro As String
-        Dim sAdiciona As String = ""
+        Dim sInc As String = ""
         Dim sProcesso As String
         Dim sTabela As String
         Dim i As Short
@@ -24,9 +24,9 @@ Partial Module Pack2
 
         Dim iPos, iPos2 As Short
 
-        Dim sAbre As String = ""
-        Dim sFecha As String = ""
-        Dim sModifica As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
+        Dim sAlt As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -52,22 +52,22 @@ Partial Module Pack2
             End If
         End If
 
-        ' Must run before any SQL is built, since sAdiciona, sAbre and sFecha are spliced into the
+        ' Must run before any SQL is built, since sInc, sAP and sFP are spliced into the
         ' ALTER statement.
-        InicializaVariaveis(sModifica, sAdiciona, sAbre, sFecha)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
 
         ' The column check lets the pack run again without failing. When the column already
         ' exists, execution falls straight into Tabela1.
         If Not fSeJaExisteColuna("SAU_LOT_CARGO_RISCO", "slrFrioTrabCamFria") Then
             sProcesso = "Alterando SAU_LOT_CARGO_RISCO"
-            sSql = "ALTER TABLE SAU_LOT_CARGO_RISCO" & sAdiciona & sAbre
+            sSql = "ALTER TABLE SAU_LOT_CARGO_RISCO" & sInc & sAP
             sSql = sSql & "slrFrioTrabCamFria " & fTpDado(3, 0, False, 3)
             sSql = sSql & "slrFrioMovMerc " & fTpDado(3, 0, False, 3)
             sSql = sSql & "slrFrioTempMaxExp " & fTpDado(7, 0, False, 3)
             sSql = sSql & "slrFrioTempMinDesc " & fTpDado(7, 0, False, 4)
 
-            sSql = sSql & sFecha
+            sSql = sSql & sFP
 
             stkRetorno.Push(1)
             GoTo DeuCerto1
@@ -188,7 +188,7 @@ Seguir:
         On Error GoTo PegaErro
 
         Dim sTxtErro As String
-        Dim sAdiciona As String = ""
+        Dim sInc As String = ""
         Dim sProcesso As String
         Dim sTabela As String
         Dim i As Short
@@ -196,9 +196,9 @@ Seguir:
 
         Dim iPos, iPos2 As Short
 
-        Dim sAbre As String = ""
-        Dim sFecha As String = ""
-        Dim sModifica As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
+        Dim sAlt As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -222,16 +222,16 @@ Seguir:
             End If
         End If
 
-        InicializaVariaveis(sModifica, sAdiciona, sAbre, sFecha)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
 
         ' Guarded the same way, so a rerun skips the ALTER and goes to Tabela1.
         If Not fSeJaExisteColuna("TIPO_PESSOA", "tppDVAtivo") Then
             sProcesso = "Alterando TIPO_PESSOA"
-            sSql = "ALTER TABLE TIPO_PESSOA" & sAdiciona & sAbre
+            sSql = "ALTER TABLE TIPO_PESSOA" & sInc & sAP
             sSql = sSql & "tppDVAtivo " & fTpDado(3, 0, False, 4)
 
-            sSql = sSql & sFecha
+            sSql = sSql & sFP
 
             stkRetorno.Push(1)
             GoTo DeuCerto1
@@ -340,7 +340,7 @@ Seguir:
         On Error GoTo PegaErro
 
         Dim sTxtErro As String
-        Dim sAdiciona As String = ""
+        Dim sInc As String = ""
         Dim sProcesso As String
         Dim sTabela As String
         Dim i As Short
@@ -348,9 +348,9 @@ Seguir:
 
         Dim iPos, iPos2 As Short
 
-        Dim sAbre As String = ""
-        Dim sFecha As String = ""
-        Dim sModifica As String = ""
+        Dim sAP As String = ""
+        Dim sFP As String = ""
+        Dim sAlt As String = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -374,7 +374,7 @@ Seguir:
             End If
         End If
 
-        InicializaVariaveis(sModifica, sAdiciona, sAbre, sFecha)
+        InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         fSvcPack26 = fSvcPack742()
 

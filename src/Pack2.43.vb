@@ -22,10 +22,10 @@ Partial Module Pack2
         Dim iPosTabela, iPosParentese As Short
         Dim mCmdAtualizacao As String
         Dim sTexto As String = ""
-        Dim mModifica As String = ""
-        Dim mAdiciona As String = ""
-        Dim mAbre As String = ""
-        Dim mFecha As String = ""
+        Dim mAlt As String = ""
+        Dim mInc As String = ""
+        Dim mAP As String = ""
+        Dim mFP As String = ""
 
         ' Each step pushes its own number just before jumping to Atualizacao, and ProximoCmd pops
         ' it to resume at the label after that step. Only one entry is on the stack at a time, so
@@ -67,9 +67,9 @@ Partial Module Pack2
             End If
         End If
 
-        ' Steps guarded by an existing column join mModifica, and steps guarded by a missing
-        ' column join mAdiciona. Keep that pairing when adding a step.
-        Call InicializaVariaveis(mModifica, mAdiciona, mAbre, mFecha)
+        ' Steps guarded by an existing column join mAlt, and steps guarded by a missing
+        ' column join mInc. Keep that pairing when adding a step.
+        Call InicializaVariaveis(mAlt, mInc, mAP, mFP)
 
         fSvcPack27 = fSvcPack744()
         If fSvcPack27 <> "" Then GoTo ProximoFinal
@@ -108,9 +108,9 @@ BNF_IMP_ESTRUT:
         ' follows a creation.
         If Not fSeJaExisteColuna("BNF_IMP_ESTRUT", "bieNroPosicao") Then
             mCmdAtualizacao = "Alterando BNF_IMP_ESTRUT"
-            mSql = "ALTER TABLE BNF_IMP_ESTRUT" & mAdiciona & mAbre
+            mSql = "ALTER TABLE BNF_IMP_ESTRUT" & mInc & mAP
             mSql = mSql & "bieNroPosicao " & fTpDado(3, 0, False, 4)
-            mSql = mSql & mFecha
+            mSql = mSql & mFP
             With oStack
                 .Push(2)
                 GoTo ProximoCmdSql
@@ -120,9 +120,9 @@ BNF_IMP_ESTRUT:
 FICHAFINANC_DETALHE_BENEF:
         If fSeJaExisteColuna("FICHAFINANC_DETALHE_BENEF", "finCodigoIdentificacao") Then
             mCmdAtualizacao = "Alterando FICHAFINANC_DETALHE_BENEF"
-            mSql = "ALTER TABLE FICHAFINANC_DETALHE_BENEF" & mModifica & mAbre
+            mSql = "ALTER TABLE FICHAFINANC_DETALHE_BENEF" & mAlt & mAP
             mSql = mSql & "finCodigoIdentificacao " & fTpDado(10, 100, False, 2)
-            mSql = mSql & mFecha
+            mSql = mSql & mFP
             With oStack
                 .Push(3)
                 GoTo ProximoCmdSql
@@ -134,9 +134,9 @@ FICHAFINANC_DETALHE_BENEF_CORE:
 
         If Not fSeJaExisteColuna("FICHAFINANC_DETALHE_BENEF_CORE", "finCodigoIdentificacao") Then
             mCmdAtualizacao = "Alterando FICHAFINANC_DETALHE_BENEF_CORE"
-            mSql = "ALTER TABLE FICHAFINANC_DETALHE_BENEF_CORE " & mAdiciona & mAbre
+            mSql = "ALTER TABLE FICHAFINANC_DETALHE_BENEF_CORE " & mInc & mAP
             mSql = mSql & "finCodigoIdentificacao " & fTpDado(10, 100, False, 4)
-            mSql = mSql & mFecha
+            mSql = mSql & mFP
             With oStack
                 .Push(4)
                 GoTo ProximoCmdSql
@@ -147,9 +147,9 @@ SAU_EXAME_AUDIOMETRICO:
 
         If fSeJaExisteColuna("SAU_EXAME_AUDIOMETRICO", "seaMeatoscopia") Then
             mCmdAtualizacao = "Alterando SAU_EXAME_AUDIOMETRICO"
-            mSql = "ALTER TABLE SAU_EXAME_AUDIOMETRICO" & mModifica & mAbre
+            mSql = "ALTER TABLE SAU_EXAME_AUDIOMETRICO" & mAlt & mAP
             mSql = mSql & "seaMeatoscopia " & fTpDado(10, 250, False, 2)
-            mSql = mSql & mFecha
+            mSql = mSql & mFP
             With oStack
                 .Push(5)
                 GoTo ProximoCmdSql
@@ -160,14 +160,14 @@ SAU_EXAME_AUDIOMETRICO_2:
 
         If Not fSeJaExisteColuna("SAU_EXAME_AUDIOMETRICO", "seaMeatoscopia1") Then
             mCmdAtualizacao = "Alterando SAU_EXAME_AUDIOMETRICO"
-            mSql = "ALTER TABLE SAU_EXAME_AUDIOMETRICO" & mAdiciona & mAbre
+            mSql = "ALTER TABLE SAU_EXAME_AUDIOMETRICO" & mInc & mAP
             mSql = mSql & "seaMeatoscopia1 " & fTpDado(10, 250, False, 3)
             mSql = mSql & "seaDadosAdicionais1 " & fTpDado(10, 250, False, 3)
             mSql = mSql & "seaDadosAdicionais2 " & fTpDado(10, 250, False, 3)
             ' The last column in this list takes 4 and the earlier ones take 3. Keep that when
             ' adding a column.
             mSql = mSql & "seaDadosAdicionais3 " & fTpDado(10, 250, False, 4)
-            mSql = mSql & mFecha
+            mSql = mSql & mFP
             With oStack
                 .Push(6)
                 GoTo ProximoCmdSql
@@ -206,9 +206,9 @@ INTEXAUD:
 
         If fSeJaExisteColuna("INTEXAUD", "cadDenominacao") Then
             mCmdAtualizacao = "Alterando INTEXAUD"
-            mSql = "ALTER TABLE INTEXAUD" & mModifica & mAbre
+            mSql = "ALTER TABLE INTEXAUD" & mAlt & mAP
             mSql = mSql & "cadDenominacao " & fTpDado(10, 250, False, 2)
-            mSql = mSql & mFecha
+            mSql = mSql & mFP
             With oStack
                 .Push(8)
                 GoTo ProximoCmdSql
@@ -220,9 +220,9 @@ BNF_BENEFICIO_PLANO:
         mCmdAtualizacao = "Atualizando as tabelas de BNF_BENEFICIO_PLANO"
 
         If Not fSeJaExisteColuna("BNF_BENEFICIO_PLANO", "bnpUsaValorAdicional") Then
-            mSql = "ALTER TABLE BNF_BENEFICIO_PLANO" & mAdiciona & mAbre
+            mSql = "ALTER TABLE BNF_BENEFICIO_PLANO" & mInc & mAP
             mSql = mSql & "bnpUsaValorAdicional " & fTpDado(3, 0, False, 4)
-            mSql = mSql & mFecha
+            mSql = mSql & mFP
             With oStack
                 .Push(9)
                 GoTo ProximoCmdSql
@@ -452,10 +452,10 @@ ProximoCmd:
         Dim iPosTabela, iPosParentese As Short
         Dim mCmdAtualizacao As String
         Dim sTexto As String = ""
-        Dim mModifica As String = ""
-        Dim mAdiciona As String = ""
-        Dim mAbre As String = ""
-        Dim mFecha As String = ""
+        Dim mAlt As String = ""
+        Dim mInc As String = ""
+        Dim mAP As String = ""
+        Dim mFP As String = ""
 
         Dim oStack As New Stack(Of Integer)
         On Error GoTo TrataErro
@@ -489,15 +489,15 @@ ProximoCmd:
             End If
         End If
 
-        Call InicializaVariaveis(mModifica, mAdiciona, mAbre, mFecha)
+        Call InicializaVariaveis(mAlt, mInc, mAP, mFP)
 
         'GRATIFICACAO
 
         If fSeJaExisteColuna("GRATIFICACAO", "gtfDenominacao") Then
             mCmdAtualizacao = "Alterando GRATIFICACAO"
-            mSql = "ALTER TABLE GRATIFICACAO" & mModifica & mAbre
+            mSql = "ALTER TABLE GRATIFICACAO" & mAlt & mAP
             mSql = mSql & "gtfDenominacao " & fTpDado(10, 100, False, 2)
-            mSql = mSql & mFecha
+            mSql = mSql & mFP
             With oStack
                 .Push(1)
                 GoTo ProximoCmdSql
@@ -508,9 +508,9 @@ GRATIF_VALOR:
 
         If fSeJaExisteColuna("GRATIF_VALOR", "gvlDenominacao") Then
             mCmdAtualizacao = "Alterando GRATIF_VALOR"
-            mSql = "ALTER TABLE GRATIF_VALOR" & mModifica & mAbre
+            mSql = "ALTER TABLE GRATIF_VALOR" & mAlt & mAP
             mSql = mSql & "gvlDenominacao " & fTpDado(10, 100, False, 2)
-            mSql = mSql & mFecha
+            mSql = mSql & mFP
             With oStack
                 .Push(2)
                 GoTo ProximoCmdSql

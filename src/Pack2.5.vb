@@ -16,8 +16,8 @@ Partial Module Pack2
         Dim p1 As Short, p2 As Short
         Dim sMsgErro As String = ""
         Dim sAlter As String = ""
-        Dim sAdiciona As String = ""
-        Dim sAbre As String = ""
+        Dim sInc As String = ""
+        Dim sAP As String = ""
         Dim sFinal As String = ""
         oProg.CR_iAtivaGlobal = False
         ' Interruption is disabled so the operator cannot stop between steps.
@@ -40,9 +40,9 @@ Partial Module Pack2
                 Return "Tablespaces não informadas!"
             End If
         End If
-        ' Below, sAlter is used where the column already exists and sAdiciona where it is being
-        ' added. sAbre and sFinal wrap the single column definition.
-        Call InicializaVariaveis(sAlter, sAdiciona, sAbre, sFinal)
+        ' Below, sAlter is used where the column already exists and sInc where it is being
+        ' added. sAP and sFinal wrap the single column definition.
+        Call InicializaVariaveis(sAlter, sInc, sAP, sFinal)
         If Not fSeJaExisteTabela("LOTE_INFO_ADM") Then
             sProcesso = "Criando LOTE_INFO_ADM"
             sSql = "CREATE " & mTableComplemento & " TABLE LOTE_INFO_ADM ("
@@ -120,7 +120,7 @@ Partial Module Pack2
             ' liaDenomLote.
             If fSeJaExisteColuna("LOTE_INFO_ADM", "liaDenomLote") Then
                 sProcesso = "Alterando LOTE_INFO_ADM"
-                sSql = "ALTER TABLE LOTE_INFO_ADM" & sAlter & sAbre
+                sSql = "ALTER TABLE LOTE_INFO_ADM" & sAlter & sAP
                 sSql = sSql & "liaDenomLote " & fTpDado(10, 70, False, 2)
                 sSql = sSql & sFinal
                 Pilha.Push(2)
@@ -130,7 +130,7 @@ Partial Module Pack2
 t2:
         If Not fSeJaExisteColuna("LOTE_INFO_ADM", "liaTipoBeneficiario") Then
             sProcesso = "Alterando LOTE_INFO_ADM"
-            sSql = "ALTER TABLE LOTE_INFO_ADM" & sAdiciona & sAbre
+            sSql = "ALTER TABLE LOTE_INFO_ADM" & sInc & sAP
             sSql = sSql & "liaTipoBeneficiario " & fTpDado(10, 2, False, 4)
             sSql = sSql & sFinal
             Pilha.Push(3)
@@ -139,7 +139,7 @@ t2:
 t3:
         If Not fSeJaExisteColuna("LOTE_INFO_ADM", "liaDtTermProrrogContr") Then
             sProcesso = "Alterando LOTE_INFO_ADM"
-            sSql = "ALTER TABLE LOTE_INFO_ADM" & sAdiciona & sAbre
+            sSql = "ALTER TABLE LOTE_INFO_ADM" & sInc & sAP
             sSql = sSql & "liaDtTermProrrogContr " & fTpDado(8, 0, False, 4)
             sSql = sSql & sFinal
             Pilha.Push(4)
@@ -148,7 +148,7 @@ t3:
 t4:
         If Not fSeJaExisteColuna("LOTE_INFO_ADM", "liaCodTime") Then
             sProcesso = "Alterando LOTE_INFO_ADM"
-            sSql = "ALTER TABLE LOTE_INFO_ADM" & sAdiciona & sAbre
+            sSql = "ALTER TABLE LOTE_INFO_ADM" & sInc & sAP
             sSql = sSql & "liaCodTime " & fTpDado(10, 17, False, 4)
             sSql = sSql & sFinal
             Pilha.Push(5)
@@ -200,7 +200,7 @@ t6:
             ' This runs on every update of an existing table, so cuaString is reapplied at width
             ' 250 each time.
             sProcesso = "Alterando CAMPO_USUARIO_ADM"
-            sSql = "ALTER TABLE CAMPO_USUARIO_ADM" & sAlter & sAbre
+            sSql = "ALTER TABLE CAMPO_USUARIO_ADM" & sAlter & sAP
             sSql = sSql & "cuaString " & fTpDado(10, 250, False, 2)
             sSql = sSql & sFinal
             Pilha.Push(8)

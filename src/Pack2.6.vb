@@ -26,9 +26,9 @@ Partial Module Pack2
         Dim liStep As Short
         Dim liPos, liPI As Short
         Dim lsErro As String = ""
-        Dim lsAdiciona As String = ""
-        Dim lsModifica As String = ""
-        Dim lsAbre As String = ""
+        Dim lsInc As String = ""
+        Dim lsAlt As String = ""
+        Dim lsAP As String = ""
         Dim lsCmdEnd As String = ""
 
         With oProg
@@ -56,9 +56,9 @@ Partial Module Pack2
             End If
         End If
 
-        ' Must run before the first ALTER, since those statements splice lsAdiciona or lsModifica, lsAbre
+        ' Must run before the first ALTER, since those statements splice lsInc or lsAlt, lsAP
         ' and lsCmdEnd around the column definitions.
-        InicializaVariaveis(lsModifica, lsAdiciona, lsAbre, lsCmdEnd)
+        InicializaVariaveis(lsAlt, lsInc, lsAP, lsCmdEnd)
 
         '============================================================================
         ' Criação de Tabelas
@@ -138,7 +138,7 @@ Retorno3:
 Retorno4:
         If Not fSeJaExisteColuna("SAU_LOT_EPC", "lcpObservacao1") Then
             lsMens = "Alterando SAU_LOT_EPC"
-            lsSQL = "ALTER TABLE SAU_LOT_EPC" & lsAdiciona & lsAbre
+            lsSQL = "ALTER TABLE SAU_LOT_EPC" & lsInc & lsAP
             lsSQL &= "lcpObservacao1 " & fTpDado(10, 250, False, 4)
             lsSQL &= lsCmdEnd
             lsSQL &= ""
@@ -147,7 +147,7 @@ Retorno4:
 Retorno5:
         If Not fSeJaExisteColuna("SAU_LOT_EPC", "lcpObservacao2") Then
             lsMens = "Alterando SAU_LOT_EPC"
-            lsSQL = "ALTER TABLE SAU_LOT_EPC" & lsAdiciona & lsAbre
+            lsSQL = "ALTER TABLE SAU_LOT_EPC" & lsInc & lsAP
             lsSQL &= "lcpObservacao2 " & fTpDado(10, 250, False, 4)
             lsSQL &= lsCmdEnd
             lsSQL &= ""
@@ -156,7 +156,7 @@ Retorno5:
 Retorno6:
         If Not fSeJaExisteColuna("SAU_LOT_EPC", "lcpObservacao3") Then
             lsMens = "Alterando SAU_LOT_EPC"
-            lsSQL = "ALTER TABLE SAU_LOT_EPC" & lsAdiciona & lsAbre
+            lsSQL = "ALTER TABLE SAU_LOT_EPC" & lsInc & lsAP
             lsSQL &= "lcpObservacao3 " & fTpDado(10, 250, False, 4)
             lsSQL &= lsCmdEnd
             lsSQL &= ""
@@ -165,7 +165,7 @@ Retorno6:
 Retorno7:
         If Not fSeJaExisteColuna("SAU_LOT_EPC", "lcpObservacao4") Then
             lsMens = "Alterando SAU_LOT_EPC"
-            lsSQL = "ALTER TABLE SAU_LOT_EPC" & lsAdiciona & lsAbre
+            lsSQL = "ALTER TABLE SAU_LOT_EPC" & lsInc & lsAP
             lsSQL &= "lcpObservacao4 " & fTpDado(10, 250, False, 4)
             lsSQL &= lsCmdEnd
             lsSQL &= ""
@@ -174,7 +174,7 @@ Retorno7:
 Retorno8:
         If Not fSeJaExisteColuna("SAU_LOT_EPC", "lcpObservacao5") Then
             lsMens = "Alterando SAU_LOT_EPC"
-            lsSQL = "ALTER TABLE SAU_LOT_EPC" & lsAdiciona & lsAbre
+            lsSQL = "ALTER TABLE SAU_LOT_EPC" & lsInc & lsAP
             lsSQL &= "lcpObservacao5 " & fTpDado(10, 250, False, 4)
             lsSQL &= lsCmdEnd
             lsSQL &= ""
@@ -183,7 +183,7 @@ Retorno8:
 Retorno9:
         If Not fSeJaExisteColuna("SAU_LOT_EPC", "lcpObservacao6") Then
             lsMens = "Alterando SAU_LOT_EPC"
-            lsSQL = "ALTER TABLE SAU_LOT_EPC" & lsAdiciona & lsAbre
+            lsSQL = "ALTER TABLE SAU_LOT_EPC" & lsInc & lsAP
             lsSQL &= "lcpObservacao6 " & fTpDado(10, 250, False, 4)
             lsSQL &= lsCmdEnd
             lsSQL &= ""
@@ -192,7 +192,7 @@ Retorno9:
 Retorno10:
         If Not fSeJaExisteColuna("SAU_LOCAL_MEDICAMENTO", "slmDenominacao") Then
             lsMens = "Alterando SAU_LOCAL_MEDICAMENTO"
-            lsSQL = "ALTER TABLE SAU_LOCAL_MEDICAMENTO" & lsAdiciona & lsAbre
+            lsSQL = "ALTER TABLE SAU_LOCAL_MEDICAMENTO" & lsInc & lsAP
             lsSQL &= "slmDenominacao " & fTpDado(10, 70, False, 4)
             lsSQL &= lsCmdEnd
             lsSQL &= ""
@@ -220,7 +220,7 @@ Retorno11:
 Retorno12:
         If Not fSeJaExisteColuna("EXAME_MEDICO_PESSOA", "expReTesteCompl") Then
             lsMens = "Alterando EXAME_MEDICO_PESSOA"
-            lsSQL = "ALTER TABLE EXAME_MEDICO_PESSOA" & lsAdiciona & lsAbre
+            lsSQL = "ALTER TABLE EXAME_MEDICO_PESSOA" & lsInc & lsAP
             lsSQL &= "expReTesteCompl " & fTpDado(3, 0, False, 4)
             lsSQL &= lsCmdEnd
             lsSQL &= ""
@@ -229,7 +229,7 @@ Retorno12:
 Retorno13:
         If Not fSeJaExisteColuna("EXAME_MEDICO_PESSOA_ADM", "expReTesteCompl") Then
             lsMens = "Alterando EXAME_MEDICO_PESSOA_ADM"
-            lsSQL = "ALTER TABLE EXAME_MEDICO_PESSOA_ADM" & lsAdiciona & lsAbre
+            lsSQL = "ALTER TABLE EXAME_MEDICO_PESSOA_ADM" & lsInc & lsAP
             lsSQL &= "expReTesteCompl " & fTpDado(3, 0, False, 4)
             lsSQL &= lsCmdEnd
             lsSQL &= ""
@@ -238,18 +238,18 @@ Retorno13:
 Retorno14:
         If Not fSeJaExisteColuna("PESSOA_FUNC", "pfuNroContrato") Then
             lsMens = "Alterando PESSOA_FUNC"
-            lsSQL = "ALTER TABLE PESSOA_FUNC" & lsAdiciona & lsAbre
+            lsSQL = "ALTER TABLE PESSOA_FUNC" & lsInc & lsAP
             lsSQL &= "pfuNroContrato " & fTpDado(10, 20, False, 4)
             lsSQL &= lsCmdEnd
             lsSQL &= ""
             loPilha.Push(15) : GoTo Finaliza
         End If
 Retorno15:
-        ' Unlike the other steps, this runs when the column already exists and uses lsModifica instead
-        ' of lsAdiciona, so it executes on every run of the pack.
+        ' Unlike the other steps, this runs when the column already exists and uses lsAlt instead
+        ' of lsInc, so it executes on every run of the pack.
         If fSeJaExisteColuna("PESSOA_PESS", "pesNomeReduzido") Then
             lsMens = "Alterando PESSOA_PESS"
-            lsSQL = "ALTER TABLE PESSOA_PESS" & lsModifica & lsAbre
+            lsSQL = "ALTER TABLE PESSOA_PESS" & lsAlt & lsAP
             lsSQL &= "pesNomeReduzido " & fTpDado(10, 70, False, 2)
             lsSQL &= lsCmdEnd
             loPilha.Push(16) : GoTo Finaliza
@@ -257,7 +257,7 @@ Retorno15:
 Retorno16:
         If Not fSeJaExisteColuna("SAU_CONSULTA", "cslTipoAtendimento") Then
             lsMens = "Alterando SAU_CONSULTA"
-            lsSQL = "ALTER TABLE SAU_CONSULTA" & lsAdiciona & lsAbre
+            lsSQL = "ALTER TABLE SAU_CONSULTA" & lsInc & lsAP
             lsSQL &= "cslTipoAtendimento " & fTpDado(3, 0, False, 4)
             lsSQL &= lsCmdEnd
             lsSQL &= ""
@@ -364,9 +364,9 @@ Finaliza:
         Dim liStep As Short
         Dim liPos, liPI As Short
         Dim lsErro As String = ""
-        Dim lsAdiciona As String = ""
-        Dim lsModifica As String = ""
-        Dim lsAbre As String = ""
+        Dim lsInc As String = ""
+        Dim lsAlt As String = ""
+        Dim lsAP As String = ""
         Dim lsCmdEnd As String = ""
 
         With oProg
@@ -390,13 +390,13 @@ Finaliza:
             End If
         End If
 
-        InicializaVariaveis(lsModifica, lsAdiciona, lsAbre, lsCmdEnd)
+        InicializaVariaveis(lsAlt, lsInc, lsAP, lsCmdEnd)
 
         ' Only ccuHabilitado is checked, but both columns are added in one statement. They must
         ' therefore be missing or present together.
         If Not fSeJaExisteColuna("CENTRO_CUSTO", "ccuHabilitado") Then
             lsMens = "Alterando CENTRO_CUSTO"
-            lsSQL = "ALTER TABLE CENTRO_CUSTO" & lsAdiciona & lsAbre
+            lsSQL = "ALTER TABLE CENTRO_CUSTO" & lsInc & lsAP
             lsSQL &= "ccuCodPatrAfetacao " & fTpDado(10, 17, False, 3)
             lsSQL &= "ccuHabilitado " & fTpDado(3, 0, False, 4)
             lsSQL &= lsCmdEnd
@@ -405,7 +405,7 @@ Finaliza:
 Retorno1:
         If Not fSeJaExisteColuna("PESSOA_FUNC", "pfuCodTime") Then
             lsMens = "Alterando PESSOA_FUNC"
-            lsSQL = "ALTER TABLE PESSOA_FUNC" & lsAdiciona & lsAbre
+            lsSQL = "ALTER TABLE PESSOA_FUNC" & lsInc & lsAP
             lsSQL &= "pfuCodTime " & fTpDado(10, 17, False, 4)
             lsSQL &= lsCmdEnd
             loPilha.Push(2) : GoTo Finaliza
@@ -413,7 +413,7 @@ Retorno1:
 Retorno2:
         If Not fSeJaExisteColuna("PESSOA_FUNC", "pfuTipoCCorrente") Then
             lsMens = "Alterando PESSOA_FUNC"
-            lsSQL = "ALTER TABLE PESSOA_FUNC" & lsAdiciona & lsAbre
+            lsSQL = "ALTER TABLE PESSOA_FUNC" & lsInc & lsAP
             lsSQL &= "pfuTipoCCorrente " & fTpDado(3, 0, False, 4)
             lsSQL &= lsCmdEnd
             loPilha.Push(3) : GoTo Finaliza
@@ -421,7 +421,7 @@ Retorno2:
 Retorno3:
         If Not fSeJaExisteColuna("FICHAFINANC_HEADER", "fihCodTime") Then
             lsMens = "Alterando FICHAFINANC_HEADER"
-            lsSQL = "ALTER TABLE FICHAFINANC_HEADER" & lsAdiciona & lsAbre
+            lsSQL = "ALTER TABLE FICHAFINANC_HEADER" & lsInc & lsAP
             lsSQL &= "fihCodTime " & fTpDado(10, 17, False, 4)
             lsSQL &= lsCmdEnd
             loPilha.Push(4) : GoTo Finaliza
@@ -429,7 +429,7 @@ Retorno3:
 Retorno4:
         If Not fSeJaExisteColuna("FICHAFINANC_DETALHE", "finProcMovIntFin") Then
             lsMens = "Alterando FICHAFINANC_DETALHE"
-            lsSQL = "ALTER TABLE FICHAFINANC_DETALHE" & lsAdiciona & lsAbre
+            lsSQL = "ALTER TABLE FICHAFINANC_DETALHE" & lsInc & lsAP
             lsSQL &= "finProcMovIntFin " & fTpDado(3, 0, False, 4)
             lsSQL &= lsCmdEnd
             loPilha.Push(5) : GoTo Finaliza
@@ -437,7 +437,7 @@ Retorno4:
 Retorno5:
         If Not fSeJaExisteColuna("SIS_USUARIO", "Email") Then
             lsMens = "Alterando SIS_USUARIO"
-            lsSQL = "ALTER TABLE SIS_USUARIO" & lsAdiciona & lsAbre
+            lsSQL = "ALTER TABLE SIS_USUARIO" & lsInc & lsAP
             lsSQL &= "Email " & fTpDado(10, 70, False, 4)
             lsSQL &= lsCmdEnd
             loPilha.Push(6) : GoTo Finaliza

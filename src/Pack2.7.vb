@@ -17,16 +17,16 @@ Partial Module Pack2
         Dim sComando As String
         Dim sDenominacao As String
         Dim sMsgErro As String
-        Dim sFecha As String
+        Dim sFP As String
 
         Dim iElemento As Short
         Dim iPos_Create, iPos_Parent As Short
         Dim sNomeTabela As String
 
         'Constantes controladoras
-        Dim sAdiciona As String
-        Dim sModifica As String
-        Dim sAbre As String
+        Dim sInc As String
+        Dim sAlt As String
+        Dim sAP As String
 
         ' Holds the marker of the step whose statement is running, so SvcPack_Proxima knows where
         ' to resume.
@@ -37,8 +37,8 @@ Partial Module Pack2
         ' Inicializacao de Variaveis
         sComando = "" : sDenominacao = ""
         sNomeTabela = "" : sMsgErro = ""
-        sAdiciona = "" : sModifica = ""
-        sAbre = "" : sFecha = ""
+        sInc = "" : sAlt = ""
+        sAP = "" : sFP = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -72,21 +72,21 @@ Partial Module Pack2
             End If
         End If
 
-        ' The ALTER steps append sModifica, sAdiciona, sAbre and sFecha, so this call
+        ' The ALTER steps append sAlt, sInc, sAP and sFP, so this call
         ' must come before the first step.
-        Call InicializaVariaveis(sModifica, sAdiciona, sAbre, sFecha)
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         '----
         ' Alteracoes da versao 67 I1
         '-------------------------------------
         If fSeJaExisteColuna("REM_CONTROLE_CALCULO", "SelCodLotacao") Then
-            ' Like the other sModifica steps, this runs only when the column exists and repeats
+            ' Like the other sAlt steps, this runs only when the column exists and repeats
             ' on every rerun.
             sDenominacao = "Alterando REM_CONTROLE_CALCULO"
             sComando = "ALTER TABLE REM_CONTROLE_CALCULO"
-            sComando = sComando & sModifica & sAbre
+            sComando = sComando & sAlt & sAP
             sComando = sComando & "SelCodLotacao " & fTpDado(10, 50, False, 2)
-            sComando = sComando & sFecha
+            sComando = sComando & sFP
             stTabelas.Push(1)
             GoTo SvcPack_SQL
         End If
@@ -167,9 +167,9 @@ VolltabelaIniciando_CES_CARGO:
         If fSeJaExisteColuna("CES_CARGO", "IdCotaMenorAprendiz") = False Then
             sDenominacao = "Alterando CES_CARGO"
             sComando = "ALTER TABLE CES_CARGO"
-            sComando = sComando & sAdiciona & sAbre
+            sComando = sComando & sInc & sAP
             sComando = sComando & "IdCotaMenorAprendiz " & fTpDado(3, 0, False, 4)
-            sComando = sComando & sFecha
+            sComando = sComando & sFP
             stTabelas.Push(5)
             GoTo SvcPack_SQL
         End If
@@ -178,9 +178,9 @@ VolltabelaIniciando_CES_CARGO2:
         If fSeJaExisteColuna("CES_CARGO", "IdCargo1") = False Then
             sDenominacao = "Alterando CES_CARGO"
             sComando = "ALTER TABLE CES_CARGO"
-            sComando = sComando & sAdiciona & sAbre
+            sComando = sComando & sInc & sAP
             sComando = sComando & "IdCargo1 " & fTpDado(3, 0, False, 4)
-            sComando = sComando & sFecha
+            sComando = sComando & sFP
             stTabelas.Push(6)
             GoTo SvcPack_SQL
         End If
@@ -189,9 +189,9 @@ VolltabelaIniciando_CES_CARGO3:
         If fSeJaExisteColuna("CES_CARGO", "IdCargo2") = False Then
             sDenominacao = "Alterando CES_CARGO"
             sComando = "ALTER TABLE CES_CARGO"
-            sComando = sComando & sAdiciona & sAbre
+            sComando = sComando & sInc & sAP
             sComando = sComando & "IdCargo2 " & fTpDado(3, 0, False, 4)
-            sComando = sComando & sFecha
+            sComando = sComando & sFP
             stTabelas.Push(7)
             GoTo SvcPack_SQL
         End If
@@ -202,7 +202,7 @@ VolltabelaIniciando_EQUIPAMENTO:
         If fSeJaExisteColuna("EQUIPAMENTO", "eqiLimAereo025") = False Then
             sDenominacao = "Alterando EQUIPAMENTO"
             sComando = "ALTER TABLE EQUIPAMENTO"
-            sComando = sComando & sAdiciona & sAbre
+            sComando = sComando & sInc & sAP
             sComando = sComando & "eqiLimAereo025 " & fTpDado(3, 0, False, 3)
             sComando = sComando & "eqiLimAereo05 " & fTpDado(3, 0, False, 3)
             sComando = sComando & "eqiLimAereo10 " & fTpDado(3, 0, False, 3)
@@ -227,7 +227,7 @@ VolltabelaIniciando_EQUIPAMENTO:
             ' 2, and columns inside a CREATE pass 0. Keep this pattern when adding or reordering
             ' columns.
             sComando = sComando & "eqiLimOsseo160 " & fTpDado(3, 0, False, 4)
-            sComando = sComando & sFecha
+            sComando = sComando & sFP
             stTabelas.Push(8)
             GoTo SvcPack_SQL
         End If
@@ -237,7 +237,7 @@ VolltabelaIniciando_SAU_EXAME_AUDIOMETRICO:
         If fSeJaExisteColuna("SAU_EXAME_AUDIOMETRICO", "seaODLimAereo120") = False Then
             sDenominacao = "Alterando SAU_EXAME_AUDIOMETRICO"
             sComando = "ALTER TABLE SAU_EXAME_AUDIOMETRICO"
-            sComando = sComando & sAdiciona & sAbre
+            sComando = sComando & sInc & sAP
             sComando = sComando & "seaODLimAereo120 " & fTpDado(3, 0, False, 3)
             sComando = sComando & "seaODLimAereo160 " & fTpDado(3, 0, False, 3)
             sComando = sComando & "seaODLimOsseo120 " & fTpDado(3, 0, False, 3)
@@ -326,7 +326,7 @@ VolltabelaIniciando_SAU_EXAME_AUDIOMETRICO:
             sComando = sComando & "seaOELimOsseoA80 " & fTpDado(3, 0, False, 3)
             sComando = sComando & "seaOELimOsseoA120 " & fTpDado(3, 0, False, 3)
             sComando = sComando & "seaOELimOsseoA160 " & fTpDado(3, 0, False, 4)
-            sComando = sComando & sFecha
+            sComando = sComando & sFP
             stTabelas.Push(9)
             GoTo SvcPack_SQL
         End If
@@ -335,9 +335,9 @@ VolltabelaIniciando_TRN_EVENTO:
         If fSeJaExisteColuna("TRN_EVENTO", "eveHorasEvento") = False Then
             sDenominacao = "Alterando TRN_EVENTO"
             sComando = "ALTER TABLE TRN_EVENTO"
-            sComando = sComando & sAdiciona & sAbre
+            sComando = sComando & sInc & sAP
             sComando = sComando & "eveHorasEvento " & fTpDado(7, 0, False, 4)
-            sComando = sComando & sFecha
+            sComando = sComando & sFP
             stTabelas.Push(10)
             GoTo SvcPack_SQL
         End If
@@ -418,11 +418,11 @@ VolltabeaIniciando_TRN_CURSO:
         If fSeJaExisteColuna("TRN_CURSO", "crsFormaTreinamento") = False Then
             sDenominacao = "Alterando TRN_CURSO"
             sComando = "ALTER TABLE TRN_CURSO"
-            sComando = sComando & sAdiciona & sAbre
+            sComando = sComando & sInc & sAP
             sComando = sComando & "crsFormaTreinamento " & fTpDado(10, 10, False, 3)
             sComando = sComando & "crsMetodoTreinamento " & fTpDado(10, 10, False, 3)
             sComando = sComando & "crsTipoTreinamento " & fTpDado(10, 10, False, 4)
-            sComando = sComando & sFecha
+            sComando = sComando & sFP
             stTabelas.Push(15)
             GoTo SvcPack_SQL
         End If
@@ -430,14 +430,14 @@ VolltabeaIniciando_TRN_CURSO:
         '----
 VolltabelaIniciando_TRN_INSTRUTOR:
         ' This step runs when the column already exists rather than when it is missing, and it
-        ' uses sModifica instead of sAdiciona. Its guard stays true after it runs, so it is
+        ' uses sAlt instead of sInc. Its guard stays true after it runs, so it is
         ' executed again on every pass of the update.
         If fSeJaExisteColuna("TRN_INSTRUTOR", "itrEndEMail") Then
             sDenominacao = "Alterando TRN_INSTRUTOR"
             sComando = "ALTER TABLE TRN_INSTRUTOR"
-            sComando = sComando & sModifica & sAbre
+            sComando = sComando & sAlt & sAP
             sComando = sComando & "itrEndEMail " & fTpDado(10, 100, False, 2)
-            sComando = sComando & sFecha
+            sComando = sComando & sFP
             stTabelas.Push(16)
             GoTo SvcPack_SQL
         End If
@@ -447,9 +447,9 @@ VolltabelaIniciando_TRN_INSTRUTOR2:
         If fSeJaExisteColuna("TRN_INSTRUTOR", "itrEndInternet") Then
             sDenominacao = "Alterando TRN_INSTRUTOR"
             sComando = "ALTER TABLE TRN_INSTRUTOR"
-            sComando = sComando & sModifica & sAbre
+            sComando = sComando & sAlt & sAP
             sComando = sComando & "itrEndInternet " & fTpDado(10, 100, False, 2)
-            sComando = sComando & sFecha
+            sComando = sComando & sFP
             stTabelas.Push(17)
             GoTo SvcPack_SQL
         End If
@@ -458,9 +458,9 @@ VolltabelaIniciando_RES_PROC_SELETIVO:
         If fSeJaExisteColuna("RES_PROC_SELETIVO", "pslTotalVagas") = False Then
             sDenominacao = "Alterando RES_PROC_SELETIVO"
             sComando = "ALTER TABLE RES_PROC_SELETIVO"
-            sComando = sComando & sAdiciona & sAbre
+            sComando = sComando & sInc & sAP
             sComando = sComando & "pslTotalVagas " & fTpDado(3, 0, False, 4)
-            sComando = sComando & sFecha
+            sComando = sComando & sFP
             sComando = sComando
             stTabelas.Push(18)
             GoTo SvcPack_SQL
@@ -471,9 +471,9 @@ VolltabelaIniciando_PESSOA_CANDIDATO:
         If fSeJaExisteColuna("PESSOA_CANDIDATO", "pcaNotaConcurso") = False Then
             sDenominacao = "Alterando PESSOA_CANDIDATO"
             sComando = "ALTER TABLE PESSOA_CANDIDATO"
-            sComando = sComando & sAdiciona & sAbre
+            sComando = sComando & sInc & sAP
             sComando = sComando & "pcaNotaConcurso " & fTpDado(7, 0, False, 4)
-            sComando = sComando & sFecha
+            sComando = sComando & sFP
             sComando = sComando
             stTabelas.Push(19)
             GoTo SvcPack_SQL
@@ -486,9 +486,9 @@ VolltabelaIniciando_SAU_PERFIL_PROF_LOTAC:
         If fSeJaExisteColuna("SAU_PERFIL_PROF_LOTAC", "spgDenomLotacao") Then
             sDenominacao = "Alterando SAU_PERFIL_PROF_LOTAC"
             sComando = "ALTER TABLE SAU_PERFIL_PROF_LOTAC"
-            sComando = sComando & sModifica & sAbre
+            sComando = sComando & sAlt & sAP
             sComando = sComando & "spgDenomLotacao " & fTpDado(10, 70, False, 2)
-            sComando = sComando & sFecha
+            sComando = sComando & sFP
             stTabelas.Push(20)
             GoTo SvcPack_SQL
         End If

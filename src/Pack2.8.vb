@@ -10,7 +10,7 @@ Partial Module Pack2
     Dim sSql As String, sFase As String, sTabela As String, sErro As String
     Dim dPercent As Double, iProg As Short, iRetorno As Short
     Dim iPosIni As Short, iPosFim As Short
-    Dim mModifica As String = "", mAdiciona As String = "", mAbre As String = "", mFecha As String = ""
+    Dim mAlt As String = "", mInc As String = "", mAP As String = "", mFP As String = ""
 
     ' Holds return codes so the shared execute block at Label15 can act like a subroutine: push a
     ' code, jump, pop, resume.
@@ -50,26 +50,26 @@ Partial Module Pack2
       End If
     End If
 
-    Call InicializaVariaveis(mModifica, mAdiciona, mAbre, mFecha)
+    Call InicializaVariaveis(mAlt, mInc, mAP, mFP)
 
     If Not fSeJaExisteColuna("TRN_EVENTO", "eveDuracaoEvento") Then
 
       sFase = "Alterando TRN_EVENTO"
-      sSql = "ALTER TABLE TRN_EVENTO" & mAdiciona & mAbre
+      sSql = "ALTER TABLE TRN_EVENTO" & mInc & mAP
       sSql = sSql & "eveDuracaoEvento " & fTpDado(10, 5, False, 4)
-      sSql = sSql & mFecha
+      sSql = sSql & mFP
       tSTC.Push(1)
       GoTo Label15
 
     Else
 
-      ' Runs when the column already exists. It uses mModifica instead of mAdiciona and passes 2 as
+      ' Runs when the column already exists. It uses mAlt instead of mInc and passes 2 as
       ' the last fTpDado argument, so a statement is executed in both branches. Codes 1 and 2 both
       ' resume at Label1.
       sFase = "Alterando TRN_EVENTO"
-      sSql = "ALTER TABLE TRN_EVENTO" & mModifica & mAbre
+      sSql = "ALTER TABLE TRN_EVENTO" & mAlt & mAP
       sSql = sSql & "eveDuracaoEvento " & fTpDado(10, 5, False, 2)
-      sSql = sSql & mFecha
+      sSql = sSql & mFP
       tSTC.Push(2)
       GoTo Label15
 
@@ -170,9 +170,9 @@ Partial Module Pack2
     If Not fSeJaExisteColuna("LOTACAO", "lotVincProjeto") Then
 
       sFase = "Alterando LOTACAO"
-      sSql = "ALTER TABLE LOTACAO" & mAdiciona & mAbre
+      sSql = "ALTER TABLE LOTACAO" & mInc & mAP
       sSql = sSql & "lotVincProjeto " & fTpDado(3, 0, False, 4)
-      sSql = sSql & mFecha
+      sSql = sSql & mFP
       tSTC.Push(7)
       GoTo Label15
 
@@ -241,14 +241,14 @@ Partial Module Pack2
     If Not fSeJaExisteColuna("DEPENDENTE", "depDINumero") Then
 
       sFase = "Alterando DEPENDENTE"
-      sSql = "ALTER TABLE DEPENDENTE" & mAdiciona & mAbre
+      sSql = "ALTER TABLE DEPENDENTE" & mInc & mAP
       ' In every ALTER the last fTpDado argument is 3 for earlier columns and 4 for the final one.
       ' Keep that pattern when adding columns.
       sSql = sSql & "depDINumero " & fTpDado(10, 20, False, 3)
       sSql = sSql & "depDIDtEmissao " & fTpDado(8, 0, False, 3)
       sSql = sSql & "depDIOrgaoEmissor " & fTpDado(10, 10, False, 3)
       sSql = sSql & "depDIEstado " & fTpDado(10, 2, False, 4)
-      sSql = sSql & mFecha
+      sSql = sSql & mFP
       tSTC.Push(10)
       GoTo Label15
 
@@ -376,7 +376,7 @@ Partial Module Pack2
     Dim sSql As String, sFase As String, sTabela As String, sErro As String
     Dim dPercent As Double, iProg As Short, iRetorno As Short
     Dim iPosIni As Short, iPosFim As Short
-    Dim mModifica As String = "", mAdiciona As String = "", mAbre As String = "", mFecha As String = ""
+    Dim mAlt As String = "", mInc As String = "", mAP As String = "", mFP As String = ""
 
     Dim tSTC As New System.Collections.Generic.Stack(Of Integer)
 
@@ -412,16 +412,16 @@ Partial Module Pack2
       End If
     End If
 
-    Call InicializaVariaveis(mModifica, mAdiciona, mAbre, mFecha)
+    Call InicializaVariaveis(mAlt, mInc, mAP, mFP)
 
     ' Every step checks for an existing column or table first, so a rerun skips what is already
     ' there.
     If Not fSeJaExisteColuna("TERMO_RESC_HEADER", "trhPensaoAlimFGTS") Then
 
       sFase = "Alterando TERMO_RESC_HEADER"
-      sSql = "ALTER TABLE TERMO_RESC_HEADER" & mAdiciona & mAbre
+      sSql = "ALTER TABLE TERMO_RESC_HEADER" & mInc & mAP
       sSql = sSql & "trhPensaoAlimFGTS " & fTpDado(7, 0, False, 4)
-      sSql = sSql & mFecha
+      sSql = sSql & mFP
       tSTC.Push(1)
       GoTo Label12
 
@@ -432,9 +432,9 @@ Partial Module Pack2
     If Not fSeJaExisteColuna("SINDICATO", "sinCodigoSindical") Then
 
       sFase = "Alterando SINDICATO"
-      sSql = "ALTER TABLE SINDICATO" & mAdiciona & mAbre
+      sSql = "ALTER TABLE SINDICATO" & mInc & mAP
       sSql = sSql & "sinCodigoSindical " & fTpDado(10, 20, False, 4)
-      sSql = sSql & mFecha
+      sSql = sSql & mFP
       tSTC.Push(2)
       GoTo Label12
 
@@ -445,9 +445,9 @@ Partial Module Pack2
     If Not fSeJaExisteColuna("TIPCONTR", "cadCodTipoContrTRCT") Then
 
       sFase = "Alterando TIPCONTR"
-      sSql = "ALTER TABLE TIPCONTR" & mAdiciona & mAbre
+      sSql = "ALTER TABLE TIPCONTR" & mInc & mAP
       sSql = sSql & "cadCodTipoContrTRCT " & fTpDado(10, 2, False, 4)
-      sSql = sSql & mFecha
+      sSql = sSql & mFP
       tSTC.Push(3)
       GoTo Label12
 
@@ -482,14 +482,14 @@ Partial Module Pack2
     If Not fSeJaExisteColuna("TERMO_RESC_DETALHE", "trdCodRubrica3") Then
 
       sFase = "Alterando TERMO_RESC_DETALHE"
-      sSql = "ALTER TABLE TERMO_RESC_DETALHE" & mAdiciona & mAbre
+      sSql = "ALTER TABLE TERMO_RESC_DETALHE" & mInc & mAP
       sSql = sSql & "trdCodRubrica3 " & fTpDado(3, 0, False, 3)
       sSql = sSql & "trdReferencia3 " & fTpDado(7, 0, False, 3)
       sSql = sSql & "trdValor3 " & fTpDado(7, 0, False, 3)
       sSql = sSql & "trdDenRubrica1 " & fTpDado(10, 70, False, 3)
       sSql = sSql & "trdDenRubrica2 " & fTpDado(10, 70, False, 3)
       sSql = sSql & "trdDenRubrica3 " & fTpDado(10, 70, False, 4)
-      sSql = sSql & mFecha
+      sSql = sSql & mFP
       tSTC.Push(5)
       GoTo Label12
 
@@ -530,10 +530,10 @@ Partial Module Pack2
     If Not fSeJaExisteColuna("PESSOA_FUNC", "pffSiglaPessoa") Then
 
       sFase = "Alterando PESSOA_FUNC"
-      sSql = "ALTER TABLE PESSOA_FUNC" & mAdiciona & mAbre
+      sSql = "ALTER TABLE PESSOA_FUNC" & mInc & mAP
       sSql = sSql & "pffSiglaPessoa " & fTpDado(10, 10, False, 3)
       sSql = sSql & "pffIdTimeSheet " & fTpDado(4, 0, False, 4)
-      sSql = sSql & mFecha
+      sSql = sSql & mFP
       tSTC.Push(7)
       GoTo Label12
 
@@ -544,9 +544,9 @@ Partial Module Pack2
     If Not fSeJaExisteColuna("RGL_GRUPO_HORARIO", "CHTimeSheet") Then
 
       sFase = "Alterando RGL_GRUPO_HORARIO"
-      sSql = "ALTER TABLE RGL_GRUPO_HORARIO" & mAdiciona & mAbre
+      sSql = "ALTER TABLE RGL_GRUPO_HORARIO" & mInc & mAP
       sSql = sSql & "CHTimeSheet " & fTpDado(7, 0, False, 4)
-      sSql = sSql & mFecha
+      sSql = sSql & mFP
       tSTC.Push(8)
       GoTo Label12
 

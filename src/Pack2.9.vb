@@ -20,10 +20,10 @@ Partial Module Pack2
         Dim iPosicaoTable As Short
         Dim iPosicaoAbre As Short
 
-        Dim sModifica As String
-        Dim sAbre As String
-        Dim sAdiciona As String
-        Dim sFecha As String
+        Dim sAlt As String
+        Dim sAP As String
+        Dim sInc As String
+        Dim sFP As String
         Dim sAtualTab As String
 
         ' Any failure, including a rejected SQL statement, lands in Erro. There the user decides
@@ -34,10 +34,10 @@ Partial Module Pack2
         sNomeProcesso = ""
         sAtualTab = ""
         sValInformado = ""
-        sAdiciona = ""
-        sModifica = ""
-        sAbre = ""
-        sFecha = ""
+        sInc = ""
+        sAlt = ""
+        sAP = ""
+        sFP = ""
 
         With oProg
             .CR_iAtivaGlobal = False
@@ -68,21 +68,21 @@ Partial Module Pack2
         End If
 
         ' Fills the fragments that wrap column definitions in the ALTER TABLE steps. A step adds
-        ' its columns between the sAdiciona/sAbre prefix and the sFecha suffix.
-        Call InicializaVariaveis(sModifica, sAdiciona, sAbre, sFecha)
+        ' its columns between the sInc/sAP prefix and the sFP suffix.
+        Call InicializaVariaveis(sAlt, sInc, sAP, sFP)
 
         ' The check on the first new column decides for all four. If only some of them exist, this
         ' step is skipped entirely.
         If Not fSeJaExisteColuna("TRN_CURSO", "crsObservacao1") Then
             sNomeProcesso = "Alterando TRN_CURSO"
-            stm = "ALTER TABLE TRN_CURSO" + sAdiciona + sAbre
+            stm = "ALTER TABLE TRN_CURSO" + sInc + sAP
             stm = stm + "crsObservacao1 " + fTpDado(10, 250, False, 3)
             stm = stm + "crsObservacao2 " + fTpDado(10, 250, False, 3)
             stm = stm + "crsObservacao3 " + fTpDado(10, 250, False, 3)
             ' Only the last column of an ALTER passes 4 as the final fTpDado argument, and the
             ' earlier ones pass 3. Keep that pattern if columns are added or reordered.
             stm = stm + "crsObservacao4 " + fTpDado(10, 250, False, 4)
-            stm = stm + sFecha
+            stm = stm + sFP
             pilhaRetorno.Push(1)
             GoTo Executa
         End If
@@ -223,27 +223,27 @@ Retorno6:
 Retorno7:
         If Not fSeJaExisteColuna("BENEFICIO", "bnfAssistMedica") Then
             sNomeProcesso = "Alterando BENEFICIO"
-            stm = "ALTER TABLE BENEFICIO" + sAdiciona + sAbre
+            stm = "ALTER TABLE BENEFICIO" + sInc + sAP
             stm = stm + "bnfAssistMedica " + fTpDado(3, 0, False, 4)
-            stm = stm + sFecha
+            stm = stm + sFP
             pilhaRetorno.Push(8)
             GoTo Executa
         End If
 Retorno8:
         If Not fSeJaExisteColuna("PRESTADOR_BENEFICIO", "prsRegistroANS") Then
             sNomeProcesso = "Alterando PRESTADOR_BENEFICIO"
-            stm = "ALTER TABLE PRESTADOR_BENEFICIO" + sAdiciona + sAbre
+            stm = "ALTER TABLE PRESTADOR_BENEFICIO" + sInc + sAP
             stm = stm + "prsRegistroANS " + fTpDado(10, 20, False, 4)
-            stm = stm + sFecha
+            stm = stm + sFP
             pilhaRetorno.Push(9)
             GoTo Executa
         End If
 Retorno9:
         If Not fSeJaExisteColuna("TIPO_DEPEND", "tdpTipoDepDIRF") Then
             sNomeProcesso = "Alterando TIPO_DEPEND"
-            stm = "ALTER TABLE TIPO_DEPEND" + sAdiciona + sAbre
+            stm = "ALTER TABLE TIPO_DEPEND" + sInc + sAP
             stm = stm + "tdpTipoDepDIRF " + fTpDado(10, 2, False, 4)
-            stm = stm + sFecha
+            stm = stm + sFP
             pilhaRetorno.Push(10)
             GoTo Executa
         End If
