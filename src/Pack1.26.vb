@@ -48,7 +48,7 @@ Partial Module Pack1
         ' With mClasseBD = 1, the CREATE TABLE statements need gsTSDADOS and gsTSINDEX for their
         ' TABLESPACE clauses. The modal form asks for them, and if they are not given the update
         ' is abandoned before anything runs.
-        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
 
             sDescrOcorrencia = "Solicitação Tablespaces"
             SPTablespace.Show(1)
@@ -80,7 +80,7 @@ Partial Module Pack1
 
             ' USING INDEX TABLESPACE belongs to the primary key constraint, so it goes before the
             ' closing parenthesis, and the table's TABLESPACE goes after it.
-            If mClasseBD = 1 Then
+            If mClasseBD = eOracle Then
                 vSQL = vSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 vSQL = vSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -104,7 +104,7 @@ Pilha1:
             vSQL = vSQL & "CONSTRAINT PK_WPES_META "
             vSQL = vSQL & "PRIMARY KEY(CodPessoa) "
 
-            If mClasseBD = 1 Then
+            If mClasseBD = eOracle Then
                 vSQL = vSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 vSQL = vSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -160,7 +160,7 @@ ExecutaAtualizacao:
 
         ' This runs only after CREATE TABLE statements when mClasseBD = 0. It takes the new
         ' table's name from the statement text and passes it to sSetPermiteStrNula.
-        If mClasseBD = 0 Then
+        If mClasseBD = eAccess Then
             vPos = InStr(vSQL, "CREATE " & mTableComplemento & " TABLE")
             If vPos Then
                 vPos1 = InStr(vSQL, "(")
@@ -227,7 +227,7 @@ ExecutaAtualizacao:
         oProg.CR_SetProgresso("Verificação", dQtAtual * 1)
         VB6Methods.DoEvents6()
 
-        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
 
             sDescrOcorrencia = "Solicitação Tablespaces"
             SPTablespace.Show(1)
@@ -285,7 +285,7 @@ ExecutaAtualizacao:
 
         mHdlADO.Execute(vSQL)
 
-        If mClasseBD = 0 Then
+        If mClasseBD = eAccess Then
             vPos = InStr(vSQL, "CREATE " & mTableComplemento & " TABLE")
             If vPos Then
                 vPos1 = InStr(vSQL, "(")
@@ -347,7 +347,7 @@ ExecutaAtualizacao:
         oProg.CR_SetProgresso("Verificação", dQtAtual * 1)
         VB6Methods.DoEvents6()
 
-        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
 
             sDescrOcorrencia = "Solicitação Tablespaces"
             SPTablespace.Show(1)
@@ -401,7 +401,7 @@ ExecutaAtualizacao:
 
         mHdlADO.Execute(vSQL)
 
-        If mClasseBD = 0 Then
+        If mClasseBD = eAccess Then
             vPos = InStr(vSQL, "CREATE " & mTableComplemento & " TABLE")
             If vPos Then
                 vPos1 = InStr(vSQL, "(")
@@ -462,7 +462,7 @@ ExecutaAtualizacao:
         oProg.CR_SetProgresso("Verificação", dQtAtual * 1)
         VB6Methods.DoEvents6()
 
-        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
 
             sDescrOcorrencia = "Solicitação Tablespaces"
             SPTablespace.Show(1)
@@ -520,7 +520,7 @@ Pilha4:
             vSQL = vSQL & "CONSTRAINT PK_CPJ_VARA "
             vSQL = vSQL & "PRIMARY KEY(CodigoVara) "
 
-            If mClasseBD = 1 Then
+            If mClasseBD = eOracle Then
                 vSQL = vSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 vSQL = vSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -602,7 +602,7 @@ ExecutaAtualizacao:
 
         mHdlADO.Execute(vSQL)
 
-        If mClasseBD = 0 Then
+        If mClasseBD = eAccess Then
             vPos = InStr(vSQL, "CREATE " & mTableComplemento & " TABLE")
             If vPos Then
                 vPos1 = InStr(vSQL, "(")

@@ -100,7 +100,7 @@ Partial Module Pack1
 
             ' Only when mClasseBD = 1 are the index and the table placed in the configured
             ' tablespaces. Otherwise the statement simply closes the column list.
-            If mClasseBD = 1 Then
+            If mClasseBD = eOracle Then
                 lvDDL &= " USING INDEX TABLESPACE " & gsTSINDEX
                 lvDDL &= ") TABLESPACE " & gsTSDADOS
             Else
@@ -135,7 +135,7 @@ lb_1:
             lvDDL &= "Constraint PK_ESO_ESPDEIN "
             lvDDL &= "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia,NroFilial,nrBoletim,cnpjResponsavel)"
 
-            If mClasseBD = 1 Then
+            If mClasseBD = eOracle Then
                 lvDDL &= " USING INDEX TABLESPACE " & gsTSINDEX
                 lvDDL &= ") TABLESPACE " & gsTSDADOS
             Else
@@ -170,7 +170,7 @@ lb_2:
             lvDDL &= "Constraint PK_ESO_ESPDERI "
             lvDDL &= "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia,NroFilial,nrBoletim,tpIngresso, tpPreco)"
 
-            If mClasseBD = 1 Then
+            If mClasseBD = eOracle Then
                 lvDDL &= " USING INDEX TABLESPACE " & gsTSINDEX
                 lvDDL &= ") TABLESPACE " & gsTSDADOS
             Else
@@ -199,7 +199,7 @@ lb_3:
             lvDDL &= "Constraint PK_ESO_ESPDEOR "
             lvDDL &= "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia,NroFilial,nrBoletim,tpReceita)"
 
-            If mClasseBD = 1 Then
+            If mClasseBD = eOracle Then
                 lvDDL &= " USING INDEX TABLESPACE " & gsTSINDEX
                 lvDDL &= ") TABLESPACE " & gsTSDADOS
             Else
@@ -228,7 +228,7 @@ lb_4:
             lvDDL &= "Constraint PK_ESO_ESPDEDE "
             lvDDL &= "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia,NroFilial,nrBoletim,tpDespesa)"
 
-            If mClasseBD = 1 Then
+            If mClasseBD = eOracle Then
                 lvDDL &= " USING INDEX TABLESPACE " & gsTSINDEX
                 lvDDL &= ") TABLESPACE " & gsTSDADOS
             Else
@@ -261,7 +261,7 @@ lb_5:
             lvDDL &= "Constraint PK_ESO_ESPDEDM "
             lvDDL &= "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia,NroFilial,nrBoletim,tpDespesa,cpfTrab)"
 
-            If mClasseBD = 1 Then
+            If mClasseBD = eOracle Then
                 lvDDL &= " USING INDEX TABLESPACE " & gsTSINDEX
                 lvDDL &= ") TABLESPACE " & gsTSDADOS
             Else
@@ -298,7 +298,7 @@ lb_6:
             lvDDL &= "Constraint PK_ESO_CADATV "
             lvDDL &= "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, ChvIdentificacao, dtAltAtivDesemp)"
 
-            If mClasseBD = 1 Then
+            If mClasseBD = eOracle Then
                 lvDDL &= " USING INDEX TABLESPACE " & gsTSINDEX
                 lvDDL &= ") TABLESPACE " & gsTSDADOS
             Else
@@ -334,7 +334,7 @@ lb_7:
             lvDDL &= "Constraint PK_ESO_CADATVNR "
             lvDDL &= "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, ChvIdentificacao, dtAltAtivDesemp, nroSeql)"
 
-            If mClasseBD = 1 Then
+            If mClasseBD = eOracle Then
                 lvDDL &= " USING INDEX TABLESPACE " & gsTSINDEX
                 lvDDL &= ") TABLESPACE " & gsTSDADOS
             Else
@@ -384,7 +384,7 @@ lb_Executa:
 
         ' Only for mClasseBD = 0, the table name is taken from the text between the CREATE prefix
         ' and the first "(" and passed to sSetPermiteStrNula.
-        If mClasseBD = 0 Then
+        If mClasseBD = eAccess Then
             lvPosDot = InStr(lvDDL, "CREATE " + mTableComplemento + " TABLE")
             If lvPosDot Then
                 lvPosCha = InStr(lvDDL, "(")

@@ -39,7 +39,7 @@ Partial Module Pack1
         ' Only mClasseBD = 1 builds tablespace clauses, so both names must be known before any
         ' statement is composed. Show(1, ...) opens the form modally, so gfTSStatus is read after
         ' the user closes it.
-        If (mClasseBD = 1) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
+        If (mClasseBD = eOracle) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
             lProc = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -76,7 +76,7 @@ Partial Module Pack1
             lSQL = lSQL & "Primary Key(sasCodRequisitante, sasCodRequisitado)"
             ' Tablespace clauses are appended only for mClasseBD = 1. Other engines just close the
             ' column list.
-            If mClasseBD = 1 Then
+            If mClasseBD = eOracle Then
                 lSQL = lSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 lSQL = lSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -107,7 +107,7 @@ NaoCria1:
             lSQL = lSQL & "sasCodMotivo " & fTpDado(10, 2, False, 0)
             lSQL = lSQL & "Constraint PK_SALTSAL "
             lSQL = lSQL & "Primary Key(sasCodRequisitante, sasCodRequisitado)"
-            If mClasseBD = 1 Then
+            If mClasseBD = eOracle Then
                 lSQL = lSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 lSQL = lSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -142,7 +142,7 @@ Cria_Tabela:
         mHdlADO.Execute(lSQL)
         ' For mClasseBD = 0, a newly created table also gets sSetPermiteStrNula. ALTER statements
         ' never match the CREATE text and skip this.
-        If mClasseBD = 0 Then
+        If mClasseBD = eAccess Then
             lPosCreate = InStr(lSQL, "CREATE " & mTableComplemento & " TABLE")
             If lPosCreate Then
                 lPosParentese = InStr(lSQL, "(")
@@ -200,7 +200,7 @@ CriaMaisTabelas:
         lCntTabelas = 0
         oProg.CR_SetProgresso("Verificação", siNroTabelas - (siNroTabelas * 0))
         VB6Methods.DoEvents6()
-        If (mClasseBD = 1) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
+        If (mClasseBD = eOracle) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
             lProc = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -228,7 +228,7 @@ CriaMaisTabelas:
             lSQL = lSQL & "Dut " & fTpDado(10, 10, False, 0)
             lSQL = lSQL & "Constraint PK_SAU_TUSS "
             lSQL = lSQL & "Primary Key(Codigo)"
-            If mClasseBD = 1 Then
+            If mClasseBD = eOracle Then
                 lSQL = lSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 lSQL = lSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -288,7 +288,7 @@ Trata_erro:
 Cria_Tabela:
         AtualizaPostgres(lSQL)
         mHdlADO.Execute(lSQL)
-        If mClasseBD = 0 Then
+        If mClasseBD = eAccess Then
             lPosCreate = InStr(lSQL, "CREATE " & mTableComplemento & " TABLE")
             If lPosCreate Then
                 lPosParentese = InStr(lSQL, "(")
@@ -346,7 +346,7 @@ CriaMaisTabelas:
         lCntTabelas = 0
         oProg.CR_SetProgresso("Verificação", siNroTabelas - (siNroTabelas * 0))
         VB6Methods.DoEvents6()
-        If (mClasseBD = 1) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
+        If (mClasseBD = eOracle) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
             lProc = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -386,7 +386,7 @@ Trata_erro:
 Cria_Tabela:
         AtualizaPostgres(lSQL)
         mHdlADO.Execute(lSQL)
-        If mClasseBD = 0 Then
+        If mClasseBD = eAccess Then
             lPosCreate = InStr(lSQL, "CREATE " & mTableComplemento & " TABLE")
             If lPosCreate Then
                 lPosParentese = InStr(lSQL, "(")
@@ -437,7 +437,7 @@ CriaMaisTabelas:
         lCntTabelas = 0
         oProg.CR_SetProgresso("Verificação", siNroTabelas - (siNroTabelas * 0))
         VB6Methods.DoEvents6()
-        If (mClasseBD = 1) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
+        If (mClasseBD = eOracle) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
             lProc = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -472,7 +472,7 @@ Trata_erro:
 Cria_Tabela:
         AtualizaPostgres(lSQL)
         mHdlADO.Execute(lSQL)
-        If mClasseBD = 0 Then
+        If mClasseBD = eAccess Then
             lPosCreate = InStr(lSQL, "CREATE " & mTableComplemento & " TABLE")
             If lPosCreate Then
                 lPosParentese = InStr(lSQL, "(")
@@ -524,7 +524,7 @@ CriaMaisTabelas:
         lCntTabelas = 0
         oProg.CR_SetProgresso("Verificação", siNroTabelas - (siNroTabelas * 0))
         VB6Methods.DoEvents6()
-        If (mClasseBD = 1) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
+        If (mClasseBD = eOracle) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
             lProc = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -559,7 +559,7 @@ Trata_erro:
 Cria_Tabela:
         AtualizaPostgres(lSQL)
         mHdlADO.Execute(lSQL)
-        If mClasseBD = 0 Then
+        If mClasseBD = eAccess Then
             lPosCreate = InStr(lSQL, "CREATE " & mTableComplemento & " TABLE")
             If lPosCreate Then
                 lPosParentese = InStr(lSQL, "(")

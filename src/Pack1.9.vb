@@ -26,7 +26,7 @@ Partial Module Pack1
         VB6Methods.DoEvents6()
 
         'se mclassebd = acces então receberá zeros nas variaveis
-        If (mClasseBD = 1) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
+        If (mClasseBD = eOracle) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
             lProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing) 'REQUISITA OS NOMES DOS TABLESPACES
             If (gfTSStatus = False) Then
@@ -84,7 +84,7 @@ AtualizaBanco:
 
         ' Only CREATE TABLE statements match the search below, so ALTER and DROP steps never call
         ' sSetPermiteStrNula. The table name is cut from the text before the first "(".
-        If (mClasseBD = 0) Then
+        If (mClasseBD = eAccess) Then
             'dropou o notnull da coluna, agora garante o not null
             lTPos0 = InStr(lSql, "CREATE " & mTableComplemento & " TABLE")
             If (lTPos0 <> 0) Then
@@ -142,7 +142,7 @@ AtualizaBanco:
         VB6Methods.DoEvents6()
 
         'se mclassebd = acces então receberá zeros nas variaveis
-        If (mClasseBD = 1) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
+        If (mClasseBD = eOracle) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
             lProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing) 'REQUISITA OS NOMES DOS TABLESPACES
             If (gfTSStatus = False) Then
@@ -166,7 +166,7 @@ AtualizaBanco:
             lSql = lSql & "Primary Key(CodEmpresa,CodCursoGrupo)"
             ' TABLESPACE clauses are added only for mClasseBD = 1. Every other class gets a plain
             ' closing parenthesis.
-            If (mClasseBD = 1) Then
+            If (mClasseBD = eOracle) Then
                 lSql = lSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 lSql = lSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -185,7 +185,7 @@ CriaGrupoVinc:
             lSql = lSql & "CodCursoGrupo " & fTpDado(10, 8, False, 0)
             lSql = lSql & "Constraint PK_CURSOGRPVINC "
             lSql = lSql & "Primary Key(CodEmpresa,CodCurso)"
-            If (mClasseBD = 1) Then
+            If (mClasseBD = eOracle) Then
                 lSql = lSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 lSql = lSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -217,7 +217,7 @@ AtualizaBanco:
         AtualizaPostgres(lSql)
         mHdlADO.Execute(lSql)
 
-        If (mClasseBD = 0) Then
+        If (mClasseBD = eAccess) Then
             'dropou o notnull da coluna, agora garante o not null
             lTPos0 = InStr(lSql, "CREATE " & mTableComplemento & " TABLE")
             If (lTPos0 <> 0) Then
@@ -270,7 +270,7 @@ AtualizaBanco:
         VB6Methods.DoEvents6()
 
         'se mclassebd = acces então receberá zeros nas variaveis
-        If (mClasseBD = 1) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
+        If (mClasseBD = eOracle) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
             lProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing) 'REQUISITA OS NOMES DOS TABLESPACES
             If (gfTSStatus = False) Then
@@ -315,7 +315,7 @@ AtualizaBanco:
         AtualizaPostgres(lSql)
         mHdlADO.Execute(lSql)
 
-        If (mClasseBD = 0) Then
+        If (mClasseBD = eAccess) Then
             'dropou o notnull da coluna, agora garante o not null
             lTPos0 = InStr(lSql, "CREATE " & mTableComplemento & " TABLE")
             If (lTPos0 <> 0) Then
@@ -364,7 +364,7 @@ AtualizaBanco:
         VB6Methods.DoEvents6()
 
         'se mclassebd = acces então receberá zeros nas variaveis
-        If (mClasseBD = 1) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
+        If (mClasseBD = eOracle) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
             lProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing) 'REQUISITA OS NOMES DOS TABLESPACES
             If (gfTSStatus = False) Then
@@ -414,7 +414,7 @@ AtualizaBanco:
         AtualizaPostgres(lSql)
         mHdlADO.Execute(lSql)
 
-        If (mClasseBD = 0) Then
+        If (mClasseBD = eAccess) Then
             'dropou o notnull da coluna, agora garante o not null
             lTPos0 = InStr(lSql, "CREATE " & mTableComplemento & " TABLE")
             If (lTPos0 <> 0) Then
@@ -466,7 +466,7 @@ AtualizaBanco:
         VB6Methods.DoEvents6()
 
         'se mclassebd = acces então receberá zeros nas variaveis
-        If (mClasseBD = 1) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
+        If (mClasseBD = eOracle) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
             lProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing) 'REQUISITA OS NOMES DOS TABLESPACES
             If (gfTSStatus = False) Then
@@ -497,7 +497,7 @@ BuscaProximaSubstituicao:
             lSql = lSql & "CodPessoaDemitido " & fTpDado(4, 0, False, 0)
             lSql = lSql & "Constraint PK_HIST_SUBSTITUICAO "
             lSql = lSql & "Primary Key(CodPessoa)"
-            If (mClasseBD = 1) Then
+            If (mClasseBD = eOracle) Then
                 lSql = lSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 lSql = lSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -529,7 +529,7 @@ CriaSubstituicaoRel:
             lSql = lSql & "Agrupamento " & fTpDado(10, 255, False, 0)
             lSql = lSql & "Constraint PK_HIST_SUBSTITUICAO_REL "
             lSql = lSql & "Primary Key(CodEmpresa, NroEstacao, Usuario, CodPessoaPai, CodPessoaFilho)"
-            If (mClasseBD = 1) Then
+            If (mClasseBD = eOracle) Then
                 lSql = lSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 lSql = lSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -562,7 +562,7 @@ AtualizaBanco:
         AtualizaPostgres(lSql)
         mHdlADO.Execute(lSql)
 
-        If (mClasseBD = 0) Then
+        If (mClasseBD = eAccess) Then
             'dropou o notnull da coluna, agora garante o not null
             lTPos0 = InStr(lSql, "CREATE " & mTableComplemento & " TABLE")
             If (lTPos0 <> 0) Then

@@ -47,7 +47,7 @@ Partial Module Pack2
 
         ' Only mClasseBD = 1 adds TABLESPACE clauses, so both names must be set before any
         ' statement is built.
-        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             vProcesso = "Solicitação Tablespaces"
             ' Shown modally (1), so gfTSStatus is read only after the dialog closes.
             SPTablespace.Show(1, Nothing)
@@ -103,7 +103,7 @@ LabResume1:
             sSql = sSql & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, NroFilial)"
             ' With mClasseBD = 1 the primary key index goes to gsTSINDEX and the table to
             ' gsTSDADOS. Both branches append the closing parenthesis.
-            If mClasseBD = 1 Then
+            If mClasseBD = eOracle Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -115,7 +115,7 @@ LabResume1:
 LabResume2:
             vProcesso = "Criando Indice ID de ESO_S1295_SOL_TOT_PAG"
             sSql = "CREATE INDEX IDX_S1295 ON ESO_S1295_SOL_TOT_PAG(IdEvento)"
-            If mClasseBD = 1 Then
+            If mClasseBD = eOracle Then
                 sSql = sSql & " TABLESPACE " & gsTSINDEX
             End If
             PilhaRetorno.Push(3) : GoTo ExecutaSql
@@ -130,7 +130,7 @@ LabResume3:
             sSql = sSql & "Operacao " & fTpDado(10, 1, False, 0)
             sSql = sSql & "Constraint PK_ESO_TEMP "
             sSql = sSql & "Primary Key(NroEstacao, CodEmpresa, idEvento)"
-            If mClasseBD = 1 Then
+            If mClasseBD = eOracle Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -273,7 +273,7 @@ LabResume11:
             sSql = sSql & "ChaveAlteracao " & fTpDado(10, 250, False, 0)
             sSql = sSql & "Constraint PK_ESO_AFATEMP "
             sSql = sSql & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, ChvIdentificacao, DtOcorrencia, CodMotivo, TpOcrAfast)"
-            If mClasseBD = 1 Then
+            If mClasseBD = eOracle Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -284,7 +284,7 @@ LabResume12:
             vProcesso = "Criando Indice ID de ESO_AFAST_TEMPORARIO"
             ' As with IDX_S1295, this index is created only together with the table.
             sSql = "CREATE INDEX IDX_S2230 ON ESO_AFAST_TEMPORARIO(IdEvento)"
-            If mClasseBD = 1 Then
+            If mClasseBD = eOracle Then
                 sSql = sSql & " TABLESPACE " & gsTSINDEX
             End If
             PilhaRetorno.Push(13) : GoTo ExecutaSql
@@ -389,7 +389,7 @@ LabResume17:
             sSql = sSql & "ESTipoIntervalo10 " & fTpDado(4, 0, False, 0)
             sSql = sSql & "Constraint PK_HOR_VAR "
             sSql = sSql & "Primary Key(CodEmpresa, CodHorario, DiaSemana)"
-            If mClasseBD = 1 Then
+            If mClasseBD = eOracle Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -446,7 +446,7 @@ ExecutaSql:
         ' The name is cut out of sSql by position, so the statement must start with the CREATE ...
         ' TABLE prefix and the first "(" must come right after the name. ALTER and CREATE INDEX
         ' statements do not match the InStr and are skipped.
-        If mClasseBD = 0 Then
+        If mClasseBD = eAccess Then
             iRet = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If iRet <> 0 Then
                 vPos = InStr(sSql, "(")

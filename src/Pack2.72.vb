@@ -41,7 +41,7 @@ Partial Module Pack2
         DoEvents6()
 
         '@A01
-        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             ' This only applies when mClasseBD = 1 and either tablespace name is blank. The modal
             ' dialog must set gfTSStatus. If it does not, nothing is altered and the neighbouring
             ' steps are not run.
@@ -326,7 +326,7 @@ Pos_Proxima_Alteracao787:   '@A01
         mHdlADO.Execute(Sql)
         ' When mClasseBD = 0 and the statement contains a CREATE ... TABLE clause, the table name
         ' is cut from the text and passed to sSetPermiteStrNula.
-        If mClasseBD = 0 Then
+        If mClasseBD = eAccess Then
             nPos = InStr(Sql, "CREATE " & mTableComplemento & " TABLE")
             If nPos Then
                 nPosicao2 = InStr(Sql, "(")

@@ -36,7 +36,7 @@ Partial Module Pack2
     oProg.CR_SetProgresso("Verificação", dPercent * 1)
     VBLibrary.VB6Methods.DoEvents6()
 
-    If mClasseBD = 1 Then
+    If mClasseBD = eOracle Then
       ' Asks for tablespaces only when one of the two names is blank. If the dialog does not set
       ' gfTSStatus, the function returns this message before any statement runs.
       If gsTSDADOS = "" Or gsTSINDEX = "" Then
@@ -103,7 +103,7 @@ Partial Module Pack2
 
       ' The tablespace clauses are added only when mClasseBD = 1. gsTSDADOS and gsTSINDEX were
       ' asked for at the start.
-      If mClasseBD = 1 Then
+      If mClasseBD = eOracle Then
         sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
         sSql = sSql & ") TABLESPACE " & gsTSDADOS
       Else
@@ -147,7 +147,7 @@ Partial Module Pack2
     sSql = sSql & " CONSTRAINT PK_LOTACAO_MDO"
     sSql = sSql & " PRIMARY KEY (lmoCodEmpresa,lmoCodLotacao,lmoCodMaoObra)"
 
-    If mClasseBD = 1 Then
+    If mClasseBD = eOracle Then
       sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
       sSql = sSql & ") TABLESPACE " & gsTSDADOS
     Else
@@ -190,7 +190,7 @@ Partial Module Pack2
       sSql = sSql & " CONSTRAINT PK_LOTACAO_TIME"
       sSql = sSql & " PRIMARY KEY (ltmCodEmpresa,ltmCodLotacao,ltmCodTime)"
 
-      If mClasseBD = 1 Then
+      If mClasseBD = eOracle Then
         sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
         sSql = sSql & ") TABLESPACE " & gsTSDADOS
       Else
@@ -224,7 +224,7 @@ Partial Module Pack2
       sSql = sSql & "Constraint PK_CESLOTLOC "
       sSql = sSql & "Primary Key(cllCodEmpresa,cllNroFilial,cllCodLotacao,cllCodCargo)"
 
-      If mClasseBD = 1 Then
+      If mClasseBD = eOracle Then
         sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
         sSql = sSql & ") TABLESPACE " & gsTSDADOS
       Else
@@ -309,7 +309,7 @@ Partial Module Pack2
 
     ' Only when mClasseBD = 0, and only for CREATE TABLE statements, the new table name is passed
     ' to sSetPermiteStrNula.
-    If mClasseBD = 0 Then
+    If mClasseBD = eAccess Then
       iPosIni = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
       If iPosIni Then
         iPosFim = InStr(sSql, "(")
@@ -400,7 +400,7 @@ Partial Module Pack2
     oProg.CR_SetProgresso("Verificação", dPercent * 1)
     VBLibrary.VB6Methods.DoEvents6()
 
-    If mClasseBD = 1 Then
+    If mClasseBD = eOracle Then
       If gsTSDADOS = "" Or gsTSINDEX = "" Then
         sFase = "Solicitação Tablespaces"
         SPTablespace.Show(1, Nothing)
@@ -465,7 +465,7 @@ Partial Module Pack2
       sSql = sSql & "Constraint PK_TPCTTRCT "
       sSql = sSql & "Primary Key(cadCodDetAssunto)"
 
-      If mClasseBD = 1 Then
+      If mClasseBD = eOracle Then
         sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
         sSql = sSql & ") TABLESPACE " & gsTSDADOS
       Else
@@ -513,7 +513,7 @@ Partial Module Pack2
       sSql = sSql & "Constraint PK_LCTOCTBLCOPL "
       sSql = sSql & "Primary Key(lctCodEmpresa, lctDataCompet,lctCodPlanoContas,lctCodContaEstrutMestra,lctCodContaEstrutDetalhe,lctCentroCustoDebito,lctCentroCustoCredito)"
 
-      If mClasseBD = 1 Then
+      If mClasseBD = eOracle Then
         sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
         sSql = sSql & ") TABLESPACE " & gsTSDADOS
       Else
@@ -600,7 +600,7 @@ Partial Module Pack2
     Call AtualizaPostgres(sSql)
     mHdlADO.Execute(sSql)
 
-    If mClasseBD = 0 Then
+    If mClasseBD = eAccess Then
       iPosIni = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
       If iPosIni Then
         iPosFim = InStr(sSql, "(")
