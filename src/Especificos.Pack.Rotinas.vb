@@ -61,7 +61,7 @@ Partial Module Pack1
         ' Lets the progress form repaint before the dialog and the first query.
         VB6Methods.DoEvents6()
 
-        ' The prompt appears only for mClasseBD = 1, and only while either tablespace name is
+        ' The prompt appears only for mClasseBD = eOracle, and only while either tablespace name is
         ' still blank; names already set are reused without asking.
         If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             wProcesso = "Solicitação Tablespaces"
@@ -136,7 +136,7 @@ AtualizaBanco:
             '   Verificação da existencia das tabelas
             i1 = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             ' Only CREATE ... TABLE statements get the permission adjustment, and only for
-            ' mClasseBD = 0. ALTER, DELETE and INSERT statements skip it.
+            ' mClasseBD = eAccess. ALTER, DELETE and INSERT statements skip it.
             If i1 <> 0 Then
                 ' The table name ends at the first "(", which in a CREATE statement opens the
                 ' column list.

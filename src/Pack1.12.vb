@@ -46,7 +46,7 @@ Partial Module Pack1
         oProg.CR_SetProgresso("Verificação", lPercent * 1)
         DoEvents6()
 
-        ' On Oracle (mClasseBD = 1) both the data and index tablespaces are needed. If the dialog
+        ' On Oracle (mClasseBD = eOracle) both the data and index tablespaces are needed. If the dialog
         ' ends without them, nothing is executed.
         If mClasseBD = eOracle And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
             lProcesso = "Solicitação Tablespaces"
@@ -168,7 +168,7 @@ Prox_Comando:
 
         Call mHdlADO.Execute(lSql)
 
-        ' Only for mClasseBD = 0, and only for CREATE statements. DROP and INSERT text does not
+        ' Only for mClasseBD = eAccess, and only for CREATE statements. DROP and INSERT text does not
         ' match the search, so it skips this block.
         If mClasseBD = eAccess Then
             lIniTable = InStr(lSql, "CREATE " & mTableComplemento & " TABLE")

@@ -39,7 +39,7 @@ Partial Module Pack1
         iPosProc = 0
         oProg.CR_SetProgresso("Verificação", f * 1)
         VB6Methods.DoEvents6()
-        ' With mClasseBD = 1 every CREATE gets TABLESPACE clauses, so both names must be set
+        ' With mClasseBD = eOracle every CREATE gets TABLESPACE clauses, so both names must be set
         ' first. If the dialog leaves gfTSStatus False, nothing has been changed when the
         ' procedure returns.
         If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then

@@ -101,7 +101,7 @@ On Error GoTo TrataErro
 
         vSQL = vSQL & "Constraint PK_IMG_PONTO "
         vSQL = vSQL & "Primary Key(CodPessoa,Competencia,Indice)"
-        ' With mClasseBD = 1 the primary key index and the table go to the Oracle tablespaces.
+        ' With mClasseBD = eOracle the primary key index and the table go to the Oracle tablespaces.
         ' Otherwise the statement just closes the column list.
         If mClasseBD = eOracle Then
             vSQL = vSQL & " USING INDEX TABLESPACE " & gsTSINDEX
@@ -136,7 +136,7 @@ Msg:
     Call AtualizaPostgres(vSQL)
 
     mHdlADO.Execute(vSQL)
-    ' This runs only for mClasseBD = 0 and only for CREATE TABLE statements; ALTER statements find
+    ' This runs only for mClasseBD = eAccess and only for CREATE TABLE statements; ALTER statements find
     ' no match and skip it. The table name is cut from vSQL from the end of the prefix up to the first
     ' opening parenthesis, so the CREATE prefix must keep its current form.
     If mClasseBD = eAccess Then

@@ -44,7 +44,7 @@ Partial Module Pack1
 
         'Solicitação Tablespaces
         If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
-            ' Only mClasseBD = 1 appends TABLESPACE clauses, so only there must both names be
+            ' Only mClasseBD = eOracle appends TABLESPACE clauses, so only there must both names be
             ' known before any statement is built.
             sProcesso = "Solicitação Tablespaces"
             ' The form is shown modally (1), so execution waits here until it closes and
@@ -104,7 +104,7 @@ TrataSql:
         Call AtualizaPostgres(sSql)
         mHdlADO.Execute(sSql)
 
-        ' This runs only for mClasseBD = 0 and only for CREATE TABLE statements. The table name is
+        ' This runs only for mClasseBD = eAccess and only for CREATE TABLE statements. The table name is
         ' cut from after the prefix up to the first "(" and passed to sSetPermiteStrNula. It relies
         ' on each CREATE statement starting with this text and having "(" right after the table
         ' name.
@@ -199,7 +199,7 @@ TrataSql:
             sSql = sSql & "Constraint PK_EML_AVISO "
             sSql = sSql & "Primary Key(emlCodPessoa, emlCodAviso)"
 
-            ' On mClasseBD = 1, the index tablespace belongs to the primary key constraint, so it
+            ' On mClasseBD = eOracle, the index tablespace belongs to the primary key constraint, so it
             ' goes before the closing parenthesis. The data tablespace follows that parenthesis.
             If mClasseBD = eOracle Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX

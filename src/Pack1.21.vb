@@ -366,7 +366,7 @@ AtualizaPostgres_:
         ' AtualizaPostgres gets the command before it runs on mHdlADO. An error from either one
         ' goes to the handler with lExec still set.
         mHdlADO.Execute(lExec)
-        ' This runs only on Access (mClasseBD = 0) and only for CREATE commands; drops skip
+        ' This runs only on Access (mClasseBD = eAccess) and only for CREATE commands; drops skip
         ' it. The table name is taken from the command text, starting after the CREATE prefix and
         ' ending before the first "(", trimmed, then passed to sSetPermiteStrNula.
         If mClasseBD = eAccess Then

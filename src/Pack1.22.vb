@@ -53,7 +53,7 @@ Partial Module Pack1
         ' Lets the progress window repaint before the blocking database calls.
         DoEvents6()
 
-        ' Oracle (mClasseBD = 1) needs both the data and the index tablespaces for the CREATE
+        ' Oracle (mClasseBD = eOracle) needs both the data and the index tablespaces for the CREATE
         ' below. The modal form asks for them only when either one is still empty.
         If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sProcesso = "Solicitação Tablespaces"

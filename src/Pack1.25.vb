@@ -41,7 +41,7 @@ Partial Module Pack1
         ' reports 2, and the second reports 4.
         oProg.CR_SetProgresso("Verificação", CShort(iTotReg * 1))
         VBLibrary.VB6Methods.DoEvents6()
-        ' mClasseBD = 1 needs both a data and an index tablespace name for the CREATE statements.
+        ' mClasseBD = eOracle needs both a data and an index tablespace name for the CREATE statements.
         ' If gfTSStatus is still False after the modal dialog, the update stops before any table
         ' is touched.
         If (mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "")) Then
@@ -56,7 +56,7 @@ Partial Module Pack1
         ' them.
         InicializaVariaveis(sAlt, sInc, sAP, sFP)
         sProgName = "Alterando HABILID"
-        ' mClasseBD = 0 alters HABILID in place without a copy, and return point 1 leads straight
+        ' mClasseBD = eAccess alters HABILID in place without a copy, and return point 1 leads straight
         ' to the end.
         If mClasseBD = eAccess Then
             sSql = "ALTER TABLE HABILID" & sAlt & sAP
@@ -71,7 +71,7 @@ Partial Module Pack1
         pilha.Push(2)
         GoTo RecriandoTabela1
 Alterando0:
-        ' For mClasseBD = 1 the table still exists but was emptied by the copy, so it is altered.
+        ' For mClasseBD = eOracle the table still exists but was emptied by the copy, so it is altered.
         ' Other engines dropped it and create it again with the full column list.
         If mClasseBD = eOracle Then
             sSql = "ALTER TABLE HABILID" & sAlt & sAP
@@ -126,7 +126,7 @@ TrataErro:
 PulaPasso0:
         AtualizaPostgres(sSql)
         mHdlADO.Execute(sSql)
-        ' Applies only for mClasseBD = 0 and only to a CREATE statement. The text passed to
+        ' Applies only for mClasseBD = eAccess and only to a CREATE statement. The text passed to
         ' sSetPermiteStrNula starts after the CREATE prefix and is bounded by the first "(".
         If mClasseBD = eAccess Then
             iPos1 = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
@@ -152,7 +152,7 @@ RecriandoTabela2:
 ' Saves the rows into T_ plus sTableNew. If that table is left over from an earlier run, this
 ' statement fails and the error prompt appears.
 RecriandoTabela1:
-        ' mClasseBD = 1 keeps the original table and only empties it, while other engines drop it.
+        ' mClasseBD = eOracle keeps the original table and only empties it, while other engines drop it.
         If mClasseBD = eOracle Then
             sSql = "CREATE " & mTableComplemento & " TABLE T_" & sTableNew & " AS SELECT * FROM " & sTableNew
             mHdlADO.Execute(sSql)
@@ -180,7 +180,7 @@ Retorno:
     End Function
 
     ''' <summary>
-    ''' Update 677 rebuilds DEPENDENTE with the full column list. For mClasseBD = 0 nothing changes
+    ''' Update 677 rebuilds DEPENDENTE with the full column list. For mClasseBD = eAccess nothing changes
     ''' and "" is returned. Here RecriandoTabela2 saves and RecriandoTabela1 restores, the reverse
     ''' of fSvcPack556.
     ''' </summary>

@@ -45,7 +45,7 @@ Partial Module Pack1
         oProg.CR_SetProgresso("Verificação", dQtAtual * 1)
         VB6Methods.DoEvents6()
 
-        ' With mClasseBD = 1, the CREATE TABLE statements need gsTSDADOS and gsTSINDEX for their
+        ' With mClasseBD = eOracle, the CREATE TABLE statements need gsTSDADOS and gsTSINDEX for their
         ' TABLESPACE clauses. The modal form asks for them, and if they are not given the update
         ' is abandoned before anything runs.
         If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
@@ -158,7 +158,7 @@ ExecutaAtualizacao:
 
         mHdlADO.Execute(vSQL)
 
-        ' This runs only after CREATE TABLE statements when mClasseBD = 0. It takes the new
+        ' This runs only after CREATE TABLE statements when mClasseBD = eAccess. It takes the new
         ' table's name from the statement text and passes it to sSetPermiteStrNula.
         If mClasseBD = eAccess Then
             vPos = InStr(vSQL, "CREATE " & mTableComplemento & " TABLE")

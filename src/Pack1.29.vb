@@ -300,7 +300,7 @@ Continua_Pack:
         Call AtualizaPostgres(sSql)
         mHdlADO.Execute(sSql)
 
-        ' Only for mClasseBD = 0 is the new table's name cut out of sSql and passed to
+        ' Only for mClasseBD = eAccess is the new table's name cut out of sSql and passed to
         ' sSetPermiteStrNula. The cut starts right after "CREATE ", mTableComplemento and " TABLE"
         ' and runs up to the first "(", so it follows the length of the text before the table
         ' name, including mTableComplemento.

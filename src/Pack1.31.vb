@@ -43,7 +43,7 @@ Partial Module Pack1
 		oProg.CR_SetProgresso("Verificação", (mPercentual * 1))
 		DoEvents6()
 		
-		' Only mClasseBD = 1 adds tablespace clauses to CREATE, and it needs both names. The modal
+		' Only mClasseBD = eOracle adds tablespace clauses to CREATE, and it needs both names. The modal
 		' form asks for them, and the run stops before any DDL if they are not supplied.
 		If (mClasseBD = eOracle) And (gsTSDADOS = "" Or gsTSINDEX = "") Then
 			wProcesso = "Solicitação Tablespaces"
@@ -191,7 +191,7 @@ proximo_passo:
 		AtualizaPostgres(wSQL)
 		mHdlADO.Execute(wSQL)
 		
-		' For mClasseBD = 0, a CREATE statement also passes the new table's name to
+		' For mClasseBD = eAccess, a CREATE statement also passes the new table's name to
 		' sSetPermiteStrNula. ALTER statements skip this.
 		If mClasseBD = eAccess Then
 			

@@ -606,7 +606,7 @@ TrataErro:
         fSvcPack578 = sMsgInfo
         Resume Fim_Funcao
 
-' Every step runs its statement here. For mClasseBD = 0, a newly created table's name goes to
+' Every step runs its statement here. For mClasseBD = eAccess, a newly created table's name goes to
 ' sSetPermiteStrNula. ALTER statements skip that part because they do not contain the CREATE
 ' prefix.
 proximo_comando:

@@ -107,7 +107,7 @@ ExecutaComando:
     mHdlADO.Execute(sComando)
     
     If mClasseBD = eAccess Then
-        ' Only CREATE statements on mClasseBD = 0 pass a table name to sSetPermiteStrNula. ALTER,
+        ' Only CREATE statements on mClasseBD = eAccess pass a table name to sSetPermiteStrNula. ALTER,
         ' DROP and INSERT skip this.
         iPos1 = InStr(sComando, "CREATE " & mTableComplemento & " TABLE")
         If iPos1 <> 0 Then
@@ -315,7 +315,7 @@ If Not fSeJaExisteTabela("AVD_CONCEITO_AVALIACAO") Then
     sComando = sComando & "Descricao " & fTpDado(10, 50, False, 0)
     sComando = sComando & "Constraint PK_AVD_CONCEITO "
     sComando = sComando & "Primary Key(CodConceito)"
-    ' Tablespace clauses are added only for mClasseBD = 1, using the values checked at the start.
+    ' Tablespace clauses are added only for mClasseBD = eOracle, using the values checked at the start.
     If mClasseBD = eOracle Then
         sComando = sComando & " USING INDEX TABLESPACE " & gsTSINDEX
         sComando = sComando & ") TABLESPACE " & gsTSDADOS
@@ -632,7 +632,7 @@ If Not fSeJaExisteTabela("SAU_POS_ACIDENTE_TRABALHO") Then
     sComando = sComando & "TextoSequencia " & fTpDado(10, 250, False, 0)
     sComando = sComando & "Constraint PK_SAU_POS_ACID "
     sComando = sComando & "Primary Key(CodPessoa, DataInicioAfast, TipoAfastamento, TipoTexto, NumeroSequencia)"
-    ' As in fSvcPack580, the tablespace clauses close the column list only for mClasseBD = 1.
+    ' As in fSvcPack580, the tablespace clauses close the column list only for mClasseBD = eOracle.
     ' Otherwise a plain ")" ends it.
     If mClasseBD = eOracle Then
         sComando = sComando & " USING INDEX TABLESPACE " & gsTSINDEX

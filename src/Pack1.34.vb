@@ -52,7 +52,7 @@ Partial Module Pack1
 
         'Habilita as variáveis do box de tablespace
         If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
-            ' This runs only for mClasseBD = 1 and only while either tablespace name is still
+            ' This runs only for mClasseBD = eOracle and only while either tablespace name is still
             ' empty. The names are globals, so once set they are reused by later packs without
             ' asking again. stbProcesso is set first so that an error raised by the dialog is
             ' reported under this name.
@@ -455,7 +455,7 @@ Fim1:
 
         'Atualiza Quantidade deste programa
         If mClasseBD = eAccess Then
-            ' Runs only for mClasseBD = 0. Every statement reaching Fim1 starts with this same
+            ' Runs only for mClasseBD = eAccess. Every statement reaching Fim1 starts with this same
             ' CREATE prefix, so x is 1 and y - x equals y - 1. x and y are Short, which holds
             ' the positions found in statements of this size.
             x = InStr(Sql, "CREATE " & mTableComplemento & " TABLE")

@@ -57,7 +57,7 @@ Partial Module Pack1
         ' DoEvents lets the progress window repaint before the blocking statements run.
         VB6Methods.DoEvents6()
 
-        ' Tablespace names are needed only when mClasseBD = 1, because only then do the CREATE
+        ' Tablespace names are needed only when mClasseBD = eOracle, because only then do the CREATE
         ' statements add tablespace clauses. If either name is empty the form is shown, and if
         ' gfTSStatus stays False the function returns before any step runs.
         If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
@@ -157,7 +157,7 @@ CriandoTabela:
         If mClasseBD = eAccess Then
             'Puxa nome tabela
             iPos = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
-            ' Only CREATE statements match here, and only when mClasseBD = 0. The ALTER in
+            ' Only CREATE statements match here, and only when mClasseBD = eAccess. The ALTER in
             ' fSvcPack591 never contains "CREATE", so for it iPos is 0 and this block does
             ' nothing.
             If iPos <> 0 Then

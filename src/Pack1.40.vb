@@ -123,7 +123,7 @@ Partial Module Pack1
 			nSQL = nSQL & "ChaveAlteracao " & CRRotinas.fTpDado(10, 100, False)
 			nSQL = nSQL & "Constraint PK_ESO_S1000 "
 			nSQL = nSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial)"
-			' With mClasseBD = 1 the Oracle tablespace clauses are added. USING INDEX belongs to
+			' With mClasseBD = eOracle the Oracle tablespace clauses are added. USING INDEX belongs to
 			' the key constraint and must come before the closing parenthesis. The data TABLESPACE
 			' clause follows that parenthesis.
 			If CRRotinas.mClasseBD = eOracle Then
@@ -1413,7 +1413,7 @@ executaSQL:
 		' existence checks skip them on the next run.
 		CRRotinas.mHdlADO.Execute(nSQL)
 
-		' This applies only when mClasseBD = 0, and the InStr test limits it to CREATE statements,
+		' This applies only when mClasseBD = eAccess, and the InStr test limits it to CREATE statements,
 		' so the DROP and ALTER statements never reach sSetPermiteStrNula.
 		If CRRotinas.mClasseBD = eAccess Then
 			' The search text has to be built exactly as the CREATE lines build it, including

@@ -127,7 +127,7 @@ MLinha1:
             ' where key names must be unique in the schema.
             sSQL = sSQL & "Constraint PK_ESO_S1000 "
             sSQL = sSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, Operacao)"
-            ' With mClasseBD = 1, the USING INDEX clause belongs to the key constraint, so it
+            ' With mClasseBD = eOracle, the USING INDEX clause belongs to the key constraint, so it
             ' comes before the parenthesis that closes the column list. TABLESPACE follows that
             ' parenthesis and applies to the table. Any other value gets only the closing
             ' parenthesis.

@@ -93,12 +93,12 @@ Partial Module Pack1
             lvDDL &= "vlrRetidoParcelamento " & fTpDado(7, 0, False)
 
             ' The constraint is the last item inside the column list. The closing parenthesis is
-            ' added below because, for mClasseBD = 1, the index tablespace clause has to come
+            ' added below because, for mClasseBD = eOracle, the index tablespace clause has to come
             ' before it.
             lvDDL &= "Constraint PK_ESO_ESPDE "
             lvDDL &= "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia,NroFilial,nrBoletim)"
 
-            ' Only when mClasseBD = 1 are the index and the table placed in the configured
+            ' Only when mClasseBD = eOracle are the index and the table placed in the configured
             ' tablespaces. Otherwise the statement simply closes the column list.
             If mClasseBD = eOracle Then
                 lvDDL &= " USING INDEX TABLESPACE " & gsTSINDEX
@@ -382,7 +382,7 @@ lb_Executa:
         AtualizaPostgres(lvDDL)
         mHdlADO.Execute(lvDDL)
 
-        ' Only for mClasseBD = 0, the table name is taken from the text between the CREATE prefix
+        ' Only for mClasseBD = eAccess, the table name is taken from the text between the CREATE prefix
         ' and the first "(" and passed to sSetPermiteStrNula.
         If mClasseBD = eAccess Then
             lvPosDot = InStr(lvDDL, "CREATE " + mTableComplemento + " TABLE")

@@ -56,7 +56,7 @@ Partial Module Pack1
 		PROGRESSO: oProg.CR_SetProgresso("Verificação", CShort(iIntervalo * 1))
 		DoEvents6()
 
-		' On Oracle (mClasseBD = 1) both tablespaces are needed by the CREATE below. If the dialog
+		' On Oracle (mClasseBD = eOracle) both tablespaces are needed by the CREATE below. If the dialog
 		' is cancelled, nothing is executed and the message is returned.
 		If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
 			sProcesso = "Solicitação Tablespaces"
@@ -155,7 +155,7 @@ Partial Module Pack1
 
 		' Analise rápida:
 		If mClasseBD = eAccess Then
-			' The nullable-string setting only applies on mClasseBD = 0, and only to commands that
+			' The nullable-string setting only applies on mClasseBD = eAccess, and only to commands that
 			' start with the CREATE TABLE prefix.
 			i = InStr(sComando, "CREATE " & mTableComplemento & " TABLE")
 			If i <> 0 Then
@@ -186,7 +186,7 @@ Partial Module Pack1
 
 	''' <summary>
 	''' Widens the badge column in CPA_CRACHA, CPA_ESCALA_DETALHE and CPA_PESSOA, adds it to
-	''' CPA_IMAGEM_PONTO and fills it from CPA_PESSOA. mClasseBD = 0 alters columns in place. Other
+	''' CPA_IMAGEM_PONTO and fills it from CPA_PESSOA. mClasseBD = eAccess alters columns in place. Other
 	''' engines rebuild each table through a T_ copy.
 	''' </summary>
 	Function fSvcPack601() As String
@@ -441,7 +441,7 @@ Partial Module Pack1
 		'
 		If fSeJaExisteColuna("CPA_IMAGEM_PONTO", "Cracha") = False Then
 			' This column is added by ALTER on every engine. It uses sInc rather than the sAlt
-			' prefix used by the mClasseBD = 0 alters.
+			' prefix used by the mClasseBD = eAccess alters.
 			sProcesso = "Alterando CPA_IMAGEM_PONTO"
 			'¨ SE GUIA Usa qualquer outro conector, insira os passos dele aqui, para
 			sComando = "ALTER TABLE CPA_IMAGEM_PONTO" & sInc & sAP

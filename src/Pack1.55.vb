@@ -57,7 +57,7 @@ Partial Module Pack1
         oProg.CR_SetProgresso("Verificação", CShort(mTaxa * 1))
         VB6Methods.DoEvents6()
 
-        ' Tablespace names are needed only for mClasseBD = 1, where CREATE TABLE adds tablespace
+        ' Tablespace names are needed only for mClasseBD = eOracle, where CREATE TABLE adds tablespace
         ' clauses. The form is shown modally, and if it is not confirmed nothing is executed.
         If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             mProcesso = "Solicitação Tablespaces"
@@ -173,7 +173,7 @@ PRIMEIRO_PROCESSO:
             mSQL = mSQL & "Constraint PK_SVINCPFL "
             mSQL = mSQL & "Primary Key(pflNroEstacao, pflTipoItem, pflDescricaoItem)"
 
-            ' For mClasseBD = 1 the key index goes to gsTSINDEX and the table to gsTSDADOS. Other
+            ' For mClasseBD = eOracle the key index goes to gsTSINDEX and the table to gsTSDADOS. Other
             ' classes only close the column list.
             If mClasseBD = eOracle Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
@@ -247,7 +247,7 @@ setverssao:
         mHdlADO.Execute(mSQL)
 
         ' Only CREATE TABLE statements contain this text, so ALTER, DELETE and INSERT skip
-        ' sSetPermiteStrNula. This is done only for mClasseBD = 0.
+        ' sSetPermiteStrNula. This is done only for mClasseBD = eAccess.
         If mClasseBD = eAccess Then
             I = InStr(mSQL, "CREATE " & mTableComplemento & " TABLE")
 

@@ -48,7 +48,7 @@ Partial Module Pack1
         oProg.CR_SetProgresso("Verificação", vPerc * 1)
         VB6Methods.DoEvents6()
 
-        ' For mClasseBD = 1 the CREATE statements name both tablespaces, so the user is asked for
+        ' For mClasseBD = eOracle the CREATE statements name both tablespaces, so the user is asked for
         ' them when either is blank. If the dialog reports failure, nothing is executed.
         If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sNomeProcesso = "Solicitação Tablespaces"
@@ -135,7 +135,7 @@ executa:
         Call AtualizaPostgres(sSQL)
         mHdlADO.Execute(sSQL)
 
-        ' Only for mClasseBD = 0, and only for CREATE TABLE statements, is the table name passed
+        ' Only for mClasseBD = eAccess, and only for CREATE TABLE statements, is the table name passed
         ' to sSetPermiteStrNula.
         If mClasseBD = eAccess Then
             iNroPos = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")

@@ -60,7 +60,7 @@ Partial Module Pack1
         DoEvents6()
 
 
-        ' Only Oracle (mClasseBD = 1) needs tablespaces. The dialog opens only when either name is
+        ' Only Oracle (mClasseBD = eOracle) needs tablespaces. The dialog opens only when either name is
         ' still empty.
         If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             mTitulo = "Solicitação Tablespaces"
@@ -858,7 +858,7 @@ ExecutaDML:
         AtualizaPostgres(mSql)
         mHdlADO.Execute(mSql)
 
-        ' Only for mClasseBD = 0, and only for CREATE statements. The search text must match the
+        ' Only for mClasseBD = eAccess, and only for CREATE statements. The search text must match the
         ' prefix the CREATE steps build, including mTableComplemento.
         If mClasseBD = eAccess Then
             nPosIni = InStr(mSql, "CREATE " & mTableComplemento & " TABLE")

@@ -40,7 +40,7 @@ Partial Module Pack1
 
         VB6Methods.DoEvents6()
 
-        ' For mClasseBD = 1 the CREATE statements need both tablespace names. The modal prompt
+        ' For mClasseBD = eOracle the CREATE statements need both tablespace names. The modal prompt
         ' runs only when one of them is still empty. When gfTSStatus stays false, the step returns
         ' a message and runs nothing.
         If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
@@ -141,7 +141,7 @@ TrataErro:
             sTabela = sTabela & "Data " & fTpDado(8, 0, True, 0) '_________________ 8, 0, Obrigatório -> Data da possivel alteração, ja que não eh controle de horário. Chave Primaria 
             sTabela = sTabela & "Evento " & fTpDado(10, 200, False, 0) '__ 10, 200 -> evento , tamanho -> deve conter o tamanho maximo de caracteres
             sTabela = sTabela & "Primary Key(NroEstacao, CodPessoa, Data)"
-            ' For mClasseBD = 1 the primary key index goes to gsTSINDEX and the table to
+            ' For mClasseBD = eOracle the primary key index goes to gsTSINDEX and the table to
             ' gsTSDADOS. The closing parenthesis must come before TABLESPACE. Other classes just
             ' close the column list.
             If mClasseBD = eOracle Then

@@ -144,7 +144,7 @@ proximocontrole:
         mHdlADO.Execute(lsSql)
 
 
-        ' Only CREATE TABLE statements on mClasseBD = 0 reach sSetPermiteStrNula; ALTER and
+        ' Only CREATE TABLE statements on mClasseBD = eAccess reach sSetPermiteStrNula; ALTER and
         ' control-table statements skip it.
         If mClasseBD = eAccess Then
             liPosIni = InStr(lsSql, "CREATE " & mTableComplemento & " TABLE")

@@ -355,7 +355,7 @@ Trata_Erro:
 
         mHdlADO.Execute(xSQL)
 
-        ' Runs only for mClasseBD = 0 and only for CREATE TABLE text. ALTER, DELETE and INSERT
+        ' Runs only for mClasseBD = eAccess and only for CREATE TABLE text. ALTER, DELETE and INSERT
         ' statements fail the InStr test and are skipped.
         If mClasseBD = eAccess Then
             xPos1 = InStr(xSQL, "CREATE " & mTableComplemento & " TABLE")

@@ -36,7 +36,7 @@ Partial Module Pack1
         oProg.CR_SetProgresso("Verificação", CShort(dPctAnterior * 1))
         VB6Methods.DoEvents6()
 
-        ' mClasseBD = 1 is the class whose CREATE TABLE carries TABLESPACE clauses, so both names
+        ' mClasseBD = eOracle is the class whose CREATE TABLE carries TABLESPACE clauses, so both names
         ' must be set before any step runs. Cancelling the modal dialog returns at once without
         ' running a step.
         If mClasseBD = eOracle And (gsTSDADOS = vbNullString Or gsTSINDEX = vbNullString) Then
@@ -247,7 +247,7 @@ Proximo:
         AtualizaPostgres(sSQL)
         mHdlADO.Execute(sSQL)
         If mClasseBD = eAccess Then
-            ' Only mClasseBD = 0 runs this, and only for CREATE TABLE text. ALTER, DELETE and
+            ' Only mClasseBD = eAccess runs this, and only for CREATE TABLE text. ALTER, DELETE and
             ' INSERT statements never match.
             iPosPrimeiro = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iPosPrimeiro Then

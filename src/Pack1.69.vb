@@ -42,7 +42,7 @@ Partial Module Pack1
       oProg.CR_SetProgresso("Verificação", mTotalProgresso * 1)
       VB6Methods.DoEvents6()
 		
-		' With mClasseBD = 1, every CREATE names both tablespaces, so both must be known before
+		' With mClasseBD = eOracle, every CREATE names both tablespaces, so both must be known before
 		' any step runs. If the form leaves gfTSStatus False, nothing is changed and the message
 		' is returned.
 		If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
@@ -144,7 +144,7 @@ Update:
 
       AtualizaPostgres(mSQL)
       mHdlADO.Execute(mSQL)
-      ' For mClasseBD = 0, only statements containing the CREATE text are passed to
+      ' For mClasseBD = eAccess, only statements containing the CREATE text are passed to
       ' sSetPermiteStrNula. ALTER and DROP statements skip this.
       If (mClasseBD = eAccess) Then
           'colocando nulos

@@ -42,7 +42,7 @@ Partial Module Pack1
         ' DoEvents lets the progress window repaint before the database calls that follow.
         VB6Methods.DoEvents6()
 
-        ' With mClasseBD = 1 every CREATE appends both tablespace clauses, so both names must be
+        ' With mClasseBD = eOracle every CREATE appends both tablespace clauses, so both names must be
         ' known before any SQL is built. SPTablespace is shown modally, and a False gfTSStatus
         ' returns before any table is touched.
         If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
@@ -64,7 +64,7 @@ Partial Module Pack1
             sSql = sSql & "CodigoDaCor " & fTpDado(4, 0, False, 0)
             sSql = sSql & "Constraint PK_FNCALEND_COR "
             sSql = sSql & "Primary Key(TipoDaCor)"
-            ' With mClasseBD = 1 the primary key index and the table data each go to their own
+            ' With mClasseBD = eOracle the primary key index and the table data each go to their own
             ' tablespace. Other classes just close the column list.
             If mClasseBD = eOracle Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX

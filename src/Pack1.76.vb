@@ -154,7 +154,7 @@ Voltar:
 
         oProg.CR_SetProgresso("Verificação", 1 * xStep)
         DoEvents6()
-        ' The modal SPTablespace prompt appears only when mClasseBD = 1 and a tablespace name is
+        ' The modal SPTablespace prompt appears only when mClasseBD = eOracle and a tablespace name is
         ' empty. If gfTSStatus comes back False, a message is returned before any statement runs.
         If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             lProcesso = "Solicitação Tablespaces"

@@ -42,7 +42,7 @@ Partial Module Pack1
 		oProg.CR_SetProgresso("Verificação", nPercent * 1)
 		VB6Methods.DoEvents6()
 		
-		' With mClasseBD = 1, the tablespace names are needed in the DDL, so the user is asked for
+		' With mClasseBD = eOracle, the tablespace names are needed in the DDL, so the user is asked for
 		' any that are blank. Cancelling returns before any statement runs.
 		If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
 			sProcesso = "Solicitação Tablespaces"
@@ -102,7 +102,7 @@ SQL_Alter:
 		'UPGRADE_WARNING: Connection method mHdlADO.Execute has a new behavior. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="2EED02CB-5C0E-4DC1-AE94-4FAA3A30F51A"'
 		mHdlADO.Execute(sSql)
 		
-		' The name is taken only from CREATE statements and only when mClasseBD = 0. DROP and
+		' The name is taken only from CREATE statements and only when mClasseBD = eAccess. DROP and
 		' ALTER statements leave InStr at 0 and skip it.
 		If mClasseBD = eAccess Then
 			nPosI = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")

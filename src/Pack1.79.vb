@@ -58,7 +58,7 @@ Partial Module Pack1
         ' Lets the progress window repaint before the tablespace dialog and the first checks.
         VB6Methods.DoEvents6()
         
-        ' On mClasseBD = 1 every CREATE statement names gsTSDADOS and gsTSINDEX, so both must be
+        ' On mClasseBD = eOracle every CREATE statement names gsTSDADOS and gsTSINDEX, so both must be
         ' known before any DDL runs.
         If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             lProcesso = "Solicitação Tablespaces"
@@ -147,7 +147,7 @@ Partial Module Pack1
                 Dim IDX_S2100() As String = {"IDX_S2100", "ESO_CAD_TRABALHADOR", "IdEvento"}
                 lProcesso = "Criando Indice ID de " & IDX_S2100(1)
                 lSQL = "CREATE INDEX " & IDX_S2100(0) & " ON " & IDX_S2100(1) & "(" & IDX_S2100(2) & ")"
-                ' On mClasseBD = 1 the index is stored in gsTSINDEX. Other classes use the
+                ' On mClasseBD = eOracle the index is stored in gsTSINDEX. Other classes use the
                 ' database default.
                 If mClasseBD = eOracle Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
                 lPilhaRetorno.Push(3)
@@ -1013,7 +1013,7 @@ Partial Module Pack1
         AtualizaPostgres(lSQL)
         mHdlADO.Execute(lSQL)
 
-        ' Only mClasseBD = 0 gets sSetPermiteStrNula after a table is created.
+        ' Only mClasseBD = eAccess gets sSetPermiteStrNula after a table is created.
         If mClasseBD = eAccess Then
             ' InStr returns 0 when the text is absent. DROP TABLE and CREATE INDEX statements
             ' never match, so only new tables get sSetPermiteStrNula.

@@ -39,7 +39,7 @@ Partial Module Pack1
 
         'solicita tablespace se nao informado
         If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
-            ' The tablespaces are asked for only when mClasseBD = 1. The form is modal and sets
+            ' The tablespaces are asked for only when mClasseBD = eOracle. The form is modal and sets
             ' gfTSStatus; if it is still False, the update closes the progress window and stops
             ' before any DDL.
             sTitulo = "Solicitação Tablespaces"
@@ -219,7 +219,7 @@ AtualReg1:
             ' passes False. Keep the two in step when the key changes.
             lsSql = lsSql & "Primary Key(rtpCodEmpresa,rtpCodProjeto,rtpCodAtividade,rtpCodPessoa,rtpDataCompet,rtpTipoFolhaSecund,rtpDtInicVigencia,rtpCaracFolha,rtpCodigoRubrica,rtpCodLotacao)"
 
-            ' For mClasseBD = 1 the column list is closed before the table TABLESPACE clause. The
+            ' For mClasseBD = eOracle the column list is closed before the table TABLESPACE clause. The
             ' key index goes to gsTSINDEX and the data to gsTSDADOS.
             If mClasseBD = eOracle Then
                 lsSql = lsSql & " USING INDEX TABLESPACE " & gsTSINDEX & ") TABLESPACE " & gsTSDADOS

@@ -48,7 +48,7 @@ Partial Module Pack1
         oProg.CR_SetProgresso("Verificação", vsPorcentagem * 1)
         VB6.DoEvents6()
 
-        ' mClasseBD = 1 is the case that appends USING INDEX TABLESPACE and TABLESPACE to every
+        ' mClasseBD = eOracle is the case that appends USING INDEX TABLESPACE and TABLESPACE to every
         ' CREATE. Both names are therefore asked for once, before any DDL. Show(1, ...) opens the
         ' form modally, and when gfTSStatus comes back False the update stops before touching the
         ' database.

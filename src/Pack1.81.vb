@@ -39,7 +39,7 @@ Partial Module Pack1
 		oProg.CR_SetProgresso("Verificação", nIncremento * 1)
 			VB6Methods.DoEvents6()
 
-			' Oracle (mClasseBD = 1) needs both tablespaces for the CREATE clauses below, so ask
+			' Oracle (mClasseBD = eOracle) needs both tablespaces for the CREATE clauses below, so ask
 			' only when either is blank.
 			If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
 				sProcesso = "Solicitação Tablespaces"
@@ -118,7 +118,7 @@ Err_fSvcPack695:
 Sql_Grupo:
     Call AtualizaPostgres(sSql)
     mHdlADO.Execute(sSql)
-    ' For mClasseBD = 0, a CREATE TABLE is followed by sSetPermiteStrNula on the new table's name.
+    ' For mClasseBD = eAccess, a CREATE TABLE is followed by sSetPermiteStrNula on the new table's name.
     If mClasseBD = eAccess Then
       nPosAux = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
       If nPosAux Then

@@ -32,7 +32,7 @@ Partial Module Pack1
         iCont = 0
         oProg.CR_SetProgresso("Verificação", nPorc * 1)
         DoEvents6()
-        ' Only mClasseBD = 1 needs tablespaces, and only when either one is still blank. Those
+        ' Only mClasseBD = eOracle needs tablespaces, and only when either one is still blank. Those
         ' CREATE commands append gsTSINDEX and gsTSDADOS.
         If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sProcesso = "Solicitação Tablespaces"
@@ -317,7 +317,7 @@ STP_ERR:
 SEGUE:
         AtualizaPostgres(sCmd)
         mHdlADO.Execute(sCmd)
-        ' The table-name extraction and sSetPermiteStrNula apply only to mClasseBD = 0, and only
+        ' The table-name extraction and sSetPermiteStrNula apply only to mClasseBD = eAccess, and only
         ' to CREATE commands. DROP, ALTER, DELETE and INSERT skip it.
         If mClasseBD = eAccess Then
             iPosCreate = InStr(sCmd, "CREATE " & mTableComplemento & " TABLE")
@@ -387,7 +387,7 @@ SEGUE:
         iCont = 0
         oProg.CR_SetProgresso("Verificação", nPorc * 1)
         DoEvents6()
-        ' Tablespaces are requested only for mClasseBD = 1 when either one is blank. A cancelled
+        ' Tablespaces are requested only for mClasseBD = eOracle when either one is blank. A cancelled
         ' prompt aborts before any command.
         If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sProcesso = "Solicitação Tablespaces"

@@ -36,7 +36,7 @@ Partial Module Pack1
         lCntTabelas = 0
         oProg.CR_SetProgresso("Verificação", siNroTabelas - (siNroTabelas * 0))
         VB6Methods.DoEvents6()
-        ' Only mClasseBD = 1 builds tablespace clauses, so both names must be known before any
+        ' Only mClasseBD = eOracle builds tablespace clauses, so both names must be known before any
         ' statement is composed. Show(1, ...) opens the form modally, so gfTSStatus is read after
         ' the user closes it.
         If (mClasseBD = eOracle) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
@@ -74,7 +74,7 @@ Partial Module Pack1
             ' which otherwise share the same column list.
             lSQL = lSQL & "Constraint PK_WSALTSAL "
             lSQL = lSQL & "Primary Key(sasCodRequisitante, sasCodRequisitado)"
-            ' Tablespace clauses are appended only for mClasseBD = 1. Other engines just close the
+            ' Tablespace clauses are appended only for mClasseBD = eOracle. Other engines just close the
             ' column list.
             If mClasseBD = eOracle Then
                 lSQL = lSQL & " USING INDEX TABLESPACE " & gsTSINDEX
@@ -140,7 +140,7 @@ Trata_erro:
 Cria_Tabela:
         AtualizaPostgres(lSQL)
         mHdlADO.Execute(lSQL)
-        ' For mClasseBD = 0, a newly created table also gets sSetPermiteStrNula. ALTER statements
+        ' For mClasseBD = eAccess, a newly created table also gets sSetPermiteStrNula. ALTER statements
         ' never match the CREATE text and skip this.
         If mClasseBD = eAccess Then
             lPosCreate = InStr(lSQL, "CREATE " & mTableComplemento & " TABLE")

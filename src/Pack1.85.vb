@@ -46,7 +46,7 @@ Partial Module Pack1
         'Atividades que SEMPRE devem ser observadas - Utilizar oProg.CR_SetProgresso
         'para mostrar na barra de progresso o que esta sendo executado no momento
         If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
-            ' With mClasseBD = 1 every CREATE TABLE appends the data and index tablespaces, so
+            ' With mClasseBD = eOracle every CREATE TABLE appends the data and index tablespaces, so
             ' both must be known before any DDL runs.
             sProcesso = "Solicitação Tablespaces"
             ' Show(1) opens the form modally, so gfTSStatus is read only after it closes.
@@ -223,7 +223,7 @@ ProxComando:
             sSQL = sSQL & "frnHabilitado " & fTpDado(3, 0, False, 0)
             sSQL = sSQL & "Constraint PK_TRNFORN "
             sSQL = sSQL & "Primary Key(frnCodEmpresa, frnCodPrestador)"
-            ' With mClasseBD = 1 the primary-key index and the table go into the tablespaces
+            ' With mClasseBD = eOracle the primary-key index and the table go into the tablespaces
             ' obtained at the start. Other servers just get the closing parenthesis.
             If mClasseBD = eOracle Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX

@@ -46,7 +46,7 @@ Partial Module Pack1
         oProg.CR_SetProgresso("Verificação", laProcesso * 1)
         DoEvents6()
 
-        ' With mClasseBD = 1 every CREATE below appends TABLESPACE clauses, so both names must be
+        ' With mClasseBD = eOracle every CREATE below appends TABLESPACE clauses, so both names must be
         ' set before any statement is built. Cancelling the dialog returns before anything runs.
         If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             lsProcesso = "Solicitação Tablespaces"
@@ -189,7 +189,7 @@ PROX_OBJETIVO:
 
         mHdlADO.Execute(lsSql)
 
-        ' Only for mClasseBD = 0, and only for CREATE statements. ALTERs skip this. The trimmed
+        ' Only for mClasseBD = eAccess, and only for CREATE statements. ALTERs skip this. The trimmed
         ' text from the end of the CREATE prefix up to the first "(" is passed to sSetPermiteStrNula.
         If mClasseBD = eAccess Then
             lnPosicao = InStr(lsSql, "CREATE " + mTableComplemento + " TABLE")

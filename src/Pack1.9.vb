@@ -164,7 +164,7 @@ AtualizaBanco:
             lSql = lSql & "Denominacao " & fTpDado(10, 60, False, 0)
             lSql = lSql & "Constraint PK_CURSOGRP "
             lSql = lSql & "Primary Key(CodEmpresa,CodCursoGrupo)"
-            ' TABLESPACE clauses are added only for mClasseBD = 1. Every other class gets a plain
+            ' TABLESPACE clauses are added only for mClasseBD = eOracle. Every other class gets a plain
             ' closing parenthesis.
             If (mClasseBD = eOracle) Then
                 lSql = lSql & " USING INDEX TABLESPACE " & gsTSINDEX

@@ -54,7 +54,7 @@ Partial Module Pack2
         oProg.CR_SetProgresso("Verificação", CShort(nQtdeProcessos * 1))
         VB6Methods.DoEvents6()
 
-        ' Storage clauses for mClasseBD = 1 need both tablespace names. The modal dialog opens
+        ' Storage clauses for mClasseBD = eOracle need both tablespace names. The modal dialog opens
         ' only when either name is still empty. If it ends with gfTSStatus False, the function
         ' returns before any statement runs.
         If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
@@ -200,7 +200,7 @@ Ret10:
             vSQL = vSQL & "cadReserva " & fTpDado(10, 20, False, 0)
             vSQL = vSQL & "Constraint PK_PROCPED "
             vSQL = vSQL & "Primary Key(cadCodDetAssunto)"
-            ' With mClasseBD = 1, the key index and the table data go to the tablespaces requested
+            ' With mClasseBD = eOracle, the key index and the table data go to the tablespaces requested
             ' at the start. Other databases get only the closing parenthesis.
             If mClasseBD = eOracle Then
                 vSQL = vSQL & " USING INDEX TABLESPACE " & gsTSINDEX

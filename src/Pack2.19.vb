@@ -51,7 +51,7 @@ Partial Module Pack2
         ' query, which can take a while.
         VB6Methods.DoEvents6()
 
-        ' Oracle (mClasseBD = 1) needs a data and an index tablespace for every CREATE below. The
+        ' Oracle (mClasseBD = eOracle) needs a data and an index tablespace for every CREATE below. The
         ' dialog is shown once, here, when either one is still empty, so no statement is built
         ' with a missing tablespace name.
         If mClasseBD = eOracle And (gsTSDados = "" Or gsTSIndex = "") Then

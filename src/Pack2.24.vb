@@ -51,7 +51,7 @@ Partial Module Pack2
         DoEvents6()
 
 
-        ' Tablespace names are asked for only when mClasseBD = 1 and one of them is still blank.
+        ' Tablespace names are asked for only when mClasseBD = eOracle and one of them is still blank.
         ' The modal form sets gfTSStatus.
         If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
 
@@ -146,7 +146,7 @@ Sql_Exec:
 
         'Se for oracle precisamos ver se a query foi uma create, para atualizar a tabela de complemento
         If mClasseBD = eAccess Then
-            ' This applies only when mClasseBD = 0. A CREATE statement for the complement table
+            ' This applies only when mClasseBD = eAccess. A CREATE statement for the complement table
             ' gets its table name cut out of the SQL and passed to sSetPermiteStrNula.
             iPosIni = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If iPosIni Then

@@ -48,7 +48,7 @@ Partial Module Pack2
         oProg.CR_SetProgresso("Verificação", vPrevisao * 1)
         VB6Methods.DoEvents6()
 
-        ' With mClasseBD = 1 every CREATE adds tablespace clauses, so both names must be known
+        ' With mClasseBD = eOracle every CREATE adds tablespace clauses, so both names must be known
         ' first. If the dialog leaves gfTSStatus False, the pack returns before any statement is
         ' run.
         If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
@@ -83,7 +83,7 @@ Partial Module Pack2
             sSql = sSql & "dtVigFim " & fTpDado(TpBanco8, 0, False, 0)
             sSql = sSql & "Constraint PK_BRGDI "
             sSql = sSql & "Primary Key(CodEmpresa, NroFilial, CodBrigada)"
-            ' For mClasseBD = 1 the primary-key index and the table go to the tablespaces
+            ' For mClasseBD = eOracle the primary-key index and the table go to the tablespaces
             ' collected at the start. Other classes get only the closing parenthesis.
             If mClasseBD = eOracle Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX

@@ -45,7 +45,7 @@ Partial Module Pack2
         ' DoEvents lets the progress window repaint while the SQL runs synchronously.
         VB6Methods.DoEvents6()
 
-        ' With mClasseBD = 1, both tablespace names must be known before any ALTER. The dialog is
+        ' With mClasseBD = eOracle, both tablespace names must be known before any ALTER. The dialog is
         ' modal, and if it is not confirmed the message is returned before any change is made.
         If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             vProcessando = "Solicitação Tablespaces"

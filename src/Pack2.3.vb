@@ -41,7 +41,7 @@ Partial Module Pack2
 
         ' Verifica se de fato esta faltando dados tablespace
         If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
-            ' Only mClasseBD = 1 uses tablespaces, and the dialog opens only when one of the two
+            ' Only mClasseBD = eOracle uses tablespaces, and the dialog opens only when one of the two
             ' names is blank. Otherwise every statement below would end in an empty TABLESPACE
             ' clause.
             sProcesso = "Solicitação Tablespaces"
@@ -74,7 +74,7 @@ Partial Module Pack2
         sSQL = sSQL & "StatusConexao " & fTpDado(3, 0, False, 0)
         sSQL = sSQL & " CONSTRAINT PK_CTRL_ACCESSO"
         sSQL = sSQL & " PRIMARY KEY (NroEstacao)"
-        ' Only mClasseBD = 1 gets tablespace clauses. USING INDEX comes before the closing
+        ' Only mClasseBD = eOracle gets tablespace clauses. USING INDEX comes before the closing
         ' parenthesis because it belongs to the key constraint, while TABLESPACE after it belongs
         ' to the table.
         If (mClasseBD = eOracle) Then
@@ -494,7 +494,7 @@ LABEL_ALTERA_HABILID:
         End If
 
 ' First of the rebuilds that change a skill code column (mode 2 of fTpDado, length 8). This has no
-' existence check and runs on every execution. With mClasseBD = 0 the column is altered in place,
+' existence check and runs on every execution. With mClasseBD = eAccess the column is altered in place,
 ' and Case 21 jumps straight to the next table. Other engines save the table first (Case 22 leads
 ' to LABEL_RECRIA_TRPLCAPDET). sProcesso is set before the branch so that a failure in the save is
 ' labelled too.
@@ -512,7 +512,7 @@ LABEL_ALTERA_TRPLCAPDET:
             GoTo LABEL_GRAVA_TEMP
         End If
 
-' With mClasseBD = 1 the saved table is now empty, and the column is modified in place (Case 23).
+' With mClasseBD = eOracle the saved table is now empty, and the column is modified in place (Case 23).
 ' For any other engine the table was dropped and is created again (Case 24). Both paths continue
 ' at LABEL_COPIA_TRPLCAPDET.
 LABEL_RECRIA_TRPLCAPDET:
@@ -554,7 +554,7 @@ LABEL_COPIA_TRPLCAPDET:
         oPilha.Push(25)
         GoTo LABEL_COPIA_DADOS
 
-' Same pattern as TRN_PLANOCAP_DETALHE. Case 26 continues in place for mClasseBD = 0, and Case 27
+' Same pattern as TRN_PLANOCAP_DETALHE. Case 26 continues in place for mClasseBD = eAccess, and Case 27
 ' continues after the save.
 LABEL_ALTERA_TRPLCAPACOMP:
         sProcesso = "Alterando TRN_PLANOCAP_ACOMP"
@@ -621,7 +621,7 @@ LABEL_COPIA_TRPLCAPACOMP:
         oPilha.Push(31)
         GoTo LABEL_COPIA_DADOS
 
-' Same pattern again. Case 32 skips the recreate and the copy for mClasseBD = 0, and Case 33
+' Same pattern again. Case 32 skips the recreate and the copy for mClasseBD = eAccess, and Case 33
 ' continues after the save.
 LABEL_ALTERA_TRPLCAPVLR:
         sProcesso = "Alterando TRN_PLANOCAP_VALORES"
@@ -1888,7 +1888,7 @@ LABEL_CRIA_REM_CONTROLE_CALCULO:
         End If
 
 ' prjHabilitado marks a PROJETO that is already converted. When it is found, every PROJETO step is
-' skipped. With mClasseBD = 0, prjCodProjeto and prjDenominacao are modified in place (Cases 105,
+' skipped. With mClasseBD = eAccess, prjCodProjeto and prjDenominacao are modified in place (Cases 105,
 ' 106) and prjHabilitado is added afterwards (107). Other engines save the table first through
 ' LABEL_GRAVA_PROJETO.
 LABEL_ALTERA_PROJETO:
@@ -1932,7 +1932,7 @@ LABEL_GRAVA_PROJETO:
         oPilha.Push(108)
         GoTo LABEL_GRAVA_TEMP
 
-' With mClasseBD = 1 the table is now empty. Both columns are modified (Cases 109, 110), the rows
+' With mClasseBD = eOracle the table is now empty. Both columns are modified (Cases 109, 110), the rows
 ' are copied back (111), and only then is prjHabilitado added (112). Other engines recreate
 ' PROJETO without prjHabilitado (113), copy the rows back (114) and then add it (115).
 ' prjHabilitado must come after the copy, because T_PROJETO has no such column and the positional
@@ -2591,7 +2591,7 @@ LABEL_EXECUTA:
         ' create table executado e diz que podem ser aceitos
         ' nulos nessa tabela. Eh a solucao paliativa para o ponto
         If mClasseBD = eAccess Then
-            ' Runs only when mClasseBD = 0, and only after a statement that begins with CREATE,
+            ' Runs only when mClasseBD = eAccess, and only after a statement that begins with CREATE,
             ' mTableComplemento and TABLE. CREATE INDEX, ALTER, DROP and the copy statements never
             ' match. The name passed to sSetPermiteStrNula is cut from the end of that prefix up
             ' to the first "(". It therefore depends on the exact prefix the CREATE strings above
@@ -2628,7 +2628,7 @@ LABEL_COPIA_DADOS:
         GoTo LABEL_PILHA
 
 ' Saves sTabela into T_<table> before its columns change. This is reached only when mClasseBD is
-' not 0, because engine 0 alters these tables in place and never saves them. With mClasseBD = 1
+' not 0, because engine 0 alters these tables in place and never saves them. With mClasseBD = eOracle
 ' the original table is kept but emptied, so the ALTER ... MODIFY that follows runs on an empty
 ' table. Any other engine drops the original, and the next step creates it again with the new key.
 ' Execution then falls into LABEL_PILHA, which pops the id of the step that sent it here.

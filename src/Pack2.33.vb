@@ -52,7 +52,7 @@ Partial Module Pack2
         oProg.CR_SetProgresso("Verificação", sParcial * 1)
         DoEvents6()
 
-        ' mClasseBD = 1 is the branch that writes TABLESPACE clauses into every CREATE below, so
+        ' mClasseBD = eOracle is the branch that writes TABLESPACE clauses into every CREATE below, so
         ' both tablespace names must be known before any statement runs. Show(1, ...) opens the
         ' dialog modally. If gfTSStatus stays False, the function returns without touching the
         ' schema.
@@ -845,7 +845,7 @@ TerminaTransacao:
         AtualizaPostgres(sSql)
         mHdlADO.Execute(sSql)
 
-        ' Applies only when mClasseBD = 0 and only to CREATE TABLE statements; ALTER, DROP, INDEX,
+        ' Applies only when mClasseBD = eAccess and only to CREATE TABLE statements; ALTER, DROP, INDEX,
         ' DELETE and INSERT do not match. The search text repeats mTableComplemento, so it must
         ' stay in step with how the CREATE statements are built.
         If mClasseBD = eAccess Then

@@ -84,7 +84,7 @@ Partial Module Pack2
 		oProg.CR_SetProgresso("Verificação", dMultiplicador * 1)
 		VB6Methods.DoEvents6()
 		
-		' The tablespace names are requested only when mClasseBD = 1 and at least one of gsTSDADOS
+		' The tablespace names are requested only when mClasseBD = eOracle and at least one of gsTSDADOS
 		' or gsTSINDEX is blank. Every CREATE below appends both names in that case.
 		If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
 			sNomeEvento = "Solicitação Tablespaces"
@@ -244,14 +244,14 @@ Pular8:
 			sNomeEvento = "Criando CPJ_VARA"
 			' ExecutaComando relies on every CREATE starting with exactly this prefix and on the
 			' table name coming before the first "(". It extracts the name from that position when
-			' mClasseBD = 0.
+			' mClasseBD = eAccess.
 			sCmd = "CREATE " & mTableComplemento & " TABLE CPJ_VARA "
 			sCmd = sCmd & "("
 			sCmd = sCmd & "CodigoVara " & fTpDado(4, 0, True, 0)
 			sCmd = sCmd & "Denominacao " & fTpDado(10, 250, False, 0)
 			sCmd = sCmd & "CONSTRAINT PK_CPJ_VARA "
 			sCmd = sCmd & "PRIMARY KEY(CodigoVara) "
-			' When mClasseBD = 1, the primary key index goes to gsTSINDEX inside the parentheses
+			' When mClasseBD = eOracle, the primary key index goes to gsTSINDEX inside the parentheses
 			' and the table goes to gsTSDADOS after the closing one. The other database classes
 			' just close the column list.
 			If mClasseBD = eOracle Then
@@ -2214,7 +2214,7 @@ ExecutaComando:
 		' step or stop.
 		mHdlADO.Execute(sCmd)
 		
-		' The table-name extraction and sSetPermiteStrNula apply only when mClasseBD = 0, and only
+		' The table-name extraction and sSetPermiteStrNula apply only when mClasseBD = eAccess, and only
 		' to CREATE commands.
 		If mClasseBD = eAccess Then
 			' InStr returns 0 for ALTER, UPDATE, INSERT and DELETE commands, so for those commands

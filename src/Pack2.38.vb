@@ -62,7 +62,7 @@ Partial Module Pack2
         VB6Methods.DoEvents6()
 
 
-        ' With mClasseBD = 1, every CREATE and the index below embed gsTSDADOS and gsTSINDEX. Both
+        ' With mClasseBD = eOracle, every CREATE and the index below embed gsTSDADOS and gsTSINDEX. Both
         ' must therefore be filled before any step runs.
         If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sTabela = "Solicitação Tablespaces"
@@ -160,7 +160,7 @@ AssertResume2:
             DefTable = DefTable & "CodGPRSDestino " & fTpDado(3, 0, False, 0)
             DefTable = DefTable & "CONSTRAINT PK_SOLICMOV "
             DefTable = DefTable & "PRIMARY KEY(CodSolicitante, CodPessoaMov, NroSolicitacao)"
-            ' With mClasseBD = 1, the index tablespace goes inside the parentheses after the key,
+            ' With mClasseBD = eOracle, the index tablespace goes inside the parentheses after the key,
             ' and the table tablespace goes after the closing parenthesis. Otherwise only the
             ' parenthesis is closed.
             If mClasseBD = eOracle Then

@@ -41,7 +41,7 @@ Partial Module Pack2
         oProg.CR_SetProgresso("Verificação", dQtdeProc * 1)
         VBLR.VB6Methods.DoEvents6()
 
-        ' Runs only for mClasseBD = 1 when a tablespace global is empty. If the dialog leaves
+        ' Runs only for mClasseBD = eOracle when a tablespace global is empty. If the dialog leaves
         ' gfTSStatus False, nothing is changed and the message is returned.
         If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sProcesso = "Solicitação Tablespaces"

@@ -47,7 +47,7 @@ Partial Module Pack2
 		oProg.CR_SetProgresso("Verificação", CShort(mPercAtualiza * 1))
 		DoEvents6()
 		
-		' With mClasseBD = 1 the CREATE statements need both the data and index tablespaces. The
+		' With mClasseBD = eOracle the CREATE statements need both the data and index tablespaces. The
 		' modal dialog appears only when either is blank, and a refused dialog ends the upgrade
 		' before any statement runs.
 		If (mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "")) Then
@@ -86,7 +86,7 @@ Partial Module Pack2
             mTabela = mTabela & "finVlrCoParticipacao " & fTpDado(7, 0, False, 0)
             mTabela = mTabela & "Constraint PK_FFDETBENCORE "
             mTabela = mTabela & "Primary Key(finCodPessoa,finNroDependente,finDataCompet,finTipoFolha,finTipoFolhaSecund,finDtInicVigencia,finCaracFolha,finCodigoRubrica,finTpEvento,finNroSeq)"
-            ' Only mClasseBD = 1 puts the table and its primary key index in the chosen
+            ' Only mClasseBD = eOracle puts the table and its primary key index in the chosen
             ' tablespaces; other databases just close the parenthesis.
             If mClasseBD = eOracle Then
                 mTabela = mTabela & " USING INDEX TABLESPACE " & gsTSINDEX

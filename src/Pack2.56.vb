@@ -50,7 +50,7 @@ Partial Module Pack2
         oProg.CR_SetProgresso("Verificação", k * 1)
         DoEvents6()
 
-        ' mClasseBD = 1 selects the Oracle path. The dialog is shown only if either tablespace
+        ' mClasseBD = eOracle selects the Oracle path. The dialog is shown only if either tablespace
         ' name is still empty, and it comes before any schema change, so cancelling changes
         ' nothing.
         If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then

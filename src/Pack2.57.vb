@@ -45,7 +45,7 @@ Partial Module Pack2
         oProg.CR_SetProgresso("Verificação", CShort(dPasso * 1))
         VB6Methods.DoEvents6()
 
-        ' Only mClasseBD = 1 adds TABLESPACE clauses, so both names must be set before any
+        ' Only mClasseBD = eOracle adds TABLESPACE clauses, so both names must be set before any
         ' statement is built.
         If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             vProcesso = "Solicitação Tablespaces"
@@ -101,7 +101,7 @@ LabResume1:
             ' The constraint closes the column list, so any new column must be appended before it.
             sSql = sSql & "Constraint PK_ESO_S1295 "
             sSql = sSql & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, NroFilial)"
-            ' With mClasseBD = 1 the primary key index goes to gsTSINDEX and the table to
+            ' With mClasseBD = eOracle the primary key index goes to gsTSINDEX and the table to
             ' gsTSDADOS. Both branches append the closing parenthesis.
             If mClasseBD = eOracle Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
@@ -442,7 +442,7 @@ ExecutaSql:
         ' Called with every statement, before it is executed.
         AtualizaPostgres(sSql)
         mHdlADO.Execute(sSql)
-        ' For mClasseBD = 0, each CREATE TABLE is followed by sSetPermiteStrNula on the new table.
+        ' For mClasseBD = eAccess, each CREATE TABLE is followed by sSetPermiteStrNula on the new table.
         ' The name is cut out of sSql by position, so the statement must start with the CREATE ...
         ' TABLE prefix and the first "(" must come right after the name. ALTER and CREATE INDEX
         ' statements do not match the InStr and are skipped.

@@ -373,7 +373,7 @@ FIM_13:
         sSQL = sSQL & " PESESExtBairro = '',"
         sSQL = sSQL & " PESESExtNomeCidade = '',"
         sSQL = sSQL & " PESESExtCodPostal = ''"
-        ' Under mClasseBD = 1 only NULL is tested, while the other classes also treat '' as empty.
+        ' Under mClasseBD = eOracle only NULL is tested, while the other classes also treat '' as empty.
         ' Rows with neither a foreign country nor a foreign street get all seven foreign-address
         ' fields set to ''. This clears any number, complement, district, city or postal code left
         ' without them. No other filter applies, so every such row in PESSOA_PESS is touched.
@@ -419,7 +419,7 @@ EXECUTA:
 
         mHdlADO.Execute(sSQL)
 
-        ' Only CREATE TABLE statements on mClasseBD = 0 reach sSetPermiteStrNula. ALTER, index and
+        ' Only CREATE TABLE statements on mClasseBD = eAccess reach sSetPermiteStrNula. ALTER, index and
         ' UPDATE statements skip it.
         If mClasseBD = eAccess Then
             iPosIni = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")

@@ -45,7 +45,7 @@ Partial Module Pack2
         oProg.CR_SetProgresso("Verificação", CShort(ldPasso * 1))
         VB6Methods.DoEvents6()
 
-        ' The TABLESPACE clauses below are Oracle syntax and are only built when mClasseBD = 1, so
+        ' The TABLESPACE clauses below are Oracle syntax and are only built when mClasseBD = eOracle, so
         ' only that case asks for tablespaces.
         If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             lsMens = "Solicitação Tablespaces"
@@ -299,7 +299,7 @@ Finaliza:
         AtualizaPostgres(lsSQL)
 
         mHdlADO.Execute(lsSQL)
-        ' Only for mClasseBD = 0, a CREATE TABLE statement is followed by sSetPermiteStrNula on
+        ' Only for mClasseBD = eAccess, a CREATE TABLE statement is followed by sSetPermiteStrNula on
         ' the new table. ALTER and DB_VERSAO statements lack the search text and are skipped. The
         ' search must match the "CREATE " & mTableComplemento & " TABLE" text used by the
         ' builders.

@@ -70,7 +70,7 @@ Partial Module Pack2
         sSQL = sSQL & " FROM PESSOA_PESS, MATRICULA_EXTERNA"
         sSQL = sSQL & " WHERE pesCodPessoa = mteCodPessoa"
         sSQL = sSQL & " AND mteUltSituacao <> '3'"
-        ' With mClasseBD = 1 only NULL counts as missing. Other classes also treat an empty string
+        ' With mClasseBD = eOracle only NULL counts as missing. Other classes also treat an empty string
         ' as missing, and the SELECT and the per-field checks below follow the same rule.
         If mClasseBD = eOracle Then
             sSQL = sSQL & " AND (pesESEndTpLogradouro IS Null " & " OR pesESEndCodMunicipio Is Null )"

@@ -71,7 +71,7 @@ Partial Module Pack2
 		' Executar solicitação de espaço em disco (tablespaces) ------------------
 
 		If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
-			' Only the mClasseBD = 1 path places tables and indexes in named tablespaces, so it
+			' Only the mClasseBD = eOracle path places tables and indexes in named tablespaces, so it
 			' needs both gsTSDADOS and gsTSINDEX before the first CREATE. If either one is empty,
 			' the SPTablespace form is shown.
 			mTextoEtapa = "Solicitação Tablespaces"
@@ -111,7 +111,7 @@ Partial Module Pack2
 			mSQL = mSQL & "cadReserva " & fTpDado(ServerString, 20, False, 0)
 			mSQL = mSQL & "Constraint PK_PROCDIAG "
 			mSQL = mSQL & "Primary Key(cadCodDetAssunto)"
-			' With mClasseBD = 1, the index tablespace clause goes inside the closing parenthesis
+			' With mClasseBD = eOracle, the index tablespace clause goes inside the closing parenthesis
 			' and the data tablespace clause after it. Other databases only get the parenthesis.
 			If mClasseBD = eOracle Then
 				mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
@@ -346,7 +346,7 @@ ID_INDEX_7:
 
 		' Tabela ESO_S1065_TAB_EQP_PROT
 ID_INDEX_8:
-		' Reached only through Case 9, right after the CREATE above. With mClasseBD = 1 the index
+		' Reached only through Case 9, right after the CREATE above. With mClasseBD = eOracle the index
 		' goes into gsTSINDEX.
 		mTextoEtapa = "Criando Indice ID de ESO_S1065_TAB_EQP_PROT"
 		mSQL = "CREATE INDEX IDX_S1065 ON ESO_S1065_TAB_EQP_PROT(IdEvento)"

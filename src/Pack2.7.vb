@@ -60,7 +60,7 @@ Partial Module Pack2
         ' Nao acrescentar comandos DLL e UPDATE...somente CREATE e ALTER TABLE...
 
         If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
-            ' Every CREATE below needs the tablespace names when mClasseBD = 1, so they are
+            ' Every CREATE below needs the tablespace names when mClasseBD = eOracle, so they are
             ' requested before any statement runs. If none are given, the function returns before
             ' touching the database.
             sDenominacao = "Solicitação Tablespaces"
@@ -105,7 +105,7 @@ VolltabelaIniciando_DOCUMENTO_GRUPO:
             sComando = sComando & "Constraint PK_DOCCOLGRUPO "
             sComando = sComando & "Primary Key(CodGrupo)"
             If mClasseBD = eOracle Then
-                ' On mClasseBD = 1 the index tablespace clause must sit inside the parentheses,
+                ' On mClasseBD = eOracle the index tablespace clause must sit inside the parentheses,
                 ' right after the primary key, and the data tablespace must follow the closing
                 ' one. On other databases only the parenthesis is closed.
                 sComando = sComando & " USING INDEX TABLESPACE " & gsTSINDEX
@@ -545,7 +545,7 @@ SvcPack_SQL:
         ' Each statement first passes through AtualizaPostgres and then runs here, in that order.
         mHdlADO.Execute(sComando)
 
-        ' sSetPermiteStrNula is called only on mClasseBD = 0 and only for CREATE statements. The
+        ' sSetPermiteStrNula is called only on mClasseBD = eAccess and only for CREATE statements. The
         ' name is cut from the end of the prefix, with a length based on the first "(", so this
         ' depends on every CREATE starting with the same prefix.
         If mClasseBD = eAccess Then

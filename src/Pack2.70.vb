@@ -601,7 +601,7 @@ TrataCreate55:
             ' The key allows one row per person and benefit sequence number.
             sSQL = sSQL & "Constraint PK_CADBENEFPREV "
             sSQL = sSQL & "Primary Key(cbpCodPessoa, cbpNroSeqlBenef)"
-            ' With mClasseBD = 1, the key index goes to gsTSINDEX and the table to gsTSDADOS.
+            ' With mClasseBD = eOracle, the key index goes to gsTSINDEX and the table to gsTSDADOS.
             ' Every other class gets only the closing parenthesis. The same rule applies to each
             ' CREATE below.
             If mClasseBD = eOracle Then

@@ -43,7 +43,7 @@ Partial Module Pack2
         'VERIFICA SE UTILIZA QUALQUER CLASSE DE BD VIA SQLWAYS
         '---------------------------------------------------------------------------------
         If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
-            ' This applies only to mClasseBD = 1, and only while either tablespace name is still
+            ' This applies only to mClasseBD = eOracle, and only while either tablespace name is still
             ' empty; the names feed the TABLESPACE clauses below. If the dialog leaves gfTSStatus
             ' False, the update stops before any SQL runs.
             mTabela = "Solicitação Tablespaces"
@@ -95,7 +95,7 @@ Retorno1:
             mSQL = mSQL & "Constraint PK_SLC "
             ' The key is slcCNPJ alone, so the table holds one row per CNPJ.
             mSQL = mSQL & "Primary Key(slcCNPJ)"
-            ' For mClasseBD = 1, the index and the table go to the tablespaces gathered at the
+            ' For mClasseBD = eOracle, the index and the table go to the tablespaces gathered at the
             ' start, and the closing parenthesis comes before TABLESPACE.
             If mClasseBD = eOracle Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX

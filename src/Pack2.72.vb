@@ -42,7 +42,7 @@ Partial Module Pack2
 
         '@A01
         If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
-            ' This only applies when mClasseBD = 1 and either tablespace name is blank. The modal
+            ' This only applies when mClasseBD = eOracle and either tablespace name is blank. The modal
             ' dialog must set gfTSStatus. If it does not, nothing is altered and the neighbouring
             ' steps are not run.
             ProcessoEmExecucao = "Solicitação Tablespaces"
@@ -324,7 +324,7 @@ Pos_Proxima_Alteracao787:   '@A01
         ' before Execute.
         AtualizaPostgres(Sql)
         mHdlADO.Execute(Sql)
-        ' When mClasseBD = 0 and the statement contains a CREATE ... TABLE clause, the table name
+        ' When mClasseBD = eAccess and the statement contains a CREATE ... TABLE clause, the table name
         ' is cut from the text and passed to sSetPermiteStrNula.
         If mClasseBD = eAccess Then
             nPos = InStr(Sql, "CREATE " & mTableComplemento & " TABLE")

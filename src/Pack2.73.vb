@@ -286,7 +286,7 @@ Continua_3:
             ' IdTipoCheque.
             sSqlTmp = sSqlTmp & " Primary Key(CodFolha)"
             ' The tablespace clauses go inside and after the closing parenthesis only for
-            ' mClasseBD = 1. Other databases get a plain closing parenthesis.
+            ' mClasseBD = eOracle. Other databases get a plain closing parenthesis.
             If mClasseBD = eOracle Then
                 sSqlTmp = sSqlTmp & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSqlTmp = sSqlTmp & ") TABLESPACE " & gsTSDADOS
@@ -327,7 +327,7 @@ Continua_2:
 
         'Verifica se é um create, ou create temp table
         If mClasseBD = eAccess Then
-            ' Here the CREATE built above does match, so for mClasseBD = 0 the new table name is
+            ' Here the CREATE built above does match, so for mClasseBD = eAccess the new table name is
             ' passed to sSetPermiteStrNula.
             iPos1 = InStr(sSqlTmp, "CREATE " & mTableComplemento & " TABLE")
             If iPos1 Then
@@ -609,7 +609,7 @@ Continua_2:
 
         'Verifica se é um create, ou create temp table
         If mClasseBD = eAccess Then
-            ' For mClasseBD = 0 the CREATE of ESO_REG_PRELIMINAR matches, and its name goes to
+            ' For mClasseBD = eAccess the CREATE of ESO_REG_PRELIMINAR matches, and its name goes to
             ' sSetPermiteStrNula.
             iPos1 = InStr(sSqlTmp, "CREATE " & mTableComplemento & " TABLE")
             If iPos1 Then

@@ -44,7 +44,7 @@ Partial Module Pack2
         iCont = 0
         Call oProg.CR_SetProgresso("Verificação", Progresso * 1)
         DoEvents6()
-        ' Storage areas are asked for only when mClasseBD = 1 and either name is still empty. If
+        ' Storage areas are asked for only when mClasseBD = eOracle and either name is still empty. If
         ' the dialog does not confirm them, the step returns the message before any change is
         ' made.
         If (mClasseBD = eOracle) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then

@@ -42,7 +42,7 @@ Dim sFP As String = ""
     ' DoEvents lets the progress window repaint before the database work starts.
     VBLibrary.VB6Methods.DoEvents6()
     
-    ' Only for mClasseBD = 1, the operator is asked for tablespaces when either the data or the
+    ' Only for mClasseBD = eOracle, the operator is asked for tablespaces when either the data or the
     ' index tablespace name is empty. The names are used in every CREATE below.
     If (CRRotinas.mClasseBD = eOracle) And ((CRRotinas.gsTSDADOS = "") Or (CRRotinas.gsTSINDEX = "")) Then
         vProcesso = "Solicitação Tablespaces"
@@ -83,7 +83,7 @@ Dim sFP As String = ""
         TabelaCriar = TabelaCriar & "Constraint PK_SOC_CES_CARGO "
         TabelaCriar = TabelaCriar & "Primary Key(CodEmpresa,CodCargo)"
         
-        ' When mClasseBD = 1, the primary key index goes to gsTSINDEX and the table goes to
+        ' When mClasseBD = eOracle, the primary key index goes to gsTSINDEX and the table goes to
         ' gsTSDADOS. Otherwise only the column list is closed.
         If CRRotinas.mClasseBD = eOracle Then
             TabelaCriar = TabelaCriar & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
@@ -280,7 +280,7 @@ fimCase:
     CRRotinas.AtualizaPostgres(TabelaCriar)
     CRRotinas.mHdlADO.Execute(TabelaCriar)
     
-    ' Only for mClasseBD = 0. The DELETE and INSERT statements give InStr = 0, so only CREATE
+    ' Only for mClasseBD = eAccess. The DELETE and INSERT statements give InStr = 0, so only CREATE
     ' TABLE statements reach sSetPermiteStrNula.
     If CRRotinas.mClasseBD = eAccess Then
         

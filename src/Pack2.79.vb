@@ -125,7 +125,7 @@ step2:
 
             sSql &= "Constraint PK_" & sTabela & " "
             sSql &= "Primary Key(CodEmpresa, NroSolicitacao)"
-            ' For mClasseBD = 1 the closing parenthesis comes after the USING INDEX clause,
+            ' For mClasseBD = eOracle the closing parenthesis comes after the USING INDEX clause,
             ' followed by the table's own tablespace.
             If mClasseBD = eOracle Then
                 sSql &= " USING INDEX TABLESPACE " & gsTSINDEX
@@ -338,7 +338,7 @@ Comum_Prox_Servico:
         AtualizaPostgres(sSql)
         mHdlADO.Execute(sSql)
 
-        ' Only for mClasseBD = 0 and only after a CREATE TABLE, sSetPermiteStrNula receives a
+        ' Only for mClasseBD = eAccess and only after a CREATE TABLE, sSetPermiteStrNula receives a
         ' trimmed slice of the statement. The slice starts right after the CREATE prefix and ends
         ' before the first "(".
         If mClasseBD = eAccess Then

@@ -101,7 +101,7 @@ Partial Module Pack2
       sSql = sSql & " CONSTRAINT PK_T_LOTACAO_MDO"
       sSql = sSql & " PRIMARY KEY (lmoCodEmpresa,lmoCodLotacao)"
 
-      ' The tablespace clauses are added only when mClasseBD = 1. gsTSDADOS and gsTSINDEX were
+      ' The tablespace clauses are added only when mClasseBD = eOracle. gsTSDADOS and gsTSINDEX were
       ' asked for at the start.
       If mClasseBD = eOracle Then
         sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
@@ -307,7 +307,7 @@ Partial Module Pack2
     Call AtualizaPostgres(sSql)
     mHdlADO.Execute(sSql)
 
-    ' Only when mClasseBD = 0, and only for CREATE TABLE statements, the new table name is passed
+    ' Only when mClasseBD = eAccess, and only for CREATE TABLE statements, the new table name is passed
     ' to sSetPermiteStrNula.
     If mClasseBD = eAccess Then
       iPosIni = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")

@@ -40,7 +40,7 @@ Partial Module Pack2
         oProg.CR_SetProgresso("Verificação", 1 * xPercent)
         VB6Methods.DoEvents6()
 
-        ' With mClasseBD = 1 every CREATE below appends both tablespace names, so both must be
+        ' With mClasseBD = eOracle every CREATE below appends both tablespace names, so both must be
         ' set. If the dialog is cancelled, the function returns before touching the database.
         If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             mvarTitulo = "Solicitação Tablespaces"

@@ -49,7 +49,7 @@ Partial Module Pack2
         If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sProcesso = "Solicitação Tablespaces"
             ' Shown modally, so nothing below runs until the operator closes the dialog. The
-            ' prompt only appears when mClasseBD = 1 and one of the global tablespaces is still
+            ' prompt only appears when mClasseBD = eOracle and one of the global tablespaces is still
             ' empty, so later steps in the same run skip it once both are filled.
             SPTablespace.Show(1, Nothing)
             ' Leaves before any DDL and before the control row, so this step is not marked as

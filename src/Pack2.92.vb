@@ -31,7 +31,7 @@ Partial Module Pack2
         mPercent = 100 / 4
         oProg.CR_SetProgresso("Verificação", mPercent * 1)
         DoEvents6()
-        ' With mClasseBD = 1 the DDL needs both tablespace names. If either is blank the user is
+        ' With mClasseBD = eOracle the DDL needs both tablespace names. If either is blank the user is
         ' asked for them, and if gfTSStatus is still False afterwards the pack stops before
         ' changing anything.
         If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
@@ -64,7 +64,7 @@ Partial Module Pack2
             mSQL = mSQL & "Constraint PK_CPA_PROC_PENDENTE "
             mSQL = mSQL & "Primary Key(Competencia, CodPessoa, Indice)"
 
-            ' For mClasseBD = 1 the index tablespace clause must sit inside the parentheses, right
+            ' For mClasseBD = eOracle the index tablespace clause must sit inside the parentheses, right
             ' after the primary key. The data tablespace follows the closing parenthesis.
             If mClasseBD = eOracle Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
