@@ -12,7 +12,7 @@ Namespace ADODB
         adCmdUnspecified = -1
     End Enum
 
-    ' Pack1.54 opens with cursor type 1 and lock type 3.
+    ' Pack1.SvcPack609-612 opens with cursor type 1 and lock type 3.
     Public Enum CursorTypeEnum
         adOpenKeyset = 1
     End Enum
@@ -21,7 +21,7 @@ Namespace ADODB
         adLockOptimistic = 3
     End Enum
 
-    ' Only imported by name (Pack1.72); an Enum needs one member.
+    ' Only imported by name (Pack1.SvcPack664-667); an Enum needs one member.
     Public Enum ParameterDirectionEnum
         adParamInput = 1
     End Enum
@@ -37,7 +37,7 @@ Namespace ADODB
 
     ''' <summary>
     ''' Does the work of a connection. Callers declare Connection and create it with New Connection;
-    ''' Pack2.75 assigns that object to a ConnectionClass variable, so Connection derives from this
+    ''' Pack2.SvcPack790-791_809 assigns that object to a ConnectionClass variable, so Connection derives from this
     ''' class and every connection a caller holds is a ConnectionClass.
     ''' </summary>
     Public Class ConnectionClass

@@ -1,6 +1,6 @@
 ' Stand-in for the maker's library CRFrameWork (not available): only the enumeration
-' CRTipos.CRModeloBD that Pack2.23.vb compares with mClasseBD. Its values are the project's database
-' class codes, as the twin Pack2.93.vb shows (mClasseBD = eOracle for the tablespace prompt,
+' CRTipos.CRModeloBD that Pack2.SvcPack900.vb compares with mClasseBD. Its values are the project's database
+' class codes, as the twin Pack2.SvcPack800.vb shows (mClasseBD = eOracle for the tablespace prompt,
 ' "mClasseBD = eOracle Or mClasseBD = ePostgreSQL Or mClasseBD = eSybase" for the DELETE rewrite).
 Namespace CRFrameWork
 

@@ -6,9 +6,9 @@ Namespace CRLib80
 
     Public Class CRBiblioteca
 
-        ' mClasseBD code of Oracle (Pack1.48: tablespace prompt and TABLESPACE clauses).
+        ' mClasseBD code of Oracle (Pack1.SvcPack597-599: tablespace prompt and TABLESPACE clauses).
         Public ReadOnly Property CR_nTipoBDOracle As Short = 1
-        ' fTpDado type codes (Pack1.48): 10 VARCHAR(size), 8 date, 7 NUMERIC(18,6).
+        ' fTpDado type codes (Pack1.SvcPack597-599): 10 VARCHAR(size), 8 date, 7 NUMERIC(18,6).
         Public ReadOnly Property CR_nTipoCampoTexto As Short = 10
         Public ReadOnly Property CR_nTipoCampoData As Short = 8
         Public ReadOnly Property CR_nTipoCampoNumero As Short = 7
@@ -50,7 +50,7 @@ Namespace CRLib80
         ''' <summary>
         ''' Shows a number as text in the current culture, with group separators and at least two
         ''' decimals, keeping every decimal it has (1234.5 gives "1,234.50"; "1.234,50" under
-        ''' pt-BR). A null gives "". Pack1.30 passes the result to CR_DesformatVlr.
+        ''' pt-BR). A null gives "". Pack1.SvcPack569 passes the result to CR_DesformatVlr.
         ''' </summary>
         Public Function CR_fFormataValor(ByVal pValor As Object) As String
             If pValor Is Nothing OrElse IsDBNull(pValor) Then Return ""
@@ -58,7 +58,7 @@ Namespace CRLib80
         End Function
 
         ''' <summary>
-        ''' Same as CR_fDesformatVlr (Pack1.30 calls it under this name).
+        ''' Same as CR_fDesformatVlr (Pack1.SvcPack569 calls it under this name).
         ''' </summary>
         Public Function CR_DesformatVlr(ByVal pValor As Object) As String
             Return CR_fDesformatVlr(pValor)

@@ -13,7 +13,7 @@ Namespace CRLibFAD80
         ''' Puts the content of global parameter pNroParam (PARAMETRO_GLOBAL.parGloConteudoParam,
         ''' the table CRRotinas.fRetornapParamGlobal reads) into pValor and returns True. When the
         ''' parameter is missing, pValor is left as it was and the result is False; a null content
-        ''' gives "". The only call, Pack1.27, passes 0, "", 0 for the first three arguments (no
+        ''' gives "". The only call, Pack1.SvcPack562-564, passes 0, "", 0 for the first three arguments (no
         ''' narrower scope than the global one) and reads parameter 6, the customer code it compares
         ''' with "CST0080".
         ''' </summary>

@@ -20,7 +20,7 @@ Namespace CRProg80
         ''' Shows the window (opened, not modal, on the first call after CR_Termina) with the window
         ''' title, the process title, pProcesso and pValor. pValor may pass 100 (for example a count
         ''' times 100); the bar shows it held within 0 to 100. Returns True once the window shows
-        ''' the values; Pack1.62 records its service only when the result is True.
+        ''' the values; Pack1.SvcPack632-633 records its service only when the result is True.
         ''' </summary>
         Public Function CR_SetProgresso(ByVal pProcesso As String, ByVal pValor As Double) As Boolean
             If mJanela Is Nothing Then

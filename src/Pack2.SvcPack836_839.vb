@@ -4,7 +4,7 @@ Imports CRProg80.CRProgresso
 Imports VBLibrary
 
 Partial Module Pack2
-	' fTpDado type codes, also used by Pack2.67 and Pack2.90 and by fChecaCampoInsert below.
+	' fTpDado type codes, also used by Pack2.SvcPack783_793-795_797 and Pack2.SvcPack866-869 and by fChecaCampoInsert below.
 	Private Enum eTipoDado
 		eBinario = 1
 		eInteiro = 3

@@ -1,7 +1,7 @@
 Imports VBLibrary
 
 Partial Module Pack2
-	' Database classes (mClasseBD). BD_ORACLE is also used in Pack2.86.
+	' Database classes (mClasseBD). BD_ORACLE is also used in Pack2.SvcPack859-860.
 	Private Const BD_ORACLE As Short = 1
 	Private Const BD_ACCESS As Short = 0
 	' fTpDado type codes.
