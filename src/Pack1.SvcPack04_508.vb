@@ -64,7 +64,7 @@ Partial Module Pack1
 
         ' On database class 1 both tablespace names are needed. If either is empty, the dialog is
         ' shown modally, and the upgrade stops unless the dialog leaves gfTSStatus set.
-        If (mClasseBD = eOracle) And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If (mClasseBD = 1) And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             vDescrFase = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -252,7 +252,7 @@ NEXT_COMANDO:
 
         ' Only a CREATE TABLE statement takes this branch. The ALTER, DELETE and INSERT statements
         ' built in this module never contain that text.
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             vPos = InStr(vSql, "CREATE " & mTableComplemento & " TABLE")
             If vPos <> 0 Then
                 vPIniPrim = InStr(vSql, "(")
@@ -282,7 +282,7 @@ PK_SALVA_REG:
         VB6Methods.DoEvents6()
         GoTo RETORNA_COMANDO
 SALVA_REG:
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             vSql = "CREATE " & mTableComplemento & " TABLE T_" & vTabela & " AS SELECT * FROM " & vTabela
             mHdlADO.Execute(vSql)
             mHdlADO.Execute("DELETE FROM " & vTabela)
@@ -362,7 +362,7 @@ RETORNA_COMANDO:
         VB6Methods.DoEvents6()
 
 
-        If (mClasseBD = eOracle) And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If (mClasseBD = 1) And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             vDescrFase = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -461,7 +461,7 @@ NEXT_COMANDO:
         AtualizaPostgres(vSql)
         mHdlADO.Execute(vSql)
 
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             vPos = InStr(vSql, "CREATE " & mTableComplemento & " TABLE")
             If vPos <> 0 Then
                 vPIniPrim = InStr(vSql, "(")
@@ -492,7 +492,7 @@ PK_SALVA_REG:
         VB6Methods.DoEvents6()
         GoTo RETORNA_COMANDO
 SALVA_REG:
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             vSql = "CREATE " & mTableComplemento & " TABLE T_" & vTabela & " AS SELECT * FROM " & vTabela
             mHdlADO.Execute(vSql)
             mHdlADO.Execute("DELETE FROM " & vTabela)

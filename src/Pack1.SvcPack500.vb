@@ -29,7 +29,7 @@ Partial Module Pack1
 		VBLibrary.VB6Methods.DoEvents6()
 		' Class-1 databases need both tablespaces for the CREATE statements below. If they are not
 		' given, the function stops before changing anything.
-		If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+		If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
 			sTask = "Solicitação Tablespaces"
 			My.Forms.SPTablespace.Show(1, Nothing)
 			If Not gfTSStatus Then
@@ -51,7 +51,7 @@ Partial Module Pack1
 			xSql = xSql & "cadReserva " & fTpDado(10, 20)
 			xSql = xSql & "Constraint PK_ENCARGOS "
 			xSql = xSql & "Primary Key(cadCodDetAssunto)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				xSql = xSql & " USING INDEX TABLESPACE " & gsTSINDEX
 				xSql = xSql & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -86,7 +86,7 @@ L2:
 			xSql = xSql & "VlrEncargo3 " & fTpDado(7, 0, False)
 			xSql = xSql & "Constraint PK_QLP_ENCARGO "
 			xSql = xSql & "Primary Key(CodEmpresa,TipoPessoa,CodEncargo)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				xSql = xSql & " USING INDEX TABLESPACE " & gsTSINDEX
 				xSql = xSql & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -104,7 +104,7 @@ L3:
 			xSql = xSql & "cadReserva " & fTpDado(10, 20)
 			xSql = xSql & "Constraint PK_FONTEREC "
 			xSql = xSql & "Primary Key(cadCodDetAssunto)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				xSql = xSql & " USING INDEX TABLESPACE " & gsTSINDEX
 				xSql = xSql & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -214,7 +214,7 @@ L14:
 		xSql = xSql & "manRegParte2 " & fTpDado(10, 250, False)
 		xSql = xSql & "Constraint PK_MANAD "
 		xSql = xSql & "Primary Key(manCodEmpresa, manChavePrincipal, manNroSequencia, manChaveAux1, manChaveAux2, manChaveAux3, manChaveAux4)"
-		If mClasseBD = eOracle Then
+		If mClasseBD = 1 Then
 			xSql = xSql & " USING INDEX TABLESPACE " & gsTSINDEX
 			xSql = xSql & ") TABLESPACE " & gsTSDADOS
 		Else
@@ -248,7 +248,7 @@ ConfimaSvcPack:
         mHdlADO.Execute(xSql)
 		' Only class-0 databases get this follow-up. It runs only for CREATE TABLE statements, and
 		' the text between the word TABLE and the first "(" is passed to sSetPermiteStrNula.
-		If mClasseBD = eAccess Then
+		If mClasseBD = 0 Then
 			CtaV = InStr(xSql, "CREATE " & mTableComplemento & " TABLE")
 			If CtaV <> 0 Then
 				CtaT = InStr(xSql, "(")

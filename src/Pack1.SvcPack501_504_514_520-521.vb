@@ -26,7 +26,7 @@ Partial Module Pack1
         VB6Methods.DoEvents6()
 
         'se mclassebd = acces então receberá zeros nas variaveis
-        If (mClasseBD = eOracle) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
+        If (mClasseBD = 1) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
             lProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing) 'REQUISITA OS NOMES DOS TABLESPACES
             If (gfTSStatus = False) Then
@@ -84,7 +84,7 @@ AtualizaBanco:
 
         ' Only CREATE TABLE statements match the search below, so ALTER and DROP steps never call
         ' sSetPermiteStrNula. The table name is cut from the text before the first "(".
-        If (mClasseBD = eAccess) Then
+        If (mClasseBD = 0) Then
             'dropou o notnull da coluna, agora garante o not null
             lTPos0 = InStr(lSql, "CREATE " & mTableComplemento & " TABLE")
             If (lTPos0 <> 0) Then
@@ -142,7 +142,7 @@ AtualizaBanco:
         VB6Methods.DoEvents6()
 
         'se mclassebd = acces então receberá zeros nas variaveis
-        If (mClasseBD = eOracle) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
+        If (mClasseBD = 1) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
             lProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing) 'REQUISITA OS NOMES DOS TABLESPACES
             If (gfTSStatus = False) Then
@@ -164,9 +164,9 @@ AtualizaBanco:
             lSql = lSql & "Denominacao " & fTpDado(10, 60, False, 0)
             lSql = lSql & "Constraint PK_CURSOGRP "
             lSql = lSql & "Primary Key(CodEmpresa,CodCursoGrupo)"
-            ' TABLESPACE clauses are added only for mClasseBD = eOracle. Every other class gets a plain
+            ' TABLESPACE clauses are added only for mClasseBD = 1. Every other class gets a plain
             ' closing parenthesis.
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 lSql = lSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 lSql = lSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -185,7 +185,7 @@ CriaGrupoVinc:
             lSql = lSql & "CodCursoGrupo " & fTpDado(10, 8, False, 0)
             lSql = lSql & "Constraint PK_CURSOGRPVINC "
             lSql = lSql & "Primary Key(CodEmpresa,CodCurso)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 lSql = lSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 lSql = lSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -217,7 +217,7 @@ AtualizaBanco:
         AtualizaPostgres(lSql)
         mHdlADO.Execute(lSql)
 
-        If (mClasseBD = eAccess) Then
+        If (mClasseBD = 0) Then
             'dropou o notnull da coluna, agora garante o not null
             lTPos0 = InStr(lSql, "CREATE " & mTableComplemento & " TABLE")
             If (lTPos0 <> 0) Then
@@ -270,7 +270,7 @@ AtualizaBanco:
         VB6Methods.DoEvents6()
 
         'se mclassebd = acces então receberá zeros nas variaveis
-        If (mClasseBD = eOracle) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
+        If (mClasseBD = 1) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
             lProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing) 'REQUISITA OS NOMES DOS TABLESPACES
             If (gfTSStatus = False) Then
@@ -315,7 +315,7 @@ AtualizaBanco:
         AtualizaPostgres(lSql)
         mHdlADO.Execute(lSql)
 
-        If (mClasseBD = eAccess) Then
+        If (mClasseBD = 0) Then
             'dropou o notnull da coluna, agora garante o not null
             lTPos0 = InStr(lSql, "CREATE " & mTableComplemento & " TABLE")
             If (lTPos0 <> 0) Then
@@ -364,7 +364,7 @@ AtualizaBanco:
         VB6Methods.DoEvents6()
 
         'se mclassebd = acces então receberá zeros nas variaveis
-        If (mClasseBD = eOracle) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
+        If (mClasseBD = 1) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
             lProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing) 'REQUISITA OS NOMES DOS TABLESPACES
             If (gfTSStatus = False) Then
@@ -414,7 +414,7 @@ AtualizaBanco:
         AtualizaPostgres(lSql)
         mHdlADO.Execute(lSql)
 
-        If (mClasseBD = eAccess) Then
+        If (mClasseBD = 0) Then
             'dropou o notnull da coluna, agora garante o not null
             lTPos0 = InStr(lSql, "CREATE " & mTableComplemento & " TABLE")
             If (lTPos0 <> 0) Then
@@ -466,7 +466,7 @@ AtualizaBanco:
         VB6Methods.DoEvents6()
 
         'se mclassebd = acces então receberá zeros nas variaveis
-        If (mClasseBD = eOracle) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
+        If (mClasseBD = 1) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
             lProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing) 'REQUISITA OS NOMES DOS TABLESPACES
             If (gfTSStatus = False) Then
@@ -497,7 +497,7 @@ BuscaProximaSubstituicao:
             lSql = lSql & "CodPessoaDemitido " & fTpDado(4, 0, False, 0)
             lSql = lSql & "Constraint PK_HIST_SUBSTITUICAO "
             lSql = lSql & "Primary Key(CodPessoa)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 lSql = lSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 lSql = lSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -529,7 +529,7 @@ CriaSubstituicaoRel:
             lSql = lSql & "Agrupamento " & fTpDado(10, 255, False, 0)
             lSql = lSql & "Constraint PK_HIST_SUBSTITUICAO_REL "
             lSql = lSql & "Primary Key(CodEmpresa, NroEstacao, Usuario, CodPessoaPai, CodPessoaFilho)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 lSql = lSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 lSql = lSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -562,7 +562,7 @@ AtualizaBanco:
         AtualizaPostgres(lSql)
         mHdlADO.Execute(lSql)
 
-        If (mClasseBD = eAccess) Then
+        If (mClasseBD = 0) Then
             'dropou o notnull da coluna, agora garante o not null
             lTPos0 = InStr(lSql, "CREATE " & mTableComplemento & " TABLE")
             If (lTPos0 <> 0) Then

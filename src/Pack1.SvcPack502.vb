@@ -54,7 +54,7 @@ Partial Module Pack1
         ' Only database class 1 gets TABLESPACE clauses, so both names must be known before any
         ' CREATE is built. Other classes never see the prompt. If the form ends with gfTSStatus
         ' False, the run stops before any statement executes and returns a non-empty message.
-        If (mClasseBD = eOracle) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
+        If (mClasseBD = 1) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
             mObjeto = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then oProg.CR_Termina() : Return "Tablespaces não informadas!"
@@ -84,7 +84,7 @@ Partial Module Pack1
             ' For class 1 the column list is closed before the TABLESPACE clause, so each branch
             ' has to supply the closing parenthesis itself. The key index goes to gsTSINDEX and
             ' the table to gsTSDADOS.
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mExecuta = mExecuta & " USING INDEX TABLESPACE " & gsTSINDEX
                 mExecuta = mExecuta & ") TABLESPACE " & gsTSDADOS
             Else
@@ -112,7 +112,7 @@ PosFor1:
             mExecuta = mExecuta & "PortaTCP " & fTpDado(TpDAD.tpInteger, 0, False, 0)
             mExecuta = mExecuta & "Constraint PK_DISPOSITIVO "
             mExecuta = mExecuta & "Primary Key(Codigo)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mExecuta = mExecuta & " USING INDEX TABLESPACE " & gsTSINDEX
                 mExecuta = mExecuta & ") TABLESPACE " & gsTSDADOS
             Else
@@ -137,7 +137,7 @@ PosFor2:
             ' One message row per device, message group and message type. A second row for the
             ' same three values is rejected by the key.
             mExecuta = mExecuta & "Primary Key(CodDispositivo,CodgrupoMensagem,TipoMensagem)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mExecuta = mExecuta & " USING INDEX TABLESPACE " & gsTSINDEX
                 mExecuta = mExecuta & ") TABLESPACE " & gsTSDADOS
             Else
@@ -154,7 +154,7 @@ PosFor3:
             mExecuta = mExecuta & "NomeEquipamento " & fTpDado(TpDAD.tpChar, 70, False, 0)
             mExecuta = mExecuta & "Constraint PK_LAYOUT "
             mExecuta = mExecuta & "Primary Key(CodLayout)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mExecuta = mExecuta & " USING INDEX TABLESPACE " & gsTSINDEX
                 mExecuta = mExecuta & ") TABLESPACE " & gsTSDADOS
             Else
@@ -176,7 +176,7 @@ PosFor4:
             mExecuta = mExecuta & "Constraint PK_LAYOUT_DET "
             ' One row per field number within a layout.
             mExecuta = mExecuta & "Primary Key(CodLayout,NroCampo)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mExecuta = mExecuta & " USING INDEX TABLESPACE " & gsTSINDEX
                 mExecuta = mExecuta & ") TABLESPACE " & gsTSDADOS
             Else
@@ -200,7 +200,7 @@ PosFor5:
             mExecuta = mExecuta & "CodPessoaResponsavel " & fTpDado(TpDAD.tpInteger, 0, False, 0)
             mExecuta = mExecuta & "Constraint PK_ESCALA "
             mExecuta = mExecuta & "Primary Key(CodEmpresa,Competencia,CodLotacao,CodHorario)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mExecuta = mExecuta & " USING INDEX TABLESPACE " & gsTSINDEX
                 mExecuta = mExecuta & ") TABLESPACE " & gsTSDADOS
             Else
@@ -224,7 +224,7 @@ PosFor6:
             ' The key repeats the four key columns of CPA_ESCALA and adds Cracha and DataEscalada.
             ' Each scale therefore holds at most one detail row per badge per date.
             mExecuta = mExecuta & "Primary Key(CodEmpresa,Competencia,CodLotacao,CodHorario,Cracha,DataEscalada)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mExecuta = mExecuta & " USING INDEX TABLESPACE " & gsTSINDEX
                 mExecuta = mExecuta & ") TABLESPACE " & gsTSDADOS
             Else
@@ -250,7 +250,7 @@ PosFor7:
             mExecuta = mExecuta & "Interjornada " & fTpDado(TpDAD.tpSmallInt, 0, False, 0)
             mExecuta = mExecuta & "Constraint PK_CPA_HORARIO "
             mExecuta = mExecuta & "Primary Key(CodEmpHorario,CodHorario)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mExecuta = mExecuta & " USING INDEX TABLESPACE " & gsTSINDEX
                 mExecuta = mExecuta & ") TABLESPACE " & gsTSDADOS
             Else
@@ -276,7 +276,7 @@ PosFor8:
             mExecuta = mExecuta & "DispensaCalendario " & fTpDado(TpDAD.tpSmallInt, 0, False, 0)
             mExecuta = mExecuta & "Constraint PK_HORAR_JORNADA "
             mExecuta = mExecuta & "Primary Key(CodEmpHorario,CodHorario,Ciclo,DiaSemana)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mExecuta = mExecuta & " USING INDEX TABLESPACE " & gsTSINDEX
                 mExecuta = mExecuta & ") TABLESPACE " & gsTSDADOS
             Else
@@ -297,7 +297,7 @@ PosFor9:
             mExecuta = mExecuta & "TipoAcesso " & fTpDado(TpDAD.tpSmallInt, 0, False, 0)
             mExecuta = mExecuta & "Constraint PK_LOCALACC "
             mExecuta = mExecuta & "Primary Key(CodEmpresa,Codigo)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mExecuta = mExecuta & " USING INDEX TABLESPACE " & gsTSINDEX
                 mExecuta = mExecuta & ") TABLESPACE " & gsTSDADOS
             Else
@@ -316,7 +316,7 @@ PosFor10:
             mExecuta = mExecuta & "CodLotacao " & fTpDado(TpDAD.tpChar, 17, True, 0)
             mExecuta = mExecuta & "Constraint PK_LOCAL_LOT "
             mExecuta = mExecuta & "Primary Key(CodEmpresa,CodLocal,CodEmpLotac,CodLotacao)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mExecuta = mExecuta & " USING INDEX TABLESPACE " & gsTSINDEX
                 mExecuta = mExecuta & ") TABLESPACE " & gsTSDADOS
             Else
@@ -336,7 +336,7 @@ PosFor11:
             mExecuta = mExecuta & "Valor " & fTpDado(TpDAD.tpNumeric, 0, False, 0)
             mExecuta = mExecuta & "Constraint PK_PTO_MOVIMENTO "
             mExecuta = mExecuta & "Primary Key(CodPessoa,Competencia,CodRubrica)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mExecuta = mExecuta & " USING INDEX TABLESPACE " & gsTSINDEX
                 mExecuta = mExecuta & ") TABLESPACE " & gsTSDADOS
             Else
@@ -355,7 +355,7 @@ PosFor12:
             mExecuta = mExecuta & "Valor " & fTpDado(TpDAD.tpChar, 50, False, 0)
             mExecuta = mExecuta & "Constraint PK_CPA_PARAMETRO "
             mExecuta = mExecuta & "Primary Key(CodEmpresa, Codigo)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mExecuta = mExecuta & " USING INDEX TABLESPACE " & gsTSINDEX
                 mExecuta = mExecuta & ") TABLESPACE " & gsTSDADOS
             Else
@@ -379,7 +379,7 @@ PosFor13:
             mExecuta = mExecuta & "CarregadoREP " & fTpDado(TpDAD.tpSmallInt, 0, False, 0)
             mExecuta = mExecuta & "Constraint PK_CPA_PESSOA "
             mExecuta = mExecuta & "Primary Key(CodPessoa)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mExecuta = mExecuta & " USING INDEX TABLESPACE " & gsTSINDEX
                 mExecuta = mExecuta & ") TABLESPACE " & gsTSDADOS
             Else
@@ -396,7 +396,7 @@ PosFor14:
             mExecuta = mExecuta & "CodLocal " & fTpDado(TpDAD.tpSmallInt, 0, True, 0)
             mExecuta = mExecuta & "Constraint PK_CPA_PESLOC "
             mExecuta = mExecuta & "Primary Key(CodPessoa,CodLocal)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mExecuta = mExecuta & " USING INDEX TABLESPACE " & gsTSINDEX
                 mExecuta = mExecuta & ") TABLESPACE " & gsTSDADOS
             Else
@@ -432,7 +432,7 @@ PosFor16:
             mExecuta = mExecuta & "CodigoMTE " & fTpDado(TpDAD.tpChar, 30, True, 0)
             mExecuta = mExecuta & "Constraint PK_PTO_FABRICAN "
             mExecuta = mExecuta & "Primary Key(Codigo)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mExecuta = mExecuta & " USING INDEX TABLESPACE " & gsTSINDEX
                 mExecuta = mExecuta & ") TABLESPACE " & gsTSDADOS
             Else
@@ -453,7 +453,7 @@ PosFor17:
             mExecuta = mExecuta & "Saida " & fTpDado(TpDAD.tpChar, 4, False, 0)
             mExecuta = mExecuta & "Constraint PK_ACJEFTR2 "
             mExecuta = mExecuta & "Primary Key(Competencia, CodHorario)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mExecuta = mExecuta & " USING INDEX TABLESPACE " & gsTSINDEX
                 mExecuta = mExecuta & ") TABLESPACE " & gsTSDADOS
             Else
@@ -490,7 +490,7 @@ PosFor18:
             mExecuta = mExecuta & "SinalCompensacao " & fTpDado(TpDAD.tpSmallInt, 0, False, 0)
             mExecuta = mExecuta & "Constraint PK_ACJEFTR3 "
             mExecuta = mExecuta & "Primary Key(Competencia,NroPIS,DataInicioJornada)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mExecuta = mExecuta & " USING INDEX TABLESPACE " & gsTSINDEX
                 mExecuta = mExecuta & ") TABLESPACE " & gsTSDADOS
             Else
@@ -517,7 +517,7 @@ PosFor19:
             mExecuta = mExecuta & "Constraint PK_AFD_TR1 "
             ' Competencia alone is the key, so a competence can hold only one header row.
             mExecuta = mExecuta & "Primary Key(Competencia)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mExecuta = mExecuta & " USING INDEX TABLESPACE " & gsTSINDEX
                 mExecuta = mExecuta & ") TABLESPACE " & gsTSDADOS
             Else
@@ -541,7 +541,7 @@ PosFor20:
             mExecuta = mExecuta & "LocalPrestacao " & fTpDado(TpDAD.tpChar, 100, False, 0)
             mExecuta = mExecuta & "Constraint PK_AFD_TR2 "
             mExecuta = mExecuta & "Primary Key(Competencia,Sequencia)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mExecuta = mExecuta & " USING INDEX TABLESPACE " & gsTSINDEX
                 mExecuta = mExecuta & ") TABLESPACE " & gsTSDADOS
             Else
@@ -563,7 +563,7 @@ PosFor21:
             ' The key makes a second punch with the same PIS, date and time in one competence a
             ' duplicate, and the insert is rejected.
             mExecuta = mExecuta & "Primary Key(Competencia,NroPIS,DataMarcacao,HoraMarcacao)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mExecuta = mExecuta & " USING INDEX TABLESPACE " & gsTSINDEX
                 mExecuta = mExecuta & ") TABLESPACE " & gsTSDADOS
             Else
@@ -584,7 +584,7 @@ PosFor22:
             mExecuta = mExecuta & "HoraAjustada " & fTpDado(TpDAD.tpChar, 4, False, 0)
             mExecuta = mExecuta & "Constraint PK_AFD_TR4 "
             mExecuta = mExecuta & "Primary Key(Competencia,Sequencia)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mExecuta = mExecuta & " USING INDEX TABLESPACE " & gsTSINDEX
                 mExecuta = mExecuta & ") TABLESPACE " & gsTSDADOS
             Else
@@ -606,7 +606,7 @@ PosFor23:
             mExecuta = mExecuta & "NomeEmpregado " & fTpDado(TpDAD.tpChar, 52, False, 0)
             mExecuta = mExecuta & "Constraint PK_AFD_TR5 "
             mExecuta = mExecuta & "Primary Key(Competencia,Sequencia)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mExecuta = mExecuta & " USING INDEX TABLESPACE " & gsTSINDEX
                 mExecuta = mExecuta & ") TABLESPACE " & gsTSDADOS
             Else
@@ -627,7 +627,7 @@ PosFor24:
             mExecuta = mExecuta & "QuantRegTipo5 " & fTpDado(TpDAD.tpInteger, 0, False, 0)
             mExecuta = mExecuta & "Constraint PK_AFD_TR9 "
             mExecuta = mExecuta & "Primary Key(Competencia,Sequencia)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mExecuta = mExecuta & " USING INDEX TABLESPACE " & gsTSINDEX
                 mExecuta = mExecuta & ") TABLESPACE " & gsTSDADOS
             Else
@@ -652,7 +652,7 @@ PosFor25:
             mExecuta = mExecuta & "CodHorCJEF " & fTpDado(TpDAD.tpSmallInt, 0, False, 0)
             mExecuta = mExecuta & "Constraint PK_AFDT_TR2 "
             mExecuta = mExecuta & "Primary Key(Competencia,DataMarcacao,HoraMarcacao,NroPIS)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mExecuta = mExecuta & " USING INDEX TABLESPACE " & gsTSINDEX
                 mExecuta = mExecuta & ") TABLESPACE " & gsTSDADOS
             Else
@@ -669,7 +669,7 @@ PosFor26:
             mExecuta = mExecuta & "Descricao " & fTpDado(TpDAD.tpChar, 100, False, 0)
             mExecuta = mExecuta & "Constraint PK_AFDT_MOTIVO "
             mExecuta = mExecuta & "Primary Key(Codigo)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mExecuta = mExecuta & " USING INDEX TABLESPACE " & gsTSINDEX
                 mExecuta = mExecuta & ") TABLESPACE " & gsTSDADOS
             Else
@@ -698,7 +698,7 @@ PosFor27:
             mExecuta = mExecuta & "Ciclo " & fTpDado(TpDAD.tpSmallInt, 0, False, 0)
             mExecuta = mExecuta & "Constraint PK_IMG_PONTO "
             mExecuta = mExecuta & "Primary Key(CodPessoa,Competencia,Indice)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mExecuta = mExecuta & " USING INDEX TABLESPACE " & gsTSINDEX
                 mExecuta = mExecuta & ") TABLESPACE " & gsTSDADOS
             Else
@@ -717,7 +717,7 @@ PosFor28:
             mExecuta = mExecuta & "Observacao " & fTpDado(TpDAD.tpChar, 250, False, 0)
             mExecuta = mExecuta & "Constraint PK_HIST_HORARIO "
             mExecuta = mExecuta & "Primary Key(CodPessoa,DataAlteracao,CodHorario)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mExecuta = mExecuta & " USING INDEX TABLESPACE " & gsTSINDEX
                 mExecuta = mExecuta & ") TABLESPACE " & gsTSDADOS
             Else
@@ -741,7 +741,7 @@ PosFor29:
             ' CodOcorrencia is part of the key, so one day index of a person can carry several
             ' occurrences, but only one of each code.
             mExecuta = mExecuta & "Primary Key(CodPessoa,Competencia,Indice,CodOcorrencia)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mExecuta = mExecuta & " USING INDEX TABLESPACE " & gsTSINDEX
                 mExecuta = mExecuta & ") TABLESPACE " & gsTSDADOS
             Else
@@ -762,7 +762,7 @@ PosFor30:
             mExecuta = mExecuta & "CausaExcecao " & fTpDado(TpDAD.tpSmallInt, 0, False, 0)
             mExecuta = mExecuta & "Constraint PK_CPA_OCORRENCIA "
             mExecuta = mExecuta & "Primary Key(Codigo)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mExecuta = mExecuta & " USING INDEX TABLESPACE " & gsTSINDEX
                 mExecuta = mExecuta & ") TABLESPACE " & gsTSDADOS
             Else
@@ -818,7 +818,7 @@ PosFor34:
             mExecuta = mExecuta & "CodPessoa " & fTpDado(TpDAD.tpInteger, 0, True, 0)
             mExecuta = mExecuta & "Constraint PK_ESCTURMA "
             mExecuta = mExecuta & "Primary Key(CodEmpLotacao,CodLotacao,CodTurma,CodPessoa)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mExecuta = mExecuta & " USING INDEX TABLESPACE " & gsTSINDEX
                 mExecuta = mExecuta & ") TABLESPACE " & gsTSDADOS
             Else
@@ -837,7 +837,7 @@ PosFor35:
             mExecuta = mExecuta & "Ciclo " & fTpDado(TpDAD.tpSmallInt, 0, True, 0)
             mExecuta = mExecuta & "Constraint PK_INICICLO "
             mExecuta = mExecuta & "Primary Key(CodEmpHorario,CodHorario,CompetAnt)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mExecuta = mExecuta & " USING INDEX TABLESPACE " & gsTSINDEX
                 mExecuta = mExecuta & ") TABLESPACE " & gsTSDADOS
             Else
@@ -857,7 +857,7 @@ PosFor36:
             ' The report tables here and below put NroEstacao first in the key. Rows for the same
             ' person written from different stations do not collide.
             mExecuta = mExecuta & "Primary Key(NroEstacao,CodPessoa)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mExecuta = mExecuta & " USING INDEX TABLESPACE " & gsTSINDEX
                 mExecuta = mExecuta & ") TABLESPACE " & gsTSDADOS
             Else
@@ -914,7 +914,7 @@ PosFor40:
             mExecuta = mExecuta & "CorB " & fTpDado(TpDAD.tpSmallInt, 0, False, 0)
             mExecuta = mExecuta & "Constraint PK_CPA_REL_FICHAFREQ "
             mExecuta = mExecuta & "Primary Key(NroEstacao,CodPessoa,Competencia,Indice)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mExecuta = mExecuta & " USING INDEX TABLESPACE " & gsTSINDEX
                 mExecuta = mExecuta & ") TABLESPACE " & gsTSDADOS
             Else
@@ -938,7 +938,7 @@ PosFor41:
             mExecuta = mExecuta & "Interjornada " & fTpDado(TpDAD.tpChar, 5, True, 0)
             mExecuta = mExecuta & "Constraint PK_CPA_REL_JORNADA "
             mExecuta = mExecuta & "Primary Key(NroEstacao,CodPessoa,Competencia,Indice)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mExecuta = mExecuta & " USING INDEX TABLESPACE " & gsTSINDEX
                 mExecuta = mExecuta & ") TABLESPACE " & gsTSDADOS
             Else
@@ -958,7 +958,7 @@ PosFor42:
             ' Unlike the other tables, this primary key has no Constraint name, so the database
             ' chooses one.
             mExecuta = mExecuta & "Primary Key(NroEstacao,CodPessoa,Competencia,Indice)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mExecuta = mExecuta & " USING INDEX TABLESPACE " & gsTSINDEX
                 mExecuta = mExecuta & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1013,7 +1013,7 @@ Pos_CadCodigoEspecial:
             mExecuta = mExecuta & "AtualPos " & fTpDado(TpDAD.tpInteger, 0, False, 0)
             mExecuta = mExecuta & "Constraint PK_CPA_BANCO_HORAS "
             mExecuta = mExecuta & "Primary Key(NroEstacao,CodPessoa,Competencia)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mExecuta = mExecuta & " USING INDEX TABLESPACE " & gsTSINDEX
                 mExecuta = mExecuta & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1066,7 +1066,7 @@ Saida2:
         mHdlADO.Execute(mExecuta)
         ' For class 0, each CREATE is followed by sSetPermiteStrNula on the new table. ALTER
         ' statements do not contain the CREATE text, so InStr returns 0 and they skip this block.
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             I = InStr(mExecuta, "CREATE " & mTableComplemento & " TABLE")
             If I Then
                 M = InStr(mExecuta, "(")

@@ -69,7 +69,7 @@ Partial Module Pack1
 
         ' When mClasseBD is 1, every CREATE below appends both tablespace names, so both must be
         ' non-empty before any step runs.
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sLocalErr = "Solicitação Tablespaces"
             ' The code reads gfTSStatus right after Show, so the form has to set it before Show
             ' returns.
@@ -120,7 +120,7 @@ Retorno1:
             strSQL = strSQL & "Primary Key(CodProjeto, CodAtividade)"
             ' The primary key index goes to gsTSINDEX and the table to gsTSDADOS. Every CREATE
             ' below repeats this same branch.
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 strSQL = strSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 strSQL = strSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -143,7 +143,7 @@ Retorno2:
             strSQL = strSQL & "Habilitado " & fTpDado(3, 0, False, 0)
             strSQL = strSQL & "Constraint PK_PROJTIME "
             strSQL = strSQL & "Primary Key(CodTime)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 strSQL = strSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 strSQL = strSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -175,7 +175,7 @@ Retorno3:
             strSQL = strSQL & "pjpReserva " & fTpDado(10, 50, False, 0)
             strSQL = strSQL & " CONSTRAINT PK_PROJPESSOAATIV"
             strSQL = strSQL & " PRIMARY KEY (pjpCodPessoa,pjpCodProjeto,pjpCodAtividade,pjpCompetInicial)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 strSQL = strSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 strSQL = strSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -274,7 +274,7 @@ Retorno9:
             strSQL = strSQL & "CodigoDaCor " & fTpDado(4, 0, False, 0)
             strSQL = strSQL & "Constraint PK_FNCALEND_COR "
             strSQL = strSQL & "Primary Key(TipoDaCor)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 strSQL = strSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 strSQL = strSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -300,7 +300,7 @@ Retorno10:
             strSQL = strSQL & "Habilitado " & fTpDado(3, 0, False, 0)
             strSQL = strSQL & "Constraint PK_CALHEADER "
             strSQL = strSQL & "Primary Key(CodCalend)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 strSQL = strSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 strSQL = strSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -323,7 +323,7 @@ Retorno11:
             strSQL = strSQL & "TipoOcorrencia " & fTpDado(3, 0, False, 0)
             strSQL = strSQL & "Constraint PK_CALDETALHE "
             strSQL = strSQL & "Primary Key(CodCalend, Dia)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 strSQL = strSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 strSQL = strSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -348,7 +348,7 @@ Retorno12:
             strSQL = strSQL & "EmailAutorizador " & fTpDado(10, 70, False, 0)
             strSQL = strSQL & "Constraint PK_FINAUTPAGTIT "
             strSQL = strSQL & "Primary Key(CodEmpresa, Codigo)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 strSQL = strSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 strSQL = strSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -372,7 +372,7 @@ Retorno13:
             strSQL = strSQL & "Habilitado " & fTpDado(3, 0, False, 0)
             strSQL = strSQL & "Constraint PK_FINFORMAPAGTIT "
             strSQL = strSQL & "Primary Key(CodEmpresa, Codigo)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 strSQL = strSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 strSQL = strSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -396,7 +396,7 @@ Retorno14:
             strSQL = strSQL & "Habilitado " & fTpDado(3, 0, False, 0)
             strSQL = strSQL & "Constraint PK_FINFORNECFIN "
             strSQL = strSQL & "Primary Key(CodEmpresa, Codigo)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 strSQL = strSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 strSQL = strSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -420,7 +420,7 @@ Retorno15:
             strSQL = strSQL & "Habilitado " & fTpDado(3, 0, False, 0)
             strSQL = strSQL & "Constraint PK_FINNATDESPESA "
             strSQL = strSQL & "Primary Key(CodEmpresa, Codigo)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 strSQL = strSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 strSQL = strSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -444,7 +444,7 @@ Retorno16:
             strSQL = strSQL & "Habilitado " & fTpDado(3, 0, False, 0)
             strSQL = strSQL & "Constraint PK_FINSERIEPAGTO "
             strSQL = strSQL & "Primary Key(CodEmpresa, Codigo)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 strSQL = strSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 strSQL = strSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -468,7 +468,7 @@ Retorno17:
             strSQL = strSQL & "Habilitado " & fTpDado(3, 0, False, 0)
             strSQL = strSQL & "Constraint PK_FINSIGLAREAGER "
             strSQL = strSQL & "Primary Key(CodEmpresa, Codigo)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 strSQL = strSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 strSQL = strSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -492,7 +492,7 @@ Retorno18:
             strSQL = strSQL & "Habilitado " & fTpDado(3, 0, False, 0)
             strSQL = strSQL & "Constraint PK_FINSIGLPAGTIT "
             strSQL = strSQL & "Primary Key(CodEmpresa, Codigo)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 strSQL = strSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 strSQL = strSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -516,7 +516,7 @@ Retorno19:
             strSQL = strSQL & "Habilitado " & fTpDado(3, 0, False, 0)
             strSQL = strSQL & "Constraint PK_FINSTATUSTIT "
             strSQL = strSQL & "Primary Key(CodEmpresa, Codigo)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 strSQL = strSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 strSQL = strSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -562,7 +562,7 @@ Retorno20:
             strSQL = strSQL & "UtilizaCalendario " & fTpDado(3, 0, False, 0)
             strSQL = strSQL & "Constraint PK_ESPPAGTO "
             strSQL = strSQL & "Primary Key(CodEmpresa, CodEspecie)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 strSQL = strSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 strSQL = strSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -585,7 +585,7 @@ Retorno21:
             strSQL = strSQL & "CodFolha " & fTpDado(10, 4, True, 0)
             strSQL = strSQL & "Constraint PK_ESPPAGFOLHA "
             strSQL = strSQL & "Primary Key(CodEmpresa, CodEspecie,CodFolha)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 strSQL = strSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 strSQL = strSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -622,7 +622,7 @@ Retorno22:
             strSQL = strSQL & "cttCodTime " & fTpDado(10, 17, False, 0)
             strSQL = strSQL & "Constraint PK_CTBTRPRATV "
             strSQL = strSQL & "Primary Key(cttCodEmpresa, cttNroFilial,cttCodCentroCusto,cttCodLotacao,cttCodProjeto,cttCodAtividade,cttCodPessoa,cttCodGrupo,cttCodSubGrupo,cttCodContaEstrutMestra)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 strSQL = strSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 strSQL = strSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -667,7 +667,7 @@ Retorno23:
             strSQL = strSQL & "cttDataCompetencia " & fTpDado(4, 0, False, 0)
             strSQL = strSQL & "Constraint PK_CTBTRPRATCPG "
             strSQL = strSQL & "Primary Key(cttCodEmpresa, cttNroFilial,cttCodCentroCusto,cttCodLotacao,cttCodProjeto,cttCodAtividade,cttCodPessoa,cttCodSubGrupo,cttCodContaEstrutMestra,cttDataHora)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 strSQL = strSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 strSQL = strSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -714,7 +714,7 @@ Retorno24:
             strSQL = strSQL & "lctAtividadeProjeto " & fTpDado(10, 17, False, 0)
             strSQL = strSQL & "Constraint PK_LCCTBPRJATV "
             strSQL = strSQL & "Primary Key(lctCodEmpresa, lctDataCompet,lctCodPlanoContas,lctCodContaEstrutMestra,lctCodContaEstrutDetalhe,lctCentroCustoDebito,lctCentroCustoCredito,lctChvIdentificacao)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 strSQL = strSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 strSQL = strSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -771,7 +771,7 @@ Retorno25:
             strSQL = strSQL & "ID_DATA_SYSTEM " & fTpDado(10, 10, False, 0)
             strSQL = strSQL & "Constraint PK_MOVFINHEA "
             strSQL = strSQL & "Primary Key(ID_DATA_GERACAO, ID_HORA_GERACAO,ID_EMP_CODIGO_HUMANUS,ID_FILIAL_CODIGO_HUMANUS,ID_COMPETENCIA,ID_ESPECIE_PAGAMENTO, ID_TITULO)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 strSQL = strSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 strSQL = strSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -857,7 +857,7 @@ Retorno26:
             strSQL = strSQL & "ID_DATA_SYSTEM " & fTpDado(10, 10, False, 0)
             strSQL = strSQL & "Constraint PK_MOVFINDET "
             strSQL = strSQL & "Primary Key(ID_DATA_GERACAO, ID_HORA_GERACAO,ID_EMP_CODIGO_HUMANUS,ID_FILIAL_CODIGO_HUMANUS,ID_COMPETENCIA,ID_ESPECIE_PAGAMENTO,ID_TITULO, ID_LINHA)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 strSQL = strSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 strSQL = strSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -886,7 +886,7 @@ Retorno27:
             strSQL = strSQL & "pjpReserva " & fTpDado(10, 50, False, 0)
             strSQL = strSQL & "Constraint PK_PROJPESSOAATV "
             strSQL = strSQL & "Primary Key(pjpCodPessoa,pjpCodProjeto,pjpCodAtividade,pjpCompetInicial)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 strSQL = strSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 strSQL = strSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -923,7 +923,7 @@ Retorno28:
             strSQL = strSQL & "rtpCodLotacao " & fTpDado(10, 17, True, 0)
             strSQL = strSQL & "Constraint PK_RATPRJATIV "
             strSQL = strSQL & "Primary Key(rtpCodEmpresa,rtpCodProjeto,rtpCodAtividade,rtpCodPessoa,rtpDataCompet,rtpTipoFolhaSecund,rtpDtInicVigencia,rtpCaracFolha,rtpCodigoRubrica,rtpCodLotacao)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 strSQL = strSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 strSQL = strSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -955,7 +955,7 @@ Retorno29:
             strSQL = strSQL & "pjpReserva " & fTpDado(10, 50, False, 0)
             strSQL = strSQL & "Constraint PK_PROJPESSATVLT "
             strSQL = strSQL & "Primary Key(pjpCodPessoa,pjpCodProjeto,pjpCodAtividade,pjpCodEmpresa, pjpNroFilial, pjpCodLotacao, pjpCompetInicial)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 strSQL = strSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 strSQL = strSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1060,7 +1060,7 @@ ExecutaSQL:
         ' with that text in the message.
         AtualizaPostgres(strSQL)
         mHdlADO.Execute(strSQL)
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             ' Only CREATE statements match, so ALTER statements are never passed to
             ' sSetPermiteStrNula.
             lPos1 = InStr(strSQL, "CREATE " & mTableComplemento & " TABLE")

@@ -45,7 +45,7 @@ Partial Module Pack1
     
     ' When mClasseBD is 1, every CREATE below appends gsTSINDEX and gsTSDADOS, so both must be
     ' known before any statement is built.
-    If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+    If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
       sProcesso = "Solicitação Tablespaces"
       SPTablespace.Show(1)
             
@@ -121,7 +121,7 @@ Partial Module Pack1
       sSQL = sSQL & "Constraint PK_LOTEINFOADM "
       sSQL = sSQL & "Primary Key(liaCodLote)"
       
-      If mClasseBD = eOracle Then
+      If mClasseBD = 1 Then
         sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
         sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
       Else
@@ -194,7 +194,7 @@ CodGratif:
       sSQL = sSQL & "Constraint PK_GRATPESSADM "
       sSQL = sSQL & "Primary Key(gpaCodPreCad,gpaCodLote,gpaCodTabela,gpaDataVigencia,gpaCodGratificacao)"
       
-      If mClasseBD = eOracle Then
+      If mClasseBD = 1 Then
         sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
         sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
       Else
@@ -220,7 +220,7 @@ CodCampoUsuario:
       sSQL = sSQL & "Constraint PK_CMPUSUARADM "
       sSQL = sSQL & "Primary Key(cuaCodPreCad,cuaUsuNroSeql,cuaCodLote)"
       
-      If mClasseBD = eOracle Then
+      If mClasseBD = 1 Then
         sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
         sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
       Else
@@ -261,7 +261,7 @@ CodBnfOpcao:
       sSQL = sSQL & "Constraint PK_BNFOPPESSADM "
       sSQL = sSQL & "Primary Key(bpaCodPreCad,bpaCodBeneficio,bpaCodPlano,bpaNroDependente,bpaCodLote,bpaTipoBeneficiario)"
       
-      If mClasseBD = eOracle Then
+      If mClasseBD = 1 Then
         sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
         sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
       Else
@@ -309,7 +309,7 @@ AtualizaPostgreSQL:
 
     mHdlADO.Execute(sSQL)
     
-    If mClasseBD = eAccess Then
+    If mClasseBD = 0 Then
       ' Only CREATE statements reach sSetPermiteStrNula, and only when mClasseBD is 0. ALTER
       ' statements never do. The table name is cut from sSQL between the CREATE prefix and the
       ' first bracket, so the text in front of the table name must keep its current shape.
@@ -406,7 +406,7 @@ AtualizaPostgreSQL:
     oProg.CR_SetProgresso("Verificação", dPassoProg * 1)
     VB6Methods.DoEvents6()
     
-    If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+    If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
       sProcesso = "Solicitação Tablespaces"
       SPTablespace.Show(1)
             
@@ -427,7 +427,7 @@ AtualizaPostgreSQL:
       sSQL = sSQL & "Constraint PK_DOCCOLGRUPO "
       sSQL = sSQL & "Primary Key(CodGrupo)"
       
-      If mClasseBD = eOracle Then
+      If mClasseBD = 1 Then
         sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
         sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
       Else
@@ -451,7 +451,7 @@ CodDocDetalhe:
       sSQL = sSQL & "Constraint PK_DOCCOLDETALH "
       sSQL = sSQL & "Primary Key(CodGrupo,CodDocumento)"
       
-      If mClasseBD = eOracle Then
+      If mClasseBD = 1 Then
         sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
         sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
       Else
@@ -473,7 +473,7 @@ CodDocParametros:
       sSQL = sSQL & "Constraint PK_DOCCOLPARAM "
       sSQL = sSQL & "Primary Key(TipoArquivo)"
       
-      If mClasseBD = eOracle Then
+      If mClasseBD = 1 Then
         sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
         sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
       Else
@@ -516,7 +516,7 @@ AtualizaPostgreSQL:
 
     mHdlADO.Execute(sSQL)
     
-    If mClasseBD = eAccess Then
+    If mClasseBD = 0 Then
       iPos1 = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
       If iPos1 <> 0 Then
         iPos2 = InStr(sSQL, "(")

@@ -45,7 +45,7 @@ Partial Module Pack1
 		
 		' When mClasseBD is 1, both tablespace names are needed before any statement is built. If
 		' the dialog does not confirm them, the function returns without running any step.
-		If (mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "")) Then
+		If (mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "")) Then
 			lNomeProcesso = "Solicitação Tablespaces"
 			SPTablespace.Show(1, Nothing)
 			
@@ -78,7 +78,7 @@ Retorno1:
 			lSQL = lSQL & "Denominacao " & fTpDado(10, 70, False, 0)
 			lSQL = lSQL & "Constraint PK_DOCCOLGRUPO "
 			lSQL = lSQL & "Primary Key(CodGrupo)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				lSQL = lSQL & " USING INDEX TABLESPACE " & gsTSINDEX
 				lSQL = lSQL & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -101,7 +101,7 @@ Retorno2:
 			lSQL = lSQL & "Localizacao " & fTpDado(10, 250, False, 0)
 			lSQL = lSQL & "Constraint PK_DOCCOLDETALH "
 			lSQL = lSQL & "Primary Key(CodGrupo,CodDocumento)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				lSQL = lSQL & " USING INDEX TABLESPACE " & gsTSINDEX
 				lSQL = lSQL & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -122,7 +122,7 @@ Retorno3:
 			lSQL = lSQL & "ProgramaVisualizador " & fTpDado(10, 250, False, 0)
 			lSQL = lSQL & "Constraint PK_DOCCOLPARAM "
 			lSQL = lSQL & "Primary Key(TipoArquivo)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				lSQL = lSQL & " USING INDEX TABLESPACE " & gsTSINDEX
 				lSQL = lSQL & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -171,7 +171,7 @@ Retorno7:
 			lSQL = lSQL & "tceReserva " & fTpDado(10, 20, False, 0)
 			lSQL = lSQL & "Constraint PK_TPCONHEN "
 			lSQL = lSQL & "Primary Key(CodTipoConhecimento)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				lSQL = lSQL & " USING INDEX TABLESPACE " & gsTSINDEX
 				lSQL = lSQL & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -212,7 +212,7 @@ ExecutaProcesso:
 		
 		mHdlADO.Execute((lSQL))
 		
-		If mClasseBD = eAccess Then
+		If mClasseBD = 0 Then
 			' Only CREATE TABLE statements match here. ALTER statements give p = 0 and are
 			' skipped.
 			p = InStr(lSQL, "CREATE " & mTableComplemento & " TABLE")

@@ -51,7 +51,7 @@ On Error GoTo Trata_Erro
     VB6Methods.DoEvents6()
 
     'Se Oracle requisita as tablespaces
-    If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+    If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
         sProcesso = "Solicitação Tablespaces"
         SPTablespace.Show(1, Nothing)
         ' If the tablespace dialog is cancelled, the function leaves before any SQL runs, so

@@ -46,9 +46,9 @@ Partial Module Pack1
         oProg.CR_SetProgresso("Verificação", lPercent * 1)
         DoEvents6()
 
-        ' On Oracle (mClasseBD = eOracle) both the data and index tablespaces are needed. If the dialog
+        ' On Oracle (mClasseBD = 1) both the data and index tablespaces are needed. If the dialog
         ' ends without them, nothing is executed.
-        If mClasseBD = eOracle And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
+        If mClasseBD = 1 And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
             lProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -88,7 +88,7 @@ iCriaBNF_TABELA_HEADER:
 
         ' Oracle places the primary key index and the table in the chosen tablespaces. Both
         ' branches close the column list opened by CREATE.
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             lSql = lSql & " USING INDEX TABLESPACE " & gsTSINDEX
             lSql = lSql & ") TABLESPACE " & gsTSDADOS
         Else
@@ -131,7 +131,7 @@ iCriaBNF_TABELA_FAIXA:
 
         lSql = lSql & "Primary Key(" & "btfCodEmpresa,btfCodTabela,btfDtInicVigencia,btfNroFaixa" & ")"
 
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             lSql = lSql & " USING INDEX TABLESPACE " & gsTSINDEX
             lSql = lSql & ") TABLESPACE " & gsTSDADOS
         Else
@@ -168,9 +168,9 @@ Prox_Comando:
 
         Call mHdlADO.Execute(lSql)
 
-        ' Only for mClasseBD = eAccess, and only for CREATE statements. DROP and INSERT text does not
+        ' Only for mClasseBD = 0, and only for CREATE statements. DROP and INSERT text does not
         ' match the search, so it skips this block.
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             lIniTable = InStr(lSql, "CREATE " & mTableComplemento & " TABLE")
 
             If lIniTable Then
@@ -247,7 +247,7 @@ Prox_Comando:
         oProg.CR_SetProgresso("Verificação", lPercent * 1)
         DoEvents6()
 
-        If mClasseBD = eOracle And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
+        If mClasseBD = 1 And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
             lProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -298,7 +298,7 @@ iCriaEML_CADASTRO_EMAIL:
 
             lSql = lSql & "Primary Key(" & "CodTipoEmail" & ")"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 lSql = lSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 lSql = lSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -334,7 +334,7 @@ iCriaEML_EMAIL_CORPORATIVO:
 
             lSql = lSql & "Primary Key(" & "CodEmailCorp" & ")"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 lSql = lSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 lSql = lSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -372,7 +372,7 @@ iCriaEML_SERVIDOR_EMAIL:
 
             lSql = lSql & "Primary Key(" & "CodServidor" & ")"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 lSql = lSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 lSql = lSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -414,7 +414,7 @@ Prox_Comando:
 
         Call mHdlADO.Execute(lSql)
 
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             lIniTable = InStr(lSql, "CREATE " & mTableComplemento & " TABLE")
 
             If lIniTable Then
@@ -491,7 +491,7 @@ Prox_Comando:
         oProg.CR_SetProgresso("Verificação", lPercent * 1)
         DoEvents6()
 
-        If mClasseBD = eOracle And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
+        If mClasseBD = 1 And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
             lProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -560,7 +560,7 @@ Prox_Comando:
 
         Call mHdlADO.Execute(lSql)
 
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             lIniTable = InStr(lSql, "CREATE " & mTableComplemento & " TABLE")
 
             If lIniTable Then

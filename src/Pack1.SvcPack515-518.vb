@@ -38,8 +38,8 @@ Partial Module Pack1
         VB6Methods.DoEvents6()
 
         'solicita tablespace se nao informado
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
-            ' The tablespaces are asked for only when mClasseBD = eOracle. The form is modal and sets
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+            ' The tablespaces are asked for only when mClasseBD = 1. The form is modal and sets
             ' gfTSStatus; if it is still False, the update closes the progress window and stops
             ' before any DDL.
             sTitulo = "Solicitação Tablespaces"
@@ -105,7 +105,7 @@ Atualiza:
         AtualizaPostgres(lsSql)
         mHdlADO.Execute(lsSql)
 
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             ' Only CREATE TABLE statements match. For them the table name, cut from the prefix end
             ' up to the first "(", goes to sSetPermiteStrNula. ALTER and DROP statements skip
             ' this.
@@ -170,7 +170,7 @@ Atualiza:
         VB6Methods.DoEvents6()
 
         'solicita tablespace se nao informado
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sTitulo = "Solicitação Tablespaces"
             My.Forms.SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -219,9 +219,9 @@ AtualReg1:
             ' passes False. Keep the two in step when the key changes.
             lsSql = lsSql & "Primary Key(rtpCodEmpresa,rtpCodProjeto,rtpCodAtividade,rtpCodPessoa,rtpDataCompet,rtpTipoFolhaSecund,rtpDtInicVigencia,rtpCaracFolha,rtpCodigoRubrica,rtpCodLotacao)"
 
-            ' For mClasseBD = eOracle the column list is closed before the table TABLESPACE clause. The
+            ' For mClasseBD = 1 the column list is closed before the table TABLESPACE clause. The
             ' key index goes to gsTSINDEX and the data to gsTSDADOS.
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 lsSql = lsSql & " USING INDEX TABLESPACE " & gsTSINDEX & ") TABLESPACE " & gsTSDADOS
             Else
                 lsSql = lsSql & ")"
@@ -256,7 +256,7 @@ Atualiza:
         AtualizaPostgres(lsSql)
         mHdlADO.Execute(lsSql)
 
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             lPosA = InStr(lsSql, "CREATE " + mTableComplemento + " TABLE")
             If lPosA Then
                 ' This branch is reached only for the CREATE above, because the DROP text does not
@@ -314,7 +314,7 @@ Atualiza:
         VB6Methods.DoEvents6()
 
         'solicita tablespace se nao informado
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sTitulo = "Solicitação Tablespaces"
             My.Forms.SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -363,7 +363,7 @@ Atualiza:
         AtualizaPostgres(lsSql)
         mHdlADO.Execute(lsSql)
 
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             lPosA = InStr(lsSql, "CREATE " + mTableComplemento + " TABLE")
             If lPosA Then
                 lPosB = InStr(lsSql, "(")
@@ -420,7 +420,7 @@ Atualiza:
         VB6Methods.DoEvents6()
 
         'solicita tablespace se nao informado
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sTitulo = "Solicitação Tablespaces"
             My.Forms.SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -470,7 +470,7 @@ AtualReg3:
             lsSql = lsSql & "cadReserva " & fTpDado(10, 20, False, 0)
             lsSql = lsSql & "Constraint PK_TPCTTRCT "
             lsSql = lsSql & "Primary Key(cadCodDetAssunto)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 lsSql = lsSql & " USING INDEX TABLESPACE " & gsTSINDEX & ") TABLESPACE " & gsTSDADOS
             Else
                 lsSql += ")"
@@ -511,7 +511,7 @@ AtualReg5:
             ' The same rule holds here: the seven key columns pass True, and lctCodigoArea and
             ' lctDenominacaoArea pass False.
             lsSql = lsSql & "Primary Key(lctCodEmpresa, lctDataCompet,lctCodPlanoContas,lctCodContaEstrutMestra,lctCodContaEstrutDetalhe,lctCentroCustoDebito,lctCentroCustoCredito)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 lsSql = lsSql & " USING INDEX TABLESPACE " & gsTSINDEX & ") TABLESPACE " & gsTSDADOS
             Else
                 lsSql += ")"
@@ -563,7 +563,7 @@ Atualiza:
         AtualizaPostgres(lsSql)
         mHdlADO.Execute(lsSql)
 
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             lPosA = InStr(lsSql, "CREATE " + mTableComplemento + " TABLE")
             If lPosA Then
                 lPosB = InStr(lsSql, "(")

@@ -57,7 +57,7 @@ Partial Module Pack1
 
 
         'Verificação dos lugares de dados e de índices
-        If (mClasseBD = eOracle) And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If (mClasseBD = 1) And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             ' The CREATE statements below append gsTSDADOS and gsTSINDEX when mClasseBD is 1, so
             ' both must be known before any DDL runs.
             sProcesso = "Solicitação Tablespaces"
@@ -126,7 +126,7 @@ Partial Module Pack1
             sSQL = sSQL & "ID_DATA_SYSTEM " & fTpDado(ADC_STR, 10, False, 0)
             ' Only when mClasseBD is 1 are the index and data tablespace clauses added. TABLESPACE
             ' follows the closing parenthesis of the column list.
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & "Constraint PK_MOVFINHEA "
                 sSQL = sSQL & "Primary Key(ID_DATA_GERACAO, ID_HORA_GERACAO,ID_EMP_CODIGO_HUMANUS,ID_FILIAL_CODIGO_HUMANUS,ID_COMPETENCIA,ID_ESPECIE_PAGAMENTO, ID_TITULO)"
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
@@ -219,7 +219,7 @@ Partial Module Pack1
             sSQL = sSQL & "ID_USR_HUMANUS_GERADOR_EMAIL " & fTpDado(ADC_STR, 70, False, 0)
             sSQL = sSQL & "ID_TEXTO_ERRO " & fTpDado(ADC_STR, 2000, False, 0)
             sSQL = sSQL & "ID_DATA_SYSTEM " & fTpDado(ADC_STR, 10, False, 0)
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & "Constraint PK_MOVFINDET "
                 ' The detail key is the header key plus ID_LINHA.
                 sSQL = sSQL & "Primary Key(ID_DATA_GERACAO, ID_HORA_GERACAO,ID_EMP_CODIGO_HUMANUS,ID_FILIAL_CODIGO_HUMANUS,ID_COMPETENCIA,ID_ESPECIE_PAGAMENTO,ID_TITULO, ID_LINHA)"
@@ -271,7 +271,7 @@ Partial Module Pack1
             sSQL = sSQL & "cttDataHora " & fTpDado(ADC_STR, 28, True, 0)
             sSQL = sSQL & "cttCodPatrAfetado " & fTpDado(ADC_STR, 17, False, 0)
             sSQL = sSQL & "cttDataCompetencia " & fTpDado(ADC_LONG, 0, False, 0)
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & "Constraint PK_CTBTRPRATCPG "
                 ' cttDataHora is the last key column, so rows otherwise equal are told apart by
                 ' it.
@@ -324,7 +324,7 @@ ExecutaDDL:
         Call AtualizaPostgres(sSQL)
         mHdlADO.Execute(sSQL)
 
-        If mClasseBD = eAccess Then 'ACCESS
+        If mClasseBD = 0 Then 'ACCESS
             ' This only matches statements built with the exact "CREATE " & mTableComplemento & "
             ' TABLE" prefix, so DROP statements skip sSetPermiteStrNula.
             lInStr = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")

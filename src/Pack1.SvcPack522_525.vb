@@ -50,7 +50,7 @@ Partial Module Pack1
         VB6Methods.DoEvents6()
         ' On Oracle (class 1) both tablespace names are needed for the CREATE clauses. The form is
         ' shown modally, and if the user gives none the step ends before any DROP runs.
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -83,7 +83,7 @@ ProcessaCatch1:
             sSql = sSql & "Constraint PK_PROJETO_PESSOA_ATIV_HORAS "
             sSql = sSql & "Primary Key(pjpCodPessoa,pjpCodProjeto,pjpCodAtividade,pjpDataInicial)"
             ' Only Oracle gets the tablespace clauses. Other classes just close the column list.
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -117,7 +117,7 @@ ProcessaTry:
 
         ' For class 0, only CREATE statements are passed to sSetPermiteStrNula. A DROP fails the
         ' InStr check.
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             ' só grava create
             lIndice2 = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If lIndice2 <> 0 Then
@@ -178,7 +178,7 @@ ProcessaTry:
         '<CR-SCHEMA>-------------------------
         oProg.CR_SetProgresso("Verificação", liIncremento * 1)
         VB6Methods.DoEvents6()
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -228,7 +228,7 @@ ProcessaCatch1:
         sSql = sSql & "Primary Key(CodPessoa)"
         ' As in 522, the tablespace clauses are used only for class 1 and need both names from the
         ' earlier prompt.
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
             sSql = sSql & ") TABLESPACE " & gsTSDADOS
         Else
@@ -255,7 +255,7 @@ ProcessaTry:
         Call AtualizaPostgres(sSql)
         mHdlADO.Execute(sSql)
 
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             ' só grava create
             lIndice2 = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If lIndice2 <> 0 Then

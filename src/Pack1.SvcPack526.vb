@@ -46,7 +46,7 @@ Partial Module Pack1
 		' Tablespace names are needed only for database class 1. They are asked for only when one
 		' of them is still empty. The status flag is read right after the dialog, so the dialog
 		' has to block until it is closed.
-		If CRRotinas.mClasseBD = eOracle And (CRRotinas.gsTSDADOS = "" Or CRRotinas.gsTSINDEX = "") Then
+		If CRRotinas.mClasseBD = 1 And (CRRotinas.gsTSDADOS = "" Or CRRotinas.gsTSINDEX = "") Then
 			
 			sEtapa = "Solicitação Tablespaces"
 			
@@ -313,7 +313,7 @@ Partial Module Pack1
 			' For database class 1, the key index goes into gsTSINDEX and the table into
 			' gsTSDADOS. The tablespace prompt at the start makes sure both are filled before any
 			' CREATE runs.
-			If CRRotinas.mClasseBD = eOracle Then
+			If CRRotinas.mClasseBD = 1 Then
 				sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
 				sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
 			Else
@@ -335,7 +335,7 @@ Partial Module Pack1
 			sSQL = sSQL & "pchSituacao " & CRRotinas.fTpDado(3, 0, False, 0)
 			sSQL = sSQL & "Constraint PK_PESCANDHSSIT "
 			sSQL = sSQL & "Primary Key(pchCodPessoa, pchCodProcSeletivo, pchDataSituacao)"
-			If CRRotinas.mClasseBD = eOracle Then
+			If CRRotinas.mClasseBD = 1 Then
 				sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
 				sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
 			Else
@@ -377,7 +377,7 @@ Partial Module Pack1
 			' The key leaves out pcpDataRecrutamento, so there is one row per person and process.
 			' A second recruitment date for the same pair collides with the key.
 			sSQL = sSQL & "Primary Key(pcpCodPessoa, pcpCodProcSeletivo)"
-			If CRRotinas.mClasseBD = eOracle Then
+			If CRRotinas.mClasseBD = 1 Then
 				sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
 				sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
 			Else
@@ -398,7 +398,7 @@ Partial Module Pack1
 			sSQL = sSQL & "cadReserva " & CRRotinas.fTpDado(10, 20, False, 0)
 			sSQL = sSQL & "Constraint PK_TIPOALOJ "
 			sSQL = sSQL & "Primary Key(cadCodDetAssunto)"
-			If CRRotinas.mClasseBD = eOracle Then
+			If CRRotinas.mClasseBD = 1 Then
 				sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
 				sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
 			Else
@@ -419,7 +419,7 @@ Partial Module Pack1
 			sSQL = sSQL & "cadReserva " & CRRotinas.fTpDado(10, 20, False, 0)
 			sSQL = sSQL & "Constraint PK_BXDBENEF "
 			sSQL = sSQL & "Primary Key(cadCodDetAssunto)"
-			If CRRotinas.mClasseBD = eOracle Then
+			If CRRotinas.mClasseBD = 1 Then
 				sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
 				sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
 			Else
@@ -449,7 +449,7 @@ Partial Module Pack1
 			sSQL = sSQL & "Constraint PK_BAIXADA "
 			' Keyed on CodPessoa alone, so there is one row per person.
 			sSQL = sSQL & "Primary Key(CodPessoa)"
-			If CRRotinas.mClasseBD = eOracle Then
+			If CRRotinas.mClasseBD = 1 Then
 				sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
 				sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
 			Else
@@ -485,7 +485,7 @@ Partial Module Pack1
 			sSQL = sSQL & "Constraint PK_BAIXADADET "
 			' Also keyed on CodPessoa alone, so there is one detail row per person.
 			sSQL = sSQL & "Primary Key(CodPessoa)"
-			If CRRotinas.mClasseBD = eOracle Then
+			If CRRotinas.mClasseBD = 1 Then
 				sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
 				sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
 			Else
@@ -517,7 +517,7 @@ Partial Module Pack1
 			' Status is part of the key, so the same person and start date can hold one row per
 			' status.
 			sSQL = sSQL & "Primary Key(CodPessoa,DtInicDir,Status)"
-			If CRRotinas.mClasseBD = eOracle Then
+			If CRRotinas.mClasseBD = 1 Then
 				sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
 				sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
 			Else
@@ -540,7 +540,7 @@ Partial Module Pack1
 			sSQL = sSQL & "Valor " & CRRotinas.fTpDado(7, 0, False, 0)
 			sSQL = sSQL & "Constraint PK_MUNBXD "
 			sSQL = sSQL & "Primary Key(CodEmpresa,Filial,TpBenef, CodMunicipio)"
-			If CRRotinas.mClasseBD = eOracle Then
+			If CRRotinas.mClasseBD = 1 Then
 				sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
 				sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
 			Else
@@ -597,7 +597,7 @@ Partial Module Pack1
 			sSQL = sSQL & "alcNroVagasDisp " & CRRotinas.fTpDado(4, 0, False, 0)
 			sSQL = sSQL & "Constraint PK_ALJCADALOJ "
 			sSQL = sSQL & "Primary Key(alcCodEmpresa,alcCodAlojamento)"
-			If CRRotinas.mClasseBD = eOracle Then
+			If CRRotinas.mClasseBD = 1 Then
 				sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
 				sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
 			Else
@@ -622,7 +622,7 @@ Partial Module Pack1
 			sSQL = sSQL & "CodAlojamento " & CRRotinas.fTpDado(10, 10, True, 0)
 			sSQL = sSQL & "Constraint PK_CTRLALOJ "
 			sSQL = sSQL & "Primary Key(CodEmpresa,NroEstacao,CodAlojamento,Dia)"
-			If CRRotinas.mClasseBD = eOracle Then
+			If CRRotinas.mClasseBD = 1 Then
 				sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
 				sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
 			Else
@@ -655,7 +655,7 @@ Partial Module Pack1
 			sSQL = sSQL & "alvObservacao10 " & CRRotinas.fTpDado(10, 250, False, 0)
 			sSQL = sSQL & "Constraint PK_ALJVINCALOJ "
 			sSQL = sSQL & "Primary Key(alvCodPessoa,alvCodEmpresa,alvCodAlojamento,alvDataEntrada)"
-			If CRRotinas.mClasseBD = eOracle Then
+			If CRRotinas.mClasseBD = 1 Then
 				sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
 				sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
 			Else
@@ -742,7 +742,7 @@ procapos:
 
 
         ' Only database class 0 gets sSetPermiteStrNula, called once for each newly created table.
-        If CRRotinas.mClasseBD = eAccess Then
+        If CRRotinas.mClasseBD = 0 Then
 
 
             ' Only CREATE statements match here; ALTER steps skip this branch. The table name is

@@ -39,10 +39,10 @@ Partial Module Pack1
         iPosProc = 0
         oProg.CR_SetProgresso("Verificação", f * 1)
         VB6Methods.DoEvents6()
-        ' With mClasseBD = eOracle every CREATE gets TABLESPACE clauses, so both names must be set
+        ' With mClasseBD = 1 every CREATE gets TABLESPACE clauses, so both names must be set
         ' first. If the dialog leaves gfTSStatus False, nothing has been changed when the
         ' procedure returns.
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             vProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -74,7 +74,7 @@ Partial Module Pack1
             ' The primary key index goes to gsTSINDEX and the table to gsTSDADOS. The USING INDEX
             ' clause must come before the parenthesis that closes the column list, which both
             ' branches add.
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vSQL = vSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 vSQL = vSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -107,7 +107,7 @@ VerificaObra:
             vSQL = vSQL & "Telefones " & fTpDado(10, 128, False, 0)
             vSQL = vSQL & "Constraint PK_CFFOBRA "
             vSQL = vSQL & "Primary Key(Codigo,CodSubobra)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vSQL = vSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 vSQL = vSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -129,7 +129,7 @@ VerificaHistoricoObra:
             vSQL = vSQL & "CodSubObra " & fTpDado(10, 8, False, 0)
             vSQL = vSQL & "Constraint PK_CFFHISTOBRA "
             vSQL = vSQL & "Primary Key(CodPessoa,DataAlteracao)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vSQL = vSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 vSQL = vSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -171,7 +171,7 @@ AtualizaValorPadrao:
 
         ' Only statements containing the CREATE text reach sSetPermiteStrNula. ALTER steps skip
         ' it.
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             vAux = InStr(vSQL, "CREATE " & mTableComplemento & " TABLE")
             If vAux <> 0 Then
                 vAux1 = InStr(vSQL, "(")
@@ -235,7 +235,7 @@ AtualizaValorPadrao:
         iPosProc = 0
         oProg.CR_SetProgresso("Verificação", f * 1)
         VB6Methods.DoEvents6()
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             vProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -278,7 +278,7 @@ AtualizaValorPadrao:
         AtualizaPostgres(vSQL)
         mHdlADO.Execute(vSQL)
 
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             vAux = InStr(vSQL, "CREATE " & mTableComplemento & " TABLE")
             If vAux <> 0 Then
                 vAux1 = InStr(vSQL, "(")
@@ -332,7 +332,7 @@ AtualizaValorPadrao:
         iPosProc = 0
         oProg.CR_SetProgresso("Verificação", f * 1)
         VB6Methods.DoEvents6()
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             vProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -378,7 +378,7 @@ AtualizaValorPadrao:
         AtualizaPostgres(vSQL)
         mHdlADO.Execute(vSQL)
 
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             vAux = InStr(vSQL, "CREATE " & mTableComplemento & " TABLE")
             If vAux <> 0 Then
                 vAux1 = InStr(vSQL, "(")
@@ -434,7 +434,7 @@ AtualizaValorPadrao:
         iPosProc = 0
         oProg.CR_SetProgresso("Verificação", f * 1)
         VB6Methods.DoEvents6()
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             vProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -463,7 +463,7 @@ AtualizaValorPadrao:
             ' The seven key columns are all created as required, so every row needs a value in
             ' each of them.
             vSQL = vSQL & "Primary Key(pjpCodPessoa,pjpCodProjeto,pjpCodAtividade,pjpCodEmpresa, pjpNroFilial, pjpCodLotacao, pjpCompetInicial)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vSQL = vSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 vSQL = vSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -499,7 +499,7 @@ AtualizaValorPadrao:
         AtualizaPostgres(vSQL)
         mHdlADO.Execute(vSQL)
 
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             vAux = InStr(vSQL, "CREATE " & mTableComplemento & " TABLE")
             If vAux <> 0 Then
                 vAux1 = InStr(vSQL, "(")

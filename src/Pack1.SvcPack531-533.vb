@@ -56,7 +56,7 @@ On Error GoTo TrataErro
     '*******************************************************************************
     ' Exemplo de create table
     '*******************************************************************************
-    If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+    If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
         psProcesso = "Solicitação Tablespaces"
         SPTablespace.Show(1, Nothing)
         If Not gfTSStatus Then
@@ -101,9 +101,9 @@ On Error GoTo TrataErro
 
         vSQL = vSQL & "Constraint PK_IMG_PONTO "
         vSQL = vSQL & "Primary Key(CodPessoa,Competencia,Indice)"
-        ' With mClasseBD = eOracle the primary key index and the table go to the Oracle tablespaces.
+        ' With mClasseBD = 1 the primary key index and the table go to the Oracle tablespaces.
         ' Otherwise the statement just closes the column list.
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             vSQL = vSQL & " USING INDEX TABLESPACE " & gsTSINDEX
             vSQL = vSQL & ") TABLESPACE " & gsTSDADOS
         Else
@@ -136,10 +136,10 @@ Msg:
     Call AtualizaPostgres(vSQL)
 
     mHdlADO.Execute(vSQL)
-    ' This runs only for mClasseBD = eAccess and only for CREATE TABLE statements; ALTER statements find
+    ' This runs only for mClasseBD = 0 and only for CREATE TABLE statements; ALTER statements find
     ' no match and skip it. The table name is cut from vSQL from the end of the prefix up to the first
     ' opening parenthesis, so the CREATE prefix must keep its current form.
-    If mClasseBD = eAccess Then
+    If mClasseBD = 0 Then
         piPosValor = InStr(vSQL, "CREATE " & mTableComplemento & " TABLE")
         If piPosValor Then
             piPosIni = InStr(vSQL, "(")
@@ -192,7 +192,7 @@ On Error GoTo TrataErro
     Call oProg.CR_SetProgresso("Verificação", pcPercProg * 1)
     VB6Methods.DoEvents6()
 
-    If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+    If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
         psProcesso = "Solicitação Tablespaces"
         SPTablespace.Show(1, Nothing)
         If Not gfTSStatus Then
@@ -232,7 +232,7 @@ Msg:
     Call AtualizaPostgres(vSQL)
 
     mHdlADO.Execute(vSQL)
-    If mClasseBD = eAccess Then
+    If mClasseBD = 0 Then
         piPosValor = InStr(vSQL, "CREATE " & mTableComplemento & " TABLE")
         If piPosValor Then
             piPosIni = InStr(vSQL, "(")
@@ -282,7 +282,7 @@ On Error GoTo TrataErro
     '*******************************************************************************
     ' Exemplo de create table
     '*******************************************************************************
-    If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+    If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
         psProcesso = "Solicitação Tablespaces"
         SPTablespace.Show(1, Nothing)
         If Not gfTSStatus Then
@@ -364,7 +364,7 @@ Passo3:
         vSQL = vSQL & "cadReserva " & fTpDado(tpDadoCaracter, 20)
         vSQL = vSQL & "Constraint PK_PROCPED "
         vSQL = vSQL & "Primary Key(cadCodDetAssunto)"
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             vSQL = vSQL & " USING INDEX TABLESPACE " & gsTSINDEX
             vSQL = vSQL & ") TABLESPACE " & gsTSDADOS
         Else
@@ -383,7 +383,7 @@ Passo4:
         vSQL = vSQL & "cadReserva " & fTpDado(tpDadoCaracter, 20)
         vSQL = vSQL & "Constraint PK_INSTFASE "
         vSQL = vSQL & "Primary Key(cadCodDetAssunto)"
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             vSQL = vSQL & " USING INDEX TABLESPACE " & gsTSINDEX
             vSQL = vSQL & ") TABLESPACE " & gsTSDADOS
         Else
@@ -413,7 +413,7 @@ Passo5:
         vSQL = vSQL & "Observacao10 " & fTpDado(tpDadoCaracter, 250)
         vSQL = vSQL & "Constraint PK_PROC_PED "
         vSQL = vSQL & "Primary Key(Processo, codPedido)"
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             vSQL = vSQL & " USING INDEX TABLESPACE " & gsTSINDEX
             vSQL = vSQL & ") TABLESPACE " & gsTSDADOS
         Else
@@ -433,7 +433,7 @@ Passo6:
         vSQL = vSQL & "cadPrazo " & fTpDado(tpDadoCaracter, 10)
         vSQL = vSQL & "Constraint PK_PRAZOSPD "
         vSQL = vSQL & "Primary Key(cadCodDetAssunto)"
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             vSQL = vSQL & " USING INDEX TABLESPACE " & gsTSINDEX
             vSQL = vSQL & ") TABLESPACE " & gsTSDADOS
         Else
@@ -452,7 +452,7 @@ Passo7:
         vSQL = vSQL & "cadReserva " & fTpDado(tpDadoCaracter, 20)
         vSQL = vSQL & "Constraint PK_STATUSPD "
         vSQL = vSQL & "Primary Key(cadCodDetAssunto)"
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             vSQL = vSQL & " USING INDEX TABLESPACE " & gsTSINDEX
             vSQL = vSQL & ") TABLESPACE " & gsTSDADOS
         Else
@@ -493,7 +493,7 @@ Passo9:
         vSQL = vSQL & "DataProtocolo " & fTpDado(tpDadoData)
         vSQL = vSQL & "Constraint PK_PROC_PRAZO "
         vSQL = vSQL & "Primary Key(CodProcesso, TipoFase, DataFase, CodigoPrazo, DataPublicacao)"
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             vSQL = vSQL & " USING INDEX TABLESPACE " & gsTSINDEX
             vSQL = vSQL & ") TABLESPACE " & gsTSDADOS
         Else
@@ -528,7 +528,7 @@ Msg:
     Call AtualizaPostgres(vSQL)
 
     mHdlADO.Execute(vSQL)
-    If mClasseBD = eAccess Then
+    If mClasseBD = 0 Then
         piPosValor = InStr(vSQL, "CREATE " & mTableComplemento & " TABLE")
         If piPosValor Then
             piPosIni = InStr(vSQL, "(")

@@ -43,8 +43,8 @@ Partial Module Pack1
         VB6Methods.DoEvents6()
 
         'Solicitação Tablespaces
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
-            ' Only mClasseBD = eOracle appends TABLESPACE clauses, so only there must both names be
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+            ' Only mClasseBD = 1 appends TABLESPACE clauses, so only there must both names be
             ' known before any statement is built.
             sProcesso = "Solicitação Tablespaces"
             ' The form is shown modally (1), so execution waits here until it closes and
@@ -104,11 +104,11 @@ TrataSql:
         Call AtualizaPostgres(sSql)
         mHdlADO.Execute(sSql)
 
-        ' This runs only for mClasseBD = eAccess and only for CREATE TABLE statements. The table name is
+        ' This runs only for mClasseBD = 0 and only for CREATE TABLE statements. The table name is
         ' cut from after the prefix up to the first "(" and passed to sSetPermiteStrNula. It relies
         ' on each CREATE statement starting with this text and having "(" right after the table
         ' name.
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iInstr = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If iInstr Then
                 iInstrAux = InStr(sSql, "(")
@@ -174,7 +174,7 @@ TrataSql:
         VB6Methods.DoEvents6()
 
         'Solicitação Tablespaces
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -199,9 +199,9 @@ TrataSql:
             sSql = sSql & "Constraint PK_EML_AVISO "
             sSql = sSql & "Primary Key(emlCodPessoa, emlCodAviso)"
 
-            ' On mClasseBD = eOracle, the index tablespace belongs to the primary key constraint, so it
+            ' On mClasseBD = 1, the index tablespace belongs to the primary key constraint, so it
             ' goes before the closing parenthesis. The data tablespace follows that parenthesis.
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -235,7 +235,7 @@ TrataSql:
         Call AtualizaPostgres(sSql)
         mHdlADO.Execute(sSql)
 
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iInstr = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If iInstr Then
                 iInstrAux = InStr(sSql, "(")
@@ -293,7 +293,7 @@ TrataSql:
         VB6Methods.DoEvents6()
 
         'Solicitação Tablespaces
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -317,7 +317,7 @@ TrataSql:
             sSql = sSql & "Constraint PK_INICICLO "
             sSql = sSql & "Primary Key(CodEmpHorario,CodHorario,CompetAnt)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -351,7 +351,7 @@ TrataSql:
         Call AtualizaPostgres(sSql)
         mHdlADO.Execute(sSql)
 
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iInstr = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If iInstr Then
                 iInstrAux = InStr(sSql, "(")
@@ -409,7 +409,7 @@ TrataSql:
         VB6Methods.DoEvents6()
 
         'Solicitação Tablespaces
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -432,7 +432,7 @@ TrataSql:
             sSql = sSql & "Constraint PK_RELAUS "
             sSql = sSql & "Primary Key(NroEstacao,CodPessoa)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -466,7 +466,7 @@ TrataSql:
         Call AtualizaPostgres(sSql)
         mHdlADO.Execute(sSql)
 
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iInstr = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If iInstr Then
                 iInstrAux = InStr(sSql, "(")
@@ -524,7 +524,7 @@ TrataSql:
         VB6Methods.DoEvents6()
 
         'Solicitação Tablespaces
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -550,7 +550,7 @@ TrataSql:
             sSql = sSql & "Constraint PK_PESCPM "
             sSql = sSql & "Primary Key(CodPessoa) "
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -576,7 +576,7 @@ TrataSql:
             sSql = sSql & "Constraint PK_CPMDEPTO "
             sSql = sSql & "Primary Key(cadCodDetAssunto)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -599,7 +599,7 @@ TrataSql:
             sSql = sSql & "Constraint PK_CPMLTRAB "
             sSql = sSql & "Primary Key(cadCodDetAssunto)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -622,7 +622,7 @@ TrataSql:
             sSql = sSql & "Constraint PK_CPMCLDP1 "
             sSql = sSql & "Primary Key(cadCodDetAssunto)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -645,7 +645,7 @@ TrataSql:
             sSql = sSql & "Constraint PK_CPMCLDP2 "
             sSql = sSql & "Primary Key(cadCodDetAssunto)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -668,7 +668,7 @@ TrataSql:
             sSql = sSql & "Constraint PK_CPMCLCRG "
             sSql = sSql & "Primary Key(cadCodDetAssunto)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -706,7 +706,7 @@ TrataSql:
         Call AtualizaPostgres(sSql)
         mHdlADO.Execute(sSql)
 
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iInstr = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If iInstr Then
                 iInstrAux = InStr(sSql, "(")

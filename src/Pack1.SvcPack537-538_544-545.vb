@@ -40,7 +40,7 @@ Partial Module Pack1
 
         ' Tablespaces are needed only for mClasseBD 1 (Oracle) and are asked for only while either
         ' name is empty. Every pack in this module repeats this check.
-        If CRRotinas.mClasseBD = eOracle And (CRRotinas.gsTSDADOS = "" Or CRRotinas.gsTSINDEX = "") Then
+        If CRRotinas.mClasseBD = 1 And (CRRotinas.gsTSDADOS = "" Or CRRotinas.gsTSINDEX = "") Then
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If (CRRotinas.gfTSStatus = False) Then
@@ -108,7 +108,7 @@ Executa:
 
         ' Runs only for mClasseBD 0 and only for CREATE TABLE statements. ALTER statements never
         ' match and skip this block.
-        If CRRotinas.mClasseBD = eAccess Then
+        If CRRotinas.mClasseBD = 0 Then
             iPos1 = InStr(sSql, "CREATE " & CRRotinas.mTableComplemento & " TABLE")
             If iPos1 <> 0 Then
                 iPos2 = InStr(sSql, "(")
@@ -162,7 +162,7 @@ Executa:
         CRRotinas.oProg.CR_SetProgresso("Verificação", dIncremento * 1)
         VB6Methods.DoEvents6()
 
-        If CRRotinas.mClasseBD = eOracle And (CRRotinas.gsTSDADOS = "" Or CRRotinas.gsTSINDEX = "") Then
+        If CRRotinas.mClasseBD = 1 And (CRRotinas.gsTSDADOS = "" Or CRRotinas.gsTSINDEX = "") Then
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If (CRRotinas.gfTSStatus = False) Then
@@ -198,7 +198,7 @@ Executa:
         CRRotinas.AtualizaPostgres(sSql)
         CRRotinas.mHdlADO.Execute(sSql)
 
-        If CRRotinas.mClasseBD = eAccess Then
+        If CRRotinas.mClasseBD = 0 Then
             iPos1 = InStr(sSql, "CREATE " & CRRotinas.mTableComplemento & " TABLE")
             If iPos1 <> 0 Then
                 iPos2 = InStr(sSql, "(")
@@ -247,7 +247,7 @@ Executa:
         CRRotinas.oProg.CR_SetProgresso("Verificação", dIncremento * 1)
         VB6Methods.DoEvents6()
 
-        If CRRotinas.mClasseBD = eOracle And (CRRotinas.gsTSDADOS = "" Or CRRotinas.gsTSINDEX = "") Then
+        If CRRotinas.mClasseBD = 1 And (CRRotinas.gsTSDADOS = "" Or CRRotinas.gsTSINDEX = "") Then
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If (CRRotinas.gfTSStatus = False) Then
@@ -275,7 +275,7 @@ Executa:
             ' On Oracle the primary-key index goes to gsTSINDEX and the table to gsTSDADOS, which
             ' is why the tablespace prompt must come first. Other databases only close the column
             ' list.
-            If CRRotinas.mClasseBD = eOracle Then
+            If CRRotinas.mClasseBD = 1 Then
                 sSql &= " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
                 sSql &= ") TABLESPACE " & CRRotinas.gsTSDADOS
             Else
@@ -304,7 +304,7 @@ Executa:
         CRRotinas.AtualizaPostgres(sSql)
         CRRotinas.mHdlADO.Execute(sSql)
 
-        If CRRotinas.mClasseBD = eAccess Then
+        If CRRotinas.mClasseBD = 0 Then
             iPos1 = InStr(sSql, "CREATE " & CRRotinas.mTableComplemento & " TABLE")
             If iPos1 <> 0 Then
                 iPos2 = InStr(sSql, "(")
@@ -355,7 +355,7 @@ Executa:
         CRRotinas.oProg.CR_SetProgresso("Verificação", dIncremento * 1)
         VB6Methods.DoEvents6()
 
-        If CRRotinas.mClasseBD = eOracle And (CRRotinas.gsTSDADOS = "" Or CRRotinas.gsTSINDEX = "") Then
+        If CRRotinas.mClasseBD = 1 And (CRRotinas.gsTSDADOS = "" Or CRRotinas.gsTSINDEX = "") Then
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If (CRRotinas.gfTSStatus = False) Then
@@ -452,7 +452,7 @@ Executa:
         CRRotinas.AtualizaPostgres(sSql)
         CRRotinas.mHdlADO.Execute(sSql)
 
-        If CRRotinas.mClasseBD = eAccess Then
+        If CRRotinas.mClasseBD = 0 Then
             iPos1 = InStr(sSql, "CREATE " & CRRotinas.mTableComplemento & " TABLE")
             If iPos1 <> 0 Then
                 iPos2 = InStr(sSql, "(")

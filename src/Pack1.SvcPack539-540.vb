@@ -45,7 +45,7 @@ Partial Module Pack1
         ' The Oracle DDL below adds both tablespace names, so they must be set before any command
         ' is built. If the dialog ends without them, the function returns this message before any
         ' table is touched.
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sProcesso = "Solicitação Tablespaces"
             Call SPTablespace.Show(1)
             If Not gfTSStatus Then
@@ -144,7 +144,7 @@ CRIA_9:
             lExec = lExec & "Primary Key" & "(CodEmpresa, Edicao) "
             ' Oracle (1) puts the key index and the table in the tablespaces chosen above. Other
             ' classes only close the column list.
-            If mClasseBD = eOracle Then ''ORACLE
+            If mClasseBD = 1 Then ''ORACLE
                 lExec = lExec & " USING INDEX TABLESPACE " & gsTSINDEX
                 lExec = lExec & ") TABLESPACE " & gsTSDADOS
             Else ''SQLSERVER
@@ -167,7 +167,7 @@ CRIA_10:
             lExec = lExec & "Prazo " & fTpDado(10, 250, False, 0)
             lExec = lExec & "Constraint PK_AFGPD "
             lExec = lExec & "Primary Key" & "(CodPessoa, Edicao, CodPDI) "
-            If mClasseBD = eOracle Then ''ORACLE
+            If mClasseBD = 1 Then ''ORACLE
                 lExec = lExec & " USING INDEX TABLESPACE " & gsTSINDEX
                 lExec = lExec & ") TABLESPACE " & gsTSDADOS
             Else ''SQLSERVER
@@ -191,7 +191,7 @@ CRIA_11:
             lExec = lExec & "AnoComComite " & fTpDado(10, 250, False, 0)
             lExec = lExec & "Constraint PK_AFPC "
             lExec = lExec & "Primary Key" & "(CodPessoa, Edicao) "
-            If mClasseBD = eOracle Then ''ORACLE
+            If mClasseBD = 1 Then ''ORACLE
                 lExec = lExec & " USING INDEX TABLESPACE " & gsTSINDEX
                 lExec = lExec & ") TABLESPACE " & gsTSDADOS
             Else ''SQLSERVER
@@ -221,7 +221,7 @@ CRIA_12:
             lExec = lExec & "Descricao05 " & fTpDado(10, 250, False, 0)
             lExec = lExec & "Constraint PK_AVD_META "
             lExec = lExec & "Primary Key" & "(CodEmpresa, NroFilial, P_EmpLotac, CodLotacao, CodMeta) "
-            If mClasseBD = eOracle Then ''ORACLE
+            If mClasseBD = 1 Then ''ORACLE
                 lExec = lExec & " USING INDEX TABLESPACE " & gsTSINDEX
                 lExec = lExec & ") TABLESPACE " & gsTSDADOS
             Else ''SQLSERVER
@@ -248,7 +248,7 @@ CRIA_13:
             lExec = lExec & "Comentario " & fTpDado(10, 250, False, 0)
             lExec = lExec & "Constraint PK_AFGCM "
             lExec = lExec & "Primary Key(Edicao, CodEmpresa, NroFilial, P_EmpLotac, CodLotacao, CodMeta) "
-            If mClasseBD = eOracle Then ''ORACLE
+            If mClasseBD = 1 Then ''ORACLE
                 lExec = lExec & " USING INDEX TABLESPACE " & gsTSINDEX
                 lExec = lExec & ") TABLESPACE " & gsTSDADOS
             Else ''SQLSERVER
@@ -274,7 +274,7 @@ CRIA_14:
             lExec = lExec & "NotaAnual " & fTpDado(7, 0, False, 0)
             lExec = lExec & "Constraint PK_AFGTM "
             lExec = lExec & "Primary Key(CodPessoa, Edicao, CodEmpresa, NroFilial, P_EmpLotac, CodLotacao, CodMeta) "
-            If mClasseBD = eOracle Then ''ORACLE
+            If mClasseBD = 1 Then ''ORACLE
                 lExec = lExec & " USING INDEX TABLESPACE " & gsTSINDEX
                 lExec = lExec & ") TABLESPACE " & gsTSDADOS
             Else ''SQLSERVER
@@ -296,7 +296,7 @@ CRIA_15:
             lExec = lExec & "CodCompetencia " & fTpDado(3, 0, True, 0)
             lExec = lExec & "Constraint PK_AFGCC "
             lExec = lExec & "Primary Key(Edicao, CodEmpresa, NroFilial, P_EmpLotac, CodLotacao, CodCompetencia) "
-            If mClasseBD = eOracle Then ''ORACLE
+            If mClasseBD = 1 Then ''ORACLE
                 lExec = lExec & " USING INDEX TABLESPACE " & gsTSINDEX
                 lExec = lExec & ") TABLESPACE " & gsTSDADOS
             Else ''SQLSERVER
@@ -326,7 +326,7 @@ CRIA_16:
             lExec = lExec & "NotaAnual " & fTpDado(7, 0, False, 0)
             lExec = lExec & "Constraint PK_AFGTC "
             lExec = lExec & "Primary Key(CodPessoa, Edicao, CodEmpresa, NroFilial, P_EmpLotac, CodLotacao, CodCompetencia) "
-            If mClasseBD = eOracle Then ''ORACLE
+            If mClasseBD = 1 Then ''ORACLE
                 lExec = lExec & " USING INDEX TABLESPACE " & gsTSINDEX
                 lExec = lExec & ") TABLESPACE " & gsTSDADOS
             Else ''SQLSERVER
@@ -366,10 +366,10 @@ AtualizaPostgres_:
         ' AtualizaPostgres gets the command before it runs on mHdlADO. An error from either one
         ' goes to the handler with lExec still set.
         mHdlADO.Execute(lExec)
-        ' This runs only on Access (mClasseBD = eAccess) and only for CREATE commands; drops skip
+        ' This runs only on Access (mClasseBD = 0) and only for CREATE commands; drops skip
         ' it. The table name is taken from the command text, starting after the CREATE prefix and
         ' ending before the first "(", trimmed, then passed to sSetPermiteStrNula.
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             nProx = InStr(lExec, "CREATE " & mTableComplemento & " TABLE")
             If nProx Then
                 nPos = InStr(lExec, "(")
@@ -465,7 +465,7 @@ AtualizaPostgres_:
 
         ' Same tablespace check as in fSvcPack539; without them the function returns before
         ' building the command.
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sProcesso = "Solicitação Tablespaces"
             Call SPTablespace.Show(1)
             If Not gfTSStatus Then
@@ -486,7 +486,7 @@ AtualizaPostgres_:
             lExec = lExec & "ITEM_EMPRD " & fTpDado(10, 8, True, 0)
             lExec = lExec & "Constraint PK_LOTSIE "
             lExec = lExec & "Primary Key" & "(CODEMPRESA, CODLOTACAO) "
-            If mClasseBD = eOracle Then ''ORACLE
+            If mClasseBD = 1 Then ''ORACLE
                 lExec = lExec & " USING INDEX TABLESPACE " & gsTSINDEX
                 lExec = lExec & ") TABLESPACE " & gsTSDADOS
             Else ''SQLSERVER
@@ -516,7 +516,7 @@ Err_fSvcPack540:
 AtualizaPostgres_:
         Call AtualizaPostgres(lExec)
         mHdlADO.Execute(lExec)
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             nProx = InStr(lExec, "CREATE " & mTableComplemento & " TABLE")
             If nProx Then
                 nPos = InStr(lExec, "(")

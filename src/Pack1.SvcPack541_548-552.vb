@@ -53,9 +53,9 @@ Partial Module Pack1
         ' Lets the progress window repaint before the blocking database calls.
         DoEvents6()
 
-        ' Oracle (mClasseBD = eOracle) needs both the data and the index tablespaces for the CREATE
+        ' Oracle (mClasseBD = 1) needs both the data and the index tablespaces for the CREATE
         ' below. The modal form asks for them only when either one is still empty.
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -85,7 +85,7 @@ Partial Module Pack1
             sSQLCmd = sSQLCmd & "VlrEncargo3 " & fTpDado(7, 0, False, 0)
             sSQLCmd = sSQLCmd & "Constraint PK_QLPLOTENCARGO "
             sSQLCmd = sSQLCmd & "Primary Key(CodEmpresa, CodLotacao, CodEncargo) "
-            If mClasseBD = eOracle Then 'ORACLE
+            If mClasseBD = 1 Then 'ORACLE
                 ' The closing parenthesis comes after USING INDEX, so the index tablespace belongs
                 ' to the primary key and TABLESPACE applies to the table.
                 sSQLCmd = sSQLCmd & " USING INDEX TABLESPACE " & gsTSINDEX
@@ -126,7 +126,7 @@ Continue_1:
         mHdlADO.Execute(sSQLCmd)
         ' Only a CREATE TABLE command matches the search, so ALTER steps never reach
         ' sSetPermiteStrNula.
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             'ACERTAR PERMISSÕES DO ACCESS
             iPos = InStr(sSQLCmd, "CREATE " & mTableComplemento & " TABLE")
             If iPos <> 0 Then
@@ -194,7 +194,7 @@ Continue_1:
 
         DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -218,7 +218,7 @@ Continue_1:
             sSQLCmd = sSQLCmd & "VlrEncargo3 " & fTpDado(7, 0, False, 0)
             sSQLCmd = sSQLCmd & "Constraint PK_QLPFILENCARGO "
             sSQLCmd = sSQLCmd & "Primary Key(CodEmpresa, NroFilial, CodEncargo) "
-            If mClasseBD = eOracle Then 'ORACLE
+            If mClasseBD = 1 Then 'ORACLE
                 sSQLCmd = sSQLCmd & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQLCmd = sSQLCmd & ") TABLESPACE " & gsTSDADOS
             Else
@@ -246,7 +246,7 @@ fErro:
 Continue_1:
         Call AtualizaPostgres(sSQLCmd)
         mHdlADO.Execute(sSQLCmd)
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             'ACERTAR PERMISSÕES DO ACCESS
             iPos = InStr(sSQLCmd, "CREATE " & mTableComplemento & " TABLE")
             If iPos <> 0 Then
@@ -312,7 +312,7 @@ Continue_1:
 
         DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -359,7 +359,7 @@ fErro:
 Continue_1:
         Call AtualizaPostgres(sSQLCmd)
         mHdlADO.Execute(sSQLCmd)
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             'ACERTAR PERMISSÕES DO ACCESS
             iPos = InStr(sSQLCmd, "CREATE " & mTableComplemento & " TABLE")
             If iPos <> 0 Then
@@ -424,7 +424,7 @@ Continue_1:
 
         DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -463,7 +463,7 @@ fErro:
 Continue_1:
         Call AtualizaPostgres(sSQLCmd)
         mHdlADO.Execute(sSQLCmd)
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             'ACERTAR PERMISSÕES DO ACCESS
             iPos = InStr(sSQLCmd, "CREATE " & mTableComplemento & " TABLE")
             If iPos <> 0 Then
@@ -527,7 +527,7 @@ Continue_1:
 
         DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -565,7 +565,7 @@ fErro:
 Continue_1:
         Call AtualizaPostgres(sSQLCmd)
         mHdlADO.Execute(sSQLCmd)
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             'ACERTAR PERMISSÕES DO ACCESS
             iPos = InStr(sSQLCmd, "CREATE " & mTableComplemento & " TABLE")
             If iPos <> 0 Then
@@ -630,7 +630,7 @@ Continue_1:
 
         DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -668,7 +668,7 @@ fErro:
 Continue_1:
         Call AtualizaPostgres(sSQLCmd)
         mHdlADO.Execute(sSQLCmd)
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             'ACERTAR PERMISSÕES DO ACCESS
             iPos = InStr(sSQLCmd, "CREATE " & mTableComplemento & " TABLE")
             If iPos <> 0 Then

@@ -42,7 +42,7 @@ Partial Module Pack1
         DoEvents6()
 
         'visão Protheus
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             mUltFunc$ = "Solicitação Tablespaces"
             'Protheus
             SPTablespace.Show(1, Nothing)
@@ -192,7 +192,7 @@ Prox_Operacao2:
         mHdlADO.Execute(SQL$)
 
         'psm117
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             mPs1 = InStr(SQL$, "CREATE " & mTableComplemento & " TABLE")
             If mPs1 Then
                 mPs2 = InStr(SQL$, "(")

@@ -43,7 +43,7 @@ Partial Module Pack1
         VB6Methods.DoEvents6()
 
         '------------------------------- Verifica se foram informas as definições dos Tablespaces --------------------------------
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             tEtapa = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -171,7 +171,7 @@ Partial Module Pack1
             tSQL = tSQL & "Primary Key(cadCodDetAssunto)"
             ' With mClasseBD 1, the primary-key index and the table data go to the informed
             ' tablespaces. Otherwise the column list is just closed.
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 tSQL = tSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 tSQL = tSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -222,7 +222,7 @@ Partial Module Pack1
             tSQL = tSQL & "Constraint PK_HMLGHEA "
             ' One header row per company, person, period and severance type.
             tSQL = tSQL & "Primary Key(CodEmpresa, CodPessoa, Competencia, TipoRescisao) "
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 tSQL = tSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 tSQL = tSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -252,7 +252,7 @@ Partial Module Pack1
             tSQL = tSQL & "TagFim " & fTpDado(10, 100, False, 0)
             tSQL = tSQL & "Constraint PK_HMLGDET "
             tSQL = tSQL & "Primary Key(CodEmpresa, CodPessoa, Competencia, TipoRescisao, NroRegistro) "
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 tSQL = tSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 tSQL = tSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -272,7 +272,7 @@ Partial Module Pack1
             tSQL = tSQL & "cadReserva " & fTpDado(10, 20, False, 0)
             tSQL = tSQL & "Constraint PK_RUBHOMLG "
             tSQL = tSQL & "Primary Key(cadCodDetAssunto)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 tSQL = tSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 tSQL = tSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -301,7 +301,7 @@ Partial Module Pack1
             tSQL = tSQL & "Constraint PK_HMLGTRA "
             ' One row per company and person.
             tSQL = tSQL & "Primary Key(grtCodEmpresa, grtCodPessoa) "
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 tSQL = tSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 tSQL = tSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -331,7 +331,7 @@ Partial Module Pack1
             ' phase through groNroSeql.
             tSQL = tSQL & "Primary Key(groFaseProc, groCodEmpresa,groNroFilial,groCodTipoPessoa,groNroMatrExterno,groNroSeql) "
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 tSQL = tSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 tSQL = tSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -389,7 +389,7 @@ Atualiza:
         AtualizaPostgres(tSQL)
         mHdlADO.Execute(tSQL)
 
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             ' Only CREATE statements match here, so ALTER steps never reach sSetPermiteStrNula.
             ' This runs only when mClasseBD is 0.
             n1 = InStr(tSQL, "CREATE " & mTableComplemento & " TABLE")
@@ -492,7 +492,7 @@ Atualiza:
         VB6Methods.DoEvents6()
 
         '------------------------------- Verifica se foram informas as definições dos Tablespaces --------------------------------
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             tEtapa = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -518,7 +518,7 @@ Atualiza:
             tSQL = tSQL & "TipoVcto " & fTpDado(3, 0, True, 0)
             tSQL = tSQL & "CONSTRAINT PK_SAU_CTL_EML "
             tSQL = tSQL & "PRIMARY KEY(P_EmpExMed, CodExameMedico, CodPessoa, DataExame, TipoVcto) "
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 tSQL = tSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 tSQL = tSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -547,7 +547,7 @@ Atualiza:
         AtualizaPostgres(tSQL)
         mHdlADO.Execute(tSQL)
 
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             ' Only CREATE statements get sSetPermiteStrNula, and only when mClasseBD is 0. The
             ' name is cut from just after the CREATE prefix up to the first "(".
             n1 = InStr(tSQL, "CREATE " & mTableComplemento & " TABLE")

@@ -41,10 +41,10 @@ Partial Module Pack1
         ' reports 2, and the second reports 4.
         oProg.CR_SetProgresso("Verificação", CShort(iTotReg * 1))
         VBLibrary.VB6Methods.DoEvents6()
-        ' mClasseBD = eOracle needs both a data and an index tablespace name for the CREATE statements.
+        ' mClasseBD = 1 needs both a data and an index tablespace name for the CREATE statements.
         ' If gfTSStatus is still False after the modal dialog, the update stops before any table
         ' is touched.
-        If (mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "")) Then
+        If (mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "")) Then
             sProgName = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -56,9 +56,9 @@ Partial Module Pack1
         ' them.
         InicializaVariaveis(sAlt, sInc, sAP, sFP)
         sProgName = "Alterando HABILID"
-        ' mClasseBD = eAccess alters HABILID in place without a copy, and return point 1 leads straight
+        ' mClasseBD = 0 alters HABILID in place without a copy, and return point 1 leads straight
         ' to the end.
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             sSql = "ALTER TABLE HABILID" & sAlt & sAP
             sSql = sSql & "cadCodDetAssunto " & fTpDado(10, 8, False, 2)
             sSql = sSql & sFP
@@ -71,9 +71,9 @@ Partial Module Pack1
         pilha.Push(2)
         GoTo RecriandoTabela1
 Alterando0:
-        ' For mClasseBD = eOracle the table still exists but was emptied by the copy, so it is altered.
+        ' For mClasseBD = 1 the table still exists but was emptied by the copy, so it is altered.
         ' Other engines dropped it and create it again with the full column list.
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             sSql = "ALTER TABLE HABILID" & sAlt & sAP
             sSql = sSql & "cadCodDetAssunto " & fTpDado(10, 8, False, 2)
             sSql = sSql & sFP
@@ -90,7 +90,7 @@ Alterando0:
             sSql = sSql & "cadDenominacaoGrupo " & fTpDado(10, 70, False)
             sSql = sSql & " CONSTRAINT PK_HABILID"
             sSql = sSql & " PRIMARY KEY (cadCodDetAssunto)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -126,9 +126,9 @@ TrataErro:
 PulaPasso0:
         AtualizaPostgres(sSql)
         mHdlADO.Execute(sSql)
-        ' Applies only for mClasseBD = eAccess and only to a CREATE statement. The text passed to
+        ' Applies only for mClasseBD = 0 and only to a CREATE statement. The text passed to
         ' sSetPermiteStrNula starts after the CREATE prefix and is bounded by the first "(".
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iPos1 = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If iPos1 Then
                 iPos2 = InStr(sSql, "(")
@@ -152,8 +152,8 @@ RecriandoTabela2:
 ' Saves the rows into T_ plus sTableNew. If that table is left over from an earlier run, this
 ' statement fails and the error prompt appears.
 RecriandoTabela1:
-        ' mClasseBD = eOracle keeps the original table and only empties it, while other engines drop it.
-        If mClasseBD = eOracle Then
+        ' mClasseBD = 1 keeps the original table and only empties it, while other engines drop it.
+        If mClasseBD = 1 Then
             sSql = "CREATE " & mTableComplemento & " TABLE T_" & sTableNew & " AS SELECT * FROM " & sTableNew
             mHdlADO.Execute(sSql)
             mHdlADO.Execute("DELETE FROM " & sTableNew)
@@ -180,7 +180,7 @@ Retorno:
     End Function
 
     ''' <summary>
-    ''' Update 677 rebuilds DEPENDENTE with the full column list. For mClasseBD = eAccess nothing changes
+    ''' Update 677 rebuilds DEPENDENTE with the full column list. For mClasseBD = 0 nothing changes
     ''' and "" is returned. Here RecriandoTabela2 saves and RecriandoTabela1 restores, the reverse
     ''' of fSvcPack556.
     ''' </summary>
@@ -214,7 +214,7 @@ Retorno:
         iContador = 0
         oProg.CR_SetProgresso("Verificação", CShort(iTotReg * 1))
         VBLibrary.VB6Methods.DoEvents6()
-        If (mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "")) Then
+        If (mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "")) Then
             sProgName = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -224,7 +224,7 @@ Retorno:
         End If
         InicializaVariaveis(sAlt, sInc, sAP, sFP)
         sProgName = "Alterando DEPENDENTE"
-        If mClasseBD <> eAccess Then
+        If mClasseBD <> 0 Then
             sTableNew = "DEPENDENTE"
             ' Return point 1 creates the new table once DEPENDENTE has been saved and dropped.
             pilha.Push(1)
@@ -278,7 +278,7 @@ Desativado4:
         sSql = sSql & "depESDepPrevidIdadeLim   " & fTpDado(3, 0, False)
         sSql = sSql & " CONSTRAINT PK_DEPENDENTE "
         sSql = sSql & " PRIMARY KEY (depCodPessoa,depNroDepend)"
-        If (mClasseBD = eOracle) Then
+        If (mClasseBD = 1) Then
             sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
             sSql = sSql & ") TABLESPACE " & gsTSDADOS
         Else
@@ -308,7 +308,7 @@ TrataErro:
 PulaPasso0:
         AtualizaPostgres(sSql)
         mHdlADO.Execute(sSql)
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iPos1 = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If iPos1 Then
                 iPos2 = InStr(sSql, "(")
@@ -332,7 +332,7 @@ RecriandoTabela1:
 RecriandoTabela2:
         ' Both branches drop the original here, because DEPENDENTE is always created again from
         ' scratch.
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             sSql = "CREATE " & mTableComplemento & " TABLE T_" & sTableNew & " AS SELECT * FROM " & sTableNew
             mHdlADO.Execute(sSql)
             mHdlADO.Execute("DROP TABLE " & sTableNew)
@@ -388,7 +388,7 @@ Retorno:
         iContador = 0
         oProg.CR_SetProgresso("Verificação", CShort(iTotReg * 1))
         VBLibrary.VB6Methods.DoEvents6()
-        If (mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "")) Then
+        If (mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "")) Then
             sProgName = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -422,7 +422,7 @@ Criando0:
             sSql += "TextoSequencia " & fTpDado(10, 250, False)
             sSql += "Constraint PK_CES_CONHECIM "
             sSql += "Primary Key(P_EmpCargo, CodCargo, TipoConhecimento, NumeroSequencia)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -453,7 +453,7 @@ TrataErro:
 PulaPasso0:
         AtualizaPostgres(sSql)
         mHdlADO.Execute(sSql)
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iPos1 = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If iPos1 Then
                 iPos2 = InStr(sSql, "(")

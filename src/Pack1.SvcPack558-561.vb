@@ -45,10 +45,10 @@ Partial Module Pack1
         oProg.CR_SetProgresso("Verificação", dQtAtual * 1)
         VB6Methods.DoEvents6()
 
-        ' With mClasseBD = eOracle, the CREATE TABLE statements need gsTSDADOS and gsTSINDEX for their
+        ' With mClasseBD = 1, the CREATE TABLE statements need gsTSDADOS and gsTSINDEX for their
         ' TABLESPACE clauses. The modal form asks for them, and if they are not given the update
         ' is abandoned before anything runs.
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
 
             sDescrOcorrencia = "Solicitação Tablespaces"
             SPTablespace.Show(1)
@@ -80,7 +80,7 @@ Partial Module Pack1
 
             ' USING INDEX TABLESPACE belongs to the primary key constraint, so it goes before the
             ' closing parenthesis, and the table's TABLESPACE goes after it.
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vSQL = vSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 vSQL = vSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -104,7 +104,7 @@ Pilha1:
             vSQL = vSQL & "CONSTRAINT PK_WPES_META "
             vSQL = vSQL & "PRIMARY KEY(CodPessoa) "
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vSQL = vSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 vSQL = vSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -158,9 +158,9 @@ ExecutaAtualizacao:
 
         mHdlADO.Execute(vSQL)
 
-        ' This runs only after CREATE TABLE statements when mClasseBD = eAccess. It takes the new
+        ' This runs only after CREATE TABLE statements when mClasseBD = 0. It takes the new
         ' table's name from the statement text and passes it to sSetPermiteStrNula.
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             vPos = InStr(vSQL, "CREATE " & mTableComplemento & " TABLE")
             If vPos Then
                 vPos1 = InStr(vSQL, "(")
@@ -227,7 +227,7 @@ ExecutaAtualizacao:
         oProg.CR_SetProgresso("Verificação", dQtAtual * 1)
         VB6Methods.DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
 
             sDescrOcorrencia = "Solicitação Tablespaces"
             SPTablespace.Show(1)
@@ -285,7 +285,7 @@ ExecutaAtualizacao:
 
         mHdlADO.Execute(vSQL)
 
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             vPos = InStr(vSQL, "CREATE " & mTableComplemento & " TABLE")
             If vPos Then
                 vPos1 = InStr(vSQL, "(")
@@ -347,7 +347,7 @@ ExecutaAtualizacao:
         oProg.CR_SetProgresso("Verificação", dQtAtual * 1)
         VB6Methods.DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
 
             sDescrOcorrencia = "Solicitação Tablespaces"
             SPTablespace.Show(1)
@@ -401,7 +401,7 @@ ExecutaAtualizacao:
 
         mHdlADO.Execute(vSQL)
 
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             vPos = InStr(vSQL, "CREATE " & mTableComplemento & " TABLE")
             If vPos Then
                 vPos1 = InStr(vSQL, "(")
@@ -462,7 +462,7 @@ ExecutaAtualizacao:
         oProg.CR_SetProgresso("Verificação", dQtAtual * 1)
         VB6Methods.DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
 
             sDescrOcorrencia = "Solicitação Tablespaces"
             SPTablespace.Show(1)
@@ -520,7 +520,7 @@ Pilha4:
             vSQL = vSQL & "CONSTRAINT PK_CPJ_VARA "
             vSQL = vSQL & "PRIMARY KEY(CodigoVara) "
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vSQL = vSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 vSQL = vSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -602,7 +602,7 @@ ExecutaAtualizacao:
 
         mHdlADO.Execute(vSQL)
 
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             vPos = InStr(vSQL, "CREATE " & mTableComplemento & " TABLE")
             If vPos Then
                 vPos1 = InStr(vSQL, "(")

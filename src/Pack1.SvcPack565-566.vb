@@ -43,7 +43,7 @@ Partial Module Pack1
         ' When mClasseBD is 1, every CREATE below adds tablespace clauses, so both names are
         ' needed first. gfTSStatus is read right after the form is shown, so the form must have
         ' closed by then. If it is False, the step returns before any statement runs.
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             msg1 = "Solicitação Tablespaces"
             My.Forms.SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -67,7 +67,7 @@ Partial Module Pack1
             mSQL = mSQL & "Primary Key(cadCodDetAssunto)"
             ' The index tablespace goes inside the parentheses, before the closing ")". The data
             ' tablespace goes after it.
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -89,7 +89,7 @@ idxOK0:
             mSQL = mSQL & "cadCodDetAssunto " & fTpDado(10, 17, False, 0)
             mSQL = mSQL & "Constraint PK_DISC_X_LOT "
             mSQL = mSQL & "Primary Key(P_EmpLotac, CodLotacao)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -129,7 +129,7 @@ Proximo:
 
         ' Only CREATE statements contain the searched text. For any other statement InStr returns
         ' 0, and no table name is passed to sSetPermiteStrNula.
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iPos1 = InStr(mSQL, "CREATE " & mTableComplemento & " TABLE")
             If iPos1 Then
                 iPos2 = InStr(mSQL, "(")
@@ -196,7 +196,7 @@ Proximo:
         oProg.CR_SetProgresso("Verificação", sProg * 1)
         DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             msg1 = "Solicitação Tablespaces"
             My.Forms.SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -220,7 +220,7 @@ Proximo:
             mSQL = mSQL & "DataOcupacao " & fTpDado(8, 0, False, 0)
             mSQL = mSQL & "Constraint PK_QLVAGAOCUP "
             mSQL = mSQL & "Primary Key(CodEmpresa,NroVaga,Competencia,CodPessoa)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -264,7 +264,7 @@ idxOK0:
             mSQL = mSQL & "Ocupada " & fTpDado(3, 0, False, 0)
             mSQL = mSQL & "Constraint PK_QLVAGA "
             mSQL = mSQL & "Primary Key(CodEmpresa, NroVaga)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -313,7 +313,7 @@ idxOK1:
             mSQL = mSQL & "Situacao " & fTpDado(3, 0, False, 0)
             mSQL = mSQL & "Constraint PK_QLREQPESS "
             mSQL = mSQL & "Primary Key(CodEmpresa, NroRequisicao)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -337,7 +337,7 @@ idxOK2:
             mSQL = mSQL & "psrNroRequisicao " & fTpDado(4, 0, True, 0)
             mSQL = mSQL & "Constraint PK_RESPRSREQUIS "
             mSQL = mSQL & "Primary Key(psrCodProcSeletivo, psrNroRequisicao)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -376,7 +376,7 @@ idxOK4:
             mSQL = mSQL & "AprovaAumentoQuadro " & fTpDado(3, 0, False, 0)
             mSQL = mSQL & "Constraint PK_QL_APROV "
             mSQL = mSQL & "Primary Key(CodPessoa)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -412,7 +412,7 @@ Proximo:
 
         ' The ALTER for RES_PROC_SELETIVO does not match the CREATE text, so sSetPermiteStrNula is
         ' not called for it.
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iPos1 = InStr(mSQL, "CREATE " & mTableComplemento & " TABLE")
             If iPos1 Then
                 iPos2 = InStr(mSQL, "(")

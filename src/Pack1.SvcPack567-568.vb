@@ -57,7 +57,7 @@ Partial Module Pack1
 
         ' Only when mClasseBD is 1 do the CREATE statements need both tablespace names. If either
         ' is blank, the dialog is shown modally, and a cancel returns before any SQL is executed.
-        If mClasseBD = eOracle And _
+        If mClasseBD = 1 And _
             (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
@@ -88,7 +88,7 @@ Partial Module Pack1
             ' With tablespaces, the closing parenthesis comes after USING INDEX TABLESPACE. This
             ' keeps the index clause inside the primary key definition and applies TABLESPACE to
             ' the table itself.
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -111,7 +111,7 @@ TRecFichaHDR:
             sSql = sSql & "efhDenominacao " & fTpDado(10, 70, False, 0)
             sSql = sSql & "Constraint PK_ENTRADMFH "
             sSql = sSql & "Primary Key(efhCodFicha)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -139,7 +139,7 @@ TRecIndiv:
             sSql = sSql & "einTextoResposta6 " & fTpDado(10, 250, False, 0)
             sSql = sSql & "Constraint PK_ENTRADMINDV "
             sSql = sSql & "Primary Key(einCodEmpresa,einCodPessoa,einCodFicha,einNroFicha,einCodQuestao)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -160,7 +160,7 @@ TRecQuestao:
             sSql = sSql & "eqsTexto1 " & fTpDado(10, 250, False, 0)
             sSql = sSql & "Constraint PK_ENTRADMQST "
             sSql = sSql & "Primary Key(eqsCodQuestao)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -200,7 +200,7 @@ TRecTabImpr:
             sSql = sSql & "etiNroOrdem " & fTpDado(3, 0, False, 0)
             sSql = sSql & "Constraint PK_ENTRADMIMPR "
             sSql = sSql & "Primary Key(etiNroEstacao,etiCodEmpresa,etiCodRelatorio,etiNroFilial,etiCodLotacao,etiCodPessoa,etiCompetencia,etiTipo,etiNroQuestao,etiNroColunaResp)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -220,7 +220,7 @@ TRecTPQuestao:
             sSql = sSql & "etqNroColunas " & fTpDado(3, 0, False, 0)
             sSql = sSql & "Constraint PK_ENTRADMTPQS "
             sSql = sSql & "Primary Key(etqTipoQuestao)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -239,7 +239,7 @@ TRecGrupoAdm:
             sSql = sSql & "egrDenominacao " & fTpDado(10, 70, False, 0)
             sSql = sSql & "Constraint PK_ENTRADMQGR "
             sSql = sSql & "Primary Key(egrCodGrupo)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -259,7 +259,7 @@ TRecTpQstTitCol:
             sSql = sSql & "etcTituloColuna " & fTpDado(10, 80, False, 0)
             sSql = sSql & "Constraint PK_ENTRADMTPQT "
             sSql = sSql & "Primary Key(etcTipoQuestao,etcNroOrdem)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -300,11 +300,11 @@ Continua_Pack:
         Call AtualizaPostgres(sSql)
         mHdlADO.Execute(sSql)
 
-        ' Only for mClasseBD = eAccess is the new table's name cut out of sSql and passed to
+        ' Only for mClasseBD = 0 is the new table's name cut out of sSql and passed to
         ' sSetPermiteStrNula. The cut starts right after "CREATE ", mTableComplemento and " TABLE"
         ' and runs up to the first "(", so it follows the length of the text before the table
         ' name, including mTableComplemento.
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             lRet = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If lRet Then
                 lProx = InStr(sSql, "(")
@@ -393,7 +393,7 @@ Continua_Pack:
         Call oProg.CR_SetProgresso("Verificação", nPasso * 1)
         VB6Methods.DoEvents6()
 
-        If mClasseBD = eOracle And _
+        If mClasseBD = 1 And _
             (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
@@ -422,7 +422,7 @@ Continua_Pack:
             sSql = sSql & "TextoSegmento " & fTpDado(10, 250, False, 0)
             sSql = sSql & "CONSTRAINT PK_SAU_PPRA "
             sSql = sSql & "PRIMARY KEY(CodEmpresa, NroFilial, AnoCompetencia, TipoDescricao, NroSegmento) "
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -444,7 +444,7 @@ TRecCustoExmMed:
             sSql = sSql & "Valor " & fTpDado(7, 0, False, 0)
             sSql = sSql & "CONSTRAINT PK_E_M_CUSTO "
             sSql = sSql & "PRIMARY KEY(P_EmpExMed, CodExameMedico, CodigoItem) "
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -469,7 +469,7 @@ TRecCustoExmMedPesso:
             sSql = sSql & "Valor " & fTpDado(7, 0, False, 0)
             sSql = sSql & "CONSTRAINT PK_E_M_C_PESSOA "
             sSql = sSql & "PRIMARY KEY(P_EmpExMed, CodExameMedico, CodPessoa, DataExame, CodigoItem) "
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -494,7 +494,7 @@ TRecLotDescri:
             sSql = sSql & "TextoSegmento " & fTpDado(10, 250, False, 0)
             sSql = sSql & "CONSTRAINT PK_LOT_LCL_DESC "
             sSql = sSql & "PRIMARY KEY(CodEmpresa, NroFilial, CodLotacao, TipoDescricao, NroSegmento) "
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -533,7 +533,7 @@ Continua_Pack:
 
         ' As in fSvcPack567, the cut starts right after "CREATE ", mTableComplemento and " TABLE"
         ' and runs up to the first "(".
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             lRet = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If lRet Then
                 lProx = InStr(sSql, "(")

@@ -42,7 +42,7 @@ Partial Module Pack1
 
 		' Class 1 builds tablespace clauses into every CREATE. If the dialog is cancelled, nothing
 		' has been changed yet.
-		If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+		If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
 			sProcesso = "Solicitação Tablespaces"
 			SPTablespace.Show(1, Nothing)
 			If Not gfTSStatus Then
@@ -59,7 +59,7 @@ Partial Module Pack1
 		If Not fSeJaExisteColuna("CPA_OCORRENCIA", "Sindicato") Then
 
 			sProcesso = "Alterando CPA_OCORRENCIA"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sSQL = "CREATE " & mTableComplemento & " TABLE T_CPA_OCORRENCIA AS SELECT * FROM CPA_OCORRENCIA"
 				mHdlADO.Execute(sSQL)
 
@@ -84,7 +84,7 @@ Partial Module Pack1
 			sSQL = sSQL & "Constraint PK_CPA_OCORRENCIA "
 			sSQL = sSQL & "Primary Key(Codigo, Sindicato, TpPessoa)"
 
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
 				sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -144,7 +144,7 @@ VerificaOcorrenciaTmp:
 			sSQL = sSQL & "Constraint PK_CPA_OCORRENCIA_TMP "
 			sSQL = sSQL & "Primary Key(NroEstacao, Codigo, Sindicato, TpPessoa)"
 
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
 				sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -159,7 +159,7 @@ VerificaMovimento:
 		If Not fSeJaExisteColuna("CPA_MOVIMENTO_APURADO", "CodLotacao") Then
 
 			sProcesso = "Alterando CPA_MOVIMENTO_APURADO"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sSQL = "CREATE " & mTableComplemento & " TABLE T_CPA_MOVIMENTO_APURADO AS SELECT * FROM CPA_MOVIMENTO_APURADO"
 				mHdlADO.Execute(sSQL)
 
@@ -182,7 +182,7 @@ VerificaMovimento:
 			sSQL = sSQL & "Constraint PK_PTO_MOVIMENTO "
 			sSQL = sSQL & "Primary Key(CodPessoa,Competencia,CodRubrica,CodLotacao)"
 
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
 				sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -293,7 +293,7 @@ ExecutaSQL:
 
 		mHdlADO.Execute(sSQL)
 
-		If mClasseBD = eAccess Then
+		If mClasseBD = 0 Then
 			i = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
 			If i <> 0 Then
 				j = InStr(sSQL, "(")

@@ -43,9 +43,9 @@ Partial Module Pack1
 		oProg.CR_SetProgresso("Verificação", (mPercentual * 1))
 		DoEvents6()
 		
-		' Only mClasseBD = eOracle adds tablespace clauses to CREATE, and it needs both names. The modal
+		' Only mClasseBD = 1 adds tablespace clauses to CREATE, and it needs both names. The modal
 		' form asks for them, and the run stops before any DDL if they are not supplied.
-		If (mClasseBD = eOracle) And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+		If (mClasseBD = 1) And (gsTSDADOS = "" Or gsTSINDEX = "") Then
 			wProcesso = "Solicitação Tablespaces"
 			SPTablespace.Show(1, Nothing)
 			If Not gfTSStatus Then
@@ -89,7 +89,7 @@ Partial Module Pack1
 			' go above this line.
 			wSQL = wSQL & "Constraint PK_QLVAGA "
 			wSQL = wSQL & "Primary Key(CodEmpresa, NroVaga)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				wSQL = wSQL & " USING INDEX TABLESPACE " & gsTSINDEX
 				wSQL = wSQL & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -137,7 +137,7 @@ Proximo_Passo_1:
 			wSQL = wSQL & "Situacao " & fTpDado(3, 0, False, 0)
 			wSQL = wSQL & "Constraint PK_QLREQPESS "
 			wSQL = wSQL & "Primary Key(CodEmpresa, NroRequisicao)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				wSQL = wSQL & " USING INDEX TABLESPACE " & gsTSINDEX
 				wSQL = wSQL & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -191,9 +191,9 @@ proximo_passo:
 		AtualizaPostgres(wSQL)
 		mHdlADO.Execute(wSQL)
 		
-		' For mClasseBD = eAccess, a CREATE statement also passes the new table's name to
+		' For mClasseBD = 0, a CREATE statement also passes the new table's name to
 		' sSetPermiteStrNula. ALTER statements skip this.
-		If mClasseBD = eAccess Then
+		If mClasseBD = 0 Then
 			
 			wInicio = InStr(wSQL, "CREATE " & mTableComplemento & " TABLE")
 			If wInicio Then
@@ -267,7 +267,7 @@ proximo_passo:
 		oProg.CR_SetProgresso("Verificação", (mPercentual * 1))
 		DoEvents6()
 		
-		If (mClasseBD = eOracle) And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+		If (mClasseBD = 1) And (gsTSDADOS = "" Or gsTSINDEX = "") Then
 			wProcesso = "Solicitação Tablespaces"
 			SPTablespace.Show(1, Nothing)
 			If Not gfTSStatus Then
@@ -317,7 +317,7 @@ proximo_passo:
 		AtualizaPostgres(wSQL)
 		mHdlADO.Execute(wSQL)
 		
-		If mClasseBD = eAccess Then
+		If mClasseBD = 0 Then
 			wInicio = InStr(wSQL, "CREATE " & mTableComplemento & " TABLE")
 			If wInicio Then
 				wFim = InStr(wSQL, "(")
@@ -375,7 +375,7 @@ proximo_passo:
 		oProg.CR_SetProgresso("Verificação", (mPercentual * 1))
 		DoEvents6()
 		
-		If (mClasseBD = eOracle) And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+		If (mClasseBD = 1) And (gsTSDADOS = "" Or gsTSINDEX = "") Then
 			wProcesso = "Solicitação Tablespaces"
 			SPTablespace.Show(1, Nothing)
 			If Not gfTSStatus Then
@@ -404,7 +404,7 @@ proximo_passo:
 		AtualizaPostgres(wSQL)
 		mHdlADO.Execute(wSQL)
 		
-		If mClasseBD = eAccess Then
+		If mClasseBD = 0 Then
 			wInicio = InStr(wSQL, "CREATE " & mTableComplemento & " TABLE")
 			If wInicio Then
 				wFim = InStr(wSQL, "(")
@@ -450,7 +450,7 @@ proximo_passo:
 		oProg.CR_SetProgresso("Verificação", 100)
 		DoEvents6()
 		
-		If (mClasseBD = eOracle) And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+		If (mClasseBD = 1) And (gsTSDADOS = "" Or gsTSINDEX = "") Then
 			wProcesso = "Solicitação Tablespaces"
 			SPTablespace.Show(1, Nothing)
 			If Not gfTSStatus Then
@@ -503,7 +503,7 @@ Trata_Erro:
 		oProg.CR_SetProgresso("Verificação", 100)
 		DoEvents6()
 		
-		If (mClasseBD = eOracle) And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+		If (mClasseBD = 1) And (gsTSDADOS = "" Or gsTSINDEX = "") Then
 			wProcesso = "Solicitação Tablespaces"
 			SPTablespace.Show(1, Nothing)
 			If Not gfTSStatus Then
@@ -557,7 +557,7 @@ Trata_Erro:
 		oProg.CR_SetProgresso("Verificação", 100)
 		DoEvents6()
 		
-		If (mClasseBD = eOracle) And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+		If (mClasseBD = 1) And (gsTSDADOS = "" Or gsTSINDEX = "") Then
 			wProcesso = "Solicitação Tablespaces"
 			SPTablespace.Show(1, Nothing)
 			If Not gfTSStatus Then

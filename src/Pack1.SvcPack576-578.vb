@@ -51,7 +51,7 @@ Partial Module Pack1
 		
 		' When mClasseBD is 1 the DDL needs both tablespace names. If either is empty the user is
 		' asked for them, and when that fails the message is returned before any statement runs.
-		If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+		If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
 			vPrompt = "Solicitação Tablespaces"
 			SPTablespace.Show(1, Nothing)
 			If gfTSStatus = False Then
@@ -87,7 +87,7 @@ Partial Module Pack1
             ' USING INDEX TABLESPACE belongs to the primary key clause, so it goes before the
             ' closing parenthesis, and the data tablespace goes after it. Other values of
             ' mClasseBD get only the parenthesis.
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -125,7 +125,7 @@ proximo_comando:
 		mHdlADO.Execute(sSQL)
 		
 		' CREATE statements only; the name handed on is cut from sSQL up to the first parenthesis.
-		If mClasseBD = eAccess Then
+		If mClasseBD = 0 Then
 			lPosIni = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
 			If lPosIni Then
 				lPosFim = InStr(sSQL, "(")
@@ -208,7 +208,7 @@ proximo_comando:
 
         DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             vPrompt = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -276,7 +276,7 @@ proximo_comando:
 
         mHdlADO.Execute(sSQL)
 
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             lPosIni = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If lPosIni Then
                 lPosFim = InStr(sSQL, "(")
@@ -349,7 +349,7 @@ proximo_comando:
 
         DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             vPrompt = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -395,7 +395,7 @@ L0:
             sSQL = sSQL & "efdOrdemQuestao " & fTpDado(3, 0, False, 0)
             sSQL = sSQL & "Constraint PK_AVALEFICFD "
             sSQL = sSQL & "Primary Key(efdCodFicha,efdCodQuestao)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -416,7 +416,7 @@ L1:
             sSQL = sSQL & "efhHabilitado " & fTpDado(3, 0, False, 0)
             sSQL = sSQL & "Constraint PK_AVALEFICFH "
             sSQL = sSQL & "Primary Key(efhCodFicha)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -448,7 +448,7 @@ L2:
             sSQL = sSQL & "einTextoResposta6 " & fTpDado(10, 250, False, 0)
             sSQL = sSQL & "Constraint PK_AVALEFICINDV "
             sSQL = sSQL & "Primary Key(einCodEmpresa,einCodPessoa,einCodEmpCurso,einCodCurso,einCodEvento,einCodFicha,einNroFicha,einCodQuestao)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -470,7 +470,7 @@ L3:
             sSQL = sSQL & "eqsTexto1 " & fTpDado(10, 250, False, 0)
             sSQL = sSQL & "Constraint PK_AVALEFICQST "
             sSQL = sSQL & "Primary Key(eqsCodQuestao)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -511,7 +511,7 @@ L4:
             sSQL = sSQL & "etiNroOrdem " & fTpDado(3, 0, False, 0)
             sSQL = sSQL & "Constraint PK_AVALEFICIMPR "
             sSQL = sSQL & "Primary Key(etiNroEstacao,etiCodEmpresa,etiCodRelatorio,etiNroFilial,etiCodLotacao,etiCodPessoa,etiCompetencia,etiTipo,etiNroQuestao,etiNroColunaResp)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -532,7 +532,7 @@ L5:
             sSQL = sSQL & "etqNroColunas " & fTpDado(3, 0, False, 0)
             sSQL = sSQL & "Constraint PK_AVALEFICTPQS "
             sSQL = sSQL & "Primary Key(etqTipoQuestao)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -552,7 +552,7 @@ L6:
             sSQL = sSQL & "egrDenominacao " & fTpDado(10, 70, False, 0)
             sSQL = sSQL & "Constraint PK_AVALEFICQGR "
             sSQL = sSQL & "Primary Key(egrCodGrupo)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -573,7 +573,7 @@ L7:
             sSQL = sSQL & "etcTituloColuna " & fTpDado(10, 80, False, 0)
             sSQL = sSQL & "Constraint PK_AVALEFICTPQT "
             sSQL = sSQL & "Primary Key(etcTipoQuestao,etcNroOrdem)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -606,7 +606,7 @@ TrataErro:
         fSvcPack578 = sMsgInfo
         Resume Fim_Funcao
 
-' Every step runs its statement here. For mClasseBD = eAccess, a newly created table's name goes to
+' Every step runs its statement here. For mClasseBD = 0, a newly created table's name goes to
 ' sSetPermiteStrNula. ALTER statements skip that part because they do not contain the CREATE
 ' prefix.
 proximo_comando:
@@ -615,7 +615,7 @@ proximo_comando:
 
         mHdlADO.Execute(sSQL)
 
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             lPosIni = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If lPosIni Then
                 lPosFim = InStr(sSQL, "(")

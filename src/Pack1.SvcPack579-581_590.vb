@@ -50,7 +50,7 @@ VB6Methods.DoEvents6()
 
 ' Verificação sobre TABLESPACE - essa aqui um pouco mais complicada
 '  verificar Regra de negócio
-If (mClasseBD = eOracle) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
+If (mClasseBD = 1) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
     sProcesso = "Solicitação Tablespaces"
     My.Forms.SPTablespace.Show(1, Nothing)
     ' Only gfTSStatus is checked after the form. When it is False, the function closes the progress
@@ -106,8 +106,8 @@ ExecutaComando:
     ' text always refer to sComando.
     mHdlADO.Execute(sComando)
     
-    If mClasseBD = eAccess Then
-        ' Only CREATE statements on mClasseBD = eAccess pass a table name to sSetPermiteStrNula. ALTER,
+    If mClasseBD = 0 Then
+        ' Only CREATE statements on mClasseBD = 0 pass a table name to sSetPermiteStrNula. ALTER,
         ' DROP and INSERT skip this.
         iPos1 = InStr(sComando, "CREATE " & mTableComplemento & " TABLE")
         If iPos1 <> 0 Then
@@ -172,7 +172,7 @@ VB6Methods.DoEvents6()
 
 ' Verificação sobre TABLESPACE - essa aqui um pouco mais complicada
 '  verificar Regra de negócio
-If (mClasseBD = eOracle) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
+If (mClasseBD = 1) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
     sProcesso = "Solicitação Tablespaces"
     My.Forms.SPTablespace.Show(1, Nothing)
     If gfTSStatus = False Then
@@ -221,7 +221,7 @@ ExecutaComando:
     
     mHdlADO.Execute(sComando)
     
-    If mClasseBD = eAccess Then
+    If mClasseBD = 0 Then
         iPos1 = InStr(sComando, "CREATE " & mTableComplemento & " TABLE")
         If iPos1 <> 0 Then
             iPos2 = InStr(sComando, "(")
@@ -281,7 +281,7 @@ VB6Methods.DoEvents6()
 
 ' Verificação sobre TABLESPACE - essa aqui um pouco mais complicada
 '  verificar Regra de negócio
-If (mClasseBD = eOracle) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
+If (mClasseBD = 1) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
     sProcesso = "Solicitação Tablespaces"
     My.Forms.SPTablespace.Show(1, Nothing)
     If gfTSStatus = False Then
@@ -315,8 +315,8 @@ If Not fSeJaExisteTabela("AVD_CONCEITO_AVALIACAO") Then
     sComando = sComando & "Descricao " & fTpDado(10, 50, False, 0)
     sComando = sComando & "Constraint PK_AVD_CONCEITO "
     sComando = sComando & "Primary Key(CodConceito)"
-    ' Tablespace clauses are added only for mClasseBD = eOracle, using the values checked at the start.
-    If mClasseBD = eOracle Then
+    ' Tablespace clauses are added only for mClasseBD = 1, using the values checked at the start.
+    If mClasseBD = 1 Then
         sComando = sComando & " USING INDEX TABLESPACE " & gsTSINDEX
         sComando = sComando & ") TABLESPACE " & gsTSDADOS
     Else
@@ -532,7 +532,7 @@ ExecutaComando:
     
     mHdlADO.Execute(sComando)
     
-    If mClasseBD = eAccess Then
+    If mClasseBD = 0 Then
         iPos1 = InStr(sComando, "CREATE " & mTableComplemento & " TABLE")
         If iPos1 <> 0 Then
             iPos2 = InStr(sComando, "(")
@@ -605,7 +605,7 @@ VB6Methods.DoEvents6()
 
 ' Verificação sobre TABLESPACE - essa aqui um pouco mais complicada
 '  verificar Regra de negócio
-If (mClasseBD = eOracle) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
+If (mClasseBD = 1) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
     sProcesso = "Solicitação Tablespaces"
     My.Forms.SPTablespace.Show(1, Nothing)
     If gfTSStatus = False Then
@@ -632,9 +632,9 @@ If Not fSeJaExisteTabela("SAU_POS_ACIDENTE_TRABALHO") Then
     sComando = sComando & "TextoSequencia " & fTpDado(10, 250, False, 0)
     sComando = sComando & "Constraint PK_SAU_POS_ACID "
     sComando = sComando & "Primary Key(CodPessoa, DataInicioAfast, TipoAfastamento, TipoTexto, NumeroSequencia)"
-    ' As in fSvcPack580, the tablespace clauses close the column list only for mClasseBD = eOracle.
+    ' As in fSvcPack580, the tablespace clauses close the column list only for mClasseBD = 1.
     ' Otherwise a plain ")" ends it.
-    If mClasseBD = eOracle Then
+    If mClasseBD = 1 Then
         sComando = sComando & " USING INDEX TABLESPACE " & gsTSINDEX
         sComando = sComando & ") TABLESPACE " & gsTSDADOS
     Else
@@ -668,7 +668,7 @@ ExecutaComando:
     
     mHdlADO.Execute(sComando)
     
-    If mClasseBD = eAccess Then
+    If mClasseBD = 0 Then
         iPos1 = InStr(sComando, "CREATE " & mTableComplemento & " TABLE")
         If iPos1 <> 0 Then
             iPos2 = InStr(sComando, "(")

@@ -51,8 +51,8 @@ Partial Module Pack1
         VB6Methods.DoEvents6()
 
         'Habilita as variáveis do box de tablespace
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
-            ' This runs only for mClasseBD = eOracle and only while either tablespace name is still
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+            ' This runs only for mClasseBD = 1 and only while either tablespace name is still
             ' empty. The names are globals, so once set they are reused by later packs without
             ' asking again. stbProcesso is set first so that an error raised by the dialog is
             ' reported under this name.
@@ -99,7 +99,7 @@ Partial Module Pack1
             '%st,"ERR000000006",500111,,0205,0022,2
             Sql = Sql & "CONSTRAINT PK_BANCO "
             Sql = Sql & "PRIMARY KEY(CodBanco)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 ' In this syntax USING INDEX TABLESPACE belongs to the PRIMARY KEY constraint,
                 ' so it must come before the closing parenthesis of the column list. The data
                 ' TABLESPACE comes after that parenthesis. For other database classes the list
@@ -159,7 +159,7 @@ CRLABEL_1:
             '%st,"ERR000000005",500111,,0205,0163,2
             Sql = Sql & "CONSTRAINT PK_BCO_AGC_EMP "
             Sql = Sql & "PRIMARY KEY(CodEmpresa, NroFilial, CodBacen)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 Sql = Sql & " USING INDEX TABLESPACE " & gsTSINDEX
                 Sql = Sql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -226,7 +226,7 @@ CRLABEL_2:
             Sql = Sql & "bcaReserva " & fTpDado(10, 30, False, 0) '#Aut(218,15,"C","bcaReserva")
             Sql = Sql & "CONSTRAINT PK_BANCO_AGRUP "
             Sql = Sql & "PRIMARY KEY(bcaCodAgrup)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 Sql = Sql & " USING INDEX TABLESPACE " & gsTSINDEX
                 Sql = Sql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -265,7 +265,7 @@ CRLABEL_3:
             ' is declared. Group rows can therefore hold codes missing from BANCO_AGRUPAMENTO,
             ' and the creation order of the two tables is not enforced by the database.
             Sql = Sql & "PRIMARY KEY(bcgCodAgrup, bcgCodBancoAgencia)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 Sql = Sql & " USING INDEX TABLESPACE " & gsTSINDEX
                 Sql = Sql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -342,7 +342,7 @@ CRLABEL_4:
             ' The key uses graNroMatrExterno, not graCodPessoa. graCodPessoa is nullable and
             ' has no uniqueness rule, so the same value may appear in several rows.
             Sql = Sql & "PRIMARY KEY(graCodEmpresa, graNroFilial, graCodTipoPessoa, graNroMatrExterno)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 Sql = Sql & " USING INDEX TABLESPACE " & gsTSINDEX
                 Sql = Sql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -405,7 +405,7 @@ CRLABEL_5:
             Sql = Sql & "PRIMARY KEY(CodEmpresaLocal, NroEstacaoLocal, CodEmpresa, NroFilial, CodLotacao)"
             '%st,"ERR000000006",500111,,0205,0155,2
             '%st,"ERR000001109",500111,,0205,0157,2
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 Sql = Sql & " USING INDEX TABLESPACE " & gsTSINDEX
                 Sql = Sql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -454,8 +454,8 @@ Fim1:
         mHdlADO.Execute(Sql)
 
         'Atualiza Quantidade deste programa
-        If mClasseBD = eAccess Then
-            ' Runs only for mClasseBD = eAccess. Every statement reaching Fim1 starts with this same
+        If mClasseBD = 0 Then
+            ' Runs only for mClasseBD = 0. Every statement reaching Fim1 starts with this same
             ' CREATE prefix, so x is 1 and y - x equals y - 1. x and y are Short, which holds
             ' the positions found in statements of this size.
             x = InStr(Sql, "CREATE " & mTableComplemento & " TABLE")
@@ -546,7 +546,7 @@ Fim1:
         VB6Methods.DoEvents6()
 
         'Habilita as variáveis do box de tablespace
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             stbProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -613,7 +613,7 @@ Fim1:
             Sql = Sql & "Descricao06 " & fTpDado(10, 250, False, 0) '#Aut(29,11,"C","Descricao06")
             Sql = Sql & "CONSTRAINT PK_WEBANOT "
             Sql = Sql & "PRIMARY KEY(TipoAnotacao, TipoSubItem)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 Sql = Sql & " USING INDEX TABLESPACE " & gsTSINDEX
                 Sql = Sql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -658,7 +658,7 @@ CRLABEL_1:
             ' type, so one annotation can have several documents told apart by
             ' NumeroDocumento. No foreign key is declared between the two tables.
             Sql = Sql & "PRIMARY KEY(TipoAnotacao, TipoSubItem, NumeroDocumento)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 Sql = Sql & " USING INDEX TABLESPACE " & gsTSINDEX
                 Sql = Sql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -691,7 +691,7 @@ Fim1:
         mHdlADO.Execute(Sql)
 
         'Atualiza Quantidade deste programa
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             x = InStr(Sql, "CREATE " & mTableComplemento & " TABLE")
             If x Then
                 y = InStr(Sql, "(")
@@ -761,7 +761,7 @@ Fim1:
         VB6Methods.DoEvents6()
 
         'Habilita as variáveis do box de tablespace
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             stbProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -831,7 +831,7 @@ Fim1:
             ' The key is only eccCodPessoa, so the table holds at most one row per person. The
             ' trailing space only adds a blank before USING INDEX.
             Sql = Sql & "PRIMARY KEY(eccCodPessoa) "
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 Sql = Sql & " USING INDEX TABLESPACE " & gsTSINDEX
                 Sql = Sql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -864,7 +864,7 @@ Fim1:
         mHdlADO.Execute(Sql)
 
         'Atualiza Quantidade deste programa
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             x = InStr(Sql, "CREATE " & mTableComplemento & " TABLE")
             If x Then
                 y = InStr(Sql, "(")
@@ -929,7 +929,7 @@ Fim1:
         VB6Methods.DoEvents6()
 
         'Habilita as variáveis do box de tablespace
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             stbProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -966,7 +966,7 @@ Fim1:
             '%st,"ERR000000121",500111,,0204,0000,2
             '%st,"ERR000001443",500111,,0204,0002,2
             '%st,"ERR000000035",500111,,0204,0009,2
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 Sql = Sql & " USING INDEX TABLESPACE " & gsTSINDEX
                 Sql = Sql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -999,7 +999,7 @@ Fim1:
         mHdlADO.Execute(Sql)
 
         'Atualiza Quantidade deste programa
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             x = InStr(Sql, "CREATE " & mTableComplemento & " TABLE")
             If x Then
                 y = InStr(Sql, "(")

@@ -47,7 +47,7 @@ Partial Module Pack1
         DoEvents6()
 
         'Controle de tablespace
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sMsg = "Solicitação Tablespaces"
             ' The argument 1 shows the form modally, so gfTSStatus is read only after the form
             ' closes.
@@ -91,7 +91,7 @@ proximo1:
 
         sSQL = sSQL & "CONSTRAINT PK_VINCTRANSF "
         sSQL = sSQL & "PRIMARY KEY(CodEmpresaOrigem, NroFilialOrigem, CodLotacaoOrigem, CodEmpresaDestino, NroFilialDestino, CodLotacaoDestino) "
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             ' The primary key index goes to gsTSINDEX and the table data to gsTSDADOS. These were
             ' filled by the tablespace prompt above.
             sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
@@ -134,7 +134,7 @@ Proximo:
 
         mHdlADO.Execute(sSQL)
 
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             ' Only CREATE statements reach sSetPermiteStrNula. The start in Mid is taken from the
             ' length of the "CREATE " & mTableComplemento & " TABLE" prefix, so the name passed on
             ' follows that prefix.
@@ -200,7 +200,7 @@ Proximo:
         DoEvents6()
 
         'Controle de tablespace
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sMsg = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -262,7 +262,7 @@ Proximo:
 
         mHdlADO.Execute(sSQL)
 
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iCont = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iCont Then
                 iCont2 = InStr(sSQL, "(")
@@ -324,7 +324,7 @@ Proximo:
         DoEvents6()
 
         'Controle de tablespace
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sMsg = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -364,7 +364,7 @@ Proximo:
             sSQL = sSQL & "CONSTRAINT PK_INTFUNPONTO "
             sSQL = sSQL & "PRIMARY KEY(IFUN_CODPESSOA, IFUN_CD_OPERACAO) "
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -406,7 +406,7 @@ proximo1:
             sSQL = sSQL & "CONSTRAINT PK_INTFUNPTOESP "
             sSQL = sSQL & "PRIMARY KEY(IFUN_CODPESSOA, IFUN_CD_OPERACAO) "
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -438,7 +438,7 @@ proximo2:
             sSQL = sSQL & "CONSTRAINT PK_INTFUAPONTO "
             sSQL = sSQL & "PRIMARY KEY(IFUA_CODPESSOA, IFUA_CD_OPERACAO, IFUA_DT_INICIO, IFUA_CD_MOTIVO) "
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -471,7 +471,7 @@ proximo3:
             sSQL = sSQL & "CONSTRAINT PK_INTFUAPTOESP "
             sSQL = sSQL & "PRIMARY KEY(IFUA_CODPESSOA, IFUA_CD_OPERACAO, IFUA_DT_INICIO, IFUA_CD_MOTIVO) "
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -569,7 +569,7 @@ Proximo:
 
         mHdlADO.Execute(sSQL)
 
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iCont = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iCont Then
                 iCont2 = InStr(sSQL, "(")

@@ -57,10 +57,10 @@ Partial Module Pack1
         ' DoEvents lets the progress window repaint before the blocking statements run.
         VB6Methods.DoEvents6()
 
-        ' Tablespace names are needed only when mClasseBD = eOracle, because only then do the CREATE
+        ' Tablespace names are needed only when mClasseBD = 1, because only then do the CREATE
         ' statements add tablespace clauses. If either name is empty the form is shown, and if
         ' gfTSStatus stays False the function returns before any step runs.
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sEtapa = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
 
@@ -87,7 +87,7 @@ Partial Module Pack1
 
             sSQL = sSQL & "Constraint PK_TPCUSTAC "
             sSQL = sSQL & "Primary Key(cadCodDetAssunto)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -117,7 +117,7 @@ Partial Module Pack1
             ' cost code; a second row with the same five values is rejected.
             sSQL = sSQL & "Primary Key(CodPessoa, DataInicioAfast, TipoAfastamento, DataOcorrencia, CodigoCusto)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -154,10 +154,10 @@ CriandoTabela:
 
         mHdlADO.Execute(sSQL)
 
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             'Puxa nome tabela
             iPos = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
-            ' Only CREATE statements match here, and only when mClasseBD = eAccess. The ALTER in
+            ' Only CREATE statements match here, and only when mClasseBD = 0. The ALTER in
             ' fSvcPack591 never contains "CREATE", so for it iPos is 0 and this block does
             ' nothing.
             If iPos <> 0 Then
@@ -241,7 +241,7 @@ PróximoPasso:
         oProg.CR_SetProgresso("Verificação", CShort(lAcerto * 1))
         VB6Methods.DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sEtapa = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
 
@@ -298,7 +298,7 @@ AlterandoTabela:
 
         mHdlADO.Execute(sSQL)
 
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             'Puxa nome tabela
             iPos = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             ' The statement here is always an ALTER, so this test is always false and
@@ -375,7 +375,7 @@ PróximoPasso:
         oProg.CR_SetProgresso("Verificação", CShort(lAcerto * 1))
         VB6Methods.DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sEtapa = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
 
@@ -402,7 +402,7 @@ PróximoPasso:
             ' Each person can hold each IndiceItem only once; a repeated pair is rejected by the
             ' key.
             sSQL = sSQL & "Primary Key(CodPessoa, IndiceItem)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -442,7 +442,7 @@ CriandoTabela:
 
         mHdlADO.Execute(sSQL)
 
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             'Puxa nome tabela
             iPos = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iPos <> 0 Then

@@ -74,7 +74,7 @@ Partial Module Pack1
 
             ' Class 1 adds tablespace clauses for the key index and for the table. The ")" that
             ' closes the column list is added in both branches, so neither branch may drop it.
-            If CRRotinas.mClasseBD = eOracle Then
+            If CRRotinas.mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
             Else
@@ -97,7 +97,7 @@ L_1:
             sSQL = sSQL & "Constraint PK_RBSOCIAL "
             sSQL = sSQL & "Primary Key(cadCodDetAssunto)"
 
-            If CRRotinas.mClasseBD = eOracle Then
+            If CRRotinas.mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
             Else
@@ -118,7 +118,7 @@ L_2:
             sSQL = sSQL & "Constraint PK_TPLOGRAD "
             sSQL = sSQL & "Primary Key(cadCodDetAssunto)"
 
-            If CRRotinas.mClasseBD = eOracle Then
+            If CRRotinas.mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
             Else
@@ -139,7 +139,7 @@ L_3:
             sSQL = sSQL & "Constraint PK_TPESSERV "
             sSQL = sSQL & "Primary Key(cadCodDetAssunto)"
 
-            If CRRotinas.mClasseBD = eOracle Then
+            If CRRotinas.mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
             Else
@@ -196,7 +196,7 @@ L_5:
             ' There is one row per rubric per local company and branch within the owning company.
             sSQL = sSQL & "Primary Key(rubCodEmpresa, rubCodigoRubrica, rubCodEmpLocal, rubNroFilLocal)"
 
-            If CRRotinas.mClasseBD = eOracle Then
+            If CRRotinas.mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
             Else
@@ -304,7 +304,7 @@ L_10:
             ' There is one row per process number for each company and branch.
             sSQL = sSQL & "Primary Key(eprCodEmpresa, eprNroFilial, eprNrProcesso)"
 
-            If CRRotinas.mClasseBD = eOracle Then
+            If CRRotinas.mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
             Else
@@ -337,7 +337,7 @@ L_11:
             ' There is one row per company, GPS code and competence.
             sSQL = sSQL & "Primary Key(egcCodEmpresa, egcCodGPS, egcCompet)"
 
-            If CRRotinas.mClasseBD = eOracle Then
+            If CRRotinas.mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
             Else
@@ -384,7 +384,7 @@ L_12:
             ' therefore required columns.
             sSQL = sSQL & "Primary Key(estCodEmpresa, estCodGPS, estCompet, estTpInscricao, estNrInscricao, estSerie, estNumDocto)"
 
-            If CRRotinas.mClasseBD = eOracle Then
+            If CRRotinas.mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
             Else
@@ -433,7 +433,7 @@ L_13:
             ' prefix.
             sSQL = sSQL & "Primary Key(espCodEmpresa, espCodGPS, espCompet, espTpInscricao, espNrInscricao, espSerie, espNumDocto)"
 
-            If CRRotinas.mClasseBD = eOracle Then
+            If CRRotinas.mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
             Else
@@ -488,7 +488,7 @@ L_14:
             ' The key matches ESO_GPS_SERV_TOMADOS, so one document can have a row in each table.
             sSQL = sSQL & "Primary Key(estCodEmpresa, estCodGPS, estCompet, estTpInscricao, estNrInscricao, estSerie, estNumDocto)"
 
-            If CRRotinas.mClasseBD = eOracle Then
+            If CRRotinas.mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
             Else
@@ -543,7 +543,7 @@ L_15:
             ' This uses the same document key as ESO_GPS_SERV_PRESTADOS.
             sSQL = sSQL & "Primary Key(espCodEmpresa, espCodGPS, espCompet, espTpInscricao, espNrInscricao, espSerie, espNumDocto)"
 
-            If CRRotinas.mClasseBD = eOracle Then
+            If CRRotinas.mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
             Else
@@ -579,7 +579,7 @@ L_16:
             ' other GPS document tables.
             sSQL = sSQL & "Primary Key(espCodEmpresa, espCodGPS, espCompet, espTpInscricao, espNrInscricao, espSerie, espNumDocto)"
 
-            If CRRotinas.mClasseBD = eOracle Then
+            If CRRotinas.mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
             Else
@@ -611,7 +611,7 @@ L_17:
             ' company, GPS and competence, with no series or document number.
             sSQL = sSQL & "Primary Key(espCodEmpresa, espCodGPS, espCompet, espTpInscricao, espNrInscricao )"
 
-            If CRRotinas.mClasseBD = eOracle Then
+            If CRRotinas.mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
             Else
@@ -642,7 +642,7 @@ L_18:
             ' one competence are kept apart only when their type or date differs.
             sSQL = sSQL & "Primary Key(estCodEmpresa, estCodGPS, estCompet, estTpInscricao, estNrInscricao, estTpRepasse, estDtRepasse)"
 
-            If CRRotinas.mClasseBD = eOracle Then
+            If CRRotinas.mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
             Else
@@ -672,7 +672,7 @@ L_19:
             ' This has the same key shape as ESO_GPS_REC_REC_CLUBE, applied to the receiving side.
             sSQL = sSQL & "Primary Key(estCodEmpresa, estCodGPS, estCompet, estTpInscricao, estNrInscricao, estTpRepasse, estDtRepasse)"
 
-            If CRRotinas.mClasseBD = eOracle Then
+            If CRRotinas.mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
             Else
@@ -736,7 +736,7 @@ L_23:
             sSQL = sSQL & "Constraint PK_TPRSESOC "
             sSQL = sSQL & "Primary Key(cadCodDetAssunto)"
 
-            If CRRotinas.mClasseBD = eOracle Then
+            If CRRotinas.mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
             Else
@@ -757,7 +757,7 @@ L_24:
             sSQL = sSQL & "Constraint PK_MOVESOC "
             sSQL = sSQL & "Primary Key(cadCodDetAssunto)"
 
-            If CRRotinas.mClasseBD = eOracle Then
+            If CRRotinas.mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
             Else
@@ -869,7 +869,7 @@ L_32:
             sSQL = sSQL & "Constraint PK_TBPAISES "
             sSQL = sSQL & "Primary Key(cadCodDetAssunto)"
 
-            If CRRotinas.mClasseBD = eOracle Then
+            If CRRotinas.mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
             Else
@@ -890,7 +890,7 @@ L_33:
             sSQL = sSQL & "Constraint PK_TPDPESOC "
             sSQL = sSQL & "Primary Key(cadCodDetAssunto)"
 
-            If CRRotinas.mClasseBD = eOracle Then
+            If CRRotinas.mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
             Else
@@ -946,7 +946,7 @@ L_37:
             sSQL = sSQL & "Constraint PK_CATTRAES "
             sSQL = sSQL & "Primary Key(cadCodDetAssunto)"
 
-            If CRRotinas.mClasseBD = eOracle Then
+            If CRRotinas.mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
             Else
@@ -978,7 +978,7 @@ L_39:
             sSQL = sSQL & "Constraint PK_TABOCESO "
             sSQL = sSQL & "Primary Key(cadCodDetAssunto)"
 
-            If CRRotinas.mClasseBD = eOracle Then
+            If CRRotinas.mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
             Else
@@ -1021,7 +1021,7 @@ L_42:
             sSQL = sSQL & "Constraint PK_SITGRCAT "
             sSQL = sSQL & "Primary Key(cadCodDetAssunto)"
 
-            If CRRotinas.mClasseBD = eOracle Then
+            If CRRotinas.mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
             Else
@@ -1039,7 +1039,7 @@ L_43:
         ' returns straight to L_50. Class 1 saves the rows in T_LOCALATG, empties the table,
         ' alters it and copies the rows back. Every other class saves the rows, drops the table,
         ' recreates it with the wider columns at L_48 and then copies back.
-        If CRRotinas.mClasseBD = eAccess Then
+        If CRRotinas.mClasseBD = 0 Then
             sSQL = "ALTER TABLE LOCALATG" & sAlt & sAP
             sSQL = sSQL & "cadCodDetAssunto " & CRRotinas.fTpDado(10, 10, False, 2)
             sSQL = sSQL & sFP
@@ -1073,7 +1073,7 @@ L_45:
 L_46:
         ' Class 1 kept LOCALATG in Update and only deleted its rows, so its columns can be
         ' altered here. The rows are restored afterwards at L_49.
-        If CRRotinas.mClasseBD = eOracle Then
+        If CRRotinas.mClasseBD = 1 Then
             sSQL = "ALTER TABLE LOCALATG" & sAlt & sAP
             sSQL = sSQL & "cadCodDetAssunto " & CRRotinas.fTpDado(10, 10, False, 2)
             sSQL = sSQL & sFP
@@ -1108,7 +1108,7 @@ L_48:
         sSQL = sSQL & " CONSTRAINT PK_LOCALATG"
         sSQL = sSQL & " PRIMARY KEY (cadCodDetAssunto)"
 
-        If CRRotinas.mClasseBD = eOracle Then
+        If CRRotinas.mClasseBD = 1 Then
             sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
             sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
         Else
@@ -1167,7 +1167,7 @@ L_53:
             sSQL = sSQL & "Constraint PK_RISCOCUP "
             sSQL = sSQL & "Primary Key(cadCodDetAssunto)"
 
-            If CRRotinas.mClasseBD = eOracle Then
+            If CRRotinas.mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
             Else
@@ -1265,7 +1265,7 @@ L_59:
             sSQL = sSQL & "Constraint PK_NATLESAO "
             sSQL = sSQL & "Primary Key(cadCodDetAssunto)"
 
-            If CRRotinas.mClasseBD = eOracle Then
+            If CRRotinas.mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
             Else
@@ -1288,7 +1288,7 @@ L_60:
             ' There is one row per nature of injury per consultation, identified by person, date
             ' and time.
             sSQL = sSQL & "Primary Key(cnlCodPessoa, cnlDataConsulta, cnlHoraConsulta, cnlNatLesao)"
-            If CRRotinas.mClasseBD = eOracle Then
+            If CRRotinas.mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
             Else
@@ -1309,7 +1309,7 @@ L_61:
             sSQL = sSQL & "Constraint PK_MOTAFAES "
             sSQL = sSQL & "Primary Key(cadCodDetAssunto)"
 
-            If CRRotinas.mClasseBD = eOracle Then
+            If CRRotinas.mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
             Else
@@ -1494,7 +1494,7 @@ L_69:
             sSQL = sSQL & "Constraint PK_ESOINSTENS "
             ' The key is the institution code alone, so each code can appear only once.
             sSQL = sSQL & "Primary Key(eieCodInstEnsino)"
-            If CRRotinas.mClasseBD = eOracle Then
+            If CRRotinas.mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
             Else
@@ -1524,7 +1524,7 @@ L_70:
             sSQL = sSQL & "Constraint PK_ESOAGENTINT "
             ' The key is the agent code alone, so each code can appear only once.
             sSQL = sSQL & "Primary Key(eaiCodAgenteIntegr)"
-            If CRRotinas.mClasseBD = eOracle Then
+            If CRRotinas.mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
             Else
@@ -1763,7 +1763,7 @@ L_83:
             ' person, start date and absence type.
             sSQL = sSQL & "Primary Key(hacCodPessoa, hacDataInicioAfast, hacTipoAfastamento, hacCodParteAtingida)"
 
-            If CRRotinas.mClasseBD = eOracle Then
+            If CRRotinas.mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
             Else
@@ -1787,7 +1787,7 @@ L_84:
             ' accident-causing agent as the last part.
             sSQL = sSQL & "Primary Key(hacCodPessoa, hacDataInicioAfast, hacTipoAfastamento, hacCodAgCausadorAcid)"
 
-            If CRRotinas.mClasseBD = eOracle Then
+            If CRRotinas.mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
             Else
@@ -1811,7 +1811,7 @@ L_85:
             ' part.
             sSQL = sSQL & "Primary Key(hacCodPessoa, hacDataInicioAfast, hacTipoAfastamento, hacCodAgCausadorDoenca)"
 
-            If CRRotinas.mClasseBD = eOracle Then
+            If CRRotinas.mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
             Else
@@ -1835,7 +1835,7 @@ L_86:
             ' part.
             sSQL = sSQL & "Primary Key(hacCodPessoa, hacDataInicioAfast, hacTipoAfastamento, hacCodNatLesao)"
 
-            If CRRotinas.mClasseBD = eOracle Then
+            If CRRotinas.mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
             Else
@@ -1946,7 +1946,7 @@ L_92:
             sSQL = sSQL & "Constraint PK_ESTAGAT "
             sSQL = sSQL & "Primary Key(cadCodDetAssunto)"
 
-            If CRRotinas.mClasseBD = eOracle Then
+            If CRRotinas.mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
             Else
@@ -2014,7 +2014,7 @@ Continuar:
 
         ' sSetPermiteStrNula is applied only on class 0, and only to statements that contain the
         ' CREATE prefix. ALTER statements give iPos1 = 0 and skip it.
-        If CRRotinas.mClasseBD = eAccess Then
+        If CRRotinas.mClasseBD = 0 Then
             iPos1 = InStr(sSQL, "CREATE " & CRRotinas.mTableComplemento & " TABLE")
 
             If iPos1 <> 0 Then
@@ -2058,7 +2058,7 @@ Proximo:
 ' does, the copy statement fails and the continue-or-stop prompt appears.
 Update:
 
-        If CRRotinas.mClasseBD = eOracle Then
+        If CRRotinas.mClasseBD = 1 Then
             ' Class 1 copies into a new T_ table and then only deletes the original rows. The
             ' table keeps its definition, so L_46 and L_47 can alter it.
             sSQL = "CREATE " & CRRotinas.mTableComplemento & " TABLE T_" & sTabela & " AS SELECT * FROM " & sTabela

@@ -75,7 +75,7 @@ Novo_MONITBIO:
             ' With mClasseBD 1, the index tablespace clause belongs to the primary key and must
             ' stay before the closing parenthesis. The table's TABLESPACE clause must come after
             ' it, and swapping them gives invalid DDL.
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -188,7 +188,7 @@ Sel_ESO_GPS_SERV_TOMADOS_ITEM_NF:
             sSQL = sSQL & "estVlrBaseRetencao " & fTpDado(7, 0, False, 0)
             sSQL = sSQL & "Constraint PK_ESOGPSSRTONF "
             sSQL = sSQL & "Primary Key(estCodEmpresa, estCodGPS, estCompet, estTpInscricao, estNrInscricao, estSerie, estNumDocto,estNrItem)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -220,7 +220,7 @@ Sel_ESO_GPS_SERV_PRESTADOS_ITEM_NF:
             sSQL = sSQL & "espVlrBaseRetencao " & fTpDado(7, 0, False, 0)
             sSQL = sSQL & "Constraint PK_ESOGPSSRPRNF "
             sSQL = sSQL & "Primary Key(espCodEmpresa, espCodGPS, espCompet, espTpInscricao, espNrInscricao, espSerie, espNumDocto,espNrItem)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -293,7 +293,7 @@ Sel_ESO_GPS_ESPETAC_DESPORT:
             sSQL = sSQL & "vlrRetidoParcelamento " & fTpDado(7, 0, False, 0)
             sSQL = sSQL & "Constraint PK_ESOGPSESDP "
             sSQL = sSQL & "Primary Key(codEmpresa, codGPS, compet, nrBoletim)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -320,7 +320,7 @@ Sel_ESO_GPS_ESPETAC_DESP_INGRESSOS:
             sSQL = sSQL & "qtdeIngressos " & fTpDado(dbLong, 0, False, 0)
             sSQL = sSQL & "Constraint PK_ESOGPSESDPIN "
             sSQL = sSQL & "Primary Key(codEmpresa, codGPS, compet, nrBoletim, cnpjResponsavel)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -352,7 +352,7 @@ Sel_ESO_GPS_ESPETAC_DESP_REC_INGR:
             sSQL = sSQL & "vlrTotalArrecadado " & fTpDado(7, 0, False, 0)
             sSQL = sSQL & "Constraint PK_ESOGPSESRCIN "
             sSQL = sSQL & "Primary Key(codEmpresa, codGPS, compet, nrBoletim, tpIngresso, tpPreco)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -378,7 +378,7 @@ Sel_ESO_GPS_ESPETAC_DESP_OUTR_REC:
             sSQL = sSQL & "vlrReceita " & fTpDado(7, 0, False, 0)
             sSQL = sSQL & "Constraint PK_ESOGPSESOURC "
             sSQL = sSQL & "Primary Key(codEmpresa, codGPS, compet, nrBoletim, tpReceita)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -404,7 +404,7 @@ Sel_ESO_GPS_ESPETAC_DESP_DESPESAS:
             sSQL = sSQL & "vlrDespesa " & fTpDado(7, 0, False, 0)
             sSQL = sSQL & "Constraint PK_ESOGPSESDESP "
             sSQL = sSQL & "Primary Key(codEmpresa, codGPS, compet, nrBoletim, tpDespesa)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -433,7 +433,7 @@ Sel_ESO_GPS_ESPETAC_DESP_DESP_MO:
             sSQL = sSQL & "vlrDescCP " & fTpDado(7, 0, False, 0)
             sSQL = sSQL & "Constraint PK_ESOGPSESDEMO "
             sSQL = sSQL & "Primary Key(codEmpresa, codGPS, compet, nrBoletim, tpDespesa, cpfTrab)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -650,7 +650,7 @@ ALT_SAU_LOT_CARGO_RISCO_EXAME:
             sSQL = sSQL & "sreCodExameMedico " & fTpDado(dbTexto, 10, True, 0)
             sSQL = sSQL & " CONSTRAINT PK_SAULTCRRSEXM"
             sSQL = sSQL & " PRIMARY KEY (sreCodEmpresa,sreNroFilial,sreCodLotacao,sreCodCargo,sreCodGrupoRisco,sreCodRisco,sreDataRegistro,sreCodExameMedico)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -697,7 +697,7 @@ ALT_HIST_COND_DIFER:
             sSQL = sSQL & "hcdReserva " & fTpDado(dbTexto, 30, False, 0)
             sSQL = sSQL & " CONSTRAINT PK_HSTCDDIFER"
             sSQL = sSQL & " PRIMARY KEY (hcdCodPessoa,hcdDataInicio,hcdTpCondicao)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -761,7 +761,7 @@ CRIA_PARAMETRO_ESOCIAL_EMPRESA:
             sSQL = sSQL & "parEmpConteudoValorDbl " & fTpDado(7, 0, False, 0)
             sSQL = sSQL & "Constraint PK_PARESEMPRESA "
             sSQL = sSQL & "Primary Key(parEmpCodEmpresa,  parEmpNroSequencial)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -866,7 +866,7 @@ EXECUTA_SQL:
         ' Only when mClasseBD is 0, every newly created table is also passed to
         ' sSetPermiteStrNula. Its name is cut from the statement text starting right after the
         ' CREATE prefix, up to the first "(".
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iAux1 = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iAux1 <> 0 Then
                 iAux2 = InStr(sSQL, "(")

@@ -73,7 +73,7 @@ ROTINA:
             sSql = sSql & "Primary Key(codEmpresa, NroFilial, Competencia, codRendimento,CodPessoa,InscBeneficiario)"
             ' Class 1 gets Oracle-style tablespace clauses. USING INDEX must follow the key
             ' definition inside the parentheses, and TABLESPACE must follow the closing one.
-            If CRRotinas.mClasseBD = eOracle Then
+            If CRRotinas.mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & CRRotinas.gsTSDADOS
             Else
@@ -101,7 +101,7 @@ RETORNO_1:
             sSql = sSql & "vlrIRRF " & CRRotinas.fTpDado(7, 0, False, 0)
             sSql = sSql & "Constraint PK_PGDIVBPJ "
             sSql = sSql & "Primary Key(codEmpresa, NroFilial, Competencia, codRendimento,CodPessoa,InscBeneficiario,dtPagto)"
-            If CRRotinas.mClasseBD = eOracle Then
+            If CRRotinas.mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & CRRotinas.gsTSDADOS
             Else
@@ -130,7 +130,7 @@ RETORNO_2:
             sSql = sSql & "vlrIRRF " & CRRotinas.fTpDado(7, 0, False, 0)
             sSql = sSql & "Constraint PK_PGDIVNRES "
             sSql = sSql & "Primary Key(codEmpresa, NroFilial, Competencia, codRendimento,CodPessoa,InscBeneficiario,dtPagto, tpRendimento)"
-            If CRRotinas.mClasseBD = eOracle Then
+            If CRRotinas.mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & CRRotinas.gsTSDADOS
             Else
@@ -158,7 +158,7 @@ RETORNO_3:
             sSql = sSql & "cnpjOrigemRecursos " & CRRotinas.fTpDado(10, 20, False, 0)
             sSql = sSql & "Constraint PK_PGDIVPRJUD "
             sSql = sSql & "Primary Key(codEmpresa, NroFilial, Competencia, codRendimento,CodPessoa,InscBeneficiario,nrProcJud)"
-            If CRRotinas.mClasseBD = eOracle Then
+            If CRRotinas.mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & CRRotinas.gsTSDADOS
             Else
@@ -186,7 +186,7 @@ RETORNO_4:
             sSql = sSql & "vlrAdvogado " & CRRotinas.fTpDado(7, 0, False, 0)
             sSql = sSql & "Constraint PK_PGDIVPRJUDAD "
             sSql = sSql & "Primary Key(codEmpresa, NroFilial, Competencia, codRendimento,CodPessoa,InscBeneficiario,nrProcJud, tpInscAdvogado, nrInscAdvogado)"
-            If CRRotinas.mClasseBD = eOracle Then
+            If CRRotinas.mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & CRRotinas.gsTSDADOS
             Else
@@ -212,7 +212,7 @@ RETORNO_5:
             sSql = sSql & "vlrRubrica " & CRRotinas.fTpDado(7, 0, False, 0)
             sSql = sSql & "Constraint PK_PGDIVPRJUDVL "
             sSql = sSql & "Primary Key(codEmpresa, NroFilial, Competencia, codRendimento,CodPessoa,InscBeneficiario,nrProcJud, codRubrica)"
-            If CRRotinas.mClasseBD = eOracle Then
+            If CRRotinas.mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & CRRotinas.gsTSDADOS
             Else
@@ -242,7 +242,7 @@ RETORNO_6:
             sSql = sSql & "Constraint PK_PGDIVRRA "
             sSql = sSql & "Primary Key(codEmpresa, NroFilial, Competencia, codRendimento,CodPessoa,InscBeneficiario,tpProcRRA, nrProcRRA)"
 
-            If CRRotinas.mClasseBD = eOracle Then
+            If CRRotinas.mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & CRRotinas.gsTSDADOS
             Else
@@ -271,7 +271,7 @@ RETORNO_7:
             sSql = sSql & "vlrAdvogado " & CRRotinas.fTpDado(7, 0, False, 0)
             sSql = sSql & "Constraint PK_PGDIVRRAADV "
             sSql = sSql & "Primary Key(codEmpresa, NroFilial, Competencia, codRendimento,CodPessoa,InscBeneficiario,tpProcRRA, nrProcRRA,tpInscAdvogado, nrInscAdvogado)"
-            If CRRotinas.mClasseBD = eOracle Then
+            If CRRotinas.mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & CRRotinas.gsTSDADOS
             Else
@@ -298,7 +298,7 @@ RETORNO_8:
             sSql = sSql & "vlrRubrica " & CRRotinas.fTpDado(7, 0, False, 0)
             sSql = sSql & "Constraint PK_PGDIVRRAVLR "
             sSql = sSql & "Primary Key(codEmpresa, NroFilial, Competencia, codRendimento,CodPessoa,InscBeneficiario,tpProcRRA, nrProcRRA,codRubrica)"
-            If CRRotinas.mClasseBD = eOracle Then
+            If CRRotinas.mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & CRRotinas.gsTSDADOS
             Else
@@ -321,7 +321,7 @@ RETORNO_9:
             sSql = sSql & "Constraint PK_RELFNTPG "
             sSql = sSql & "Primary Key(cadCodDetAssunto)"
 
-            If CRRotinas.mClasseBD = eOracle Then
+            If CRRotinas.mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & CRRotinas.gsTSDADOS
             Else
@@ -342,7 +342,7 @@ RETORNO_10:
             sSql = sSql & "Constraint PK_TIPOREND "
             sSql = sSql & "Primary Key(cadCodDetAssunto)"
 
-            If CRRotinas.mClasseBD = eOracle Then
+            If CRRotinas.mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & CRRotinas.gsTSDADOS
             Else
@@ -364,7 +364,7 @@ RETORNO_11:
             sSql = sSql & "Constraint PK_FORMTRIB "
             sSql = sSql & "Primary Key(cadCodDetAssunto)"
 
-            If CRRotinas.mClasseBD = eOracle Then
+            If CRRotinas.mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & CRRotinas.gsTSDADOS
             Else
@@ -418,7 +418,7 @@ EXECUTA_SQL_1:
         Call CRRotinas.AtualizaPostgres(sSql)
         Call CRRotinas.mHdlADO.Execute(sSql)
         ' Class 0 needs an extra call with the new table's name after each create.
-        If CRRotinas.mClasseBD = eAccess Then
+        If CRRotinas.mClasseBD = 0 Then
             lPos = InStr(sSql, "CREATE " & CRRotinas.mTableComplemento & " TABLE")
             If lPos <> 0 Then
                 lPosVir = InStr(sSql, "(")

@@ -123,10 +123,10 @@ Partial Module Pack1
 			nSQL = nSQL & "ChaveAlteracao " & CRRotinas.fTpDado(10, 100, False)
 			nSQL = nSQL & "Constraint PK_ESO_S1000 "
 			nSQL = nSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial)"
-			' With mClasseBD = eOracle the Oracle tablespace clauses are added. USING INDEX belongs to
+			' With mClasseBD = 1 the Oracle tablespace clauses are added. USING INDEX belongs to
 			' the key constraint and must come before the closing parenthesis. The data TABLESPACE
 			' clause follows that parenthesis.
-			If CRRotinas.mClasseBD = eOracle Then
+			If CRRotinas.mClasseBD = 1 Then
 				nSQL = nSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
 				nSQL = nSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
 			Else
@@ -189,7 +189,7 @@ L0:
 			nSQL = nSQL & "ChaveAlteracao " & CRRotinas.fTpDado(10, 100, False)
 			nSQL = nSQL & "Constraint PK_ESO_S1010 "
 			nSQL = nSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, CodRubrica)"
-			If CRRotinas.mClasseBD = eOracle Then
+			If CRRotinas.mClasseBD = 1 Then
 				nSQL = nSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
 				nSQL = nSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
 			Else
@@ -248,7 +248,7 @@ L1:
 			nSQL = nSQL & "ChaveAlteracao " & CRRotinas.fTpDado(10, 100, False)
 			nSQL = nSQL & "Constraint PK_ESO_S1020 "
 			nSQL = nSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, codLotacao, idChvLotacao)"
-			If CRRotinas.mClasseBD = eOracle Then
+			If CRRotinas.mClasseBD = 1 Then
 				nSQL = nSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
 				nSQL = nSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
 			Else
@@ -300,7 +300,7 @@ L2:
 			nSQL = nSQL & "ChaveAlteracao " & CRRotinas.fTpDado(10, 100, False)
 			nSQL = nSQL & "Constraint PK_ESO_S1060 "
 			nSQL = nSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, IdentEstabelecimento, idChvEstabelecimento)"
-			If CRRotinas.mClasseBD = eOracle Then
+			If CRRotinas.mClasseBD = 1 Then
 				nSQL = nSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
 				nSQL = nSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
 			Else
@@ -342,7 +342,7 @@ L3:
 			nSQL = nSQL & "ChaveAlteracao " & CRRotinas.fTpDado(10, 100, False)
 			nSQL = nSQL & "Constraint PK_ESO_S1030 "
 			nSQL = nSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, CodCargo)"
-			If CRRotinas.mClasseBD = eOracle Then
+			If CRRotinas.mClasseBD = 1 Then
 				nSQL = nSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
 				nSQL = nSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
 			Else
@@ -405,7 +405,7 @@ L4:
 			nSQL = nSQL & "ChaveAlteracao " & CRRotinas.fTpDado(10, 100, False)
 			nSQL = nSQL & "Constraint PK_ESO_S1050 "
 			nSQL = nSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, codJornada)"
-			If CRRotinas.mClasseBD = eOracle Then
+			If CRRotinas.mClasseBD = 1 Then
 				nSQL = nSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
 				nSQL = nSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
 			Else
@@ -454,7 +454,7 @@ L5:
 			nSQL = nSQL & "ChaveAlteracao " & CRRotinas.fTpDado(10, 100, False)
 			nSQL = nSQL & "Constraint PK_ESO_S1070 "
 			nSQL = nSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, IdentProcesso, idChvProcesso)"
-			If CRRotinas.mClasseBD = eOracle Then
+			If CRRotinas.mClasseBD = 1 Then
 				nSQL = nSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
 				nSQL = nSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
 			Else
@@ -499,7 +499,7 @@ L6:
 			nSQL = nSQL & "ChaveAlteracao " & CRRotinas.fTpDado(10, 100, False)
 			nSQL = nSQL & "Constraint PK_ESO_S1080 "
 			nSQL = nSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, IdentOperPortuario)"
-			If CRRotinas.mClasseBD = eOracle Then
+			If CRRotinas.mClasseBD = 1 Then
 				nSQL = nSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
 				nSQL = nSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
 			Else
@@ -543,7 +543,7 @@ L7:
 			nSQL = nSQL & "indApurAliqFap " & CRRotinas.fTpDado(3, 0, False)
 			nSQL = nSQL & "Constraint PK_ESO_S1100 " ' notar "idEventoContr " não faz mais parte da PK
 			nSQL = nSQL & "Primary Key(CodEmpresa, Competencia,NroFilial, IdentAbertura, indApuracao,perApuracao)"
-			If CRRotinas.mClasseBD = eOracle Then
+			If CRRotinas.mClasseBD = 1 Then
 				nSQL = nSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
 				nSQL = nSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
 			Else
@@ -611,7 +611,7 @@ L8:
 			nSQL = nSQL & "NrInscrProprietario " & CRRotinas.fTpDado(10, 20, False)
 			nSQL = nSQL & "Constraint PK_ESO_S1310 "
 			nSQL = nSQL & "Primary Key(CodEmpresa, Competencia,NroFilial, indApuracao,perApuracao,InscricaoEmp,InscricaoTom,cnpjPrestador,serieNF,numDoctoNF)"
-			If CRRotinas.mClasseBD = eOracle Then
+			If CRRotinas.mClasseBD = 1 Then
 				nSQL = nSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
 				nSQL = nSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
 			Else
@@ -685,7 +685,7 @@ L9:
 			nSQL = nSQL & "NrInscrProprietario " & CRRotinas.fTpDado(10, 20, False)
 			nSQL = nSQL & "Constraint PK_ESO_S1320 "
 			nSQL = nSQL & "Primary Key(CodEmpresa, Competencia,NroFilial, indApuracao,perApuracao,InscricaoEmp,InscricaoPrest,InscricaoContratante,serieNF,numDoctoNF)"
-			If CRRotinas.mClasseBD = eOracle Then
+			If CRRotinas.mClasseBD = 1 Then
 				nSQL = nSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
 				nSQL = nSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
 			Else
@@ -763,7 +763,7 @@ L10:
 			nSQL = nSQL & "vlrBaseCoop9Tot25 " & CRRotinas.fTpDado(7, 0, False)
 			nSQL = nSQL & "Constraint PK_ESO_S1330 "
 			nSQL = nSQL & "Primary Key(CodEmpresa, Competencia,NroFilial, indApuracao,perApuracao,InscricaoEmp,InscricaoTom,cnpjCooperativa,serieNF,numDoctoNF)"
-			If CRRotinas.mClasseBD = eOracle Then
+			If CRRotinas.mClasseBD = 1 Then
 				nSQL = nSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
 				nSQL = nSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
 			Else
@@ -826,7 +826,7 @@ L11:
 			nSQL = nSQL & "NrInscrProprietario " & CRRotinas.fTpDado(10, 20, False)
 			nSQL = nSQL & "Constraint PK_ESO_S1340 "
 			nSQL = nSQL & "Primary Key(CodEmpresa, Competencia,NroFilial, indApuracao,perApuracao,InscricaoEmp,InscricaoPrest,InscricaoContratante,serieNF,numDoctoNF)"
-			If CRRotinas.mClasseBD = eOracle Then
+			If CRRotinas.mClasseBD = 1 Then
 				nSQL = nSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
 				nSQL = nSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
 			Else
@@ -884,7 +884,7 @@ L12:
 			nSQL = nSQL & "nrProcJud " & CRRotinas.fTpDado(10, 50, False)
 			nSQL = nSQL & "Constraint PK_ESO_S1350 "
 			nSQL = nSQL & "Primary Key(CodEmpresa, Competencia,NroFilial, indApuracao,perApuracao,InscricaoEmp,InscricaoAdq,InscricaoProdutor,serieNF,numDoctoNF)"
-			If CRRotinas.mClasseBD = eOracle Then
+			If CRRotinas.mClasseBD = 1 Then
 				nSQL = nSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
 				nSQL = nSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
 			Else
@@ -933,7 +933,7 @@ L13:
 			nSQL = nSQL & "vlrRetidoProdRural " & CRRotinas.fTpDado(7, 0, False)
 			nSQL = nSQL & "Constraint PK_ESO_S1360 "
 			nSQL = nSQL & "Primary Key(CodEmpresa, Competencia,NroFilial, indApuracao,perApuracao,InscricaoEmp,InscricaoProd,InscricaoAdquirente)"
-			If CRRotinas.mClasseBD = eOracle Then
+			If CRRotinas.mClasseBD = 1 Then
 				nSQL = nSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
 				nSQL = nSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
 			Else
@@ -990,7 +990,7 @@ L14:
 			nSQL = nSQL & "vlrRetRepEfetuado " & CRRotinas.fTpDado(7, 0, False)
 			nSQL = nSQL & "Constraint PK_ESO_S1370 "
 			nSQL = nSQL & "Primary Key(CodEmpresa, Competencia,NroFilial, indApuracao,perApuracao,InscricaoEmp,InscricaoAgente,InscricaoOrigDest)"
-			If CRRotinas.mClasseBD = eOracle Then
+			If CRRotinas.mClasseBD = 1 Then
 				nSQL = nSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
 				nSQL = nSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
 			Else
@@ -1256,7 +1256,7 @@ L16:
 			' resolve to the same column under the standard rule for unquoted identifiers.
 			nSQL = nSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, ChvIdentificacao)"
 
-			If CRRotinas.mClasseBD = eOracle Then
+			If CRRotinas.mClasseBD = 1 Then
 				nSQL = nSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
 				nSQL = nSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
 			Else
@@ -1294,7 +1294,7 @@ L17:
 			nSQL = nSQL & "ChaveAlteracao " & CRRotinas.fTpDado(10, 250, False)
 			nSQL = nSQL & "Constraint PK_ESO_CATRADEP "
 			nSQL = nSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, ChvIdentificacao, NroDependente)"
-			If CRRotinas.mClasseBD = eOracle Then
+			If CRRotinas.mClasseBD = 1 Then
 				nSQL = nSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
 				nSQL = nSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
 			Else
@@ -1338,7 +1338,7 @@ L18:
 			nSQL = nSQL & "ChaveAlteracao " & CRRotinas.fTpDado(10, 250, False)
 			nSQL = nSQL & "Constraint PK_ESO_CATRAASO "
 			nSQL = nSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, ChvIdentificacao, chvIdentificacaoASO)"
-			If CRRotinas.mClasseBD = eOracle Then
+			If CRRotinas.mClasseBD = 1 Then
 				nSQL = nSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
 				nSQL = nSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
 			Else
@@ -1413,9 +1413,9 @@ executaSQL:
 		' existence checks skip them on the next run.
 		CRRotinas.mHdlADO.Execute(nSQL)
 
-		' This applies only when mClasseBD = eAccess, and the InStr test limits it to CREATE statements,
+		' This applies only when mClasseBD = 0, and the InStr test limits it to CREATE statements,
 		' so the DROP and ALTER statements never reach sSetPermiteStrNula.
-		If CRRotinas.mClasseBD = eAccess Then
+		If CRRotinas.mClasseBD = 0 Then
 			' The search text has to be built exactly as the CREATE lines build it, including
 			' mTableComplemento. Otherwise InStr returns 0 and sSetPermiteStrNula is never called
 			' for the new table.

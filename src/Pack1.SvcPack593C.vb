@@ -136,7 +136,7 @@ Partial Module Pack1
             ' With mClasseBD 1, the index clause is placed inside the constraint and the data
             ' tablespace after the column list. With any other value the list is simply closed.
             ' Both branches must end the column list exactly once.
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -177,7 +177,7 @@ Label1:
             ' columns, and the database does not keep the two tables in step.
             sSql = sSql & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, ChvIdentificacao, DtOcorrencia, codParteAtingida)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -213,7 +213,7 @@ Label2:
             ' agent for the same accident is rejected.
             sSql = sSql & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, ChvIdentificacao, DtOcorrencia, codAgenteCausador)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -256,7 +256,7 @@ Label3:
             ' numbers is accepted.
             sSql = sSql & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, ChvIdentificacao, DtOcorrencia, NroTestemunha)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -324,7 +324,7 @@ Label4:
             ' if dtAfastamento or codMotAfastamento differ.
             sSql = sSql & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, ChvIdentificacao, dtAfastamento, codMotAfastamento)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -380,7 +380,7 @@ Label5:
             ' key.
             sSql = sSql & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, ChvIdentificacao, dtAltMotivo, codMotivoAnterior)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -436,7 +436,7 @@ Label6:
             ' The reason code is in the key, so one return date can hold one row per reason.
             sSql = sSql & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, ChvIdentificacao, dtRetorno, codMotAfastamento)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -494,7 +494,7 @@ Label7:
             ' Rows are separated by the start date and the stability reason.
             sSql = sSql & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, ChvIdentificacao, dtIniEstabilidade, codMotivoEstabilidade)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -552,7 +552,7 @@ Label8:
             ' constraint.
             sSql = sSql & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, ChvIdentificacao, dtFimEstabilidade, codMotivoEstabilidade)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -614,7 +614,7 @@ Label9:
             ' only because the identifiers are unquoted.
             sSql = sSql & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, ChvIdentificacao, dtAso, tpAso)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -651,7 +651,7 @@ Label10:
             ' The ESO_ASO key plus codExame.
             sSql = sSql & "dtASO, tpASO,codExame)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -691,7 +691,7 @@ Label11:
             ' risk codes.
             sSql = sSql & "dtASO, tpASO,CodAgente)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -737,7 +737,7 @@ Label12:
             ' row.
             sSql = sSql & "dtASO, tpASO,codExame,codAgenteQuimico)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -800,7 +800,7 @@ Label13:
             ' collide, even if their notice dates differ.
             sSql = sSql & "dtIniGozo, dtIniPerAquisicao)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -869,7 +869,7 @@ Label14:
             ' where they are ordinary columns.
             sSql = sSql & "dtIniCondicao, CodGrupoRisco,CodRisco)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -908,7 +908,7 @@ Label15:
             ' condition.
             sSql = sSql & "dtIniCondicao, CodGrupoRisco,CodRisco,codEquipamento)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -966,7 +966,7 @@ Label16:
             ' Start and end rows share the risk columns but are not linked by any constraint.
             sSql = sSql & "dtFimCondicao, CodGrupoRisco,CodRisco)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1026,7 +1026,7 @@ Label17:
             sSql = sSql & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, ChvIdentificacao, "
             sSql = sSql & "dtAvisoPrevio)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1083,7 +1083,7 @@ Label18:
             sSql = sSql & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, ChvIdentificacao, "
             sSql = sSql & "dtCancAvisoPrevio)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1141,7 +1141,7 @@ Label19:
             sSql = sSql & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, ChvIdentificacao, "
             sSql = sSql & "dtAltAtivDesemp)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1179,7 +1179,7 @@ Label20:
             ' rejected.
             sSql = sSql & "dtAltAtivDesemp, nroSeql)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1219,7 +1219,7 @@ Label21:
             ' One row per elcNroEstacao, company, branch, person and occurrence date.
             sSql = sSql & "elcDataOcorrencia)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1276,7 +1276,7 @@ Label22:
             sSql = sSql & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, ChvIdentificacao, "
             sSql = sSql & "dtEfeito)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1320,7 +1320,7 @@ Label23:
             ' generation date and time.
             sSql = sSql & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1371,7 +1371,7 @@ Label24:
             ' share one key.
             sSql = sSql & "Primary Key(CodEmpresa, Competencia,NroFilial, IdentAbertura, indApuracao,perApuracao)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1416,7 +1416,7 @@ Label25:
             ' Shares the six-column key of ESO_S1380 and ESO_S1399.
             sSql = sSql & "Primary Key(CodEmpresa, Competencia,NroFilial, IdentAbertura, indApuracao,perApuracao)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1467,7 +1467,7 @@ Label26:
             ' Only one closing row can exist per company, period key and IdentAbertura.
             sSql = sSql & "Primary Key(CodEmpresa, Competencia,NroFilial, IdentAbertura, indApuracao,perApuracao)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1504,7 +1504,7 @@ Label27:
             ' provider, series and number within a period.
             sSql = sSql & "Primary Key(CodEmpresa, Competencia,NroFilial, indApuracao,perApuracao,InscricaoTom,cnpjPrestador,serieNF,numDoctoNF,nrItem)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1540,7 +1540,7 @@ Label28:
             ' Ten key columns, ending in nrItem, as in ESO_S1310.
             sSql = sSql & "Primary Key(CodEmpresa, Competencia,NroFilial, indApuracao,perApuracao,InscricaoPrest,InscricaoContratante,serieNF,numDoctoNF,nrItem)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1590,7 +1590,7 @@ Proximo:
 
         ' Only when mClasseBD is 0 is the table name extracted and sSetPermiteStrNula called for
         ' the new table.
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             ' The search text has to match the opening that every step builds. If it is not found,
             ' the name step is skipped.
             iROrigem = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")

@@ -93,14 +93,14 @@ Partial Module Pack1
             lvDDL &= "vlrRetidoParcelamento " & fTpDado(7, 0, False)
 
             ' The constraint is the last item inside the column list. The closing parenthesis is
-            ' added below because, for mClasseBD = eOracle, the index tablespace clause has to come
+            ' added below because, for mClasseBD = 1, the index tablespace clause has to come
             ' before it.
             lvDDL &= "Constraint PK_ESO_ESPDE "
             lvDDL &= "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia,NroFilial,nrBoletim)"
 
-            ' Only when mClasseBD = eOracle are the index and the table placed in the configured
+            ' Only when mClasseBD = 1 are the index and the table placed in the configured
             ' tablespaces. Otherwise the statement simply closes the column list.
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 lvDDL &= " USING INDEX TABLESPACE " & gsTSINDEX
                 lvDDL &= ") TABLESPACE " & gsTSDADOS
             Else
@@ -135,7 +135,7 @@ lb_1:
             lvDDL &= "Constraint PK_ESO_ESPDEIN "
             lvDDL &= "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia,NroFilial,nrBoletim,cnpjResponsavel)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 lvDDL &= " USING INDEX TABLESPACE " & gsTSINDEX
                 lvDDL &= ") TABLESPACE " & gsTSDADOS
             Else
@@ -170,7 +170,7 @@ lb_2:
             lvDDL &= "Constraint PK_ESO_ESPDERI "
             lvDDL &= "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia,NroFilial,nrBoletim,tpIngresso, tpPreco)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 lvDDL &= " USING INDEX TABLESPACE " & gsTSINDEX
                 lvDDL &= ") TABLESPACE " & gsTSDADOS
             Else
@@ -199,7 +199,7 @@ lb_3:
             lvDDL &= "Constraint PK_ESO_ESPDEOR "
             lvDDL &= "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia,NroFilial,nrBoletim,tpReceita)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 lvDDL &= " USING INDEX TABLESPACE " & gsTSINDEX
                 lvDDL &= ") TABLESPACE " & gsTSDADOS
             Else
@@ -228,7 +228,7 @@ lb_4:
             lvDDL &= "Constraint PK_ESO_ESPDEDE "
             lvDDL &= "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia,NroFilial,nrBoletim,tpDespesa)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 lvDDL &= " USING INDEX TABLESPACE " & gsTSINDEX
                 lvDDL &= ") TABLESPACE " & gsTSDADOS
             Else
@@ -261,7 +261,7 @@ lb_5:
             lvDDL &= "Constraint PK_ESO_ESPDEDM "
             lvDDL &= "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia,NroFilial,nrBoletim,tpDespesa,cpfTrab)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 lvDDL &= " USING INDEX TABLESPACE " & gsTSINDEX
                 lvDDL &= ") TABLESPACE " & gsTSDADOS
             Else
@@ -298,7 +298,7 @@ lb_6:
             lvDDL &= "Constraint PK_ESO_CADATV "
             lvDDL &= "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, ChvIdentificacao, dtAltAtivDesemp)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 lvDDL &= " USING INDEX TABLESPACE " & gsTSINDEX
                 lvDDL &= ") TABLESPACE " & gsTSDADOS
             Else
@@ -334,7 +334,7 @@ lb_7:
             lvDDL &= "Constraint PK_ESO_CADATVNR "
             lvDDL &= "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, ChvIdentificacao, dtAltAtivDesemp, nroSeql)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 lvDDL &= " USING INDEX TABLESPACE " & gsTSINDEX
                 lvDDL &= ") TABLESPACE " & gsTSDADOS
             Else
@@ -382,9 +382,9 @@ lb_Executa:
         AtualizaPostgres(lvDDL)
         mHdlADO.Execute(lvDDL)
 
-        ' Only for mClasseBD = eAccess, the table name is taken from the text between the CREATE prefix
+        ' Only for mClasseBD = 0, the table name is taken from the text between the CREATE prefix
         ' and the first "(" and passed to sSetPermiteStrNula.
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             lvPosDot = InStr(lvDDL, "CREATE " + mTableComplemento + " TABLE")
             If lvPosDot Then
                 lvPosCha = InStr(lvDDL, "(")

@@ -32,7 +32,7 @@ Partial Module Pack1
         oProg.CR_SetProgresso("Verificação", nProgresso * 1)
         DoEvents6()
         'Verfica as tablespaces
-        If mClasseBD = eOracle And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
+        If mClasseBD = 1 And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -55,7 +55,7 @@ Partial Module Pack1
             sSql = sSql & "Habilitado " & fTpDado(3, 0, False, 0)
             sSql = sSql & "Constraint PK_LINHA_NEGOCIO "
             sSql = sSql & "Primary Key(CodEmpresa, CodLinha)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -80,7 +80,7 @@ Mnu1:
             sSql = sSql & "CodProjeto " & fTpDado(10, 17, True, 0)
             sSql = sSql & "Constraint PK_LINHA_NEGOCIO_PROJETO "
             sSql = sSql & "Primary Key(CodEmpLotac,CodLotacao,CodEmpCCusto,CodCentroCusto,CodEmpLinha,CodLinha,CodEmpProjeto,CodProjeto)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -100,7 +100,7 @@ Mnu2:
             sSql = sSql & "Reserva " & fTpDado(10, 30, False, 0)
             sSql = sSql & " CONSTRAINT PK_PROJETO_LINHA_NEGOCIO"
             sSql = sSql & " PRIMARY KEY (CodEmpresa,CodProjeto)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -130,7 +130,7 @@ Trata:
         mHdlADO.Execute(sSql)
         ' This only runs for database class 0, and only for CREATE statements. A DROP makes InStr
         ' return 0 and skips it.
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iPos = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If iPos Then
                 iFim = InStr(sSql, "(")
@@ -185,7 +185,7 @@ Trata:
         oProg.CR_SetProgresso("Verificação", nProgresso * 1)
         DoEvents6()
         'Verfica as tablespaces
-        If mClasseBD = eOracle And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
+        If mClasseBD = 1 And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -241,7 +241,7 @@ Mnu1:
             ' within a company.
             sSql = sSql & "Constraint PK_SOLICRESCISAO "
             sSql = sSql & "Primary Key(CodEmpresa, NroSolicitacao)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -266,7 +266,7 @@ TrataErro:
 Trata:
         Call AtualizaPostgres(sSql)
         mHdlADO.Execute(sSql)
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             ' Same extraction as in fSvcPack594. The DROP above never reaches sSetPermiteStrNula.
             iPos = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If iPos Then
@@ -315,7 +315,7 @@ Trata:
         oProg.CR_SetProgresso("Verificação", nProgresso * 1)
         DoEvents6()
         'Verfica as tablespaces
-        If mClasseBD = eOracle And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
+        If mClasseBD = 1 And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -346,7 +346,7 @@ Trata:
             ' Every column listed here is passed True to fTpDado above. Keep that when changing
             ' the key.
             sSql = sSql & "Primary Key(CodEmpresaLocal, NroEstacaoLocal, CodPessoa, Edicao, CodNivel, Periodo, CodEmpresa, NroFilial, CodLotacao)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -372,7 +372,7 @@ TrataErro:
 Trata:
         Call AtualizaPostgres(sSql)
         mHdlADO.Execute(sSql)
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iPos = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If iPos Then
                 iFim = InStr(sSql, "(")

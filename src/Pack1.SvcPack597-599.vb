@@ -243,7 +243,7 @@ AddTabelaSvcPack:
         ' Only for mClasseBD 0 and only for CREATE statements. The table name is cut out between
         ' the end of the "CREATE ... TABLE" prefix and the first "(", so it depends on the exact
         ' text these statements start with.
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iPos = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iPos Then
                 iPos1 = InStr(sSQL, "(")
@@ -407,7 +407,7 @@ SQLExec:
         'Create / Alter - BDs
         mHdlADO.Execute(sSQL)
 
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iPos = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iPos Then
                 iPos1 = InStr(sSQL, "(")
@@ -619,7 +619,7 @@ SQLExec:
         'Create / Alter - BDs
         mHdlADO.Execute(sSQL)
 
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iPos = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iPos Then
                 iPos1 = InStr(sSQL, "(")

@@ -56,9 +56,9 @@ Partial Module Pack1
 		PROGRESSO: oProg.CR_SetProgresso("Verificação", CShort(iIntervalo * 1))
 		DoEvents6()
 
-		' On Oracle (mClasseBD = eOracle) both tablespaces are needed by the CREATE below. If the dialog
+		' On Oracle (mClasseBD = 1) both tablespaces are needed by the CREATE below. If the dialog
 		' is cancelled, nothing is executed and the message is returned.
-		If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+		If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
 			sProcesso = "Solicitação Tablespaces"
 			SPTablespace.Show(1, Nothing)
 			If gfTSStatus = False Then
@@ -111,7 +111,7 @@ Partial Module Pack1
 			sComando = sComando & "Primary Key(MacAddress, UsuarioLogado)"
 
 			'¨ Complemento de ORACLE
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sComando = sComando & " USING INDEX TABLESPACE " & gsTSINDEX
 				sComando = sComando & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -154,8 +154,8 @@ Partial Module Pack1
 		mHdlADO.Execute(sComando)
 
 		' Analise rápida:
-		If mClasseBD = eAccess Then
-			' The nullable-string setting only applies on mClasseBD = eAccess, and only to commands that
+		If mClasseBD = 0 Then
+			' The nullable-string setting only applies on mClasseBD = 0, and only to commands that
 			' start with the CREATE TABLE prefix.
 			i = InStr(sComando, "CREATE " & mTableComplemento & " TABLE")
 			If i <> 0 Then
@@ -186,7 +186,7 @@ Partial Module Pack1
 
 	''' <summary>
 	''' Widens the badge column in CPA_CRACHA, CPA_ESCALA_DETALHE and CPA_PESSOA, adds it to
-	''' CPA_IMAGEM_PONTO and fills it from CPA_PESSOA. mClasseBD = eAccess alters columns in place. Other
+	''' CPA_IMAGEM_PONTO and fills it from CPA_PESSOA. mClasseBD = 0 alters columns in place. Other
 	''' engines rebuild each table through a T_ copy.
 	''' </summary>
 	Function fSvcPack601() As String
@@ -240,7 +240,7 @@ Partial Module Pack1
 		PROGRESSO: oProg.CR_SetProgresso("Verificação", CShort(iIntervalo * 1))
 		DoEvents6()
 
-		If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+		If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
 			sProcesso = "Solicitação Tablespaces"
 			SPTablespace.Show(1, Nothing)
 			If gfTSStatus = False Then
@@ -269,7 +269,7 @@ Partial Module Pack1
 		'
 		sProcesso = "Alterando CPA_CRACHA"
 		'¨ SE GUIA Usa qualquer outro conector, insira os passos dele aqui, para
-		If mClasseBD = eAccess Then
+		If mClasseBD = 0 Then
 			'¨ Alterando o campo Codigo...
 			sComando = "ALTER TABLE CPA_CRACHA" & sAlt & sAP
 			sComando = sComando & "Codigo " & fTpDado(10, 50, True, 4) 'Depende
@@ -304,7 +304,7 @@ Partial Module Pack1
 		sComando = sComando & "Primary Key(Codigo)"
 
 		'¨ Complemento de ORACLE
-		If mClasseBD = eOracle Then
+		If mClasseBD = 1 Then
 			sComando = sComando & " USING INDEX TABLESPACE " & gsTSINDEX
 			sComando = sComando & ") TABLESPACE " & gsTSDADOS
 		Else
@@ -328,7 +328,7 @@ Partial Module Pack1
 		'
 		sProcesso = "Alterando CPA_ESCALA_DETALHE"
 		'¨ SE GUIA Usa qualquer outro conector, insira os passos dele aqui, para
-		If mClasseBD = eAccess Then
+		If mClasseBD = 0 Then
 			'¨ Alterando o campo Cracha...
 			sComando = "ALTER TABLE CPA_ESCALA_DETALHE" & sAlt & sAP
 			sComando = sComando & "Cracha " & fTpDado(10, 50, True, 4) 'Depende
@@ -362,7 +362,7 @@ Partial Module Pack1
 		sComando = sComando & "Primary Key(CodEmpresa,Competencia,CodLotacao,CodHorario,Cracha,DataEscalada)"
 
 		'¨ Complemento de ORACLE
-		If mClasseBD = eOracle Then
+		If mClasseBD = 1 Then
 			sComando = sComando & " USING INDEX TABLESPACE " & gsTSINDEX
 			sComando = sComando & ") TABLESPACE " & gsTSDADOS
 		Else
@@ -384,7 +384,7 @@ Partial Module Pack1
 		'
 		sProcesso = "Alterando CPA_PESSOA"
 		'¨ SE GUIA Usa qualquer outro conector, insira os passos dele aqui, para
-		If mClasseBD = eAccess Then
+		If mClasseBD = 0 Then
 			'¨ Alterando o campo Cracha...
 			sComando = "ALTER TABLE CPA_PESSOA" & sAlt & sAP
 			sComando = sComando & "Cracha " & fTpDado(10, 50, False, 4)  'Depende
@@ -419,7 +419,7 @@ Partial Module Pack1
 		sComando = sComando & "Primary Key(CodPessoa)"
 
 		'¨ Complemento de ORACLE
-		If mClasseBD = eOracle Then
+		If mClasseBD = 1 Then
 			sComando = sComando & " USING INDEX TABLESPACE " & gsTSINDEX
 			sComando = sComando & ") TABLESPACE " & gsTSDADOS
 		Else
@@ -441,7 +441,7 @@ Partial Module Pack1
 		'
 		If fSeJaExisteColuna("CPA_IMAGEM_PONTO", "Cracha") = False Then
 			' This column is added by ALTER on every engine. It uses sInc rather than the sAlt
-			' prefix used by the mClasseBD = eAccess alters.
+			' prefix used by the mClasseBD = 0 alters.
 			sProcesso = "Alterando CPA_IMAGEM_PONTO"
 			'¨ SE GUIA Usa qualquer outro conector, insira os passos dele aqui, para
 			sComando = "ALTER TABLE CPA_IMAGEM_PONTO" & sInc & sAP
@@ -457,11 +457,11 @@ Partial Module Pack1
 		' >> ATUALIZAR IMAGEM: CPA
 		'--------------------------------------------------
 		'
-		If mClasseBD = eAccess Then
+		If mClasseBD = 0 Then
 			' The join forms on engine 0 and the other engines leave rows without a matching
 			' person unchanged. The Oracle subquery sets Cracha to null on those rows.
 			sComando = "UPDATE CPA_IMAGEM_PONTO INNER JOIN CPA_PESSOA ON CPA_IMAGEM_PONTO.CodPessoa = CPA_PESSOA.CodPessoa SET CPA_IMAGEM_PONTO.cracha = CPA_PESSOA.cracha"
-		ElseIf mClasseBD = eOracle Then
+		ElseIf mClasseBD = 1 Then
 			sComando = "Update CPA_IMAGEM_PONTO set CPA_IMAGEM_PONTO.Cracha = (select CPA_PESSOA.Cracha from CPA_PESSOA where CPA_IMAGEM_PONTO.CodPessoa=CPA_PESSOA.CodPessoa)"
 		Else
 			sComando = "update CPA_IMAGEM_PONTO set CPA_IMAGEM_PONTO.Cracha = CPA_PESSOA.Cracha from CPA_PESSOA "
@@ -497,7 +497,7 @@ Partial Module Pack1
 		mHdlADO.Execute(sComando)
 
 		' Analise rápida:
-		If mClasseBD = eAccess Then
+		If mClasseBD = 0 Then
 			i = InStr(sComando, "CREATE " & mTableComplemento & " TABLE")
 			If i <> 0 Then
 				j = InStr(sComando, "(")
@@ -530,7 +530,7 @@ Partial Module Pack1
 		' Without the table an earlier run already copied and dropped it, so its T_ copy holds the
 		' only rows: it is kept for the reinsert after the table is created again.
 		If Not fSeJaExisteTabela(sNomeNovo) Then GoTo RETORNO
-		If mClasseBD = eOracle Then
+		If mClasseBD = 1 Then
 			' * A renomeação usando create é mais rápida que usando "insert into xxx"
 			If fSeJaExisteTabela("T_" & sNomeNovo) Then mHdlADO.Execute("DROP TABLE T_" & sNomeNovo)
 			' Oracle copies with CREATE TABLE AS SELECT. The original is dropped only after the

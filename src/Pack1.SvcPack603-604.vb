@@ -396,7 +396,7 @@ FimTable:
         mHdlADO.Execute(vSql)
 
         'Verificando se não é uma tabela auxiliar para popular o campo PERMITE_NULO
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             vPosIni = InStr(vSql, "CREATE " & mTableComplemento & " TABLE")
 
             If vPosIni Then
@@ -574,7 +574,7 @@ FimTable:
         mHdlADO.Execute(vSql)
 
         'Verificando se não é uma tabela auxiliar para popular o campo PERMITE_NULO
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             vPosIni = InStr(vSql, "CREATE " & mTableComplemento & " TABLE")
 
             If vPosIni Then

@@ -45,7 +45,7 @@ Partial Module Pack1
         VB6Methods.DoEvents6()
         ' Tablespace names are requested only for class 1 databases when either name is blank;
         ' cancelling ends the update with a message.
-        If (mClasseBD = eOracle And ((gsTSDADOS = "") Or (gsTSINDEX = ""))) Then
+        If (mClasseBD = 1 And ((gsTSDADOS = "") Or (gsTSINDEX = ""))) Then
             sOperacao = "Solicitação Tablespaces"
             SPTablespace.Show(1)
             If Not gfTSStatus Then
@@ -143,7 +143,7 @@ Linha_Executa:
         mHdlADO.Execute(I_Sql)
         ' Only CREATE TABLE statements match here. The ALTER and UPDATE statements built in these
         ' functions never do.
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iPosIni = InStr(I_Sql, "CREATE " & mTableComplemento & " TABLE")
             If iPosIni <> 0 Then
                 iPosFim = InStr(I_Sql, "(")
@@ -203,7 +203,7 @@ Linha_Executa:
 
         oProg.CR_SetProgresso("Verificação", dContador * 1)
         VB6Methods.DoEvents6()
-        If (mClasseBD = eOracle And ((gsTSDADOS = "") Or (gsTSINDEX = ""))) Then
+        If (mClasseBD = 1 And ((gsTSDADOS = "") Or (gsTSINDEX = ""))) Then
             sOperacao = "Solicitação Tablespaces"
             SPTablespace.Show(1)
             If Not gfTSStatus Then
@@ -263,7 +263,7 @@ Linha_Erro:
 Linha_Executa:
         AtualizaPostgres(I_Sql)
         mHdlADO.Execute(I_Sql)
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iPosIni = InStr(I_Sql, "CREATE " & mTableComplemento & " TABLE")
             If iPosIni <> 0 Then
                 iPosFim = InStr(I_Sql, "(")

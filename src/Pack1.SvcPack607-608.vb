@@ -70,7 +70,7 @@ Partial Module Pack1
         DoEvents6()
         ' Tablespace names are asked for only on class 1, and only when either name is empty. If
         ' the dialog does not confirm them, the function returns before any statement runs.
-        If CRRotinas.mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If CRRotinas.mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             vNomeServico = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
 
@@ -101,7 +101,7 @@ Partial Module Pack1
             vSql = vSql & "PRIMARY KEY(CodPessoa, CodLinha)"
             ' On class 1 the index tablespace goes inside the parentheses after the key, and the
             ' data tablespace goes after the closing parenthesis.
-            If CRRotinas.mClasseBD = eOracle Then
+            If CRRotinas.mClasseBD = 1 Then
                 vSql = vSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 vSql = vSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -131,7 +131,7 @@ SP_938:
             vSql = vSql & "Campo05 " & fTpDado(10, 20, False, 0)
             vSql = vSql & "CONSTRAINT PK_LINHA_DEPARA "
             vSql = vSql & "PRIMARY KEY(CodEmpresaPrestador, CodPrestador, CodLinha)"
-            If CRRotinas.mClasseBD = eOracle Then
+            If CRRotinas.mClasseBD = 1 Then
                 vSql = vSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 vSql = vSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -157,7 +157,7 @@ SP_939:
             vSql = vSql & "ValorPassagem " & fTpDado(7, 20, False, 0)
             vSql = vSql & "CONSTRAINT PK_LINHAPRCATU "
             vSql = vSql & "PRIMARY KEY(CodEmpresaLocal, NroEstacaoLocal, CodEmpresaPrestador, CodPrestador, CodLinha)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 vSql = vSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 vSql = vSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -184,7 +184,7 @@ SP_940:
             vSql = vSql & "AgrupaRubrica " & fTpDado(3, 0, False, 0)
             vSql = vSql & "CONSTRAINT PK_VINC_BNF_GRP "
             vSql = vSql & "PRIMARY KEY(CodEmpresaPrestador, CodPrestador, TipoBeneficio)"
-            If CRRotinas.mClasseBD = eOracle Then
+            If CRRotinas.mClasseBD = 1 Then
                 vSql = vSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 vSql = vSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -276,7 +276,7 @@ SP_954_CRIA:
             vSql = vSql & "NroSequencial " & fTpDado(4, 0, False, 0)   'Sequencial do Atendimento
             vSql = vSql & "CONSTRAINT PK_VINC_LOCAL "
             vSql = vSql & "PRIMARY KEY(CodEmpresaPrestador, CodPrestador, CodLocal)"
-            If CRRotinas.mClasseBD = eOracle Then
+            If CRRotinas.mClasseBD = 1 Then
                 vSql = vSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 vSql = vSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -301,7 +301,7 @@ SP_953_CRIA:
             vSql = vSql & "Codlotacao " & fTpDado(10, 17, True, 0)
             vSql = vSql & "CONSTRAINT PK_LOCAL_CAD_EF "
             vSql = vSql & "PRIMARY KEY(CodEmpresaPrestador, CodPrestador, CodLocal, CodEmpresa, NroFilial, Codlotacao)"
-            If CRRotinas.mClasseBD = eOracle Then
+            If CRRotinas.mClasseBD = 1 Then
                 vSql = vSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 vSql = vSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -328,7 +328,7 @@ SP_848:
             vSql = vSql & "CodLocal " & fTpDado(4, 0, False, 0)
             vSql = vSql & "CONSTRAINT PK_LOCAL_EFL "
             vSql = vSql & "PRIMARY KEY(CodEmpresaLocal, NroEstacaoLocal, CodEmpresaPrestador, CodPrestador, CodEmpresa, NroFilial, Codlotacao)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 vSql = vSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 vSql = vSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -476,7 +476,7 @@ PROCESSA_SQL:
 
         'Atualizando Permite String Nula (somente Access)
         '---------------------------------------------------
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             ' The table name is cut from the end of the prefix up to the first parenthesis. It depends on
             ' the "CREATE ... TABLE name (" layout built by each step. A parenthesis placed before
             ' the column list, or a change to that prefix, changes the name passed to
@@ -575,7 +575,7 @@ PROCESSA_SQL:
         X = 0
         CRRotinas.oProg.CR_SetProgresso("Verificação", mPercent * 1)
         DoEvents6()
-        If CRRotinas.mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If CRRotinas.mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             vNomeServico = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
 
@@ -598,7 +598,7 @@ PROCESSA_SQL:
             vSql = vSql & "CONSTRAINT PK_CTL_SERVICO "
             vSql = vSql & "PRIMARY KEY(Versao, NroServico)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vSql = vSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 vSql = vSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -638,7 +638,7 @@ PROCESSA_SQL:
 
         'Atualizando Permite String Nula (somente Access)
         '---------------------------------------------------
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             ' Same name extraction as in 607. It relies on the "CREATE ... TABLE name (" layout
             ' built above.
             vPosicao = InStr(vSql, "CREATE " & mTableComplemento & " TABLE")

@@ -56,7 +56,7 @@ Partial Module Pack1
         ' For mClasseBD 1 the CREATE statements need both tablespace names, so they are asked for
         ' before anything runs. If the dialog is cancelled, the function ends with a message and
         ' nothing is changed.
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             lsTabela = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -172,7 +172,7 @@ ProcessaSQL:
         AtualizaPostgres(lsSQL)
         mHdlADO.Execute(lsSQL)
 
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             ' Only for mClasseBD 0, and only after a CREATE TABLE. The name passed on is the text
             ' from the end of the CREATE prefix up to the first "(", trimmed.
             liPos1 = InStr(lsSQL, "CREATE " & mTableComplemento & " TABLE")
@@ -262,7 +262,7 @@ Final:
         oProg.CR_SetProgresso("Verificação", liNumReg * 1)
         VB6Methods.DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             lsTabela = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -310,7 +310,7 @@ Final:
             lsSQL = lsSQL & "Primary Key(lctCodEmpresa, lctDataCompet,lctCodPlanoContas,lctCodContaEstrutMestra,lctCodContaEstrutDetalhe,lctCentroCustoDebito,lctCentroCustoCredito,lctChvIdentificacao)"
             ' For mClasseBD 1 the closing parenthesis comes after the index tablespace. The key
             ' index goes to gsTSINDEX and the table to gsTSDADOS.
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 lsSQL = lsSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 lsSQL = lsSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -345,7 +345,7 @@ Tabela01:
             lsSQL = lsSQL & "cttCodTime " & fTpDado(10, 17, False, 0)
             lsSQL = lsSQL & "Constraint PK_CTBTRPRATV "
             lsSQL = lsSQL & "Primary Key(cttCodEmpresa, cttNroFilial,cttCodCentroCusto,cttCodLotacao,cttCodProjeto,cttCodAtividade,cttCodPessoa,cttCodGrupo,cttCodSubGrupo,cttCodContaEstrutMestra)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 lsSQL = lsSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 lsSQL = lsSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -367,7 +367,7 @@ DoSQL:
         AtualizaPostgres(lsSQL)
         mHdlADO.Execute(lsSQL)
 
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             liPos1 = InStr(lsSQL, "CREATE " & mTableComplemento & " TABLE")
             If liPos1 Then
                 liPos2 = InStr(lsSQL, "(")
@@ -438,7 +438,7 @@ Final:
         oProg.CR_SetProgresso("Verificação", liNumReg * 1)
         VB6Methods.DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             lsTabela = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -459,7 +459,7 @@ DoSQL:
         AtualizaPostgres(lsSQL)
         mHdlADO.Execute(lsSQL)
 
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             liPos1 = InStr(lsSQL, "CREATE " & mTableComplemento & " TABLE")
             If liPos1 Then
                 liPos2 = InStr(lsSQL, "(")
@@ -527,7 +527,7 @@ Final:
         oProg.CR_SetProgresso("Verificação", liNumReg * 1)
         VB6Methods.DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             lsTabela = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -550,7 +550,7 @@ Final:
             ' One parameter row per company and code; a second row with the same pair is rejected
             ' by this key.
             lsSQL = lsSQL & "Primary Key(CodEmpresa, Codigo)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 lsSQL = lsSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 lsSQL = lsSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -569,7 +569,7 @@ DoSQL:
         AtualizaPostgres(lsSQL)
         mHdlADO.Execute(lsSQL)
 
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             liPos1 = InStr(lsSQL, "CREATE " & mTableComplemento & " TABLE")
             If liPos1 Then
                 liPos2 = InStr(lsSQL, "(")

@@ -57,9 +57,9 @@ Partial Module Pack1
         oProg.CR_SetProgresso("Verificação", CShort(mTaxa * 1))
         VB6Methods.DoEvents6()
 
-        ' Tablespace names are needed only for mClasseBD = eOracle, where CREATE TABLE adds tablespace
+        ' Tablespace names are needed only for mClasseBD = 1, where CREATE TABLE adds tablespace
         ' clauses. The form is shown modally, and if it is not confirmed nothing is executed.
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             mProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -173,9 +173,9 @@ PRIMEIRO_PROCESSO:
             mSQL = mSQL & "Constraint PK_SVINCPFL "
             mSQL = mSQL & "Primary Key(pflNroEstacao, pflTipoItem, pflDescricaoItem)"
 
-            ' For mClasseBD = eOracle the key index goes to gsTSINDEX and the table to gsTSDADOS. Other
+            ' For mClasseBD = 1 the key index goes to gsTSINDEX and the table to gsTSDADOS. Other
             ' classes only close the column list.
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -204,7 +204,7 @@ SEGUNDO_PROCESSO:
             mSQL = mSQL & "Constraint PK_SPFLINDI "
             mSQL = mSQL & "Primary Key(pflIndCodigo)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -247,8 +247,8 @@ setverssao:
         mHdlADO.Execute(mSQL)
 
         ' Only CREATE TABLE statements contain this text, so ALTER, DELETE and INSERT skip
-        ' sSetPermiteStrNula. This is done only for mClasseBD = eAccess.
-        If mClasseBD = eAccess Then
+        ' sSetPermiteStrNula. This is done only for mClasseBD = 0.
+        If mClasseBD = 0 Then
             I = InStr(mSQL, "CREATE " & mTableComplemento & " TABLE")
 
             If I Then
@@ -327,7 +327,7 @@ setverssao:
         oProg.CR_SetProgresso("Verificação", CShort(mTaxa * 1))
         VB6Methods.DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             mProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -350,7 +350,7 @@ setverssao:
             mSQL = mSQL & "Constraint PK_UNID_NEGO "
             mSQL = mSQL & "Primary Key(CodEmpresaLotacao, CodUnidade)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -374,7 +374,7 @@ PRIMEIRO_PROCESSO:
             mSQL = mSQL & "Constraint PK_UNI_NEG_LOT "
             mSQL = mSQL & "Primary Key(CodEmpresaLotacao,CodLotacao)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -412,7 +412,7 @@ setverssao:
 
         mHdlADO.Execute(mSQL)
 
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             I = InStr(mSQL, "CREATE " & mTableComplemento & " TABLE")
 
             If I Then
@@ -486,7 +486,7 @@ setverssao:
         oProg.CR_SetProgresso("Verificação", CShort(mTaxa * 1))
         VB6Methods.DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             mProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -559,7 +559,7 @@ setverssao:
 
         mHdlADO.Execute(mSQL)
 
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             I = InStr(mSQL, "CREATE " & mTableComplemento & " TABLE")
 
             If I Then

@@ -48,9 +48,9 @@ Partial Module Pack1
         oProg.CR_SetProgresso("Verificação", vPerc * 1)
         VB6Methods.DoEvents6()
 
-        ' For mClasseBD = eOracle the CREATE statements name both tablespaces, so the user is asked for
+        ' For mClasseBD = 1 the CREATE statements name both tablespaces, so the user is asked for
         ' them when either is blank. If the dialog reports failure, nothing is executed.
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sNomeProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -73,7 +73,7 @@ Partial Module Pack1
             sSQL = sSQL & "LimiteReembolso " & fTpDado(10, 25, False, 0)
             sSQL = sSQL & "CONSTRAINT PK_COBERTURA "
             sSQL = sSQL & "PRIMARY KEY(CodCobertura)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -135,9 +135,9 @@ executa:
         Call AtualizaPostgres(sSQL)
         mHdlADO.Execute(sSQL)
 
-        ' Only for mClasseBD = eAccess, and only for CREATE TABLE statements, is the table name passed
+        ' Only for mClasseBD = 0, and only for CREATE TABLE statements, is the table name passed
         ' to sSetPermiteStrNula.
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iNroPos = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iNroPos Then
                 iPosParentese = InStr(sSQL, "(")
@@ -209,7 +209,7 @@ executa:
         bFlag = oProg.CR_SetProgresso("Verificação", vPerc * 1)
         VB6Methods.DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sNomeProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -308,7 +308,7 @@ executa:
         Call AtualizaPostgres(sSQL)
         mHdlADO.Execute(sSQL)
 
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iNroPos = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iNroPos Then
                 iPosParentese = InStr(sSQL, "(")
@@ -379,7 +379,7 @@ executa:
         oProg.CR_SetProgresso("Verificação", vPerc * 1)
         VB6Methods.DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sNomeProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -400,7 +400,7 @@ executa:
             sSQL = sSQL & "CodPessoa " & fTpDado(4, 0, True, 0)
             sSQL = sSQL & "Data " & fTpDado(8, 0, True, 0)
             sSQL = sSQL & "Primary Key(CodPessoa,Data)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -436,7 +436,7 @@ executa:
         Call AtualizaPostgres(sSQL)
         mHdlADO.Execute(sSQL)
 
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iNroPos = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iNroPos Then
                 iPosParentese = InStr(sSQL, "(")

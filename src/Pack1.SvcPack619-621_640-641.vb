@@ -40,10 +40,10 @@ Partial Module Pack1
 
         VB6Methods.DoEvents6()
 
-        ' For mClasseBD = eOracle the CREATE statements need both tablespace names. The modal prompt
+        ' For mClasseBD = 1 the CREATE statements need both tablespace names. The modal prompt
         ' runs only when one of them is still empty. When gfTSStatus stays false, the step returns
         ' a message and runs nothing.
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sTitulo = "Solicitação Tablespaces"
             Call SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -119,7 +119,7 @@ TrataErro:
 
         VB6Methods.DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sTitulo = "Solicitação Tablespaces"
             Call SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -141,10 +141,10 @@ TrataErro:
             sTabela = sTabela & "Data " & fTpDado(8, 0, True, 0) '_________________ 8, 0, Obrigatório -> Data da possivel alteração, ja que não eh controle de horário. Chave Primaria 
             sTabela = sTabela & "Evento " & fTpDado(10, 200, False, 0) '__ 10, 200 -> evento , tamanho -> deve conter o tamanho maximo de caracteres
             sTabela = sTabela & "Primary Key(NroEstacao, CodPessoa, Data)"
-            ' For mClasseBD = eOracle the primary key index goes to gsTSINDEX and the table to
+            ' For mClasseBD = 1 the primary key index goes to gsTSINDEX and the table to
             ' gsTSDADOS. The closing parenthesis must come before TABLESPACE. Other classes just
             ' close the column list.
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sTabela = sTabela & " USING INDEX TABLESPACE " & gsTSINDEX
                 sTabela = sTabela & ") TABLESPACE " & gsTSDADOS
             Else
@@ -181,7 +181,7 @@ begin:
 
         mHdlADO.Execute(sTabela)
 
-        If mClasseBD = eAccess Then 'Access
+        If mClasseBD = 0 Then 'Access
             ' Only CREATE statements match here. DELETE, INSERT and DROP skip the null-string
             ' setting.
             iInStr1 = InStr(sTabela, "CREATE " & mTableComplemento & " TABLE")
@@ -247,7 +247,7 @@ begin:
 
         VB6Methods.DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sTitulo = "Solicitação Tablespaces"
             Call SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -270,7 +270,7 @@ begin:
             sTabela = sTabela & "NroFilialSuperv " & fTpDado(4, 0, False, 0) '______ 4, 0, chave estrangeira -> chave estrangeira para controle de lotação
             sTabela = sTabela & " CONSTRAINT PK_HISTCHF "
             sTabela = sTabela & " Primary Key(CodPessoa,CodPessoaSuperv,DataAlteracao)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sTabela = sTabela & " USING INDEX TABLESPACE " & gsTSINDEX
                 sTabela = sTabela & ") TABLESPACE " & gsTSDADOS
             Else
@@ -304,7 +304,7 @@ begin:
 
         mHdlADO.Execute(sTabela)
 
-        If mClasseBD = eAccess Then 'Access
+        If mClasseBD = 0 Then 'Access
             iInStr1 = InStr(sTabela, "CREATE " & mTableComplemento & " TABLE")
             If iInStr1 <> 0 Then
                 iInStr2 = InStr(sTabela, "(")
@@ -360,7 +360,7 @@ begin:
 
         VB6Methods.DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sTitulo = "Solicitação Tablespaces"
             Call SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -384,7 +384,7 @@ begin:
             sTabela = sTabela & "CodMO " & fTpDado(10, 2, True, 0) '____________ 10, 02, Obrigatório-> Chave Estrangeira para mao de obra
             sTabela = sTabela & "CONSTRAINT PK_LOT_SDT_MO "
             sTabela = sTabela & "PRIMARY KEY(CodEmpresaLotacao, CodLotacao, CodSindicato, CodMO)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sTabela = sTabela & " USING INDEX TABLESPACE " & gsTSINDEX
                 sTabela = sTabela & ") TABLESPACE " & gsTSDADOS
             Else
@@ -444,7 +444,7 @@ begin:
 
         mHdlADO.Execute(sTabela)
 
-        If mClasseBD = eAccess Then 'Access
+        If mClasseBD = 0 Then 'Access
             iInStr1 = InStr(sTabela, "CREATE " & mTableComplemento & " TABLE")
             If iInStr1 <> 0 Then
                 iInStr2 = InStr(sTabela, "(")
@@ -503,7 +503,7 @@ begin:
 
         VB6Methods.DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sTitulo = "Solicitação Tablespaces"
             Call SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -557,7 +557,7 @@ JUMP_OVER:
             sTabela = sTabela & "CodGPRSDestino " & fTpDado(3, 0, False, 0) '_____ 3, 0
             sTabela = sTabela & "CONSTRAINT PK_SOLICMOV "
             sTabela = sTabela & "PRIMARY KEY(CodSolicitante, CodPessoaMov, NroSolicitacao)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sTabela = sTabela & " USING INDEX TABLESPACE " & gsTSINDEX
                 sTabela = sTabela & ") TABLESPACE " & gsTSDADOS
             Else
@@ -596,7 +596,7 @@ begin:
 
         mHdlADO.Execute(sTabela)
 
-        If mClasseBD = eAccess Then 'Access
+        If mClasseBD = 0 Then 'Access
             iInStr1 = InStr(sTabela, "CREATE " & mTableComplemento & " TABLE")
             If iInStr1 <> 0 Then
                 iInStr2 = InStr(sTabela, "(")

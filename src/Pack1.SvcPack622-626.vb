@@ -40,7 +40,7 @@ Partial Module Pack1
 
         ' Class 1 needs both the data and index tablespaces. The modal form sets gfTSStatus, and
         ' if it is false the pack stops before running any SQL.
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sNomeTab = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -98,7 +98,7 @@ Tratar_Tabela:
 
         ' Only CREATE TABLE statements on database class 0 are handled. The table name is cut from
         ' the SQL and passed to sSetPermiteStrNula.
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             '-- tratamento para permitir strings nulas
             iPos1 = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If iPos1 <> 0 Then
@@ -151,7 +151,7 @@ Public Function fSvcPack623() As String
         Call oProg.CR_SetProgresso("Verificação", nQtdeReg * 1)
         VB6Methods.DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sNomeTab = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -209,7 +209,7 @@ Criar_Tabelas1:
             sSql = sSql & "PRIMARY KEY(CodEmpresa, NroFilial, CodCentroCusto, CodLotacao, CodPessoa, CodGrupo, CodSubGrupo, CodContaEstrutMestra, CodContabilExportado, TipoFolha, TipoFolhaSecund, DataCompet, DtInicVigencia, CaracFolha, CodigoRubrica)"
             ' On class 1 the primary-key index and the table go to the tablespaces chosen above.
             ' Other classes use the default storage.
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -270,7 +270,7 @@ Tratar_Tabela:
 
         mHdlADO.Execute(sSql)
 
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             '-- tratamento para permitir strings nulas
             iPos1 = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If iPos1 <> 0 Then
@@ -325,7 +325,7 @@ Public Function fSvcPack624() As String
         Call oProg.CR_SetProgresso("Verificação", nQtdeReg * 1)
         VB6Methods.DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sNomeTab = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -369,7 +369,7 @@ Tratar_Tabela:
 
         mHdlADO.Execute(sSql)
 
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             '-- tratamento para permitir strings nulas
             iPos1 = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If iPos1 <> 0 Then
@@ -419,7 +419,7 @@ Public Function fSvcPack625() As String
         Call oProg.CR_SetProgresso("Verificação", nQtdeReg * 1)
         VB6Methods.DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sNomeTab = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -498,7 +498,7 @@ Tratar_Tabela:
 
         mHdlADO.Execute(sSql)
 
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             '-- tratamento para permitir strings nulas
             iPos1 = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If iPos1 <> 0 Then
@@ -553,7 +553,7 @@ Public Function fSvcPack626() As String
         Call oProg.CR_SetProgresso("Verificação", nQtdeReg * 1)
         VB6Methods.DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sNomeTab = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -603,7 +603,7 @@ Tratar_Tabela:
 
         mHdlADO.Execute(sSql)
 
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             '-- tratamento para permitir strings nulas
             iPos1 = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If iPos1 <> 0 Then

@@ -43,7 +43,7 @@ Partial Module Pack1
         ' Tablespace names are required only when mClasseBD is 1, because only then do the CREATE
         ' statements append USING INDEX TABLESPACE and TABLESPACE clauses. If the modal form
         ' leaves gfTSStatus False, the function returns before any DDL runs.
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sTab = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -66,7 +66,7 @@ Partial Module Pack1
             sSQL = sSQL & "BAI_NO_ABREV " & fTpDado(10, 100, False, 0)
             sSQL = sSQL & "CONSTRAINT PK_CADBAIRRO "
             sSQL = sSQL & "PRIMARY KEY(BAI_NU) "
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -95,7 +95,7 @@ Retorno1:
             sSQL = sSQL & "MUN_NU " & fTpDado(10, 20, False, 0)
             sSQL = sSQL & "CONSTRAINT PK_CADLOCALIDADE "
             sSQL = sSQL & "PRIMARY KEY(LOC_NU) "
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -124,7 +124,7 @@ Retorno2:
             sSQL = sSQL & "LOG_NO_ABREV " & fTpDado(10, 100, False, 0)
             sSQL = sSQL & "CONSTRAINT PK_LOGRADOURO "
             sSQL = sSQL & "PRIMARY KEY(LOG_NU) "
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -140,7 +140,7 @@ Retorno3:
             sSQL = "CREATE INDEX "
             sSQL = sSQL & "PK_CEP"
             sSQL = sSQL & " ON CAD_END_LOGRADOURO(CEP)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " TABLESPACE " & gsTSINDEX
             End If
             pilhaRetorno.Push(4)
@@ -179,7 +179,7 @@ JUMP:
         ' Only for mClasseBD 0, and only for CREATE TABLE statements, the new table is passed to
         ' sSetPermiteStrNula. The name is cut from just after the TABLE keyword up to the first "(" in
         ' sSQL.
-        If (mClasseBD = eAccess) Then
+        If (mClasseBD = 0) Then
             iPos = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iPos Then
                 iParenteses = InStr(sSQL, "(")
@@ -249,7 +249,7 @@ JUMP:
         oProg.CR_SetProgresso("Verificação", nRegra * 1)
         VB6Methods.DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sTab = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -275,7 +275,7 @@ JUMP:
             sSQL = sSQL & "CodPessoa " & fTpDado(4, 0, True, 0)
             sSQL = sSQL & "CONSTRAINT PK_BRA_RISK_GER "
             sSQL = sSQL & "PRIMARY KEY(CPFNumeroDigito, CodPessoa)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -305,7 +305,7 @@ Retorno1:
             sSQL = sSQL & "CodTipoRetorno " & fTpDado(3, 0, False, 0)
             sSQL = sSQL & "CONSTRAINT PK_BRA_RISK_HIS "
             sSQL = sSQL & "PRIMARY KEY(CPFNumeroDigito, CodPessoa)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -326,7 +326,7 @@ Retorno2:
             sSQL = sSQL & "Apto " & fTpDado(3, 0, False, 0)
             sSQL = sSQL & "CONSTRAINT PK_BRA_RISK_TR "
             sSQL = sSQL & "PRIMARY KEY(CodTipoRetorno)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -389,7 +389,7 @@ JUMP:
         Call AtualizaPostgres(sSQL)
         mHdlADO.Execute(sSQL)
 
-        If (mClasseBD = eAccess) Then
+        If (mClasseBD = 0) Then
             iPos = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iPos Then
                 iParenteses = InStr(sSQL, "(")
@@ -459,7 +459,7 @@ JUMP:
         oProg.CR_SetProgresso("Verificação", nRegra * 1)
         VB6Methods.DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sTab = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -478,7 +478,7 @@ JUMP:
             sSQL = sSQL & "sdeDiaExcluido " & fTpDado(8, 0, True, 0)
             sSQL = sSQL & "CONSTRAINT PK_SINDDEXCLFCO "
             sSQL = sSQL & "PRIMARY KEY(sdeCodSindicato, sdeDiaExcluido) "
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -511,7 +511,7 @@ JUMP:
         Call AtualizaPostgres(sSQL)
         mHdlADO.Execute(sSQL)
 
-        If (mClasseBD = eAccess) Then
+        If (mClasseBD = 0) Then
             iPos = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iPos Then
                 iParenteses = InStr(sSQL, "(")

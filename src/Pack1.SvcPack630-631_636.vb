@@ -38,7 +38,7 @@ Partial Module Pack1
 
         'assinala a criação do arquivo temporário no servidor.
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             lsProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -77,7 +77,7 @@ Partial Module Pack1
 
             ' The index tablespace must go inside the parentheses right after the PRIMARY KEY
             ' clause, and the data tablespace after the closing parenthesis.
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 lsSql &= " USING INDEX TABLESPACE " & gsTSINDEX
                 lsSql &= ") TABLESPACE " & gsTSDADOS
             Else
@@ -107,7 +107,7 @@ LBL1:
             lsSql &= "CONSTRAINT PK_REMTRBLOT "
             lsSql &= "PRIMARY KEY(rtlCodEmpresa, rtlCodPessoa, rtlNroFilial, rtlCodLotacao) "
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 lsSql &= " USING INDEX TABLESPACE " & gsTSINDEX
                 lsSql &= ") TABLESPACE " & gsTSDADOS
             Else
@@ -144,9 +144,9 @@ proximocontrole:
         mHdlADO.Execute(lsSql)
 
 
-        ' Only CREATE TABLE statements on mClasseBD = eAccess reach sSetPermiteStrNula; ALTER and
+        ' Only CREATE TABLE statements on mClasseBD = 0 reach sSetPermiteStrNula; ALTER and
         ' control-table statements skip it.
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             liPosIni = InStr(lsSql, "CREATE " & mTableComplemento & " TABLE")
             If liPosIni Then
                 liPosFim = InStr(lsSql, "(")
@@ -216,7 +216,7 @@ proximocontrole:
 
         'assinala a criação do arquivo temporário no servidor.
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             lsProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -298,7 +298,7 @@ proximocontrole:
 
         mHdlADO.Execute(lsSql)
 
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             liPosIni = InStr(lsSql, "CREATE " & mTableComplemento & " TABLE")
             If liPosIni Then
                 liPosFim = InStr(lsSql, "(")
@@ -368,7 +368,7 @@ proximocontrole:
 
         'assinala a criação do arquivo temporário no servidor.
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             lsProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -446,7 +446,7 @@ proximocontrole:
 
         mHdlADO.Execute(lsSql)
 
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             liPosIni = InStr(lsSql, "CREATE " & mTableComplemento & " TABLE")
             If liPosIni Then
                 liPosFim = InStr(lsSql, "(")

@@ -45,7 +45,7 @@ Partial Module Pack1
         VB6Methods.DoEvents6()
         '
         ' solicita tablespaces ORACLE ------------------------------------------------------------
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             xProcesso = "Solicitação Tablespaces"
             ' Shown modally, so gfTSStatus is read only after the dialog closes. Without both
             ' tablespaces the Oracle clauses below cannot be built, so the function returns before
@@ -70,7 +70,7 @@ Partial Module Pack1
             xSQL = xSQL & "efdOrdemQuestao " & fTpDado(3, 0, False, 0)
             xSQL = xSQL & "Constraint PK_AVALCLIMFD "
             xSQL = xSQL & "Primary Key(efdCodFicha,efdCodQuestao)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 ' USING INDEX belongs to the primary key constraint, so it goes inside the column
                 ' list. The closing parenthesis comes after it, followed by the table's own
                 ' TABLESPACE.
@@ -100,7 +100,7 @@ TrataAVD_AVALCLIMA_FICHAHDR:
             xSQL = xSQL & "efhHabilitado " & fTpDado(3, 0, False, 0)
             xSQL = xSQL & "Constraint PK_AVALCLIMFH "
             xSQL = xSQL & "Primary Key(efhCodFicha)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 xSQL = xSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 xSQL = xSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -135,7 +135,7 @@ TrataAVD_AVALCLIMA_INDIV:
             xSQL = xSQL & "einTipoPessoa " & fTpDado(10, 2, False, 0)
             xSQL = xSQL & "Constraint PK_AVALCLIMINDI "
             xSQL = xSQL & "Primary Key(einCodEmpresa,einPesquisa,einCodAvalClima,einCodFicha,einNroFicha,einCodQuestao)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 xSQL = xSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 xSQL = xSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -158,7 +158,7 @@ TrataAVD_AVALCLIMA_QUESTAO:
             xSQL = xSQL & "eqsTexto1 " & fTpDado(10, 250, False, 0)
             xSQL = xSQL & "Constraint PK_AVALCLIMQST "
             xSQL = xSQL & "Primary Key(eqsCodQuestao)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 xSQL = xSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 xSQL = xSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -200,7 +200,7 @@ TrataAVD_AVALCLIMA_TABIMP:
             xSQL = xSQL & "etiNroOrdem " & fTpDado(3, 0, False, 0)
             xSQL = xSQL & "Constraint PK_AVALCLIMIMPR "
             xSQL = xSQL & "Primary Key(etiNroEstacao,etiCodEmpresa,etiCodRelatorio,etiNroFilial,etiCodLotacao,etiPesquisa,etiCompetencia,etiTipo,etiNroQuestao,etiNroColunaResp)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 xSQL = xSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 xSQL = xSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -222,7 +222,7 @@ TrataAVD_AVALCLIMA_TPQUESTAO:
             xSQL = xSQL & "etqNroColunas " & fTpDado(3, 0, False, 0)
             xSQL = xSQL & "Constraint PK_AVALCLIMTPQS "
             xSQL = xSQL & "Primary Key(etqTipoQuestao)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 xSQL = xSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 xSQL = xSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -242,7 +242,7 @@ TrataAVD_QUESTAOAVAL_GRUPO:
             xSQL = xSQL & "egrDenominacao " & fTpDado(10, 70, False, 0)
             xSQL = xSQL & "Constraint PK_AVALCLIMQGR "
             xSQL = xSQL & "Primary Key(egrCodGrupo)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 xSQL = xSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 xSQL = xSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -263,7 +263,7 @@ TrataAVD_TPQUESTAOAVAL_TITCOL:
             xSQL = xSQL & "etcTituloColuna " & fTpDado(10, 80, False, 0)
             xSQL = xSQL & "Constraint PK_AVALCLIMTPQT "
             xSQL = xSQL & "Primary Key(etcTipoQuestao,etcNroOrdem)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 xSQL = xSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 xSQL = xSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -288,7 +288,7 @@ TrataAVD_AVALCLIMA_CONTROLE:
             xSQL = xSQL & "DataRegistro " & fTpDado(8, 0, False, 0)
             xSQL = xSQL & "Constraint PK_AVALCLIMCT "
             xSQL = xSQL & "Primary Key(CodEmpresa,CodPesquisa,CodFicha)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 xSQL = xSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 xSQL = xSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -355,9 +355,9 @@ Trata_Erro:
 
         mHdlADO.Execute(xSQL)
 
-        ' Runs only for mClasseBD = eAccess and only for CREATE TABLE text. ALTER, DELETE and INSERT
+        ' Runs only for mClasseBD = 0 and only for CREATE TABLE text. ALTER, DELETE and INSERT
         ' statements fail the InStr test and are skipped.
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             xPos1 = InStr(xSQL, "CREATE " & mTableComplemento & " TABLE")
             If xPos1 Then
                 xPos2 = InStr(xSQL, "(")
@@ -443,7 +443,7 @@ Trata_Erro:
         VB6Methods.DoEvents6()
         '
         ' solicita tablespaces ORACLE ------------------------------------------------------------
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             xProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -464,7 +464,7 @@ Trata_Erro:
             xSQL = xSQL & " Descrição " & fTpDado(10, 50, False, 0)
             xSQL = xSQL & " CONSTRAINT PK_DIMENS "
             xSQL = xSQL & " PRIMARY KEY(CodDimensao) "
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 xSQL = xSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 xSQL = xSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -518,7 +518,7 @@ Trata_Erro:
 
         mHdlADO.Execute(xSQL)
 
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             xPos1 = InStr(xSQL, "CREATE " & mTableComplemento & " TABLE")
             If xPos1 Then
                 xPos2 = InStr(xSQL, "(")

@@ -40,7 +40,7 @@ Partial Module Pack1
 		
 		' Database class 1 needs both tablespaces; if the dialog is not confirmed, the step
 		' returns without changing anything.
-		If CRRotinas.mClasseBD = eOracle And (CRRotinas.gsTSDADOS = "" Or CRRotinas.gsTSINDEX = "") Then
+		If CRRotinas.mClasseBD = 1 And (CRRotinas.gsTSDADOS = "" Or CRRotinas.gsTSINDEX = "") Then
 			sProcesso = "Solicitação Tablespaces"
 			My.Forms.SPTablespace.Show(1, Nothing)
 			If CRRotinas.gfTSStatus = False Then
@@ -112,7 +112,7 @@ TratarErro:
 ExecutaSql: 
 		CRRotinas.AtualizaPostgres(sSql)
 		CRRotinas.mHdlADO.Execute(sSql)
-		If CRRotinas.mClasseBD = eAccess Then
+		If CRRotinas.mClasseBD = 0 Then
 			iInStr = InStr(sSql, "CREATE " & CRRotinas.mTableComplemento & " TABLE")
 			If iInStr <> 0 Then
 				iInStr2 = InStr(sSql, "(")

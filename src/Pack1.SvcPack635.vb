@@ -46,7 +46,7 @@ Partial Module Pack1
 		' The tablespace clauses are only added when mClasseBD is 1. The prompt is only shown
 		' there, and only if either name is still blank. If the dialog leaves gfTSStatus False,
 		' the function returns before any statement is built.
-		If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+		If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
 			mProcesso = "Solicitação Tablespaces"
 			SPTablespace.Show(1, Nothing)
 
@@ -76,7 +76,7 @@ Partial Module Pack1
 
 			vSql = vSql & "Constraint PK_CADATIVELEI "
 			vSql = vSql & "Primary Key(sceCodEmpresa, sceCodAtividade)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				vSql = vSql & " USING INDEX TABLESPACE " & gsTSINDEX
 				vSql = vSql & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -99,7 +99,7 @@ SAU_CAD_ATIV_SIPAT:
 
 			vSql = vSql & "Constraint PK_CADATIVSIPAT "
 			vSql = vSql & "Primary Key(sasCodEmpresa, sasCodAtividade)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				vSql = vSql & " USING INDEX TABLESPACE " & gsTSINDEX
 				vSql = vSql & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -122,7 +122,7 @@ SAU_CAD_ATIV_CIPA:
 
 			vSql = vSql & "Constraint PK_CADATIVCIPA "
 			vSql = vSql & "Primary Key(sccCodEmpresa, sccCodAtividade)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				vSql = vSql & " USING INDEX TABLESPACE " & gsTSINDEX
 				vSql = vSql & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -182,7 +182,7 @@ SAU_CIPA_EMPREGADOR_RESP:
 
 			vSql = vSql & "Constraint PK_CIEMPRESP "
 			vSql = vSql & "Primary Key(crpCodEmpresa, crpNroFilial, crpDataInicio)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				vSql = vSql & " USING INDEX TABLESPACE " & gsTSINDEX
 				vSql = vSql & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -208,7 +208,7 @@ SAU_CAD_ATIV_COMIS_ELEITORAL:
 
 			vSql = vSql & "Constraint PK_CICOMELE "
 			vSql = vSql & "Primary Key(cceCodEmpresa, cceCodCIPA, cceNroSeq)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				vSql = vSql & " USING INDEX TABLESPACE " & gsTSINDEX
 				vSql = vSql & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -233,7 +233,7 @@ SAU_CIPA_ATIV_PROC_ELEIT:
 
 			vSql = vSql & "Constraint PK_CIATPRELE "
 			vSql = vSql & "Primary Key(caeCodEmpresa, caeCodCIPA, caeCodAtividade)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				vSql = vSql & " USING INDEX TABLESPACE " & gsTSINDEX
 				vSql = vSql & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -269,7 +269,7 @@ SAU_CIPA_REUNIAO_ORD:
 
 			vSql = vSql & "Constraint PK_CIREUORD "
 			vSql = vSql & "Primary Key(croCodEmpresa, croCodCIPA, croDataReuniao)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				vSql = vSql & " USING INDEX TABLESPACE " & gsTSINDEX
 				vSql = vSql & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -293,7 +293,7 @@ SAU_CIPA_REUNIAO_ORD_ATA:
 
 			vSql = vSql & "Constraint PK_CIREUORDATA "
 			vSql = vSql & "Primary Key(craCodEmpresa, craCodCIPA, craDataReuniao, craNroSeql)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				vSql = vSql & " USING INDEX TABLESPACE " & gsTSINDEX
 				vSql = vSql & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -319,7 +319,7 @@ SAU_CIPA_SIPAT:
 
 			vSql = vSql & "Constraint PK_CISIPAT "
 			vSql = vSql & "Primary Key(csiCodEmpresa, csiCodCIPA, csiCodAtividade)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				vSql = vSql & " USING INDEX TABLESPACE " & gsTSINDEX
 				vSql = vSql & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -348,7 +348,7 @@ SAU_CIPA_REUNIAO_CONVOC:
 
 			vSql = vSql & "Constraint PK_CIREUCONV "
 			vSql = vSql & "Primary Key(crcCodEmpresa, crcCodCIPA, crcDataReuniao, crcCodPessoa)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				vSql = vSql & " USING INDEX TABLESPACE " & gsTSINDEX
 				vSql = vSql & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -372,7 +372,7 @@ SAU_CIPA_REUNIAO_EXTR_ATA:
 
 			vSql = vSql & "Constraint PK_CIREUEXTATA "
 			vSql = vSql & "Primary Key(creCodEmpresa, creCodCIPA, creDataReuniao, creNroSeql)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				vSql = vSql & " USING INDEX TABLESPACE " & gsTSINDEX
 				vSql = vSql & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -408,7 +408,7 @@ SAU_CIPA_ATIVIDADES:
 
 			vSql = vSql & "Constraint PK_CIATIVIDADE "
 			vSql = vSql & "Primary Key(csaCodEmpresa, csaCodCIPA, csaCodAtividade, csaDataPrevisao)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				vSql = vSql & " USING INDEX TABLESPACE " & gsTSINDEX
 				vSql = vSql & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -489,7 +489,7 @@ ExecutaSQL:
 
 		' sSetPermiteStrNula only runs when mClasseBD is 0 and only for CREATE statements. ALTER
 		' statements do not contain the CREATE text, so InStr returns 0 for them.
-		If mClasseBD = eAccess Then
+		If mClasseBD = 0 Then
 			iPosAnt = InStr(vSql, "CREATE " & mTableComplemento & " TABLE")
 			If iPosAnt <> 0 Then
 				iPosAtu = InStr(vSql, "(")

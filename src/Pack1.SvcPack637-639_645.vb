@@ -37,7 +37,7 @@ Partial Module Pack1
         VB6Methods.DoEvents6()
 
         ' Cria Tablespaces para Oracle
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             TableName = "Solicitação Tablespaces"
 
             ' Modal dialog that asks for the Oracle tablespaces. Without both names the CREATE
@@ -77,7 +77,7 @@ Partial Module Pack1
             mSQLAtualiza = mSQLAtualiza & " PRIMARY KEY(Codigo) "
             ' For Oracle, the primary key index goes in gsTSINDEX and the table in gsTSDADOS.
             ' Other databases just close the column list.
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQLAtualiza = mSQLAtualiza & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQLAtualiza = mSQLAtualiza & ") TABLESPACE " & gsTSDADOS
             Else
@@ -103,7 +103,7 @@ Terminar:
 
         ' Runs only for database class 0 and only after a CREATE TABLE. ALTER, UPDATE, DELETE and
         ' INSERT statements do not contain the prefix and skip this.
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iPos = InStr(mSQLAtualiza, "CREATE " & mTableComplemento & " TABLE")
             If iPos Then
                 i = InStr(mSQLAtualiza, "(")
@@ -179,7 +179,7 @@ TrataErro:
         VB6Methods.DoEvents6()
 
         ' Cria Tablespaces para Oracle
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             TableName = "Solicitação Tablespaces"
 
             SPTablespace.Show(1, Nothing)
@@ -209,7 +209,7 @@ TrataErro:
             mSQLAtualiza = mSQLAtualiza & " ecaSituacao " & fTpDado(3, 0, False, 0)
             mSQLAtualiza = mSQLAtualiza & " CONSTRAINT PK_EMLCTRLAVISO "
             mSQLAtualiza = mSQLAtualiza & " PRIMARY KEY(ecaTipoAviso,ecaDataAviso,ecaHoraAviso,ecaCodUsuario,ecaCodIsolam) "
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQLAtualiza = mSQLAtualiza & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQLAtualiza = mSQLAtualiza & ") TABLESPACE " & gsTSDADOS
             Else
@@ -228,7 +228,7 @@ Terminar:
         Call AtualizaPostgres(mSQLAtualiza)
         mHdlADO.Execute(mSQLAtualiza)
 
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iPos = InStr(mSQLAtualiza, "CREATE " & mTableComplemento & " TABLE")
             If iPos Then
                 i = InStr(mSQLAtualiza, "(")
@@ -296,7 +296,7 @@ TrataErro:
         VB6Methods.DoEvents6()
 
         ' Cria Tablespaces para Oracle
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             TableName = "Solicitação Tablespaces"
 
             SPTablespace.Show(1, Nothing)
@@ -401,7 +401,7 @@ Executa:
         Call AtualizaPostgres(mSQLAtualiza)
         mHdlADO.Execute(mSQLAtualiza)
 
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iPos = InStr(mSQLAtualiza, "CREATE " & mTableComplemento & " TABLE")
             If iPos Then
                 i = InStr(mSQLAtualiza, "(")
@@ -470,7 +470,7 @@ Executa:
         VB6Methods.DoEvents6()
 
         ' Cria Tablespaces para Oracle
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             TableName = "Solicitação Tablespaces"
 
             SPTablespace.Show(1, Nothing)
@@ -541,7 +541,7 @@ Retorno4:
             mSQLAtualiza = mSQLAtualiza & " brhTipoLogradouro " & fTpDado(10, 20, False, 0)
             mSQLAtualiza = mSQLAtualiza & " CONSTRAINT PK_CADBRANCH "
             mSQLAtualiza = mSQLAtualiza & " PRIMARY KEY(brhCodEmpresa, brhCodBranch) "
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQLAtualiza = mSQLAtualiza & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQLAtualiza = mSQLAtualiza & ") TABLESPACE " & gsTSDADOS
             Else
@@ -575,7 +575,7 @@ Executa:
         Call AtualizaPostgres(mSQLAtualiza)
         mHdlADO.Execute(mSQLAtualiza)
 
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iPos = InStr(mSQLAtualiza, "CREATE " & mTableComplemento & " TABLE")
             If iPos Then
                 i = InStr(mSQLAtualiza, "(")

@@ -60,9 +60,9 @@ Partial Module Pack1
         DoEvents6()
 
 
-        ' Only Oracle (mClasseBD = eOracle) needs tablespaces. The dialog opens only when either name is
+        ' Only Oracle (mClasseBD = 1) needs tablespaces. The dialog opens only when either name is
         ' still empty.
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             mTitulo = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
 
@@ -150,7 +150,7 @@ Retorno2:
             ' On Oracle the primary-key index goes to gsTSINDEX. The closing parenthesis comes
             ' before the table's TABLESPACE clause.
             mSql = mSql & "Primary Key(CodEmpresa,Competencia)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSql = mSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSql = mSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -232,7 +232,7 @@ Retorno7:
 
             mSql = mSql & "Constraint PK_CPA_PARAMETRO_SIND "
             mSql = mSql & "Primary Key(Codigo, Sindicato)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSql = mSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSql = mSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -261,7 +261,7 @@ Retorno8:
 
             mSql = mSql & "Constraint PK_CPA_DIA_PONTE "
             mSql = mSql & "Primary Key(DataPte, CodPessoa)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSql = mSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSql = mSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -295,7 +295,7 @@ Retorno9:
 
             mSql = mSql & "Constraint PK_CPA_LOTACAO "
             mSql = mSql & "Primary Key(CodEmpresa, CodEmpLotac, DePara)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSql = mSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSql = mSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -343,7 +343,7 @@ Retorno12:
 
             mSql = mSql & "Constraint PK_WAFD_TR3 "
             mSql = mSql & "Primary Key(Competencia,NroPIS,DataMarcacao,HoraMarcacao)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSql = mSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSql = mSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -379,7 +379,7 @@ Retorno13:
 
             mSql = mSql & "Constraint PK_WIMG_PONTO "
             mSql = mSql & "Primary Key(CodPessoa,Competencia,Indice)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSql = mSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSql = mSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -427,7 +427,7 @@ Retorno15:
 
             mSql = mSql & "Constraint PK_CPA_OCORRENCIA_BH "
             mSql = mSql & "Primary Key(Sindicato,CodigoOcor,SindicatoOcor,TpPessoaOcor)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSql = mSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSql = mSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -497,7 +497,7 @@ Retorno20:
 
             mSql = mSql & "Constraint PK_CPA_VALORIZACAO_HORAS "
             mSql = mSql & "Primary Key(NroEstacao,CodPessoa,DataMarcada,Origem)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSql = mSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSql = mSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -541,7 +541,7 @@ Retorno23:
 
             mSql = mSql & "Constraint PK_CPA_VALORIZACAO_HORAS_SALDO "
             mSql = mSql & "Primary Key(NroEstacao,CodPessoa,Origem)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSql = mSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSql = mSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -612,7 +612,7 @@ Retorno28:
 
             mSql = mSql & "Constraint PK_CPA_VALORIZACAO_HORAS_COMP "
             mSql = mSql & "Primary Key(NroEstacao,CodPessoa,Origem)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSql = mSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSql = mSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -639,7 +639,7 @@ Retorno29:
 
             mSql = mSql & "Constraint PK_CPA_REL_JORNADA_TRAB "
             mSql = mSql & "Primary Key(NroEstacao,CodPessoa,Competencia,Indice)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSql = mSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSql = mSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -682,7 +682,7 @@ Retorno32:
 
             mSql = mSql & "Constraint PK_WEB_CPA_JUST "
             mSql = mSql & "Primary Key(Competencia,NroPIS,DataMarcacao)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSql = mSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSql = mSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -784,7 +784,7 @@ Retorno38:
             mSql = mSql & "Indice " & fTpDado(3, 0, True, 0)
 
             mSql = mSql & "Primary Key(NroEstacao,CodPessoa,Competencia,Indice)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSql = mSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSql = mSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -805,7 +805,7 @@ Retorno39:
 
             mSql = mSql & "Constraint PK_CPA_OCORRENCIA_EMAIL "
             mSql = mSql & "Primary Key(Sindicato,CodigoOcor,SindicatoOcor,TpPessoaOcor)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSql = mSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSql = mSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -858,9 +858,9 @@ ExecutaDML:
         AtualizaPostgres(mSql)
         mHdlADO.Execute(mSql)
 
-        ' Only for mClasseBD = eAccess, and only for CREATE statements. The search text must match the
+        ' Only for mClasseBD = 0, and only for CREATE statements. The search text must match the
         ' prefix the CREATE steps build, including mTableComplemento.
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             nPosIni = InStr(mSql, "CREATE " & mTableComplemento & " TABLE")
             If nPosIni <> 0 Then
                 nPosFim = InStr(mSql, "(")

@@ -36,10 +36,10 @@ Partial Module Pack1
         oProg.CR_SetProgresso("Verificação", CShort(dPctAnterior * 1))
         VB6Methods.DoEvents6()
 
-        ' mClasseBD = eOracle is the class whose CREATE TABLE carries TABLESPACE clauses, so both names
+        ' mClasseBD = 1 is the class whose CREATE TABLE carries TABLESPACE clauses, so both names
         ' must be set before any step runs. Cancelling the modal dialog returns at once without
         ' running a step.
-        If mClasseBD = eOracle And (gsTSDADOS = vbNullString Or gsTSINDEX = vbNullString) Then
+        If mClasseBD = 1 And (gsTSDADOS = vbNullString Or gsTSINDEX = vbNullString) Then
             sVerificando = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -111,7 +111,7 @@ L4:
             sSQL = sSQL & "cadReserva " & fTpDado(10, 20, False, 0)
             sSQL = sSQL & "Constraint PK_CLASSIF "
             sSQL = sSQL & "Primary Key(cadCodDetAssunto)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 ' USING INDEX belongs to the primary key and must come before the ")" that closes
                 ' the column list. The table TABLESPACE follows that ")".
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
@@ -132,7 +132,7 @@ L5:
             sSQL = sSQL & "cadReserva " & fTpDado(10, 20, False, 0)
             sSQL = sSQL & "Constraint PK_IDIOMAS "
             sSQL = sSQL & "Primary Key(cadCodDetAssunto)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -151,7 +151,7 @@ L6:
             sSQL = sSQL & "cadReserva " & fTpDado(10, 20, False, 0)
             sSQL = sSQL & "Constraint PK_TPCONHEN "
             sSQL = sSQL & "Primary Key(cadCodDetAssunto)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -181,7 +181,7 @@ L7:
             sSQL = sSQL & "Obs4 " & fTpDado(10, 250, False, 0)
             sSQL = sSQL & "Constraint PK_CRL_IDIOMA "
             sSQL = sSQL & "Primary Key(CodPessoa, NroSequencial)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -246,8 +246,8 @@ TrataErro:
 Proximo:
         AtualizaPostgres(sSQL)
         mHdlADO.Execute(sSQL)
-        If mClasseBD = eAccess Then
-            ' Only mClasseBD = eAccess runs this, and only for CREATE TABLE text. ALTER, DELETE and
+        If mClasseBD = 0 Then
+            ' Only mClasseBD = 0 runs this, and only for CREATE TABLE text. ALTER, DELETE and
             ' INSERT statements never match.
             iPosPrimeiro = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iPosPrimeiro Then
@@ -322,7 +322,7 @@ Proximo:
         oProg.CR_SetProgresso("Verificação", CShort(dPctAnterior * 1))
         VB6Methods.DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = vbNullString Or gsTSINDEX = vbNullString) Then
+        If mClasseBD = 1 And (gsTSDADOS = vbNullString Or gsTSINDEX = vbNullString) Then
             sVerificando = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -365,7 +365,7 @@ L2:
             sSQL = sSQL & "cadReserva " & fTpDado(10, 20, False, 0)
             sSQL = sSQL & "Constraint PK_TPCONHEN "
             sSQL = sSQL & "Primary Key(cadCodDetAssunto)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -404,7 +404,7 @@ TrataErro:
 Proximo:
         AtualizaPostgres(sSQL)
         mHdlADO.Execute(sSQL)
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iPosPrimeiro = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iPosPrimeiro Then
                 iPosSegundo = InStr(sSQL, "(")
@@ -461,7 +461,7 @@ Proximo:
         oProg.CR_SetProgresso("Verificação", CShort(dPctAnterior * 1))
         VB6Methods.DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = vbNullString Or gsTSINDEX = vbNullString) Then
+        If mClasseBD = 1 And (gsTSDADOS = vbNullString Or gsTSINDEX = vbNullString) Then
             sVerificando = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -502,7 +502,7 @@ TrataErro:
 Proximo:
         AtualizaPostgres(sSQL)
         mHdlADO.Execute(sSQL)
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iPosPrimeiro = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iPosPrimeiro Then
                 iPosSegundo = InStr(sSQL, "(")
@@ -552,7 +552,7 @@ Proximo:
         oProg.CR_SetProgresso("Verificação", CShort(dPctAnterior * 1))
         VB6Methods.DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = vbNullString Or gsTSINDEX = vbNullString) Then
+        If mClasseBD = 1 And (gsTSDADOS = vbNullString Or gsTSINDEX = vbNullString) Then
             sVerificando = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -631,7 +631,7 @@ TrataErro:
 Proximo:
         AtualizaPostgres(sSQL)
         mHdlADO.Execute(sSQL)
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iPosPrimeiro = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iPosPrimeiro Then
                 iPosSegundo = InStr(sSQL, "(")

@@ -35,7 +35,7 @@ Partial Module Pack1
         ' When mClasseBD is 1, every CREATE TABLE below adds data and index tablespaces, so both
         ' names must be known before any step runs. Cancelling the prompt returns this message and
         ' runs no statement.
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sNomeRotina = "Solicitação Tablespaces"
             Call SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -114,7 +114,7 @@ Retorno_4:
             sSQLTabela = sSQLTabela & "Primary Key(cadCodDetAssunto)"
             ' When mClasseBD is 1, the primary key index and the table data go to the tablespaces
             ' chosen at the start. Otherwise the column list is just closed.
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQLTabela = sSQLTabela & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQLTabela = sSQLTabela & ") TABLESPACE " & gsTSDADOS
             Else
@@ -136,7 +136,7 @@ Retorno_5:
             sSQLTabela = sSQLTabela & "cadReserva " & fTpDado(10, 20, False, 0)
             sSQLTabela = sSQLTabela & "Constraint PK_COMARCA "
             sSQLTabela = sSQLTabela & "Primary Key(cadCodDetAssunto)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQLTabela = sSQLTabela & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQLTabela = sSQLTabela & ") TABLESPACE " & gsTSDADOS
             Else
@@ -158,7 +158,7 @@ Retorno_6:
             sSQLTabela = sSQLTabela & "cadReserva " & fTpDado(10, 20, False, 0)
             sSQLTabela = sSQLTabela & "Constraint PK_REGIAO "
             sSQLTabela = sSQLTabela & "Primary Key(cadCodDetAssunto)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQLTabela = sSQLTabela & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQLTabela = sSQLTabela & ") TABLESPACE " & gsTSDADOS
             Else
@@ -180,7 +180,7 @@ Retorno_7:
             sSQLTabela = sSQLTabela & "Preponderante " & fTpDado(3, 0, True, 0)
             sSQLTabela = sSQLTabela & "Constraint PK_PROC_ADVD "
             sSQLTabela = sSQLTabela & "Primary Key(Processo, codAdvDefesa)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQLTabela = sSQLTabela & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQLTabela = sSQLTabela & ") TABLESPACE " & gsTSDADOS
             Else
@@ -200,7 +200,7 @@ Retorno_8:
             sSQLTabela = sSQLTabela & "Preponderante " & fTpDado(3, 0, True, 0)
             sSQLTabela = sSQLTabela & "Constraint PK_PROC_ADVR "
             sSQLTabela = sSQLTabela & "Primary Key(Processo, codAdvReclam)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQLTabela = sSQLTabela & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQLTabela = sSQLTabela & ") TABLESPACE " & gsTSDADOS
             Else
@@ -219,7 +219,7 @@ Retorno_9:
             sSQLTabela = sSQLTabela & "codMotivoRelv " & fTpDado(10, 10, True, 0)
             sSQLTabela = sSQLTabela & "Constraint PK_PROC_MOTR "
             sSQLTabela = sSQLTabela & "Primary Key(Processo, codMotivoRelv)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQLTabela = sSQLTabela & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQLTabela = sSQLTabela & ") TABLESPACE " & gsTSDADOS
             Else
@@ -324,7 +324,7 @@ DefinirEstrutura:
         ' This applies only when mClasseBD is 0 and only to CREATE TABLE statements: the new
         ' table's name is taken from the text and passed to sSetPermiteStrNula. ALTER, DELETE and
         ' INSERT statements do not match and skip this.
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iPos = InStr(sSQLTabela, "CREATE " & mTableComplemento & " TABLE")
             If iPos Then
                 iPos1 = InStr(sSQLTabela, "(")
@@ -499,7 +499,7 @@ TrataErro:
 
         ' This prompts for tablespaces when mClasseBD is 1 even though this update only alters a
         ' table. Cancelling returns the message and runs nothing.
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sNomeRotina = "Solicitação Tablespaces"
             Call SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -554,7 +554,7 @@ DefinirEstrutura:
         Call AtualizaPostgres(sSQLTabela)
         mHdlADO.Execute(sSQLTabela)
 
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iPos = InStr(sSQLTabela, "CREATE " & mTableComplemento & " TABLE")
             If iPos Then
                 iPos1 = InStr(sSQLTabela, "(")

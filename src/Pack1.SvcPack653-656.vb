@@ -42,10 +42,10 @@ Partial Module Pack1
       oProg.CR_SetProgresso("Verificação", mTotalProgresso * 1)
       VB6Methods.DoEvents6()
 		
-		' With mClasseBD = eOracle, every CREATE names both tablespaces, so both must be known before
+		' With mClasseBD = 1, every CREATE names both tablespaces, so both must be known before
 		' any step runs. If the form leaves gfTSStatus False, nothing is changed and the message
 		' is returned.
-		If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+		If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
 			mFase = "Solicitação Tablespaces"
 			SPTablespace.Show(1, Nothing)
 			If gfTSStatus = False Then
@@ -84,7 +84,7 @@ Init01:
           mSQL = mSQL & "Primary Key(CodigoJobId)"
           ' The index tablespace belongs to the primary key inside the column list. The closing
           ' parenthesis therefore comes after USING INDEX, and the data tablespace follows it.
-          If mClasseBD = eOracle Then
+          If mClasseBD = 1 Then
               mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
               mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
           Else
@@ -144,9 +144,9 @@ Update:
 
       AtualizaPostgres(mSQL)
       mHdlADO.Execute(mSQL)
-      ' For mClasseBD = eAccess, only statements containing the CREATE text are passed to
+      ' For mClasseBD = 0, only statements containing the CREATE text are passed to
       ' sSetPermiteStrNula. ALTER and DROP statements skip this.
-      If (mClasseBD = eAccess) Then
+      If (mClasseBD = 0) Then
           'colocando nulos
           mAux = InStr(mSQL, "CREATE " & mTableComplemento & " TABLE")
           If (mAux <> 0) Then
@@ -216,7 +216,7 @@ Update:
         oProg.CR_SetProgresso("Verificação", mTotalProgresso * 1)
         VB6Methods.DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             mFase = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -246,7 +246,7 @@ init01:
             mSQL = mSQL & "rvbCodRubrica " & fTpDado(10, 20, False, 0)
             mSQL = mSQL & "Constraint " & "RVINCBEN "
             mSQL = mSQL & "Primary Key(rvbCodEmpresa, rvbCodBeneficio)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -268,7 +268,7 @@ init02:
             mSQL = mSQL & "Constraint " & "VISAVREL "
             ' A person and competence date can hold several rows only when bvrValor differs.
             mSQL = mSQL & "Primary Key(bvrCodPessoa, bvrDataCompet, bvrValor)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -308,7 +308,7 @@ Update:
 
         AtualizaPostgres(mSQL)
         mHdlADO.Execute(mSQL)
-        If (mClasseBD = eAccess) Then
+        If (mClasseBD = 0) Then
             'colocando nulos
             mAux = InStr(mSQL, "CREATE " & mTableComplemento & " TABLE")
             If (mAux <> 0) Then
@@ -370,7 +370,7 @@ Update:
         oProg.CR_SetProgresso("Verificação", mTotalProgresso * 1)
         VB6Methods.DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             mFase = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -389,7 +389,7 @@ Update:
             mSQL = mSQL & "Foto " & fTpDado(1, 0, False, 0)
             mSQL = mSQL & "Constraint " & "PK_WPESSFOTO "
             mSQL = mSQL & "Primary Key(CodPessoa)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -426,7 +426,7 @@ Update:
 
         AtualizaPostgres(mSQL)
         mHdlADO.Execute(mSQL)
-        If (mClasseBD = eAccess) Then
+        If (mClasseBD = 0) Then
             'colocando nulos
             mAux = InStr(mSQL, "CREATE " & mTableComplemento & " TABLE")
             If (mAux <> 0) Then
@@ -484,7 +484,7 @@ Update:
         oProg.CR_SetProgresso("Verificação", mTotalProgresso * 1)
         VB6Methods.DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             mFase = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -506,7 +506,7 @@ Update:
             mSQL = mSQL & "Habilitado " & fTpDado(3, 0, False, 0)
             mSQL = mSQL & "Constraint " & "PK_COD_ATIV "
             mSQL = mSQL & "Primary Key(CodAtividade)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -531,7 +531,7 @@ init01:
             mSQL = mSQL & "Constraint " & "PK_CAD_ATIV_EXE "
             ' One execution row per company, competence, control type and activity.
             mSQL = mSQL & "Primary Key(CodEmpresa, Competencia, TipoControle, CodAtividade)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -559,7 +559,7 @@ init02:
             ' DataOperacao and HoraOperacao in the key give each operation its own row. Two
             ' operations with the same date and time for the same activity would collide.
             mSQL = mSQL & "Primary Key(CodEmpresa, Competencia, TipoControle, CodAtividade, DataOperacao, HoraOperacao)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -599,7 +599,7 @@ Update:
 
         AtualizaPostgres(mSQL)
         mHdlADO.Execute(mSQL)
-        If (mClasseBD = eAccess) Then
+        If (mClasseBD = 0) Then
             'colocando nulos
             mAux = InStr(mSQL, "CREATE " & mTableComplemento & " TABLE")
             If (mAux <> 0) Then

@@ -36,7 +36,7 @@ Partial Module Pack1
 		DoEvents6()
 		' Oracle needs both tablespaces before any CREATE is built. If the dialog does not set
 		' gfTSStatus, the function returns without running any command.
-		If (mClasseBD = eOracle) And ((gsTSDADOS = vbNullString) Or (gsTSINDEX = vbNullString)) Then
+		If (mClasseBD = 1) And ((gsTSDADOS = vbNullString) Or (gsTSINDEX = vbNullString)) Then
 			sNomeObjeto = "Solicitação Tablespaces"
 			SPTablespace.Show(1, Nothing)
 			If Not gfTSStatus Then
@@ -70,7 +70,7 @@ Partial Module Pack1
 			sComando = sComando & "Primary Key(cllCodEmpresa,cllNroFilial,cllCodLotacao,cllCodCargo,cllDataDescricao)"
 			' USING INDEX TABLESPACE and TABLESPACE are Oracle clauses. Other databases get the
 			' plain closing parenthesis.
-			If (mClasseBD = eOracle) Then
+			If (mClasseBD = 1) Then
 				sComando = sComando & " USING INDEX TABLESPACE " & gsTSINDEX
 				sComando = sComando & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -104,7 +104,7 @@ TabelaExiste1:
 			sComando = sComando & "Papel " & fTpDado(10, 80, 0)
 			sComando = sComando & "Constraint PK_CRG_DHIST "
 			sComando = sComando & "Primary Key(CodEmpresa,CodCargo,DataDescricao)"
-			If (mClasseBD = eOracle) Then
+			If (mClasseBD = 1) Then
 				sComando = sComando & " USING INDEX TABLESPACE " & gsTSINDEX
 				sComando = sComando & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -129,7 +129,7 @@ TabelaExiste2:
 			sComando = sComando & "DataDescricao " & fTpDado(8, 10, True)
 			sComando = sComando & "Constraint PK_CRG_ESP_HIST "
 			sComando = sComando & "Primary Key(CodEmpresa,CodCargo,CodGrupoFator,CodFator,DataDescricao)"
-			If (mClasseBD = eOracle) Then
+			If (mClasseBD = 1) Then
 				sComando = sComando & " USING INDEX TABLESPACE " & gsTSINDEX
 				sComando = sComando & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -149,7 +149,7 @@ TabelaExiste3:
 			sComando = sComando & "DataDescricao " & fTpDado(8, 10, True)
 			sComando = sComando & "Constraint PK_CRG_D_DHIST "
 			sComando = sComando & "Primary Key(CodEmpresa,CodCargo,NroSegmento, DataDescricao)"
-			If (mClasseBD = eOracle) Then
+			If (mClasseBD = 1) Then
 				sComando = sComando & " USING INDEX TABLESPACE " & gsTSINDEX
 				sComando = sComando & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -187,7 +187,7 @@ Continua:
 		mHdlADO.Execute(sComando)
 		' The table name is only looked up for CREATE statements. An ALTER TABLE command has no
 		' "CREATE ... TABLE" text, so InStr returns 0 and this block is skipped.
-		If CRRotinas.mClasseBD = eAccess Then 'Retirar Oracle
+		If CRRotinas.mClasseBD = 0 Then 'Retirar Oracle
 			iPosTABELA = InStr(sComando, "CREATE " & mTableComplemento & " TABLE")
 			If iPosTABELA Then
 				iPosAPOS = InStr(sComando, "(")
@@ -247,7 +247,7 @@ Continua:
 		iProc = 0
 		oProg.CR_SetProgresso("Verificação", lNumRegsProc * 1)
 		DoEvents6()
-		If (mClasseBD = eOracle) And ((gsTSDADOS = vbNullString) Or (gsTSINDEX = vbNullString)) Then
+		If (mClasseBD = 1) And ((gsTSDADOS = vbNullString) Or (gsTSINDEX = vbNullString)) Then
 			sNomeObjeto = "Solicitação Tablespaces"
 			SPTablespace.Show(1, Nothing)
 			If Not gfTSStatus Then
@@ -266,7 +266,7 @@ Continua:
 			sComando = sComando & "grpCodGrupo " & fTpDado(10, 10, 0)
 			sComando = sComando & "Constraint PK_CIGRUPO "
 			sComando = sComando & "Primary Key(grpCodCNAE)"
-			If (mClasseBD = eOracle) Then
+			If (mClasseBD = 1) Then
 				sComando = sComando & " USING INDEX TABLESPACE " & gsTSINDEX
 				sComando = sComando & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -288,7 +288,7 @@ TabelaExiste1:
 			sComando = sComando & "dimNroGrupoFaixa " & fTpDado(4, 0, 0)
 			sComando = sComando & "Constraint PK_CIDIMEN "
 			sComando = sComando & "Primary Key(dimCodGrupo, dimNroFaixa )"
-			If (mClasseBD = eOracle) Then
+			If (mClasseBD = 1) Then
 				sComando = sComando & " USING INDEX TABLESPACE " & gsTSINDEX
 				sComando = sComando & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -306,7 +306,7 @@ TabelaExiste2:
 			sComando = sComando & "cclCodPessoa " & fTpDado(4, 0, True)
 			sComando = sComando & "Constraint PK_CICOLAB "
 			sComando = sComando & "Primary Key(cclCodEmpresa, cclCodCIPA, cclCodPessoa )"
-			If (mClasseBD = eOracle) Then
+			If (mClasseBD = 1) Then
 				sComando = sComando & " USING INDEX TABLESPACE " & gsTSINDEX
 				sComando = sComando & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -336,7 +336,7 @@ TrataErro:
 Continua:
 		Call AtualizaPostgres(sComando)
 		mHdlADO.Execute(sComando)
-		If CRRotinas.mClasseBD = eAccess Then 'Retirar Oracle
+		If CRRotinas.mClasseBD = 0 Then 'Retirar Oracle
 			iPosTABELA = InStr(sComando, "CREATE " & mTableComplemento & " TABLE")
 			If iPosTABELA Then
 				iPosAPOS = InStr(sComando, "(")
@@ -394,7 +394,7 @@ Continua:
 		iProc = 0
 		oProg.CR_SetProgresso("Verificação", lNumRegsProc * 1)
 		DoEvents6()
-		If (mClasseBD = eOracle) And ((gsTSDADOS = vbNullString) Or (gsTSINDEX = vbNullString)) Then
+		If (mClasseBD = 1) And ((gsTSDADOS = vbNullString) Or (gsTSINDEX = vbNullString)) Then
 			sNomeObjeto = "Solicitação Tablespaces"
 			SPTablespace.Show(1, Nothing)
 			If Not gfTSStatus Then
@@ -437,7 +437,7 @@ TrataErro:
 Continua:
 		Call AtualizaPostgres(sComando)
 		mHdlADO.Execute(sComando)
-		If CRRotinas.mClasseBD = eAccess Then 'Retirar Oracle
+		If CRRotinas.mClasseBD = 0 Then 'Retirar Oracle
 			iPosTABELA = InStr(sComando, "CREATE " & mTableComplemento & " TABLE")
 			If iPosTABELA Then
 				iPosAPOS = InStr(sComando, "(")
@@ -491,7 +491,7 @@ Continua:
 		iProc = 0
 		oProg.CR_SetProgresso("Verificação", lNumRegsProc * 1)
 		DoEvents6()
-		If (mClasseBD = eOracle) And ((gsTSDADOS = vbNullString) Or (gsTSINDEX = vbNullString)) Then
+		If (mClasseBD = 1) And ((gsTSDADOS = vbNullString) Or (gsTSINDEX = vbNullString)) Then
 			sNomeObjeto = "Solicitação Tablespaces"
 			SPTablespace.Show(1, Nothing)
 			If Not gfTSStatus Then
@@ -530,7 +530,7 @@ TrataErro:
 Continua:
 		Call AtualizaPostgres(sComando)
 		mHdlADO.Execute(sComando)
-		If CRRotinas.mClasseBD = eAccess Then 'Retirar Oracle
+		If CRRotinas.mClasseBD = 0 Then 'Retirar Oracle
 			iPosTABELA = InStr(sComando, "CREATE " & mTableComplemento & " TABLE")
 			If iPosTABELA Then
 				iPosAPOS = InStr(sComando, "(")

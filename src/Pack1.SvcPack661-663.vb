@@ -42,10 +42,10 @@ Partial Module Pack1
         ' DoEvents lets the progress window repaint before the database calls that follow.
         VB6Methods.DoEvents6()
 
-        ' With mClasseBD = eOracle every CREATE appends both tablespace clauses, so both names must be
+        ' With mClasseBD = 1 every CREATE appends both tablespace clauses, so both names must be
         ' known before any SQL is built. SPTablespace is shown modally, and a False gfTSStatus
         ' returns before any table is touched.
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sRotina = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -64,9 +64,9 @@ Partial Module Pack1
             sSql = sSql & "CodigoDaCor " & fTpDado(4, 0, False, 0)
             sSql = sSql & "Constraint PK_FNCALEND_COR "
             sSql = sSql & "Primary Key(TipoDaCor)"
-            ' With mClasseBD = eOracle the primary key index and the table data each go to their own
+            ' With mClasseBD = 1 the primary key index and the table data each go to their own
             ' tablespace. Other classes just close the column list.
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -92,7 +92,7 @@ Versao661_Tab1:
             sSql = sSql & "Habilitado " & fTpDado(3, 0, False, 0)
             sSql = sSql & "Constraint PK_CALHEADER "
             sSql = sSql & "Primary Key(CodCalend)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -113,7 +113,7 @@ Versao661_Tab2:
             sSql = sSql & "TipoOcorrencia " & fTpDado(3, 0, False, 0)
             sSql = sSql & "Constraint PK_CALDETALHE "
             sSql = sSql & "Primary Key(CodCalend, Dia)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -156,7 +156,7 @@ Prox_Tabela:
         Call AtualizaPostgres(sSql)
         mHdlADO.Execute(sSql)
 
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             ' InStr returns 0 for anything that is not a CREATE, so only new tables reach
             ' sSetPermiteStrNula, and only when mClasseBD is 0.
             iPosic = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
@@ -218,7 +218,7 @@ Prox_Tabela:
         oProg.CR_SetProgresso("Verificação", CShort(dPercent * 1))
         VB6Methods.DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sRotina = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -244,7 +244,7 @@ Prox_Tabela:
             sSql = sSql & "Val_Tot_Lancto " & fTpDado(7, 0, False, 0)
             sSql = sSql & "Constraint PK_CAPALOTE "
             sSql = sSql & "Primary Key(Empresa,Periodo_Contab,Segmto_Periodo,Lote_Controle)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -288,7 +288,7 @@ Versao662_Tab1:
             sSql = sSql & "Info_Compl " & fTpDado(10, 19, False, 0)
             sSql = sSql & "Constraint PK_CTBL_CTB "
             sSql = sSql & "Primary Key(Empresa,Periodo_Contab,Segmto_Periodo,Sequencia_Registro)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -322,7 +322,7 @@ Prox_Tabela:
         Call AtualizaPostgres(sSql)
         mHdlADO.Execute(sSql)
 
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iPosic = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If iPosic Then
                 iPosParentese = InStr(sSql, "(")
@@ -382,7 +382,7 @@ Prox_Tabela:
         oProg.CR_SetProgresso("Verificação", CShort(dPercent * 1))
         VB6Methods.DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sRotina = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -408,7 +408,7 @@ Prox_Tabela:
             sSql = sSql & "Descricao " & fTpDado(10, 50, False, 0)
             sSql = sSql & "Constraint PK_ESCALA "
             sSql = sSql & "Primary Key(CodEmpresa,Competencia,CodEscala)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -436,7 +436,7 @@ Versao663_Tab1:
         sSql = sSql & "Descricao " & fTpDado(10, 50, False, 0)
         sSql = sSql & "Constraint PK_ESCTURMA "
         sSql = sSql & "Primary Key(CodPessoa)"
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
             sSql = sSql & ") TABLESPACE " & gsTSDADOS
         Else
@@ -460,7 +460,7 @@ Versao663_Tab2:
         sSql = sSql & "Cumprida " & fTpDado(3, 0, False, 0)
         sSql = sSql & "Constraint PK_ESCALA_DET "
         sSql = sSql & "Primary Key(CodEmpresa,Competencia,Cracha,DataEscalada)"
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
             sSql = sSql & ") TABLESPACE " & gsTSDADOS
         Else
@@ -483,7 +483,7 @@ Versao663_Tab3:
         sSql = sSql & "CodHorario " & fTpDado(10, 8, False, 0)
         sSql = sSql & "Constraint PK_ESCALA_PAD "
         sSql = sSql & "Primary Key(CodEmpresa,CodEscala,Competencia,Data)"
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
             sSql = sSql & ") TABLESPACE " & gsTSDADOS
         Else
@@ -522,7 +522,7 @@ Versao663_Tab5:
             sSql = sSql & "CodHorario " & fTpDado(10, 8, True, 0)
             sSql = sSql & "Constraint PK_REL_ESCALA_DET "
             sSql = sSql & "Primary Key(NroEstacao,CodEmpresa,Competencia,CodPessoa,Data)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -556,7 +556,7 @@ Prox_Tabela:
         Call AtualizaPostgres(sSql)
         mHdlADO.Execute(sSql)
 
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iPosic = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If iPosic Then
                 iPosParentese = InStr(sSql, "(")

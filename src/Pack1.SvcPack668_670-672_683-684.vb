@@ -61,9 +61,9 @@ Partial Module Pack1
         ' Lets the progress form repaint before the dialog and the first query.
         VB6Methods.DoEvents6()
 
-        ' The prompt appears only for mClasseBD = eOracle, and only while either tablespace name is
+        ' The prompt appears only for mClasseBD = 1, and only while either tablespace name is
         ' still blank; names already set are reused without asking.
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             wProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing) ' Oracle necessita passar as Tablespaces
 
@@ -132,11 +132,11 @@ AtualizaBanco:
         mHdlADO.Execute(sSql)
 
         ' Acerto de Permissões
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             '   Verificação da existencia das tabelas
             i1 = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             ' Only CREATE ... TABLE statements get the permission adjustment, and only for
-            ' mClasseBD = eAccess. ALTER, DELETE and INSERT statements skip it.
+            ' mClasseBD = 0. ALTER, DELETE and INSERT statements skip it.
             If i1 <> 0 Then
                 ' The table name ends at the first "(", which in a CREATE statement opens the
                 ' column list.
@@ -215,7 +215,7 @@ AtualizaBanco:
 
         VB6Methods.DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             wProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing) ' Oracle necessita passar as Tablespaces
 
@@ -245,7 +245,7 @@ AtualizaBanco:
 
             ' On Oracle the index tablespace clause belongs to the constraint, so it comes before
             ' the closing parenthesis; the data tablespace comes after it.
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -326,7 +326,7 @@ AtualizaBanco:
         mHdlADO.Execute(sSql)
 
         ' Acerto de Permissões
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             '   Verificação da existencia das tabelas
             i1 = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If i1 <> 0 Then
@@ -409,7 +409,7 @@ AtualizaBanco:
 
         VB6Methods.DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             wProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing) ' Oracle necessita passar as Tablespaces
 
@@ -466,7 +466,7 @@ AtualizaBanco:
         mHdlADO.Execute(sSql)
 
         ' Acerto de Permissões
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             '   Verificação da existencia das tabelas
             i1 = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If i1 <> 0 Then
@@ -540,7 +540,7 @@ AtualizaBanco:
 
         VB6Methods.DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             wProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing) ' Oracle necessita passar as Tablespaces
 
@@ -597,7 +597,7 @@ AtualizaBanco:
         mHdlADO.Execute(sSql)
 
         ' Acerto de Permissões
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             '   Verificação da existencia das tabelas
             i1 = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If i1 <> 0 Then
@@ -671,7 +671,7 @@ AtualizaBanco:
 
         VB6Methods.DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             wProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing) ' Oracle necessita passar as Tablespaces
 
@@ -728,7 +728,7 @@ AtualizaBanco:
         mHdlADO.Execute(sSql)
 
         ' Acerto de Permissões
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             '   Verificação da existencia das tabelas
             i1 = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If i1 <> 0 Then
@@ -802,7 +802,7 @@ AtualizaBanco:
 
         VB6Methods.DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             wProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing) ' Oracle necessita passar as Tablespaces
 
@@ -858,7 +858,7 @@ AtualizaBanco:
         mHdlADO.Execute(sSql)
 
         ' Acerto de Permissões
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             '   Verificação da existencia das tabelas
             i1 = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If i1 <> 0 Then

@@ -57,7 +57,7 @@ Partial Module Pack1
             ' On class 1 databases, the key index and the table are placed in the configured
             ' tablespaces. The closing parenthesis must come before TABLESPACE, which is why it is
             ' added in both branches.
-            If mClasseBD = eOracle Then 'ORACLE
+            If mClasseBD = 1 Then 'ORACLE
                 Stm = Stm & " USING INDEX TABLESPACE " & gsTSINDEX
                 Stm = Stm & ") TABLESPACE " & gsTSDADOS
             Else
@@ -85,7 +85,7 @@ Partial Module Pack1
             Stm = Stm & "parFilConteudoValorDbl " & fTpDado(7, 0, False, 0)
             Stm = Stm & "Constraint PK_PARESFILALIQENT "
             Stm = Stm & "Primary Key(parFilCodEmpresa, parFilNroFilial, parFilNroSequencial, parFilNroDetalhe)"
-            If mClasseBD = eOracle Then 'ORACLE
+            If mClasseBD = 1 Then 'ORACLE
                 Stm = Stm & " USING INDEX TABLESPACE " & gsTSINDEX
                 Stm = Stm & ") TABLESPACE " & gsTSDADOS
             Else
@@ -109,7 +109,7 @@ Partial Module Pack1
             Stm = Stm & "parFilConteudoValorDbl " & fTpDado(7, 0, False, 0)
             Stm = Stm & "Constraint PK_PARESFILLIMENT "
             Stm = Stm & "Primary Key(parFilCodEmpresa, parFilNroFilial, parFilNroSequencial, parFilNroDetalhe)"
-            If mClasseBD = eOracle Then 'ORACLE
+            If mClasseBD = 1 Then 'ORACLE
                 Stm = Stm & " USING INDEX TABLESPACE " & gsTSINDEX
                 Stm = Stm & ") TABLESPACE " & gsTSDADOS
             Else
@@ -134,7 +134,7 @@ Partial Module Pack1
             Stm = Stm & "cadDescricao4 " & fTpDado(10, 250, False, 0)
             Stm = Stm & "Constraint PK_FTRSINPE "
             Stm = Stm & "Primary Key(cadCodDetAssunto)"
-            If mClasseBD = eOracle Then 'ORACLE
+            If mClasseBD = 1 Then 'ORACLE
                 Stm = Stm & " USING INDEX TABLESPACE " & gsTSINDEX
                 Stm = Stm & ") TABLESPACE " & gsTSDADOS
             Else
@@ -156,7 +156,7 @@ Partial Module Pack1
             Stm = Stm & "cadAliquita " & fTpDado(7, 0, False, 0)
             Stm = Stm & "Constraint PK_FTRSAPES "
             Stm = Stm & "Primary Key(cadCodDetAssunto)"
-            If mClasseBD = eOracle Then 'ORACLE
+            If mClasseBD = 1 Then 'ORACLE
                 Stm = Stm & " USING INDEX TABLESPACE " & gsTSINDEX
                 Stm = Stm & ") TABLESPACE " & gsTSDADOS
             Else
@@ -346,7 +346,7 @@ Partial Module Pack1
             Stm = Stm & "VlrIRRF " & fTpDado(7, 0, False, 0)
             Stm = Stm & "Constraint PK_PGNAOIDENT "
             Stm = Stm & "Primary Key(CodEmpresa, NroFilial, Competencia, dtPagto, NroSeq )"
-            If mClasseBD = eOracle Then 'ORACLE
+            If mClasseBD = 1 Then 'ORACLE
                 Stm = Stm & " USING INDEX TABLESPACE " & gsTSINDEX
                 Stm = Stm & ") TABLESPACE " & gsTSDADOS
             Else
@@ -394,7 +394,7 @@ Partial Module Pack1
             ' The key has seven columns. The same contractor can have several documents per
             ' competence, told apart by espSerie and espNumDocto.
             Stm = Stm & "Primary Key(espCodEmpresa, espCodGPS, espCompet, espTpInscricao, espNrInscricao, espSerie, espNumDocto)"
-            If mClasseBD = eOracle Then 'ORACLE
+            If mClasseBD = 1 Then 'ORACLE
                 Stm = Stm & " USING INDEX TABLESPACE " & gsTSINDEX
                 Stm = Stm & ") TABLESPACE " & gsTSDADOS
             Else
@@ -434,7 +434,7 @@ Partial Module Pack1
             ' Unlike the acquisition table, this key has no document columns. Only one row is
             ' allowed per contractor inscription per competence.
             Stm = Stm & "Primary Key(espCodEmpresa, espCodGPS, espCompet, espTpInscricao, espNrInscricao )"
-            If mClasseBD = eOracle Then 'ORACLE
+            If mClasseBD = 1 Then 'ORACLE
                 Stm = Stm & " USING INDEX TABLESPACE " & gsTSINDEX
                 Stm = Stm & ") TABLESPACE " & gsTSDADOS
             Else
@@ -686,7 +686,7 @@ Partial Module Pack1
             Stm = Stm & "VlrEncContrSind " & fTpDado(7, 0, False, 0)
             Stm = Stm & "Constraint PK_CTRSINDPATR "
             Stm = Stm & "Primary Key(CodEmpresa, NroFilial, Competencia, DtRecolhCS, NroSeq )"
-            If mClasseBD = eOracle Then 'ORACLE
+            If mClasseBD = 1 Then 'ORACLE
                 Stm = Stm & " USING INDEX TABLESPACE " & gsTSINDEX
                 Stm = Stm & ") TABLESPACE " & gsTSDADOS
             Else
@@ -910,7 +910,7 @@ Partial Module Pack1
         mHdlADO.Execute(Stm)
         ' Only for class 0 databases, and only for CREATE statements. For ALTER and DROP
         ' statements InStr returns 0, and the new-table handling is skipped.
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             PosPCreate = InStr(Stm, "CREATE " & mTableComplemento & " TABLE")
             If PosPCreate Then
                 PosPTrunc = InStr(Stm, "(")

@@ -293,7 +293,7 @@ CONTINUA:
 		
 		' Only for database class 0, and only for CREATE statements. The new table's name is cut
 		' from the text before the first "(" and trimmed.
-		If mClasseBD = eAccess Then
+		If mClasseBD = 0 Then
 			iPos = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
 			
 			If iPos <> 0 Then

@@ -127,11 +127,11 @@ MLinha1:
             ' where key names must be unique in the schema.
             sSQL = sSQL & "Constraint PK_ESO_S1000 "
             sSQL = sSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, Operacao)"
-            ' With mClasseBD = eOracle, the USING INDEX clause belongs to the key constraint, so it
+            ' With mClasseBD = 1, the USING INDEX clause belongs to the key constraint, so it
             ' comes before the parenthesis that closes the column list. TABLESPACE follows that
             ' parenthesis and applies to the table. Any other value gets only the closing
             ' parenthesis.
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -163,7 +163,7 @@ MLinha2:
             sSQL = sSQL & "ChaveAlteracao " & fTpDado(10, 250, False, 0)
             sSQL = sSQL & "Constraint PK_ESO_S1000_AL "
             sSQL = sSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, NroOcorrencia)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -189,7 +189,7 @@ MLinha3:
             sSQL = sSQL & "ChaveAlteracao " & fTpDado(10, 250, False, 0)
             sSQL = sSQL & "Constraint PK_ESO_S1000_LI "
             sSQL = sSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, NroOcorrencia)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -217,7 +217,7 @@ MLinha4:
             sSQL = sSQL & "ChaveAlteracao " & fTpDado(10, 250, False, 0)
             sSQL = sSQL & "Constraint PK_ESO_S1000_SH "
             sSQL = sSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, NroOcorrencia)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -287,7 +287,7 @@ MLinha6:
             ' One row per generation time, company, branch, establishment identifier pair and
             ' operation.
             sSQL = sSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, IdentEstabelecimento, idChvEstabelecimento,Operacao)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -312,7 +312,7 @@ MLinha7:
             sSQL = sSQL & "NrSeql " & fTpDado(4, 0, False, 0)
             sSQL = sSQL & "Constraint PK_EVTCTRL "
             sSQL = sSQL & "Primary Key(IdEvento, TpInscr, NrInscr, DtEvento, HrEvento)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -390,7 +390,7 @@ MLinha9:
             ' CodRubrica and Operacao extend the shared generation key, so one code can appear
             ' once per operation in a generation.
             sSQL = sSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, CodRubrica, Operacao)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -451,7 +451,7 @@ MLinha11:
             ' because unquoted identifiers ignore case. The same holds for ChvIdentificacao in the
             ' worker tables.
             sSQL = sSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, CodCargo, Operacao)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -514,7 +514,7 @@ MLinha13:
             ' With codFatorRisco in the key, one environment and operation holds one row per risk
             ' factor.
             sSQL = sSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, CodAmbiente, IdentAmbiente,Operacao,codFatorRisco)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -573,7 +573,7 @@ MLinha15:
             sSQL = sSQL & "ChaveAlteracao " & fTpDado(10, 100, False, 0)
             sSQL = sSQL & "Constraint PK_ESO_S1070 "
             sSQL = sSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, IdentProcesso, idChvProcesso, Operacao)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -629,7 +629,7 @@ MLinha17:
             sSQL = sSQL & "Constraint PK_ESO_S1080 "
             ' IdentOperPortuario and Operacao extend the shared generation key.
             sSQL = sSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, IdentOperPortuario, Operacao)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -692,7 +692,7 @@ MLinha19:
             ' The key holds both codLotacao and idChvLotacao, so one code can appear under
             ' different key values.
             sSQL = sSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, codLotacao, idChvLotacao, Operacao)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -794,7 +794,7 @@ MLinha21:
             ' The ten additional interval groups are outside the key. A schedule is identified by
             ' codJornada and Operacao within a generation.
             sSQL = sSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, codJornada, Operacao)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -837,7 +837,7 @@ MLinha22:
             sSQL = sSQL & "ChaveAlteracao " & fTpDado(10, 100, False, 0)
             sSQL = sSQL & "Constraint PK_ESO_S1040 "
             sSQL = sSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, CodGratificacao, Operacao)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -862,7 +862,7 @@ MLinha23:
             sSQL = sSQL & "parGloConteudoValorDbl " & fTpDado(7, 0, False, 0)
             sSQL = sSQL & "Constraint PK_PARESGLOBAL "
             sSQL = sSQL & "Primary Key(parGloNroSequencial)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1084,7 +1084,7 @@ MLinha25:
             sSQL = sSQL & "ChaveAlteracao " & fTpDado(10, 250, False, 0)
             sSQL = sSQL & "Constraint PK_ESO_CATRA "
             sSQL = sSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, ChvIdentificacao)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1131,7 +1131,7 @@ MLinha27:
             sSQL = sSQL & "Constraint PK_ESO_CATRADEP "
             ' NroDependente in the key lets one worker key hold several dependants.
             sSQL = sSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, ChvIdentificacao, NroDependente)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1207,7 +1207,7 @@ MDml:
         mHdlADO.Execute(sSQL)
 
         ' Only when mClasseBD is 0 is the newly created table passed to sSetPermiteStrNula.
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             ' Ajusta os campos que não podem ser nulos
             P = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             ' DROP statements do not contain the CREATE text, so InStr returns 0 for them and only

@@ -115,7 +115,7 @@ Partial Module Pack1
             ' the last item of the column list. Only with mClasseBD 1 are the key index and the
             ' table placed in the tablespaces named by gsTSINDEX and gsTSDADOS. Every CREATE in
             ' this method repeats this block.
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -149,7 +149,7 @@ Partial Module Pack1
             sSQL = sSQL & "Constraint PK_S1200MV "
             sSQL = sSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, cpfTrab, OutrRemTpInsc, OutrRemNrInsc)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -179,7 +179,7 @@ Partial Module Pack1
             sSQL = sSQL & "Constraint PK_S1200PROCJUD "
             sSQL = sSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, cpfTrab, ProcJudTpTrib, ProcJudNrProcJud)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -223,7 +223,7 @@ Partial Module Pack1
             ' hold several receipts, and several CodPessoa values, in one generation.
             sSQL = sSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, cpfTrab, ideRecPgto,  CodPessoa)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -307,7 +307,7 @@ Partial Module Pack1
             ' CodPessoa. A repeated codRubr in that scope is rejected as a duplicate key.
             sSQL = sSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, cpfTrab, ideRecPgto, ideChaveLocal,CodPessoa,codRubr)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -345,7 +345,7 @@ Partial Module Pack1
             sSQL = sSQL & "Constraint PK_S1200RCPE "
             sSQL = sSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, cpfTrab, CodPessoa, ideRecPgto,ideChaveLocal,cpfBenef)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -393,7 +393,7 @@ Partial Module Pack1
             sSQL = sSQL & "Constraint PK_S1200RCPLOP "
             sSQL = sSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, cpfTrab, CodPessoa, ideRecPgto,ideChaveLocal,cnpjOper)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -445,7 +445,7 @@ Partial Module Pack1
             sSQL = sSQL & "Constraint PK_S1200RCPLODP "
             sSQL = sSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, cpfTrab, CodPessoa, ideRecPgto,ideChaveLocal,cnpjOper, NroSeq)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -537,7 +537,7 @@ Partial Module Pack1
             sSQL = sSQL & "Constraint PK_S1200RCPA "
             sSQL = sSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, cpfTrab, ideChavePeriodo,  CodPessoa)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -600,7 +600,7 @@ Partial Module Pack1
             sSQL = sSQL & "Constraint PK_S1200RCITPA "
             sSQL = sSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, cpfTrab, ideChavePeriodo, perRef, ideChaveLocal,CodPessoa,codRubr)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -637,7 +637,7 @@ Partial Module Pack1
             sSQL = sSQL & "Constraint PK_S1200RCPEPA "
             sSQL = sSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, cpfTrab, ideChavePeriodo,perRef, ideChaveLocal,CodPessoa, cpfBenef)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -715,7 +715,7 @@ Partial Module Pack1
             sSQL = sSQL & "Constraint PK_S1210RNTR "
             sSQL = sSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, cpfTrab)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -767,7 +767,7 @@ Partial Module Pack1
             sSQL = sSQL & "Constraint PK_S1210RNTRPAG "
             sSQL = sSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, cpfTrab, chvIdentificacao, chvSegmento)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -819,7 +819,7 @@ Partial Module Pack1
             sSQL = sSQL & "Constraint PK_S1202REM "
             sSQL = sSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, cpfTrab)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -846,7 +846,7 @@ Partial Module Pack1
             sSQL = sSQL & "Constraint PK_S1202PROCJUD "
             sSQL = sSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, cpfTrab, ProcJudTpTrib, ProcJudNrProcJud)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -881,7 +881,7 @@ Partial Module Pack1
             sSQL = sSQL & "Constraint PK_S1202RC "
             sSQL = sSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, cpfTrab, ideRecPgto, CodPessoa)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -939,7 +939,7 @@ Partial Module Pack1
             ' receipt and CodPessoa.
             sSQL = sSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, cpfTrab, ideRecPgto, CodPessoa,codRubr)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -971,7 +971,7 @@ Partial Module Pack1
             sSQL = sSQL & "Constraint PK_S1202RCPE "
             sSQL = sSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, cpfTrab, CodPessoa, ideRecPgto,cpfBenef)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1002,7 +1002,7 @@ Partial Module Pack1
             sSQL = sSQL & "Constraint PK_S1202RCPLOP "
             sSQL = sSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, cpfTrab, CodPessoa, ideRecPgto,cnpjOper)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1038,7 +1038,7 @@ Partial Module Pack1
             sSQL = sSQL & "Constraint PK_S1202RCPLODP "
             sSQL = sSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, cpfTrab, CodPessoa, ideRecPgto,cnpjOper, NroSeq)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1117,7 +1117,7 @@ Partial Module Pack1
             sSQL = sSQL & "Constraint PK_S1202RCPA "
             sSQL = sSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, cpfTrab, ideChavePeriodo,  CodPessoa)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1174,7 +1174,7 @@ Partial Module Pack1
             ' Without ideChaveLocal, a rubric appears once per period key, perRef and CodPessoa.
             sSQL = sSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, cpfTrab, ideChavePeriodo, perRef,CodPessoa,codRubr)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1207,7 +1207,7 @@ Partial Module Pack1
             sSQL = sSQL & "Constraint PK_S1202RCPEPA "
             sSQL = sSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, cpfTrab, ideChavePeriodo, perRef, CodPessoa, cpfBenef)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1259,7 +1259,7 @@ Partial Module Pack1
             ' One row per union CNPJ and contracting party, per branch and generation.
             sSQL = sSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, NroFilial, cnpjSind, tpInscContr, nrInscContr )"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1310,7 +1310,7 @@ Partial Module Pack1
             ' cnpjOpPortuario is part of the key, so every row needs a value there.
             sSQL = sSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, NroFilial, cnpjOpPortuario)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1356,7 +1356,7 @@ Partial Module Pack1
             sSQL = sSQL & "Constraint PK_ESO_S1300 "
             sSQL = sSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, NroFilial, cnpjSindic)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1399,7 +1399,7 @@ Partial Module Pack1
             sSQL = sSQL & "Constraint PK_ESO_S1298 "
             sSQL = sSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, NroFilial)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1456,7 +1456,7 @@ Partial Module Pack1
             sSQL = sSQL & "Constraint PK_ESO_S1299 "
             sSQL = sSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, NroFilial)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1505,7 +1505,7 @@ Partial Module Pack1
             ' generation.
             sSQL = sSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, NroFilial, dtPgto)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1521,7 +1521,7 @@ Partial Module Pack1
             ' and then created again, in turn. Whichever DROP form is chosen, its pushed value
             ' returns to the same CREATE INDEX; for example 51, 52 and 53 all lead to label 51.
             ' With lSecurity False, the jump to label 60 skips labels 51 to 59 altogether.
-            If mClasseBD = eAccess Then
+            If mClasseBD = 0 Then
                 ' mClasseBD 0 names the table after ON, 2 qualifies the index with its table, and
                 ' any other value names the index alone. There is no existence test before the
                 ' DROP, so an index that is not there makes the statement fail into Sair.
@@ -1530,7 +1530,7 @@ Partial Module Pack1
                 p_nNivel.Push(51)
                 GoTo ExecutarSQL
 
-            ElseIf mClasseBD = eSQLServer Then
+            ElseIf mClasseBD = 2 Then
                 sSQL = "DROP INDEX PESSOA_FISICA.IX1_NROCPF"
 
                 p_nNivel.Push(52)
@@ -1550,20 +1550,20 @@ Partial Module Pack1
         sSQL = sSQL & "IX1_NROCPF"
         sSQL = sSQL & " ON PESSOA_FISICA(pfiCPFNumeroDigito)"
 
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             sSQL = sSQL & " TABLESPACE " & gsTSINDEX
         End If
 
         p_nNivel.Push(54)
         GoTo ExecutarSQL
 
-52:     If mClasseBD = eAccess Then
+52:     If mClasseBD = 0 Then
             sSQL = "DROP INDEX IX1_S1200RREC ON ESO_S1200_REMUN_REC"
 
             p_nNivel.Push(55)
             GoTo ExecutarSQL
 
-        ElseIf mClasseBD = eSQLServer Then
+        ElseIf mClasseBD = 2 Then
             sSQL = "DROP INDEX ESO_S1200_REMUN_REC.IX1_S1200RREC"
 
             p_nNivel.Push(56)
@@ -1581,7 +1581,7 @@ Partial Module Pack1
         ' the ALTER steps.
         sSQL = sSQL & " ON ESO_S1200_REMUN_REC(CodEmpresa, dtPgto)"
 
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             sSQL = sSQL & " TABLESPACE " & gsTSINDEX
         End If
 
@@ -1589,13 +1589,13 @@ Partial Module Pack1
         GoTo ExecutarSQL
 
 
-54:     If mClasseBD = eAccess Then
+54:     If mClasseBD = 0 Then
             sSQL = "DROP INDEX IX1_S1200RRECPA ON ESO_S1200_REMUN_REC_PA"
 
             p_nNivel.Push(59)
             GoTo ExecutarSQL
 
-        ElseIf mClasseBD = eSQLServer Then
+        ElseIf mClasseBD = 2 Then
             sSQL = "DROP INDEX ESO_S1200_REMUN_REC_PA.IX1_S1200RRECPA"
 
             p_nNivel.Push(60)
@@ -1611,20 +1611,20 @@ Partial Module Pack1
         sSQL = sSQL & "IX1_S1200RRECPA"
         sSQL = sSQL & " ON ESO_S1200_REMUN_REC_PA(CodEmpresa, dtPgto)"
 
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             sSQL = sSQL & " TABLESPACE " & gsTSINDEX
         End If
 
         p_nNivel.Push(62)
         GoTo ExecutarSQL
 
-56:     If mClasseBD = eAccess Then
+56:     If mClasseBD = 0 Then
             sSQL = "DROP INDEX IX1_S1202RREC ON ESO_S1202_RMRPPS_REC"
 
             p_nNivel.Push(63)
             GoTo ExecutarSQL
 
-        ElseIf mClasseBD = eSQLServer Then
+        ElseIf mClasseBD = 2 Then
             sSQL = "DROP INDEX ESO_S1202_RMRPPS_REC.IX1_S1202RREC"
 
             p_nNivel.Push(64)
@@ -1640,7 +1640,7 @@ Partial Module Pack1
         sSQL = sSQL & "IX1_S1202RREC"
         sSQL = sSQL & " ON ESO_S1202_RMRPPS_REC(CodEmpresa, dtPgto)"
 
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             sSQL = sSQL & " TABLESPACE " & gsTSINDEX
         End If
 
@@ -1648,13 +1648,13 @@ Partial Module Pack1
         GoTo ExecutarSQL
 
 
-58:     If mClasseBD = eAccess Then
+58:     If mClasseBD = 0 Then
             sSQL = "DROP INDEX IX1_S1202RRECPA ON ESO_S1202_RMRPPS_REC_PA"
 
             p_nNivel.Push(67)
             GoTo ExecutarSQL
 
-        ElseIf mClasseBD = eSQLServer Then
+        ElseIf mClasseBD = 2 Then
             sSQL = "DROP INDEX ESO_S1202_RMRPPS_REC_PA.IX1_S1202RRECPA"
 
             p_nNivel.Push(68)
@@ -1672,7 +1672,7 @@ Partial Module Pack1
         sSQL = sSQL & "IX1_S1202RRECPA"
         sSQL = sSQL & " ON ESO_S1202_RMRPPS_REC_PA(CodEmpresa, dtPgto)"
 
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             sSQL = sSQL & " TABLESPACE " & gsTSINDEX
         End If
 
@@ -1730,7 +1730,7 @@ Partial Module Pack1
             sSQL = sSQL & "Constraint PK_S2299REM "
             sSQL = sSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, chvIdentificacao)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1757,7 +1757,7 @@ Partial Module Pack1
             sSQL = sSQL & "Constraint PK_S2299PROCJUD "
             sSQL = sSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, chvIdentificacao, ProcJudTpTrib, ProcJudNrProcJud)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1788,7 +1788,7 @@ Partial Module Pack1
             sSQL = sSQL & "Constraint PK_S2299RC "
             sSQL = sSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, chvIdentificacao, ideRecPgto)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1823,7 +1823,7 @@ Partial Module Pack1
             sSQL = sSQL & "Constraint PK_S2299RCIT "
             sSQL = sSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, chvIdentificacao, ideRecPgto, ideChaveLocal,codRubr)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1904,7 +1904,7 @@ Partial Module Pack1
             sSQL = sSQL & "Constraint PK_S2399REM "
             sSQL = sSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, chvIdentificacao)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1934,7 +1934,7 @@ Partial Module Pack1
             sSQL = sSQL & "Constraint PK_S2399RC "
             sSQL = sSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, chvIdentificacao, ideRecPgto)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1970,7 +1970,7 @@ Partial Module Pack1
             sSQL = sSQL & "Constraint PK_S2399RCIT "
             sSQL = sSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, chvIdentificacao, ideRecPgto, ideChaveLocal,codRubr)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -2010,7 +2010,7 @@ ExecutarSQL:
         ' Only with mClasseBD 0, and only for CREATE TABLE statements, is the new table's name
         ' passed to sSetPermiteStrNula. ALTER, DROP and CREATE INDEX statements do not go through
         ' it.
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             nPosSupres = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
 
             If nPosSupres Then

@@ -49,7 +49,7 @@ Partial Module Pack1
 		VB6Methods.DoEvents6()
 		' Class 1 statements need both tablespaces for their TABLESPACE clauses. The prompt
 		' appears only while either one is still blank.
-		If(CRRotinas.mClasseBD = eOracle And(CRRotinas.gsTSDADOS = "" Or CRRotinas.gsTSINDEX = "")) Then
+		If(CRRotinas.mClasseBD = 1 And(CRRotinas.gsTSDADOS = "" Or CRRotinas.gsTSINDEX = "")) Then
 			sIdentProcesso = "Solicitação Tablespaces"
 			' The prompt is shown modally, so gfTSStatus is read only after it closes.
 			SPTablespace.Show(1, Nothing)
@@ -98,7 +98,7 @@ Erro:
 Proximo: 
 		CRRotinas.AtualizaPostgres(sSQL)
 		CRRotinas.mHdlADO.Execute(sSQL)
-		If(CRRotinas.mClasseBD = eAccess) Then
+		If(CRRotinas.mClasseBD = 0) Then
 			' Only CREATE TABLE statements on class 0 get here. The table name is cut from the end
 			' of the CREATE prefix up to the first "(".
 			iPos = InStr(sSQL, "CREATE " & CRRotinas.mTableComplemento & " TABLE")
@@ -172,7 +172,7 @@ Relacoes:
 		
 		CRRotinas.oProg.CR_SetProgresso("Verificação", sPercentual * 1)
 		VB6Methods.DoEvents6()
-		If(CRRotinas.mClasseBD = eOracle And(CRRotinas.gsTSDADOS = "" Or CRRotinas.gsTSINDEX = "")) Then
+		If(CRRotinas.mClasseBD = 1 And(CRRotinas.gsTSDADOS = "" Or CRRotinas.gsTSINDEX = "")) Then
 			sIdentProcesso = "Solicitação Tablespaces"
 			SPTablespace.Show(1, Nothing)
 			If Not CRRotinas.gfTSStatus Then
@@ -247,7 +247,7 @@ Pular2:
 			sSQL = sSQL & " Primary Key(plpCodPessoa, plpNroSeq, plpInicPerAquisitivo) "
 			' Only class 1 places the key index and the table in the tablespaces chosen above.
 			' Other classes just close the column list.
-			If(CRRotinas.mClasseBD = eOracle) Then
+			If(CRRotinas.mClasseBD = 1) Then
 				sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
 				sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
 			Else
@@ -287,7 +287,7 @@ Pular3:
 			
 			sSQL = sSQL & "Constraint PK_LICPGZ "
 			sSQL = sSQL & "Primary Key(hlgCodPessoa, hlgNroSeq, hlgInicPerAquisitivo)"
-			If(CRRotinas.mClasseBD = eOracle) Then
+			If(CRRotinas.mClasseBD = 1) Then
 				sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
 				sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
 			Else
@@ -325,7 +325,7 @@ Pular4:
 			
 			sSQL = sSQL & "Constraint PK_LICPGZTMP "
 			sSQL = sSQL & "Primary Key(NroEstacao, CodPessoa,InicPerAquisitivo)"
-			If(CRRotinas.mClasseBD = eOracle) Then
+			If(CRRotinas.mClasseBD = 1) Then
 				sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
 				sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
 			Else
@@ -342,7 +342,7 @@ Pular5:
 		' HIST_LIC_PREMIO_GOZO to exist as well.
 		If CRRotinas.fSeJaExisteTabela("PROGRAMACAO_LIC_PREMIO") Then
 			
-			If(CRRotinas.mClasseBD = eOracle) Then
+			If(CRRotinas.mClasseBD = 1) Then
 				
 				' The left join with plpInicPerAquisitivo null keeps only history rows that have
 				' no schedule row with the same person, sequence and period start.
@@ -403,7 +403,7 @@ Erro:
 Proximo: 
 		CRRotinas.AtualizaPostgres(sSQL)
 		CRRotinas.mHdlADO.Execute(sSQL)
-		If(CRRotinas.mClasseBD = eAccess) Then
+		If(CRRotinas.mClasseBD = 0) Then
 			iPos = InStr(sSQL, "CREATE " & CRRotinas.mTableComplemento & " TABLE")
 			If(iPos) Then
 				iPosFim = InStr(sSQL, "(")
@@ -484,7 +484,7 @@ Relacoes:
 		
 		CRRotinas.oProg.CR_SetProgresso("Verificação", sPercentual * 1)
 		VB6Methods.DoEvents6()
-		If(CRRotinas.mClasseBD = eOracle And(CRRotinas.gsTSDADOS = "" Or CRRotinas.gsTSINDEX = "")) Then
+		If(CRRotinas.mClasseBD = 1 And(CRRotinas.gsTSDADOS = "" Or CRRotinas.gsTSINDEX = "")) Then
 			sIdentProcesso = "Solicitação Tablespaces"
 			SPTablespace.Show(1, Nothing)
 			If Not CRRotinas.gfTSStatus Then
@@ -508,7 +508,7 @@ Relacoes:
 			sSQL = sSQL & "CONSTRAINT PK_FILIAL_CAL "
 			sSQL = sSQL & "PRIMARY KEY(CodEmpresa, NroFilial, Dia) "
 			
-			If(CRRotinas.mClasseBD = eOracle) Then
+			If(CRRotinas.mClasseBD = 1) Then
 				sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
 				sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
 			Else
@@ -539,7 +539,7 @@ Erro:
 Proximo: 
 		CRRotinas.AtualizaPostgres(sSQL)
 		CRRotinas.mHdlADO.Execute(sSQL)
-		If(CRRotinas.mClasseBD = eAccess) Then
+		If(CRRotinas.mClasseBD = 0) Then
 			iPos = InStr(sSQL, "CREATE " & CRRotinas.mTableComplemento & " TABLE")
 			If(iPos) Then
 				iPosFim = InStr(sSQL, "(")

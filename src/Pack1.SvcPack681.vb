@@ -44,7 +44,7 @@ Partial Module Pack1
         oProg.CR_SetProgresso("Verificação", CShort(lgIntervalo * 1))
         VB6Methods.DoEvents6()
         'Se for BD tipo DBXXX vamos solicitar a(s) 'tablespace(s)'
-        If (mClasseBD = eOracle) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
+        If (mClasseBD = 1) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
             nProcesso$ = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -85,7 +85,7 @@ Retorno01:
             sComando$ = sComando$ & "PRIMARY KEY(audIDUsuario, audCodEmpresa, audDataExecucao, audHoraExecucao) "
             ' The index tablespace clause belongs to the primary key constraint, so it comes
             ' before the closing parenthesis. The data tablespace follows it.
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sComando$ = sComando$ & " USING INDEX TABLESPACE " & gsTSINDEX
                 sComando$ = sComando$ & ") TABLESPACE " & gsTSDADOS
             Else
@@ -135,7 +135,7 @@ Retorno04:
             '
             sComando$ = sComando$ & "CONSTRAINT PK_" & sTabela$ & " "
             sComando$ = sComando$ & "PRIMARY KEY(Codigo) "
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sComando$ = sComando$ & " USING INDEX TABLESPACE " & gsTSINDEX
                 sComando$ = sComando$ & ") TABLESPACE " & gsTSDADOS
             Else
@@ -168,7 +168,7 @@ Retorno07:
             '
             sComando$ = sComando$ & "CONSTRAINT PK_" & sTabela$ & " "
             sComando$ = sComando$ & "PRIMARY KEY(CodUsuario, CodPerfil) "
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sComando$ = sComando$ & " USING INDEX TABLESPACE " & gsTSINDEX
                 sComando$ = sComando$ & ") TABLESPACE " & gsTSDADOS
             Else
@@ -202,7 +202,7 @@ Retorno10:
             '
             sComando$ = sComando$ & "CONSTRAINT PK_" & sTabela$ & " "
             sComando$ = sComando$ & "PRIMARY KEY(Codigo,Estacao, Modulo) "
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sComando$ = sComando$ & " USING INDEX TABLESPACE " & gsTSINDEX
                 sComando$ = sComando$ & ") TABLESPACE " & gsTSDADOS
             Else
@@ -236,7 +236,7 @@ Retorno13:
             '
             sComando$ = sComando$ & "CONSTRAINT PK_" & sTabela$ & " "
             sComando$ = sComando$ & "PRIMARY KEY(Codigo, DataAlteracao) "
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sComando$ = sComando$ & " USING INDEX TABLESPACE " & gsTSINDEX
                 sComando$ = sComando$ & ") TABLESPACE " & gsTSDADOS
             Else
@@ -279,7 +279,7 @@ Retorno16:
             '
             sComando$ = sComando$ & "CONSTRAINT PK_" & sTabela$ & " "
             sComando$ = sComando$ & "PRIMARY KEY(CodPessoa, CodGrupoFator, CodFator,OrdemGrau,DataRegistro,HoraRegistro) "
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sComando$ = sComando$ & " USING INDEX TABLESPACE " & gsTSINDEX
                 sComando$ = sComando$ & ") TABLESPACE " & gsTSDADOS
             Else
@@ -321,7 +321,7 @@ Retorno19:
             '
             sComando$ = sComando$ & "CONSTRAINT PK_" & sTabela$ & " "
             sComando$ = sComando$ & "PRIMARY KEY(CodPessoa, CodEmpresa, NroFilial,CodAgendamento,DataRegistro,HoraRegistro) "
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sComando$ = sComando$ & " USING INDEX TABLESPACE " & gsTSINDEX
                 sComando$ = sComando$ & ") TABLESPACE " & gsTSDADOS
             Else
@@ -361,7 +361,7 @@ Retorno22:
             '
             sComando$ = sComando$ & "CONSTRAINT PK_" & sTabela$ & " "
             sComando$ = sComando$ & "PRIMARY KEY(ecaTipoAviso,ecaDataAviso,  ecaHoraAviso,ecaCodUsuario, ecaCodIsolam) "
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sComando$ = sComando$ & " USING INDEX TABLESPACE " & gsTSINDEX
                 sComando$ = sComando$ & ") TABLESPACE " & gsTSDADOS
             Else
@@ -396,7 +396,7 @@ Retorno25:
             '
             sComando$ = sComando$ & "CONSTRAINT PK_" & sTabela$ & " "
             sComando$ = sComando$ & "PRIMARY KEY(IdentUsuario , CodEmpresa, Ordem) "
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sComando$ = sComando$ & " USING INDEX TABLESPACE " & gsTSINDEX
                 sComando$ = sComando$ & ") TABLESPACE " & gsTSDADOS
             Else
@@ -461,7 +461,7 @@ Retorno28:
             '
             sComando$ = sComando$ & "CONSTRAINT PK_" & sTabela$ & " "
             sComando$ = sComando$ & "PRIMARY KEY(CodPessoa) "
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sComando$ = sComando$ & " USING INDEX TABLESPACE " & gsTSINDEX
                 sComando$ = sComando$ & ") TABLESPACE " & gsTSDADOS
             Else
@@ -499,7 +499,7 @@ ExecutaComando:
         AtualizaPostgres(sComando$)
         mHdlADO.Execute(sComando$)
         '
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             lPos = InStr(sComando$, "CREATE " & mTableComplemento & " TABLE")
             If lPos <> 0 Then
                 i = InStr(sComando$, "(")
@@ -534,7 +534,7 @@ SalvaTabela:
             If fSeJaExisteTabela("T_" & sTabela$) Then
                 mHdlADO.Execute("DROP TABLE T_" & sTabela$)
             End If
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sComando$ = "CREATE " & mTableComplemento & " TABLE T_" & sTabela$ & " AS SELECT * FROM " & sTabela$
             Else
                 sComando$ = "SELECT * INTO T_" & sTabela$ & " FROM " & sTabela$

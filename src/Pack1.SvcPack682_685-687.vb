@@ -51,7 +51,7 @@ Partial Module Pack1
 
         oProg.CR_SetProgresso("Verificação", 1 * xStep)
         DoEvents6()
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             lProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -94,7 +94,7 @@ Voltar:
 
 
         mHdlADO.Execute(lCREATE)
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             lciOffset = InStr(lCREATE, "CREATE " & mTableComplemento & " TABLE")
             If lciOffset <> 0 Then
                 lciFim = InStr(lCREATE, "(")
@@ -154,9 +154,9 @@ Voltar:
 
         oProg.CR_SetProgresso("Verificação", 1 * xStep)
         DoEvents6()
-        ' The modal SPTablespace prompt appears only when mClasseBD = eOracle and a tablespace name is
+        ' The modal SPTablespace prompt appears only when mClasseBD = 1 and a tablespace name is
         ' empty. If gfTSStatus comes back False, a message is returned before any statement runs.
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             lProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -267,7 +267,7 @@ Prox:
         mHdlADO.Execute(lCREATE)
         ' Only CREATE TABLE statements match here, because ALTER, DROP, DELETE and INSERT make
         ' InStr return 0. The name is cut from the end of the CREATE prefix up to the first "(".
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             lciOffset = InStr(lCREATE, "CREATE " & mTableComplemento & " TABLE")
             If lciOffset <> 0 Then
                 lciFim = InStr(lCREATE, "(")
@@ -332,7 +332,7 @@ Prox:
 
         oProg.CR_SetProgresso("Verificação", 1 * xStep)
         DoEvents6()
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             lProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -460,7 +460,7 @@ Prox:
 
 
         mHdlADO.Execute(lCREATE)
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             lciOffset = InStr(lCREATE, "CREATE " & mTableComplemento & " TABLE")
             If lciOffset <> 0 Then
                 lciFim = InStr(lCREATE, "(")
@@ -525,7 +525,7 @@ Prox:
 
         oProg.CR_SetProgresso("Verificação", 1 * xStep)
         DoEvents6()
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             lProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -610,7 +610,7 @@ Prox:
 
 
         mHdlADO.Execute(lCREATE)
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             lciOffset = InStr(lCREATE, "CREATE " & mTableComplemento & " TABLE")
             If lciOffset <> 0 Then
                 lciFim = InStr(lCREATE, "(")

@@ -42,9 +42,9 @@ Partial Module Pack1
 		oProg.CR_SetProgresso("Verificação", nPercent * 1)
 		VB6Methods.DoEvents6()
 		
-		' With mClasseBD = eOracle, the tablespace names are needed in the DDL, so the user is asked for
+		' With mClasseBD = 1, the tablespace names are needed in the DDL, so the user is asked for
 		' any that are blank. Cancelling returns before any statement runs.
-		If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+		If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
 			sProcesso = "Solicitação Tablespaces"
 			SPTablespace.Show(1, Nothing)
 			If Not gfTSStatus Then
@@ -102,9 +102,9 @@ SQL_Alter:
 		'UPGRADE_WARNING: Connection method mHdlADO.Execute has a new behavior. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="2EED02CB-5C0E-4DC1-AE94-4FAA3A30F51A"'
 		mHdlADO.Execute(sSql)
 		
-		' The name is taken only from CREATE statements and only when mClasseBD = eAccess. DROP and
+		' The name is taken only from CREATE statements and only when mClasseBD = 0. DROP and
 		' ALTER statements leave InStr at 0 and skip it.
-		If mClasseBD = eAccess Then
+		If mClasseBD = 0 Then
 			nPosI = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
 			If nPosI Then
 				nPosF = InStr(sSql, "(")
@@ -161,7 +161,7 @@ SQL_Alter:
 		oProg.CR_SetProgresso("Verificação", nPercent * 1)
 		VB6Methods.DoEvents6()
 		
-		If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+		If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
 			sProcesso = "Solicitação Tablespaces"
 			SPTablespace.Show(1, Nothing)
 			If Not gfTSStatus Then
@@ -200,7 +200,7 @@ Cria_Tabela_CST_INTEGCONSIGNADO_HEADER:
 			sSql = sSql & "Primary Key(Banco, Agencia, conta, convenio, cnpj, Competencia, numArquivo)"
 			' The USING INDEX clause belongs to the primary key, so it must come before the
 			' closing parenthesis. The table's TABLESPACE goes after it.
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
 				sSql = sSql & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -241,7 +241,7 @@ Cria_Tabela_CST_INTEGCONSIGNADO:
 			sSql = sSql & "reserva " & fTpDado(10, 255, False, 0)
 			sSql = sSql & "Constraint CSTINTCONSIG "
 			sSql = sSql & "Primary Key(numArquivo,Competencia, Contrato, parcela, CodPessoa)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
 				sSql = sSql & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -283,7 +283,7 @@ SQL_Create:
 		'UPGRADE_WARNING: Connection method mHdlADO.Execute has a new behavior. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="2EED02CB-5C0E-4DC1-AE94-4FAA3A30F51A"'
 		mHdlADO.Execute(sSql)
 		
-		If mClasseBD = eAccess Then
+		If mClasseBD = 0 Then
 			nPosI = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
 			If nPosI Then
 				nPosF = InStr(sSql, "(")

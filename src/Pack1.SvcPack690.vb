@@ -52,7 +52,7 @@ Partial Module Pack1
 
         ' Tablespaces are requested only when mClasseBD is 1 and either name is still empty; once
         ' both are set no dialog appears.
-        If CRRotinas.mClasseBD = eOracle And (CRRotinas.gsTSDADOS = "" Or CRRotinas.gsTSINDEX = "") Then
+        If CRRotinas.mClasseBD = 1 And (CRRotinas.gsTSDADOS = "" Or CRRotinas.gsTSINDEX = "") Then
             sProcesso = "Solicitação Tablespaces"
             ' Show with 1 opens the form modally, so the status check below runs only after the
             ' form closes.
@@ -907,7 +907,7 @@ Prox_9000:
         'Padroniza script
         Call AtualizaPostgres(sSQL)
         CRRotinas.mHdlADO.Execute(sSQL)
-        If CRRotinas.mClasseBD = eAccess Then 'Só para Access - Colocação da permissao no TableEstruturaControle
+        If CRRotinas.mClasseBD = 0 Then 'Só para Access - Colocação da permissao no TableEstruturaControle
             ' InStr gives 0 unless the statement creates a table with mTableComplemento in its
             ' header. The DELETE statements in this function never contain that text, so the
             ' permission step is skipped for all of them.

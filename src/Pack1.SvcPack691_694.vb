@@ -48,11 +48,11 @@ Partial Module Pack1
         oProg.CR_SetProgresso("Verificação", vsPorcentagem * 1)
         VB6.DoEvents6()
 
-        ' mClasseBD = eOracle is the case that appends USING INDEX TABLESPACE and TABLESPACE to every
+        ' mClasseBD = 1 is the case that appends USING INDEX TABLESPACE and TABLESPACE to every
         ' CREATE. Both names are therefore asked for once, before any DDL. Show(1, ...) opens the
         ' form modally, and when gfTSStatus comes back False the update stops before touching the
         ' database.
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             vsDescProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then fSvcPack691 = "Tablespaces não informadas!" : GoTo FimExec
@@ -98,7 +98,7 @@ verificacao:
 
             ' The index tablespace goes inside the parentheses, after the key, and the data
             ' tablespace goes after the closing one. Other database classes just close the list.
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vsComandoSQL = vsComandoSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 vsComandoSQL = vsComandoSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -136,7 +136,7 @@ monta_tabela:
         AtualizaPostgres(vsComandoSQL)
         mHdlADO.Execute(vsComandoSQL)
 
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
 
             ' The name is cut from the end of the CREATE prefix, whose length follows
             ' mTableComplemento, up to the first "(" and is passed to sSetPermiteStrNula.
@@ -205,7 +205,7 @@ Function fSvcPack694() As String
 
         ' Same tablespace prompt as in fSvcPack691. It has to come before the CREATE strings are
         ' built, since they read gsTSINDEX and gsTSDADOS.
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             vsDescProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then fSvcPack694 = "Tablespaces não informadas!" : GoTo FimExec
@@ -358,7 +358,7 @@ Function fSvcPack694() As String
             vsComandoSQL = vsComandoSQL & "Constraint PK_DIRFRRA "
             vsComandoSQL = vsComandoSQL & "Primary Key(drfCodEmpresa, drfNroFilial, drfCodRetencao, drfIdentificacao, drfNrRRA)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vsComandoSQL = vsComandoSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 vsComandoSQL = vsComandoSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -405,7 +405,7 @@ atualiz_estrutura_pessoal:
             vsComandoSQL = vsComandoSQL & "Constraint PK_CPRENDPGRRA "
             vsComandoSQL = vsComandoSQL & "Primary Key(cprCodEmpresa, cprNroFilial, cprCodRetencao, cprCPF, cprNrRRA)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vsComandoSQL = vsComandoSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 vsComandoSQL = vsComandoSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -440,7 +440,7 @@ monta_tabela:
         AtualizaPostgres(vsComandoSQL)
         mHdlADO.Execute(vsComandoSQL)
 
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
 
             viPosIni = InStr(vsComandoSQL, "CREATE " & mTableComplemento & " TABLE")
             If viPosIni <> 0 Then

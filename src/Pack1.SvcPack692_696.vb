@@ -32,9 +32,9 @@ Partial Module Pack1
         iCont = 0
         oProg.CR_SetProgresso("Verificação", nPorc * 1)
         DoEvents6()
-        ' Only mClasseBD = eOracle needs tablespaces, and only when either one is still blank. Those
+        ' Only mClasseBD = 1 needs tablespaces, and only when either one is still blank. Those
         ' CREATE commands append gsTSINDEX and gsTSDADOS.
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sProcesso = "Solicitação Tablespaces"
             ' The form is shown modally, so gfTSStatus is read only after it closes. A False value
             ' aborts the whole pack before any command runs.
@@ -85,7 +85,7 @@ Partial Module Pack1
             sCmd = sCmd & "Primary Key(Rotina)"
             ' The index tablespace goes inside the parentheses, after the primary key constraint.
             ' The data tablespace goes after the closing parenthesis.
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sCmd = sCmd & " USING INDEX TABLESPACE " & gsTSINDEX
                 sCmd = sCmd & ") TABLESPACE " & gsTSDADOS
             Else
@@ -120,7 +120,7 @@ STP_2:
             sCmd = sCmd & "NroReq " & fTpDado(4, 0, True)
             sCmd = sCmd & "Constraint PK_WAPROVST "
             sCmd = sCmd & "Primary Key(Rotina, Nivel, CodPessoaRequis, CodPessoaRequisitado, NroReq)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sCmd = sCmd & " USING INDEX TABLESPACE " & gsTSINDEX
                 sCmd = sCmd & ") TABLESPACE " & gsTSDADOS
             Else
@@ -161,7 +161,7 @@ STP_3:
             sCmd = sCmd & "Ocupada " & fTpDado(3, 0, False)
             sCmd = sCmd & "Constraint PK_WQLVAG "
             sCmd = sCmd & "Primary Key(CodEmpresa, NroVaga)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sCmd = sCmd & " USING INDEX TABLESPACE " & gsTSINDEX
                 sCmd = sCmd & ") TABLESPACE " & gsTSDADOS
             Else
@@ -214,7 +214,7 @@ STP_5:
             sCmd = sCmd & "CodRequisitado " & fTpDado(4, 0, False)
             sCmd = sCmd & "Constraint PK_WQLREQP "
             sCmd = sCmd & "Primary Key(CodEmpresa, NroRequisicao)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sCmd = sCmd & " USING INDEX TABLESPACE " & gsTSINDEX
                 sCmd = sCmd & ") TABLESPACE " & gsTSDADOS
             Else
@@ -277,7 +277,7 @@ STP_8:
             sCmd = sCmd & "prfNroSequencial " & fTpDado(3, 0, True)
             sCmd = sCmd & "Constraint PK_WPROGFER "
             sCmd = sCmd & "Primary Key(prfCodPessoa, prfInicPerAquisitivo, prfNroPeriodoGozo, prfNroSequencial)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sCmd = sCmd & " USING INDEX TABLESPACE " & gsTSINDEX
                 sCmd = sCmd & ") TABLESPACE " & gsTSDADOS
             Else
@@ -317,9 +317,9 @@ STP_ERR:
 SEGUE:
         AtualizaPostgres(sCmd)
         mHdlADO.Execute(sCmd)
-        ' The table-name extraction and sSetPermiteStrNula apply only to mClasseBD = eAccess, and only
+        ' The table-name extraction and sSetPermiteStrNula apply only to mClasseBD = 0, and only
         ' to CREATE commands. DROP, ALTER, DELETE and INSERT skip it.
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iPosCreate = InStr(sCmd, "CREATE " & mTableComplemento & " TABLE")
             If iPosCreate <> 0 Then
                 iPosPAR = InStr(sCmd, "(")
@@ -387,9 +387,9 @@ SEGUE:
         iCont = 0
         oProg.CR_SetProgresso("Verificação", nPorc * 1)
         DoEvents6()
-        ' Tablespaces are requested only for mClasseBD = eOracle when either one is blank. A cancelled
+        ' Tablespaces are requested only for mClasseBD = 1 when either one is blank. A cancelled
         ' prompt aborts before any command.
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sProcesso = "Solicitação Tablespaces"
             My.Forms.SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -409,7 +409,7 @@ SEGUE:
             sCmd = sCmd & "cadReserva " & fTpDado(10, 20, False)
             sCmd = sCmd & "Constraint PK_TPMOTMOV "
             sCmd = sCmd & "Primary Key(cadCodDetAssunto)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sCmd = sCmd & " USING INDEX TABLESPACE " & gsTSINDEX
                 sCmd = sCmd & ") TABLESPACE " & gsTSDADOS
             Else
@@ -488,7 +488,7 @@ STP_ERR:
 SEGUE:
         AtualizaPostgres(sCmd)
         mHdlADO.Execute(sCmd)
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iPosCreate = InStr(sCmd, "CREATE " & mTableComplemento & " TABLE")
             If iPosCreate <> 0 Then
                 iPosPAR = InStr(sCmd, "(")

@@ -58,9 +58,9 @@ Partial Module Pack1
         ' Lets the progress window repaint before the tablespace dialog and the first checks.
         VB6Methods.DoEvents6()
         
-        ' On mClasseBD = eOracle every CREATE statement names gsTSDADOS and gsTSINDEX, so both must be
+        ' On mClasseBD = 1 every CREATE statement names gsTSDADOS and gsTSINDEX, so both must be
         ' known before any DDL runs.
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             lProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             ' gfTSStatus is read once the dialog has closed. If the user did not confirm, the
@@ -125,7 +125,7 @@ Partial Module Pack1
             ' The USING INDEX clause belongs to the key constraint and must come before the
             ' closing parenthesis. The table TABLESPACE clause must come after it. Other database
             ' classes only close the column list.
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 lSQL = lSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 lSQL = lSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -147,9 +147,9 @@ Partial Module Pack1
                 Dim IDX_S2100() As String = {"IDX_S2100", "ESO_CAD_TRABALHADOR", "IdEvento"}
                 lProcesso = "Criando Indice ID de " & IDX_S2100(1)
                 lSQL = "CREATE INDEX " & IDX_S2100(0) & " ON " & IDX_S2100(1) & "(" & IDX_S2100(2) & ")"
-                ' On mClasseBD = eOracle the index is stored in gsTSINDEX. Other classes use the
+                ' On mClasseBD = 1 the index is stored in gsTSINDEX. Other classes use the
                 ' database default.
-                If mClasseBD = eOracle Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
+                If mClasseBD = 1 Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
                 lPilhaRetorno.Push(3)
                 GoTo FunctionA
             End If
@@ -164,7 +164,7 @@ Partial Module Pack1
             Dim IDX_S2210() As String = {"IDX_S2210", "ESO_ACID_TRABALHO", "IdEvento"}
             lProcesso = "Criando Indice ID de " & IDX_S2210(1)
             lSQL = "CREATE INDEX " & IDX_S2210(0) & " ON " & IDX_S2210(1) & "(" & IDX_S2210(2) & ")"
-            If mClasseBD = eOracle Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
+            If mClasseBD = 1 Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
             lPilhaRetorno.Push(4)
             GoTo FunctionA
         End If
@@ -174,7 +174,7 @@ Partial Module Pack1
             Dim IDX_S2250() As String = {"IDX_S2250", "ESO_AVISO_PREVIO", "IdEvento"}
             lProcesso = "Criando Indice ID de " & IDX_S2250(1)
             lSQL = "CREATE INDEX " & IDX_S2250(0) & " ON " & IDX_S2250(1) & "(" & IDX_S2250(2) & ")"
-            If mClasseBD = eOracle Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
+            If mClasseBD = 1 Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
             lPilhaRetorno.Push(5)
             GoTo FunctionA
         End If
@@ -184,7 +184,7 @@ Partial Module Pack1
             Dim IDX_S2230() As String = {"IDX_S2230", "ESO_AFAST_TEMPORARIO", "IdEvento"}
             lProcesso = "Criando Indice ID de " & IDX_S2230(1)
             lSQL = "CREATE INDEX " & IDX_S2230(0) & " ON " & IDX_S2230(1) & "(" & IDX_S2230(2) & ")"
-            If mClasseBD = eOracle Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
+            If mClasseBD = 1 Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
             lPilhaRetorno.Push(6)
             GoTo FunctionA
         End If
@@ -194,7 +194,7 @@ Partial Module Pack1
             Dim IDX_S2298() As String = {"IDX_S2298", "ESO_REINTEGRACAO", "IdEvento"}
             lProcesso = "Criando Indice ID de " & IDX_S2298(1)
             lSQL = "CREATE INDEX " & IDX_S2298(0) & " ON " & IDX_S2298(1) & "(" & IDX_S2298(2) & ")"
-            If mClasseBD = eOracle Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
+            If mClasseBD = 1 Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
             lPilhaRetorno.Push(7)
             GoTo FunctionA
         End If
@@ -204,7 +204,7 @@ Partial Module Pack1
             Dim IDX_S3000() As String = {"IDX_S3000", "ESO_EXCLUSAO_EVENTOS", "IdEvento"}
             lProcesso = "Criando Indice ID de " & IDX_S3000(1)
             lSQL = "CREATE INDEX " & IDX_S3000(0) & " ON " & IDX_S3000(1) & "(" & IDX_S3000(2) & ")"
-            If mClasseBD = eOracle Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
+            If mClasseBD = 1 Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
             lPilhaRetorno.Push(8)
             GoTo FunctionA
         End If
@@ -214,7 +214,7 @@ Partial Module Pack1
             Dim IDX_S2220() As String = {"IDX_S2220", "ESO_MONIT_SAU_TRAB", "IdEvento"}
             lProcesso = "Criando Indice ID de " & IDX_S2220(1)
             lSQL = "CREATE INDEX " & IDX_S2220(0) & " ON " & IDX_S2220(1) & "(" & IDX_S2220(2) & ")"
-            If mClasseBD = eOracle Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
+            If mClasseBD = 1 Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
             lPilhaRetorno.Push(9)
             GoTo FunctionA
         End If
@@ -224,7 +224,7 @@ Partial Module Pack1
             Dim IDX_S2240() As String = {"IDX_S2240", "ESO_COND_AMB_TRAB", "IdEvento"}
             lProcesso = "Criando Indice ID de " & IDX_S2240(1)
             lSQL = "CREATE INDEX " & IDX_S2240(0) & " ON " & IDX_S2240(1) & "(" & IDX_S2240(2) & ")"
-            If mClasseBD = eOracle Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
+            If mClasseBD = 1 Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
             lPilhaRetorno.Push(10)
             GoTo FunctionA
         End If
@@ -234,7 +234,7 @@ Partial Module Pack1
             Dim IDX_S2241() As String = {"IDX_S2241", "ESO_COND_INS_PER_APOS", "IdEvento"}
             lProcesso = "Criando Indice ID de " & IDX_S2241(1)
             lSQL = "CREATE INDEX " & IDX_S2241(0) & " ON " & IDX_S2241(1) & "(" & IDX_S2241(2) & ")"
-            If mClasseBD = eOracle Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
+            If mClasseBD = 1 Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
             lPilhaRetorno.Push(11)
             GoTo FunctionA
         End If
@@ -244,7 +244,7 @@ Partial Module Pack1
             Dim IDX_S1000() As String = {"IDX_S1000", "ESO_S1000_TAB_EMPREGADOR", "IdEvento"}
             lProcesso = "Criando Indice ID de " & IDX_S1000(1)
             lSQL = "CREATE INDEX " & IDX_S1000(0) & " ON " & IDX_S1000(1) & "(" & IDX_S1000(2) & ")"
-            If mClasseBD = eOracle Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
+            If mClasseBD = 1 Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
             lPilhaRetorno.Push(12)
             GoTo FunctionA
         End If
@@ -254,7 +254,7 @@ Partial Module Pack1
             Dim IDX_S1005() As String = {"IDX_S1005", "ESO_S1005_TAB_ESTABELECIMENTO", "IdEvento"}
             lProcesso = "Criando Indice ID de " & IDX_S1005(1)
             lSQL = "CREATE INDEX " & IDX_S1005(0) & " ON " & IDX_S1005(1) & "(" & IDX_S1005(2) & ")"
-            If mClasseBD = eOracle Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
+            If mClasseBD = 1 Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
             lPilhaRetorno.Push(13)
             GoTo FunctionA
         End If
@@ -264,7 +264,7 @@ Partial Module Pack1
             Dim IDX_S1010() As String = {"IDX_S1010", "ESO_S1010_TAB_RUBRICA", "IdEvento"}
             lProcesso = "Criando Indice ID de " & IDX_S1010(1)
             lSQL = "CREATE INDEX " & IDX_S1010(0) & " ON " & IDX_S1010(1) & "(" & IDX_S1010(2) & ")"
-            If mClasseBD = eOracle Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
+            If mClasseBD = 1 Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
             lPilhaRetorno.Push(14)
             GoTo FunctionA
         End If
@@ -274,7 +274,7 @@ Partial Module Pack1
             Dim IDX_S1020() As String = {"IDX_S1020", "ESO_S1020_TAB_LOTACAO", "IdEvento"}
             lProcesso = "Criando Indice ID de " & IDX_S1020(1)
             lSQL = "CREATE INDEX " & IDX_S1020(0) & " ON " & IDX_S1020(1) & "(" & IDX_S1020(2) & ")"
-            If mClasseBD = eOracle Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
+            If mClasseBD = 1 Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
             lPilhaRetorno.Push(15)
             GoTo FunctionA
         End If
@@ -284,7 +284,7 @@ Partial Module Pack1
             Dim IDX_S1030() As String = {"IDX_S1030", "ESO_S1030_TAB_CARGO", "IdEvento"}
             lProcesso = "Criando Indice ID de " & IDX_S1030(1)
             lSQL = "CREATE INDEX " & IDX_S1030(0) & " ON " & IDX_S1030(1) & "(" & IDX_S1030(2) & ")"
-            If mClasseBD = eOracle Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
+            If mClasseBD = 1 Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
             lPilhaRetorno.Push(16)
             GoTo FunctionA
         End If
@@ -294,7 +294,7 @@ Partial Module Pack1
             Dim IDX_S1040() As String = {"IDX_S1040", "ESO_S1040_TAB_FUNCAOCC", "IdEvento"}
             lProcesso = "Criando Indice ID de " & IDX_S1040(1)
             lSQL = "CREATE INDEX " & IDX_S1040(0) & " ON " & IDX_S1040(1) & "(" & IDX_S1040(2) & ")"
-            If mClasseBD = eOracle Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
+            If mClasseBD = 1 Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
             lPilhaRetorno.Push(17)
             GoTo FunctionA
         End If
@@ -304,7 +304,7 @@ Partial Module Pack1
             Dim IDX_S1050() As String = {"IDX_S1050", "ESO_S1050_TAB_HORARIO", "IdEvento"}
             lProcesso = "Criando Indice ID de " & IDX_S1050(1)
             lSQL = "CREATE INDEX " & IDX_S1050(0) & " ON " & IDX_S1050(1) & "(" & IDX_S1050(2) & ")"
-            If mClasseBD = eOracle Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
+            If mClasseBD = 1 Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
             lPilhaRetorno.Push(18)
             GoTo FunctionA
         End If
@@ -314,7 +314,7 @@ Partial Module Pack1
             Dim IDX_S1060() As String = {"IDX_S1060", "ESO_S1060_TAB_AMB_TRABALHO", "IdEvento"}
             lProcesso = "Criando Indice ID de " & IDX_S1060(1)
             lSQL = "CREATE INDEX " & IDX_S1060(0) & " ON " & IDX_S1060(1) & "(" & IDX_S1060(2) & ")"
-            If mClasseBD = eOracle Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
+            If mClasseBD = 1 Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
             lPilhaRetorno.Push(19)
             GoTo FunctionA
         End If
@@ -324,7 +324,7 @@ Partial Module Pack1
             Dim IDX_S1070() As String = {"IDX_S1070", "ESO_S1070_TAB_PROCESSO", "IdEvento"}
             lProcesso = "Criando Indice ID de " & IDX_S1070(1)
             lSQL = "CREATE INDEX " & IDX_S1070(0) & " ON " & IDX_S1070(1) & "(" & IDX_S1070(2) & ")"
-            If mClasseBD = eOracle Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
+            If mClasseBD = 1 Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
             lPilhaRetorno.Push(20)
             GoTo FunctionA
         End If
@@ -334,7 +334,7 @@ Partial Module Pack1
             Dim IDX_S1080() As String = {"IDX_S1080", "ESO_S1080_TAB_OPERPORTUARIO", "IdEvento"}
             lProcesso = "Criando Indice ID de " & IDX_S1080(1)
             lSQL = "CREATE INDEX " & IDX_S1080(0) & " ON " & IDX_S1080(1) & "(" & IDX_S1080(2) & ")"
-            If mClasseBD = eOracle Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
+            If mClasseBD = 1 Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
             lPilhaRetorno.Push(21)
             GoTo FunctionA
         End If
@@ -344,7 +344,7 @@ Partial Module Pack1
             Dim IDX_S1200() As String = {"IDX_S1200", "ESO_S1200_REMUN", "IdEvento"}
             lProcesso = "Criando Indice ID de " & IDX_S1200(1)
             lSQL = "CREATE INDEX " & IDX_S1200(0) & " ON " & IDX_S1200(1) & "(" & IDX_S1200(2) & ")"
-            If mClasseBD = eOracle Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
+            If mClasseBD = 1 Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
             lPilhaRetorno.Push(22)
             GoTo FunctionA
         End If
@@ -354,7 +354,7 @@ Partial Module Pack1
             Dim IDX_S1202() As String = {"IDX_S1202", "ESO_S1202_RMRPPS", "IdEvento"}
             lProcesso = "Criando Indice ID de " & IDX_S1202(1)
             lSQL = "CREATE INDEX " & IDX_S1202(0) & " ON " & IDX_S1202(1) & "(" & IDX_S1202(2) & ")"
-            If mClasseBD = eOracle Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
+            If mClasseBD = 1 Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
             lPilhaRetorno.Push(23)
             GoTo FunctionA
         End If
@@ -364,7 +364,7 @@ Partial Module Pack1
             Dim IDX_S1210() As String = {"IDX_S1210", "ESO_S1210_PAGTO_REND_TRAB", "IdEvento"}
             lProcesso = "Criando Indice ID de " & IDX_S1210(1)
             lSQL = "CREATE INDEX " & IDX_S1210(0) & " ON " & IDX_S1210(1) & "(" & IDX_S1210(2) & ")"
-            If mClasseBD = eOracle Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
+            If mClasseBD = 1 Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
             lPilhaRetorno.Push(24)
             GoTo FunctionA
         End If
@@ -374,7 +374,7 @@ Partial Module Pack1
             Dim IDX_S1220() As String = {"IDX_S1220", "ESO_S1220_PAGTO_BENEF_NI", "IdEvento"}
             lProcesso = "Criando Indice ID de " & IDX_S1220(1)
             lSQL = "CREATE INDEX " & IDX_S1220(0) & " ON " & IDX_S1220(1) & "(" & IDX_S1220(2) & ")"
-            If mClasseBD = eOracle Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
+            If mClasseBD = 1 Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
             lPilhaRetorno.Push(25)
             GoTo FunctionA
         End If
@@ -384,7 +384,7 @@ Partial Module Pack1
             Dim IDX_S1250() As String = {"IDX_S1250", "ESO_S1250_MENSAL_AQS_PRODUCAO", "IdEvento"}
             lProcesso = "Criando Indice ID de " & IDX_S1250(1)
             lSQL = "CREATE INDEX " & IDX_S1250(0) & " ON " & IDX_S1250(1) & "(" & IDX_S1250(2) & ")"
-            If mClasseBD = eOracle Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
+            If mClasseBD = 1 Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
             lPilhaRetorno.Push(26)
             GoTo FunctionA
         End If
@@ -394,7 +394,7 @@ Partial Module Pack1
             Dim IDX_S1260() As String = {"IDX_S1260", "ESO_S1260_MENSAL_COM_PRODUCAO", "IdEvento"}
             lProcesso = "Criando Indice ID de " & IDX_S1260(1)
             lSQL = "CREATE INDEX " & IDX_S1260(0) & " ON " & IDX_S1260(1) & "(" & IDX_S1260(2) & ")"
-            If mClasseBD = eOracle Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
+            If mClasseBD = 1 Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
             lPilhaRetorno.Push(27)
             GoTo FunctionA
         End If
@@ -404,7 +404,7 @@ Partial Module Pack1
             Dim IDX_S1270() As String = {"IDX_S1270", "ESO_S1270_CAD_TRAB_AVUL_NP", "IdEvento"}
             lProcesso = "Criando Indice ID de " & IDX_S1270(1)
             lSQL = "CREATE INDEX " & IDX_S1270(0) & " ON " & IDX_S1270(1) & "(" & IDX_S1270(2) & ")"
-            If mClasseBD = eOracle Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
+            If mClasseBD = 1 Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
             lPilhaRetorno.Push(28)
             GoTo FunctionA
         End If
@@ -414,7 +414,7 @@ Partial Module Pack1
             Dim IDX_S1280() As String = {"IDX_S1280", "ESO_S1280_INFO_COMPL_PERIODIC", "IdEvento"}
             lProcesso = "Criando Indice ID de " & IDX_S1280(1)
             lSQL = "CREATE INDEX " & IDX_S1280(0) & " ON " & IDX_S1280(1) & "(" & IDX_S1280(2) & ")"
-            If mClasseBD = eOracle Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
+            If mClasseBD = 1 Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
             lPilhaRetorno.Push(29)
             GoTo FunctionA
         End If
@@ -424,7 +424,7 @@ Partial Module Pack1
             Dim IDX_S1298() As String = {"IDX_S1298", "ESO_S1298_REABERTURA_EVENTO", "IdEvento"}
             lProcesso = "Criando Indice ID de " & IDX_S1298(1)
             lSQL = "CREATE INDEX " & IDX_S1298(0) & " ON " & IDX_S1298(1) & "(" & IDX_S1298(2) & ")"
-            If mClasseBD = eOracle Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
+            If mClasseBD = 1 Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
             lPilhaRetorno.Push(30)
             GoTo FunctionA
         End If
@@ -434,7 +434,7 @@ Partial Module Pack1
             Dim IDX_S1299() As String = {"IDX_S1299", "ESO_S1299_FECHAMENTO_EVENTO", "IdEvento"}
             lProcesso = "Criando Indice ID de " & IDX_S1299(1)
             lSQL = "CREATE INDEX " & IDX_S1299(0) & " ON " & IDX_S1299(1) & "(" & IDX_S1299(2) & ")"
-            If mClasseBD = eOracle Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
+            If mClasseBD = 1 Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
             lPilhaRetorno.Push(31)
             GoTo FunctionA
         End If
@@ -444,7 +444,7 @@ Partial Module Pack1
             Dim IDX_S1300() As String = {"IDX_S1300", "ESO_S1300_CONTR_SIND_PATRON", "IdEvento"}
             lProcesso = "Criando Indice ID de " & IDX_S1300(1)
             lSQL = "CREATE INDEX " & IDX_S1300(0) & " ON " & IDX_S1300(1) & "(" & IDX_S1300(2) & ")"
-            If mClasseBD = eOracle Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
+            If mClasseBD = 1 Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
             lPilhaRetorno.Push(32)
             GoTo FunctionA
         End If
@@ -454,7 +454,7 @@ Partial Module Pack1
             Dim IDX_S2299() As String = {"IDX_S2299", "ESO_S2299_REMUN", "IdEvento"}
             lProcesso = "Criando Indice ID de " & IDX_S2299(1)
             lSQL = "CREATE INDEX " & IDX_S2299(0) & " ON " & IDX_S2299(1) & "(" & IDX_S2299(2) & ")"
-            If mClasseBD = eOracle Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
+            If mClasseBD = 1 Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
             lPilhaRetorno.Push(33)
             GoTo FunctionA
         End If
@@ -464,7 +464,7 @@ Partial Module Pack1
             Dim IDX_S2399() As String = {"IDX_S2399", "ESO_S2399_REMUN", "IdEvento"}
             lProcesso = "Criando Indice ID de " & IDX_S2399(1)
             lSQL = "CREATE INDEX " & IDX_S2399(0) & " ON " & IDX_S2399(1) & "(" & IDX_S2399(2) & ")"
-            If mClasseBD = eOracle Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
+            If mClasseBD = 1 Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
             lPilhaRetorno.Push(34)
             GoTo FunctionA
         End If
@@ -476,7 +476,7 @@ Partial Module Pack1
             Dim IDX_S4000() As String = {"IDX_S4000", "ESO_SOLICIT_TOT_BASES", "IdEvento"}
             lProcesso = "Criando Indice ID de " & IDX_S4000(1)
             lSQL = "CREATE INDEX " & IDX_S4000(0) & " ON " & IDX_S4000(1) & "(" & IDX_S4000(2) & ")"
-            If mClasseBD = eOracle Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
+            If mClasseBD = 1 Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
             ' There is no Label35. FunctionA maps 35 to Label36, and from here on each pushed
             ' number N resumes at label N + 1.
             lPilhaRetorno.Push(35)
@@ -527,7 +527,7 @@ Partial Module Pack1
         ' A combined six-column key. Any insert must supply all six, since none of them may be
         ' left out of the key.
         lSQL = lSQL & "Primary Key(IdEvento, TpInscr, NrInscr, DtEvento, HrEvento, NrSeql)"
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             lSQL = lSQL & " USING INDEX TABLESPACE " & gsTSINDEX
             lSQL = lSQL & ") TABLESPACE " & gsTSDADOS
         Else
@@ -542,7 +542,7 @@ Partial Module Pack1
         Dim IDX_EVTCH() As String = {"IDX_EVTCH", "ESO_EVENTO_CONTROLE", "idchave"}
         lProcesso = "Criando Indice ID de " & IDX_EVTCH(1)
         lSQL = "CREATE INDEX " & IDX_EVTCH(0) & " ON " & IDX_EVTCH(1) & "(" & IDX_EVTCH(2) & ")"
-        If mClasseBD = eOracle Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
+        If mClasseBD = 1 Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
         lPilhaRetorno.Push(38)
         GoTo FunctionA
         ' Reached only through case 38. ProtocoloControle gets its own index in addition to
@@ -552,7 +552,7 @@ Partial Module Pack1
         Dim IDX_PRTCT() As String = {"IDX_PRTCT", "ESO_EVENTO_CONTROLE", "ProtocoloControle"}
         lProcesso = "Criando Indice ID de " & IDX_PRTCT(1)
         lSQL = "CREATE INDEX " & IDX_PRTCT(0) & " ON " & IDX_PRTCT(1) & "(" & IDX_PRTCT(2) & ")"
-        If mClasseBD = eOracle Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
+        If mClasseBD = 1 Then lSQL = lSQL & " TABLESPACE " & gsTSINDEX
         lPilhaRetorno.Push(39)
         GoTo FunctionA
         ' From here on each table is created only when absent. No step drops these tables, so an
@@ -595,7 +595,7 @@ Partial Module Pack1
             ' One row per control protocol. Occurrence and event rows in the tables below repeat
             ' CodProtControle as the first part of their keys.
             lSQL = lSQL & "Primary Key(CodProtControle)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 lSQL = lSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 lSQL = lSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -632,7 +632,7 @@ Partial Module Pack1
             lSQL = lSQL & "Constraint PK_OCRENV "
             ' Several sending occurrences per protocol, told apart by CodOcrEnvio.
             lSQL = lSQL & "Primary Key(CodProtControle, CodOcrEnvio )"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 lSQL = lSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 lSQL = lSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -669,7 +669,7 @@ Partial Module Pack1
             lSQL = lSQL & "Constraint PK_OCRPROC "
             ' Several processing occurrences per protocol, told apart by CodOcrProc.
             lSQL = lSQL & "Primary Key(CodProtControle, CodOcrProc )"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 lSQL = lSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 lSQL = lSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -703,7 +703,7 @@ Partial Module Pack1
             lSQL = lSQL & "Constraint PK_PROTEVT "
             ' One row per event within a protocol.
             lSQL = lSQL & "Primary Key(CodProtControle, IdEvento )"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 lSQL = lSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 lSQL = lSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -742,7 +742,7 @@ Partial Module Pack1
             ' Several occurrences per event within a protocol. The key extends the
             ' ESO_PROT_CONT_EVT key with CodOcorrencia.
             lSQL = lSQL & "Primary Key(CodProtControle, IdEvento, CodOcorrencia )"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 lSQL = lSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 lSQL = lSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -786,7 +786,7 @@ Partial Module Pack1
             ' same ChaveSequencia plus nrRecArqBase key. Rows with the same nrRecArqBase are told
             ' apart by ChaveSequencia.
             lSQL = lSQL & "Primary Key(ChaveSequencia, nrRecArqBase )"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 lSQL = lSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 lSQL = lSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -815,7 +815,7 @@ Partial Module Pack1
             lSQL = lSQL & "vrIrrfDesc " & fTpDado(TpDado.Decimal, , False)
             lSQL = lSQL & "Constraint PK_S5002 "
             lSQL = lSQL & "Primary Key(ChaveSequencia, nrRecArqBase )"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 lSQL = lSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 lSQL = lSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -843,7 +843,7 @@ Partial Module Pack1
             lSQL = lSQL & "vrCR " & fTpDado(TpDado.Decimal, , False)
             lSQL = lSQL & "Constraint PK_S5012 "
             lSQL = lSQL & "Primary Key(ChaveSequencia, nrRecArqBase )"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 lSQL = lSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 lSQL = lSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -944,7 +944,7 @@ Partial Module Pack1
             lSQL = lSQL & "vrCRSusp " & fTpDado(TpDado.Decimal, , False)
             lSQL = lSQL & "Constraint PK_S5011 "
             lSQL = lSQL & "Primary Key(ChaveSequencia, nrRecArqBase )"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 lSQL = lSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 lSQL = lSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -968,7 +968,7 @@ Partial Module Pack1
             lSQL = lSQL & "Constraint PK_ESOCERT "
             ' One certificate row per company and branch.
             lSQL = lSQL & "Primary Key(CodEmpresa, NroFilial )"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 lSQL = lSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 lSQL = lSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1013,8 +1013,8 @@ Partial Module Pack1
         AtualizaPostgres(lSQL)
         mHdlADO.Execute(lSQL)
 
-        ' Only mClasseBD = eAccess gets sSetPermiteStrNula after a table is created.
-        If mClasseBD = eAccess Then
+        ' Only mClasseBD = 0 gets sSetPermiteStrNula after a table is created.
+        If mClasseBD = 0 Then
             ' InStr returns 0 when the text is absent. DROP TABLE and CREATE INDEX statements
             ' never match, so only new tables get sSetPermiteStrNula.
             lPos1 = InStr(lSQL, "CREATE " & mTableComplemento & " TABLE")

@@ -39,9 +39,9 @@ Partial Module Pack1
 		oProg.CR_SetProgresso("Verificação", nIncremento * 1)
 			VB6Methods.DoEvents6()
 
-			' Oracle (mClasseBD = eOracle) needs both tablespaces for the CREATE clauses below, so ask
+			' Oracle (mClasseBD = 1) needs both tablespaces for the CREATE clauses below, so ask
 			' only when either is blank.
-			If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+			If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
 				sProcesso = "Solicitação Tablespaces"
 				Call SPTablespace.Show(1, Nothing)
 				If Not gfTSStatus Then
@@ -88,7 +88,7 @@ Partial Module Pack1
             sSql = sSql & "memEncSATDif " & fTpDado(7, 0, False, 0)
             sSql = sSql & "Constraint PK_APURDIF "
             sSql = sSql & "Primary Key(memCodPessoa, memTipoFolha, memTipoFolhaSecund, memDataCompet, memDtInicVigencia, memCaracFolha, memRubricaPrincipal,memCodigoRubrica, memCompetValor)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -118,8 +118,8 @@ Err_fSvcPack695:
 Sql_Grupo:
     Call AtualizaPostgres(sSql)
     mHdlADO.Execute(sSql)
-    ' For mClasseBD = eAccess, a CREATE TABLE is followed by sSetPermiteStrNula on the new table's name.
-    If mClasseBD = eAccess Then
+    ' For mClasseBD = 0, a CREATE TABLE is followed by sSetPermiteStrNula on the new table's name.
+    If mClasseBD = 0 Then
       nPosAux = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
       If nPosAux Then
         nPosAux1 = InStr(sSql, "(")

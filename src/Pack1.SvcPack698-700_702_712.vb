@@ -36,10 +36,10 @@ Partial Module Pack1
         lCntTabelas = 0
         oProg.CR_SetProgresso("Verificação", siNroTabelas - (siNroTabelas * 0))
         VB6Methods.DoEvents6()
-        ' Only mClasseBD = eOracle builds tablespace clauses, so both names must be known before any
+        ' Only mClasseBD = 1 builds tablespace clauses, so both names must be known before any
         ' statement is composed. Show(1, ...) opens the form modally, so gfTSStatus is read after
         ' the user closes it.
-        If (mClasseBD = eOracle) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
+        If (mClasseBD = 1) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
             lProc = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -74,9 +74,9 @@ Partial Module Pack1
             ' which otherwise share the same column list.
             lSQL = lSQL & "Constraint PK_WSALTSAL "
             lSQL = lSQL & "Primary Key(sasCodRequisitante, sasCodRequisitado)"
-            ' Tablespace clauses are appended only for mClasseBD = eOracle. Other engines just close the
+            ' Tablespace clauses are appended only for mClasseBD = 1. Other engines just close the
             ' column list.
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 lSQL = lSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 lSQL = lSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -107,7 +107,7 @@ NaoCria1:
             lSQL = lSQL & "sasCodMotivo " & fTpDado(10, 2, False, 0)
             lSQL = lSQL & "Constraint PK_SALTSAL "
             lSQL = lSQL & "Primary Key(sasCodRequisitante, sasCodRequisitado)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 lSQL = lSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 lSQL = lSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -140,9 +140,9 @@ Trata_erro:
 Cria_Tabela:
         AtualizaPostgres(lSQL)
         mHdlADO.Execute(lSQL)
-        ' For mClasseBD = eAccess, a newly created table also gets sSetPermiteStrNula. ALTER statements
+        ' For mClasseBD = 0, a newly created table also gets sSetPermiteStrNula. ALTER statements
         ' never match the CREATE text and skip this.
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             lPosCreate = InStr(lSQL, "CREATE " & mTableComplemento & " TABLE")
             If lPosCreate Then
                 lPosParentese = InStr(lSQL, "(")
@@ -200,7 +200,7 @@ CriaMaisTabelas:
         lCntTabelas = 0
         oProg.CR_SetProgresso("Verificação", siNroTabelas - (siNroTabelas * 0))
         VB6Methods.DoEvents6()
-        If (mClasseBD = eOracle) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
+        If (mClasseBD = 1) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
             lProc = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -228,7 +228,7 @@ CriaMaisTabelas:
             lSQL = lSQL & "Dut " & fTpDado(10, 10, False, 0)
             lSQL = lSQL & "Constraint PK_SAU_TUSS "
             lSQL = lSQL & "Primary Key(Codigo)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 lSQL = lSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 lSQL = lSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -288,7 +288,7 @@ Trata_erro:
 Cria_Tabela:
         AtualizaPostgres(lSQL)
         mHdlADO.Execute(lSQL)
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             lPosCreate = InStr(lSQL, "CREATE " & mTableComplemento & " TABLE")
             If lPosCreate Then
                 lPosParentese = InStr(lSQL, "(")
@@ -346,7 +346,7 @@ CriaMaisTabelas:
         lCntTabelas = 0
         oProg.CR_SetProgresso("Verificação", siNroTabelas - (siNroTabelas * 0))
         VB6Methods.DoEvents6()
-        If (mClasseBD = eOracle) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
+        If (mClasseBD = 1) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
             lProc = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -386,7 +386,7 @@ Trata_erro:
 Cria_Tabela:
         AtualizaPostgres(lSQL)
         mHdlADO.Execute(lSQL)
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             lPosCreate = InStr(lSQL, "CREATE " & mTableComplemento & " TABLE")
             If lPosCreate Then
                 lPosParentese = InStr(lSQL, "(")
@@ -437,7 +437,7 @@ CriaMaisTabelas:
         lCntTabelas = 0
         oProg.CR_SetProgresso("Verificação", siNroTabelas - (siNroTabelas * 0))
         VB6Methods.DoEvents6()
-        If (mClasseBD = eOracle) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
+        If (mClasseBD = 1) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
             lProc = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -472,7 +472,7 @@ Trata_erro:
 Cria_Tabela:
         AtualizaPostgres(lSQL)
         mHdlADO.Execute(lSQL)
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             lPosCreate = InStr(lSQL, "CREATE " & mTableComplemento & " TABLE")
             If lPosCreate Then
                 lPosParentese = InStr(lSQL, "(")
@@ -524,7 +524,7 @@ CriaMaisTabelas:
         lCntTabelas = 0
         oProg.CR_SetProgresso("Verificação", siNroTabelas - (siNroTabelas * 0))
         VB6Methods.DoEvents6()
-        If (mClasseBD = eOracle) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
+        If (mClasseBD = 1) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
             lProc = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -559,7 +559,7 @@ Trata_erro:
 Cria_Tabela:
         AtualizaPostgres(lSQL)
         mHdlADO.Execute(lSQL)
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             lPosCreate = InStr(lSQL, "CREATE " & mTableComplemento & " TABLE")
             If lPosCreate Then
                 lPosParentese = InStr(lSQL, "(")

@@ -45,8 +45,8 @@ Partial Module Pack1
 
         'Atividades que SEMPRE devem ser observadas - Utilizar oProg.CR_SetProgresso
         'para mostrar na barra de progresso o que esta sendo executado no momento
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
-            ' With mClasseBD = eOracle every CREATE TABLE appends the data and index tablespaces, so
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+            ' With mClasseBD = 1 every CREATE TABLE appends the data and index tablespaces, so
             ' both must be known before any DDL runs.
             sProcesso = "Solicitação Tablespaces"
             ' Show(1) opens the form modally, so gfTSStatus is read only after it closes.
@@ -117,7 +117,7 @@ ProxComando:
         mHdlADO.Execute(sSQL)
 
         'Se no Access - DAR PERMISSÃO PARA NULA
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             ' ALTER, DELETE and INSERT texts never match, so only a table just created gets
             ' sSetPermiteStrNula.
             iPos1 = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
@@ -185,7 +185,7 @@ ProxComando:
 
         'Atividades que SEMPRE devem ser observadas - Utilizar oProg.CR_SetProgresso
         'para mostrar na barra de progresso o que esta sendo executado no momento
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1)
             If Not gfTSStatus Then
@@ -223,9 +223,9 @@ ProxComando:
             sSQL = sSQL & "frnHabilitado " & fTpDado(3, 0, False, 0)
             sSQL = sSQL & "Constraint PK_TRNFORN "
             sSQL = sSQL & "Primary Key(frnCodEmpresa, frnCodPrestador)"
-            ' With mClasseBD = eOracle the primary-key index and the table go into the tablespaces
+            ' With mClasseBD = 1 the primary-key index and the table go into the tablespaces
             ' obtained at the start. Other servers just get the closing parenthesis.
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -264,7 +264,7 @@ Ponto1:
             ' The key leaves out prtCodPrestador, so a course code is unique within a company
             ' whatever the supplier.
             sSQL = sSQL & "Primary Key(prtCodEmpresa, prtCodCurso)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -283,7 +283,7 @@ Ponto2:
             sSQL = sSQL & "creCodCursoExterno " & fTpDado(10, 8, False, 0)
             sSQL = sSQL & "Constraint PK_TRNCUREX "
             sSQL = sSQL & "Primary Key(creCodEmpresa, creCodCurso)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -314,7 +314,7 @@ Ponto4:
             sSQL = sSQL & "cadReserva " & fTpDado(10, 20, False, 0)
             sSQL = sSQL & "Constraint PK_CRITAPRV "
             sSQL = sSQL & "Primary Key(cadCodDetAssunto)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -345,7 +345,7 @@ Ponto7:
             sSQL = sSQL & "cadReserva " & fTpDado(10, 20, False, 0)
             sSQL = sSQL & "Constraint PK_PUBLALVO "
             sSQL = sSQL & "Primary Key(cadCodDetAssunto)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -391,7 +391,7 @@ ProxComando:
         mHdlADO.Execute(sSQL)
 
         'Se no Access - DAR PERMISSÃO PARA NULA
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iPos1 = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iPos1 Then
                 iPos2 = InStr(sSQL, "(")
@@ -462,7 +462,7 @@ ProxComando:
 
         'Atividades que SEMPRE devem ser observadas - Utilizar oProg.CR_SetProgresso
         'para mostrar na barra de progresso o que esta sendo executado no momento
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1)
             If Not gfTSStatus Then
@@ -513,7 +513,7 @@ ProxComando:
         mHdlADO.Execute(sSQL)
 
         'Se no Access - DAR PERMISSÃO PARA NULA
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iPos1 = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iPos1 Then
                 iPos2 = InStr(sSQL, "(")
@@ -572,7 +572,7 @@ ProxComando:
 
         'Atividades que SEMPRE devem ser observadas - Utilizar oProg.CR_SetProgresso
         'para mostrar na barra de progresso o que esta sendo executado no momento
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1)
             If Not gfTSStatus Then
@@ -625,7 +625,7 @@ ProxComando:
         mHdlADO.Execute(sSQL)
 
         'Se no Access - DAR PERMISSÃO PARA NULA
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iPos1 = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iPos1 Then
                 iPos2 = InStr(sSQL, "(")

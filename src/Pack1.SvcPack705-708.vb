@@ -46,9 +46,9 @@ Partial Module Pack1
         oProg.CR_SetProgresso("Verificação", laProcesso * 1)
         DoEvents6()
 
-        ' With mClasseBD = eOracle every CREATE below appends TABLESPACE clauses, so both names must be
+        ' With mClasseBD = 1 every CREATE below appends TABLESPACE clauses, so both names must be
         ' set before any statement is built. Cancelling the dialog returns before anything runs.
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             lsProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -101,7 +101,7 @@ DW01_7_0_5:
             ' nullable DtFimVigencia and the value columns stay out of it.
             lsSql = lsSql + "CONSTRAINT PK_CNT_CBL_DET "
             lsSql = lsSql + "PRIMARY KEY(CodEmpresa, NroFilial, CodCentroCusto, CodLotacao, CodPessoa, CodGrupo, CodSubGrupo, CodContaEstrutMestra, CodContabilExportado, TipoFolha, TipoFolhaSecund, DataCompet, DtInicVigencia, CaracFolha, CodigoRubrica)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 lsSql = lsSql + " USING INDEX TABLESPACE " + gsTSINDEX
                 lsSql = lsSql + ") TABLESPACE " + gsTSDADOS
             Else
@@ -147,7 +147,7 @@ DW02_7_0_5:
             lsSql = lsSql + "ChaveComposta " + fTpDado(10, 100, True, 0)
             lsSql = lsSql + "CONSTRAINT PK_CNTCBLDETCST "
             lsSql = lsSql + "PRIMARY KEY(CodEmpresa, NroFilial, CodPessoa, CodGrupo, CodSubGrupo, DataCompet, DtInicVigencia, CaracFolha, CodigoRubrica,ChaveComposta)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 lsSql = lsSql + " USING INDEX TABLESPACE " + gsTSINDEX
                 lsSql = lsSql + ") TABLESPACE " + gsTSDADOS
             Else
@@ -189,9 +189,9 @@ PROX_OBJETIVO:
 
         mHdlADO.Execute(lsSql)
 
-        ' Only for mClasseBD = eAccess, and only for CREATE statements. ALTERs skip this. The trimmed
+        ' Only for mClasseBD = 0, and only for CREATE statements. ALTERs skip this. The trimmed
         ' text from the end of the CREATE prefix up to the first "(" is passed to sSetPermiteStrNula.
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             lnPosicao = InStr(lsSql, "CREATE " + mTableComplemento + " TABLE")
             If lnPosicao <> 0 Then
                 lnPosParentese = InStr(lsSql, "(")
@@ -265,7 +265,7 @@ PROX_OBJETIVO:
         oProg.CR_SetProgresso("Verificação", laProcesso * 1)
         DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             lsProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -322,7 +322,7 @@ PROX_OBJETIVO:
 
         mHdlADO.Execute(lsSql)
 
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             lnPosicao = InStr(lsSql, "CREATE " + mTableComplemento + " TABLE")
             If lnPosicao <> 0 Then
                 lnPosParentese = InStr(lsSql, "(")
@@ -385,7 +385,7 @@ PROX_OBJETIVO:
         oProg.CR_SetProgresso("Verificação", laProcesso * 1)
         DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             lsProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -429,7 +429,7 @@ PROX_OBJETIVO:
 
         mHdlADO.Execute(lsSql)
 
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             lnPosicao = InStr(lsSql, "CREATE " + mTableComplemento + " TABLE")
             If lnPosicao <> 0 Then
                 lnPosParentese = InStr(lsSql, "(")
@@ -489,7 +489,7 @@ PROX_OBJETIVO:
         oProg.CR_SetProgresso("Verificação", laProcesso * 1)
         DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             lsProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -509,7 +509,7 @@ PROX_OBJETIVO:
             lsSql = lsSql + "cadReserva " + fTpDado(10, 20, False, 0)
             lsSql = lsSql + "Constraint PK_COTAPNP "
             lsSql = lsSql + "Primary Key(cadCodDetAssunto)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 lsSql = lsSql + " USING INDEX TABLESPACE " + gsTSINDEX
                 lsSql = lsSql + ") TABLESPACE " + gsTSDADOS
             Else
@@ -562,7 +562,7 @@ PROX_OBJETIVO:
 
         mHdlADO.Execute(lsSql)
 
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             lnPosicao = InStr(lsSql, "CREATE " + mTableComplemento + " TABLE")
             If lnPosicao <> 0 Then
                 lnPosParentese = InStr(lsSql, "(")

@@ -33,7 +33,7 @@ Partial Module Pack1
         VB6Methods.DoEvents6()
         ' On Oracle both tablespace names are required for the USING INDEX TABLESPACE and
         ' TABLESPACE clauses. The dialog is shown modally and sets gfTSStatus.
-        If (mClasseBD = eOracle) And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If (mClasseBD = 1) And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             ' When the dialog is cancelled, nothing is created and the message is returned
@@ -61,7 +61,7 @@ Partial Module Pack1
             mSQL = mSQL & " PRIMARY KEY (mgaChaveComposta)"
             ' On Oracle the list is closed after the index clause, because USING INDEX belongs to
             ' the constraint inside the column list. Otherwise the list is just closed.
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -97,7 +97,7 @@ Erro_:
 Executa_:
         Call AtualizaPostgres(mSQL)
         mHdlADO.Execute(mSQL)
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             ' Only CREATE TABLE statements match. ALTER steps leave iStart at 0 and skip this
             ' block.
             iStart = InStr(mSQL, "CREATE " & mTableComplemento & " TABLE")
@@ -153,7 +153,7 @@ Executa_:
         iRecFinal = 0
         oProg.CR_SetProgresso("Verificação", CShort(nTotalAProcessar * 1))
         VB6Methods.DoEvents6()
-        If (mClasseBD = eOracle) And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If (mClasseBD = 1) And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -213,7 +213,7 @@ Erro_:
         iRecFinal = 0
         oProg.CR_SetProgresso("Verificação", CShort(nTotalAProcessar * 1))
         VB6Methods.DoEvents6()
-        If (mClasseBD = eOracle) And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If (mClasseBD = 1) And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -238,7 +238,7 @@ Erro_:
             mSQL = mSQL & "Pooling " & fTpDado(3)
             mSQL = mSQL & " CONSTRAINT PK_S_CFG_FDB"
             mSQL = mSQL & " PRIMARY KEY (Codigo)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -351,7 +351,7 @@ L_1:
             mSQL = mSQL & "VALPAG " & fTpDado(7, , )
             mSQL = mSQL & "VLR_ICM " & fTpDado(7, , )
             mSQL = mSQL & " PRIMARY KEY (NUMERO)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -385,7 +385,7 @@ Erro_:
 Executa_:
         Call AtualizaPostgres(mSQL)
         mHdlADO.Execute(mSQL)
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iStart = InStr(mSQL, "CREATE " & mTableComplemento & " TABLE")
             If iStart <> 0 Then
                 iEnd = InStr(mSQL, "(")
@@ -435,7 +435,7 @@ Executa_:
         iRecFinal = 0
         oProg.CR_SetProgresso("Verificação", CShort(nTotalAProcessar * 1))
         VB6Methods.DoEvents6()
-        If (mClasseBD = eOracle) And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If (mClasseBD = 1) And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -477,7 +477,7 @@ Erro_:
 Executa_:
         Call AtualizaPostgres(mSQL)
         mHdlADO.Execute(mSQL)
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iStart = InStr(mSQL, "CREATE " & mTableComplemento & " TABLE")
             If iStart <> 0 Then
                 iEnd = InStr(mSQL, "(")

@@ -50,7 +50,7 @@ Partial Module Pack1
         DoEvents6()
 
         ' Procedimento para possibilitar o usuario informar Tablespace
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sTextoTabelas = "Solicitação Tablespaces"
             ' Show with 1 opens the dialog modally, so gfTSStatus is read only after the dialog
             ' closes.
@@ -209,7 +209,7 @@ comandosql:
         DoEvents6()
 
         ' Procedimento para possibilitar o usuario informar Tablespace
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sTextoTabelas = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -359,7 +359,7 @@ comandosql:
         DoEvents6()
 
         ' Procedimento para possibilitar o usuario informar Tablespace
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sTextoTabelas = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -469,7 +469,7 @@ comandosql:
         DoEvents6()
 
         ' Procedimento para possibilitar o usuario informar Tablespace
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sTextoTabelas = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -612,7 +612,7 @@ comandosql:
         DoEvents6()
 
         ' Procedimento para possibilitar o usuario informar Tablespace
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sTextoTabelas = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then

@@ -26,7 +26,7 @@ Partial Module Pack1
         ' Only CREATE TABLE statements built with the same mTableComplemento prefix get their
         ' table name passed to sSetPermiteStrNula, and only when mClasseBD is 0. ALTER statements
         ' never match the prefix.
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
 
             iPos1 = InStr(Sql, "CREATE " & mTableComplemento & " TABLE")
             If iPos1 Then
@@ -91,7 +91,7 @@ Partial Module Pack1
         ' On class 1 every statement splices in the tablespace names, so blank names must be
         ' requested before any SQL is built. If the dialog leaves gfTSStatus false, the function
         ' returns a message and runs nothing.
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
 
@@ -115,7 +115,7 @@ Partial Module Pack1
             Sql = Sql & "Descricao " & fTpDado(10, 50, False, 0)
             Sql = Sql & "Constraint PK_WF_APROVADOR "
             Sql = Sql & "Primary Key(CodPessoa) "
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 ' USING INDEX TABLESPACE belongs to the primary key clause, so it must come before
                 ' the closing parenthesis. The data TABLESPACE comes after it.
                 Sql = Sql & " USING INDEX TABLESPACE " & gsTSINDEX
@@ -136,7 +136,7 @@ Partial Module Pack1
             Sql = Sql & "CodPrivilegio " & fTpDado(4, 0, True, 0)
             Sql = Sql & "Constraint PK_WF_APROV_PRIV "
             Sql = Sql & "Primary Key(CodPessoa,CodPrivilegio) "
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 Sql = Sql & " USING INDEX TABLESPACE " & gsTSINDEX
                 Sql = Sql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -159,7 +159,7 @@ Partial Module Pack1
             Sql = Sql & "Desabilitado " & fTpDado(3, 0, False, 0)
             Sql = Sql & "Constraint PK_WF_EMP_ESTRUTURA "
             Sql = Sql & "Primary Key(CodEmpresa,CodEstrutura) "
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 Sql = Sql & " USING INDEX TABLESPACE " & gsTSINDEX
                 Sql = Sql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -177,7 +177,7 @@ Partial Module Pack1
             Sql = Sql & "CodAprovador " & fTpDado(4, 0, True, 0)
             Sql = Sql & "Constraint PK_WF_EMPESTR_APROV "
             Sql = Sql & "Primary Key(CodEmpresa,CodEstrutura,CodAprovador) "
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 Sql = Sql & " USING INDEX TABLESPACE " & gsTSINDEX
                 Sql = Sql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -197,7 +197,7 @@ Partial Module Pack1
             Sql = Sql & "CodLotacao " & fTpDado(10, 17, False, 0)
             Sql = Sql & "Constraint PK_WF_EMPESTR_LOTAC "
             Sql = Sql & "Primary Key(CodEmpresa,CodEstrutura) "
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 Sql = Sql & " USING INDEX TABLESPACE " & gsTSINDEX
                 Sql = Sql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -215,7 +215,7 @@ Partial Module Pack1
             Sql = Sql & "Denominacao " & fTpDado(10, 50, False, 0)
             Sql = Sql & "Constraint PK_WF_EMPESTR_NIVEL "
             Sql = Sql & "Primary Key(CodEmpresa,CodNivel) "
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 Sql = Sql & " USING INDEX TABLESPACE " & gsTSINDEX
                 Sql = Sql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -234,7 +234,7 @@ Partial Module Pack1
             Sql = Sql & "CodEstrutura " & fTpDado(10, 15, False, 0)
             Sql = Sql & "Constraint PK_WF_HIST_POSICAO "
             Sql = Sql & "Primary Key(CodPessoa,DataAlteracao) "
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 Sql = Sql & " USING INDEX TABLESPACE " & gsTSINDEX
                 Sql = Sql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -251,7 +251,7 @@ Partial Module Pack1
             Sql = Sql & "Descricao " & fTpDado(10, 70, False, 0)
             Sql = Sql & "Constraint PK_WF_PRIVILEGIO "
             Sql = Sql & "Primary Key(CodPrivilegio) "
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 Sql = Sql & " USING INDEX TABLESPACE " & gsTSINDEX
                 Sql = Sql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -283,7 +283,7 @@ Partial Module Pack1
             Sql = Sql & "Status " & fTpDado(3, 0, False, 0)
             Sql = Sql & "Constraint PK_WF_RES_VAGA "
             Sql = Sql & "Primary Key(CodEmpresa,CodVaga) "
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 Sql = Sql & " USING INDEX TABLESPACE " & gsTSINDEX
                 Sql = Sql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -355,7 +355,7 @@ TrataErro:
         oProg.CR_SetProgresso("Verificação", Perc * 1)
         VB6Methods.DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
 

@@ -40,8 +40,8 @@ Partial Module Pack2
         VB6Methods.DoEvents6()
 
         ' Verifica se de fato esta faltando dados tablespace
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
-            ' Only mClasseBD = eOracle uses tablespaces, and the dialog opens only when one of the two
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+            ' Only mClasseBD = 1 uses tablespaces, and the dialog opens only when one of the two
             ' names is blank. Otherwise every statement below would end in an empty TABLESPACE
             ' clause.
             sProcesso = "Solicitação Tablespaces"
@@ -74,10 +74,10 @@ Partial Module Pack2
         sSQL = sSQL & "StatusConexao " & fTpDado(3, 0, False, 0)
         sSQL = sSQL & " CONSTRAINT PK_CTRL_ACCESSO"
         sSQL = sSQL & " PRIMARY KEY (NroEstacao)"
-        ' Only mClasseBD = eOracle gets tablespace clauses. USING INDEX comes before the closing
+        ' Only mClasseBD = 1 gets tablespace clauses. USING INDEX comes before the closing
         ' parenthesis because it belongs to the key constraint, while TABLESPACE after it belongs
         ' to the table.
-        If (mClasseBD = eOracle) Then
+        If (mClasseBD = 1) Then
             sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
             sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
         Else
@@ -97,7 +97,7 @@ LABEL_CRIA_SIS_LICENCA_INI:
         sSQL = sSQL & "Licenca " & fTpDado(10, 20, False, 0)
         sSQL = sSQL & " CONSTRAINT PK_EMP_LICENCA"
         sSQL = sSQL & " PRIMARY KEY (CNPJ)"
-        If (mClasseBD = eOracle) Then
+        If (mClasseBD = 1) Then
             sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
             sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
         Else
@@ -120,7 +120,7 @@ LABEL_CRIA_PESSOA_ACESSO:
             sSQL = sSQL & "TrocaSenhaProximoAcesso " & fTpDado(3, 0, False, 0)
             sSQL = sSQL & " CONSTRAINT PK_PES_ACESSO"
             sSQL = sSQL & " PRIMARY KEY (CodPessoa)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -139,7 +139,7 @@ LABEL_CRIA_PESSOA_HIST_SENHA:
             sSQL = sSQL & "SenhaAnterior " & fTpDado(10, 25, False, 0)
             sSQL = sSQL & " CONSTRAINT PK_PES_HSTSENHA"
             sSQL = sSQL & " PRIMARY KEY (CodPessoa,DataAlteracao)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -160,7 +160,7 @@ LABEL_CRIA_AVD_AVALIADOR:
             sSQL = sSQL & "CodPessoa " & fTpDado(4, 0, False, 0)
             sSQL = sSQL & "Constraint PK_AVD_AVALIADOR "
             sSQL = sSQL & "Primary Key(CodAvaliador)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -179,7 +179,7 @@ LABEL_CRIA_AVD_COLAB_NAO_AVALIADOS:
             sSQL = sSQL & "CodEmpresa " & fTpDado(10, 3, True, 0)
             sSQL = sSQL & "Constraint PK_AVD_COLAB_NAO_AVALIADOS "
             sSQL = sSQL & "Primary Key(NroEstacao,CodEmpresa,CodPessoa)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -204,7 +204,7 @@ LABEL_CRIA_AVD_COMPETENCIA:
             sSQL = sSQL & "CodTipo " & fTpDado(3, 0, False, 0)
             sSQL = sSQL & "Constraint PK_AVD_COMPETENCIA "
             sSQL = sSQL & "Primary Key(CodCompetencia)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -228,7 +228,7 @@ LABEL_CRIA_AVD_COMPETENCIA_ITEM:
             sSQL = sSQL & "Descricao06 " & fTpDado(10, 250, False, 0)
             sSQL = sSQL & "Constraint PK_AVD_COMPETENCIA_ITEM "
             sSQL = sSQL & "Primary Key(CodCompetencia,CodItem)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -249,7 +249,7 @@ LABEL_CRIA_AVD_FICHA_COMP_ITEM:
             sSQL = sSQL & " CodItem " & fTpDado(3, 0, True, 0)
             sSQL = sSQL & "Constraint PK_AVD_FICHA_COMP_ITEM "
             sSQL = sSQL & "Primary Key(Edicao,CodNivel,Periodo,CodCompetencia,CodItem)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -269,7 +269,7 @@ LABEL_CRIA_AVD_FICHA_COMPETENCIA:
             sSQL = sSQL & "CodCompetencia " & fTpDado(3, 0, True, 0)
             sSQL = sSQL & "Constraint PK_AVD_FICHA_COMPETENCIA "
             sSQL = sSQL & "Primary Key(Edicao,CodNivel,Periodo,CodCompetencia)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -289,7 +289,7 @@ LABEL_CRIA_AVD_FICHA_HEADER:
             sSQL = sSQL & "Observacao " & fTpDado(10, 250, False, 0)
             sSQL = sSQL & "Constraint PK_AVD_FICHA_HEADER "
             sSQL = sSQL & "Primary Key(Edicao,CodNivel,Periodo)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -312,7 +312,7 @@ LABEL_CRIA_AVD_FICHA_PESSOA:
             sSQL = sSQL & "Nota " & fTpDado(3, 0, False, 0)
             sSQL = sSQL & "Constraint PK_AVD_FICHA_PESSOA "
             sSQL = sSQL & "Primary Key(CodPessoa,Edicao,CodNivel,Periodo,CodCompetencia,CodItem)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -336,7 +336,7 @@ LABEL_CRIA_AVD_FICHA_PESSOA_HEADER:
             sSQL = sSQL & "EditaFicha " & fTpDado(3, 0, False, 0)
             sSQL = sSQL & "Constraint PK_AVD_FICHA_PESSOA_HEADER "
             sSQL = sSQL & "Primary Key(CodPessoa,Edicao,CodNivel,Periodo)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -355,7 +355,7 @@ LABEL_CRIA_AVD_NIVEL_HIERARQUICO:
             sSQL = sSQL & "CodGrupo " & fTpDado(10, 8, False, 0)
             sSQL = sSQL & "Constraint PK_ADNIVEL "
             sSQL = sSQL & "Primary Key(CodNivel)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -379,7 +379,7 @@ LABEL_CRIA_AVD_RECOMENDACAO:
             sSQL = sSQL & "Descricao06 " & fTpDado(10, 250, False, 0)
             sSQL = sSQL & "Constraint PK_AVD_RECOMENDACAO "
             sSQL = sSQL & "Primary Key(CodTendencia,Periodo)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -406,7 +406,7 @@ LABEL_CRIA_AVD_TENDENCIA:
             sSQL = sSQL & "NotaMaxima " & fTpDado(7, 0, False, 0)
             sSQL = sSQL & "Constraint PK_AVD_TENDENCIA "
             sSQL = sSQL & "Primary Key(CodTendencia)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -427,7 +427,7 @@ LABEL_CRIA_CES_GRUPO_ATIV_COMPET:
             sSQL = sSQL & "OrdemGrau " & fTpDado(3, 0, False, 0)
             sSQL = sSQL & "Constraint PK_GRATVCOMP "
             sSQL = sSQL & "Primary Key(CodEmpresa,CodGrupo,CodGrupoFator,CodFator)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -465,7 +465,7 @@ LABEL_CRIA_CRL_PESSOA_PERFIL_HIST:
             sSQL = sSQL & "CodCurso " & fTpDado(10, 8, False, 0)
             sSQL = sSQL & "Constraint PK_PESPERFHST "
             sSQL = sSQL & "Primary Key(CodPessoa,CodGrupoFator,CodFator,OrdemGrau)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -494,13 +494,13 @@ LABEL_ALTERA_HABILID:
         End If
 
 ' First of the rebuilds that change a skill code column (mode 2 of fTpDado, length 8). This has no
-' existence check and runs on every execution. With mClasseBD = eAccess the column is altered in place,
+' existence check and runs on every execution. With mClasseBD = 0 the column is altered in place,
 ' and Case 21 jumps straight to the next table. Other engines save the table first (Case 22 leads
 ' to LABEL_RECRIA_TRPLCAPDET). sProcesso is set before the branch so that a failure in the save is
 ' labelled too.
 LABEL_ALTERA_TRPLCAPDET:
         sProcesso = "Alterando TRN_PLANOCAP_DETALHE"
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             sSQL = "ALTER TABLE TRN_PLANOCAP_DETALHE" & sAlt & sAP
             sSQL = sSQL & "pcdCodHabilConhecimento " & fTpDado(10, 8, False, 2)
             sSQL = sSQL & sFP
@@ -512,11 +512,11 @@ LABEL_ALTERA_TRPLCAPDET:
             GoTo LABEL_GRAVA_TEMP
         End If
 
-' With mClasseBD = eOracle the saved table is now empty, and the column is modified in place (Case 23).
+' With mClasseBD = 1 the saved table is now empty, and the column is modified in place (Case 23).
 ' For any other engine the table was dropped and is created again (Case 24). Both paths continue
 ' at LABEL_COPIA_TRPLCAPDET.
 LABEL_RECRIA_TRPLCAPDET:
-        If (mClasseBD = eOracle) Then
+        If (mClasseBD = 1) Then
             sSQL = "ALTER TABLE TRN_PLANOCAP_DETALHE" & sAlt & sAP
             sSQL = sSQL & "pcdCodHabilConhecimento " & fTpDado(10, 8, False, 2)
             sSQL = sSQL & sFP
@@ -538,7 +538,7 @@ LABEL_RECRIA_TRPLCAPDET:
             sSQL = sSQL & "pcdPrioridade " & fTpDado(3, 0, False, 0)
             sSQL = sSQL & " CONSTRAINT PK_TRPLCAPDET"
             sSQL = sSQL & " PRIMARY KEY (pcdCodEmpresa,pcdCodPlanoCapacitacao,pcdVersao,pcdRevisao,pcdCodPessoa,pcdCodHabilConhecimento)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -554,11 +554,11 @@ LABEL_COPIA_TRPLCAPDET:
         oPilha.Push(25)
         GoTo LABEL_COPIA_DADOS
 
-' Same pattern as TRN_PLANOCAP_DETALHE. Case 26 continues in place for mClasseBD = eAccess, and Case 27
+' Same pattern as TRN_PLANOCAP_DETALHE. Case 26 continues in place for mClasseBD = 0, and Case 27
 ' continues after the save.
 LABEL_ALTERA_TRPLCAPACOMP:
         sProcesso = "Alterando TRN_PLANOCAP_ACOMP"
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             sSQL = "ALTER TABLE TRN_PLANOCAP_ACOMP" & sAlt & sAP
             sSQL = sSQL & "pcaCodHabilConhecimento " & fTpDado(10, 8, False, 2)
             sSQL = sSQL & sFP
@@ -571,7 +571,7 @@ LABEL_ALTERA_TRPLCAPACOMP:
         End If
 
 LABEL_RECRIA_TRPLCAPACOMP:
-        If (mClasseBD = eOracle) Then
+        If (mClasseBD = 1) Then
             sSQL = "ALTER TABLE TRN_PLANOCAP_ACOMP" & sAlt & sAP
             sSQL = sSQL & "pcaCodHabilConhecimento " & fTpDado(10, 8, False, 2)
             sSQL = sSQL & sFP
@@ -593,7 +593,7 @@ LABEL_RECRIA_TRPLCAPACOMP:
             sSQL = sSQL & "pcaFracaoCusto " & fTpDado(3, 0, False, 0)
             sSQL = sSQL & " CONSTRAINT PK_TRPLCAPACOMP"
             sSQL = sSQL & " PRIMARY KEY (pcaCodEmpresa,pcaCodPlanoCapacitacao,pcaVersao,pcaRevisao,pcaCodPessoa,pcaCodHabilConhecimento,pcaCodCurso,pcaCodEvento)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -611,7 +611,7 @@ LABEL_CRIA_IX1_TRPLCAPACOMP:
         sSQL = sSQL & "IX1_TRPLCAPACOMP"
         sSQL = sSQL & " ON TRN_PLANOCAP_ACOMP(pcaCodEmpresa,pcaCodCurso,pcaCodEvento,pcaCodPessoa)"
         ' A plain CREATE INDEX takes TABLESPACE directly, without USING INDEX.
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             sSQL = sSQL & " TABLESPACE " & gsTSINDEX
         End If
         oPilha.Push(30)
@@ -621,11 +621,11 @@ LABEL_COPIA_TRPLCAPACOMP:
         oPilha.Push(31)
         GoTo LABEL_COPIA_DADOS
 
-' Same pattern again. Case 32 skips the recreate and the copy for mClasseBD = eAccess, and Case 33
+' Same pattern again. Case 32 skips the recreate and the copy for mClasseBD = 0, and Case 33
 ' continues after the save.
 LABEL_ALTERA_TRPLCAPVLR:
         sProcesso = "Alterando TRN_PLANOCAP_VALORES"
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             sSQL = "ALTER TABLE TRN_PLANOCAP_VALORES" & sAlt & sAP
             sSQL = sSQL & "pcvCodHabilConhecimento " & fTpDado(10, 8, False, 2)
             sSQL = sSQL & sFP
@@ -638,7 +638,7 @@ LABEL_ALTERA_TRPLCAPVLR:
         End If
 
 LABEL_RECRIA_TRPLCAPVLR:
-        If (mClasseBD = eOracle) Then
+        If (mClasseBD = 1) Then
             sSQL = "ALTER TABLE TRN_PLANOCAP_VALORES" & sAlt & sAP
             sSQL = sSQL & "pcvCodHabilConhecimento " & fTpDado(10, 8, False, 2)
             sSQL = sSQL & sFP
@@ -656,7 +656,7 @@ LABEL_RECRIA_TRPLCAPVLR:
             sSQL = sSQL & "pcvValor " & fTpDado(7, 0, False, 0)
             sSQL = sSQL & " CONSTRAINT PK_TRPLCAPVLR"
             sSQL = sSQL & " PRIMARY KEY (pcvCodEmpresa,pcvCodPlanoCapacitacao,pcvVersao,pcvRevisao,pcvCodHabilConhecimento)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -687,7 +687,7 @@ LABEL_ALTERA_TRCRSHBLTMP1:
 
 LABEL_ALTERA_TRCRSHBL:
         sProcesso = "Alterando TRN_CURSO_HABILIDADE"
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             sSQL = "ALTER TABLE TRN_CURSO_HABILIDADE" & sAlt & sAP
             sSQL = sSQL & "chcCodHabilidade " & fTpDado(10, 8, False, 2)
             sSQL = sSQL & sFP
@@ -700,7 +700,7 @@ LABEL_ALTERA_TRCRSHBL:
         End If
 
 LABEL_RECRIA_TRCRSHBL:
-        If (mClasseBD = eOracle) Then
+        If (mClasseBD = 1) Then
             sSQL = "ALTER TABLE TRN_CURSO_HABILIDADE" & sAlt & sAP
             sSQL = sSQL & "chcCodHabilidade " & fTpDado(10, 8, False, 2)
             sSQL = sSQL & sFP
@@ -717,7 +717,7 @@ LABEL_RECRIA_TRCRSHBL:
             sSQL = sSQL & "chcNroGrau " & fTpDado(3, 0, False, 0)
             sSQL = sSQL & " CONSTRAINT PK_TRCRSHBL"
             sSQL = sSQL & " PRIMARY KEY (chcCodEmpresa,chcCodCurso,chcCodHabilidade)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -746,7 +746,7 @@ LABEL_ALTERA_TRCRGHBLTMP1:
 
 LABEL_ALTERA_TRCRGHBL:
         sProcesso = "Alterando TRN_CARGO_HABILIDADE"
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             sSQL = "ALTER TABLE TRN_CARGO_HABILIDADE" & sAlt & sAP
             sSQL = sSQL & "tchCodHabilConhecimento " & fTpDado(10, 8, False, 2)
             sSQL = sSQL & sFP
@@ -759,7 +759,7 @@ LABEL_ALTERA_TRCRGHBL:
         End If
 
 LABEL_RECRIA_TRCRGHBL:
-        If (mClasseBD = eOracle) Then
+        If (mClasseBD = 1) Then
             sSQL = "ALTER TABLE TRN_CARGO_HABILIDADE" & sAlt & sAP
             sSQL = sSQL & "tchCodHabilConhecimento " & fTpDado(10, 8, False, 2)
             sSQL = sSQL & sFP
@@ -776,7 +776,7 @@ LABEL_RECRIA_TRCRGHBL:
             sSQL = sSQL & "tchOrigem " & fTpDado(3, 0, False, 0)
             sSQL = sSQL & " CONSTRAINT PK_TRCRGHBL"
             sSQL = sSQL & " PRIMARY KEY (tchCodEmpresa,tchCodCargo,tchCodHabilConhecimento)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -792,7 +792,7 @@ LABEL_COPIA_TRCRGHBL:
 
 LABEL_ALTERA_TRHISTTRN:
         sProcesso = "Alterando TRN_HIST_TREINAMENTO"
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             sSQL = "ALTER TABLE TRN_HIST_TREINAMENTO" & sAlt & sAP
             sSQL = sSQL & "htrCodHabilConhecim " & fTpDado(10, 8, False, 2)
             sSQL = sSQL & sFP
@@ -805,7 +805,7 @@ LABEL_ALTERA_TRHISTTRN:
         End If
 
 LABEL_RECRIA_TRHISTTRN:
-        If (mClasseBD = eOracle) Then
+        If (mClasseBD = 1) Then
             sSQL = "ALTER TABLE TRN_HIST_TREINAMENTO" & sAlt & sAP
             sSQL = sSQL & "htrCodHabilConhecim " & fTpDado(10, 8, False, 2)
             sSQL = sSQL & sFP
@@ -833,7 +833,7 @@ LABEL_RECRIA_TRHISTTRN:
             sSQL = sSQL & "htrApropriacao " & fTpDado(3, 0, False, 0)
             sSQL = sSQL & " CONSTRAINT PK_TRHISTTRN"
             sSQL = sSQL & " PRIMARY KEY (htrCodPessoa,htrCodCurso,htrCodEvento,htrCodHabilConhecim,htrCodLotacao,htrCodEmpresa,htrCodPlanoCapacitacao,htrVersaoPlano,htrRevisaoPlano)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -849,7 +849,7 @@ LABEL_CRIA_IND_TRHISTTRN:
         sSQL = "CREATE INDEX "
         sSQL = sSQL & "IX1_TRHISTTRN"
         sSQL = sSQL & " ON TRN_HIST_TREINAMENTO(htrCodPessoa,htrCodHabilConhecim,htrCodLotacao,htrCodEmpresa,htrCodPlanoCapacitacao,htrVersaoPlano,htrRevisaoPlano)"
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             sSQL = sSQL & " TABLESPACE " & gsTSINDEX
         End If
         oPilha.Push(53)
@@ -861,7 +861,7 @@ LABEL_COPIA_TRHISTTRN:
 
 LABEL_ALTERA_TRHSTTRTMP:
         sProcesso = "Alterando TRN_HIST_TREIN_TEMP"
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             sSQL = "ALTER TABLE TRN_HIST_TREIN_TEMP" & sAlt & sAP
             sSQL = sSQL & "htrCodHabilConhecim " & fTpDado(10, 8, False, 2)
             sSQL = sSQL & sFP
@@ -874,7 +874,7 @@ LABEL_ALTERA_TRHSTTRTMP:
         End If
 
 LABEL_RECRIA_TRHSTTRTMP:
-        If (mClasseBD = eOracle) Then
+        If (mClasseBD = 1) Then
             sSQL = "ALTER TABLE TRN_HIST_TREIN_TEMP" & sAlt & sAP
             sSQL = sSQL & "htrCodHabilConhecim " & fTpDado(10, 8, False, 2)
             sSQL = sSQL & sFP
@@ -901,7 +901,7 @@ LABEL_RECRIA_TRHSTTRTMP:
             sSQL = sSQL & "htrRevPlanoOrigem " & fTpDado(3, 0, False, 0)
             sSQL = sSQL & " CONSTRAINT PK_TRHSTTRTMP"
             sSQL = sSQL & " PRIMARY KEY (htrCodPessoa,htrCodCurso,htrCodEvento,htrCodHabilConhecim,htrCodLotacao,htrCodEmpresa,htrCodPlanoCapacitacao,htrVersaoPlano,htrRevisaoPlano)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -917,7 +917,7 @@ LABEL_COPIA_TRHSTTRTMP:
 
 LABEL_ALTERA_TRTREVTHBL:
         sProcesso = "Alterando TRN_EVENTO_HABILIDADE"
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             sSQL = "ALTER TABLE TRN_EVENTO_HABILIDADE" & sAlt & sAP
             sSQL = sSQL & "ehpCodHabilConhecimento " & fTpDado(10, 8, False, 2)
             sSQL = sSQL & sFP
@@ -930,7 +930,7 @@ LABEL_ALTERA_TRTREVTHBL:
         End If
 
 LABEL_RECRIA_TRTREVTHBL:
-        If (mClasseBD = eOracle) Then
+        If (mClasseBD = 1) Then
             sSQL = "ALTER TABLE TRN_EVENTO_HABILIDADE" & sAlt & sAP
             sSQL = sSQL & "ehpCodHabilConhecimento " & fTpDado(10, 8, False, 2)
             sSQL = sSQL & sFP
@@ -946,7 +946,7 @@ LABEL_RECRIA_TRTREVTHBL:
             sSQL = sSQL & "ehpCodHabilConhecimento " & fTpDado(10, 8, True, 0)
             sSQL = sSQL & " CONSTRAINT PK_TREVTHBL"
             sSQL = sSQL & " PRIMARY KEY (ehpCodEmpresa,ehpCodCurso,ehpCodEvento,ehpCodPessoa,ehpCodHabilConhecimento)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -992,7 +992,7 @@ LABEL_CRIA_CSTHSTAGEND:
         sSQL = sSQL & "CodUsuario " & fTpDado(10, 15, False, 0)
         sSQL = sSQL & "Constraint PK_HAAGEND "
         sSQL = sSQL & "Primary Key(CodPessoa,CodEmpresa,NroFilial,CodAgendamento,DataRegistro,HoraRegistro)"
-        If (mClasseBD = eOracle) Then
+        If (mClasseBD = 1) Then
             sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
             sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
         Else
@@ -1031,7 +1031,7 @@ LABEL_CRIA_CSTTPAGEND:
         sSQL = sSQL & "AcaoAgMaxHora " & fTpDado(3, 0, False, 0)
         sSQL = sSQL & "Constraint PK_CSTTPAGEND "
         sSQL = sSQL & "Primary Key(CodEmpresa,NroFilial,Codigo)"
-        If (mClasseBD = eOracle) Then
+        If (mClasseBD = 1) Then
             sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
             sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
         Else
@@ -1091,7 +1091,7 @@ LABEL_CRIA_CST_SIS_PERFIL_FILIAL:
             sSQL = sSQL & "NroFilial " & fTpDado(3, 0, True, 0)
             sSQL = sSQL & "Constraint PK_CST_PRFL_FIL "
             sSQL = sSQL & "Primary Key(CodPerfil,CodEmpresa,NroFilial)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1120,7 +1120,7 @@ LABEL_CRIA_HEADCOUNTCOMP:
             sSQL = sSQL & "SubDivisao " & fTpDado(3, 0, False, 0)
             sSQL = sSQL & "Constraint PK_HEADCOUNTCP "
             sSQL = sSQL & "Primary Key(CodEmpresa,Competencia,NroFilial,CodLotacao,CodPessoa)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1140,7 +1140,7 @@ LABEL_CRIA_CPJ_ADVOGADO:
             sSQL = sSQL & "CodEscritorio " & fTpDado(3, 0, False, 0)
             sSQL = sSQL & "Constraint PK_CAD_ADV "
             sSQL = sSQL & "Primary Key(Codigo)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1168,7 +1168,7 @@ LABEL_CRIA_CPJ_ENDERECO:
             sSQL = sSQL & "Fax " & fTpDado(10, 20, False, 0)
             sSQL = sSQL & "Constraint PK_CPJ_END "
             sSQL = sSQL & "Primary Key(Codigo)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1193,7 +1193,7 @@ LABEL_CRIA_CPJ_ESCR_ADVOCACIA:
             sSQL = sSQL & "CodEndereco " & fTpDado(3, 0, False, 0)
             sSQL = sSQL & "Constraint PK_ESCRADV "
             sSQL = sSQL & "Primary Key(CodEscritorio)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1215,7 +1215,7 @@ LABEL_CRIA_CPJ_FASE_AUDIENCIA:
             sSQL = sSQL & "CodMotivo " & fTpDado(3, 0, False, 0)
             sSQL = sSQL & "Constraint PK_PFASE_AUD "
             sSQL = sSQL & "Primary Key(Processo,CodFase,DataFase,DataAudiencia)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1240,7 +1240,7 @@ LABEL_CRIA_CPJ_FASE_BLOQUEIOBANCO:
             sSQL = sSQL & "Pagto " & fTpDado(3, 0, False, 0)
             sSQL = sSQL & "Constraint PK_BLOQBCO "
             sSQL = sSQL & "Primary Key(Processo,CodFase,DataFase,DataBloqueio,CodBanco)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1266,7 +1266,7 @@ LABEL_CRIA_CPJ_FASE_BLOQUEIOBENS:
             sSQL = sSQL & "DataBaixa " & fTpDado(8, 0, False, 0)
             sSQL = sSQL & "Constraint PK_BLOQBENS "
             sSQL = sSQL & "Primary Key(Processo,CodFase,DataFase,DataBloqueio,NroBem)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1289,7 +1289,7 @@ LABEL_CRIA_CPJ_FASE_DEPJUDICIAL:
             sSQL = sSQL & "Pago " & fTpDado(3, 0, False, 0)
             sSQL = sSQL & "Constraint PK_FASE_DEPJUD "
             sSQL = sSQL & "Primary Key(Processo,CodFase,DataFase,DataDeposito,CodMotivo)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1307,7 +1307,7 @@ LABEL_CRIA_CPJ_JUIZ:
             sSQL = sSQL & "Nome " & fTpDado(10, 70, False, 0)
             sSQL = sSQL & "Constraint PK_JUIZ "
             sSQL = sSQL & "Primary Key(Codigo)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1325,7 +1325,7 @@ LABEL_CRIA_CPJ_MOTIVO_AUDIENCIA:
             sSQL = sSQL & "Denominacao " & fTpDado(10, 70, False, 0)
             sSQL = sSQL & "Constraint PK_MOTAUD "
             sSQL = sSQL & "Primary Key(Codigo)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1343,7 +1343,7 @@ LABEL_CRIA_CPJ_MOTIVO_DEPOSITO:
             sSQL = sSQL & "Denominacao " & fTpDado(10, 70, False, 0)
             sSQL = sSQL & "Constraint PK_MOTDEP "
             sSQL = sSQL & "Primary Key(Codigo)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1378,7 +1378,7 @@ LABEL_CRIA_CPJ_PROCESSO:
             sSQL = sSQL & "CodEmpresa " & fTpDado(10, 3, False, 0)
             sSQL = sSQL & "Constraint PK_PROCESSO "
             sSQL = sSQL & "Primary Key(Numero)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1404,7 +1404,7 @@ LABEL_CRIA_CPJ_PROCESSO_FASE:
             sSQL = sSQL & "Descricao " & fTpDado(10, 70, False, 0)
             sSQL = sSQL & "Constraint PK_PROC_FASE "
             sSQL = sSQL & "Primary Key(Numero,TipoFase,DataFase)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1440,7 +1440,7 @@ LABEL_CRIA_CPJ_PROCESSO_RECTE:
             sSQL = sSQL & "RG " & fTpDado(10, 20, False, 0)
             sSQL = sSQL & "Constraint PK_PROCRECTE "
             sSQL = sSQL & "Primary Key(Processo,Identificacao)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1458,7 +1458,7 @@ LABEL_CRIA_CPJ_TIPO_FASE:
             sSQL = sSQL & "Denominacao " & fTpDado(10, 70, False, 0)
             sSQL = sSQL & "Constraint PK_TIPOFASE "
             sSQL = sSQL & "Primary Key(Codigo)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1489,7 +1489,7 @@ LABEL_CRIA_RGL_GRAF_AFASTAMENTO:
             sSQL = sSQL & "Valor " & fTpDado(4, 0, False, 0)
             sSQL = sSQL & "Constraint PK_GRFAFAST "
             sSQL = sSQL & "Primary Key(NroEstacao,CodEmpresa,CodRelatorio,NroFilial,CodLotacao,CodGPS,CodArea,Competencia,TipoAfastamento,CodPessoa)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1514,7 +1514,7 @@ LABEL_CRIA_RGL_GRAF_MOV_OCORR:
             sSQL = sSQL & "Ocorrencia " & fTpDado(10, 50, False, 0)
             sSQL = sSQL & "Constraint PK_GRFOCORR "
             sSQL = sSQL & "Primary Key(FaseProc,CodEmpresa,NroFilial,CodTipoPessoa,NroMatrExterno,NroSeql)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1535,7 +1535,7 @@ LABEL_CRIA_RGL_GRAF_MOV_TRAB:
             sSQL = sSQL & "CodLotacao " & fTpDado(10, 17, False, 0)
             sSQL = sSQL & "Constraint PK_GRFTRAB "
             sSQL = sSQL & "Primary Key(CodEmpresa,CodPessoa,NroFilial)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1567,7 +1567,7 @@ LABEL_CRIA_RGL_GRAF_MOVIMENTO:
             sSQL = sSQL & "ValorFinanc " & fTpDado(7, 0, False, 0)
             sSQL = sSQL & "Constraint PK_GRFMOVTO "
             sSQL = sSQL & "Primary Key(NroEstacao,CodEmpresa,CodRelatorio,NroFilial,CodLotacao,CodGPS,CodArea,CodQuebra,Competencia,CodPessoa)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1599,7 +1599,7 @@ LABEL_CRIA_GRAF_FINANCEIRO:
             sSQL = sSQL & "ValorFinanc " & fTpDado(7, 0, False, 0)
             sSQL = sSQL & "Constraint PK_GRFFINANC "
             sSQL = sSQL & "Primary Key(NroEstacao,CodEmpresa,CodRelatorio,NroFilial,CodLotacao,CodGPS,CodArea,CodQuebra,Competencia,CodPessoa)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1618,7 +1618,7 @@ LABEL_CRIA_RES_ENTRDESL_FICHADET:
             sSQL = sSQL & "efdOrdemQuestao " & fTpDado(3, 0, False, 0)
             sSQL = sSQL & "Constraint PK_ENTRDESLFD "
             sSQL = sSQL & "Primary Key(efdCodFicha,efdCodQuestao)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1636,7 +1636,7 @@ LABEL_CRIA_RES_ENTRDESL_FICHAHDR:
             sSQL = sSQL & "efhDenominacao " & fTpDado(10, 70, False, 0)
             sSQL = sSQL & "Constraint PK_ENTRDESLFH "
             sSQL = sSQL & "Primary Key(efhCodFicha)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1664,7 +1664,7 @@ LABEL_CRIA_RES_ENTRDESL_INDIV:
             sSQL = sSQL & "einTextoResposta6 " & fTpDado(10, 250, False, 0)
             sSQL = sSQL & "Constraint PK_ENTRDESLINDV "
             sSQL = sSQL & "Primary Key(einCodEmpresa,einCodPessoa,einCodFicha,einNroFicha,einCodQuestao)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1684,7 +1684,7 @@ LABEL_CRIA_RES_ENTRDESL_QUESTAO:
             sSQL = sSQL & "eqsCodGrupo " & fTpDado(10, 3, False, 0)
             sSQL = sSQL & "Constraint PK_ENTRDESLQST "
             sSQL = sSQL & "Primary Key(eqsCodQuestao)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1724,7 +1724,7 @@ LABEL_CRIA_RES_ENTRDESL_TABIMP:
             sSQL = sSQL & "etiNroOrdem " & fTpDado(3, 0, False, 0)
             sSQL = sSQL & "Constraint PK_ENTRDESLIMPR "
             sSQL = sSQL & "Primary Key(etiNroEstacao,etiCodEmpresa,etiCodRelatorio,etiNroFilial,etiCodLotacao,etiCodPessoa,etiCompetencia,etiTipo,etiNroQuestao,etiNroColunaResp)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1744,7 +1744,7 @@ LABEL_CRIA_RES_ENTRDESL_TPQUESTAO:
             sSQL = sSQL & "etqNroColunas " & fTpDado(3, 0, False, 0)
             sSQL = sSQL & "Constraint PK_ENTRDESLTPQS "
             sSQL = sSQL & "Primary Key(etqTipoQuestao)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1762,7 +1762,7 @@ LABEL_CRIA_RES_QUESTAO_GRUPO:
             sSQL = sSQL & "egrDenominacao " & fTpDado(10, 70, False, 0)
             sSQL = sSQL & "Constraint PK_ENTRDESLQGR "
             sSQL = sSQL & "Primary Key(egrCodGrupo)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1781,7 +1781,7 @@ LABEL_CRIA_RES_TPQUESTAO_TITCOL:
             sSQL = sSQL & "etcTituloColuna " & fTpDado(10, 70, False, 0)
             sSQL = sSQL & "Constraint PK_ENTRDESLTPQT "
             sSQL = sSQL & "Primary Key(etcTipoQuestao,etcNroOrdem)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1802,7 +1802,7 @@ LABEL_CRIA_SIS_CTRL_ACESSO:
             sSQL = sSQL & "StatusConexao " & fTpDado(3, 0, False, 0)
             sSQL = sSQL & "Constraint PK_CTRL_ACESSO "
             sSQL = sSQL & "Primary Key(NroEstacao)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1822,7 +1822,7 @@ LABEL_CRIA_SIS_LICENCA:
             sSQL = sSQL & "Licenca " & fTpDado(10, 20, False, 0)
             sSQL = sSQL & "Constraint PK_EMP_LICENCA "
             sSQL = sSQL & "Primary Key(CNPJ)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1877,7 +1877,7 @@ LABEL_CRIA_REM_CONTROLE_CALCULO:
             sSQL = sSQL & "SelCodEmpresa " & fTpDado(10, 250, False, 0)
             sSQL = sSQL & "Constraint PK_CTR_CALCULO "
             sSQL = sSQL & "Primary Key(NumeroEstacao)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1888,13 +1888,13 @@ LABEL_CRIA_REM_CONTROLE_CALCULO:
         End If
 
 ' prjHabilitado marks a PROJETO that is already converted. When it is found, every PROJETO step is
-' skipped. With mClasseBD = eAccess, prjCodProjeto and prjDenominacao are modified in place (Cases 105,
+' skipped. With mClasseBD = 0, prjCodProjeto and prjDenominacao are modified in place (Cases 105,
 ' 106) and prjHabilitado is added afterwards (107). Other engines save the table first through
 ' LABEL_GRAVA_PROJETO.
 LABEL_ALTERA_PROJETO:
         If Not fSeJaExisteColuna("PROJETO", "prjHabilitado") Then
             sProcesso = "Alterando PROJETO"
-            If mClasseBD = eAccess Then
+            If mClasseBD = 0 Then
                 sSQL = "ALTER TABLE PROJETO" & sAlt & sAP
                 sSQL = sSQL & "prjCodProjeto " & fTpDado(10, 17, False, 2)
                 sSQL = sSQL & sFP
@@ -1932,13 +1932,13 @@ LABEL_GRAVA_PROJETO:
         oPilha.Push(108)
         GoTo LABEL_GRAVA_TEMP
 
-' With mClasseBD = eOracle the table is now empty. Both columns are modified (Cases 109, 110), the rows
+' With mClasseBD = 1 the table is now empty. Both columns are modified (Cases 109, 110), the rows
 ' are copied back (111), and only then is prjHabilitado added (112). Other engines recreate
 ' PROJETO without prjHabilitado (113), copy the rows back (114) and then add it (115).
 ' prjHabilitado must come after the copy, because T_PROJETO has no such column and the positional
 ' SELECT * would not line up.
 LABEL_RECRIA_PROJETO:
-        If (mClasseBD = eOracle) Then
+        If (mClasseBD = 1) Then
             sSQL = "ALTER TABLE PROJETO" & sAlt & sAP
             sSQL = sSQL & "prjCodProjeto " & fTpDado(10, 17, False, 2)
             sSQL = sSQL & sFP
@@ -1978,7 +1978,7 @@ LABEL_CRIA_PROJETO:
         sSQL = sSQL & "prjReserva " & fTpDado(10, 30, False, 0)
         sSQL = sSQL & " CONSTRAINT PK_PROJETO"
         sSQL = sSQL & " PRIMARY KEY (prjCodProjeto)"
-        If (mClasseBD = eOracle) Then
+        If (mClasseBD = 1) Then
             sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
             sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
         Else
@@ -2016,7 +2016,7 @@ LABEL_CRIA_T_PROJETO_PESSOA:
             sSQL = sSQL & "pjpReserva " & fTpDado(10, 50, False, 0)
             sSQL = sSQL & " CONSTRAINT PK_T_PRJPESSOA"
             sSQL = sSQL & " PRIMARY KEY (pjpCodPessoa,pjpCodProjeto)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -2057,7 +2057,7 @@ LABEL_CRIA_PROJETO_PESSOA:
         sSQL = sSQL & "pjpReserva " & fTpDado(10, 50, False, 0)
         sSQL = sSQL & " CONSTRAINT PK_PROJPESSOA"
         sSQL = sSQL & " PRIMARY KEY (pjpCodPessoa,pjpCodProjeto,pjpCompetInicial)"
-        If (mClasseBD = eOracle) Then
+        If (mClasseBD = 1) Then
             sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
             sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
         Else
@@ -2089,7 +2089,7 @@ LABEL_CRIA_T_LOTACAO_RESPONSAVEL:
             sSQL = sSQL & "ltrStatusChefia " & fTpDado(10, 1, False, 0)
             sSQL = sSQL & " CONSTRAINT PK_T_LOTRESP"
             sSQL = sSQL & " PRIMARY KEY (ltrCodPessoa,ltrCodEmpresa,ltrNroFilial,ltrCodLotacao)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -2125,7 +2125,7 @@ LABEL_CRIA_LOTACAO_RESPONSAVEL:
         sSQL = sSQL & "ltrStatusChefia " & fTpDado(10, 1, False, 0)
         sSQL = sSQL & " CONSTRAINT PK_LOTRESP"
         sSQL = sSQL & " PRIMARY KEY (ltrCodPessoa,ltrCodEmpresa,ltrNroFilial,ltrCodLotacao)"
-        If (mClasseBD = eOracle) Then
+        If (mClasseBD = 1) Then
             sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
             sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
         Else
@@ -2151,7 +2151,7 @@ LABEL_CRIA_SIS_PERFIL_FOLHA:
             sSQL = sSQL & "CodFolha " & fTpDado(10, 4, True, 0)
             sSQL = sSQL & "Constraint PK_PERFILFOLHA "
             sSQL = sSQL & "Primary Key(CodPerfil,CodFolha)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -2181,7 +2181,7 @@ LABEL_CRIA_BANCO_AGRUPAMENTO:
             sSQL = sSQL & "bcaReserva " & fTpDado(10, 30, False, 0)
             sSQL = sSQL & "Constraint PK_BANCO_AGRUP "
             sSQL = sSQL & "Primary Key(bcaCodAgrup)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -2201,7 +2201,7 @@ LABEL_CRIA_BANCO_GRUPO:
             sSQL = sSQL & "bcgCodBancoAgencia " & fTpDado(10, 8, True, 0)
             sSQL = sSQL & "Constraint PK_BANCO_GRUPO "
             sSQL = sSQL & "Primary Key(bcgCodAgrup, bcgCodBancoAgencia)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -2245,7 +2245,7 @@ LABEL_CRIA_GPS_MAPA:
             sSQL = sSQL & "CodGPS " & fTpDado(3, 0, True, 0)
             sSQL = sSQL & "Constraint PK_GPS_MAPA "
             sSQL = sSQL & "Primary Key(CodEmpresa,NroFilial,CodLotacao,CodGPS)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -2298,7 +2298,7 @@ LABEL_CRIA_ENCARGOS:
             sSQL = sSQL & "cadReserva " & fTpDado(10, 20, False, 0)
             sSQL = sSQL & "Constraint PK_ENCARGOS "
             sSQL = sSQL & "Primary Key(cadCodDetAssunto)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -2336,7 +2336,7 @@ LABEL_CRIA_CES_QL_ENCARGOS:
             sSQL = sSQL & "VlrEncargo3 " & fTpDado(7, 0, False, 0)
             sSQL = sSQL & "Constraint PK_QLP_ENCARGO "
             sSQL = sSQL & "Primary Key(CodEmpresa,TipoPessoa,CodEncargo)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -2355,7 +2355,7 @@ LABEL_CRIA_FONTEREC:
             sSQL = sSQL & "cadReserva " & fTpDado(10, 20, False, 0)
             sSQL = sSQL & "Constraint PK_FONTEREC "
             sSQL = sSQL & "Primary Key(cadCodDetAssunto)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -2480,7 +2480,7 @@ LABEL_CRIA_MANAD:
         ' All seven key columns are marked True in fTpDado. The key only distinguishes rows when
         ' all four auxiliary keys are filled.
         sSQL = sSQL & "Primary Key(manCodEmpresa, manChavePrincipal, manNroSequencia, manChaveAux1, manChaveAux2, manChaveAux3, manChaveAux4)"
-        If (mClasseBD = eOracle) Then
+        If (mClasseBD = 1) Then
             sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
             sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
         Else
@@ -2498,7 +2498,7 @@ LABEL_CRIA_TRN_CURSO_GRUPO:
             sSQL = sSQL & "Denominacao " & fTpDado(10, 60, False, 0)
             sSQL = sSQL & "Constraint PK_CURSOGRP "
             sSQL = sSQL & "Primary Key(CodEmpresa,CodCursoGrupo)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -2517,7 +2517,7 @@ LABEL_CRIA_CURSO_GRUPO_VINC:
             sSQL = sSQL & "CodCursoGrupo " & fTpDado(10, 8, False, 0)
             sSQL = sSQL & "Constraint PK_CURSOGRPVINC "
             sSQL = sSQL & "Primary Key(CodEmpresa,CodCurso)"
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -2590,8 +2590,8 @@ LABEL_EXECUTA:
         ' Antes de sair processando algo, verifica o ultimo comando
         ' create table executado e diz que podem ser aceitos
         ' nulos nessa tabela. Eh a solucao paliativa para o ponto
-        If mClasseBD = eAccess Then
-            ' Runs only when mClasseBD = eAccess, and only after a statement that begins with CREATE,
+        If mClasseBD = 0 Then
+            ' Runs only when mClasseBD = 0, and only after a statement that begins with CREATE,
             ' mTableComplemento and TABLE. CREATE INDEX, ALTER, DROP and the copy statements never
             ' match. The name passed to sSetPermiteStrNula is cut from the end of that prefix up
             ' to the first "(". It therefore depends on the exact prefix the CREATE strings above
@@ -2628,12 +2628,12 @@ LABEL_COPIA_DADOS:
         GoTo LABEL_PILHA
 
 ' Saves sTabela into T_<table> before its columns change. This is reached only when mClasseBD is
-' not 0, because engine 0 alters these tables in place and never saves them. With mClasseBD = eOracle
+' not 0, because engine 0 alters these tables in place and never saves them. With mClasseBD = 1
 ' the original table is kept but emptied, so the ALTER ... MODIFY that follows runs on an empty
 ' table. Any other engine drops the original, and the next step creates it again with the new key.
 ' Execution then falls into LABEL_PILHA, which pops the id of the step that sent it here.
 LABEL_GRAVA_TEMP:
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             ' CREATE TABLE ... AS SELECT copies the columns and rows but not the primary key or
             ' the indexes. That is why the original, which still has them, is emptied with DELETE
             ' rather than dropped.

@@ -33,7 +33,7 @@ Partial Module Pack2
 
         ' Only database class 1 appends TABLESPACE clauses, so only it needs both names. If the
         ' dialog is not confirmed, the function returns before any statement runs.
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sProcesso = "Solicitação Tablespaces"
             My.Forms.SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -54,7 +54,7 @@ Partial Module Pack2
             sStmt = sStmt & "Modulo " & fTpDado(3, 0, True, 0)
             sStmt = sStmt & "Constraint PK_USR_ESTACAO "
             sStmt = sStmt & "Primary Key(Codigo,Estacao,Modulo)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sStmt = sStmt & " USING INDEX TABLESPACE " & gsTSINDEX
                 sStmt = sStmt & ") TABLESPACE " & gsTSDADOS
             Else
@@ -73,7 +73,7 @@ LBL1:
             sStmt = sStmt & "FimRestricao " & fTpDado(10, 4, False, 0)
             sStmt = sStmt & "Constraint PK_PERFIL_RESTR "
             sStmt = sStmt & "Primary Key(CodPerfil,DiaSemana,InicioRestricao)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sStmt = sStmt & " USING INDEX TABLESPACE " & gsTSINDEX
                 sStmt = sStmt & ") TABLESPACE " & gsTSDADOS
             Else
@@ -163,7 +163,7 @@ LprocSmt:
 
         ' After a CREATE on database class 0, the new table's name is passed to
         ' sSetPermiteStrNula.
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iTem = InStr(sStmt, "CREATE " & mTableComplemento & " TABLE")
             If iTem <> 0 Then
                 iPosParentese = InStr(sStmt, "(")

@@ -32,7 +32,7 @@ Partial Module Pack2
         VB6Methods.DoEvents6()
         ' Class 1 needs both data and index tablespace names before any CREATE. The dialog is
         ' modal, and if it is not confirmed nothing is executed and the message is returned.
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -107,7 +107,7 @@ Partial Module Pack2
             sSql = sSql & "Primary Key(liaCodLote)"
             ' Class 1 puts the primary-key index and the table in separate tablespaces, with the
             ' closing parenthesis placed before TABLESPACE. Other classes just close the list.
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -166,7 +166,7 @@ t5:
             sSql = sSql & "gpaCodRubrica " & fTpDado(3, 0, False, 0)
             sSql = sSql & "Constraint PK_GRATPESSADM "
             sSql = sSql & "Primary Key(gpaCodPreCad,gpaCodLote,gpaCodTabela,gpaDataVigencia,gpaCodGratificacao)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -188,7 +188,7 @@ t6:
             sSql = sSql & "cuaValorDbl " & fTpDado(7, 0, False, 0)
             sSql = sSql & "Constraint PK_CMPUSUARADM "
             sSql = sSql & "Primary Key(cuaCodPreCad,cuaUsuNroSeql,cuaCodLote)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -222,7 +222,7 @@ t8:
             sSql = sSql & "bpaEnquadramento " & fTpDado(3, 0, False, 0)
             sSql = sSql & "Constraint PK_BNFOPPESSADM "
             sSql = sSql & "Primary Key(bpaCodPreCad,bpaCodBeneficio,bpaCodPlano,bpaNroDependente,bpaCodLote,bpaTipoBeneficiario)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -271,7 +271,7 @@ dSql:
         mHdlADO.Execute(sSql)
         ' Only for class 0 and only after a CREATE, the table name is cut from the text before the
         ' opening parenthesis and passed to sSetPermiteStrNula.
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             p1 = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If p1 <> 0 Then
                 p2 = InStr(sSql, "(")

@@ -45,9 +45,9 @@ Partial Module Pack2
         oProg.CR_SetProgresso("Verificação", CShort(ldPasso * 1))
         VB6Methods.DoEvents6()
 
-        ' The TABLESPACE clauses below are Oracle syntax and are only built when mClasseBD = eOracle, so
+        ' The TABLESPACE clauses below are Oracle syntax and are only built when mClasseBD = 1, so
         ' only that case asks for tablespaces.
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             lsMens = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -72,7 +72,7 @@ Partial Module Pack2
             lsSQL &= "Denominacao " & fTpDado(10, 70, False, 0)
             lsSQL &= "Constraint PK_GSECARGO "
             lsSQL &= "Primary Key(CodEmpresa, CodGSE)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 lsSQL &= " USING INDEX TABLESPACE " & gsTSINDEX
                 lsSQL &= ") TABLESPACE " & gsTSDADOS
             Else
@@ -91,7 +91,7 @@ Retorno1:
             ' The key leaves CodGSE out, so each cargo holds a single GSE per company.
             lsSQL &= "Constraint PK_GSECARGOVINC "
             lsSQL &= "Primary Key(CodEmpresa, CodCargo)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 lsSQL &= " USING INDEX TABLESPACE " & gsTSINDEX
                 lsSQL &= ") TABLESPACE " & gsTSDADOS
             Else
@@ -108,7 +108,7 @@ Retorno2:
             lsSQL &= "Denominacao " & fTpDado(10, 70, False, 0)
             lsSQL &= "Constraint PK_GSELOTAC "
             lsSQL &= "Primary Key(CodEmpresa, CodGSE)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 lsSQL &= " USING INDEX TABLESPACE " & gsTSINDEX
                 lsSQL &= ") TABLESPACE " & gsTSDADOS
             Else
@@ -127,7 +127,7 @@ Retorno3:
             ' The key leaves CodGSE out, so each lotação holds a single GSE per company.
             lsSQL &= "Constraint PK_GSELOTACVINC "
             lsSQL &= "Primary Key(CodEmpresa, CodLotacao)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 lsSQL &= " USING INDEX TABLESPACE " & gsTSINDEX
                 lsSQL &= ") TABLESPACE " & gsTSDADOS
             Else
@@ -209,7 +209,7 @@ Retorno11:
             lsSQL &= "scmQuantidade " & fTpDado(7, 0, False, 0)
             lsSQL &= "Constraint PK_CONSMEDICAM "
             lsSQL &= "Primary Key(scmCodPessoa,scmDataConsulta,scmHoraConsulta,scmCodMedicamento)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 lsSQL &= " USING INDEX TABLESPACE " & gsTSINDEX
                 lsSQL &= ") TABLESPACE " & gsTSDADOS
             Else
@@ -299,11 +299,11 @@ Finaliza:
         AtualizaPostgres(lsSQL)
 
         mHdlADO.Execute(lsSQL)
-        ' Only for mClasseBD = eAccess, a CREATE TABLE statement is followed by sSetPermiteStrNula on
+        ' Only for mClasseBD = 0, a CREATE TABLE statement is followed by sSetPermiteStrNula on
         ' the new table. ALTER and DB_VERSAO statements lack the search text and are skipped. The
         ' search must match the "CREATE " & mTableComplemento & " TABLE" text used by the
         ' builders.
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             liPos = InStr(lsSQL, "CREATE " & mTableComplemento & " TABLE")
             If liPos Then
                 liPI = InStr(lsSQL, "(")
@@ -381,7 +381,7 @@ Finaliza:
         oProg.CR_SetProgresso("Verificação", CShort(ldPasso * 1))
         VB6Methods.DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             lsMens = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -476,7 +476,7 @@ Finaliza:
         AtualizaPostgres(lsSQL)
 
         mHdlADO.Execute(lsSQL)
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             liPos = InStr(lsSQL, "CREATE " & mTableComplemento & " TABLE")
             If liPos Then
                 liPI = InStr(lsSQL, "(")

@@ -59,8 +59,8 @@ Partial Module Pack2
 
         ' Nao acrescentar comandos DLL e UPDATE...somente CREATE e ALTER TABLE...
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
-            ' Every CREATE below needs the tablespace names when mClasseBD = eOracle, so they are
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+            ' Every CREATE below needs the tablespace names when mClasseBD = 1, so they are
             ' requested before any statement runs. If none are given, the function returns before
             ' touching the database.
             sDenominacao = "Solicitação Tablespaces"
@@ -104,8 +104,8 @@ VolltabelaIniciando_DOCUMENTO_GRUPO:
             ' distinct name as well.
             sComando = sComando & "Constraint PK_DOCCOLGRUPO "
             sComando = sComando & "Primary Key(CodGrupo)"
-            If mClasseBD = eOracle Then
-                ' On mClasseBD = eOracle the index tablespace clause must sit inside the parentheses,
+            If mClasseBD = 1 Then
+                ' On mClasseBD = 1 the index tablespace clause must sit inside the parentheses,
                 ' right after the primary key, and the data tablespace must follow the closing
                 ' one. On other databases only the parenthesis is closed.
                 sComando = sComando & " USING INDEX TABLESPACE " & gsTSINDEX
@@ -127,7 +127,7 @@ VolltabelaIniciando_DOCUMENTO_DETALHE:
             sComando = sComando & "Localizacao " & fTpDado(10, 250, False, 0)
             sComando = sComando & "Constraint PK_DOCCOLDETALH "
             sComando = sComando & "Primary Key(CodGrupo,CodDocumento)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sComando = sComando & " USING INDEX TABLESPACE " & gsTSINDEX
                 sComando = sComando & ") TABLESPACE " & gsTSDADOS
             Else
@@ -145,7 +145,7 @@ VolltabelaIniciando_DOCUMENTO_PARAMETROS:
             sComando = sComando & "ProgramaVisualizador " & fTpDado(10, 250, False, 0)
             sComando = sComando & "Constraint PK_DOCCOLPARAM "
             sComando = sComando & "Primary Key(TipoArquivo)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sComando = sComando & " USING INDEX TABLESPACE " & gsTSINDEX
                 sComando = sComando & ") TABLESPACE " & gsTSDADOS
             Else
@@ -351,7 +351,7 @@ VolltabelaIniciando_CAD_MUNICIPIO:
             sComando = sComando & "Estado " & fTpDado(10, 2, False, 0)
             sComando = sComando & "Constraint PK_CADMUNICIPIO "
             sComando = sComando & "Primary Key(Codigo)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sComando = sComando & " USING INDEX TABLESPACE " & gsTSINDEX
                 sComando = sComando & ") TABLESPACE " & gsTSDADOS
             Else
@@ -369,7 +369,7 @@ VolltabelaIniciando_FORMATRN:
             sComando = sComando & "cadReserva " & fTpDado(10, 20, False, 0)
             sComando = sComando & "Constraint PK_FORMATRN "
             sComando = sComando & "Primary Key(cadCodDetAssunto)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sComando = sComando & " USING INDEX TABLESPACE " & gsTSINDEX
                 sComando = sComando & ") TABLESPACE " & gsTSDADOS
             Else
@@ -387,7 +387,7 @@ VolltabelaIniciando_METODTEC:
             sComando = sComando & "cadReserva " & fTpDado(10, 20, False, 0)
             sComando = sComando & "Constraint PK_METODTEC "
             sComando = sComando & "Primary Key(cadCodDetAssunto)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sComando = sComando & " USING INDEX TABLESPACE " & gsTSINDEX
                 sComando = sComando & ") TABLESPACE " & gsTSDADOS
             Else
@@ -405,7 +405,7 @@ VolltabelaIniciando_TIPOTRN:
             sComando = sComando & "cadReserva " & fTpDado(10, 20, False, 0)
             sComando = sComando & "Constraint PK_TIPOTRN "
             sComando = sComando & "Primary Key(cadCodDetAssunto)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sComando = sComando & " USING INDEX TABLESPACE " & gsTSINDEX
                 sComando = sComando & ") TABLESPACE " & gsTSDADOS
             Else
@@ -545,10 +545,10 @@ SvcPack_SQL:
         ' Each statement first passes through AtualizaPostgres and then runs here, in that order.
         mHdlADO.Execute(sComando)
 
-        ' sSetPermiteStrNula is called only on mClasseBD = eAccess and only for CREATE statements. The
+        ' sSetPermiteStrNula is called only on mClasseBD = 0 and only for CREATE statements. The
         ' name is cut from the end of the prefix, with a length based on the first "(", so this
         ' depends on every CREATE starting with the same prefix.
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iPos_Create = InStr(sComando, "CREATE " & mTableComplemento & " TABLE")
             If iPos_Create <> 0 Then
                 iPos_Parent = InStr(sComando, "(")

@@ -36,7 +36,7 @@ Partial Module Pack2
     oProg.CR_SetProgresso("Verificação", dPercent * 1)
     VBLibrary.VB6Methods.DoEvents6()
 
-    If mClasseBD = eOracle Then
+    If mClasseBD = 1 Then
       ' Asks for tablespaces only when one of the two names is blank. If the dialog does not set
       ' gfTSStatus, the function returns this message before any statement runs.
       If gsTSDADOS = "" Or gsTSINDEX = "" Then
@@ -101,9 +101,9 @@ Partial Module Pack2
       sSql = sSql & " CONSTRAINT PK_T_LOTACAO_MDO"
       sSql = sSql & " PRIMARY KEY (lmoCodEmpresa,lmoCodLotacao)"
 
-      ' The tablespace clauses are added only when mClasseBD = eOracle. gsTSDADOS and gsTSINDEX were
+      ' The tablespace clauses are added only when mClasseBD = 1. gsTSDADOS and gsTSINDEX were
       ' asked for at the start.
-      If mClasseBD = eOracle Then
+      If mClasseBD = 1 Then
         sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
         sSql = sSql & ") TABLESPACE " & gsTSDADOS
       Else
@@ -147,7 +147,7 @@ Partial Module Pack2
     sSql = sSql & " CONSTRAINT PK_LOTACAO_MDO"
     sSql = sSql & " PRIMARY KEY (lmoCodEmpresa,lmoCodLotacao,lmoCodMaoObra)"
 
-    If mClasseBD = eOracle Then
+    If mClasseBD = 1 Then
       sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
       sSql = sSql & ") TABLESPACE " & gsTSDADOS
     Else
@@ -190,7 +190,7 @@ Partial Module Pack2
       sSql = sSql & " CONSTRAINT PK_LOTACAO_TIME"
       sSql = sSql & " PRIMARY KEY (ltmCodEmpresa,ltmCodLotacao,ltmCodTime)"
 
-      If mClasseBD = eOracle Then
+      If mClasseBD = 1 Then
         sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
         sSql = sSql & ") TABLESPACE " & gsTSDADOS
       Else
@@ -224,7 +224,7 @@ Partial Module Pack2
       sSql = sSql & "Constraint PK_CESLOTLOC "
       sSql = sSql & "Primary Key(cllCodEmpresa,cllNroFilial,cllCodLotacao,cllCodCargo)"
 
-      If mClasseBD = eOracle Then
+      If mClasseBD = 1 Then
         sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
         sSql = sSql & ") TABLESPACE " & gsTSDADOS
       Else
@@ -307,9 +307,9 @@ Partial Module Pack2
     Call AtualizaPostgres(sSql)
     mHdlADO.Execute(sSql)
 
-    ' Only when mClasseBD = eAccess, and only for CREATE TABLE statements, the new table name is passed
+    ' Only when mClasseBD = 0, and only for CREATE TABLE statements, the new table name is passed
     ' to sSetPermiteStrNula.
-    If mClasseBD = eAccess Then
+    If mClasseBD = 0 Then
       iPosIni = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
       If iPosIni Then
         iPosFim = InStr(sSql, "(")
@@ -400,7 +400,7 @@ Partial Module Pack2
     oProg.CR_SetProgresso("Verificação", dPercent * 1)
     VBLibrary.VB6Methods.DoEvents6()
 
-    If mClasseBD = eOracle Then
+    If mClasseBD = 1 Then
       If gsTSDADOS = "" Or gsTSINDEX = "" Then
         sFase = "Solicitação Tablespaces"
         SPTablespace.Show(1, Nothing)
@@ -465,7 +465,7 @@ Partial Module Pack2
       sSql = sSql & "Constraint PK_TPCTTRCT "
       sSql = sSql & "Primary Key(cadCodDetAssunto)"
 
-      If mClasseBD = eOracle Then
+      If mClasseBD = 1 Then
         sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
         sSql = sSql & ") TABLESPACE " & gsTSDADOS
       Else
@@ -513,7 +513,7 @@ Partial Module Pack2
       sSql = sSql & "Constraint PK_LCTOCTBLCOPL "
       sSql = sSql & "Primary Key(lctCodEmpresa, lctDataCompet,lctCodPlanoContas,lctCodContaEstrutMestra,lctCodContaEstrutDetalhe,lctCentroCustoDebito,lctCentroCustoCredito)"
 
-      If mClasseBD = eOracle Then
+      If mClasseBD = 1 Then
         sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
         sSql = sSql & ") TABLESPACE " & gsTSDADOS
       Else
@@ -600,7 +600,7 @@ Partial Module Pack2
     Call AtualizaPostgres(sSql)
     mHdlADO.Execute(sSql)
 
-    If mClasseBD = eAccess Then
+    If mClasseBD = 0 Then
       iPosIni = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
       If iPosIni Then
         iPosFim = InStr(sSql, "(")

@@ -57,7 +57,7 @@ Partial Module Pack2
         ' Engine class 1 needs a data and an index tablespace for every CREATE TABLE below. If
         ' either global is empty, a modal form asks for them. If the form reports failure, the
         ' pack stops before any statement runs.
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sNomeProcesso = "Solicitação Tablespaces"
             Call SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -98,7 +98,7 @@ Retorno1:
             stm = stm + "Primary Key(CodEmpresa,CodBeneficio,DataCompet,CodigoRubrica)"
             ' Class 1 puts the primary key index and the table in the tablespaces gathered above.
             ' Other engines get a plain closing parenthesis.
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 stm = stm + " USING INDEX TABLESPACE " + gsTSINDEX
                 stm = stm + ") TABLESPACE " + gsTSDADOS
             Else
@@ -117,7 +117,7 @@ Retorno2:
             stm = stm + "CodFornecedor " + fTpDado(10, 8, True, 0)
             stm = stm + "Constraint PK_BENEFFORNECE "
             stm = stm + "Primary Key(CodEmpresa,CodBeneficio,DataCompet,CodFornecedor)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 stm = stm + " USING INDEX TABLESPACE " + gsTSINDEX
                 stm = stm + ") TABLESPACE " + gsTSDADOS
             Else
@@ -140,7 +140,7 @@ Retorno3:
             stm = stm + "bnpTpParteEmpresa " + fTpDado(3, 0, False, 0)
             stm = stm + "Constraint PK_BENHSTPLN "
             stm = stm + "Primary Key(bnpCodEmpresa,bnpCodBeneficio,bnpCodPlano,bnpCompetencia)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 stm = stm + " USING INDEX TABLESPACE " + gsTSINDEX
                 stm = stm + ") TABLESPACE " + gsTSDADOS
             Else
@@ -167,7 +167,7 @@ Retorno4:
             stm = stm + "bpvVlrFxEmpresa " + fTpDado(7, 0, False, 0)
             stm = stm + "Constraint PK_PLNHSTVLR "
             stm = stm + "Primary Key(bpvCodEmpresa,bpvCodBeneficio,bpvCodPlano,bpvCompetencia,bpvTipoBeneficiario,bpvNroFaixa)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 stm = stm + " USING INDEX TABLESPACE " + gsTSINDEX
                 stm = stm + ") TABLESPACE " + gsTSDADOS
             Else
@@ -211,7 +211,7 @@ Retorno6:
 
             stm = stm + "Constraint PK_FFDETBEN "
             stm = stm + "Primary Key(finCodPessoa,finNroDependente,finDataCompet,finTipoFolha,finTipoFolhaSecund,finDtInicVigencia,finCaracFolha,finCodigoRubrica)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 stm = stm + " USING INDEX TABLESPACE " + gsTSINDEX
                 stm = stm + ") TABLESPACE " + gsTSDADOS
             Else
@@ -457,7 +457,7 @@ Retorno11:
         ' The key allows one row per company, branch, withholding code and beneficiary
         ' identification. The numbered columns hold the monthly values for that row.
         stm = stm + "Primary Key(drfCodEmpresa, drfNroFilial, drfCodRetencao, drfIdentificacao)"
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             stm = stm + " USING INDEX TABLESPACE " + gsTSINDEX
             stm = stm + ") TABLESPACE " + gsTSDADOS
         Else
@@ -510,7 +510,7 @@ ExecutaComando:
         mHdlADO.Execute(stm)
         ' Only engine class 0 gets the extra handling after a CREATE TABLE. ALTER, DROP, DELETE
         ' and INSERT statements do not contain the searched text, so they skip it.
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iPosicaoTable = InStr(stm, "CREATE " + mTableComplemento + " TABLE")
             If iPosicaoTable Then
                 iPosicaoAbre = InStr(stm, "(")

@@ -47,7 +47,7 @@ Partial Module Pack2
 		' Tablespace clauses are appended only when mClasseBD is 1, so both names must be known
 		' before any CREATE is built. If the operator does not confirm them, nothing has run yet
 		' and the function returns the message.
-		If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+		If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
 			sEtapa = "Solicitação Tablespaces"
 			SPTablespace.Show(1, Nothing)
 			If gfTSStatus = False Then
@@ -123,7 +123,7 @@ CriaCadastroEmail:
 			sSql = sSql & "Primary Key(CodTipoEmail)"
 			' With tablespaces, the index clause goes before the closing parenthesis and the data
 			' tablespace after it. Otherwise the statement just closes the column list.
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
 				sSql = sSql & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -143,7 +143,7 @@ CriaEmailCorporativo:
 			sSql = sSql & "SenhaEmail " & fTpDado(10, 70, False, 0)
 			sSql = sSql & "Constraint PK_EMAILCORPAT "
 			sSql = sSql & "Primary Key(CodEmailCorp)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
 				sSql = sSql & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -168,7 +168,7 @@ CriaServidorEmail:
 			sSql = sSql & "SSL " & fTpDado(3, 0, False, 0)
 			sSql = sSql & "Constraint PK_SERVEMAIL "
 			sSql = sSql & "Primary Key(CodServidor)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
 				sSql = sSql & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -211,7 +211,7 @@ CriaPessoaPreferencia:
 			' This key is declared without a constraint name, unlike the other tables created
 			' here.
 			sSql = sSql & "Primary Key(CodPessoa)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
 				sSql = sSql & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -270,7 +270,7 @@ CriaTpFornec:
 			sSql = sSql & "cadReserva " & fTpDado(10, 20, False, 0)
 			sSql = sSql & "Constraint PK_TPFORNEC "
 			sSql = sSql & "Primary Key(cadCodDetAssunto)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
 				sSql = sSql & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -500,7 +500,7 @@ CriaCandidatoTrein:
 			' The first training day is part of the key, so the same person, process, company and
 			' course can appear once for each first training day.
 			sSql = sSql & "Primary Key(pctCodPessoa, pctCodProcSeletivo, pctCodEmpresaCurso, pctCodCurso,pctDataPriDiaTrein)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
 				sSql = sSql & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -522,7 +522,7 @@ CriaCandidatoHistSit:
 			' Including the situation date in the key allows one history row per person, process
 			' and date.
 			sSql = sSql & "Primary Key(pchCodPessoa, pchCodProcSeletivo, pchDataSituacao)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
 				sSql = sSql & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -562,7 +562,7 @@ CriaCandidatoHistSel:
 			' The key covers only the person and the process, so there can be only one history row
 			' per person and selective process, whatever the recruitment date.
 			sSql = sSql & "Primary Key(pcpCodPessoa, pcpCodProcSeletivo)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
 				sSql = sSql & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -581,7 +581,7 @@ CriaTipoAloj:
 			sSql = sSql & "cadReserva " & fTpDado(10, 20, False, 0)
 			sSql = sSql & "Constraint PK_TIPOALOJ "
 			sSql = sSql & "Primary Key(cadCodDetAssunto)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
 				sSql = sSql & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -600,7 +600,7 @@ CriaBxdBenef:
 			sSql = sSql & "cadReserva " & fTpDado(10, 20, False, 0)
 			sSql = sSql & "Constraint PK_BXDBENEF "
 			sSql = sSql & "Primary Key(cadCodDetAssunto)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
 				sSql = sSql & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -628,7 +628,7 @@ CriaBaixada:
 			sSql = sSql & "Constraint PK_BAIXADA "
 			' CodPessoa is the only key column, so there can be only one row per person.
 			sSql = sSql & "Primary Key(CodPessoa)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
 				sSql = sSql & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -663,7 +663,7 @@ CriaBaixadaDet:
 			' The key is CodPessoa alone, so each person can have only one detail row here,
 			' whatever the dates.
 			sSql = sSql & "Primary Key(CodPessoa)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
 				sSql = sSql & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -697,7 +697,7 @@ CriaHistBaixada:
 			' The key has Status as well as the start date, so the same person and start date can
 			' appear once per status.
 			sSql = sSql & "Primary Key(CodPessoa,DtInicDir,Status)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
 				sSql = sSql & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -719,7 +719,7 @@ CriaBxdMunicipio:
 			sSql = sSql & "Constraint PK_MUNBXD "
 			' Values are kept per company, branch, benefit type and municipality.
 			sSql = sSql & "Primary Key(CodEmpresa,Filial,TpBenef, CodMunicipio)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
 				sSql = sSql & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -773,7 +773,7 @@ CriaCadAlojamento:
 			sSql = sSql & "Constraint PK_ALJCADALOJ "
 			' Lodging codes only need to be unique within a company.
 			sSql = sSql & "Primary Key(alcCodEmpresa,alcCodAlojamento)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
 				sSql = sSql & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -798,7 +798,7 @@ CriaCtrlAlojamento:
 			' The key order (company, station, lodging, day) differs from the order of the
 			' columns. CodAlojamento is a key column even though it is declared last.
 			sSql = sSql & "Primary Key(CodEmpresa,NroEstacao,CodAlojamento,Dia)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
 				sSql = sSql & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -831,7 +831,7 @@ CriaVincAlojamento:
 			' The entry date is part of the key, so a person can be linked to the same lodging
 			' again with a different entry date.
 			sSql = sSql & "Primary Key(alvCodPessoa,alvCodEmpresa,alvCodAlojamento,alvDataEntrada)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
 				sSql = sSql & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -890,7 +890,7 @@ CriaSubContr:
 			sSql = sSql & "cadReserva " & fTpDado(10, 20, False, 0)
 			sSql = sSql & "Constraint PK_SUBCONTR "
 			sSql = sSql & "Primary Key(cadCodDetAssunto)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
 				sSql = sSql & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -928,7 +928,7 @@ CriaEmlAviso:
 			sSql = sSql & "Constraint PK_EML_AVISO "
 			' There can be only one row per person and notice code.
 			sSql = sSql & "Primary Key(emlCodPessoa, emlCodAviso)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
 				sSql = sSql & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -993,7 +993,7 @@ Proximo:
 		' The sSetPermiteStrNula step runs only when mClasseBD is 0, and only for CREATE
 		' statements. InStr returns 0 for ALTER, DELETE and INSERT text, so the If below is false
 		' for those.
-		If (mClasseBD = eAccess) Then
+		If (mClasseBD = 0) Then
 			
 			iPos = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
 			

@@ -54,10 +54,10 @@ Partial Module Pack2
         oProg.CR_SetProgresso("Verificação", CShort(nQtdeProcessos * 1))
         VB6Methods.DoEvents6()
 
-        ' Storage clauses for mClasseBD = eOracle need both tablespace names. The modal dialog opens
+        ' Storage clauses for mClasseBD = 1 need both tablespace names. The modal dialog opens
         ' only when either name is still empty. If it ends with gfTSStatus False, the function
         ' returns before any statement runs.
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             vProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -200,9 +200,9 @@ Ret10:
             vSQL = vSQL & "cadReserva " & fTpDado(10, 20, False, 0)
             vSQL = vSQL & "Constraint PK_PROCPED "
             vSQL = vSQL & "Primary Key(cadCodDetAssunto)"
-            ' With mClasseBD = eOracle, the key index and the table data go to the tablespaces requested
+            ' With mClasseBD = 1, the key index and the table data go to the tablespaces requested
             ' at the start. Other databases get only the closing parenthesis.
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vSQL = vSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 vSQL = vSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -220,7 +220,7 @@ Ret11:
             vSQL = vSQL & "cadReserva " & fTpDado(10, 20, False, 0)
             vSQL = vSQL & "Constraint PK_INSTFASE "
             vSQL = vSQL & "Primary Key(cadCodDetAssunto)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vSQL = vSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 vSQL = vSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -249,7 +249,7 @@ Ret12:
             vSQL = vSQL & "Observacao10 " & fTpDado(10, 250, False, 0)
             vSQL = vSQL & "Constraint PK_PROC_PED "
             vSQL = vSQL & "Primary Key(Processo, codPedido)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vSQL = vSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 vSQL = vSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -268,7 +268,7 @@ Ret13:
             vSQL = vSQL & "cadPrazo " & fTpDado(10, 10, False, 0)
             vSQL = vSQL & "Constraint PK_PRAZOSPD "
             vSQL = vSQL & "Primary Key(cadCodDetAssunto)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vSQL = vSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 vSQL = vSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -286,7 +286,7 @@ Ret14:
             vSQL = vSQL & "cadReserva " & fTpDado(10, 20, False, 0)
             vSQL = vSQL & "Constraint PK_STATUSPD "
             vSQL = vSQL & "Primary Key(cadCodDetAssunto)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vSQL = vSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 vSQL = vSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -321,7 +321,7 @@ Ret16:
             vSQL = vSQL & "DataProtocolo " & fTpDado(8, 0, False, 0)
             vSQL = vSQL & "Constraint PK_PROC_PRAZO "
             vSQL = vSQL & "Primary Key(CodProcesso, TipoFase, DataFase, CodigoPrazo, DataPublicacao)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vSQL = vSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 vSQL = vSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -339,7 +339,7 @@ Ret17:
             vSQL = vSQL & "emlDataEnvio " & fTpDado(8, 0, False, 0)
             vSQL = vSQL & "Constraint PK_EML_AVISO "
             vSQL = vSQL & "Primary Key(emlCodPessoa, emlCodAviso)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vSQL = vSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 vSQL = vSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -403,7 +403,7 @@ Ret22:
             vSQL = vSQL & "Indicador " & fTpDado(10, 250, False, 0)
             vSQL = vSQL & "Constraint PK_AFGC "
             vSQL = vSQL & "Primary Key(Edicao, CodEmpresa, NroFilial, P_EmpLotac, CodLotacao, CodMeta) "
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vSQL = vSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 vSQL = vSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -424,7 +424,7 @@ Ret23:
             vSQL = vSQL & "Denominacao " & fTpDado(10, 70, False, 0)
             vSQL = vSQL & "Constraint PK_AFGH "
             vSQL = vSQL & "Primary Key(Edicao, CodEmpresa, NroFilial, P_EmpLotac, CodLotacao) "
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vSQL = vSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 vSQL = vSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -447,7 +447,7 @@ Ret24:
             vSQL = vSQL & "NotaAnual " & fTpDado(3, 0, False, 0)
             vSQL = vSQL & "Constraint PK_AFGT "
             vSQL = vSQL & "Primary Key(Edicao, CodEmpresa, NroFilial, P_EmpLotac, CodLotacao, CodMeta) "
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vSQL = vSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 vSQL = vSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -469,7 +469,7 @@ Ret25:
             vSQL = vSQL & "Descricao05 " & fTpDado(10, 250, False, 0)
             vSQL = vSQL & "Constraint PK_AVD_META "
             vSQL = vSQL & "Primary Key(CodMeta) "
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vSQL = vSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 vSQL = vSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -491,7 +491,7 @@ Ret26:
             vSQL = vSQL & "Descricao05 " & fTpDado(10, 250, False, 0)
             vSQL = vSQL & "Constraint PK_NIV_VIN_COMP "
             vSQL = vSQL & "Primary Key(CodNivel, CodCompetencia) "
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vSQL = vSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 vSQL = vSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -547,7 +547,7 @@ ExecutaSQL:
         mHdlADO.Execute(vSQL)
 
         'Função que seta o tamanho de campo nulo
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             ' Only CREATE TABLE statements match here. ALTER, DELETE and INSERT leave nPosIni at 0
             ' and skip the call. The table name is cut from the text before the first "(" and
             ' trimmed.

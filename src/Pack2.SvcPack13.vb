@@ -42,7 +42,7 @@ Partial Module Pack2
         VB6Methods.DoEvents6()
 
         'Solicita tablespaces
-        If (mClasseBD = eOracle) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
+        If (mClasseBD = 1) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
             sProcesso = "Solicitação Tablespaces"
             Call SPTablespace.Show(1, Nothing)
             ' Cancelling the prompt ends the update before any SQL has run.
@@ -70,7 +70,7 @@ Partial Module Pack2
             sSQL = sSQL & "VlrEncargo3 " & fTpDado(7, 0, False, 0)
             sSQL = sSQL & "Constraint PK_QLPLOTENCARGO "
             sSQL = sSQL & "Primary Key(CodEmpresa, CodLotacao, CodEncargo) "
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -183,7 +183,7 @@ Instrucao_ok9:
             sSQL = sSQL & "VlrEncargo3 " & fTpDado(7, 0, False, 0)
             sSQL = sSQL & "Constraint PK_QLPFILENCARGO "
             sSQL = sSQL & "Primary Key(CodEmpresa, NroFilial, CodEncargo) "
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -262,7 +262,7 @@ Instrucao_Authorized:
         mHdlADO.Execute(sSQL)
 
         'Padroniza Colunas
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             ' Only CREATE TABLE statements match here; ALTER, DELETE and INSERT skip this block.
             iPosTexto = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iPosTexto Then

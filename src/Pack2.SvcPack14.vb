@@ -32,7 +32,7 @@ Partial Module Pack2
         oProg.CR_SetProgresso("Verificação", dbPercent * 1)
         VB6Methods.DoEvents6()
         'valida tablespaces se Oracle antes de executar comandos
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             stProc = "Solicitação Tablespaces"
             ' The form is shown modally, so gfTSStatus holds its result once Show returns.
             My.Forms.SPTablespace.Show(1, Nothing)
@@ -267,7 +267,7 @@ TrataErro:
 EnvioSQL:
         AtualizaPostgres(stSQL)
         mHdlADO.Execute(stSQL)
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             shPos = InStr(stSQL, "CREATE " & mTableComplemento & " TABLE")
             If shPos Then
                 shPos1 = InStr(stSQL, "(")

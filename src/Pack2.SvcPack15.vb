@@ -50,7 +50,7 @@ Partial Module Pack2
 		' The tablespace names are needed only for database class 1, because only that class
 		' appends the TABLESPACE clauses below. If the dialog ends without them, the function
 		' returns before any DDL runs.
-		If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+		If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
 			lProcesso = "Solicitação Tablespaces"
 			SPTablespace.Show(1, Nothing)
 			If gfTSStatus = False Then
@@ -174,7 +174,7 @@ L9:
 			lSQLExec = lSQLExec & "Primary Key(P_EmpCargo, CodCargo, TipoConhecimento, NumeroSequencia)"
 			' USING INDEX TABLESPACE and TABLESPACE are Oracle syntax, so they are added only for
 			' class 1. Other classes just close the column list.
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				lSQLExec = lSQLExec & " USING INDEX TABLESPACE " & gsTSINDEX
 				lSQLExec = lSQLExec & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -195,7 +195,7 @@ L10:
 			lSQLExec = lSQLExec & "TipoVcto " & fTpDado(3, 0, True, 0)
 			lSQLExec = lSQLExec & "CONSTRAINT PK_SAU_CTL_EML "
 			lSQLExec = lSQLExec & "PRIMARY KEY(P_EmpExMed, CodExameMedico, CodPessoa, DataExame, TipoVcto) "
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				lSQLExec = lSQLExec & " USING INDEX TABLESPACE " & gsTSINDEX
 				lSQLExec = lSQLExec & ") TABLESPACE " & gsTSDADOS & ""
 			Else
@@ -296,7 +296,7 @@ L17:
 			lSQLExec = lSQLExec & "cadCausaRescHumanus " & fTpDado(10, 2, False, 0)
 			lSQLExec = lSQLExec & "Constraint PK_TPAFHNET "
 			lSQLExec = lSQLExec & "Primary Key(cadCodDetAssunto)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				lSQLExec = lSQLExec & " USING INDEX TABLESPACE " & gsTSINDEX
 				lSQLExec = lSQLExec & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -344,7 +344,7 @@ L18:
 			lSQLExec = lSQLExec & "NroDiasAviso " & fTpDado(7, 0, False, 0)
 			lSQLExec = lSQLExec & "Constraint PK_HMLGHEA "
 			lSQLExec = lSQLExec & "Primary Key(CodEmpresa, CodPessoa, Competencia, TipoRescisao) "
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				lSQLExec = lSQLExec & " USING INDEX TABLESPACE " & gsTSINDEX
 				lSQLExec = lSQLExec & ") TABLESPACE " & gsTSDADOS & ""
 			Else
@@ -370,7 +370,7 @@ L19:
 			lSQLExec = lSQLExec & "TagFim " & fTpDado(10, 100, False, 0)
 			lSQLExec = lSQLExec & "Constraint PK_HMLGDET "
 			lSQLExec = lSQLExec & "Primary Key(CodEmpresa, CodPessoa, Competencia, TipoRescisao, NroRegistro) "
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				lSQLExec = lSQLExec & " USING INDEX TABLESPACE " & gsTSINDEX
 				lSQLExec = lSQLExec & ") TABLESPACE " & gsTSDADOS & ""
 			Else
@@ -388,7 +388,7 @@ L20:
 			lSQLExec = lSQLExec & "cadReserva " & fTpDado(10, 20, False, 0)
 			lSQLExec = lSQLExec & "Constraint PK_RUBHOMLG "
 			lSQLExec = lSQLExec & "Primary Key(cadCodDetAssunto)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				lSQLExec = lSQLExec & " USING INDEX TABLESPACE " & gsTSINDEX
 				lSQLExec = lSQLExec & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -415,7 +415,7 @@ L21:
 
 			lSQLExec = lSQLExec & "Constraint PK_HMLGTRA "
 			lSQLExec = lSQLExec & "Primary Key(grtCodEmpresa, grtCodPessoa) "
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				lSQLExec = lSQLExec & " USING INDEX TABLESPACE " & gsTSINDEX
 				lSQLExec = lSQLExec & ") TABLESPACE " & gsTSDADOS & ""
 			Else
@@ -440,7 +440,7 @@ L22:
 
 			lSQLExec = lSQLExec & "Constraint PK_HMLGOCR "
 			lSQLExec = lSQLExec & "Primary Key(groFaseProc, groCodEmpresa,groNroFilial,groCodTipoPessoa,groNroMatrExterno,groNroSeql) "
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				lSQLExec = lSQLExec & " USING INDEX TABLESPACE " & gsTSINDEX
 				lSQLExec = lSQLExec & ") TABLESPACE " & gsTSDADOS & ""
 			Else
@@ -532,7 +532,7 @@ L0Executar:
         ' Only for class 0: after a CREATE TABLE, the table name is cut out of the statement and
         ' passed to sSetPermiteStrNula. The cut starts right after the searched prefix, so it
         ' depends on CREATE statements being built with the same prefix as above.
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             lInstr = InStr(lSQLExec, "CREATE " & mTableComplemento & " TABLE")
             If lInstr Then
                 lInstrf = InStr(lSQLExec, "(")

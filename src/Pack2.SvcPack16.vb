@@ -45,7 +45,7 @@ Partial Module Pack2
         ' Only when mClasseBD is 1 are tablespaces needed, because only then does the CREATE
         ' statement add TABLESPACE clauses. If either name is empty, the operator is asked for
         ' both.
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sPROCESSO = "Solicitação Tablespaces"
             ' The form is shown modally, so gfTSStatus is read only after it closes.
             SPTablespace.Show(1, Nothing)
@@ -305,7 +305,7 @@ Backward1_1:
         sSQL = sSQL & "Primary Key(drfCodEmpresa, drfNroFilial, drfCodRetencao, drfIdentificacao)"
         ' The closing parenthesis is written on both branches. On mClasseBD 1 the table and index
         ' tablespaces follow it and the parenthesis before it.
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
             sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
         Else
@@ -343,7 +343,7 @@ Forward1_1:
 
         ' Only a CREATE statement matches this search. The DROP, DELETE and INSERT statements skip
         ' it.
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iAux1 = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iAux1 Then
                 iAux2 = InStr(sSQL, "(")

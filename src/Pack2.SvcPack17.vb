@@ -84,9 +84,9 @@ Partial Module Pack2
 		oProg.CR_SetProgresso("Verificação", dMultiplicador * 1)
 		VB6Methods.DoEvents6()
 		
-		' The tablespace names are requested only when mClasseBD = eOracle and at least one of gsTSDADOS
+		' The tablespace names are requested only when mClasseBD = 1 and at least one of gsTSDADOS
 		' or gsTSINDEX is blank. Every CREATE below appends both names in that case.
-		If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+		If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
 			sNomeEvento = "Solicitação Tablespaces"
 			' The form is shown modally, so the upgrade waits here until it closes. gfTSStatus
 			' then reports whether names were supplied.
@@ -244,17 +244,17 @@ Pular8:
 			sNomeEvento = "Criando CPJ_VARA"
 			' ExecutaComando relies on every CREATE starting with exactly this prefix and on the
 			' table name coming before the first "(". It extracts the name from that position when
-			' mClasseBD = eAccess.
+			' mClasseBD = 0.
 			sCmd = "CREATE " & mTableComplemento & " TABLE CPJ_VARA "
 			sCmd = sCmd & "("
 			sCmd = sCmd & "CodigoVara " & fTpDado(4, 0, True, 0)
 			sCmd = sCmd & "Denominacao " & fTpDado(10, 250, False, 0)
 			sCmd = sCmd & "CONSTRAINT PK_CPJ_VARA "
 			sCmd = sCmd & "PRIMARY KEY(CodigoVara) "
-			' When mClasseBD = eOracle, the primary key index goes to gsTSINDEX inside the parentheses
+			' When mClasseBD = 1, the primary key index goes to gsTSINDEX inside the parentheses
 			' and the table goes to gsTSDADOS after the closing one. The other database classes
 			' just close the column list.
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sCmd = sCmd & " USING INDEX TABLESPACE " & gsTSINDEX
 				sCmd = sCmd & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -345,7 +345,7 @@ Pular13:
 			sCmd = sCmd & "EndCEP " & fTpDado(10, 8, False, 0)
 			sCmd = sCmd & "Constraint PK_CPJ_PREPOSTO "
 			sCmd = sCmd & "Primary Key(CodPreposto)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sCmd = sCmd & " USING INDEX TABLESPACE " & gsTSINDEX
 				sCmd = sCmd & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -382,7 +382,7 @@ Pular14:
 			sCmd = sCmd & "CodCBO2002 " & fTpDado(10, 10, False, 0)
 			sCmd = sCmd & "Constraint PK_OUTORGANTE "
 			sCmd = sCmd & "Primary Key(CodOutorgante)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sCmd = sCmd & " USING INDEX TABLESPACE " & gsTSINDEX
 				sCmd = sCmd & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -469,7 +469,7 @@ Pular18:
 			sCmd = sCmd & "Status " & fTpDado(3, 0, False, 0)
 			sCmd = sCmd & "Constraint PK_WAVD_PARAM "
 			sCmd = sCmd & "Primary Key(Edicao,CodNivel,Periodo)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sCmd = sCmd & " USING INDEX TABLESPACE " & gsTSINDEX
 				sCmd = sCmd & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -653,7 +653,7 @@ Pular22:
 			sCmd = sCmd & "sgcCodGHE " & fTpDado(10, 20, True, 0)
 			sCmd = sCmd & "Constraint PK_SAUEXMGHECRG "
 			sCmd = sCmd & "Primary Key(sgcCodEmpresa, sgcCodExameMedico, sgcCodEmpresaCargo, sgcCodGHE)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sCmd = sCmd & " USING INDEX TABLESPACE " & gsTSINDEX
 				sCmd = sCmd & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -697,7 +697,7 @@ Pular24:
 			' SAU_CONS_EXAMES below uses the same columns and the same
 			' one-row-per-person-per-company key.
 			sCmd = sCmd & "Primary Key(CodEmpresa, CodPessoa)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sCmd = sCmd & " USING INDEX TABLESPACE " & gsTSINDEX
 				sCmd = sCmd & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -722,7 +722,7 @@ Pular25:
 			sCmd = sCmd & "NomeCargo " & fTpDado(10, 70, False, 0)
 			sCmd = sCmd & "Constraint PK_SAUCONSEXAME "
 			sCmd = sCmd & "Primary Key(CodEmpresa, CodPessoa)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sCmd = sCmd & " USING INDEX TABLESPACE " & gsTSINDEX
 				sCmd = sCmd & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -744,7 +744,7 @@ Pular26:
 			sCmd = sCmd & "efdOrdemQuestao " & fTpDado(3, 0, False, 0)
 			sCmd = sCmd & "Constraint PK_ENTRADMFD "
 			sCmd = sCmd & "Primary Key(efdCodFicha,efdCodQuestao)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sCmd = sCmd & " USING INDEX TABLESPACE " & gsTSINDEX
 				sCmd = sCmd & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -762,7 +762,7 @@ Pular27:
 			sCmd = sCmd & "efhDenominacao " & fTpDado(10, 70, False, 0)
 			sCmd = sCmd & "Constraint PK_ENTRADMFH "
 			sCmd = sCmd & "Primary Key(efhCodFicha)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sCmd = sCmd & " USING INDEX TABLESPACE " & gsTSINDEX
 				sCmd = sCmd & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -792,7 +792,7 @@ Pular28:
 			sCmd = sCmd & "einTextoResposta6 " & fTpDado(10, 250, False, 0)
 			sCmd = sCmd & "Constraint PK_ENTRADMINDV "
 			sCmd = sCmd & "Primary Key(einCodEmpresa,einCodPessoa,einCodFicha,einNroFicha,einCodQuestao)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sCmd = sCmd & " USING INDEX TABLESPACE " & gsTSINDEX
 				sCmd = sCmd & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -813,7 +813,7 @@ Pular29:
 			sCmd = sCmd & "eqsTexto1 " & fTpDado(10, 250, False, 0)
 			sCmd = sCmd & "Constraint PK_ENTRADMQST "
 			sCmd = sCmd & "Primary Key(eqsCodQuestao)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sCmd = sCmd & " USING INDEX TABLESPACE " & gsTSINDEX
 				sCmd = sCmd & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -857,7 +857,7 @@ Pular30:
 			' Every column named in this key must have been passed True above. The non-key columns
 			' etiCodQuestao onward are passed False.
 			sCmd = sCmd & "Primary Key(etiNroEstacao,etiCodEmpresa,etiCodRelatorio,etiNroFilial,etiCodLotacao,etiCodPessoa,etiCompetencia,etiTipo,etiNroQuestao,etiNroColunaResp)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sCmd = sCmd & " USING INDEX TABLESPACE " & gsTSINDEX
 				sCmd = sCmd & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -877,7 +877,7 @@ Pular31:
 			sCmd = sCmd & "etqNroColunas " & fTpDado(3, 0, False, 0)
 			sCmd = sCmd & "Constraint PK_ENTRADMTPQS "
 			sCmd = sCmd & "Primary Key(etqTipoQuestao)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sCmd = sCmd & " USING INDEX TABLESPACE " & gsTSINDEX
 				sCmd = sCmd & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -895,7 +895,7 @@ Pular32:
 			sCmd = sCmd & "egrDenominacao " & fTpDado(10, 70, False, 0)
 			sCmd = sCmd & "Constraint PK_ENTRADMQGR "
 			sCmd = sCmd & "Primary Key(egrCodGrupo)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sCmd = sCmd & " USING INDEX TABLESPACE " & gsTSINDEX
 				sCmd = sCmd & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -914,7 +914,7 @@ Pular33:
 			sCmd = sCmd & "etcTituloColuna " & fTpDado(10, 80, False, 0)
 			sCmd = sCmd & "Constraint PK_ENTRADMTPQT "
 			sCmd = sCmd & "Primary Key(etcTipoQuestao,etcNroOrdem)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sCmd = sCmd & " USING INDEX TABLESPACE " & gsTSINDEX
 				sCmd = sCmd & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -947,7 +947,7 @@ Pular34:
 			' The seven key columns identify an entry by company, competence, chart of accounts,
 			' master and detail account, and debit and credit cost centres.
 			sCmd = sCmd & "Primary Key(lctCodEmpresa, lctDataCompet,lctCodPlanoContas,lctCodContaEstrutMestra,lctCodContaEstrutDetalhe,lctCentroCustoDebito,lctCentroCustoCredito)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sCmd = sCmd & " USING INDEX TABLESPACE " & gsTSINDEX
 				sCmd = sCmd & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -986,7 +986,7 @@ Pular36:
 			sCmd = sCmd & "DataOcupacao " & fTpDado(8, 0, False, 0)
 			sCmd = sCmd & "Constraint PK_QLVAGAOCUP "
 			sCmd = sCmd & "Primary Key(CodEmpresa,NroVaga,Competencia,CodPessoa)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sCmd = sCmd & " USING INDEX TABLESPACE " & gsTSINDEX
 				sCmd = sCmd & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -1032,7 +1032,7 @@ Pular37:
 			sCmd = sCmd & "Ocupada " & fTpDado(3, 0, False, 0)
 			sCmd = sCmd & "Constraint PK_QLVAGA "
 			sCmd = sCmd & "Primary Key(CodEmpresa, NroVaga)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sCmd = sCmd & " USING INDEX TABLESPACE " & gsTSINDEX
 				sCmd = sCmd & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -1100,7 +1100,7 @@ Pular38:
 			sCmd = sCmd & "Situacao " & fTpDado(3, 0, False, 0)
 			sCmd = sCmd & "Constraint PK_QLREQPESS "
 			sCmd = sCmd & "Primary Key(CodEmpresa, NroRequisicao)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sCmd = sCmd & " USING INDEX TABLESPACE " & gsTSINDEX
 				sCmd = sCmd & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -1124,7 +1124,7 @@ Pular39:
 			sCmd = sCmd & "psrNroRequisicao " & fTpDado(4, 0, True, 0)
 			sCmd = sCmd & "Constraint PK_RESPRSREQUIS "
 			sCmd = sCmd & "Primary Key(psrCodProcSeletivo, psrNroRequisicao)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sCmd = sCmd & " USING INDEX TABLESPACE " & gsTSINDEX
 				sCmd = sCmd & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -1174,7 +1174,7 @@ Pular42:
 			sCmd = sCmd & "AprovaAumentoQuadro " & fTpDado(3, 0, False, 0)
 			sCmd = sCmd & "Constraint PK_QL_APROV "
 			sCmd = sCmd & "Primary Key(CodPessoa)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sCmd = sCmd & " USING INDEX TABLESPACE " & gsTSINDEX
 				sCmd = sCmd & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -1205,7 +1205,7 @@ Pular43:
 			sCmd = sCmd & "TextoSegmento " & fTpDado(10, 250, False, 0)
 			sCmd = sCmd & "CONSTRAINT PK_SAU_PPRA "
 			sCmd = sCmd & "PRIMARY KEY(CodEmpresa, NroFilial, AnoCompetencia, TipoDescricao, NroSegmento) "
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sCmd = sCmd & " USING INDEX TABLESPACE " & gsTSINDEX
 				sCmd = sCmd & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -1230,7 +1230,7 @@ Pular44:
 			sCmd = sCmd & "Valor " & fTpDado(7, 0, False, 0)
 			sCmd = sCmd & "CONSTRAINT PK_E_M_CUSTO "
 			sCmd = sCmd & "PRIMARY KEY(P_EmpExMed, CodExameMedico, CodigoItem) "
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sCmd = sCmd & " USING INDEX TABLESPACE " & gsTSINDEX
 				sCmd = sCmd & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -1258,7 +1258,7 @@ Pular45:
 			sCmd = sCmd & "Valor " & fTpDado(7, 0, False, 0)
 			sCmd = sCmd & "CONSTRAINT PK_E_M_C_PESSOA "
 			sCmd = sCmd & "PRIMARY KEY(P_EmpExMed, CodExameMedico, CodPessoa, DataExame, CodigoItem) "
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sCmd = sCmd & " USING INDEX TABLESPACE " & gsTSINDEX
 				sCmd = sCmd & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -1288,7 +1288,7 @@ Pular46:
 			sCmd = sCmd & "TextoSegmento " & fTpDado(10, 250, False, 0)
 			sCmd = sCmd & "CONSTRAINT PK_LOT_LCL_DESC "
 			sCmd = sCmd & "PRIMARY KEY(CodEmpresa, NroFilial, CodLotacao, TipoDescricao, NroSegmento) "
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sCmd = sCmd & " USING INDEX TABLESPACE " & gsTSINDEX
 				sCmd = sCmd & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -1424,7 +1424,7 @@ Pular53:
 			sCmd = sCmd & "CodLotacao " & fTpDado(10, 17, True, 0)
 			sCmd = sCmd & "Constraint PK_REST_EFL_USR "
 			sCmd = sCmd & "Primary Key(CodEmpresaLocal, NroEstacaoLocal, CodEmpresa, NroFilial, CodLotacao)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sCmd = sCmd & " USING INDEX TABLESPACE " & gsTSINDEX
 				sCmd = sCmd & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -1448,7 +1448,7 @@ Pular54:
 			sCmd = sCmd & "efdOrdemQuestao " & fTpDado(3, 0, False, 0)
 			sCmd = sCmd & "Constraint PK_AVALEFICFD "
 			sCmd = sCmd & "Primary Key(efdCodFicha,efdCodQuestao)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sCmd = sCmd & " USING INDEX TABLESPACE " & gsTSINDEX
 				sCmd = sCmd & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -1470,7 +1470,7 @@ Pular55:
 			sCmd = sCmd & "efhHabilitado " & fTpDado(3, 0, False, 0)
 			sCmd = sCmd & "Constraint PK_AVALEFICFH "
 			sCmd = sCmd & "Primary Key(efhCodFicha)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sCmd = sCmd & " USING INDEX TABLESPACE " & gsTSINDEX
 				sCmd = sCmd & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -1506,7 +1506,7 @@ Pular56:
 			' The eight-column key ties each answer to company, person, course, event, form, form
 			' number and question.
 			sCmd = sCmd & "Primary Key(einCodEmpresa,einCodPessoa,einCodEmpCurso,einCodCurso,einCodEvento,einCodFicha,einNroFicha,einCodQuestao)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sCmd = sCmd & " USING INDEX TABLESPACE " & gsTSINDEX
 				sCmd = sCmd & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -1530,7 +1530,7 @@ Pular57:
 			sCmd = sCmd & "eqsTexto1 " & fTpDado(10, 250, False, 0)
 			sCmd = sCmd & "Constraint PK_AVALEFICQST "
 			sCmd = sCmd & "Primary Key(eqsCodQuestao)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sCmd = sCmd & " USING INDEX TABLESPACE " & gsTSINDEX
 				sCmd = sCmd & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -1573,7 +1573,7 @@ Pular58:
 			sCmd = sCmd & "etiNroOrdem " & fTpDado(3, 0, False, 0)
 			sCmd = sCmd & "Constraint PK_AVALEFICIMPR "
 			sCmd = sCmd & "Primary Key(etiNroEstacao,etiCodEmpresa,etiCodRelatorio,etiNroFilial,etiCodLotacao,etiCodPessoa,etiCompetencia,etiTipo,etiNroQuestao,etiNroColunaResp)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sCmd = sCmd & " USING INDEX TABLESPACE " & gsTSINDEX
 				sCmd = sCmd & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -1596,7 +1596,7 @@ Pular59:
 			sCmd = sCmd & "etqNroColunas " & fTpDado(3, 0, False, 0)
 			sCmd = sCmd & "Constraint PK_AVALEFICTPQS "
 			sCmd = sCmd & "Primary Key(etqTipoQuestao)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sCmd = sCmd & " USING INDEX TABLESPACE " & gsTSINDEX
 				sCmd = sCmd & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -1617,7 +1617,7 @@ Pular60:
 			sCmd = sCmd & "egrDenominacao " & fTpDado(10, 70, False, 0)
 			sCmd = sCmd & "Constraint PK_AVALEFICQGR "
 			sCmd = sCmd & "Primary Key(egrCodGrupo)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sCmd = sCmd & " USING INDEX TABLESPACE " & gsTSINDEX
 				sCmd = sCmd & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -1639,7 +1639,7 @@ Pular61:
 			sCmd = sCmd & "etcTituloColuna " & fTpDado(10, 80, False, 0)
 			sCmd = sCmd & "Constraint PK_AVALEFICTPQT "
 			sCmd = sCmd & "Primary Key(etcTipoQuestao,etcNroOrdem)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sCmd = sCmd & " USING INDEX TABLESPACE " & gsTSINDEX
 				sCmd = sCmd & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -1677,7 +1677,7 @@ Pular63:
 			sCmd = sCmd & "Descricao " & fTpDado(10, 50, False, 0)
 			sCmd = sCmd & "Constraint PK_AVD_CONCEITO "
 			sCmd = sCmd & "Primary Key(CodConceito)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sCmd = sCmd & " USING INDEX TABLESPACE " & gsTSINDEX
 				sCmd = sCmd & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -1890,7 +1890,7 @@ Pular74:
 			sCmd = sCmd & "TextoSequencia " & fTpDado(10, 250, False, 0)
 			sCmd = sCmd & "Constraint PK_SAU_POS_ACID "
 			sCmd = sCmd & "Primary Key(CodPessoa, DataInicioAfast, TipoAfastamento, TipoTexto, NumeroSequencia)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sCmd = sCmd & " USING INDEX TABLESPACE " & gsTSINDEX
 				sCmd = sCmd & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -1912,7 +1912,7 @@ Pular75:
 			sCmd = sCmd & "Denominacao " & fTpDado(10, 70, False, 0)
 			sCmd = sCmd & "CONSTRAINT PK_BANCO "
 			sCmd = sCmd & "PRIMARY KEY(CodBanco)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sCmd = sCmd & " USING INDEX TABLESPACE " & gsTSINDEX
 				sCmd = sCmd & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -1939,7 +1939,7 @@ Pular76:
 			sCmd = sCmd & "CONSTRAINT PK_BCO_AGC_EMP "
 			' One row per bank code (CodBacen) per company branch.
 			sCmd = sCmd & "PRIMARY KEY(CodEmpresa, NroFilial, CodBacen)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sCmd = sCmd & " USING INDEX TABLESPACE " & gsTSINDEX
 				sCmd = sCmd & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -1971,7 +1971,7 @@ Pular77:
 			sCmd = sCmd & "bcaReserva " & fTpDado(10, 30, False, 0)
 			sCmd = sCmd & "CONSTRAINT PK_BANCO_AGRUP "
 			sCmd = sCmd & "PRIMARY KEY(bcaCodAgrup)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sCmd = sCmd & " USING INDEX TABLESPACE " & gsTSINDEX
 				sCmd = sCmd & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -1993,7 +1993,7 @@ Pular78:
 			sCmd = sCmd & "bcgCodBancoAgencia " & fTpDado(10, 8, True, 0)
 			sCmd = sCmd & "CONSTRAINT PK_BANCO_GRUPO "
 			sCmd = sCmd & "PRIMARY KEY(bcgCodAgrup, bcgCodBancoAgencia)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sCmd = sCmd & " USING INDEX TABLESPACE " & gsTSINDEX
 				sCmd = sCmd & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -2024,7 +2024,7 @@ Pular79:
 			' One row per external registration number per company, branch and person type.
 			' graCodPessoa is optional and outside the key.
 			sCmd = sCmd & "PRIMARY KEY(graCodEmpresa, graNroFilial, graCodTipoPessoa, graNroMatrExterno)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sCmd = sCmd & " USING INDEX TABLESPACE " & gsTSINDEX
 				sCmd = sCmd & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -2057,7 +2057,7 @@ Pular80:
 			' eccCodPessoa alone is the key, so each person has at most one row in
 			' ESTRUTURA_CHEFIAS.
 			sCmd = sCmd & "PRIMARY KEY(eccCodPessoa) "
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sCmd = sCmd & " USING INDEX TABLESPACE " & gsTSINDEX
 				sCmd = sCmd & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -2214,9 +2214,9 @@ ExecutaComando:
 		' step or stop.
 		mHdlADO.Execute(sCmd)
 		
-		' The table-name extraction and sSetPermiteStrNula apply only when mClasseBD = eAccess, and only
+		' The table-name extraction and sSetPermiteStrNula apply only when mClasseBD = 0, and only
 		' to CREATE commands.
-		If mClasseBD = eAccess Then
+		If mClasseBD = 0 Then
 			' InStr returns 0 for ALTER, UPDATE, INSERT and DELETE commands, so for those commands
 			' the block below is skipped.
 			iPatchInicial = InStr(sCmd, "CREATE " & mTableComplemento & " TABLE")

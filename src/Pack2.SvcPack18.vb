@@ -65,7 +65,7 @@ Partial Module Pack2
         ' For mClasseBD 1, every CREATE appends USING INDEX TABLESPACE and TABLESPACE with these
         ' names, so both must be known before any step runs. If gfTSStatus is False, the pack
         ' stops with a message before any statement is executed.
-        If mClasseBD = eOracle And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
+        If mClasseBD = 1 And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
 
             sNomeTabela = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
@@ -119,7 +119,7 @@ Case_01:
             sExecuta = sExecuta & "CONSTRAINT PK_BANCO_HORAS_WD "
             sExecuta = sExecuta & "PRIMARY KEY(crbOrigem, crbNroEstacao, crbCodEmpresa, crbDataCompet, crbCodPessoa, crbNroFilial, crbCodLotacao, crbCodCargo) "
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sExecuta = sExecuta & " USING INDEX TABLESPACE " & gsTSINDEX
                 sExecuta = sExecuta & ") TABLESPACE " & gsTSDADOS
             Else
@@ -168,7 +168,7 @@ Case_02:
             sExecuta = sExecuta & "Constraint PK_SOLICRESCISAO "
             sExecuta = sExecuta & "Primary Key(CodEmpresa, NroSolicitacao)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sExecuta = sExecuta & " USING INDEX TABLESPACE " & gsTSINDEX
                 sExecuta = sExecuta & ") TABLESPACE " & gsTSDADOS
             Else
@@ -188,7 +188,7 @@ Case_03:
             sExecuta = sExecuta & "Constraint PK_WEB_SSO "
             sExecuta = sExecuta & "Primary Key(CodPessoa, MacAddress)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sExecuta = sExecuta & " USING INDEX TABLESPACE " & gsTSINDEX
                 sExecuta = sExecuta & ") TABLESPACE " & gsTSDADOS
             Else
@@ -207,7 +207,7 @@ Case_04:
             sExecuta = sExecuta & "Constraint PK_WEB_CONFIGURACOES "
             sExecuta = sExecuta & "Primary Key(CodEmpresa)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sExecuta = sExecuta & " USING INDEX TABLESPACE " & gsTSINDEX
                 sExecuta = sExecuta & ") TABLESPACE " & gsTSDADOS
             Else
@@ -279,7 +279,7 @@ Case_08:
             sExecuta = sExecuta & "Constraint PK_CPA_PARAMETRO "
             sExecuta = sExecuta & "Primary Key(CodEmpresa, Codigo)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sExecuta = sExecuta & " USING INDEX TABLESPACE " & gsTSINDEX
                 sExecuta = sExecuta & ") TABLESPACE " & gsTSDADOS
             Else
@@ -316,7 +316,7 @@ Case_11:
             sExecuta = sExecuta & "Constraint PK_CLASSCAR "
             sExecuta = sExecuta & "Primary Key(cadCodDetAssunto)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sExecuta = sExecuta & " USING INDEX TABLESPACE " & gsTSINDEX
                 sExecuta = sExecuta & ") TABLESPACE " & gsTSDADOS
             Else
@@ -336,7 +336,7 @@ Case_12:
             sExecuta = sExecuta & "Constraint PK_NVLIDIOM "
             sExecuta = sExecuta & "Primary Key(cadCodDetAssunto)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sExecuta = sExecuta & " USING INDEX TABLESPACE " & gsTSINDEX
                 sExecuta = sExecuta & ") TABLESPACE " & gsTSDADOS
             Else
@@ -397,7 +397,7 @@ Case_17:
             sExecuta = sExecuta & "CONSTRAINT PK_CTL_SERVICO "
             sExecuta = sExecuta & "PRIMARY KEY(Versao, NroServico)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sExecuta = sExecuta & " USING INDEX TABLESPACE " & gsTSINDEX
                 sExecuta = sExecuta & ") TABLESPACE " & gsTSDADOS
             Else
@@ -610,7 +610,7 @@ Case_24:
             sExecuta = sExecuta & "Constraint PK_SVINCPFL "
             sExecuta = sExecuta & "Primary Key(pflNroEstacao, pflTipoItem, pflDescricaoItem)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sExecuta = sExecuta & " USING INDEX TABLESPACE " & gsTSINDEX
                 sExecuta = sExecuta & ") TABLESPACE " & gsTSDADOS
             Else
@@ -638,7 +638,7 @@ Case_25:
             sExecuta = sExecuta & "Constraint PK_SPFLINDI "
             sExecuta = sExecuta & "Primary Key(pflIndCodigo)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sExecuta = sExecuta & " USING INDEX TABLESPACE " & gsTSINDEX
                 sExecuta = sExecuta & ") TABLESPACE " & gsTSDADOS
             Else
@@ -754,7 +754,7 @@ Case_33:
             sExecuta = sExecuta & " CONSTRAINT PK_HISTCHF "
             sExecuta = sExecuta & " Primary Key(CodPessoa,CodPessoaSuperv,DataAlteracao)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sExecuta = sExecuta & " USING INDEX TABLESPACE " & gsTSINDEX
                 sExecuta = sExecuta & ") TABLESPACE " & gsTSDADOS
             Else
@@ -862,7 +862,7 @@ Cmd_Executa_Fim:
         mHdlADO.Execute(sExecuta)
 
         'Inserido para Migracao Informix-ADO em 16/02/2004
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             ' For mClasseBD 0 only, each CREATE also calls sSetPermiteStrNula with the table name
             ' cut from the statement text. Every CREATE must therefore keep the "CREATE " &
             ' mTableComplemento & " TABLE" start built above.

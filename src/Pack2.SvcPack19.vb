@@ -62,9 +62,9 @@ Partial Module Pack2
         VB6Methods.DoEvents6()
 
 
-        ' With mClasseBD = eOracle, every CREATE and the index below embed gsTSDADOS and gsTSINDEX. Both
+        ' With mClasseBD = 1, every CREATE and the index below embed gsTSDADOS and gsTSINDEX. Both
         ' must therefore be filled before any step runs.
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sTabela = "Solicitação Tablespaces"
             ' The 1 opens the form modally, so gfTSStatus is read only after the form closes.
             SPTablespace.Show(1, Nothing)
@@ -160,10 +160,10 @@ AssertResume2:
             DefTable = DefTable & "CodGPRSDestino " & fTpDado(3, 0, False, 0)
             DefTable = DefTable & "CONSTRAINT PK_SOLICMOV "
             DefTable = DefTable & "PRIMARY KEY(CodSolicitante, CodPessoaMov, NroSolicitacao)"
-            ' With mClasseBD = eOracle, the index tablespace goes inside the parentheses after the key,
+            ' With mClasseBD = 1, the index tablespace goes inside the parentheses after the key,
             ' and the table tablespace goes after the closing parenthesis. Otherwise only the
             ' parenthesis is closed.
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 DefTable = DefTable & " USING INDEX TABLESPACE " & gsTSINDEX
                 DefTable = DefTable & ") TABLESPACE " & gsTSDADOS
             Else
@@ -213,7 +213,7 @@ AssertResume4:
 
             DefTable = DefTable & "CONSTRAINT PK_SINDDEXCLFCO "
             DefTable = DefTable & "PRIMARY KEY(sdeCodSindicato, sdeDiaExcluido) "
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 DefTable = DefTable & " USING INDEX TABLESPACE " & gsTSINDEX
                 DefTable = DefTable & ") TABLESPACE " & gsTSDADOS
             Else
@@ -261,7 +261,7 @@ AssertResume5:
             DefTable = DefTable & "Constraint PK_LCCTBPRJATV "
             DefTable = DefTable & "Primary Key(lctCodEmpresa, lctDataCompet,lctCodPlanoContas,lctCodContaEstrutMestra,lctCodContaEstrutDetalhe,lctCentroCustoDebito,lctCentroCustoCredito,lctChvIdentificacao)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 DefTable = DefTable & " USING INDEX TABLESPACE " & gsTSINDEX
                 DefTable = DefTable & ") TABLESPACE " & gsTSDADOS
             Else
@@ -301,7 +301,7 @@ AssertResume6:
             DefTable = DefTable & "Constraint PK_CTBTRPRATV "
             DefTable = DefTable & "Primary Key(cttCodEmpresa, cttNroFilial,cttCodCentroCusto,cttCodLotacao,cttCodProjeto,cttCodAtividade,cttCodPessoa,cttCodGrupo,cttCodSubGrupo,cttCodContaEstrutMestra)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 DefTable = DefTable & " USING INDEX TABLESPACE " & gsTSINDEX
                 DefTable = DefTable & ") TABLESPACE " & gsTSDADOS
             Else
@@ -344,7 +344,7 @@ AssertResume8:
             DefTable = DefTable & "Constraint PK_AVALCLIMFD "
             DefTable = DefTable & "Primary Key(efdCodFicha,efdCodQuestao)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 DefTable = DefTable & " USING INDEX TABLESPACE " & gsTSINDEX
                 DefTable = DefTable & ") TABLESPACE " & gsTSDADOS
             Else
@@ -369,7 +369,7 @@ AssertResume9:
             DefTable = DefTable & "Constraint PK_AVALCLIMFH "
             DefTable = DefTable & "Primary Key(efhCodFicha)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 DefTable = DefTable & " USING INDEX TABLESPACE " & gsTSINDEX
                 DefTable = DefTable & ") TABLESPACE " & gsTSDADOS
             Else
@@ -408,7 +408,7 @@ AssertResume10:
             DefTable = DefTable & "Constraint PK_AVALCLIMINDI "
             DefTable = DefTable & "Primary Key(einCodEmpresa,einPesquisa,einCodAvalClima,einCodFicha,einNroFicha,einCodQuestao)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 DefTable = DefTable & " USING INDEX TABLESPACE " & gsTSINDEX
                 DefTable = DefTable & ") TABLESPACE " & gsTSDADOS
             Else
@@ -435,7 +435,7 @@ AssertResume11:
             DefTable = DefTable & "Constraint PK_AVALCLIMQST "
             DefTable = DefTable & "Primary Key(eqsCodQuestao)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 DefTable = DefTable & " USING INDEX TABLESPACE " & gsTSINDEX
                 DefTable = DefTable & ") TABLESPACE " & gsTSDADOS
             Else
@@ -481,7 +481,7 @@ AssertResume12:
             DefTable = DefTable & "Constraint PK_AVALCLIMIMPR "
             DefTable = DefTable & "Primary Key(etiNroEstacao,etiCodEmpresa,etiCodRelatorio,etiNroFilial,etiCodLotacao,etiPesquisa,etiCompetencia,etiTipo,etiNroQuestao,etiNroColunaResp)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 DefTable = DefTable & " USING INDEX TABLESPACE " & gsTSINDEX
                 DefTable = DefTable & ") TABLESPACE " & gsTSDADOS
             Else
@@ -507,7 +507,7 @@ AssertResume13:
             DefTable = DefTable & "Constraint PK_AVALCLIMTPQS "
             DefTable = DefTable & "Primary Key(etqTipoQuestao)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 DefTable = DefTable & " USING INDEX TABLESPACE " & gsTSINDEX
                 DefTable = DefTable & ") TABLESPACE " & gsTSDADOS
             Else
@@ -531,7 +531,7 @@ AssertResume14:
             DefTable = DefTable & "Constraint PK_AVALCLIMQGR "
             DefTable = DefTable & "Primary Key(egrCodGrupo)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 DefTable = DefTable & " USING INDEX TABLESPACE " & gsTSINDEX
                 DefTable = DefTable & ") TABLESPACE " & gsTSDADOS
             Else
@@ -556,7 +556,7 @@ AssertResume15:
             DefTable = DefTable & "Constraint PK_AVALCLIMTPQT "
             DefTable = DefTable & "Primary Key(etcTipoQuestao,etcNroOrdem)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 DefTable = DefTable & " USING INDEX TABLESPACE " & gsTSINDEX
                 DefTable = DefTable & ") TABLESPACE " & gsTSDADOS
             Else
@@ -585,7 +585,7 @@ AssertResume16:
             DefTable = DefTable & "Constraint PK_AVALCLIMCT "
             DefTable = DefTable & "Primary Key(CodEmpresa,CodPesquisa,CodFicha)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 DefTable = DefTable & " USING INDEX TABLESPACE " & gsTSINDEX
                 DefTable = DefTable & ") TABLESPACE " & gsTSDADOS
             Else
@@ -639,7 +639,7 @@ AssertResume19:
             DefTable = DefTable & "Constraint PK_TIPOSERV "
             DefTable = DefTable & "Primary Key(cadCodDetAssunto)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 DefTable = DefTable & " USING INDEX TABLESPACE " & gsTSINDEX
                 DefTable = DefTable & ") TABLESPACE " & gsTSDADOS
             Else
@@ -746,7 +746,7 @@ AssertResume24:
             DefTable = DefTable & " PRIMARY KEY(Codigo) "
 
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 DefTable = DefTable & " USING INDEX TABLESPACE " & gsTSINDEX
                 DefTable = DefTable & ") TABLESPACE " & gsTSDADOS
             Else
@@ -799,7 +799,7 @@ AssertResume26:
             DefTable = DefTable & "PRIMARY KEY(rmtCodEmpresa, rmtCodPessoa, rmtNroFilial, rmtInscrTom) "
 
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 DefTable = DefTable & " USING INDEX TABLESPACE " & gsTSINDEX
                 DefTable = DefTable & ") TABLESPACE " & gsTSDADOS
             Else
@@ -831,7 +831,7 @@ AssertResume27:
             DefTable = DefTable & "PRIMARY KEY(rtlCodEmpresa, rtlCodPessoa, rtlNroFilial, rtlCodLotacao) "
 
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 DefTable = DefTable & " USING INDEX TABLESPACE " & gsTSINDEX
                 DefTable = DefTable & ") TABLESPACE " & gsTSDADOS
             Else
@@ -859,7 +859,7 @@ AssertResume28:
             DefTable = DefTable & "CONSTRAINT PK_CADBAIRRO "
             DefTable = DefTable & "PRIMARY KEY(BAI_NU) "
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 DefTable = DefTable & " USING INDEX TABLESPACE " & gsTSINDEX
                 DefTable = DefTable & ") TABLESPACE " & gsTSDADOS
             Else
@@ -891,7 +891,7 @@ AssertResume29:
             DefTable = DefTable & "CONSTRAINT PK_CADLOCALIDADE "
             DefTable = DefTable & "PRIMARY KEY(LOC_NU) "
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 DefTable = DefTable & " USING INDEX TABLESPACE " & gsTSINDEX
                 DefTable = DefTable & ") TABLESPACE " & gsTSDADOS
             Else
@@ -925,7 +925,7 @@ AssertResume30:
             DefTable = DefTable & "CONSTRAINT PK_LOGRADOURO "
             DefTable = DefTable & "PRIMARY KEY(LOG_NU) "
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 DefTable = DefTable & " USING INDEX TABLESPACE " & gsTSINDEX
                 DefTable = DefTable & ") TABLESPACE " & gsTSDADOS
             Else
@@ -945,7 +945,7 @@ AssertResume31:
         DefTable = DefTable & "PK_CEP"
         DefTable = DefTable & " ON CAD_END_LOGRADOURO(CEP)"
 
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             DefTable = DefTable & " TABLESPACE " & gsTSINDEX
         End If
 
@@ -1049,7 +1049,7 @@ AssertResume36:
             DefTable = DefTable & " PRIMARY KEY(brhCodEmpresa, brhCodBranch) "
 
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 DefTable = DefTable & " USING INDEX TABLESPACE " & gsTSINDEX
                 DefTable = DefTable & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1164,7 +1164,7 @@ ExecutaComando:
 
         ' Only CREATE TABLE statements match this search. The ALTERs, the index, and the DELETEs
         ' and INSERTs on the control tables pass by without it.
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iPos = InStr(DefTable, "CREATE " & mTableComplemento & " TABLE")
             If iPos Then
                 iPosP = InStr(DefTable, "(")

@@ -46,7 +46,7 @@ Module Pack2
 		
 		' Only mClasseBD 1 builds TABLESPACE clauses. The prompt appears when either name is still
 		' empty, so both must be set before any CREATE runs.
-		If CRRotinas.mClasseBD = eOracle And (CRRotinas.gsTSDADOS = "" Or CRRotinas.gsTSINDEX = "") Then
+		If CRRotinas.mClasseBD = 1 And (CRRotinas.gsTSDADOS = "" Or CRRotinas.gsTSINDEX = "") Then
 			sAcao = "Solicitação Tablespaces"
 			' The form is shown modally, so gfTSStatus is read only after it closes. An
 			' unconfirmed prompt returns before any statement is executed.
@@ -97,7 +97,7 @@ Ret2:
 			' For mClasseBD 1, the index tablespace goes inside the parentheses, right after the
 			' Primary Key clause. The data tablespace follows the closing parenthesis. Other
 			' engines just close the list.
-			If CRRotinas.mClasseBD = eOracle Then
+			If CRRotinas.mClasseBD = 1 Then
 				sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
 				sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
 			Else
@@ -114,7 +114,7 @@ Ret3:
 			sSQL = sSQL & "cadReserva " & CRRotinas.fTpDado(10, 20, False, 0)
 			sSQL = sSQL & "Constraint PK_IDIOMAS "
 			sSQL = sSQL & "Primary Key(cadCodDetAssunto)"
-			If CRRotinas.mClasseBD = eOracle Then
+			If CRRotinas.mClasseBD = 1 Then
 				sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
 				sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
 			Else
@@ -140,7 +140,7 @@ Ret4:
 			sSQL = sSQL & "Obs4 " & CRRotinas.fTpDado(10, 250, False, 0)
 			sSQL = sSQL & "Constraint PK_CRL_IDIOMA "
 			sSQL = sSQL & "Primary Key(CodPessoa, NroSequencial)"
-			If CRRotinas.mClasseBD = eOracle Then
+			If CRRotinas.mClasseBD = 1 Then
 				sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
 				sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
 			Else
@@ -157,7 +157,7 @@ Ret5:
 			sSQL = sSQL & "cadReserva " & CRRotinas.fTpDado(10, 20, False, 0)
 			sSQL = sSQL & "Constraint PK_TPCONHEN "
 			sSQL = sSQL & "Primary Key(cadCodDetAssunto)"
-			If CRRotinas.mClasseBD = eOracle Then
+			If CRRotinas.mClasseBD = 1 Then
 				sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
 				sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
 			Else
@@ -219,7 +219,7 @@ Ret15:
 			sSQL = sSQL & "cadReserva " & CRRotinas.fTpDado(10, 20, False, 0)
 			sSQL = sSQL & "Constraint PK_ORGCLASS "
 			sSQL = sSQL & "Primary Key(cadCodDetAssunto)"
-			If CRRotinas.mClasseBD = eOracle Then
+			If CRRotinas.mClasseBD = 1 Then
 				sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
 				sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
 			Else
@@ -249,7 +249,7 @@ Ret16:
 			sSQL = sSQL & "Observacao4 " & CRRotinas.fTpDado(10, 250, False, 0)
 			sSQL = sSQL & "Constraint PK_CRLORGCLASSE "
 			sSQL = sSQL & "Primary Key(CodPessoa, NroSequencial)"
-			If CRRotinas.mClasseBD = eOracle Then
+			If CRRotinas.mClasseBD = 1 Then
 				sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
 				sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
 			Else
@@ -303,7 +303,7 @@ Ret21:
 			sSQL = sSQL & " ecaSituacao " & CRRotinas.fTpDado(3, 0, False, 0)
 			sSQL = sSQL & " CONSTRAINT PK_EMLCTRLAVISO "
 			sSQL = sSQL & " PRIMARY KEY(ecaTipoAviso,ecaDataAviso,ecaHoraAviso,ecaCodUsuario,ecaCodIsolam) "
-			If CRRotinas.mClasseBD = eOracle Then
+			If CRRotinas.mClasseBD = 1 Then
 				sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
 				sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
 			Else
@@ -340,7 +340,7 @@ Ret25:
 			sSQL = sSQL & "cadReserva " & CRRotinas.fTpDado(10, 20, False, 0)
 			sSQL = sSQL & "Constraint PK_TPCONHEN "
 			sSQL = sSQL & "Primary Key(cadCodDetAssunto)"
-			If CRRotinas.mClasseBD = eOracle Then
+			If CRRotinas.mClasseBD = 1 Then
 				sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
 				sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
 			Else
@@ -407,7 +407,7 @@ Ret33:
 			sSQL = sSQL & "cttCodGPSVinc " & CRRotinas.fTpDado(3, 0, False, 0)
 			sSQL = sSQL & "Constraint PK_CONTRGPS "
 			sSQL = sSQL & "Primary Key(cttCodEmpresa, cttCodContrato)"
-			If CRRotinas.mClasseBD = eOracle Then
+			If CRRotinas.mClasseBD = 1 Then
 				sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
 				sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
 			Else
@@ -444,7 +444,7 @@ Ret35:
 			sSQL = sSQL & "sceHabilitado " & CRRotinas.fTpDado(3, 0, False, 0)
 			sSQL = sSQL & "Constraint PK_CADATIVELEI "
 			sSQL = sSQL & "Primary Key(sceCodEmpresa, sceCodAtividade)"
-			If CRRotinas.mClasseBD = eOracle Then
+			If CRRotinas.mClasseBD = 1 Then
 				sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
 				sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
 			Else
@@ -462,7 +462,7 @@ Ret36:
 			sSQL = sSQL & "sasHabilitado " & CRRotinas.fTpDado(3, 0, False, 0)
 			sSQL = sSQL & "Constraint PK_CADATIVSIPAT "
 			sSQL = sSQL & "Primary Key(sasCodEmpresa, sasCodAtividade)"
-			If CRRotinas.mClasseBD = eOracle Then
+			If CRRotinas.mClasseBD = 1 Then
 				sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
 				sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
 			Else
@@ -480,7 +480,7 @@ Ret37:
 			sSQL = sSQL & "sccHabilitado " & CRRotinas.fTpDado(3, 0, False, 0)
 			sSQL = sSQL & "Constraint PK_CADATIVCIPA "
 			sSQL = sSQL & "Primary Key(sccCodEmpresa, sccCodAtividade)"
-			If CRRotinas.mClasseBD = eOracle Then
+			If CRRotinas.mClasseBD = 1 Then
 				sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
 				sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
 			Else
@@ -521,7 +521,7 @@ Ret40:
 			sSQL = sSQL & "crpCargoResp " & CRRotinas.fTpDado(10, 70, False, 0)
 			sSQL = sSQL & "Constraint PK_CIEMPRESP "
 			sSQL = sSQL & "Primary Key(crpCodEmpresa, crpNroFilial, crpDataInicio)"
-			If CRRotinas.mClasseBD = eOracle Then
+			If CRRotinas.mClasseBD = 1 Then
 				sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
 				sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
 			Else
@@ -542,7 +542,7 @@ Ret41:
 			sSQL = sSQL & "cceNomeCargoComissao " & CRRotinas.fTpDado(10, 70, False, 0)
 			sSQL = sSQL & "Constraint PK_CICOMELE "
 			sSQL = sSQL & "Primary Key(cceCodEmpresa, cceCodCIPA, cceNroSeq)"
-			If CRRotinas.mClasseBD = eOracle Then
+			If CRRotinas.mClasseBD = 1 Then
 				sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
 				sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
 			Else
@@ -562,7 +562,7 @@ Ret42:
 			sSQL = sSQL & "caeAtivRealizada " & CRRotinas.fTpDado(3, 0, False, 0)
 			sSQL = sSQL & "Constraint PK_CIATPRELE "
 			sSQL = sSQL & "Primary Key(caeCodEmpresa, caeCodCIPA, caeCodAtividade)"
-			If CRRotinas.mClasseBD = eOracle Then
+			If CRRotinas.mClasseBD = 1 Then
 				sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
 				sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
 			Else
@@ -593,7 +593,7 @@ Ret43:
 			sSQL = sSQL & "croAssunto8 " & CRRotinas.fTpDado(10, 250, False, 0)
 			sSQL = sSQL & "Constraint PK_CIREUORD "
 			sSQL = sSQL & "Primary Key(croCodEmpresa, croCodCIPA, croDataReuniao)"
-			If CRRotinas.mClasseBD = eOracle Then
+			If CRRotinas.mClasseBD = 1 Then
 				sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
 				sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
 			Else
@@ -612,7 +612,7 @@ Ret44:
 			sSQL = sSQL & "craTextoAta " & CRRotinas.fTpDado(10, 250, False, 0)
 			sSQL = sSQL & "Constraint PK_CIREUORDATA "
 			sSQL = sSQL & "Primary Key(craCodEmpresa, craCodCIPA, craDataReuniao, craNroSeql)"
-			If CRRotinas.mClasseBD = eOracle Then
+			If CRRotinas.mClasseBD = 1 Then
 				sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
 				sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
 			Else
@@ -633,7 +633,7 @@ Ret45:
 			sSQL = sSQL & "csiCustoAtividade " & CRRotinas.fTpDado(7, 0, False, 0)
 			sSQL = sSQL & "Constraint PK_CISIPAT "
 			sSQL = sSQL & "Primary Key(csiCodEmpresa, csiCodCIPA, csiCodAtividade)"
-			If CRRotinas.mClasseBD = eOracle Then
+			If CRRotinas.mClasseBD = 1 Then
 				sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
 				sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
 			Else
@@ -657,7 +657,7 @@ Ret46:
 			sSQL = sSQL & "crcObsJustificativa4 " & CRRotinas.fTpDado(10, 250, False, 0)
 			sSQL = sSQL & "Constraint PK_CIREUCONV "
 			sSQL = sSQL & "Primary Key(crcCodEmpresa, crcCodCIPA, crcDataReuniao, crcCodPessoa)"
-			If CRRotinas.mClasseBD = eOracle Then
+			If CRRotinas.mClasseBD = 1 Then
 				sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
 				sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
 			Else
@@ -676,7 +676,7 @@ Ret47:
 			sSQL = sSQL & "creTextoAta " & CRRotinas.fTpDado(10, 250, False, 0)
 			sSQL = sSQL & "Constraint PK_CIREUEXTATA "
 			sSQL = sSQL & "Primary Key(creCodEmpresa, creCodCIPA, creDataReuniao, creNroSeql)"
-			If CRRotinas.mClasseBD = eOracle Then
+			If CRRotinas.mClasseBD = 1 Then
 				sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
 				sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
 			Else
@@ -709,7 +709,7 @@ Ret48:
 			sSQL = sSQL & "csaCodPessoa " & CRRotinas.fTpDado(4, 0, False, 0)
 			sSQL = sSQL & "Constraint PK_CIATIVIDADE "
 			sSQL = sSQL & "Primary Key(csaCodEmpresa, csaCodCIPA, csaCodAtividade, csaDataPrevisao)"
-			If CRRotinas.mClasseBD = eOracle Then
+			If CRRotinas.mClasseBD = 1 Then
 				sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
 				sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
 			Else
@@ -792,7 +792,7 @@ Ret56:
 			sSQL = sSQL & "cadReserva " & CRRotinas.fTpDado(10, 20, False, 0)
 			sSQL = sSQL & "Constraint PK_MOTRELV "
 			sSQL = sSQL & "Primary Key(cadCodDetAssunto)"
-			If CRRotinas.mClasseBD = eOracle Then
+			If CRRotinas.mClasseBD = 1 Then
 				sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
 				sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
 			Else
@@ -809,7 +809,7 @@ Ret57:
 			sSQL = sSQL & "cadReserva " & CRRotinas.fTpDado(10, 20, False, 0)
 			sSQL = sSQL & "Constraint PK_COMARCA "
 			sSQL = sSQL & "Primary Key(cadCodDetAssunto)"
-			If CRRotinas.mClasseBD = eOracle Then
+			If CRRotinas.mClasseBD = 1 Then
 				sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
 				sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
 			Else
@@ -826,7 +826,7 @@ Ret58:
 			sSQL = sSQL & "cadReserva " & CRRotinas.fTpDado(10, 20, False, 0)
 			sSQL = sSQL & "Constraint PK_REGIAO "
 			sSQL = sSQL & "Primary Key(cadCodDetAssunto)"
-			If CRRotinas.mClasseBD = eOracle Then
+			If CRRotinas.mClasseBD = 1 Then
 				sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
 				sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
 			Else
@@ -845,7 +845,7 @@ Ret59:
 			sSQL = sSQL & "Preponderante " & CRRotinas.fTpDado(3, 0, True, 0)
 			sSQL = sSQL & "Constraint PK_PROC_ADVD "
 			sSQL = sSQL & "Primary Key(Processo, codAdvDefesa)"
-			If CRRotinas.mClasseBD = eOracle Then
+			If CRRotinas.mClasseBD = 1 Then
 				sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
 				sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
 			Else
@@ -862,7 +862,7 @@ Ret60:
 			sSQL = sSQL & "Preponderante " & CRRotinas.fTpDado(3, 0, True, 0)
 			sSQL = sSQL & "Constraint PK_PROC_ADVR "
 			sSQL = sSQL & "Primary Key(Processo, codAdvReclam)"
-			If CRRotinas.mClasseBD = eOracle Then
+			If CRRotinas.mClasseBD = 1 Then
 				sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
 				sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
 			Else
@@ -878,7 +878,7 @@ Ret61:
 			sSQL = sSQL & "codMotivoRelv " & CRRotinas.fTpDado(10, 10, True, 0)
 			sSQL = sSQL & "Constraint PK_PROC_MOTR "
 			sSQL = sSQL & "Primary Key(Processo, codMotivoRelv)"
-			If CRRotinas.mClasseBD = eOracle Then
+			If CRRotinas.mClasseBD = 1 Then
 				sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
 				sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
 			Else
@@ -955,7 +955,7 @@ Ret71:
 			sSQL = sSQL & "Foto " & CRRotinas.fTpDado(1, 0, False, 0)
 			sSQL = sSQL & "Constraint PK_WPESSFOTO "
 			sSQL = sSQL & "Primary Key(CodPessoa)"
-			If CRRotinas.mClasseBD = eOracle Then
+			If CRRotinas.mClasseBD = 1 Then
 				sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
 				sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
 			Else
@@ -992,7 +992,7 @@ Ret73:
 			sSQL = sSQL & "Habilitado " & CRRotinas.fTpDado(3, 0, False, 0)
 			sSQL = sSQL & "Constraint PK_COD_ATIV "
 			sSQL = sSQL & "Primary Key(CodAtividade)"
-			If CRRotinas.mClasseBD = eOracle Then
+			If CRRotinas.mClasseBD = 1 Then
 				sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
 				sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
 			Else
@@ -1015,7 +1015,7 @@ Ret74:
 			sSQL = sSQL & "CodUsuario " & CRRotinas.fTpDado(10, 15, False, 0)
 			sSQL = sSQL & "Constraint PK_CAD_ATIV_EXE "
 			sSQL = sSQL & "Primary Key(CodEmpresa, Competencia, TipoControle, CodAtividade)"
-			If CRRotinas.mClasseBD = eOracle Then
+			If CRRotinas.mClasseBD = 1 Then
 				sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
 				sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
 			Else
@@ -1041,7 +1041,7 @@ Ret75:
 			sSQL = sSQL & "CodUsuario " & CRRotinas.fTpDado(10, 15, False, 0)
 			sSQL = sSQL & "Constraint PK_CAD_ATIV_LOG "
 			sSQL = sSQL & "Primary Key(CodEmpresa, Competencia, TipoControle, CodAtividade, DataOperacao, HoraOperacao)"
-			If CRRotinas.mClasseBD = eOracle Then
+			If CRRotinas.mClasseBD = 1 Then
 				sSQL = sSQL & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
 				sSQL = sSQL & ") TABLESPACE " & CRRotinas.gsTSDADOS
 			Else
@@ -1095,7 +1095,7 @@ GravaSQL:
 		' This runs only when mClasseBD is 0 and only after a CREATE TABLE. ALTER, DELETE and
 		' INSERT statements never contain "CREATE ", so iPos is 0 for them and sSetPermiteStrNula
 		' is not called.
-		If CRRotinas.mClasseBD = eAccess Then
+		If CRRotinas.mClasseBD = 0 Then
 			iPos = InStr(sSQL, "CREATE " & CRRotinas.mTableComplemento & " TABLE")
 			If iPos <> 0 Then
 				iPosFecha = InStr(sSQL, "(")

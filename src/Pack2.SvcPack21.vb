@@ -39,7 +39,7 @@ Partial Module Pack2
 		DoEvents6()
 		
 		'** Checa se o usuário passou o Tablespace, caso back-end ORACLE
-		If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+		If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
 			sProcesso = "Solicitação Tablespaces"
 			SPTablespace.Show(1, Nothing)
 			If gfTSStatus = False Then
@@ -85,7 +85,7 @@ ProxPasso_02:
 			sSQL = sSQL & "grpCodGrupo " & fTpDado(10, 10, False, 0)
 			sSQL = sSQL & "Constraint PK_CIGRUPO "
 			sSQL = sSQL & "Primary Key(grpCodCNAE)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX & ") TABLESPACE " & gsTSDADOS
 			Else 
 				sSQL = sSQL & ")"
@@ -107,7 +107,7 @@ ProxPasso_03:
 			sSQL = sSQL & "dimNroGrupoFaixa " & fTpDado(4, 0, False, 0)
 			sSQL = sSQL & "Constraint PK_CIDIMEN "
 			sSQL = sSQL & "Primary Key(dimCodGrupo, dimNroFaixa )"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX & ") TABLESPACE " & gsTSDADOS
 			Else 
 				sSQL = sSQL & ")"
@@ -172,7 +172,7 @@ ProxPasso_07:
 			sSQL = sSQL & "ValorEncargo " & fTpDado(7, 0, False, 0)
 			sSQL = sSQL & "Constraint PK_QL_REAL_DET "
 			sSQL = sSQL & "Primary Key(Competencia, CodEmpresa, NroFilial, CodEmpresaLotacao, CodLotacao, TipoPessoa, CodEmpresacargo, CodCargo, Origem, CodEncargo)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX & ") TABLESPACE " & gsTSDADOS
 			Else 
 				sSQL = sSQL & ")"
@@ -198,7 +198,7 @@ ProxPasso_08:
 			sSQL = sSQL & "ValorEncargo " & fTpDado(7, 0, False, 0)
 			sSQL = sSQL & "Constraint PK_QL_PLANEJ_DET "
 			sSQL = sSQL & "Primary Key(Competencia, CodEmpresa, NroFilial, CodEmpresaLotacao, CodLotacao, TipoPessoa, CodEmpresacargo, CodCargo, Origem, CodEncargo)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX & ") TABLESPACE " & gsTSDADOS
 			Else 
 				sSQL = sSQL & ")"
@@ -225,7 +225,7 @@ ProxPasso_09:
 			sSQL = sSQL & "ValorEncargoPlanejados " & fTpDado(7, 0, False, 0)
 			sSQL = sSQL & "Constraint PL_QL_TEMP_DET "
 			sSQL = sSQL & "Primary Key(Competencia, CodEmpresa, NroFilial, CodEmpresaLotacao, CodLotacao, TipoPessoa, CodEmpresacargo, CodCargo, Origem, CodEncargo)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX & ") TABLESPACE " & gsTSDADOS
 			Else 
 				sSQL = sSQL & ")"
@@ -266,7 +266,7 @@ ProxPasso_12:
 			sSQL = sSQL & "cclCodPessoa " & fTpDado(4, 0, True, 0)
 			sSQL = sSQL & "Constraint PK_CICOLAB "
 			sSQL = sSQL & "Primary Key(cclCodEmpresa, cclCodCIPA, cclCodPessoa )"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX & ") TABLESPACE " & gsTSDADOS
 			Else 
 				sSQL = sSQL & ")"
@@ -324,7 +324,7 @@ Atualizacao:
 		
 		' When mClasseBD is 0, the name of a table just created is passed to sSetPermiteStrNula.
 		' It is taken between the end of the CREATE ... TABLE prefix and the first parenthesis.
-		If mClasseBD = eAccess Then
+		If mClasseBD = 0 Then
 			iPos = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
 			If iPos <> 0 Then
 				i = InStr(sSQL, "(")

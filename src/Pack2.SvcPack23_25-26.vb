@@ -41,9 +41,9 @@ Partial Module Pack2
         oProg.CR_SetProgresso("Verificação", dQtdeProc * 1)
         VBLR.VB6Methods.DoEvents6()
 
-        ' Runs only for mClasseBD = eOracle when a tablespace global is empty. If the dialog leaves
+        ' Runs only for mClasseBD = 1 when a tablespace global is empty. If the dialog leaves
         ' gfTSStatus False, nothing is changed and the message is returned.
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -137,7 +137,7 @@ DeuCerto1:
         mHdlADO.Execute(sSql)
 
 
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iPos = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If iPos Then
                 iPos2 = InStr(sSql, "(")
@@ -213,7 +213,7 @@ Seguir:
         oProg.CR_SetProgresso("Verificação", dQtdeProc * 1)
         VBLR.VB6Methods.DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -297,7 +297,7 @@ DeuCerto1:
         mHdlADO.Execute(sSql)
 
 
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iPos = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If iPos Then
                 iPos2 = InStr(sSql, "(")
@@ -365,7 +365,7 @@ Seguir:
         oProg.CR_SetProgresso("Verificação", dQtdeProc * 1)
         VBLR.VB6Methods.DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -434,7 +434,7 @@ DeuCerto1:
         mHdlADO.Execute(sSql)
 
 
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iPos = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If iPos Then
                 iPos2 = InStr(sSql, "(")

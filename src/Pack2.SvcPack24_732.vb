@@ -50,7 +50,7 @@ Partial Module Pack2
 
         ' The CREATE steps for class 1 put both tablespace names into the SQL, so both must be
         ' filled in before any step runs.
-        If (mClasseBD = eOracle) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
+        If (mClasseBD = 1) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
             lsProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -114,7 +114,7 @@ PASSO5:
             lsSQL = lsSQL & "Primary Key(cadCodDetAssunto)"
             ' Tablespace clauses are added only for class 1. Other classes just close the column
             ' list.
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 lsSQL = lsSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 lsSQL = lsSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -196,7 +196,7 @@ PASSO13:
             lsSQL = lsSQL & "cadReserva " & fTpDado(10, 20, False, 0)
             lsSQL = lsSQL & "Constraint PK_NORREGUL "
             lsSQL = lsSQL & "Primary Key(cadCodDetAssunto)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 lsSQL = lsSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 lsSQL = lsSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -302,7 +302,7 @@ PASSO23:
             lsSQL = lsSQL & "parGloConteudoValorDbl " & fTpDado(7, 0, False, 0)
             lsSQL = lsSQL & "Constraint PK_PARESGLOBAL "
             lsSQL = lsSQL & "Primary Key(parGloNroSequencial)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 lsSQL = lsSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 lsSQL = lsSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -394,7 +394,7 @@ GRAVA:
         Call mHdlADO.Execute(lsSQL)
         ' Only for class 0, and only after a CREATE. The text from the prefix end up to the first "("
         ' is taken as the table name and passed to sSetPermiteStrNula.
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             liPos = InStr(lsSQL, "CREATE " & mTableComplemento & " TABLE")
             If liPos <> 0 Then
                 Dim liPor1 As Short
@@ -515,7 +515,7 @@ PROXIMO:
         oProg.CR_SetProgresso("Verificação", liInc * 1)
         DoEvents6()
 
-        If (mClasseBD = eOracle) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
+        If (mClasseBD = 1) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
             lsProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -537,7 +537,7 @@ SVCPACK:
             lsSQL = lsSQL & "wuaHoraUltAcess " & fTpDado(10, 6, True, 0)
             lsSQL = lsSQL & "Constraint PK_" & lsTabWsp & " "
             lsSQL = lsSQL & "Primary Key(wuaCodPes)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 lsSQL = lsSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 lsSQL = lsSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -567,9 +567,9 @@ ERRO:
 GRAVA:
         ' Called before the descriptions are appended, so it receives only the CREATE statement.
         Call AtualizaPostgres(lsSQL)
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
 
-        ElseIf mClasseBD = eSQLServer Then
+        ElseIf mClasseBD = 2 Then
             ' For class 2 the table and column descriptions are joined to the CREATE with "; " and
             ' sent in the same Execute call. If the CREATE fails, the descriptions are not added
             ' either.
@@ -601,7 +601,7 @@ GRAVA:
             'outra base...
         End If
         Call mHdlADO.Execute(lsSQL)
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             liPos = InStr(lsSQL, "CREATE " & mTableComplemento & " TABLE")
             If liPos > 0 Then
                 Dim liPor1 As Short

@@ -55,7 +55,7 @@ Partial Module Pack2
 
         'VERIFICA SE HA NECESSIDADE DE DEFINICAO DE TABLESPACES
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             ' Only mClasseBD 1 adds TABLESPACE clauses, so only it needs both names. The form is
             ' shown modally, and gfTSStatus False ends the pack before any statement runs.
             mCmdAtualizacao = "Solicitação Tablespaces"
@@ -87,7 +87,7 @@ Partial Module Pack2
             mSql = mSql + "Constraint PK_BNFIMPESTR "
             mSql = mSql + "Primary Key(bieNroCampo )"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSql = mSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSql = mSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -188,7 +188,7 @@ MEATOTOS:
             mSql = mSql + "Constraint PK_MEATOTO "
             mSql = mSql + "Primary Key(cadCodDetAssunto)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSql = mSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSql = mSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -254,7 +254,7 @@ BNF_PLANO_VALOR_TEMP:
             mSql = mSql + "Constraint PK_PLNVLRTMP "
             mSql = mSql + "Primary Key(bpvCodEmpresa, bpvCodBeneficio, bpvCodPlano, bpvTipoBeneficiario, bpvNroFaixa)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSql = mSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSql = mSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -281,7 +281,7 @@ ESPMEDIC:
             mSql = mSql + "Constraint PK_ESPMEDIC "
             mSql = mSql + "Primary Key(cadCodDetAssunto)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSql = mSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSql = mSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -374,7 +374,7 @@ Atualizacao:
 
         ' Only CREATE TABLE statements on mClasseBD 0 get sSetPermiteStrNula, with the name taken
         ' from the text before the column list.
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iPosTabela = InStr(mSql, "CREATE " & mTableComplemento & " TABLE")
             If iPosTabela Then
                 iPosParentese = InStr(mSql, "(")
@@ -479,7 +479,7 @@ ProximoCmd:
         VB6Methods.DoEvents6()
 
         'VERIFICA SE HA NECESSIDADE DE DEFINICAO DE TABLESPACES
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             mCmdAtualizacao = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -532,7 +532,7 @@ RGL_HISTORICO_SINDICATO:
             mSql = mSql + "Constraint PK_HIST_SINDICATO "
             mSql = mSql + "Primary Key(CodPessoa,DataAlteracao,CodSindicato)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSql = mSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSql = mSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -626,7 +626,7 @@ Atualizacao:
         AtualizaPostgres(mSql)
         mHdlADO.Execute(mSql)
 
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iPosTabela = InStr(mSql, "CREATE " & mTableComplemento & " TABLE")
             If iPosTabela Then
                 iPosParentese = InStr(mSql, "(")

@@ -51,7 +51,7 @@ Partial Module Pack2
 
         ' Only database class 1 asks for tablespaces. If the modal form does not confirm them, the
         ' step returns a message before any statement runs.
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             Resp = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -146,7 +146,7 @@ UpdatePostgres:
         mHdlADO.Execute(xSQL)
 
         'Alterando o campo para coringa
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             ' This runs only for database class 0 and only for statements that create a table. The
             ' name is cut from the end of the prefix up to the first parenthesis, trimmed, and passed to
             ' sSetPermiteStrNula.
@@ -227,7 +227,7 @@ UpdatePostgres:
 
         VB6Methods.DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             Resp = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -278,7 +278,7 @@ UpdatePostgres:
         mHdlADO.Execute(xSQL)
 
         'Alterando o campo para coringa
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             nPosCREATE = InStr(xSQL, "CREATE " & mTableComplemento & " TABLE")
 
             If nPosCREATE <> 0 Then
@@ -348,7 +348,7 @@ UpdatePostgres:
 
         VB6Methods.DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             Resp = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -399,7 +399,7 @@ UpdatePostgres:
         mHdlADO.Execute(xSQL)
 
         'Alterando o campo para coringa
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             nPosCREATE = InStr(xSQL, "CREATE " & mTableComplemento & " TABLE")
 
             If nPosCREATE <> 0 Then

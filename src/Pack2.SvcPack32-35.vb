@@ -51,7 +51,7 @@ Partial Module Pack2
         ' Only database class 1 asks for data and index tablespaces, and only while either name is
         ' still blank. The form is modal. If the user does not confirm, the function returns
         ' before any statement runs.
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -123,7 +123,7 @@ InicializaVersao:
         'Faz o tratamento para Tabelas Access
 
         'Access
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             'Pesquisa a palavra Create Table
             nPos = InStr(sSql, "CREATE " + mTableComplemento + " TABLE")
             If nPos <> 0 Then
@@ -193,7 +193,7 @@ RetornaGoSub:
 
         ' Class 1 only; a blank tablespace name opens the modal form, and cancelling leaves the
         ' database untouched.
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -257,7 +257,7 @@ InicializaVersao:
         'Faz o tratamento para Tabelas Access
 
         'Access
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             'Pesquisa a palavra Create Table
             nPos = InStr(sSql, "CREATE " + mTableComplemento + " TABLE")
             If nPos <> 0 Then
@@ -320,7 +320,7 @@ RetornaGoSub:
 
         VB6Methods.DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -393,7 +393,7 @@ InicializaVersao:
         'Faz o tratamento para Tabelas Access
 
         'Access
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             'Pesquisa a palavra Create Table
             nPos = InStr(sSql, "CREATE " + mTableComplemento + " TABLE")
             If nPos <> 0 Then
@@ -458,7 +458,7 @@ RetornaGoSub:
 
         VB6Methods.DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -523,7 +523,7 @@ InicializaVersao:
         'Faz o tratamento para Tabelas Access
 
         'Access
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             'Pesquisa a palavra Create Table
             nPos = InStr(sSql, "CREATE " + mTableComplemento + " TABLE")
             If nPos <> 0 Then

@@ -44,7 +44,7 @@ Partial Module Pack2
 
     ' Only database class 1 asks for tablespaces, and only while either name is still empty. If
     ' gfTSStatus comes back false, the function returns before any change is made.
-    If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+    If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
       stProcesso = "Solicitação Tablespaces"
       SPTablespace.Show(1, Nothing)
 
@@ -106,7 +106,7 @@ Executa1:
     mHdlADO.Execute(stSql)
     ' For class 0, a statement containing the CREATE ... TABLE text has the part before its first
     ' parenthesis passed to sSetPermiteStrNula.
-    If mClasseBD = eAccess Then
+    If mClasseBD = 0 Then
       PosI = InStr(stSql, "CREATE " & mTableComplemento & " TABLE")
       If PosI <> 0 Then
         PosF = InStr(stSql, "(")
@@ -173,7 +173,7 @@ RetornaGoSub:
     oProg.CR_SetProgresso("Verificação", dProgFactor * 1)
     VB6Methods.DoEvents6()
 
-    If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+    If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
       stProcesso = "Solicitação Tablespaces"
       SPTablespace.Show(1, Nothing)
 
@@ -223,7 +223,7 @@ Executa1:
 
     AtualizaPostgres(stSql)
     mHdlADO.Execute(stSql)
-    If mClasseBD = eAccess Then
+    If mClasseBD = 0 Then
       PosI = InStr(stSql, "CREATE " & mTableComplemento & " TABLE")
       If PosI <> 0 Then
         PosF = InStr(stSql, "(")
@@ -285,7 +285,7 @@ RetornaGoSub:
     oProg.CR_SetProgresso("Verificação", dProgFactor * 1)
     VB6Methods.DoEvents6()
 
-    If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+    If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
       stProcesso = "Solicitação Tablespaces"
       SPTablespace.Show(1, Nothing)
 
@@ -338,7 +338,7 @@ Executa1:
 
     AtualizaPostgres(stSql)
     mHdlADO.Execute(stSql)
-    If mClasseBD = eAccess Then
+    If mClasseBD = 0 Then
       PosI = InStr(stSql, "CREATE " & mTableComplemento & " TABLE")
       If PosI <> 0 Then
         PosF = InStr(stSql, "(")
@@ -399,7 +399,7 @@ RetornaGoSub:
     oProg.CR_SetProgresso("Verificação", dProgFactor * 1)
     VB6Methods.DoEvents6()
 
-    If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+    If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
       stProcesso = "Solicitação Tablespaces"
       SPTablespace.Show(1, Nothing)
 
@@ -449,7 +449,7 @@ Executa1:
 
     AtualizaPostgres(stSql)
     mHdlADO.Execute(stSql)
-    If mClasseBD = eAccess Then
+    If mClasseBD = 0 Then
       PosI = InStr(stSql, "CREATE " & mTableComplemento & " TABLE")
       If PosI <> 0 Then
         PosF = InStr(stSql, "(")

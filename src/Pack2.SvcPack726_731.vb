@@ -41,7 +41,7 @@ Partial Module Pack2
         DoEvents6()
         ' Tablespaces are requested only when mClasseBD is 1 and either name is empty. The modal
         ' dialog must leave gfTSStatus True, or the update returns before any SQL runs.
-        If (mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "")) Then
+        If (mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "")) Then
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1)
             If gfTSStatus = False Then
@@ -118,7 +118,7 @@ ErrorHandler:
 ExecutaSQL:
         AtualizaPostgres(ssql)
         mHdlADO.Execute(ssql)
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             spos = InStr(ssql, "CREATE " & mTableComplemento & " TABLE")
             ' Only CREATE TABLE statements match. The INSERTs in this routine never do, so this
             ' block is skipped.
@@ -192,7 +192,7 @@ ExecutaSQL:
         iProx = 0
         oProg.CR_SetProgresso("Verificação", 1 * nPercent)
         DoEvents6()
-        If (mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "")) Then
+        If (mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "")) Then
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1)
             If gfTSStatus = False Then
@@ -241,7 +241,7 @@ ErrorHandler:
 ExecutaSQL:
         AtualizaPostgres(ssql)
         mHdlADO.Execute(ssql)
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             spos = InStr(ssql, "CREATE " & mTableComplemento & " TABLE")
             If (spos) Then
                 tpos = InStr(ssql, "(")

@@ -32,7 +32,7 @@ Partial Module Pack2
     ' With mClasseBD 1 the statements carry USING INDEX TABLESPACE and TABLESPACE clauses, so both
     ' names must be set first. If the dialog leaves gfTSStatus false, the pack returns its message
     ' and runs no statement.
-    If mClasseBD = eOracle Then
+    If mClasseBD = 1 Then
       If gsTSDADOS = "" Or gsTSINDEX = "" Then
         mvarProcAtu = "Solicitação Tablespaces"
         SPTablespace.Show(1, Nothing)
@@ -84,7 +84,7 @@ Partial Module Pack2
       mvarSQL = mvarSQL & " CONSTRAINT PK_AUDABONO"
       mvarSQL = mvarSQL & " PRIMARY KEY (caaCodEmpresa, caaFilial, caaDataOper, caaHoraOper, caaDataAbonada, caaEstacao, caaCompetencia, caaIndex, caaCodUser)"
 
-      If mClasseBD = eOracle Then
+      If mClasseBD = 1 Then
         mvarSQL = mvarSQL & " USING INDEX TABLESPACE " & gsTSINDEX
         mvarSQL = mvarSQL & ") TABLESPACE " & gsTSDADOS
       Else
@@ -119,7 +119,7 @@ Atualiza_Versao:
     mHdlADO.Execute(mvarSQL)
     ' For mClasseBD 0, only CREATE statements lead to sSetPermiteStrNula on the new table. ALTER
     ' and DROP steps pass through without it.
-    If mClasseBD = eAccess Then
+    If mClasseBD = 0 Then
       vPosStart = InStr(mvarSQL, "CREATE " & mTableComplemento & " TABLE")
       If vPosStart <> 0 Then
         vPosEnd = InStr(mvarSQL, "(")
@@ -171,7 +171,7 @@ Atualiza_Versao:
     oProg.CR_SetProgresso("Verificação", vPercent * 1)
     VB6Methods.DoEvents6()
 
-    If mClasseBD = eOracle Then
+    If mClasseBD = 1 Then
       If gsTSDADOS = "" Or gsTSINDEX = "" Then
         mvarProcAtu = "Solicitação Tablespaces"
         SPTablespace.Show(1, Nothing)
@@ -204,7 +204,7 @@ Atualiza_Versao:
       mvarSQL = mvarSQL & "crrTaxa " & fTpDado(7, 0, False, 0)
       mvarSQL = mvarSQL & " CONSTRAINT PK_BENEF_RESMDE"
       mvarSQL = mvarSQL & " PRIMARY KEY (crrCodEmpresa, crrNroFilial, crrCodLotacao, crrCodCargo, crrCodPessoa, crrCodLinha)"
-      If mClasseBD = eOracle Then
+      If mClasseBD = 1 Then
         mvarSQL = mvarSQL & " USING INDEX TABLESPACE " & gsTSINDEX
         mvarSQL = mvarSQL & ") TABLESPACE " & gsTSDADOS
       Else
@@ -232,7 +232,7 @@ Erro_Verifica:
 Atualiza_Versao:
     Call AtualizaPostgres(mvarSQL)
     mHdlADO.Execute(mvarSQL)
-    If mClasseBD = eAccess Then
+    If mClasseBD = 0 Then
       vPosStart = InStr(mvarSQL, "CREATE " & mTableComplemento & " TABLE")
       If vPosStart <> 0 Then
         vPosEnd = InStr(mvarSQL, "(")
@@ -279,7 +279,7 @@ Atualiza_Versao:
     oProg.CR_SetProgresso("Verificação", vPercent * 1)
     VB6Methods.DoEvents6()
 
-    If mClasseBD = eOracle Then
+    If mClasseBD = 1 Then
       If gsTSDADOS = "" Or gsTSINDEX = "" Then
         mvarProcAtu = "Solicitação Tablespaces"
         SPTablespace.Show(1, Nothing)
@@ -295,7 +295,7 @@ Atualiza_Versao:
 
     ' Both INDICE_FATOR changes run only when mClasseBD is not 0. For 0, the jump to Proximo2
     ' skips both of them.
-    If mClasseBD <> eAccess Then
+    If mClasseBD <> 0 Then
       ' The ALTER runs only when the column already exists. When it doesn't, this step is skipped
       ' and the next column is checked.
       If fSeJaExisteColuna("INDICE_FATOR", "ifaFatorMultiplicacao") Then
@@ -337,7 +337,7 @@ Erro_Verifica:
 Atualiza_Versao:
     Call AtualizaPostgres(mvarSQL)
     mHdlADO.Execute(mvarSQL)
-    If mClasseBD = eAccess Then
+    If mClasseBD = 0 Then
       vPosStart = InStr(mvarSQL, "CREATE " & mTableComplemento & " TABLE")
       If vPosStart <> 0 Then
         vPosEnd = InStr(mvarSQL, "(")
@@ -387,7 +387,7 @@ Atualiza_Versao:
     oProg.CR_SetProgresso("Verificação", vPercent * 1)
     VB6Methods.DoEvents6()
 
-    If mClasseBD = eOracle Then
+    If mClasseBD = 1 Then
       If gsTSDADOS = "" Or gsTSINDEX = "" Then
         mvarProcAtu = "Solicitação Tablespaces"
         SPTablespace.Show(1, Nothing)
@@ -403,7 +403,7 @@ Atualiza_Versao:
 
     ' Same rule as in the INDICE_FATOR pack: mClasseBD 0 skips both column changes, and any other
     ' value changes each column only if it exists.
-    If mClasseBD <> eAccess Then
+    If mClasseBD <> 0 Then
       If fSeJaExisteColuna("CST_SODEXHO_VINC_LINHA", "CodOperadora") Then
         mvarProcAtu = "Alterando CST_SODEXHO_VINC_LINHA"
         mvarSQL = "ALTER TABLE CST_SODEXHO_VINC_LINHA" & mvarAlt & mvarAP
@@ -443,7 +443,7 @@ Erro_Verifica:
 Atualiza_Versao:
     Call AtualizaPostgres(mvarSQL)
     mHdlADO.Execute(mvarSQL)
-    If mClasseBD = eAccess Then
+    If mClasseBD = 0 Then
       vPosStart = InStr(mvarSQL, "CREATE " & mTableComplemento & " TABLE")
       If vPosStart <> 0 Then
         vPosEnd = InStr(mvarSQL, "(")
@@ -493,7 +493,7 @@ Atualiza_Versao:
     oProg.CR_SetProgresso("Verificação", vPercent * 1)
     VB6Methods.DoEvents6()
 
-    If mClasseBD = eOracle Then
+    If mClasseBD = 1 Then
       If gsTSDADOS = "" Or gsTSINDEX = "" Then
         mvarProcAtu = "Solicitação Tablespaces"
         SPTablespace.Show(1, Nothing)
@@ -533,7 +533,7 @@ Proximo0:
       mvarSQL = mvarSQL & "parGloConteudoValorDbl " & fTpDado(7, 0, False, 0)
       mvarSQL = mvarSQL & "Constraint PK_PARESGLOBAL "
       mvarSQL = mvarSQL & "Primary Key(parGloNroSequencial)"
-      If mClasseBD = eOracle Then
+      If mClasseBD = 1 Then
         mvarSQL = mvarSQL & " USING INDEX TABLESPACE " & gsTSINDEX
         mvarSQL = mvarSQL & ") TABLESPACE " & gsTSDADOS
       Else
@@ -561,7 +561,7 @@ Erro_Verifica:
 Atualiza_Versao:
     Call AtualizaPostgres(mvarSQL)
     mHdlADO.Execute(mvarSQL)
-    If mClasseBD = eAccess Then
+    If mClasseBD = 0 Then
       vPosStart = InStr(mvarSQL, "CREATE " & mTableComplemento & " TABLE")
       If vPosStart <> 0 Then
         vPosEnd = InStr(mvarSQL, "(")

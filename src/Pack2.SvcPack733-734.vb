@@ -40,7 +40,7 @@ Partial Module Pack2
         DoEvents6()
 
         'Verifica se informou as tablespaces caso ORACLE
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sTableName = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             ' Without tablespaces the function closes the progress window and returns before any
@@ -52,7 +52,7 @@ Partial Module Pack2
             End If
         End If
 
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
         End If
 
 
@@ -70,7 +70,7 @@ Partial Module Pack2
             ssql = ssql & "sahDataRetorno " & fTpDado(8, 0, False, 0)
             ssql = ssql & "Constraint PK_" + sTabela + " "
             ssql = ssql & "Primary Key(sahCodPes, sahCodHorario)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 ' On Oracle the primary key index and the table go to the tablespaces checked or
                 ' prompted for above.
                 ssql = ssql & " USING INDEX TABLESPACE " + gsTSINDEX
@@ -113,10 +113,10 @@ TrataErro:
 ExecutaSQL:
         ' AtualizaPostgres receives the command before the SQL Server text is appended.
         AtualizaPostgres(ssql)
-        If mClasseBD = eAccess Then 'Access
-        ElseIf mClasseBD = eOracle Then 'Oracle
+        If mClasseBD = 0 Then 'Access
+        ElseIf mClasseBD = 1 Then 'Oracle
         Else
-            If mClasseBD = eSQLServer Then
+            If mClasseBD = 2 Then
                 ' These EXEC statements are appended to the same batch as the CREATE, so they run
                 ' only when the create runs. They name sTabela and its columns, so any other
                 ' statement sent through ExecutaSQL on SQL Server would get them appended too.
@@ -127,7 +127,7 @@ ExecutaSQL:
         End If
         mHdlADO.Execute(ssql)
 
-        If mClasseBD = eAccess Then 'Se for Access e comando DDL
+        If mClasseBD = 0 Then 'Se for Access e comando DDL
             ' Only a CREATE TABLE command gets the NOT NULL handling. On Access the inserts in
             ' fSvcPack734 skip this block.
             iPos1 = InStr(ssql, "CREATE " & mTableComplemento & " TABLE")
@@ -190,7 +190,7 @@ ExecutaSQL:
         DoEvents6()
 
         'Verifica se informou as tablespaces caso ORACLE
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sTableName = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -200,7 +200,7 @@ ExecutaSQL:
             End If
         End If
 
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
         End If
 
 
@@ -220,7 +220,7 @@ ExecutaSQL:
             ssql = ssql & "wmpNome " & fTpDado(10, 50, True, 0)
             ssql = ssql & "Constraint PK_" + sTabela + " "
             ssql = ssql & "Primary Key(wmpCodMenu)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 ssql = ssql & " USING INDEX TABLESPACE " + gsTSINDEX
                 ssql = ssql & ") TABLESPACE " + gsTSDADOS
             Else
@@ -625,7 +625,7 @@ ExecutaSQL:
 
         ' Only a CREATE TABLE command gets the NOT NULL handling. On Access the inserts skip
         ' this block.
-        If mClasseBD = eAccess Then 'Se for Access e comando DDL
+        If mClasseBD = 0 Then 'Se for Access e comando DDL
             iPos1 = InStr(ssql, "CREATE " & mTableComplemento & " TABLE")
             If iPos1 > 0 Then 'Seta SET NOT NULL
                 iPos2 = InStr(ssql, "(")

@@ -32,13 +32,13 @@ Partial Module Pack2
         ' For mClasseBD 1 both tablespace names are needed for the TABLESPACE clauses. If the
         ' dialog leaves gfTSStatus False, the function returns the message before any table is
         ' touched.
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sSessao = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then : fSvcPack736 = "Tablespaces não informadas!" : oProg.CR_Termina() : Exit Function : End If
         End If
         '--------------------------------------------------------
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
         End If
 
 Processo_001:
@@ -56,7 +56,7 @@ Processo_001:
             sCmdSQL = sCmdSQL & "wasDescSubTipo " & fTpDado(10, 100, True, 0)
             sCmdSQL = sCmdSQL & "Constraint PK_" & sTabela & " "
             sCmdSQL = sCmdSQL & "Primary Key(wasCodAnot, wasCodSubTipo)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sCmdSQL = sCmdSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sCmdSQL = sCmdSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -81,10 +81,10 @@ Processo_003:
         ' Every class builds the INSERT that step 3 executes. Access SQL has no CASE, so class 0
         ' uses nested IIf with the same texts.
         Select Case mClasseBD
-            Case eAccess
+            Case 0
                 sCmdSQL = "INSERT INTO " & sTabela & "(wasCodAnot, wasCodSubTipo, wasDescSubTipo) " &
                 "select TipoAnotacao, TipoSubItem, IIf(TipoSubItem = 0, 'Administrativo', IIf(TipoSubItem = 1, 'Concreto', IIf(TipoSubItem = 2, 'Industrial', Null))) from WEB_ANOT;"
-            Case eOracle, eSQLServer, ePostgreSQL, eSybase
+            Case 1, 2, 3, 4
                 ' The CASE has no ELSE, so a TipoSubItem outside 0 to 2 yields a NULL description.
                 sCmdSQL = "INSERT INTO " & sTabela & "(wasCodAnot, wasCodSubTipo, wasDescSubTipo) " &
                 "select TipoAnotacao, TipoSubItem, case when TipoSubItem = 0 then 'Administrativo' when TipoSubItem = 1 then 'Concreto' when TipoSubItem = 2 then 'Industrial' end from WEB_ANOT;"
@@ -116,7 +116,7 @@ Executa_Atualizacao:
         mHdlADO.Execute(sCmdSQL)
 
         'Acerto para Access
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
 
             ' The Access adjustment applies only to CREATE TABLE statements. It passes the table
             ' name found between the prefix and the first "(" to sSetPermiteStrNula.
@@ -171,7 +171,7 @@ Executa_Atualizacao:
         nSeq = 0
         oProg.CR_SetProgresso("Verificação", dPercent * 1) : DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sSessao = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then : fSvcPack738 = "Tablespaces não informadas!" : oProg.CR_Termina() : Exit Function : End If
@@ -231,7 +231,7 @@ Executa_Atualizacao:
         mHdlADO.Execute(sCmdSQL)
 
         'Acerto para Access
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
 
             i = InStr(sCmdSQL, "CREATE " & mTableComplemento & " TABLE")
 
@@ -281,7 +281,7 @@ Executa_Atualizacao:
         nSeq = 0
         oProg.CR_SetProgresso("Verificação", dPercent * 1) : DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sSessao = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then : fSvcPack740 = "Tablespaces não informadas!" : oProg.CR_Termina() : Exit Function : End If
@@ -305,7 +305,7 @@ Processo_001:
             sCmdSQL = sCmdSQL & "wmcExibe " & fTpDado(3, 0, False, 0)
             sCmdSQL = sCmdSQL & " CONSTRAINT PK_WEB_MENU_PORTAL_CONFIG"
             sCmdSQL = sCmdSQL & " PRIMARY KEY (wmcCodEmp, wmcCodMenu)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sCmdSQL = sCmdSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sCmdSQL = sCmdSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -334,7 +334,7 @@ Executa_Atualizacao:
         mHdlADO.Execute(sCmdSQL)
 
         'Acerto para Access
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
 
             i = InStr(sCmdSQL, "CREATE " & mTableComplemento & " TABLE")
 
@@ -379,7 +379,7 @@ Executa_Atualizacao:
         nSeq = 0
         oProg.CR_SetProgresso("Verificação", dPercent * 1) : DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sSessao = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then : fSvcPack741 = "Tablespaces não informadas!" : oProg.CR_Termina() : Exit Function : End If
@@ -408,7 +408,7 @@ Processo_001:
             ' The key includes DataInicio, so the same manager and substitute pair can appear once
             ' per start date.
             sCmdSQL = sCmdSQL & " PRIMARY KEY (CodPessoa, CodPessoaSubst, DataInicio)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sCmdSQL = sCmdSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sCmdSQL = sCmdSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -441,7 +441,7 @@ Executa_Atualizacao:
         mHdlADO.Execute(sCmdSQL)
 
         'Acerto para Access
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
 
             i = InStr(sCmdSQL, "CREATE " & mTableComplemento & " TABLE")
 
@@ -487,7 +487,7 @@ Executa_Atualizacao:
         nSeq = 0
         oProg.CR_SetProgresso("Verificação", dPercent * 1) : DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sSessao = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then : fSvcPack742 = "Tablespaces não informadas!" : oProg.CR_Termina() : Exit Function : End If
@@ -534,7 +534,7 @@ Executa_Atualizacao:
         mHdlADO.Execute(sCmdSQL)
 
         'Acerto para Access
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
 
             i = InStr(sCmdSQL, "CREATE " & mTableComplemento & " TABLE")
 

@@ -52,7 +52,7 @@ Partial Module Pack2
         ' When mClasseBD is 1, every CREATE below appends USING INDEX TABLESPACE and TABLESPACE
         ' clauses. Both gsTSDADOS and gsTSINDEX must be non-empty before any statement is built,
         ' so the operator is asked for them first.
-        If (mClasseBD = eOracle) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
+        If (mClasseBD = 1) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
             nErr = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -204,7 +204,7 @@ Processo1:
             ' With mClasseBD 1, the primary key index goes to gsTSINDEX and the table to
             ' gsTSDADOS. The closing parenthesis of the column list comes before TABLESPACE, so
             ' the two branches close the statement differently.
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -329,7 +329,7 @@ Processo8:
             mSQL = mSQL & "Constraint PK_FTRSMATR "
             mSQL = mSQL & "Primary Key(cadCodDetAssunto)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -361,7 +361,7 @@ Processo10:
             mSQL = mSQL & "Constraint PK_TPACTRAB "
             mSQL = mSQL & "Primary Key(cadCodDetAssunto)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -383,7 +383,7 @@ Processo11:
             mSQL = mSQL & "Constraint PK_TPBNPRPP "
             mSQL = mSQL & "Primary Key(cadCodDetAssunto)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -405,7 +405,7 @@ Processo12:
             mSQL = mSQL & "Constraint PK_TPCEBNPR "
             mSQL = mSQL & "Primary Key(cadCodDetAssunto)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -620,7 +620,7 @@ Processo24:
             mSQL = mSQL & "Constraint PK_SLCRSPESS "
             mSQL = mSQL & "Primary Key(slrCodEmpresa, slrNroFilial, slrCodLotacao, slrCodCargo, slrCodGrupoRisco,slrCodRisco,slrDataRegistro,slrCodPessoa)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -659,7 +659,7 @@ Processo25:
             mSQL = mSQL & "Constraint PK_SLCRSEXPESS "
             mSQL = mSQL & "Primary Key(sreCodEmpresa, sreNroFilial, sreCodLotacao, sreCodCargo, sreCodGrupoRisco,sreCodRisco,sreDataRegistro,sreCodPessoa,sreCodEquipamento)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -702,7 +702,7 @@ Processo27:
             mSQL = mSQL & "Constraint PK_CADBENEFPREV "
             mSQL = mSQL & "Primary Key(cbpCodPessoa, cbpNroSeqlBenef)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -745,7 +745,7 @@ Processo29:
             mSQL = mSQL & " CONSTRAINT PK_BENEF_RESMDE"
             mSQL = mSQL & " PRIMARY KEY (crrCodEmpresa, crrNroFilial, crrCodLotacao, crrCodCargo, crrCodPessoa, crrCodLinha)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -794,7 +794,7 @@ Processo31:
             mSQL = mSQL & "Constraint PK_CADTRAAVLNP "
             mSQL = mSQL & "Primary Key(CodEmpresa, NroFilial, Competencia, NroSeq)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -884,7 +884,7 @@ Processo35:
             mSQL = mSQL & "Constraint PK_ESOGPSCOMPRD "
             mSQL = mSQL & "Primary Key(espCodEmpresa, espCodGPS, espCompet, espTpInscricao, espNrInscricao,espSerie,espNumDocto )"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -997,7 +997,7 @@ SaidaErroExecuta:
 
         ' Only for mClasseBD 0, each created table is passed to sSetPermiteStrNula. ALTER and DROP
         ' statements fail the InStr test and skip this.
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             mIni = InStr(mSQL, "CREATE " & mTableComplemento & " TABLE")
             ' For CREATE statements mIni is 1, because mSQL starts with the prefix. The slice
             ' starts right after the prefix and ends before the opening parenthesis.

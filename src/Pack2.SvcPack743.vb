@@ -42,7 +42,7 @@ Partial Module Pack2
         ' With mClasseBD 1 every CREATE names gsTSDADOS and gsTSINDEX, so both must be set before
         ' any statement is built. If the operator doesn't supply them, the update returns before
         ' touching the database.
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             mTitulo = "Solicitação Tablespaces"
             Call SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then fSvcPack743 = "Tablespaces não informadas!" : GoTo Fim
@@ -76,7 +76,7 @@ Partial Module Pack2
             ' mClasseBD 1 puts the key index in gsTSINDEX and the table in gsTSDADOS. In that
             ' branch the column list closes after the index clause; otherwise it closes right
             ' after the key.
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -104,7 +104,7 @@ JmpAdcCompet:
             mSQL = mSQL & "Desativada " & fTpDado(3, , False)
             mSQL = mSQL & " CONSTRAINT PK_COMPETIAV"
             mSQL = mSQL & " PRIMARY KEY (CodCompetencia, CodItem)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -141,7 +141,7 @@ JmpWebCompetItem:
             mSQL = mSQL & "PesoItem " & fTpDado(7, , False)
             mSQL = mSQL & " CONSTRAINT PK_WCOMPIAV"
             mSQL = mSQL & " PRIMARY KEY (CodRequisitante, CodCompetencia, CodItem)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -173,7 +173,7 @@ JmpAdcGrupoConceitos:
             mSQL = mSQL & "Desativado " & fTpDado(3, , False)
             mSQL = mSQL & " CONSTRAINT PK_ADCGCONC"
             mSQL = mSQL & " PRIMARY KEY (CodGrupo)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -194,7 +194,7 @@ JmpAdcConceitoAvaliacao:
             mSQL = mSQL & "NroPontos " & fTpDado(3, , False)
             mSQL = mSQL & " CONSTRAINT PK_ADCCONC"
             mSQL = mSQL & " PRIMARY KEY (CodConceito, CodGrupo)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -214,7 +214,7 @@ JmpAdcGrupoEscalas:
             mSQL = mSQL & "Desativado " & fTpDado(3, , False)
             mSQL = mSQL & " CONSTRAINT PK_ADCGESCL"
             mSQL = mSQL & " PRIMARY KEY (CodGrupo)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -237,7 +237,7 @@ JmpAdcEscalaNotas:
             mSQL = mSQL & "OrdemGrauEquiv " & fTpDado(4, , False)
             mSQL = mSQL & " CONSTRAINT PK_ADCESCL"
             mSQL = mSQL & " PRIMARY KEY (CodEscala, CodGrupoEscala)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -263,7 +263,7 @@ JmpAdcAvaliador:
             mSQL = mSQL & "Desativado " & fTpDado(3, , False)
             mSQL = mSQL & " CONSTRAINT PK_ADCAVAL"
             mSQL = mSQL & " PRIMARY KEY (CodAvaliador)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -281,7 +281,7 @@ JmpAdcAvaliadorEmpresa:
             mSQL = mSQL & "CodEmpresa " & fTpDado(10, 3, True)
             mSQL = mSQL & " CONSTRAINT PK_ADCAVALE"
             mSQL = mSQL & " PRIMARY KEY (CodAvaliador, CodEmpresa)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -330,7 +330,7 @@ JmpAdcParam:
             mSQL = mSQL & "TempoMinAdmissao " & fTpDado(3, , False)
             mSQL = mSQL & " CONSTRAINT PK_ADCPARAM"
             mSQL = mSQL & " PRIMARY KEY (CodEmpresa, Edicao)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -364,7 +364,7 @@ JmpAdcParamDet:
             mSQL = mSQL & "Finalizada " & fTpDado(3, , False)
             mSQL = mSQL & " CONSTRAINT PK_ADCPDET"
             mSQL = mSQL & " PRIMARY KEY (CodEmpresa, Edicao, ChvIdentificacao, CodCompetencia, CodItemCompet, TipoAvaliacao)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -387,7 +387,7 @@ JmpAdcParamDetAvpTPAval:
             mSQL = mSQL & "QtdAvaliadores " & fTpDado(3, , False)
             mSQL = mSQL & " CONSTRAINT PK_ADCTPAV"
             mSQL = mSQL & " PRIMARY KEY (CodEmpresa, Edicao, ChvIdentificacao, TipoAvaliacao, TipoAvaliador)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -418,7 +418,7 @@ JmpAdcFichaTab:
             mSQL = mSQL & " CONSTRAINT PK_ADCTAB"
             mSQL = mSQL & " PRIMARY KEY (Edicao, ChvIdentificacao, CodCompetencia, "
             mSQL = mSQL & "CodItemCompet, CodAvaliado, CodAvaliador, TipoAvaliador)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -438,7 +438,7 @@ JmpAdcGrupoTendenciaAvaliacao:
             mSQL = mSQL & "Desativado " & fTpDado(3, , False)
             mSQL = mSQL & " CONSTRAINT PK_ADCGTEND"
             mSQL = mSQL & " PRIMARY KEY (Codigo)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -464,7 +464,7 @@ JmpAdcTendenciaAvaliacao:
             mSQL = mSQL & "Recomendacao06 " & fTpDado(10, 250, False)
             mSQL = mSQL & " CONSTRAINT PK_ADCTEND"
             mSQL = mSQL & " PRIMARY KEY (Codigo, CodGrupo)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -540,7 +540,7 @@ Pulo:
         mHdlADO.Execute(mSQL)
         ' With mClasseBD 0, only CREATE statements reach sSetPermiteStrNula. ALTER, DELETE and
         ' INSERT lack the CREATE prefix, so mPos is 0 and they are skipped.
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             mPos = InStr(mSQL, "CREATE " & mTableComplemento & " TABLE")
             If mPos <> 0 Then
                 mPosFim = InStr(mSQL, "(")

@@ -47,10 +47,10 @@ Partial Module Pack2
 		oProg.CR_SetProgresso("Verificação", CShort(mPercAtualiza * 1))
 		DoEvents6()
 		
-		' With mClasseBD = eOracle the CREATE statements need both the data and index tablespaces. The
+		' With mClasseBD = 1 the CREATE statements need both the data and index tablespaces. The
 		' modal dialog appears only when either is blank, and a refused dialog ends the upgrade
 		' before any statement runs.
-		If (mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "")) Then
+		If (mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "")) Then
 			mTitulo = "Solicitação Tablespaces"
 			SPTablespace.Show(1, Nothing)
 			
@@ -86,9 +86,9 @@ Partial Module Pack2
             mTabela = mTabela & "finVlrCoParticipacao " & fTpDado(7, 0, False, 0)
             mTabela = mTabela & "Constraint PK_FFDETBENCORE "
             mTabela = mTabela & "Primary Key(finCodPessoa,finNroDependente,finDataCompet,finTipoFolha,finTipoFolhaSecund,finDtInicVigencia,finCaracFolha,finCodigoRubrica,finTpEvento,finNroSeq)"
-            ' Only mClasseBD = eOracle puts the table and its primary key index in the chosen
+            ' Only mClasseBD = 1 puts the table and its primary key index in the chosen
             ' tablespaces; other databases just close the parenthesis.
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mTabela = mTabela & " USING INDEX TABLESPACE " & gsTSINDEX
                 mTabela = mTabela & ") TABLESPACE " & gsTSDADOS
             Else
@@ -145,7 +145,7 @@ Partial Module Pack2
 			mTabela = mTabela & "drfRTPA14 " & fTpDado(7, 0, False, 0)
 			mTabela = mTabela & "Constraint PK_DIRFDET "
 			mTabela = mTabela & "Primary Key(drfCodEmpresa, drfNroFilial, drfCodRetencao, drfIdentificacao, drfTpDet,drfNrRRA,drfNrOcr)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				mTabela = mTabela & " USING INDEX TABLESPACE " & gsTSINDEX
 				mTabela = mTabela & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -185,7 +185,7 @@ ExecutaComandosSQL:
 		mHdlADO.Execute(mTabela)
 		
 		'COLOCA EM STRING NULA
-		If mClasseBD = eAccess Then
+		If mClasseBD = 0 Then
 			' Only CREATE statements match, so new tables reach sSetPermiteStrNula and ALTER steps
 			' never do. The text passed starts right after the CREATE prefix, whatever its
 			' length.
@@ -275,7 +275,7 @@ Termina:
 		oProg.CR_SetProgresso("Verificação", CShort(mPercAtualiza * 1))
 		DoEvents6()
 		
-		If (mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "")) Then
+		If (mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "")) Then
 			mTitulo = "Solicitação Tablespaces"
 			SPTablespace.Show(1, Nothing)
 			
@@ -298,7 +298,7 @@ Termina:
 			mTabela = mTabela & "wruCodRubrica " & fTpDado(4, 0, True, 0)
 			mTabela = mTabela & "CONSTRAINT PK_WRUB "
 			mTabela = mTabela & "Primary Key(wruCodEmpresa, wruCodRubrica)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				mTabela = mTabela & " USING INDEX TABLESPACE " & gsTSINDEX
 				mTabela = mTabela & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -317,7 +317,7 @@ ExecutaComandosSQL:
         mHdlADO.Execute(mTabela)
 
         'COLOCA EM STRING NULA
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             n = InStr(mTabela, "CREATE " & mTableComplemento & " TABLE")
             If n Then
                 mPosTabela = InStr(mTabela, "(")
@@ -383,7 +383,7 @@ Termina:
         oProg.CR_SetProgresso("Verificação", CShort(mPercAtualiza * 1))
         DoEvents6()
 
-        If (mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "")) Then
+        If (mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "")) Then
             mTitulo = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
 
@@ -440,7 +440,7 @@ ExecutaComandosSQL:
         Call AtualizaPostgres(mTabela)
         mHdlADO.Execute(mTabela)
         'COLOCA EM STRING NULA
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             n = InStr(mTabela, "CREATE " & mTableComplemento & " TABLE")
             If n Then
                 mPosTabela = InStr(mTabela, "(")
@@ -511,7 +511,7 @@ Termina:
 		oProg.CR_SetProgresso("Verificação", CShort(mPercAtualiza * 1))
 		DoEvents6()
 		
-		If (mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "")) Then
+		If (mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "")) Then
 			mTitulo = "Solicitação Tablespaces"
 			SPTablespace.Show(1, Nothing)
 			
@@ -545,7 +545,7 @@ ExecutaComandosSQL:
         mHdlADO.Execute(mTabela)
 
         'COLOCA EM STRING NULA
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             n = InStr(mTabela, "CREATE " & mTableComplemento & " TABLE")
             If n Then
                 mPosTabela = InStr(mTabela, "(")

@@ -33,7 +33,7 @@ Partial Module Pack2
         ' Lets the progress window repaint before the first database call blocks the thread.
         Call VBLibrary.VB6Methods.DoEvents6()
 
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             If (gsTSDADOS = "" Or gsTSINDEX = "") Then
                 '       Pede para o usario escolher a Tablespace Default para tabelas e indices
                 vProcesso = "Solicitação Tablespaces"
@@ -59,7 +59,7 @@ Partial Module Pack2
             vSql = vSql & "Primary Key(bieNroCampo )"
             ' Only when mClasseBD is 1 do the primary key index and the table get the tablespaces
             ' chosen above. Other values close the column list with no clause.
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vSql = vSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 vSql = vSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -137,7 +137,7 @@ ExecutaSQL:
 
         ' Only CREATE statements match here; for ALTER steps vPosIni is 0 and sSetPermiteStrNula
         ' is not called. This runs only when mClasseBD is 0.
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             '       Verifica se o SQL contem a criacao de tabela e salva o nome dela
             vPosIni = InStr(vSql, "CREATE " & mTableComplemento & " TABLE")
             If vPosIni Then
@@ -196,7 +196,7 @@ ExecutaSQL:
         Call oProg.CR_SetProgresso("Verificação", vPerc * 1)
         Call VBLibrary.VB6Methods.DoEvents6()
 
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             If (gsTSDADOS = "" Or gsTSINDEX = "") Then
                 '       Pede para o usario escolher a Tablespace Default para tabelas e indices
                 vProcesso = "Solicitação Tablespaces"
@@ -205,7 +205,7 @@ ExecutaSQL:
             End If
         End If
 
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
         End If
 
         '*** Inicializar Tabelas Web
@@ -311,7 +311,7 @@ TrataErro:
         Call oProg.CR_SetProgresso("Verificação", vPerc * 1)
         Call VBLibrary.VB6Methods.DoEvents6()
 
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             If (gsTSDADOS = "" Or gsTSINDEX = "") Then
                 '       Pede para o usario escolher a Tablespace Default para tabelas e indices
                 vProcesso = "Solicitação Tablespaces"
@@ -320,7 +320,7 @@ TrataErro:
             End If
         End If
 
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
         End If
 
         '*** Inicializar Tabelas Web
@@ -418,7 +418,7 @@ TrataErro:
         Call oProg.CR_SetProgresso("Verificação", vPerc * 1)
         Call VBLibrary.VB6Methods.DoEvents6()
 
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             If (gsTSDADOS = "" Or gsTSINDEX = "") Then
                 '       Pede para o usario escolher a Tablespace Default para tabelas e indices
                 vProcesso = "Solicitação Tablespaces"
@@ -471,7 +471,7 @@ vAltTab1:
 
             vSql = vSql & "Constraint PK_MEATOTO "
             vSql = vSql & "Primary Key(cadCodDetAssunto)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vSql = vSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 vSql = vSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -514,7 +514,7 @@ TrataErro:
 ExecutaSQL:
         AtualizaPostgres(vSql)
         mHdlADO.Execute(vSql)
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             '       Verifica se o SQL contem a criacao de tabela e salva o nome dela
             vPosIni = InStr(vSql, "CREATE " & mTableComplemento & " TABLE")
             If vPosIni Then
@@ -569,7 +569,7 @@ ExecutaSQL:
         Call oProg.CR_SetProgresso("Verificação", vPerc * 1)
         Call VBLibrary.VB6Methods.DoEvents6()
 
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             If (gsTSDADOS = "" Or gsTSINDEX = "") Then
                 '       Pede para o usario escolher a Tablespace Default para tabelas e indices
                 vProcesso = "Solicitação Tablespaces"
@@ -592,7 +592,7 @@ ExecutaSQL:
             ' The key spans company, lotação and cost centre, so each combination of the three may
             ' appear only once.
             vSql = vSql & " PRIMARY KEY (mapCodEmpresa, mapCodlotacao, mapCodCentroCusto)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vSql = vSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 vSql = vSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -625,7 +625,7 @@ TrataErro:
 ExecutaSQL:
         AtualizaPostgres(vSql)
         mHdlADO.Execute(vSql)
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             '       Verifica se o SQL contem a criacao de tabela e salva o nome dela
             vPosIni = InStr(vSql, "CREATE " & mTableComplemento & " TABLE")
             If vPosIni Then

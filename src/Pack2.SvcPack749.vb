@@ -61,7 +61,7 @@ Partial Module Pack2
 		' The prompt appears only when either tablespace name is still unset. Every Oracle CREATE
 		' TABLE below appends both names. If the prompt is cancelled, the function returns before
 		' any statement runs.
-		If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+		If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
 			mNomeTabela = "Solicitação Tablespaces"
 			SPTablespace.Show(1, Nothing)
 			If gfTSStatus = False Then

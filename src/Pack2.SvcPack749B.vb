@@ -51,10 +51,10 @@ Partial Module Pack2
         ' query, which can take a while.
         VB6Methods.DoEvents6()
 
-        ' Oracle (mClasseBD = eOracle) needs a data and an index tablespace for every CREATE below. The
+        ' Oracle (mClasseBD = 1) needs a data and an index tablespace for every CREATE below. The
         ' dialog is shown once, here, when either one is still empty, so no statement is built
         ' with a missing tablespace name.
-        If mClasseBD = eOracle And (gsTSDados = "" Or gsTSIndex = "") Then
+        If mClasseBD = 1 And (gsTSDados = "" Or gsTSIndex = "") Then
             ' vTabela is the step text shown in the progress window and in any error message.
             vTabela = "Solicitação Tablespaces"
             ' Modal: execution waits here until the tablespace dialog closes, and gfTSStatus is
@@ -154,7 +154,7 @@ S749B_2:
             vSQLCmd = vSQLCmd & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, cpfTrab)"
             ' On Oracle, the key's index goes to the index tablespace and the table to the data
             ' tablespace. Both branches must close the column list with ')'.
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vSQLCmd = vSQLCmd & " USING INDEX TABLESPACE " & gsTSIndex
                 vSQLCmd = vSQLCmd & ") TABLESPACE " & gsTSDados
             Else
@@ -174,7 +174,7 @@ S749B_3:
         ' Has no existence check of its own. It relies on arriving only right after the CREATE
         ' above; a dropped table takes its indexes with it.
         vSQLCmd = "CREATE INDEX IDX_S1200 ON ESO_S1200_REMUN(IdEvento)"
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             vSQLCmd = vSQLCmd & " TABLESPACE " & gsTSIndex
         End If
         StackItem.Push(4)
@@ -210,7 +210,7 @@ S749B_5:
             ' Several rows per header key are allowed, as long as the pair OutrRemTpInsc and
             ' OutrRemNrInsc differs.
             vSQLCmd = vSQLCmd & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, cpfTrab, OutrRemTpInsc, OutrRemNrInsc)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vSQLCmd = vSQLCmd & " USING INDEX TABLESPACE " & gsTSIndex
                 vSQLCmd = vSQLCmd & ") TABLESPACE " & gsTSDados
             Else
@@ -245,7 +245,7 @@ S749B_7:
             vSQLCmd = vSQLCmd & "Constraint PK_S1200PROCJUD "
             ' One row per tax type and process number under each header key.
             vSQLCmd = vSQLCmd & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, cpfTrab, ProcJudTpTrib, ProcJudNrProcJud)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vSQLCmd = vSQLCmd & " USING INDEX TABLESPACE " & gsTSIndex
                 vSQLCmd = vSQLCmd & ") TABLESPACE " & gsTSDados
             Else
@@ -303,7 +303,7 @@ S749B_10:
             vSQLCmd = vSQLCmd & "Constraint PK_S1200RC "
             ' One row per receipt id and person under each header key.
             vSQLCmd = vSQLCmd & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, cpfTrab, ideRecPgto,  CodPessoa)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vSQLCmd = vSQLCmd & " USING INDEX TABLESPACE " & gsTSIndex
                 vSQLCmd = vSQLCmd & ") TABLESPACE " & gsTSDados
             Else
@@ -321,7 +321,7 @@ S749B_11:
         vSQLCmd = vSQLCmd & "IX1_S1200RREC"
         ' Index names share one namespace per schema, so each table below gets its own IX1_ name.
         vSQLCmd = vSQLCmd & " ON ESO_S1200_REMUN_REC(CodEmpresa, dtPgto)"
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             vSQLCmd = vSQLCmd & " TABLESPACE " & gsTSIndex
         End If
         StackItem.Push(12)
@@ -355,7 +355,7 @@ S749B_12:
             ' Within one receipt, person and ideChaveLocal, a codRubr may appear only once. A
             ' second row with the same combination breaks this key.
             vSQLCmd = vSQLCmd & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, cpfTrab, ideRecPgto, ideChaveLocal,CodPessoa,codRubr)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vSQLCmd = vSQLCmd & " USING INDEX TABLESPACE " & gsTSIndex
                 vSQLCmd = vSQLCmd & ") TABLESPACE " & gsTSDados
             Else
@@ -415,7 +415,7 @@ S749B_16:
             vSQLCmd = vSQLCmd & "Constraint PK_S1200RCPLOP "
             ' One row per health operator (cnpjOper) for each receipt, person and ideChaveLocal.
             vSQLCmd = vSQLCmd & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, cpfTrab, CodPessoa, ideRecPgto,ideChaveLocal,cnpjOper)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vSQLCmd = vSQLCmd & " USING INDEX TABLESPACE " & gsTSIndex
                 vSQLCmd = vSQLCmd & ") TABLESPACE " & gsTSDados
             Else
@@ -449,7 +449,7 @@ S749B_17:
             vSQLCmd = vSQLCmd & "vlrPgDep " & fTpDado(7, 0, False, 0)
             vSQLCmd = vSQLCmd & "Constraint PK_S1200RCPLODP "
             vSQLCmd = vSQLCmd & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, cpfTrab, CodPessoa, ideRecPgto,ideChaveLocal,cnpjOper, NroSeq)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vSQLCmd = vSQLCmd & " USING INDEX TABLESPACE " & gsTSIndex
                 vSQLCmd = vSQLCmd & ") TABLESPACE " & gsTSDados
             Else
@@ -503,7 +503,7 @@ S749B_19:
             vSQLCmd = vSQLCmd & "Constraint PK_S1200RCPA "
             ' Keyed by ideChavePeriodo rather than by ideRecPgto, which is optional here.
             vSQLCmd = vSQLCmd & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, cpfTrab, ideChavePeriodo,  CodPessoa)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vSQLCmd = vSQLCmd & " USING INDEX TABLESPACE " & gsTSIndex
                 vSQLCmd = vSQLCmd & ") TABLESPACE " & gsTSDados
             Else
@@ -522,7 +522,7 @@ S749B_20:
         vSQLCmd = "CREATE INDEX "
         vSQLCmd = vSQLCmd & "IX1_S1200RRECPA"
         vSQLCmd = vSQLCmd & " ON ESO_S1200_REMUN_REC_PA(CodEmpresa, dtPgto)"
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             vSQLCmd = vSQLCmd & " TABLESPACE " & gsTSIndex
         End If
         StackItem.Push(22)
@@ -565,7 +565,7 @@ S749B_23:
             ' perRef is part of the key, so the same rubric may repeat across reference periods
             ' within one ideChavePeriodo.
             vSQLCmd = vSQLCmd & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, cpfTrab, ideChavePeriodo, perRef, ideChaveLocal,CodPessoa,codRubr)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vSQLCmd = vSQLCmd & " USING INDEX TABLESPACE " & gsTSIndex
                 vSQLCmd = vSQLCmd & ") TABLESPACE " & gsTSDados
             Else
@@ -628,7 +628,7 @@ S749B_26:
             vSQLCmd = vSQLCmd & "nrReciboRetorno " & fTpDado(10, 50, False, 0)
             vSQLCmd = vSQLCmd & "Constraint PK_S1202REM "
             vSQLCmd = vSQLCmd & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, cpfTrab)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vSQLCmd = vSQLCmd & " USING INDEX TABLESPACE " & gsTSIndex
                 vSQLCmd = vSQLCmd & ") TABLESPACE " & gsTSDados
             Else
@@ -643,7 +643,7 @@ S749B_26:
 S749B_27:
         vTabela = "Criando Indice ID de ESO_S1202_RMRPPS"
         vSQLCmd = "CREATE INDEX IDX_S1202 ON ESO_S1202_RMRPPS(IdEvento)"
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             vSQLCmd = vSQLCmd & " TABLESPACE " & gsTSIndex
         End If
         StackItem.Push(28)
@@ -672,7 +672,7 @@ S749B_29:
             vSQLCmd = vSQLCmd & "ProcJudCodSusp " & fTpDado(10, 20, False, 0)
             vSQLCmd = vSQLCmd & "Constraint PK_S1202PROCJUD "
             vSQLCmd = vSQLCmd & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, cpfTrab, ProcJudTpTrib, ProcJudNrProcJud)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vSQLCmd = vSQLCmd & " USING INDEX TABLESPACE " & gsTSIndex
                 vSQLCmd = vSQLCmd & ") TABLESPACE " & gsTSDados
             Else
@@ -716,7 +716,7 @@ S749B_31:
             vSQLCmd = vSQLCmd & "MatrESocial " & fTpDado(10, 30, False, 0)
             vSQLCmd = vSQLCmd & "Constraint PK_S1202RC "
             vSQLCmd = vSQLCmd & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, cpfTrab, ideRecPgto, CodPessoa)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vSQLCmd = vSQLCmd & " USING INDEX TABLESPACE " & gsTSIndex
                 vSQLCmd = vSQLCmd & ") TABLESPACE " & gsTSDados
             Else
@@ -733,7 +733,7 @@ S749B_32:
         vSQLCmd = "CREATE INDEX "
         vSQLCmd = vSQLCmd & "IX1_S1202RREC"
         vSQLCmd = vSQLCmd & " ON ESO_S1202_RMRPPS_REC(CodEmpresa, dtPgto)"
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             vSQLCmd = vSQLCmd & " TABLESPACE " & gsTSIndex
         End If
         StackItem.Push(34)
@@ -771,7 +771,7 @@ S749B_35:
             vSQLCmd = vSQLCmd & "vrRubr " & fTpDado(7, 0, False, 0)
             vSQLCmd = vSQLCmd & "Constraint PK_S1202RCIT "
             vSQLCmd = vSQLCmd & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, cpfTrab, ideRecPgto, ideChaveLocal, CodPessoa,codRubr)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vSQLCmd = vSQLCmd & " USING INDEX TABLESPACE " & gsTSIndex
                 vSQLCmd = vSQLCmd & ") TABLESPACE " & gsTSDados
             Else
@@ -810,7 +810,7 @@ S749B_37:
             vSQLCmd = vSQLCmd & "vrPgTit " & fTpDado(7, 0, False, 0)
             vSQLCmd = vSQLCmd & "Constraint PK_S1202RCPLOP "
             vSQLCmd = vSQLCmd & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, cpfTrab, CodPessoa, ideRecPgto,ideChaveLocal, cnpjOper)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vSQLCmd = vSQLCmd & " USING INDEX TABLESPACE " & gsTSIndex
                 vSQLCmd = vSQLCmd & ") TABLESPACE " & gsTSDados
             Else
@@ -851,7 +851,7 @@ S749B_39:
             vSQLCmd = vSQLCmd & "vlrPgDep " & fTpDado(7, 0, False, 0)
             vSQLCmd = vSQLCmd & "Constraint PK_S1202RCPLODP "
             vSQLCmd = vSQLCmd & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, cpfTrab, CodPessoa, ideRecPgto,ideChaveLocal, cnpjOper, NroSeq)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vSQLCmd = vSQLCmd & " USING INDEX TABLESPACE " & gsTSIndex
                 vSQLCmd = vSQLCmd & ") TABLESPACE " & gsTSDados
             Else
@@ -906,7 +906,7 @@ S749B_42:
             vSQLCmd = vSQLCmd & "MatrESocial " & fTpDado(10, 30, False, 0)
             vSQLCmd = vSQLCmd & "Constraint PK_S1202RCPA "
             vSQLCmd = vSQLCmd & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, cpfTrab, ideChavePeriodo,  CodPessoa)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vSQLCmd = vSQLCmd & " USING INDEX TABLESPACE " & gsTSIndex
                 vSQLCmd = vSQLCmd & ") TABLESPACE " & gsTSDados
             Else
@@ -923,7 +923,7 @@ S749B_43:
         vSQLCmd = "CREATE INDEX "
         vSQLCmd = vSQLCmd & "IX1_S1202RRECPA"
         vSQLCmd = vSQLCmd & " ON ESO_S1202_RMRPPS_REC_PA(CodEmpresa, dtPgto)"
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             vSQLCmd = vSQLCmd & " TABLESPACE " & gsTSIndex
         End If
         StackItem.Push(45)
@@ -962,7 +962,7 @@ S749B_46:
             vSQLCmd = vSQLCmd & "vrRubr " & fTpDado(7, 0, False, 0)
             vSQLCmd = vSQLCmd & "Constraint PK_S1202RCITPA "
             vSQLCmd = vSQLCmd & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, cpfTrab, ideChavePeriodo, perRef,ideChaveLocal, CodPessoa,codRubr)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vSQLCmd = vSQLCmd & " USING INDEX TABLESPACE " & gsTSIndex
                 vSQLCmd = vSQLCmd & ") TABLESPACE " & gsTSDados
             Else
@@ -1016,7 +1016,7 @@ S749B_48:
             vSQLCmd = vSQLCmd & "nrReciboRetorno " & fTpDado(10, 50, False, 0)
             vSQLCmd = vSQLCmd & "Constraint PK_S1207BPR "
             vSQLCmd = vSQLCmd & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, cpfTrab)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vSQLCmd = vSQLCmd & " USING INDEX TABLESPACE " & gsTSIndex
                 vSQLCmd = vSQLCmd & ") TABLESPACE " & gsTSDados
             Else
@@ -1031,7 +1031,7 @@ S749B_48:
 S749B_49:
         vTabela = "Criando Indice ID de ESO_S1207_BEN_PREV"
         vSQLCmd = "CREATE INDEX IDX_S1207 ON ESO_S1207_BEN_PREV(IdEvento)"
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             vSQLCmd = vSQLCmd & " TABLESPACE " & gsTSIndex
         End If
         StackItem.Push(50)
@@ -1059,7 +1059,7 @@ S749B_50:
             vSQLCmd = vSQLCmd & "MatrESocial " & fTpDado(10, 30, False, 0)
             vSQLCmd = vSQLCmd & "Constraint PK_S1207RC "
             vSQLCmd = vSQLCmd & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, cpfTrab, ideRecPgto, CodPessoa)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vSQLCmd = vSQLCmd & " USING INDEX TABLESPACE " & gsTSIndex
                 vSQLCmd = vSQLCmd & ") TABLESPACE " & gsTSDados
             Else
@@ -1075,7 +1075,7 @@ S749B_51:
         vSQLCmd = "CREATE INDEX "
         vSQLCmd = vSQLCmd & "IX1_S1207RREC"
         vSQLCmd = vSQLCmd & " ON ESO_S1207_BEN_PREV_REC(CodEmpresa, dtPgto)"
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             vSQLCmd = vSQLCmd & " TABLESPACE " & gsTSIndex
         End If
         StackItem.Push(52)
@@ -1102,7 +1102,7 @@ S749B_52:
             vSQLCmd = vSQLCmd & "vrRubr " & fTpDado(7, 0, False, 0)
             vSQLCmd = vSQLCmd & "Constraint PK_S1207RCIT "
             vSQLCmd = vSQLCmd & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, cpfTrab, ideRecPgto, ideChaveLocal, CodPessoa,codRubr)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vSQLCmd = vSQLCmd & " USING INDEX TABLESPACE " & gsTSIndex
                 vSQLCmd = vSQLCmd & ") TABLESPACE " & gsTSDados
             Else
@@ -1157,7 +1157,7 @@ S749B_54:
             vSQLCmd = vSQLCmd & "nrReciboRetorno " & fTpDado(10, 50, False, 0)
             vSQLCmd = vSQLCmd & "Constraint PK_S1210RNTR "
             vSQLCmd = vSQLCmd & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, cpfTrab)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vSQLCmd = vSQLCmd & " USING INDEX TABLESPACE " & gsTSIndex
                 vSQLCmd = vSQLCmd & ") TABLESPACE " & gsTSDados
             Else
@@ -1172,7 +1172,7 @@ S749B_54:
 S749B_55:
         vTabela = "Criando Indice ID de ESO_S1210_PAGTO_REND_TRAB"
         vSQLCmd = "CREATE INDEX IDX_S1210 ON ESO_S1210_PAGTO_REND_TRAB(IdEvento)"
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             vSQLCmd = vSQLCmd & " TABLESPACE " & gsTSIndex
         End If
         StackItem.Push(56)
@@ -1226,7 +1226,7 @@ S749B_57:
             vSQLCmd = vSQLCmd & "Constraint PK_S1210RNTRPAG "
             ' One row per chvIdentificacao and chvSegmento under each header key.
             vSQLCmd = vSQLCmd & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, cpfTrab, chvIdentificacao, chvSegmento)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vSQLCmd = vSQLCmd & " USING INDEX TABLESPACE " & gsTSIndex
                 vSQLCmd = vSQLCmd & ") TABLESPACE " & gsTSDados
             Else
@@ -1257,7 +1257,7 @@ S749B_58:
             vSQLCmd = vSQLCmd & "Constraint PK_S1210RNTRPGI "
             ' The key is the payment key plus codRubr.
             vSQLCmd = vSQLCmd & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, cpfTrab, chvIdentificacao, chvSegmento,codRubr)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vSQLCmd = vSQLCmd & " USING INDEX TABLESPACE " & gsTSIndex
                 vSQLCmd = vSQLCmd & ") TABLESPACE " & gsTSDados
             Else
@@ -1286,7 +1286,7 @@ S749B_59:
             ' The key is the rubric key plus cpfBenef, so each beneficiary appears once per
             ' rubric.
             vSQLCmd = vSQLCmd & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, cpfTrab, chvIdentificacao, chvSegmento,codRubr,cpfBenef)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vSQLCmd = vSQLCmd & " USING INDEX TABLESPACE " & gsTSIndex
                 vSQLCmd = vSQLCmd & ") TABLESPACE " & gsTSDados
             Else
@@ -1322,7 +1322,7 @@ S749B_61:
             vSQLCmd = vSQLCmd & "Constraint PK_S1210RNTRPGR "
             ' One row per reference period and tpBcIRRF within each payment.
             vSQLCmd = vSQLCmd & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, cpfTrab, chvIdentificacao, chvSegmento,  perRef, tpBcIRRF)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vSQLCmd = vSQLCmd & " USING INDEX TABLESPACE " & gsTSIndex
                 vSQLCmd = vSQLCmd & ") TABLESPACE " & gsTSDados
             Else
@@ -1402,7 +1402,7 @@ S749B_64:
             vSQLCmd = vSQLCmd & "nrReciboRetorno " & fTpDado(10, 50, False, 0)
             vSQLCmd = vSQLCmd & "Constraint PK_S2299REM "
             vSQLCmd = vSQLCmd & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, chvIdentificacao)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vSQLCmd = vSQLCmd & " USING INDEX TABLESPACE " & gsTSIndex
                 vSQLCmd = vSQLCmd & ") TABLESPACE " & gsTSDados
             Else
@@ -1417,7 +1417,7 @@ S749B_64:
 S749B_65:
         vTabela = "Criando Indice ID de ESO_S2299_REMUN"
         vSQLCmd = "CREATE INDEX IDX_S2299 ON ESO_S2299_REMUN(IdEvento)"
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             vSQLCmd = vSQLCmd & " TABLESPACE " & gsTSIndex
         End If
         StackItem.Push(66)
@@ -1440,7 +1440,7 @@ S749B_66:
             vSQLCmd = vSQLCmd & "dtPgto " & fTpDado(8, 0, False, 0)
             vSQLCmd = vSQLCmd & "Constraint PK_S2299RC "
             vSQLCmd = vSQLCmd & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, chvIdentificacao, ideRecPgto)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vSQLCmd = vSQLCmd & " USING INDEX TABLESPACE " & gsTSIndex
                 vSQLCmd = vSQLCmd & ") TABLESPACE " & gsTSDados
             Else
@@ -1456,7 +1456,7 @@ S749B_67:
         vSQLCmd = "CREATE INDEX "
         vSQLCmd = vSQLCmd & "IX1_S2299RREC"
         vSQLCmd = vSQLCmd & " ON ESO_S2299_REMUN_REC(CodEmpresa, dtPgto)"
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             vSQLCmd = vSQLCmd & " TABLESPACE " & gsTSIndex
         End If
         StackItem.Push(68)
@@ -1494,7 +1494,7 @@ S749B_69:
             vSQLCmd = vSQLCmd & "vrRubr " & fTpDado(7, 0, False, 0)
             vSQLCmd = vSQLCmd & "Constraint PK_S2299RCIT "
             vSQLCmd = vSQLCmd & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, chvIdentificacao, ideRecPgto, ideChaveLocal,codRubr)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vSQLCmd = vSQLCmd & " USING INDEX TABLESPACE " & gsTSIndex
                 vSQLCmd = vSQLCmd & ") TABLESPACE " & gsTSDados
             Else
@@ -1527,7 +1527,7 @@ S749B_71:
             vSQLCmd = vSQLCmd & "ProcJudCodSusp " & fTpDado(10, 20, False, 0)
             vSQLCmd = vSQLCmd & "Constraint PK_S2299PROCJUD "
             vSQLCmd = vSQLCmd & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, chvIdentificacao, ProcJudTpTrib, ProcJudNrProcJud)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vSQLCmd = vSQLCmd & " USING INDEX TABLESPACE " & gsTSIndex
                 vSQLCmd = vSQLCmd & ") TABLESPACE " & gsTSDados
             Else
@@ -1556,7 +1556,7 @@ S749B_72:
             vSQLCmd = vSQLCmd & "vrPgTit " & fTpDado(7, 0, False, 0)
             vSQLCmd = vSQLCmd & "Constraint PK_S2299RCPLOP "
             vSQLCmd = vSQLCmd & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, chvIdentificacao, ideRecPgto,ideChaveLocal,cnpjOper)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vSQLCmd = vSQLCmd & " USING INDEX TABLESPACE " & gsTSIndex
                 vSQLCmd = vSQLCmd & ") TABLESPACE " & gsTSDados
             Else
@@ -1588,7 +1588,7 @@ S749B_73:
             vSQLCmd = vSQLCmd & "vlrPgDep " & fTpDado(7, 0, False, 0)
             vSQLCmd = vSQLCmd & "Constraint PK_S2299RCPLODP "
             vSQLCmd = vSQLCmd & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, chvIdentificacao, ideRecPgto,ideChaveLocal,cnpjOper, NroSeq)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vSQLCmd = vSQLCmd & " USING INDEX TABLESPACE " & gsTSIndex
                 vSQLCmd = vSQLCmd & ") TABLESPACE " & gsTSDados
             Else
@@ -1613,7 +1613,7 @@ S749B_74:
             vSQLCmd = vSQLCmd & "CodCateg " & fTpDado(10, 3, False, 0)
             vSQLCmd = vSQLCmd & "Constraint PK_S2299MV "
             vSQLCmd = vSQLCmd & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, chvIdentificacao, OutrRemTpInsc, OutrRemNrInsc)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vSQLCmd = vSQLCmd & " USING INDEX TABLESPACE " & gsTSIndex
                 vSQLCmd = vSQLCmd & ") TABLESPACE " & gsTSDados
             Else
@@ -1646,7 +1646,7 @@ S749B_75:
             vSQLCmd = vSQLCmd & "dtPgto " & fTpDado(8, 0, False, 0)
             vSQLCmd = vSQLCmd & "Constraint PK_S2299RCPA "
             vSQLCmd = vSQLCmd & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, chvIdentificacao, ideChavePeriodo)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vSQLCmd = vSQLCmd & " USING INDEX TABLESPACE " & gsTSIndex
                 vSQLCmd = vSQLCmd & ") TABLESPACE " & gsTSDados
             Else
@@ -1662,7 +1662,7 @@ S749B_76:
         vSQLCmd = "CREATE INDEX "
         vSQLCmd = vSQLCmd & "IX1_S2299RRECPA"
         vSQLCmd = vSQLCmd & " ON ESO_S2299_REMUN_REC_PA(CodEmpresa, dtPgto)"
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             vSQLCmd = vSQLCmd & " TABLESPACE " & gsTSIndex
         End If
         StackItem.Push(77)
@@ -1691,7 +1691,7 @@ S749B_77:
             vSQLCmd = vSQLCmd & "vrRubr " & fTpDado(7, 0, False, 0)
             vSQLCmd = vSQLCmd & "Constraint PK_S2299RCITPA "
             vSQLCmd = vSQLCmd & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, chvIdentificacao, ideChavePeriodo, perRef, ideChaveLocal,codRubr)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vSQLCmd = vSQLCmd & " USING INDEX TABLESPACE " & gsTSIndex
                 vSQLCmd = vSQLCmd & ") TABLESPACE " & gsTSDados
             Else
@@ -1761,7 +1761,7 @@ S749B_80:
             vSQLCmd = vSQLCmd & "nrReciboRetorno " & fTpDado(10, 50, False, 0)
             vSQLCmd = vSQLCmd & "Constraint PK_S2399REM "
             vSQLCmd = vSQLCmd & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, chvIdentificacao)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vSQLCmd = vSQLCmd & " USING INDEX TABLESPACE " & gsTSIndex
                 vSQLCmd = vSQLCmd & ") TABLESPACE " & gsTSDados
             Else
@@ -1776,7 +1776,7 @@ S749B_80:
 S749B_81:
         vTabela = "Criando Indice ID de ESO_S2399_REMUN"
         vSQLCmd = "CREATE INDEX IDX_S2399 ON ESO_S2399_REMUN(IdEvento)"
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             vSQLCmd = vSQLCmd & " TABLESPACE " & gsTSIndex
         End If
         StackItem.Push(82)
@@ -1799,7 +1799,7 @@ S749B_82:
             vSQLCmd = vSQLCmd & "dtPgto " & fTpDado(8, 0, False, 0)
             vSQLCmd = vSQLCmd & "Constraint PK_S2399RC "
             vSQLCmd = vSQLCmd & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, chvIdentificacao, ideRecPgto)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vSQLCmd = vSQLCmd & " USING INDEX TABLESPACE " & gsTSIndex
                 vSQLCmd = vSQLCmd & ") TABLESPACE " & gsTSDados
             Else
@@ -1815,7 +1815,7 @@ S749B_83:
         vSQLCmd = "CREATE INDEX "
         vSQLCmd = vSQLCmd & "IX1_S2399RREC"
         vSQLCmd = vSQLCmd & " ON ESO_S2399_REMUN_REC(CodEmpresa, dtPgto)"
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             vSQLCmd = vSQLCmd & " TABLESPACE " & gsTSIndex
         End If
         StackItem.Push(84)
@@ -1853,7 +1853,7 @@ S749B_85:
             vSQLCmd = vSQLCmd & "vrRubr " & fTpDado(7, 0, False, 0)
             vSQLCmd = vSQLCmd & "Constraint PK_S2399RCIT "
             vSQLCmd = vSQLCmd & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, chvIdentificacao, ideRecPgto, ideChaveLocal,codRubr)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vSQLCmd = vSQLCmd & " USING INDEX TABLESPACE " & gsTSIndex
                 vSQLCmd = vSQLCmd & ") TABLESPACE " & gsTSDados
             Else
@@ -1877,7 +1877,7 @@ S749B_86:
             vSQLCmd = vSQLCmd & "ProcJudCodSusp " & fTpDado(10, 20, False, 0)
             vSQLCmd = vSQLCmd & "Constraint PK_S2399PROCJUD "
             vSQLCmd = vSQLCmd & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, chvIdentificacao, ProcJudTpTrib, ProcJudNrProcJud)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vSQLCmd = vSQLCmd & " USING INDEX TABLESPACE " & gsTSIndex
                 vSQLCmd = vSQLCmd & ") TABLESPACE " & gsTSDados
             Else
@@ -1906,7 +1906,7 @@ S749B_87:
             vSQLCmd = vSQLCmd & "vrPgTit " & fTpDado(7, 0, False, 0)
             vSQLCmd = vSQLCmd & "Constraint PK_S2399RCPLOP "
             vSQLCmd = vSQLCmd & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, chvIdentificacao, ideRecPgto,ideChaveLocal,cnpjOper)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vSQLCmd = vSQLCmd & " USING INDEX TABLESPACE " & gsTSIndex
                 vSQLCmd = vSQLCmd & ") TABLESPACE " & gsTSDados
             Else
@@ -1938,7 +1938,7 @@ S749B_88:
             vSQLCmd = vSQLCmd & "vlrPgDep " & fTpDado(7, 0, False, 0)
             vSQLCmd = vSQLCmd & "Constraint PK_S2399RCPLODP "
             vSQLCmd = vSQLCmd & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, chvIdentificacao, ideRecPgto,ideChaveLocal,cnpjOper, NroSeq)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vSQLCmd = vSQLCmd & " USING INDEX TABLESPACE " & gsTSIndex
                 vSQLCmd = vSQLCmd & ") TABLESPACE " & gsTSDados
             Else
@@ -1963,7 +1963,7 @@ S749B_89:
             vSQLCmd = vSQLCmd & "CodCateg " & fTpDado(10, 3, False, 0)
             vSQLCmd = vSQLCmd & "Constraint PK_S2399MV "
             vSQLCmd = vSQLCmd & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, chvIdentificacao, OutrRemTpInsc, OutrRemNrInsc)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vSQLCmd = vSQLCmd & " USING INDEX TABLESPACE " & gsTSIndex
                 vSQLCmd = vSQLCmd & ") TABLESPACE " & gsTSDados
             Else
@@ -2037,7 +2037,7 @@ S749B_91:
             ' One row per branch, acquirer, producer and invoice series and number under each
             ' generation key.
             vSQLCmd = vSQLCmd & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, NroFilial, InscricaoAdq, InscricaoProdutor, serieNF, numDoctoNF)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vSQLCmd = vSQLCmd & " USING INDEX TABLESPACE " & gsTSIndex
                 vSQLCmd = vSQLCmd & ") TABLESPACE " & gsTSDados
             Else
@@ -2052,7 +2052,7 @@ S749B_91:
 S749B_92:
         vTabela = "Criando Indice ID de ESO_S1250_MENSAL_AQS_PRODUCAO"
         vSQLCmd = "CREATE INDEX IDX_S1250 ON ESO_S1250_MENSAL_AQS_PRODUCAO(IdEvento)"
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             vSQLCmd = vSQLCmd & " TABLESPACE " & gsTSIndex
         End If
         StackItem.Push(93)
@@ -2118,7 +2118,7 @@ S749B_94:
             vSQLCmd = vSQLCmd & "Constraint PK_ESO_S1260 "
             ' Same shape of key as S1250, with the producer and the acquirer as the parties.
             vSQLCmd = vSQLCmd & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, NroFilial, InscricaoProd, InscricaoAdquirente, serieNF, numDoctoNF)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vSQLCmd = vSQLCmd & " USING INDEX TABLESPACE " & gsTSIndex
                 vSQLCmd = vSQLCmd & ") TABLESPACE " & gsTSDados
             Else
@@ -2133,7 +2133,7 @@ S749B_94:
 S749B_95:
         vTabela = "Criando Indice ID de ESO_S1260_MENSAL_COM_PRODUCAO"
         vSQLCmd = "CREATE INDEX IDX_S1260 ON ESO_S1260_MENSAL_COM_PRODUCAO(IdEvento)"
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             vSQLCmd = vSQLCmd & " TABLESPACE " & gsTSIndex
         End If
         StackItem.Push(96)
@@ -2186,7 +2186,7 @@ S749B_97:
             ' tpInscricao and nrInscricao are passed True but are not in the key; the contractor's
             ' inscription and lotação are.
             vSQLCmd = vSQLCmd & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, NroFilial,  tpInscContr, nrInscContr, codLotacaoContr )"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vSQLCmd = vSQLCmd & " USING INDEX TABLESPACE " & gsTSIndex
                 vSQLCmd = vSQLCmd & ") TABLESPACE " & gsTSDados
             Else
@@ -2201,7 +2201,7 @@ S749B_97:
 S749B_98:
         vTabela = "Criando Indice ID de ESO_S1270_CAD_TRAB_AVUL_NP"
         vSQLCmd = "CREATE INDEX IDX_S1270 ON ESO_S1270_CAD_TRAB_AVUL_NP(IdEvento)"
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             vSQLCmd = vSQLCmd & " TABLESPACE " & gsTSIndex
         End If
         StackItem.Push(99)
@@ -2248,7 +2248,7 @@ S749B_100:
             vSQLCmd = vSQLCmd & "Constraint PK_ESO_S1280 "
             ' cnpjOpPortuario is part of the key and is passed True.
             vSQLCmd = vSQLCmd & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, NroFilial, cnpjOpPortuario)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vSQLCmd = vSQLCmd & " USING INDEX TABLESPACE " & gsTSIndex
                 vSQLCmd = vSQLCmd & ") TABLESPACE " & gsTSDados
             Else
@@ -2263,7 +2263,7 @@ S749B_100:
 S749B_101:
         vTabela = "Criando Indice ID de ESO_S1280_INFO_COMPL_PERIODIC"
         vSQLCmd = "CREATE INDEX IDX_S1280 ON ESO_S1280_INFO_COMPL_PERIODIC(IdEvento)"
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             vSQLCmd = vSQLCmd & " TABLESPACE " & gsTSIndex
         End If
         StackItem.Push(102)
@@ -2308,7 +2308,7 @@ S749B_400:
         ' Only for mClasseBD 0, and only for CREATE TABLE statements. The InStr pattern is the
         ' exact prefix that every CREATE above builds, so CREATE INDEX, DROP and ALTER never
         ' match. A CREATE written with different spacing or wording would skip sSetPermiteStrNula.
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             'Obtem nome da tabela para setar permite String Nula nas colunas
             vPos = InStr(vSQLCmd, "CREATE " & mTableComplemento & " TABLE")
             If vPos Then

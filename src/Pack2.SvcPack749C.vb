@@ -49,7 +49,7 @@ Partial Module Pack2
         oProg.CR_SetProgresso("Verificação", mProgDelta * 1)
         VB6Methods.DoEvents6()
         '
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             mProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -309,7 +309,7 @@ LblCriar1:
             ' When mClasseBD is 1, the USING INDEX TABLESPACE clause follows the key inside the
             ' parentheses, and ") TABLESPACE" closes the column list. Any other value gets only
             ' the closing parenthesis.
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -328,7 +328,7 @@ LblIndice1:
         'eSocial - indexação
         mProcesso = "Criando Indice ID de ESO_CAD_TRABALHADOR"
         mSQL = "CREATE INDEX IDX_S2100 ON ESO_CAD_TRABALHADOR(IdEvento)"
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             mSQL = mSQL & " TABLESPACE " & gsTSINDEX
         End If
         mNext.Push(3)
@@ -374,7 +374,7 @@ LblCriar2a:
             mSQL = mSQL & "ChaveAlteracao " & fTpDado(TpCampo.Caractere, 250, False, 0)
             mSQL = mSQL & "Constraint PK_ESO_CATRADEP "
             mSQL = mSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, ChvIdentificacao, NroDependente)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -430,7 +430,7 @@ LblCriar3a:
             ' This table has no chvIdentificacao. Its key allows one row per company, branch and
             ' Competencia for each generation date and time.
             mSQL = mSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, Competencia)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -448,7 +448,7 @@ LblIndice3:
         If fSeJaExisteTabela("ESO_SOLICIT_TOT_BASES") Then
             mProcesso = "Criando Indice ID de ESO_SOLICIT_TOT_BASES"
             mSQL = "CREATE INDEX IDX_S4000 ON ESO_SOLICIT_TOT_BASES(IdEvento)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " TABLESPACE " & gsTSINDEX
             End If
             mNext.Push(8)
@@ -509,7 +509,7 @@ LblCriar4a:
             mSQL = mSQL & "ChaveAlteracao " & fTpDado(TpCampo.Caractere, 250, False, 0)
             mSQL = mSQL & "Constraint PK_ESO_REINTEGR "
             mSQL = mSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, ChvIdentificacao )"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -524,7 +524,7 @@ LblCriar4a:
 LblIndice4:
         mProcesso = "Criando Indice ID de ESO_REINTEGRACAO"
         mSQL = "CREATE INDEX IDX_S2298 ON ESO_REINTEGRACAO(IdEvento)"
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             mSQL = mSQL & " TABLESPACE " & gsTSINDEX
         End If
         mNext.Push(11)
@@ -575,7 +575,7 @@ LblCriar5a:
             ' The S5001, S5002, S5011 and S5012 tables are keyed only by ChaveSequencia and
             ' nrRecArqBase. They carry no company or branch column in the key.
             mSQL = mSQL & "Primary Key(ChaveSequencia, nrRecArqBase )"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -589,7 +589,7 @@ LblCriar5a:
 LblIndice5:
         mProcesso = "Criando Indice ID de ESO_S5001_BASETRAB"
         mSQL = "CREATE INDEX IDX_S5001 ON ESO_S5001_BASETRAB(IdEvento)"
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             mSQL = mSQL & " TABLESPACE " & gsTSINDEX
         End If
         mNext.Push(14)
@@ -635,7 +635,7 @@ LblCriar6a:
             mSQL = mSQL & "codPostal " & fTpDado(TpCampo.Caractere, 12, False, 0)
             mSQL = mSQL & "Constraint PK_S5002 "
             mSQL = mSQL & "Primary Key(ChaveSequencia, nrRecArqBase )"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -649,7 +649,7 @@ LblCriar6a:
 LblIndice6:
         mProcesso = "Criando Indice ID de ESO_S5002_IRRF"
         mSQL = "CREATE INDEX IDX_S5002 ON ESO_S5002_IRRF(IdEvento)"
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             mSQL = mSQL & " TABLESPACE " & gsTSINDEX
         End If
         mNext.Push(17)
@@ -759,7 +759,7 @@ LblCriar7a:
             mSQL = mSQL & "vrCRSusp " & fTpDado(TpCampo.Valor, 0, False, 0)
             mSQL = mSQL & "Constraint PK_S5011 "
             mSQL = mSQL & "Primary Key(ChaveSequencia, nrRecArqBase )"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -773,7 +773,7 @@ LblCriar7a:
 LblIndice7:
         mProcesso = "Criando Indice ID de ESO_S5011_CSCC"
         mSQL = "CREATE INDEX IDX_S5011 ON ESO_S5011_CSCC(IdEvento)"
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             mSQL = mSQL & " TABLESPACE " & gsTSINDEX
         End If
         mNext.Push(20)
@@ -806,7 +806,7 @@ LblCriar8a:
             mSQL = mSQL & "vrCR " & fTpDado(TpCampo.Valor, 0, False, 0)
             mSQL = mSQL & "Constraint PK_S5012 "
             mSQL = mSQL & "Primary Key(ChaveSequencia, nrRecArqBase )"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -820,7 +820,7 @@ LblCriar8a:
 LblIndice8:
         mProcesso = "Criando Indice ID de ESO_S5012_IRRF_CC"
         mSQL = "CREATE INDEX IDX_S5012 ON ESO_S5012_IRRF_CC(IdEvento)"
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             mSQL = mSQL & " TABLESPACE " & gsTSINDEX
         End If
         mNext.Push(23)
@@ -909,7 +909,7 @@ LblCriar9a:
             ' therefore differ by exam date and exam type. ESO_MONIT_SAU_TRAB_EXAMES repeats these
             ' seven key columns and adds codExame.
             mSQL = mSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, ChvIdentificacao, dtAso, tpAso)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -925,7 +925,7 @@ LblIndice9:
         'eSocial - indexação
         mProcesso = "Criando Indice ID de ESO_MONIT_SAU_TRAB"
         mSQL = "CREATE INDEX IDX_S2220 ON ESO_MONIT_SAU_TRAB(IdEvento)"
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             mSQL = mSQL & " TABLESPACE " & gsTSINDEX
         End If
         mNext.Push(28)
@@ -965,7 +965,7 @@ LblCriar10:
             ' This key is the parent key from ESO_MONIT_SAU_TRAB plus codExame. An exam code can
             ' appear only once for each exam record.
             mSQL = mSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, ChvIdentificacao, dtASO, tpASO,codExame)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1223,7 +1223,7 @@ Atualizar:
         ' statements never match. The text passed is cut from mSQL between the end of that prefix
         ' and the first parenthesis. The CREATE prefixes built above and this prefix therefore
         ' have to change together.
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             mPos1 = InStr(mSQL, "CREATE " & mTableComplemento & " TABLE")
             If mPos1 <> 0 Then
                 mPos2 = InStr(mSQL, "(")

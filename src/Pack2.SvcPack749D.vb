@@ -48,7 +48,7 @@ Partial Module Pack2
         VB6Methods.DoEvents6()
         '-------------------
         'inicializa as variaveis de tablespace
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             ' Only database class 1 needs tablespaces, because every CREATE for that class appends
             ' both gsTSDADOS and gsTSINDEX. The dialog is skipped when both names are already
             ' filled.
@@ -125,7 +125,7 @@ NxtP12:
             ' after the key, and the data tablespace goes after the closing parenthesis. The tail
             ' then reads "...cnpjSindic) USING INDEX TABLESPACE x) TABLESPACE y". Other classes
             ' only close the list.
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mStepSQL = mStepSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mStepSQL = mStepSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -143,7 +143,7 @@ NxtP13:
             mStepSQL = "CREATE INDEX IDX_S1300 ON ESO_S1300_CONTR_SIND_PATRON(IdEvento)"
             ' Only class 1 places the index in the index tablespace. Other classes use the plain
             ' CREATE INDEX.
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mStepSQL = mStepSQL & " TABLESPACE " & gsTSINDEX
             End If
             ' Step 3 resumes at NxtP2, leaving this block.
@@ -214,7 +214,7 @@ NxtP14:
             ' This key has no Competencia column, unlike S-1300. Rows are told apart by generation
             ' date, time, company, filial and chvIdentificacao.
             mStepSQL = mStepSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, ChvIdentificacao)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mStepSQL = mStepSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mStepSQL = mStepSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -225,7 +225,7 @@ NxtP14:
 NxtP15:
             mNomeSolicitacao = "Criando Indice ID de ESO_AVISO_PREVIO"
             mStepSQL = "CREATE INDEX IDX_S2250 ON ESO_AVISO_PREVIO(IdEvento)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mStepSQL = mStepSQL & " TABLESPACE " & gsTSINDEX
             End If
             mStackPulo.Push(6)
@@ -317,7 +317,7 @@ NxtP16:
             ' A worker can hold several rows in one generation as long as tpBenef or nrBenef
             ' differ.
             mStepSQL = mStepSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, chvIdentificacao, tpBenef, nrBenef)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mStepSQL = mStepSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mStepSQL = mStepSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -328,7 +328,7 @@ NxtP16:
 NxtP17:
             mNomeSolicitacao = "Criando Indice ID de ESO_S2400_BENEF_PREVID"
             mStepSQL = "CREATE INDEX IDX_S2400 ON ESO_S2400_BENEF_PREVID(IdEvento)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mStepSQL = mStepSQL & " TABLESPACE " & gsTSINDEX
             End If
             mStackPulo.Push(8)
@@ -451,7 +451,7 @@ NxtP21:
             ' DtOcorrencia is part of the key, so one worker can have several accident rows in the
             ' same generation.
             mStepSQL = mStepSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, ChvIdentificacao, DtOcorrencia)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mStepSQL = mStepSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mStepSQL = mStepSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -463,7 +463,7 @@ NxtP22:
             mNomeSolicitacao = "Criando Indice ID de ESO_ACID_TRABALHO"
             '---------------
             mStepSQL = "CREATE INDEX IDX_S2210 ON ESO_ACID_TRABALHO(IdEvento)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mStepSQL = mStepSQL & " TABLESPACE " & gsTSINDEX
             End If
             mStackPulo.Push(13)
@@ -496,7 +496,7 @@ NxtP23:
             ' The key extends the main table's key with codParteAtingida, giving one row per
             ' affected body part.
             mStepSQL = mStepSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, ChvIdentificacao, DtOcorrencia, codParteAtingida)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mStepSQL = mStepSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mStepSQL = mStepSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -530,7 +530,7 @@ NxtP24:
             ' The key extends the main table's key with codAgenteCausador, giving one row per
             ' causing agent.
             mStepSQL = mStepSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, ChvIdentificacao, DtOcorrencia, codAgenteCausador)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mStepSQL = mStepSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mStepSQL = mStepSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -630,7 +630,7 @@ NxtP26:
             ' CodMotivo and TpOcrAfast are in the key, so one occurrence date can hold several
             ' leave rows that differ by reason or occurrence type.
             mStepSQL = mStepSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, ChvIdentificacao, DtOcorrencia, CodMotivo, TpOcrAfast)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mStepSQL = mStepSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mStepSQL = mStepSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -643,7 +643,7 @@ NxtP27:
             mNomeSolicitacao = "Criando Indice ID de ESO_AFAST_TEMPORARIO"
             '---------------
             mStepSQL = "CREATE INDEX IDX_S2230 ON ESO_AFAST_TEMPORARIO(IdEvento)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mStepSQL = mStepSQL & " TABLESPACE " & gsTSINDEX
             End If
             mStackPulo.Push(18)
@@ -708,7 +708,7 @@ NxtP30:
             mStepSQL = mStepSQL & "emrDataRegistroOrig " & fTpDado(8, 0, False, 0)
             mStepSQL = mStepSQL & "Constraint PK_ESOSAULOTRS "
             mStepSQL = mStepSQL & "Primary Key(emrCodEmpresa, emrCodAmbiente, emrCodGrupoRisco, emrCodRisco)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mStepSQL = mStepSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mStepSQL = mStepSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -744,7 +744,7 @@ NxtP31:
             ' The key starts with the four key columns of ESO_SAU_LOT_CARGO_RISCO, giving one row
             ' per equipment under each environment risk.
             mStepSQL = mStepSQL & "Primary Key(emeCodEmpresa, emeCodAmbiente, emeCodGrupoRisco, emeCodRisco, emeCodEquipamento)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mStepSQL = mStepSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mStepSQL = mStepSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -841,7 +841,7 @@ NxtP38:
             ' CodAmbiente is in the key, giving one row per worker and environment in each
             ' generation.
             mStepSQL = mStepSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, ChvIdentificacao, CodAmbiente)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mStepSQL = mStepSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mStepSQL = mStepSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -853,7 +853,7 @@ NxtP39:
 
             mNomeSolicitacao = "Criando Indice ID de ESO_COND_AMB_TRAB"
             mStepSQL = "CREATE INDEX IDX_S2240 ON ESO_COND_AMB_TRAB(IdEvento)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mStepSQL = mStepSQL & " TABLESPACE " & gsTSINDEX
             End If
             mStackPulo.Push(29)
@@ -886,7 +886,7 @@ NxtP40:
             mStepSQL = mStepSQL & "Constraint PK_ESOCNAMAT "
             ' nroSeql keeps several activity descriptions apart under the same environment.
             mStepSQL = mStepSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, ChvIdentificacao, CodAmbiente, nroSeql)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mStepSQL = mStepSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mStepSQL = mStepSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -926,7 +926,7 @@ NxtP41:
             ' The key is the same as ESO_COND_AMB_TRAB_ATIV's, with nroSeql telling the rows
             ' apart.
             mStepSQL = mStepSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, ChvIdentificacao, CodAmbiente, nroSeql)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mStepSQL = mStepSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mStepSQL = mStepSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -966,7 +966,7 @@ NxtP42:
             ' codAgente is the last key column. CodGrupoRisco and CodRisco are optional and not
             ' part of the key.
             mStepSQL = mStepSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, ChvIdentificacao, CodAmbiente, codAgente)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mStepSQL = mStepSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mStepSQL = mStepSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1013,7 +1013,7 @@ NxtP43:
             ' The key adds codEquipamento to the risk table's key, giving one row per equipment
             ' per agent.
             mStepSQL = mStepSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, ChvIdentificacao, CodAmbiente, codAgente, codEquipamento)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mStepSQL = mStepSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mStepSQL = mStepSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1110,7 +1110,7 @@ NxtP48:
             ' The key is the same shape as ESO_COND_AMB_TRAB's, one row per worker and
             ' environment.
             mStepSQL = mStepSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, ChvIdentificacao, CodAmbiente)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mStepSQL = mStepSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mStepSQL = mStepSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1124,7 +1124,7 @@ NxtP49:
             ' The index name IDX_S2241 differs from IDX_S2240 on ESO_COND_AMB_TRAB, so both can
             ' exist together.
             mStepSQL = "CREATE INDEX IDX_S2241 ON ESO_COND_INS_PER_APOS(IdEvento)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mStepSQL = mStepSQL & " TABLESPACE " & gsTSINDEX
             End If
             mStackPulo.Push(39)
@@ -1155,7 +1155,7 @@ NxtP50:
             '----------
             mStepSQL = mStepSQL & "Constraint PK_ESOIPRIS "
             mStepSQL = mStepSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, ChvIdentificacao, CodAmbiente, codAgente)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mStepSQL = mStepSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mStepSQL = mStepSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1188,7 +1188,7 @@ NxtP51:
             '----------
             mStepSQL = mStepSQL & "Constraint PK_ESOARIS "
             mStepSQL = mStepSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, ChvIdentificacao, CodAmbiente, codAgente)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mStepSQL = mStepSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mStepSQL = mStepSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1219,7 +1219,7 @@ NxtP52:
             ' There is one control row per company, event code and competence month.
             mStepSQL = mStepSQL & "Primary Key(CodEmpresa, CodEvento, MesCompet)"
             '----------------
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mStepSQL = mStepSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mStepSQL = mStepSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1250,7 +1250,7 @@ NxtP53:
             ' adds a log row instead of replacing one.
             mStepSQL = mStepSQL & "Primary Key(CodEmpresa, CodEvento,MesCompet,DtExecucao, HrExecucao, NrSeqLog)"
             '----------------
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mStepSQL = mStepSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mStepSQL = mStepSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1298,7 +1298,7 @@ ExecutaSQL:
         '-------------Tratamento para Teradata
         '
         'Evento - Tratar DDL - Em caso da Teradata
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             ' Only CREATE TABLE statements match here. DROP, ALTER and CREATE INDEX give 0 and
             ' skip the block.
             mP1 = InStr(mStepSQL, "CREATE " & mTableComplemento & " TABLE")

@@ -34,7 +34,7 @@ Partial Module Pack2
         VB6Methods.DoEvents6()
 
         '--> Tablespaces
-        If (CRRotinas.mClasseBD = eOracle And (CRRotinas.gsTSDADOS = "" Or CRRotinas.gsTSINDEX = "")) Then
+        If (CRRotinas.mClasseBD = 1 And (CRRotinas.gsTSDADOS = "" Or CRRotinas.gsTSINDEX = "")) Then
             ' Asked only on database class 1, when either the data or the index tablespace name is
             ' still empty. On other classes the step is skipped.
             sProcesso = "Solicitação Tablespaces"
@@ -315,7 +315,7 @@ Sair:
         CRRotinas.mHdlADO.Execute(Sql)
 
         'Salvando nome do arquivo caso tenha sofrido alguma altercao
-        If CRRotinas.mClasseBD = eAccess Then
+        If CRRotinas.mClasseBD = 0 Then
             Ind = InStr(Sql, "CREATE " & CRRotinas.mTableComplemento & " TABLE")
             If (Ind <> 0) Then
                 i = InStr(Sql, "(")

@@ -53,7 +53,7 @@ Partial Module Pack2
         ' Only mClasseBD 1 emits TABLESPACE clauses, so both names must be known before any CREATE
         ' is built. Show(1) opens the dialog modally. If gfTSStatus is False, the function returns
         ' before any statement runs.
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             If (gsTSDADOS = "" Or gsTSINDEX = "") Then
                 mProcesso = "Solicitação Tablespaces"
                 SPTablespace.Show(1)
@@ -93,7 +93,7 @@ Partial Module Pack2
             mUltimoSQL = mUltimoSQL & "Primary Key(NroEstacao, EventoChamada, EventoRetorno, nrReciboRetorno)"
             ' The PK index goes to the index tablespace inside the constraint, the parenthesis
             ' closes the column list, and the table goes to the data tablespace.
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mUltimoSQL = mUltimoSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mUltimoSQL = mUltimoSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -152,7 +152,7 @@ CriaTb_S5001:
             mUltimoSQL = mUltimoSQL & "GrupoRetorno " & fTpDado(10, 50)
             mUltimoSQL = mUltimoSQL & "Constraint PK_S5001 "
             mUltimoSQL = mUltimoSQL & "Primary Key(ChaveSequencia, nrRecArqBase )"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mUltimoSQL = mUltimoSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mUltimoSQL = mUltimoSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -174,7 +174,7 @@ CriaIndexS5001ID:
         mProcesso = "Criando Indice ID de " & "ESO_S5001_BASETRAB"
         mUltimoSQL = "CREATE INDEX " & "IDX_S5001" & " ON " & _
                      "ESO_S5001_BASETRAB" & "(" & "IdEvento" & ")"
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             mUltimoSQL = mUltimoSQL & " TABLESPACE " & gsTSINDEX
         End If
         mNextStep.Push(4)
@@ -221,7 +221,7 @@ CriaTb_S5002:
             mUltimoSQL = mUltimoSQL & "GrupoRetorno " & fTpDado(10, 50)
             mUltimoSQL = mUltimoSQL & "Constraint PK_S5002 "
             mUltimoSQL = mUltimoSQL & "Primary Key(ChaveSequencia, nrRecArqBase )"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mUltimoSQL = mUltimoSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mUltimoSQL = mUltimoSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -241,7 +241,7 @@ CriaIndexS5002ID:
         mProcesso = "Criando Indice ID de " & "ESO_S5002_IRRF"
         mUltimoSQL = "CREATE INDEX " & "IDX_S5002" & " ON " & _
                      "ESO_S5002_IRRF" & "(" & "IdEvento" & ")"
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             mUltimoSQL = mUltimoSQL & " TABLESPACE " & gsTSINDEX
         End If
         mNextStep.Push(7)
@@ -352,7 +352,7 @@ CriaTb_S5011:
             mUltimoSQL = mUltimoSQL & "GrupoRetorno " & fTpDado(10, 50)
             mUltimoSQL = mUltimoSQL & "Constraint PK_S5011 "
             mUltimoSQL = mUltimoSQL & "Primary Key(ChaveSequencia, nrRecArqBase )"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mUltimoSQL = mUltimoSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mUltimoSQL = mUltimoSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -372,7 +372,7 @@ CriaIndexS5011ID:
         mProcesso = "Criando Indice ID de " & "ESO_S5011_CSCC"
         mUltimoSQL = "CREATE INDEX " & "IDX_S5011" & " ON " & _
                      "ESO_S5011_CSCC" & "(" & "IdEvento" & ")"
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             mUltimoSQL = mUltimoSQL & " TABLESPACE " & gsTSINDEX
         End If
         mNextStep.Push(10)
@@ -387,7 +387,7 @@ ExecutaSQL:
         ' This applies only when mClasseBD is 0, and only CREATE TABLE statements match the search
         ' text. DROP and CREATE INDEX never reach sSetPermiteStrNula. mDummy holds the match
         ' position here and is later reused for the progress return value.
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             mDummy = InStr(mUltimoSQL, "CREATE " & mTableComplemento & " TABLE")
             If mDummy Then
                 I = InStr(mUltimoSQL, "(")

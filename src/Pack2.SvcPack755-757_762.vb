@@ -38,7 +38,7 @@ Partial Module Pack2
 
     ' Only server type 1 needs tablespace names. If either is blank the user is asked for them.
     ' When gfTSStatus is still False, the function returns the message before any command runs.
-    If (mClasseBD = eOracle) And
+    If (mClasseBD = 1) And
           (gsTSDADOS = "" Or gsTSINDEX = "") Then
       mProcesso = "Solicitação Tablespaces"
       SPTablespace.Show(1, Nothing)
@@ -127,7 +127,7 @@ CriaTab1:
       mCmd = mCmd + "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, cpfTrab)"
       ' Type 1 puts the primary key index and the table data in the chosen tablespaces. Other
       ' types just close the column list.
-      If mClasseBD = eOracle Then
+      If mClasseBD = 1 Then
         mCmd = mCmd + " USING INDEX TABLESPACE " + gsTSINDEX
         mCmd = mCmd + ") TABLESPACE " + gsTSDADOS
       Else
@@ -145,7 +145,7 @@ CriaIndex1:
     ' IdEvento
     mProcesso = "Criando Indice ID de ESO_S1210_PAGTO_REND_TRAB"
     mCmd = "CREATE INDEX IDX_S1210 ON ESO_S1210_PAGTO_REND_TRAB(IdEvento)"
-    If mClasseBD = eOracle Then
+    If mClasseBD = 1 Then
       mCmd = mCmd + " TABLESPACE " + gsTSINDEX
     End If
     mControleGoTo.Push(7)
@@ -184,7 +184,7 @@ ExecutaCmd:
     '    ----------------------------------
     '    Se Access
     '    ----------------------------------
-    If mClasseBD = eAccess Then
+    If mClasseBD = 0 Then
       ' Only a CREATE TABLE command matches, since InStr gives 0 otherwise. The table name is cut
       ' from the end of that prefix up to the first "(", so it depends on the command keeping that
       ' prefix layout.
@@ -267,7 +267,7 @@ ExecutaCmd:
     oProg.CR_SetProgresso("Verificação", CShort(mRegsProc * 1))
     DoEvents6()
 
-    If (mClasseBD = eOracle) And
+    If (mClasseBD = 1) And
           (gsTSDADOS = "" Or gsTSINDEX = "") Then
       mProcesso = "Solicitação Tablespaces"
       SPTablespace.Show(1, Nothing)
@@ -381,7 +381,7 @@ ExecutaCmd:
     '    ----------------------------------
     '    Se Access
     '    ----------------------------------
-    If mClasseBD = eAccess Then
+    If mClasseBD = 0 Then
       wPosVirgula = InStr(mCmd, "CREATE " + mTableComplemento + " TABLE")
       If wPosVirgula Then
         wCont = InStr(mCmd, "(")
@@ -460,7 +460,7 @@ ExecutaCmd:
     oProg.CR_SetProgresso("Verificação", CShort(mRegsProc * 1))
     DoEvents6()
 
-    If (mClasseBD = eOracle) And
+    If (mClasseBD = 1) And
           (gsTSDADOS = "" Or gsTSINDEX = "") Then
       mProcesso = "Solicitação Tablespaces"
       SPTablespace.Show(1, Nothing)
@@ -517,7 +517,7 @@ CriaTemp:
       mCmd = mCmd + "bpvPercentual " + fTpDado(7, 0, False, 0)
       mCmd = mCmd + "Constraint PK_PLNVLRTMP "
       mCmd = mCmd + "Primary Key(bpvCodEmpresa, bpvCodBeneficio, bpvCodPlano, bpvTipoBeneficiario, bpvNroFaixa)"
-      If mClasseBD = eOracle Then
+      If mClasseBD = 1 Then
         mCmd = mCmd + " USING INDEX TABLESPACE " + gsTSINDEX
         mCmd = mCmd + ") TABLESPACE " + gsTSDADOS
       Else
@@ -555,7 +555,7 @@ ExecutaCmd:
     '    ----------------------------------
     '    Se Access
     '    ----------------------------------
-    If mClasseBD = eAccess Then
+    If mClasseBD = 0 Then
       wPosVirgula = InStr(mCmd, "CREATE " + mTableComplemento + " TABLE")
       If wPosVirgula Then
         wCont = InStr(mCmd, "(")
@@ -616,7 +616,7 @@ ExecutaCmd:
     oProg.CR_SetProgresso("Verificação", CShort(mRegsProc * 1))
     DoEvents6()
 
-    If (mClasseBD = eOracle) And
+    If (mClasseBD = 1) And
           (gsTSDADOS = "" Or gsTSINDEX = "") Then
       mProcesso = "Solicitação Tablespaces"
       SPTablespace.Show(1, Nothing)
@@ -639,7 +639,7 @@ ExecutaCmd:
       mCmd = mCmd + "Beneficio " + fTpDado(3, 0, False, 0)
       mCmd = mCmd + "Constraint PK_BRKBEN "
       mCmd = mCmd + "Primary Key(CodBeneficio)"
-      If mClasseBD = eOracle Then
+      If mClasseBD = 1 Then
         mCmd = mCmd + " USING INDEX TABLESPACE " + gsTSINDEX
         mCmd = mCmd + ") TABLESPACE " + gsTSDADOS
       Else
@@ -658,7 +658,7 @@ CriaBRKCAR:
       mCmd = mCmd + "PREMIO " + fTpDado(3, 0, False, 0)
       mCmd = mCmd + "Constraint PK_BRKCAR "
       mCmd = mCmd + "Primary Key(CodCargo)"
-      If mClasseBD = eOracle Then
+      If mClasseBD = 1 Then
         mCmd = mCmd + " USING INDEX TABLESPACE " + gsTSINDEX
         mCmd = mCmd + ") TABLESPACE " + gsTSDADOS
       Else
@@ -676,7 +676,7 @@ CriaBRKFOLHA:
       mCmd = mCmd + "CodFolha " + fTpDado(10, 4, True, 0)
       mCmd = mCmd + "Constraint PK_BRKFOL "
       mCmd = mCmd + "Primary Key(CodFolha)"
-      If mClasseBD = eOracle Then
+      If mClasseBD = 1 Then
         mCmd = mCmd + " USING INDEX TABLESPACE " + gsTSINDEX
         mCmd = mCmd + ") TABLESPACE " + gsTSDADOS
       Else
@@ -712,7 +712,7 @@ ExecutaCmd:
     '    ----------------------------------
     '    Se Access
     '    ----------------------------------
-    If mClasseBD = eAccess Then
+    If mClasseBD = 0 Then
       wPosVirgula = InStr(mCmd, "CREATE " + mTableComplemento + " TABLE")
       If wPosVirgula Then
         wCont = InStr(mCmd, "(")

@@ -40,7 +40,7 @@ Partial Module Pack2
 
         ' Tablespace names are globals, so they are asked for only once per run; when both are
         ' already set, a later pack reuses them without the prompt.
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sTab = "Solicitação Tablespaces"
             ' Shown modally, so gfTSStatus is read only after the dialog closes.
             SPTablespace.Show(1, Nothing)
@@ -87,7 +87,7 @@ Partial Module Pack2
             ' The index clause sits inside the column list as part of the key constraint, and the
             ' data tablespace follows the closing parenthesis; both names must be non-empty, which
             ' the prompt above ensures.
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else : sSQL = sSQL & ")"
@@ -120,7 +120,7 @@ PROXIMO_PASSO_1:
             sSQL = sSQL & "NumTrabInc " & fTpDado(4, 0, False)
             sSQL = sSQL & "Constraint PK_QUADROIV "
             sSQL = sSQL & "Primary Key(CodEmpresa, Ano, NroFilial, CodLotacao, TipoDoenca, CodPessoa)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else : sSQL = sSQL & ")"
@@ -147,7 +147,7 @@ PROXIMO_PASSO_2:
             sSQL = sSQL & "NumTrabExp " & fTpDado(4, 0, False)
             sSQL = sSQL & "Constraint PK_SESMTQV "
             sSQL = sSQL & "Primary Key(CodEmpresa, Ano, NroFilial, CodLotacao, TipoDoenca)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else : sSQL = sSQL & ")"
@@ -175,7 +175,7 @@ PROXIMO_PASSO_3:
             sSQL = sSQL & "Observacoes " & fTpDado(10, 250, False)
             sSQL = sSQL & "Constraint PK_SESMTQVI "
             sSQL = sSQL & "Primary Key(CodEmpresa, Ano, NroFilial, CodLotacao, TipoDoenca)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else : sSQL = sSQL & ")"
@@ -215,7 +215,7 @@ PROXIMO_PASSO:
 
         ' Only for mClasseBD 0: the table name, taken from the text up to the first "(", is
         ' trimmed and passed to sSetPermiteStrNula.
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iniTabela = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iniTabela <> 0 Then
                 fimTabela = InStr(sSQL, "(")
@@ -282,7 +282,7 @@ PROXIMO_PASSO:
         oProg.CR_SetProgresso("Verificação", 1 * fator)
         DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sTab = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -326,7 +326,7 @@ PROXIMO_PASSO:
             ' One row per NroEstacao, Empresa, Filial, TipoAfastamento, DataAfastamento and
             ' CodPessoa; a second row with the same six values is rejected by the key.
             sSQL = sSQL & "Primary Key(NroEstacao, Empresa, Filial, TipoAfastamento,DataAfastamento,CodPessoa)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else : sSQL = sSQL & ")"
@@ -348,7 +348,7 @@ PROXIMO_PASSO_1:
             sSQL = sSQL & "cadReserva " & fTpDado(10, 20, False)
             sSQL = sSQL & "Constraint PK_ESPMEDIC "
             sSQL = sSQL & "Primary Key(cadCodDetAssunto)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else : sSQL = sSQL & ")"
@@ -380,7 +380,7 @@ PROXIMO_PASSO:
 
         mHdlADO.Execute(sSQL)
 
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iniTabela = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iniTabela <> 0 Then
                 fimTabela = InStr(sSQL, "(")
@@ -438,7 +438,7 @@ PROXIMO_PASSO:
         oProg.CR_SetProgresso("Verificação", 1 * fator)
         DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sTab = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -486,7 +486,7 @@ PROXIMO_PASSO_1:
             ' CodCargoMp; NroFilial, CodLotacao and CodCargo are outside the key.
             sSQL = sSQL & "PRIMARY KEY (Estacao , CodEmpresa, CodPessoa, NroFilialMp, CodLotacaoMp, CodCargoMp) "
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else : sSQL = sSQL & ")"
@@ -524,7 +524,7 @@ PROXIMO_PASSO_3:
             ' One row per CodEmpresa and CodPessoa.
             sSQL = sSQL & "PRIMARY KEY (CodEmpresa, CodPessoa) "
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else : sSQL = sSQL & ")"
@@ -556,7 +556,7 @@ PROXIMO_PASSO:
 
         mHdlADO.Execute(sSQL)
 
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iniTabela = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             ' A DROP statement has no CREATE prefix, so iniTabela is 0 and nothing is passed to
             ' sSetPermiteStrNula.

@@ -50,10 +50,10 @@ Partial Module Pack2
         oProg.CR_SetProgresso("Verificação", k * 1)
         DoEvents6()
 
-        ' mClasseBD = eOracle selects the Oracle path. The dialog is shown only if either tablespace
+        ' mClasseBD = 1 selects the Oracle path. The dialog is shown only if either tablespace
         ' name is still empty, and it comes before any schema change, so cancelling changes
         ' nothing.
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             'Se for Oracle, solicita nome do(s) Tablespace(s)
             mProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
@@ -118,7 +118,7 @@ Partial Module Pack2
             ' data tablespace. Other databases get a plain closing parenthesis.
             mSQL = mSQL & "Constraint PK_ESO_S1295 "
             mSQL = mSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, NroFilial)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -134,7 +134,7 @@ Partial Module Pack2
         mProcesso = "Criando Indice ID de ESO_S1295_SOL_TOT_PAG"
         mSQL = "CREATE INDEX IDX_S1295 ON ESO_S1295_SOL_TOT_PAG(IdEvento)"
         ' The secondary index on IdEvento also goes to the index tablespace on Oracle.
-        If mClasseBD = eOracle Then mSQL = mSQL & " TABLESPACE " & gsTSINDEX
+        If mClasseBD = 1 Then mSQL = mSQL & " TABLESPACE " & gsTSINDEX
         mPilhaRetorno.Push(3)
         GoTo Monta_SQL
         '---------------------------------------------------------------------------
@@ -154,7 +154,7 @@ Partial Module Pack2
             ' appear once per station and company.
             mSQL = mSQL & "Constraint PK_ESO_TEMP "
             mSQL = mSQL & "Primary Key(NroEstacao, CodEmpresa, idEvento)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -311,7 +311,7 @@ Partial Module Pack2
             ' This key has eight columns, so two absences that differ only in motive or occurrence
             ' type on the same date are stored as separate rows.
             mSQL = mSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, ChvIdentificacao, DtOcorrencia, CodMotivo, TpOcrAfast)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -327,7 +327,7 @@ Partial Module Pack2
 120:
         mProcesso = "Criando Indice ID de ESO_AFAST_TEMPORARIO"
         mSQL = "CREATE INDEX IDX_S2230 ON ESO_AFAST_TEMPORARIO(IdEvento)"
-        If mClasseBD = eOracle Then mSQL = mSQL & " TABLESPACE " & gsTSINDEX
+        If mClasseBD = 1 Then mSQL = mSQL & " TABLESPACE " & gsTSINDEX
         mPilhaRetorno.Push(13)
         GoTo Monta_SQL
 130:
@@ -423,7 +423,7 @@ Monta_SQL:
         mHdlADO.Execute(mSQL)
         ' Only CREATE TABLE statements on Access pass the new table name to
         ' sSetPermiteStrNula. ALTER, DROP and CREATE INDEX statements are not matched here.
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             'Access...
             PosIni = InStr(mSQL, "CREATE " & mTableComplemento & " TABLE")
             ' PosIni is reused here as the position of the CREATE text; 0 means not found.

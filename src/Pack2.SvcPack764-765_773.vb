@@ -35,7 +35,7 @@ Partial Module Pack2
         DoEvents6()
 
         'Checar tablespace ao executar CREATE tabela
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sCol = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -63,7 +63,7 @@ Partial Module Pack2
             sSql = sSql & "CONSTRAINT PK_HST_EXCAGED "
             ' Allows one record per person, occurrence date and occurrence.
             sSql = sSql & "PRIMARY KEY (rheCodPessoa , rheDataOcorrencia, rheOcorrencia) "
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -119,7 +119,7 @@ ExecutaSql:
         mHdlADO.Execute(sSql)
 
         'Para tabelas Novas
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             ' Only CREATE statements register a new table with sSetPermiteStrNula. ALTER
             ' statements skip this.
             lPos = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
@@ -186,7 +186,7 @@ ExecutaSql:
         DoEvents6()
 
         'Checar tablespace ao executar CREATE tabela
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sCol = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -233,7 +233,7 @@ ExecutaSql:
         mHdlADO.Execute(sSql)
 
         'Para tabelas Novas
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             lPos = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If lPos Then
                 lPosAux = InStr(sSql, "(")
@@ -291,7 +291,7 @@ ExecutaSql:
         DoEvents6()
 
         'Checar tablespace ao executar CREATE tabela
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sCol = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -317,7 +317,7 @@ ExecutaSql:
             ' The closing parenthesis comes from the branch below, which adds the tablespace
             ' clauses when mClasseBD is 1.
             sSql = sSql & "Primary Key(CodPessoa,DataAlteracao,CodSindicato)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -469,7 +469,7 @@ ExecutaSql:
         mHdlADO.Execute(sSql)
 
         'Para tabelas Novas
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             lPos = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If lPos Then
                 lPosAux = InStr(sSql, "(")

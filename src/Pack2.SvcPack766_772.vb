@@ -46,7 +46,7 @@ Partial Module Pack2
 
         ' When mClasseBD is 1 and either tablespace name is blank, the user is asked for them
         ' first. Declining ends the update before any table is touched.
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sTabela = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -79,7 +79,7 @@ Partial Module Pack2
                     sSQL = sSQL & " Where CodPessoa = " & rsTmp.Fields("CodPessoa").Value
                     ' With mClasseBD 1 only NULL counts as empty; otherwise '' is also filled. A
                     ' value already set is never overwritten.
-                    If mClasseBD = eOracle Then
+                    If mClasseBD = 1 Then
                         sSQL = sSQL & " and sindicato is null"
                     Else
                         sSQL = sSQL & " and (sindicato is null or sindicato='')"
@@ -87,7 +87,7 @@ Partial Module Pack2
                     mHdlADO.Execute(sSQL)
                     sSQL = "update CPA_OCORRENCIA_PONTO set TpPessoa = '" & Replace(rsTmp.Fields("pesTipoPessoa").Value & "", "'", "''") & "'"
                     sSQL = sSQL & " Where CodPessoa = " & rsTmp.Fields("CodPessoa").Value
-                    If mClasseBD = eOracle Then
+                    If mClasseBD = 1 Then
                         sSQL = sSQL & " and TpPessoa is null"
                     Else
                         sSQL = sSQL & " and (TpPessoa is null or TpPessoa='')"
@@ -117,7 +117,7 @@ Partial Module Pack2
                 Do While Not rsTmp.EOF
                     sSQL = "update CPA_IMAGEM_PONTO set Sindicato = '" & Replace(rsTmp.Fields("pffCodSindicato").Value & "", "'", "''") & "'"
                     sSQL = sSQL & " Where CodPessoa = " & rsTmp.Fields("CodPessoa").Value
-                    If mClasseBD = eOracle Then
+                    If mClasseBD = 1 Then
                         sSQL = sSQL & " and sindicato is null"
                     Else
                         sSQL = sSQL & " and (sindicato is null or sindicato='')"
@@ -188,7 +188,7 @@ TrataErro:
         oProg.CR_SetProgresso("Verificação", dProgFator * (0 + 1))
         VB6Methods.DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sTabela = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -364,7 +364,7 @@ Continua:
         AtualizaPostgres(sSQL)
         mHdlADO.Execute(sSQL)
 
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iPosIni = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iPosIni Then
                 iPosFim = InStr(sSQL, "(")

@@ -34,7 +34,7 @@ Partial Module Pack2
 
         ' Class 1 needs data and index tablespaces. If the user does not give them, the update
         ' stops with a message and changes nothing.
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
 
             sProcesso = "Solicitação Tablespaces"
 
@@ -70,9 +70,9 @@ Partial Module Pack2
         sSQL = sSQL & " FROM PESSOA_PESS, MATRICULA_EXTERNA"
         sSQL = sSQL & " WHERE pesCodPessoa = mteCodPessoa"
         sSQL = sSQL & " AND mteUltSituacao <> '3'"
-        ' With mClasseBD = eOracle only NULL counts as missing. Other classes also treat an empty string
+        ' With mClasseBD = 1 only NULL counts as missing. Other classes also treat an empty string
         ' as missing, and the SELECT and the per-field checks below follow the same rule.
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             sSQL = sSQL & " AND (pesESEndTpLogradouro IS Null " & " OR pesESEndCodMunicipio Is Null )"
         Else
             sSQL = sSQL & " AND (pesESEndTpLogradouro IS Null OR pesESEndTpLogradouro = ''"
@@ -94,7 +94,7 @@ Partial Module Pack2
         sSQL = sSQL & " FROM PESSOA_PESS, MATRICULA_EXTERNA"
         sSQL = sSQL & " WHERE pesCodPessoa = mteCodPessoa"
         sSQL = sSQL & " AND mteUltSituacao <> '3'"
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             sSQL = sSQL & " AND (pesESEndTpLogradouro IS Null " & " OR pesESEndCodMunicipio Is Null )"
         Else
             sSQL = sSQL & " AND (pesESEndTpLogradouro IS Null OR pesESEndTpLogradouro = ''"
@@ -193,7 +193,7 @@ Partial Module Pack2
         sSQL = sSQL & " FROM PESSOA_FISICA, MATRICULA_EXTERNA"
         sSQL = sSQL & " WHERE pfiCodPessoa = mteCodPessoa"
         sSQL = sSQL & " AND mteUltSituacao <> '3'"
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             sSQL = sSQL & " AND (pfiESNascCodMunicipio IS Null " & " OR PFIESNascCodPaisNascto IS Null )"
         Else
             sSQL = sSQL & " AND (pfiESNascCodMunicipio IS Null OR pfiESNascCodMunicipio = ''"
@@ -216,7 +216,7 @@ Partial Module Pack2
         sSQL = sSQL & " FROM PESSOA_FISICA, MATRICULA_EXTERNA"
         sSQL = sSQL & " WHERE pfiCodPessoa = mteCodPessoa"
         sSQL = sSQL & " AND mteUltSituacao <> '3'"
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             sSQL = sSQL & " AND (pfiESNascCodMunicipio IS Null " & " OR pfiESNascCodPaisNascto IS Null )"
         Else
             sSQL = sSQL & " AND (pfiESNascCodMunicipio IS Null OR pfiESNascCodMunicipio = ''"
@@ -316,7 +316,7 @@ TrataErro:
 
         mHdlADO.Execute(sSQL)
 
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iPos1 = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iPos1 <> 0 Then
                 iPos2 = InStr(sSQL, "(")
@@ -370,7 +370,7 @@ TrataErro:
         oProg.CR_SetProgresso("Verificação", CShort(1 * dPercentualExec))
         DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
 
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
@@ -400,7 +400,7 @@ TrataErro:
             sSQL = sSQL & "PRIMARY KEY (CodTitulo) "
             ' The tablespace clauses are used only for class 1 and take the values made sure of at
             ' the start.
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -439,7 +439,7 @@ sb_Executa:
 
         ' For class 0 this applies only to CREATE TABLE statements: text cut from the statement up
         ' to the opening parenthesis is passed to sSetPermiteStrNula.
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iPos1 = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iPos1 <> 0 Then
                 iPos2 = InStr(sSQL, "(")

@@ -42,7 +42,7 @@ Partial Module Pack2
 		
 		' Engine class 1 places the data and the primary-key index in named tablespaces, so both
 		' must be known before any CREATE. Cancelling the dialog ends the pack with a message.
-		If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+		If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
 			lTitulo = "Solicitação Tablespaces"
 			SPTablespace.Show(1, Nothing)
 			If gfTSStatus = False Then
@@ -64,7 +64,7 @@ Partial Module Pack2
 			
 			lSQL = lSQL & "Constraint PK_ESO_TEMP "
 			lSQL = lSQL & "Primary Key(NroEstacao, CodEmpresa, idEvento)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				lSQL = lSQL & " USING INDEX TABLESPACE " & gsTSINDEX
 				lSQL = lSQL & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -106,7 +106,7 @@ Chama_SQL:
 		mHdlADO.Execute(lSQL)
 		' Only when mClasseBD is 0, and only for CREATE statements, is the new table passed to
 		' sSetPermiteStrNula. A DROP skips this.
-		If mClasseBD = eAccess Then
+		If mClasseBD = 0 Then
 			lInStr = InStr(lSQL, "CREATE " & mTableComplemento & " TABLE")
 			If lInStr <> 0 Then
 				lInStrParentese = InStr(lSQL, "(")
@@ -168,7 +168,7 @@ Chama_SQL:
 		VB6Methods.DoEvents6()
 		
 		
-		If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+		If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
 			lTitulo = "Solicitação Tablespaces"
 			SPTablespace.Show(1, Nothing)
 			If gfTSStatus = False Then
@@ -250,7 +250,7 @@ Corrige:
 			
 			lSQL = lSQL & "Constraint PK_HOR_VAR "
 			lSQL = lSQL & "Primary Key(CodEmpresa, CodHorario, DiaSemana)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				lSQL = lSQL & " USING INDEX TABLESPACE " & gsTSINDEX
 				lSQL = lSQL & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -281,7 +281,7 @@ Trata_Erro:
 Chama_SQL: 
 		AtualizaPostgres(lSQL)
 		mHdlADO.Execute(lSQL)
-		If mClasseBD = eAccess Then
+		If mClasseBD = 0 Then
 			lInStr = InStr(lSQL, "CREATE " & mTableComplemento & " TABLE")
 			If lInStr <> 0 Then
 				lInStrParentese = InStr(lSQL, "(")

@@ -42,7 +42,7 @@ Partial Module Pack2
         VBLibrary.VB6Methods.DoEvents6()
 
         'Criação de tablespaces (tabelas e indices)
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sProcesso = "Solicitação Tablespaces"
             ' Shown modally, so gfTSStatus is read only after the dialog has closed.
             SPTablespace.Show(1, Nothing)
@@ -114,7 +114,7 @@ FIM_1:
             sSQL = sSQL & "hciHabilitado " & fTpDado(3, 0, False, 0)
             sSQL = sSQL & "Constraint PK_RGHSCONV "
             sSQL = sSQL & "Primary Key(hciCodPessoa,hciCodConv)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 ' USING INDEX TABLESPACE belongs to the key constraint, so it goes before the
                 ' closing parenthesis and the table's TABLESPACE after it.
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
@@ -179,7 +179,7 @@ FIM_2:
             sSQL = sSQL & "nrReciboRetorno " & fTpDado(10, 50, False, 0)
             sSQL = sSQL & "Constraint PK_ESO_S2260 "
             sSQL = sSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, ChvIdentificacao, codConv)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -198,7 +198,7 @@ FIM_3:
         'Criação de Indice de Tabela ESO_S2260_CONVTRABINTERM
         sProcesso = "Criando Indice ID de ESO_S2260_CONVTRABINTERM"
         sSQL = "CREATE INDEX IDX_S2260 ON ESO_S2260_CONVTRABINTERM(IdEvento)"
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             sSQL = sSQL & " TABLESPACE " & gsTSINDEX
         End If
         stack.Push(4)
@@ -373,11 +373,11 @@ FIM_13:
         sSQL = sSQL & " PESESExtBairro = '',"
         sSQL = sSQL & " PESESExtNomeCidade = '',"
         sSQL = sSQL & " PESESExtCodPostal = ''"
-        ' Under mClasseBD = eOracle only NULL is tested, while the other classes also treat '' as empty.
+        ' Under mClasseBD = 1 only NULL is tested, while the other classes also treat '' as empty.
         ' Rows with neither a foreign country nor a foreign street get all seven foreign-address
         ' fields set to ''. This clears any number, complement, district, city or postal code left
         ' without them. No other filter applies, so every such row in PESSOA_PESS is touched.
-        If mClasseBD <> eOracle Then
+        If mClasseBD <> 1 Then
             sSQL = sSQL & " WHERE (PESESExtPaisResidencia Is Null or PESESExtPaisResidencia = '')"
             sSQL = sSQL & " AND (PESESExtDescLogradouro Is Null or PESESExtDescLogradouro = '')"
         Else
@@ -419,9 +419,9 @@ EXECUTA:
 
         mHdlADO.Execute(sSQL)
 
-        ' Only CREATE TABLE statements on mClasseBD = eAccess reach sSetPermiteStrNula. ALTER, index and
+        ' Only CREATE TABLE statements on mClasseBD = 0 reach sSetPermiteStrNula. ALTER, index and
         ' UPDATE statements skip it.
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iPosIni = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iPosIni Then
                 iPosFim = InStr(sSQL, "(")

@@ -45,9 +45,9 @@ Partial Module Pack2
         oProg.CR_SetProgresso("Verificação", CShort(dPasso * 1))
         VB6Methods.DoEvents6()
 
-        ' Only mClasseBD = eOracle adds TABLESPACE clauses, so both names must be set before any
+        ' Only mClasseBD = 1 adds TABLESPACE clauses, so both names must be set before any
         ' statement is built.
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             vProcesso = "Solicitação Tablespaces"
             ' Shown modally (1), so gfTSStatus is read only after the dialog closes.
             SPTablespace.Show(1, Nothing)
@@ -101,9 +101,9 @@ LabResume1:
             ' The constraint closes the column list, so any new column must be appended before it.
             sSql = sSql & "Constraint PK_ESO_S1295 "
             sSql = sSql & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, NroFilial)"
-            ' With mClasseBD = eOracle the primary key index goes to gsTSINDEX and the table to
+            ' With mClasseBD = 1 the primary key index goes to gsTSINDEX and the table to
             ' gsTSDADOS. Both branches append the closing parenthesis.
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -115,7 +115,7 @@ LabResume1:
 LabResume2:
             vProcesso = "Criando Indice ID de ESO_S1295_SOL_TOT_PAG"
             sSql = "CREATE INDEX IDX_S1295 ON ESO_S1295_SOL_TOT_PAG(IdEvento)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " TABLESPACE " & gsTSINDEX
             End If
             PilhaRetorno.Push(3) : GoTo ExecutaSql
@@ -130,7 +130,7 @@ LabResume3:
             sSql = sSql & "Operacao " & fTpDado(10, 1, False, 0)
             sSql = sSql & "Constraint PK_ESO_TEMP "
             sSql = sSql & "Primary Key(NroEstacao, CodEmpresa, idEvento)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -273,7 +273,7 @@ LabResume11:
             sSql = sSql & "ChaveAlteracao " & fTpDado(10, 250, False, 0)
             sSql = sSql & "Constraint PK_ESO_AFATEMP "
             sSql = sSql & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, ChvIdentificacao, DtOcorrencia, CodMotivo, TpOcrAfast)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -284,7 +284,7 @@ LabResume12:
             vProcesso = "Criando Indice ID de ESO_AFAST_TEMPORARIO"
             ' As with IDX_S1295, this index is created only together with the table.
             sSql = "CREATE INDEX IDX_S2230 ON ESO_AFAST_TEMPORARIO(IdEvento)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " TABLESPACE " & gsTSINDEX
             End If
             PilhaRetorno.Push(13) : GoTo ExecutaSql
@@ -389,7 +389,7 @@ LabResume17:
             sSql = sSql & "ESTipoIntervalo10 " & fTpDado(4, 0, False, 0)
             sSql = sSql & "Constraint PK_HOR_VAR "
             sSql = sSql & "Primary Key(CodEmpresa, CodHorario, DiaSemana)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -442,11 +442,11 @@ ExecutaSql:
         ' Called with every statement, before it is executed.
         AtualizaPostgres(sSql)
         mHdlADO.Execute(sSql)
-        ' For mClasseBD = eAccess, each CREATE TABLE is followed by sSetPermiteStrNula on the new table.
+        ' For mClasseBD = 0, each CREATE TABLE is followed by sSetPermiteStrNula on the new table.
         ' The name is cut out of sSql by position, so the statement must start with the CREATE ...
         ' TABLE prefix and the first "(" must come right after the name. ALTER and CREATE INDEX
         ' statements do not match the InStr and are skipped.
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iRet = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If iRet <> 0 Then
                 vPos = InStr(sSql, "(")

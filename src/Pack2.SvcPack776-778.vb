@@ -444,7 +444,7 @@ ExecutaComando:
 
         ' Only a CREATE statement contains the searched text. For DROP, InStr returns 0 and the
         ' block is skipped. The table name is cut from the text before the first "(".
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             lPosIni = InStr(lsSQL, "CREATE " & mTableComplemento & " TABLE")
             If lPosIni Then
                 lPosFim = InStr(lsSQL, "(")
@@ -608,7 +608,7 @@ fSvcPack777F:
 
         mHdlADO.Execute(lsSQL)
 
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             lPosIni = InStr(lsSQL, "CREATE " & mTableComplemento & " TABLE")
             If lPosIni Then
                 lPosFim = InStr(lsSQL, "(")
@@ -743,7 +743,7 @@ fSvcPack778F:
 
         mHdlADO.Execute(lsSQL)
 
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             lPosIni = InStr(lsSQL, "CREATE " & mTableComplemento & " TABLE")
             If lPosIni Then
                 lPosFim = InStr(lsSQL, "(")

@@ -42,7 +42,7 @@ Partial Module Pack2
 
         ' With mClasseBD 1, both tablespaces must be known before any command runs. The modal
         ' dialog is shown once, and a refusal ends the update.
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             mProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -90,7 +90,7 @@ Proximo:
         AtualizaPostgres(mComando)
 
         mHdlADO.Execute(mComando)
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             ' Only commands that create a table get the null-string setting, and only when
             ' mClasseBD is 0.
             mInTable = InStr(mComando, "CREATE " & mTableComplemento & " TABLE")
@@ -151,7 +151,7 @@ Proximo:
         oProg.CR_SetProgresso("Verificação", mProgPercent * 1)
         DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             mProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -198,7 +198,7 @@ Proximo:
         AtualizaPostgres(mComando)
 
         mHdlADO.Execute(mComando)
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             mInTable = InStr(mComando, "CREATE " & mTableComplemento & " TABLE")
             If mInTable Then
                 mIdx = InStr(mComando, "(")

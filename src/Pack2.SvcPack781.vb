@@ -45,7 +45,7 @@ Partial Module Pack2
 
 		'#####################################################################################################################################################
 
-		If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+		If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
 			sTabela = "Solicitação Tablespaces"
 			SPTablespace.Show(1, Nothing)
 			If Not gfTSStatus Then
@@ -127,7 +127,7 @@ Partial Module Pack2
 
 			' For class 1, the key index and the table go into the tablespaces requested at the
 			' start.
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
 				sSql = sSql & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -254,7 +254,7 @@ Partial Module Pack2
 				sTabela = "Atualizando ADC_PARAM"
 				' On classes 4 and 1, the primary key is dropped before the columns. It is rebuilt
 				' on (CodEmpresa, Edicao) at the end of this block.
-				If mClasseBD = eSybase Or mClasseBD = eOracle Then
+				If mClasseBD = 4 Or mClasseBD = 1 Then
 					sSql = "ALTER TABLE ADC_PARAM DROP PRIMARY KEY"
 					Executa(sSql, sTabAux, iCont, sTabela, dPercent, 0)
 				End If
@@ -328,7 +328,7 @@ Partial Module Pack2
 				sSql = "ALTER TABLE ADC_PARAM DROP COLUMN TempoMinAdmissao"
 				Executa(sSql, sTabAux, iCont, sTabela, dPercent, 0)
 
-				If mClasseBD = eSybase Or mClasseBD = eOracle Then
+				If mClasseBD = 4 Or mClasseBD = 1 Then
 					' If ADC_PARAM still has more than one row per CodEmpresa and Edicao, adding
 					' this key fails and the error prompt is shown.
 					sSql = "ALTER TABLE ADC_PARAM ADD CONSTRAINT "
@@ -439,7 +439,7 @@ Partial Module Pack2
 			sSql = sSql & "Status " & fTpDado(3, 0, False, 0)
 			sSql = sSql & " CONSTRAINT PK_ADCTABC"
 			sSql = sSql & " PRIMARY KEY (Edicao, ChvIdentificacao, CodCompetencia, CodItemCompet, CodAvaliado, CodAvaliador, TipoAvaliador, TipoComplemento, NroSequencial)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
 				sSql = sSql & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -474,7 +474,7 @@ Partial Module Pack2
 			sSql = sSql & "PesoItem " & fTpDado(7, 0, False, 0)
 			sSql = sSql & " CONSTRAINT PK_WCOMPIAV"
 			sSql = sSql & " PRIMARY KEY (CodRequisitante, CodCompetencia, CodItem)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
 				sSql = sSql & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -540,7 +540,7 @@ Partial Module Pack2
 				' named constraint PK_WPROGFER.
 				sSql = "ALTER TABLE WEB_PROGRAMACAO_FERIAS DROP CONSTRAINT PK_WPROGFER"
 
-				If mClasseBD = eSybase Or mClasseBD = eOracle Then
+				If mClasseBD = 4 Or mClasseBD = 1 Then
 					sSql = "ALTER TABLE WEB_PROGRAMACAO_FERIAS DROP PRIMARY KEY"
 				End If
 
@@ -554,11 +554,11 @@ Partial Module Pack2
 
 				Select Case mClasseBD
 
-					Case eSybase
+					Case 4
 						' Class 4 takes the default without parentheses.
 						sSql = Replace(sSql, "DEFAULT(1)", "DEFAULT 1")
 
-					Case eOracle
+					Case 1
 						' On class 1 the two clauses trade places, so a fragment ending "NOT NULL
 						' DEFAULT(1)" becomes "DEFAULT 1 NOT NULL".
 						sSql = Replace(sSql, "NOT NULL", "DEFAULT 1")

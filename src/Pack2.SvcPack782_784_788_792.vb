@@ -40,7 +40,7 @@ Partial Module Pack2
         VB6Methods.DoEvents6()
 
         'Verifica Tablespaces
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sSqlCmd = "Solicitação Tablespaces"
             'Solicita dados do Tablespace
             SPTablespace.Show(1, Nothing)
@@ -190,7 +190,7 @@ Continua_3:
         mHdlADO.Execute(sSqlTmp)
 
         'Verifica se é um create, ou create temp table
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             ' Only CREATE statements match. The ALTER steps of this update never reach
             ' sSetPermiteStrNula.
             iPos1 = InStr(sSqlTmp, "CREATE " & mTableComplemento & " TABLE")
@@ -262,7 +262,7 @@ Continua_3:
         VB6Methods.DoEvents6()
 
         'Verifica Tablespaces
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sSqlCmd = "Solicitação Tablespaces"
             'Solicita dados do Tablespace
             SPTablespace.Show(1, Nothing)
@@ -286,8 +286,8 @@ Continua_3:
             ' IdTipoCheque.
             sSqlTmp = sSqlTmp & " Primary Key(CodFolha)"
             ' The tablespace clauses go inside and after the closing parenthesis only for
-            ' mClasseBD = eOracle. Other databases get a plain closing parenthesis.
-            If mClasseBD = eOracle Then
+            ' mClasseBD = 1. Other databases get a plain closing parenthesis.
+            If mClasseBD = 1 Then
                 sSqlTmp = sSqlTmp & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSqlTmp = sSqlTmp & ") TABLESPACE " & gsTSDADOS
             Else
@@ -326,8 +326,8 @@ Continua_2:
         mHdlADO.Execute(sSqlTmp)
 
         'Verifica se é um create, ou create temp table
-        If mClasseBD = eAccess Then
-            ' Here the CREATE built above does match, so for mClasseBD = eAccess the new table name is
+        If mClasseBD = 0 Then
+            ' Here the CREATE built above does match, so for mClasseBD = 0 the new table name is
             ' passed to sSetPermiteStrNula.
             iPos1 = InStr(sSqlTmp, "CREATE " & mTableComplemento & " TABLE")
             If iPos1 Then
@@ -390,7 +390,7 @@ Continua_2:
         VB6Methods.DoEvents6()
 
         'Verifica Tablespaces
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sSqlCmd = "Solicitação Tablespaces"
             'Solicita dados do Tablespace
             SPTablespace.Show(1, Nothing)
@@ -469,7 +469,7 @@ Continua_3:
         mHdlADO.Execute(sSqlTmp)
 
         'Verifica se é um create, ou create temp table
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iPos1 = InStr(sSqlTmp, "CREATE " & mTableComplemento & " TABLE")
             If iPos1 Then
                 iPos2 = InStr(sSqlTmp, "(")
@@ -536,7 +536,7 @@ Continua_3:
         VB6Methods.DoEvents6()
 
         'Verifica Tablespaces
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sSqlCmd = "Solicitação Tablespaces"
             'Solicita dados do Tablespace
             SPTablespace.Show(1, Nothing)
@@ -571,7 +571,7 @@ Continua_3:
             sSqlTmp = sSqlTmp & " Primary Key(Codigo)"
             ' Same tablespace placement as other CREATE statements: clauses only for mClasseBD =
             ' 1, plain parenthesis otherwise.
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSqlTmp = sSqlTmp & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSqlTmp = sSqlTmp & ") TABLESPACE " & gsTSDADOS
             Else
@@ -608,8 +608,8 @@ Continua_2:
         mHdlADO.Execute(sSqlTmp)
 
         'Verifica se é um create, ou create temp table
-        If mClasseBD = eAccess Then
-            ' For mClasseBD = eAccess the CREATE of ESO_REG_PRELIMINAR matches, and its name goes to
+        If mClasseBD = 0 Then
+            ' For mClasseBD = 0 the CREATE of ESO_REG_PRELIMINAR matches, and its name goes to
             ' sSetPermiteStrNula.
             iPos1 = InStr(sSqlTmp, "CREATE " & mTableComplemento & " TABLE")
             If iPos1 Then

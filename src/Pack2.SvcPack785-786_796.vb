@@ -42,8 +42,8 @@ Partial Module Pack2
         '---------------------------------------------------------------------------------
         'VERIFICA SE UTILIZA QUALQUER CLASSE DE BD VIA SQLWAYS
         '---------------------------------------------------------------------------------
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
-            ' This applies only to mClasseBD = eOracle, and only while either tablespace name is still
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+            ' This applies only to mClasseBD = 1, and only while either tablespace name is still
             ' empty; the names feed the TABLESPACE clauses below. If the dialog leaves gfTSStatus
             ' False, the update stops before any SQL runs.
             mTabela = "Solicitação Tablespaces"
@@ -95,9 +95,9 @@ Retorno1:
             mSQL = mSQL & "Constraint PK_SLC "
             ' The key is slcCNPJ alone, so the table holds one row per CNPJ.
             mSQL = mSQL & "Primary Key(slcCNPJ)"
-            ' For mClasseBD = eOracle, the index and the table go to the tablespaces gathered at the
+            ' For mClasseBD = 1, the index and the table go to the tablespaces gathered at the
             ' start, and the closing parenthesis comes before TABLESPACE.
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -122,7 +122,7 @@ Retorno2:
             ' All four columns form the key, so one CNPJ may hold many keys. Only an exact repeat
             ' of CNPJ, date, time and key is rejected.
             mSQL = mSQL & "Primary Key(slcCNPJ,slcDataGeracao,slcHoraGeracao,slcChave)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -159,7 +159,7 @@ ExecutaSQL:
         mHdlADO.Execute(mSQL)
 
         'REGISTRA CAMPOS QUE PERMITEM NULO NO SQL
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             ' Only CREATE TABLE statements match here; DROP and ALTER statements skip this block.
             mi1 = InStr(mSQL, ("CREATE " & mTableComplemento & " TABLE"))
             If mi1 Then
@@ -224,7 +224,7 @@ ExecutaSQL:
         '---------------------------------------------------------------------------------
         'VERIFICA SE UTILIZA QUALQUER CLASSE DE BD VIA SQLWAYS
         '---------------------------------------------------------------------------------
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             mTabela = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -273,7 +273,7 @@ ExecutaSQL:
         mHdlADO.Execute(mSQL)
 
         'REGISTRA CAMPOS QUE PERMITEM NULO NO SQL
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             mi1 = InStr(mSQL, ("CREATE " & mTableComplemento & " TABLE"))
             If mi1 Then
                 mi2 = InStr(mSQL, "(")
@@ -331,7 +331,7 @@ ExecutaSQL:
         '---------------------------------------------------------------------------------
         'VERIFICA SE UTILIZA QUALQUER CLASSE DE BD VIA SQLWAYS
         '---------------------------------------------------------------------------------
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             mTabela = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -461,7 +461,7 @@ ExecutaSQL:
         mHdlADO.Execute(mSQL)
 
         'REGISTRA CAMPOS QUE PERMITEM NULO NO SQL
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             mi1 = InStr(mSQL, ("CREATE " & mTableComplemento & " TABLE"))
             If mi1 Then
                 mi2 = InStr(mSQL, "(")

@@ -41,8 +41,8 @@ Partial Module Pack2
         DoEvents6()
 
         '@A01
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
-            ' This only applies when mClasseBD = eOracle and either tablespace name is blank. The modal
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+            ' This only applies when mClasseBD = 1 and either tablespace name is blank. The modal
             ' dialog must set gfTSStatus. If it does not, nothing is altered and the neighbouring
             ' steps are not run.
             ProcessoEmExecucao = "Solicitação Tablespaces"
@@ -324,9 +324,9 @@ Pos_Proxima_Alteracao787:   '@A01
         ' before Execute.
         AtualizaPostgres(Sql)
         mHdlADO.Execute(Sql)
-        ' When mClasseBD = eAccess and the statement contains a CREATE ... TABLE clause, the table name
+        ' When mClasseBD = 0 and the statement contains a CREATE ... TABLE clause, the table name
         ' is cut from the text and passed to sSetPermiteStrNula.
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             nPos = InStr(Sql, "CREATE " & mTableComplemento & " TABLE")
             If nPos Then
                 nPosicao2 = InStr(Sql, "(")

@@ -44,10 +44,10 @@ Partial Module Pack2
         iCont = 0
         Call oProg.CR_SetProgresso("Verificação", Progresso * 1)
         DoEvents6()
-        ' Storage areas are asked for only when mClasseBD = eOracle and either name is still empty. If
+        ' Storage areas are asked for only when mClasseBD = 1 and either name is still empty. If
         ' the dialog does not confirm them, the step returns the message before any change is
         ' made.
-        If (mClasseBD = eOracle) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
+        If (mClasseBD = 1) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
             sProcessoAux = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -186,7 +186,7 @@ Trata_Erro:
         iCont = 0
         Call oProg.CR_SetProgresso("Verificação", Progresso * 1)
         DoEvents6()
-        If (mClasseBD = eOracle) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
+        If (mClasseBD = 1) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
             sProcessoAux = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -244,7 +244,7 @@ LABEL_ERRO_SQWL:
         ' still advances and the stack is still popped, so the next step runs even though this one
         ' failed.
         mHdlADO.Execute(sSQL)
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iPos = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iPos > 0 Then
                 iPos_Aux = InStr(sSQL, "(")
@@ -317,7 +317,7 @@ LABEL_ERRO_SQWL:
         iCont = 0
         Call oProg.CR_SetProgresso("Verificação", Progresso * 1)
         DoEvents6()
-        If (mClasseBD = eOracle) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
+        If (mClasseBD = 1) And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
             sProcessoAux = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -392,7 +392,7 @@ LABEL_ERRO_SQWL:
         ' If this fails and the user answers Yes, execution continues here and the next table is
         ' still checked.
         mHdlADO.Execute(sSQL)
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iPos = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iPos > 0 Then
                 iPos_Aux = InStr(sSQL, "(")

@@ -70,8 +70,8 @@ Partial Module Pack2
 
 		' Executar solicitação de espaço em disco (tablespaces) ------------------
 
-		If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
-			' Only the mClasseBD = eOracle path places tables and indexes in named tablespaces, so it
+		If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+			' Only the mClasseBD = 1 path places tables and indexes in named tablespaces, so it
 			' needs both gsTSDADOS and gsTSINDEX before the first CREATE. If either one is empty,
 			' the SPTablespace form is shown.
 			mTextoEtapa = "Solicitação Tablespaces"
@@ -111,9 +111,9 @@ Partial Module Pack2
 			mSQL = mSQL & "cadReserva " & fTpDado(ServerString, 20, False, 0)
 			mSQL = mSQL & "Constraint PK_PROCDIAG "
 			mSQL = mSQL & "Primary Key(cadCodDetAssunto)"
-			' With mClasseBD = eOracle, the index tablespace clause goes inside the closing parenthesis
+			' With mClasseBD = 1, the index tablespace clause goes inside the closing parenthesis
 			' and the data tablespace clause after it. Other databases only get the parenthesis.
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
 				mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -134,7 +134,7 @@ ID_INDEX_0:
 			mSQL = mSQL & "cadReserva " & fTpDado(ServerString, 20, False, 0)
 			mSQL = mSQL & "Constraint PK_ATPEINES "
 			mSQL = mSQL & "Primary Key(cadCodDetAssunto)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
 				mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -154,7 +154,7 @@ ID_INDEX_1:
 			mSQL = mSQL & "cadReserva " & fTpDado(ServerString, 20, False, 0)
 			mSQL = mSQL & "Constraint PK_ATRCAEXSI "
 			mSQL = mSQL & "Primary Key(cadCodDetAssunto)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
 				mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -174,7 +174,7 @@ ID_INDEX_2:
 			mSQL = mSQL & "cadReserva " & fTpDado(ServerString, 20, False, 0)
 			mSQL = mSQL & "Constraint PK_PRPLADOC "
 			mSQL = mSQL & "Primary Key(cadCodDetAssunto)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
 				mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -198,7 +198,7 @@ ID_INDEX_3:
 			mSQL = mSQL & "gppdtIniProg " & fTpDado(ServerDate, 0, False, 0)
 			mSQL = mSQL & "Constraint PK_GPPRPLDC "
 			mSQL = mSQL & "Primary Key(gppCodEmpresa, gppCodGPS, gppCodPrPlDoc)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
 				mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -227,7 +227,7 @@ ID_INDEX_4:
 			mSQL = mSQL & "dtIniProg " & fTpDado(ServerDate, 0, False, 0)
 			mSQL = mSQL & "Constraint PK_ESO_S1005SST "
 			mSQL = mSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, IdentEstabelecimento, idChvEstabelecimento, Operacao, progSST)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
 				mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -330,7 +330,7 @@ ID_INDEX_7:
 			mSQL = mSQL & "nroRecibo " & fTpDado(ServerString, 50, False, 0)
 			mSQL = mSQL & "Constraint PK_ESO_S1065 "
 			mSQL = mSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, CodEP, Operacao)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
 				mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -346,11 +346,11 @@ ID_INDEX_7:
 
 		' Tabela ESO_S1065_TAB_EQP_PROT
 ID_INDEX_8:
-		' Reached only through Case 9, right after the CREATE above. With mClasseBD = eOracle the index
+		' Reached only through Case 9, right after the CREATE above. With mClasseBD = 1 the index
 		' goes into gsTSINDEX.
 		mTextoEtapa = "Criando Indice ID de ESO_S1065_TAB_EQP_PROT"
 		mSQL = "CREATE INDEX IDX_S1065 ON ESO_S1065_TAB_EQP_PROT(IdEvento)"
-		If mClasseBD = eOracle Then
+		If mClasseBD = 1 Then
 			mSQL = mSQL & " TABLESPACE " & gsTSINDEX
 		End If
 		mPilhaRetorno.Push(10)
@@ -467,7 +467,7 @@ ID_INDEX_11:
 			mSQL = mSQL & "ChaveAlteracao " & fTpDado(ServerString, 200, False, 0)
 			mSQL = mSQL & "Constraint PK_ESO_S1060 "
 			mSQL = mSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, CodAmbiente, IdentAmbiente,Operacao,codFatorRisco)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
 				mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -484,7 +484,7 @@ ID_INDEX_11:
 ID_INDEX_12:
 		mTextoEtapa = "Criando Indice ID de ESO_S1060_TAB_AMB_TRABALHO"
 		mSQL = "CREATE INDEX IDX_S1060 ON ESO_S1060_TAB_AMB_TRABALHO(IdEvento)"
-		If mClasseBD = eOracle Then
+		If mClasseBD = 1 Then
 			mSQL = mSQL & " TABLESPACE " & gsTSINDEX
 		End If
 		mPilhaRetorno.Push(14)
@@ -641,7 +641,7 @@ ID_INDEX_17:
 			' Of the worker identifiers, only chvIdentificacao is in the key. cpfTrab, nisTrab and
 			' CodPessoa pass False.
 			mSQL = mSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, ChvIdentificacao, DtOcorrencia)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
 				mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -657,7 +657,7 @@ ID_INDEX_17:
 ID_INDEX_18:
 		mTextoEtapa = "Criando Indice ID de ESO_ACID_TRABALHO"
 		mSQL = "CREATE INDEX IDX_S2210 ON ESO_ACID_TRABALHO(IdEvento)"
-		If mClasseBD = eOracle Then
+		If mClasseBD = 1 Then
 			mSQL = mSQL & " TABLESPACE " & gsTSINDEX
 		End If
 		mPilhaRetorno.Push(20)
@@ -781,7 +781,7 @@ ID_INDEX_23:
 			' dtAso and tpAso are key columns and pass True, so one worker can hold several ASO
 			' rows per generation.
 			mSQL = mSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, ChvIdentificacao, dtAso, tpAso)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
 				mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -797,7 +797,7 @@ ID_INDEX_23:
 ID_INDEX_24:
 		mTextoEtapa = "Criando Indice ID de ESO_MONIT_SAU_TRAB"
 		mSQL = "CREATE INDEX IDX_S2220 ON ESO_MONIT_SAU_TRAB(IdEvento)"
-		If mClasseBD = eOracle Then
+		If mClasseBD = 1 Then
 			mSQL = mSQL & " TABLESPACE " & gsTSINDEX
 		End If
 		mPilhaRetorno.Push(26)
@@ -837,7 +837,7 @@ ID_INDEX_25:
 			' The key repeats all seven key columns of ESO_MONIT_SAU_TRAB and adds codExame. No
 			' foreign key is declared between the two tables.
 			mSQL = mSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, ChvIdentificacao, dtASO, tpASO,codExame)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
 				mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -998,7 +998,7 @@ ID_INDEX_36:
 			mSQL = mSQL & "Habilitado " & fTpDado(ServerInt16, 0, False, 0)
 			mSQL = mSQL & "Constraint PK_ATV_PIA_IND "
 			mSQL = mSQL & "Primary Key(CodPessoa,CodCargo,CodAtvPeInAp)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
 				mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -1026,7 +1026,7 @@ ID_INDEX_37:
 			mSQL = mSQL & "Habilitado " & fTpDado(ServerInt16, 0, False, 0)
 			mSQL = mSQL & "Constraint PK_CRATPEINAP "
 			mSQL = mSQL & "Primary Key(Codempresa,NroFilial,CodLotacao,CodCargo,CodAtvPeInAp)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
 				mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -1056,7 +1056,7 @@ ID_INDEX_38:
 			mSQL = mSQL & "sraObs4 " & fTpDado(ServerString, 250, False, 0)
 			mSQL = mSQL & "Constraint PK_SRGAMOBS "
 			mSQL = mSQL & "Primary Key(sraCodEmpresa,sraNroFilial,sraNroSeql)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
 				mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -1272,7 +1272,7 @@ ID_INDEX_48:
 			mSQL = mSQL & "nrReciboRetorno " & fTpDado(ServerString, 50, False, 0)
 			mSQL = mSQL & "Constraint PK_ESO_S2245 "
 			mSQL = mSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, ChvIdentificacao, codTreiCap, dtTreiCap)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
 				mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -1288,7 +1288,7 @@ ID_INDEX_48:
 ID_INDEX_49:
 		mTextoEtapa = "Criando Indice ID de ESO_S2245_TREI_CAP"
 		mSQL = "CREATE INDEX IDX_S2245 ON ESO_S2245_TREI_CAP(IdEvento)"
-		If mClasseBD = eOracle Then
+		If mClasseBD = 1 Then
 			mSQL = mSQL & " TABLESPACE " & gsTSINDEX
 		End If
 		mPilhaRetorno.Push(50)
@@ -1317,7 +1317,7 @@ ID_INDEX_50:
 			mSQL = mSQL & "codCBO " & fTpDado(ServerString, 6, False, 0)
 			mSQL = mSQL & "Constraint PK_ESO_S2245_PROF "
 			mSQL = mSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, ChvIdentificacao, codTreiCap, dtTreiCap, codInstrutor)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
 				mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -1433,7 +1433,7 @@ ID_INDEX_59:
 			mSQL = mSQL & "ChaveAlteracao " & fTpDado(ServerString, 250, False, 0)
 			mSQL = mSQL & "Constraint PK_ESOCNAMTR "
 			mSQL = mSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, ChvIdentificacao, CodAmbiente)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
 				mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -1449,7 +1449,7 @@ ID_INDEX_59:
 ID_INDEX_60:
 		mTextoEtapa = "Criando Indice ID de ESO_COND_AMB_TRAB"
 		mSQL = "CREATE INDEX IDX_S2240 ON ESO_COND_AMB_TRAB(IdEvento)"
-		If mClasseBD = eOracle Then
+		If mClasseBD = 1 Then
 			mSQL = mSQL & " TABLESPACE " & gsTSINDEX
 		End If
 		mPilhaRetorno.Push(61)
@@ -1478,7 +1478,7 @@ ID_INDEX_61:
 			mSQL = mSQL & "ChaveAlteracao " & fTpDado(ServerString, 250, False, 0)
 			mSQL = mSQL & "Constraint PK_ESOCNAMAT "
 			mSQL = mSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, ChvIdentificacao, CodAmbiente, nroSeql)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
 				mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -1508,7 +1508,7 @@ ID_INDEX_62:
 			mSQL = mSQL & "ChaveAlteracao " & fTpDado(ServerString, 250, False, 0)
 			mSQL = mSQL & "Constraint PK_ESOCNAMCDAT "
 			mSQL = mSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, ChvIdentificacao, CodAmbiente, codAtiv)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
 				mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -1550,7 +1550,7 @@ ID_INDEX_63:
 			mSQL = mSQL & "ChaveAlteracao " & fTpDado(ServerString, 250, False, 0)
 			mSQL = mSQL & "Constraint PK_ESOCNAMRI "
 			mSQL = mSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, ChvIdentificacao, CodAmbiente, codAgente)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
 				mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -1595,7 +1595,7 @@ ID_INDEX_64:
 			mSQL = mSQL & "ChaveAlteracao " & fTpDado(ServerString, 250, False, 0)
 			mSQL = mSQL & "Constraint PK_ESOCNAMEP "
 			mSQL = mSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, ChvIdentificacao, CodAmbiente, codAgente, codEquipamento)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
 				mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -1640,7 +1640,7 @@ ID_INDEX_65:
 			mSQL = mSQL & "ChaveAlteracao " & fTpDado(ServerString, 250, False, 0)
 			mSQL = mSQL & "Constraint PK_ESOCNAMRE "
 			mSQL = mSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, ChvIdentificacao, CodAmbiente, nroSeql)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
 				mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -1717,7 +1717,7 @@ ExecutarSQL:
 		mHdlADO.Execute(mSQL)
 
 		' Adicionar no tratamento para Access
-		If mClasseBD = eAccess Then
+		If mClasseBD = 0 Then
 			' Only statements with the exact CREATE prefix built above match. ALTER, DROP, CREATE
 			' INDEX, DELETE and INSERT pass by. InStr returns 0 when the prefix is absent, and If
 			' reads that as False. This block also runs after a failed CREATE that the user chose

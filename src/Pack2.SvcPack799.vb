@@ -44,7 +44,7 @@ Partial Module Pack2
 
         ' When mClasseBD is 1 and either tablespace is blank, the user is asked for them. If they
         ' are still not given, the function returns before any table is changed.
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sStr = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -214,7 +214,7 @@ NoResume:
 
         ' This only applies when mClasseBD is 0 and the statement contains a CREATE ... TABLE
         ' clause.
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iInicio = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iInicio Then
                 iFim = InStr(sSQL, "(")

@@ -55,7 +55,7 @@ Partial Module Pack2
 		' Engine class 1 needs both tablespace names before any statement runs. The prompt appears
 		' only when one of them is still empty, so a second run in the same session does not ask
 		' again.
-		If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+		If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
 
 			sProcesso = "Solicitação Tablespaces"
 
@@ -264,7 +264,7 @@ Partial Module Pack2
 					' The replace only matches the exact text "DELETE TabFilho FROM" with single
 					' spaces. If the start of any of these statements is changed, engine classes
 					' 1, 3 and 4 receive the unconverted form unchanged.
-					If mClasseBD = eOracle Or mClasseBD = ePostgreSQL Or mClasseBD = eSybase Then
+					If mClasseBD = 1 Or mClasseBD = 3 Or mClasseBD = 4 Then
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
@@ -277,7 +277,7 @@ Partial Module Pack2
 					sSql &= "AND TabFilho.HoraGeracao = TabPai.HoraGeracao "
 					sSql &= "AND TabFilho.CodEmpresa = TabPai.CodEmpresa) "
 
-					If mClasseBD = eOracle Or mClasseBD = ePostgreSQL Or mClasseBD = eSybase Then
+					If mClasseBD = 1 Or mClasseBD = 3 Or mClasseBD = 4 Then
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
@@ -292,7 +292,7 @@ Partial Module Pack2
 					sSql &= "AND TabFilho.HoraGeracao = TabPai.HoraGeracao "
 					sSql &= "AND TabFilho.CodEmpresa = TabPai.CodEmpresa) "
 
-					If mClasseBD = eOracle Or mClasseBD = ePostgreSQL Or mClasseBD = eSybase Then
+					If mClasseBD = 1 Or mClasseBD = 3 Or mClasseBD = 4 Then
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
@@ -307,7 +307,7 @@ Partial Module Pack2
 					sSql &= "AND TabFilho.HoraGeracao = TabPai.HoraGeracao "
 					sSql &= "AND TabFilho.CodEmpresa = TabPai.CodEmpresa) "
 
-					If mClasseBD = eOracle Or mClasseBD = ePostgreSQL Or mClasseBD = eSybase Then
+					If mClasseBD = 1 Or mClasseBD = 3 Or mClasseBD = 4 Then
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
@@ -324,7 +324,7 @@ Partial Module Pack2
 						sSql &= "AND TabFilho.HoraGeracao = TabPai.HoraGeracao "
 						sSql &= "AND TabFilho.CodEmpresa = TabPai.CodEmpresa) "
 
-						If mClasseBD = eOracle Or mClasseBD = ePostgreSQL Or mClasseBD = eSybase Then
+						If mClasseBD = 1 Or mClasseBD = 3 Or mClasseBD = 4 Then
 							sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 						End If
 
@@ -338,7 +338,7 @@ Partial Module Pack2
 					sSql &= "AND TabFilho.HoraGeracao = TabPai.HoraGeracao "
 					sSql &= "AND TabFilho.CodEmpresa = TabPai.CodEmpresa) "
 
-					If mClasseBD = eOracle Or mClasseBD = ePostgreSQL Or mClasseBD = eSybase Then
+					If mClasseBD = 1 Or mClasseBD = 3 Or mClasseBD = 4 Then
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
@@ -351,7 +351,7 @@ Partial Module Pack2
 					sSql &= "AND TabFilho.HoraGeracao = TabPai.HoraGeracao "
 					sSql &= "AND TabFilho.CodEmpresa = TabPai.CodEmpresa) "
 
-					If mClasseBD = eOracle Or mClasseBD = ePostgreSQL Or mClasseBD = eSybase Then
+					If mClasseBD = 1 Or mClasseBD = 3 Or mClasseBD = 4 Then
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
@@ -364,7 +364,7 @@ Partial Module Pack2
 					sSql &= "AND TabFilho.HoraGeracao = TabPai.HoraGeracao "
 					sSql &= "AND TabFilho.CodEmpresa = TabPai.CodEmpresa) "
 
-					If mClasseBD = eOracle Or mClasseBD = ePostgreSQL Or mClasseBD = eSybase Then
+					If mClasseBD = 1 Or mClasseBD = 3 Or mClasseBD = 4 Then
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
@@ -379,7 +379,7 @@ Partial Module Pack2
 					sSql &= "AND TabFilho.HoraGeracao = TabPai.HoraGeracao "
 					sSql &= "AND TabFilho.CodEmpresa = TabPai.CodEmpresa) "
 
-					If mClasseBD = eOracle Or mClasseBD = ePostgreSQL Or mClasseBD = eSybase Then
+					If mClasseBD = 1 Or mClasseBD = 3 Or mClasseBD = 4 Then
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
@@ -392,7 +392,7 @@ Partial Module Pack2
 					sSql &= "AND TabFilho.HoraGeracao = TabPai.HoraGeracao "
 					sSql &= "AND TabFilho.CodEmpresa = TabPai.CodEmpresa) "
 
-					If mClasseBD = eOracle Or mClasseBD = ePostgreSQL Or mClasseBD = eSybase Then
+					If mClasseBD = 1 Or mClasseBD = 3 Or mClasseBD = 4 Then
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
@@ -406,7 +406,7 @@ Partial Module Pack2
 					sSql &= "AND TabFilho.HoraGeracao = TabPai.HoraGeracao "
 					sSql &= "AND TabFilho.CodEmpresa = TabPai.CodEmpresa) "
 
-					If mClasseBD = eOracle Or mClasseBD = ePostgreSQL Or mClasseBD = eSybase Then
+					If mClasseBD = 1 Or mClasseBD = 3 Or mClasseBD = 4 Then
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
@@ -421,7 +421,7 @@ Partial Module Pack2
 					sSql &= "AND TabFilho.HoraGeracao = TabPai.HoraGeracao "
 					sSql &= "AND TabFilho.CodEmpresa = TabPai.CodEmpresa) "
 
-					If mClasseBD = eOracle Or mClasseBD = ePostgreSQL Or mClasseBD = eSybase Then
+					If mClasseBD = 1 Or mClasseBD = 3 Or mClasseBD = 4 Then
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
@@ -436,7 +436,7 @@ Partial Module Pack2
 					sSql &= "AND TabFilho.HoraGeracao = TabPai.HoraGeracao "
 					sSql &= "AND TabFilho.CodEmpresa = TabPai.CodEmpresa) "
 
-					If mClasseBD = eOracle Or mClasseBD = ePostgreSQL Or mClasseBD = eSybase Then
+					If mClasseBD = 1 Or mClasseBD = 3 Or mClasseBD = 4 Then
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
@@ -449,7 +449,7 @@ Partial Module Pack2
 					sSql &= "AND TabFilho.HoraGeracao = TabPai.HoraGeracao "
 					sSql &= "AND TabFilho.CodEmpresa = TabPai.CodEmpresa) "
 
-					If mClasseBD = eOracle Or mClasseBD = ePostgreSQL Or mClasseBD = eSybase Then
+					If mClasseBD = 1 Or mClasseBD = 3 Or mClasseBD = 4 Then
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
@@ -462,7 +462,7 @@ Partial Module Pack2
 					sSql &= "AND TabFilho.HoraGeracao = TabPai.HoraGeracao "
 					sSql &= "AND TabFilho.CodEmpresa = TabPai.CodEmpresa) "
 
-					If mClasseBD = eOracle Or mClasseBD = ePostgreSQL Or mClasseBD = eSybase Then
+					If mClasseBD = 1 Or mClasseBD = 3 Or mClasseBD = 4 Then
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
@@ -475,7 +475,7 @@ Partial Module Pack2
 					sSql &= "AND TabFilho.HoraGeracao = TabPai.HoraGeracao "
 					sSql &= "AND TabFilho.CodEmpresa = TabPai.CodEmpresa) "
 
-					If mClasseBD = eOracle Or mClasseBD = ePostgreSQL Or mClasseBD = eSybase Then
+					If mClasseBD = 1 Or mClasseBD = 3 Or mClasseBD = 4 Then
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
@@ -488,7 +488,7 @@ Partial Module Pack2
 					sSql &= "AND TabFilho.HoraGeracao = TabPai.HoraGeracao "
 					sSql &= "AND TabFilho.CodEmpresa = TabPai.CodEmpresa) "
 
-					If mClasseBD = eOracle Or mClasseBD = ePostgreSQL Or mClasseBD = eSybase Then
+					If mClasseBD = 1 Or mClasseBD = 3 Or mClasseBD = 4 Then
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
@@ -501,7 +501,7 @@ Partial Module Pack2
 					sSql &= "AND TabFilho.HoraGeracao = TabPai.HoraGeracao "
 					sSql &= "AND TabFilho.CodEmpresa = TabPai.CodEmpresa) "
 
-					If mClasseBD = eOracle Or mClasseBD = ePostgreSQL Or mClasseBD = eSybase Then
+					If mClasseBD = 1 Or mClasseBD = 3 Or mClasseBD = 4 Then
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
@@ -514,7 +514,7 @@ Partial Module Pack2
 					sSql &= "AND TabFilho.HoraGeracao = TabPai.HoraGeracao "
 					sSql &= "AND TabFilho.CodEmpresa = TabPai.CodEmpresa) "
 
-					If mClasseBD = eOracle Or mClasseBD = ePostgreSQL Or mClasseBD = eSybase Then
+					If mClasseBD = 1 Or mClasseBD = 3 Or mClasseBD = 4 Then
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
@@ -527,7 +527,7 @@ Partial Module Pack2
 					sSql &= "AND TabFilho.HoraGeracao = TabPai.HoraGeracao "
 					sSql &= "AND TabFilho.CodEmpresa = TabPai.CodEmpresa) "
 
-					If mClasseBD = eOracle Or mClasseBD = ePostgreSQL Or mClasseBD = eSybase Then
+					If mClasseBD = 1 Or mClasseBD = 3 Or mClasseBD = 4 Then
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
@@ -541,7 +541,7 @@ Partial Module Pack2
 					sSql &= "SELECT nrReciboRetorno FROM " & sNomeTabela & " TabPai WHERE TabPai.TPAMB <> 1 "
 					sSql &= "AND tabFilho.nrRecArqBase = TabPai.nrReciboRetorno)"
 
-					If mClasseBD = eOracle Or mClasseBD = ePostgreSQL Or mClasseBD = eSybase Then
+					If mClasseBD = 1 Or mClasseBD = 3 Or mClasseBD = 4 Then
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
@@ -556,7 +556,7 @@ Partial Module Pack2
 					sSql &= "AND TabFilho.HoraGeracao = TabPai.HoraGeracao "
 					sSql &= "AND TabFilho.CodEmpresa = TabPai.CodEmpresa) "
 
-					If mClasseBD = eOracle Or mClasseBD = ePostgreSQL Or mClasseBD = eSybase Then
+					If mClasseBD = 1 Or mClasseBD = 3 Or mClasseBD = 4 Then
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
@@ -569,7 +569,7 @@ Partial Module Pack2
 					sSql &= "AND TabFilho.HoraGeracao = TabPai.HoraGeracao "
 					sSql &= "AND TabFilho.CodEmpresa = TabPai.CodEmpresa) "
 
-					If mClasseBD = eOracle Or mClasseBD = ePostgreSQL Or mClasseBD = eSybase Then
+					If mClasseBD = 1 Or mClasseBD = 3 Or mClasseBD = 4 Then
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
@@ -582,7 +582,7 @@ Partial Module Pack2
 					sSql &= "AND TabFilho.HoraGeracao = TabPai.HoraGeracao "
 					sSql &= "AND TabFilho.CodEmpresa = TabPai.CodEmpresa) "
 
-					If mClasseBD = eOracle Or mClasseBD = ePostgreSQL Or mClasseBD = eSybase Then
+					If mClasseBD = 1 Or mClasseBD = 3 Or mClasseBD = 4 Then
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
@@ -595,7 +595,7 @@ Partial Module Pack2
 					sSql &= "AND TabFilho.HoraGeracao = TabPai.HoraGeracao "
 					sSql &= "AND TabFilho.CodEmpresa = TabPai.CodEmpresa) "
 
-					If mClasseBD = eOracle Or mClasseBD = ePostgreSQL Or mClasseBD = eSybase Then
+					If mClasseBD = 1 Or mClasseBD = 3 Or mClasseBD = 4 Then
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
@@ -608,7 +608,7 @@ Partial Module Pack2
 					sSql &= "AND TabFilho.HoraGeracao = TabPai.HoraGeracao "
 					sSql &= "AND TabFilho.CodEmpresa = TabPai.CodEmpresa) "
 
-					If mClasseBD = eOracle Or mClasseBD = ePostgreSQL Or mClasseBD = eSybase Then
+					If mClasseBD = 1 Or mClasseBD = 3 Or mClasseBD = 4 Then
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
@@ -623,7 +623,7 @@ Partial Module Pack2
 					sSql &= "AND TabFilho.HoraGeracao = TabPai.HoraGeracao "
 					sSql &= "AND TabFilho.CodEmpresa = TabPai.CodEmpresa) "
 
-					If mClasseBD = eOracle Or mClasseBD = ePostgreSQL Or mClasseBD = eSybase Then
+					If mClasseBD = 1 Or mClasseBD = 3 Or mClasseBD = 4 Then
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
@@ -636,7 +636,7 @@ Partial Module Pack2
 					sSql &= "AND TabFilho.HoraGeracao = TabPai.HoraGeracao "
 					sSql &= "AND TabFilho.CodEmpresa = TabPai.CodEmpresa) "
 
-					If mClasseBD = eOracle Or mClasseBD = ePostgreSQL Or mClasseBD = eSybase Then
+					If mClasseBD = 1 Or mClasseBD = 3 Or mClasseBD = 4 Then
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
@@ -649,7 +649,7 @@ Partial Module Pack2
 					sSql &= "AND TabFilho.HoraGeracao = TabPai.HoraGeracao "
 					sSql &= "AND TabFilho.CodEmpresa = TabPai.CodEmpresa) "
 
-					If mClasseBD = eOracle Or mClasseBD = ePostgreSQL Or mClasseBD = eSybase Then
+					If mClasseBD = 1 Or mClasseBD = 3 Or mClasseBD = 4 Then
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
@@ -662,7 +662,7 @@ Partial Module Pack2
 					sSql &= "AND TabFilho.HoraGeracao = TabPai.HoraGeracao "
 					sSql &= "AND TabFilho.CodEmpresa = TabPai.CodEmpresa) "
 
-					If mClasseBD = eOracle Or mClasseBD = ePostgreSQL Or mClasseBD = eSybase Then
+					If mClasseBD = 1 Or mClasseBD = 3 Or mClasseBD = 4 Then
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
@@ -675,7 +675,7 @@ Partial Module Pack2
 					sSql &= "AND TabFilho.HoraGeracao = TabPai.HoraGeracao "
 					sSql &= "AND TabFilho.CodEmpresa = TabPai.CodEmpresa) "
 
-					If mClasseBD = eOracle Or mClasseBD = ePostgreSQL Or mClasseBD = eSybase Then
+					If mClasseBD = 1 Or mClasseBD = 3 Or mClasseBD = 4 Then
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
@@ -690,7 +690,7 @@ Partial Module Pack2
 					sSql &= "AND TabFilho.HoraGeracao = TabPai.HoraGeracao "
 					sSql &= "AND TabFilho.CodEmpresa = TabPai.CodEmpresa) "
 
-					If mClasseBD = eOracle Or mClasseBD = ePostgreSQL Or mClasseBD = eSybase Then
+					If mClasseBD = 1 Or mClasseBD = 3 Or mClasseBD = 4 Then
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
@@ -703,7 +703,7 @@ Partial Module Pack2
 					sSql &= "AND TabFilho.HoraGeracao = TabPai.HoraGeracao "
 					sSql &= "AND TabFilho.CodEmpresa = TabPai.CodEmpresa) "
 
-					If mClasseBD = eOracle Or mClasseBD = ePostgreSQL Or mClasseBD = eSybase Then
+					If mClasseBD = 1 Or mClasseBD = 3 Or mClasseBD = 4 Then
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
@@ -716,7 +716,7 @@ Partial Module Pack2
 					sSql &= "AND TabFilho.HoraGeracao = TabPai.HoraGeracao "
 					sSql &= "AND TabFilho.CodEmpresa = TabPai.CodEmpresa) "
 
-					If mClasseBD = eOracle Or mClasseBD = ePostgreSQL Or mClasseBD = eSybase Then
+					If mClasseBD = 1 Or mClasseBD = 3 Or mClasseBD = 4 Then
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
@@ -729,7 +729,7 @@ Partial Module Pack2
 					sSql &= "AND TabFilho.HoraGeracao = TabPai.HoraGeracao "
 					sSql &= "AND TabFilho.CodEmpresa = TabPai.CodEmpresa) "
 
-					If mClasseBD = eOracle Or mClasseBD = ePostgreSQL Or mClasseBD = eSybase Then
+					If mClasseBD = 1 Or mClasseBD = 3 Or mClasseBD = 4 Then
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
@@ -742,7 +742,7 @@ Partial Module Pack2
 					sSql &= "SELECT nrReciboRetorno FROM " & sNomeTabela & " TabPai WHERE TabPai.TPAMB <> 1 "
 					sSql &= "AND tabFilho.nrRecArqBase = TabPai.nrReciboRetorno)"
 
-					If mClasseBD = eOracle Or mClasseBD = ePostgreSQL Or mClasseBD = eSybase Then
+					If mClasseBD = 1 Or mClasseBD = 3 Or mClasseBD = 4 Then
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
@@ -758,7 +758,7 @@ Partial Module Pack2
 					sSql &= "SELECT nrReciboRetorno FROM " & sNomeTabela & " TabPai WHERE TabPai.TPAMB <> 1 "
 					sSql &= "AND tabFilho.nrRecArqBase = TabPai.nrReciboRetorno)"
 
-					If mClasseBD = eOracle Or mClasseBD = ePostgreSQL Or mClasseBD = eSybase Then
+					If mClasseBD = 1 Or mClasseBD = 3 Or mClasseBD = 4 Then
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
@@ -769,7 +769,7 @@ Partial Module Pack2
 					sSql &= "SELECT nrReciboRetorno FROM " & sNomeTabela & " TabPai WHERE TabPai.TPAMB <> 1 "
 					sSql &= "AND tabFilho.nrRecArqBase = TabPai.nrReciboRetorno)"
 
-					If mClasseBD = eOracle Or mClasseBD = ePostgreSQL Or mClasseBD = eSybase Then
+					If mClasseBD = 1 Or mClasseBD = 3 Or mClasseBD = 4 Then
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
@@ -784,7 +784,7 @@ Partial Module Pack2
 					sSql &= "SELECT nrReciboRetorno FROM " & sNomeTabela & " TabPai WHERE TabPai.TPAMB <> 1 "
 					sSql &= "AND tabFilho.nrRecArqBase = TabPai.nrReciboRetorno)"
 
-					If mClasseBD = eOracle Or mClasseBD = ePostgreSQL Or mClasseBD = eSybase Then
+					If mClasseBD = 1 Or mClasseBD = 3 Or mClasseBD = 4 Then
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
@@ -795,7 +795,7 @@ Partial Module Pack2
 					sSql &= "SELECT nrReciboRetorno FROM " & sNomeTabela & " TabPai WHERE TabPai.TPAMB <> 1 "
 					sSql &= "AND tabFilho.nrRecArqBase = TabPai.nrReciboRetorno)"
 
-					If mClasseBD = eOracle Or mClasseBD = ePostgreSQL Or mClasseBD = eSybase Then
+					If mClasseBD = 1 Or mClasseBD = 3 Or mClasseBD = 4 Then
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
@@ -810,7 +810,7 @@ Partial Module Pack2
 					sSql &= "AND TabFilho.HoraGeracao = TabPai.HoraGeracao "
 					sSql &= "AND TabFilho.CodEmpresa = TabPai.CodEmpresa) "
 
-					If mClasseBD = eOracle Or mClasseBD = ePostgreSQL Or mClasseBD = eSybase Then
+					If mClasseBD = 1 Or mClasseBD = 3 Or mClasseBD = 4 Then
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
@@ -823,7 +823,7 @@ Partial Module Pack2
 					sSql &= "AND TabFilho.HoraGeracao = TabPai.HoraGeracao "
 					sSql &= "AND TabFilho.CodEmpresa = TabPai.CodEmpresa) "
 
-					If mClasseBD = eOracle Or mClasseBD = ePostgreSQL Or mClasseBD = eSybase Then
+					If mClasseBD = 1 Or mClasseBD = 3 Or mClasseBD = 4 Then
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
@@ -836,7 +836,7 @@ Partial Module Pack2
 					sSql &= "AND TabFilho.HoraGeracao = TabPai.HoraGeracao "
 					sSql &= "AND TabFilho.CodEmpresa = TabPai.CodEmpresa) "
 
-					If mClasseBD = eOracle Or mClasseBD = ePostgreSQL Or mClasseBD = eSybase Then
+					If mClasseBD = 1 Or mClasseBD = 3 Or mClasseBD = 4 Then
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
@@ -849,7 +849,7 @@ Partial Module Pack2
 					sSql &= "AND TabFilho.HoraGeracao = TabPai.HoraGeracao "
 					sSql &= "AND TabFilho.CodEmpresa = TabPai.CodEmpresa) "
 
-					If mClasseBD = eOracle Or mClasseBD = ePostgreSQL Or mClasseBD = eSybase Then
+					If mClasseBD = 1 Or mClasseBD = 3 Or mClasseBD = 4 Then
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
@@ -862,7 +862,7 @@ Partial Module Pack2
 					sSql &= "AND TabFilho.HoraGeracao = TabPai.HoraGeracao "
 					sSql &= "AND TabFilho.CodEmpresa = TabPai.CodEmpresa) "
 
-					If mClasseBD = eOracle Or mClasseBD = ePostgreSQL Or mClasseBD = eSybase Then
+					If mClasseBD = 1 Or mClasseBD = 3 Or mClasseBD = 4 Then
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
@@ -875,7 +875,7 @@ Partial Module Pack2
 					sSql &= "AND TabFilho.HoraGeracao = TabPai.HoraGeracao "
 					sSql &= "AND TabFilho.CodEmpresa = TabPai.CodEmpresa) "
 
-					If mClasseBD = eOracle Or mClasseBD = ePostgreSQL Or mClasseBD = eSybase Then
+					If mClasseBD = 1 Or mClasseBD = 3 Or mClasseBD = 4 Then
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
@@ -888,7 +888,7 @@ Partial Module Pack2
 					sSql &= "AND TabFilho.HoraGeracao = TabPai.HoraGeracao "
 					sSql &= "AND TabFilho.CodEmpresa = TabPai.CodEmpresa) "
 
-					If mClasseBD = eOracle Or mClasseBD = ePostgreSQL Or mClasseBD = eSybase Then
+					If mClasseBD = 1 Or mClasseBD = 3 Or mClasseBD = 4 Then
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
@@ -901,7 +901,7 @@ Partial Module Pack2
 					sSql &= "AND TabFilho.HoraGeracao = TabPai.HoraGeracao "
 					sSql &= "AND TabFilho.CodEmpresa = TabPai.CodEmpresa) "
 
-					If mClasseBD = eOracle Or mClasseBD = ePostgreSQL Or mClasseBD = eSybase Then
+					If mClasseBD = 1 Or mClasseBD = 3 Or mClasseBD = 4 Then
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
@@ -914,7 +914,7 @@ Partial Module Pack2
 					sSql &= "SELECT nrReciboRetorno FROM " & sNomeTabela & " TabPai WHERE TabPai.TPAMB <> 1 "
 					sSql &= "AND tabFilho.nrRecArqBase = TabPai.nrReciboRetorno)"
 
-					If mClasseBD = eOracle Or mClasseBD = ePostgreSQL Or mClasseBD = eSybase Then
+					If mClasseBD = 1 Or mClasseBD = 3 Or mClasseBD = 4 Then
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
@@ -929,7 +929,7 @@ Partial Module Pack2
 					sSql &= "AND TabFilho.HoraGeracao = TabPai.HoraGeracao "
 					sSql &= "AND TabFilho.CodEmpresa = TabPai.CodEmpresa) "
 
-					If mClasseBD = eOracle Or mClasseBD = ePostgreSQL Or mClasseBD = eSybase Then
+					If mClasseBD = 1 Or mClasseBD = 3 Or mClasseBD = 4 Then
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
@@ -942,7 +942,7 @@ Partial Module Pack2
 					sSql &= "AND TabFilho.HoraGeracao = TabPai.HoraGeracao "
 					sSql &= "AND TabFilho.CodEmpresa = TabPai.CodEmpresa) "
 
-					If mClasseBD = eOracle Or mClasseBD = ePostgreSQL Or mClasseBD = eSybase Then
+					If mClasseBD = 1 Or mClasseBD = 3 Or mClasseBD = 4 Then
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
@@ -955,7 +955,7 @@ Partial Module Pack2
 					sSql &= "AND TabFilho.HoraGeracao = TabPai.HoraGeracao "
 					sSql &= "AND TabFilho.CodEmpresa = TabPai.CodEmpresa) "
 
-					If mClasseBD = eOracle Or mClasseBD = ePostgreSQL Or mClasseBD = eSybase Then
+					If mClasseBD = 1 Or mClasseBD = 3 Or mClasseBD = 4 Then
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
@@ -968,7 +968,7 @@ Partial Module Pack2
 					sSql &= "AND TabFilho.HoraGeracao = TabPai.HoraGeracao "
 					sSql &= "AND TabFilho.CodEmpresa = TabPai.CodEmpresa) "
 
-					If mClasseBD = eOracle Or mClasseBD = ePostgreSQL Or mClasseBD = eSybase Then
+					If mClasseBD = 1 Or mClasseBD = 3 Or mClasseBD = 4 Then
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
@@ -981,7 +981,7 @@ Partial Module Pack2
 					sSql &= "AND TabFilho.HoraGeracao = TabPai.HoraGeracao "
 					sSql &= "AND TabFilho.CodEmpresa = TabPai.CodEmpresa) "
 
-					If mClasseBD = eOracle Or mClasseBD = ePostgreSQL Or mClasseBD = eSybase Then
+					If mClasseBD = 1 Or mClasseBD = 3 Or mClasseBD = 4 Then
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
@@ -994,7 +994,7 @@ Partial Module Pack2
 					sSql &= "AND TabFilho.HoraGeracao = TabPai.HoraGeracao "
 					sSql &= "AND TabFilho.CodEmpresa = TabPai.CodEmpresa) "
 
-					If mClasseBD = eOracle Or mClasseBD = ePostgreSQL Or mClasseBD = eSybase Then
+					If mClasseBD = 1 Or mClasseBD = 3 Or mClasseBD = 4 Then
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
@@ -1005,7 +1005,7 @@ Partial Module Pack2
 					sSql &= "SELECT nrReciboRetorno FROM " & sNomeTabela & " TabPai WHERE TabPai.TPAMB <> 1 "
 					sSql &= "AND tabFilho.nrRecArqBase = TabPai.nrReciboRetorno)"
 
-					If mClasseBD = eOracle Or mClasseBD = ePostgreSQL Or mClasseBD = eSybase Then
+					If mClasseBD = 1 Or mClasseBD = 3 Or mClasseBD = 4 Then
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 
@@ -1023,7 +1023,7 @@ Partial Module Pack2
 						sSql &= "AND TabFilho.HoraGeracao = TabPai.HoraGeracao "
 						sSql &= "AND TabFilho.CodEmpresa = TabPai.CodEmpresa) "
 
-						If mClasseBD = eOracle Or mClasseBD = ePostgreSQL Or mClasseBD = eSybase Then
+						If mClasseBD = 1 Or mClasseBD = 3 Or mClasseBD = 4 Then
 							sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 						End If
 
@@ -1039,7 +1039,7 @@ Partial Module Pack2
 					sSql &= "AND TabFilho.HoraGeracao = TabPai.HoraGeracao "
 					sSql &= "AND TabFilho.CodEmpresa = TabPai.CodEmpresa) "
 
-					If mClasseBD = eOracle Or mClasseBD = ePostgreSQL Or mClasseBD = eSybase Then
+					If mClasseBD = 1 Or mClasseBD = 3 Or mClasseBD = 4 Then
 						sSql = VB.Replace(sSql, "DELETE TabFilho FROM", "DELETE FROM")
 					End If
 

@@ -51,9 +51,9 @@ Partial Module Pack2
         DoEvents6()
 
 
-        ' Tablespace names are asked for only when mClasseBD = eOracle and one of them is still blank.
+        ' Tablespace names are asked for only when mClasseBD = 1 and one of them is still blank.
         ' The modal form sets gfTSStatus.
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
 
             'Solicita informação para criação das Tablespaces
             sProcesso = "Solicitação Tablespaces"
@@ -145,8 +145,8 @@ Sql_Exec:
         mHdlADO.Execute(sSql)
 
         'Se for oracle precisamos ver se a query foi uma create, para atualizar a tabela de complemento
-        If mClasseBD = eAccess Then
-            ' This applies only when mClasseBD = eAccess. A CREATE statement for the complement table
+        If mClasseBD = 0 Then
+            ' This applies only when mClasseBD = 0. A CREATE statement for the complement table
             ' gets its table name cut out of the SQL and passed to sSetPermiteStrNula.
             iPosIni = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If iPosIni Then
@@ -213,7 +213,7 @@ Sql_Exec:
         DoEvents6()
 
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
 
             'Solicita informação para criação das Tablespaces
             sProcesso = "Solicitação Tablespaces"
@@ -283,7 +283,7 @@ Sql_Exec:
         mHdlADO.Execute(sSql)
 
         'Se for oracle precisamos ver se a query foi uma create, para atualizar a tabela de complemento
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iPosIni = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If iPosIni Then
                 iPosFim = InStr(sSql, "(")
@@ -343,7 +343,7 @@ Sql_Exec:
         DoEvents6()
 
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
 
             'Solicita informação para criação das Tablespaces
             sProcesso = "Solicitação Tablespaces"
@@ -408,7 +408,7 @@ Sql_Exec:
         mHdlADO.Execute(sSql)
 
         'Se for oracle precisamos ver se a query foi uma create, para atualizar a tabela de complemento
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iPosIni = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If iPosIni Then
                 iPosFim = InStr(sSql, "(")
@@ -473,7 +473,7 @@ Sql_Exec:
         DoEvents6()
 
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
 
             'Solicita informação para criação das Tablespaces
             sProcesso = "Solicitação Tablespaces"
@@ -574,7 +574,7 @@ Sql_Exec:
         mHdlADO.Execute(sSql)
 
         'Se for oracle precisamos ver se a query foi uma create, para atualizar a tabela de complemento
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iPosIni = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If iPosIni Then
                 iPosFim = InStr(sSql, "(")

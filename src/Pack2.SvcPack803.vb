@@ -82,7 +82,7 @@ Partial Module Pack2
 		DoEvents6()
 		
 		'Tablespace---------------------------------------------------------------------
-		If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+		If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
 			' When mClasseBD is 1, every CREATE below appends tablespace clauses built from
 			' gsTSDADOS and gsTSINDEX, so both must be set before any step runs. The form is shown
 			' only when at least one of them is empty.
@@ -601,10 +601,10 @@ TrataCreate55:
             ' The key allows one row per person and benefit sequence number.
             sSQL = sSQL & "Constraint PK_CADBENEFPREV "
             sSQL = sSQL & "Primary Key(cbpCodPessoa, cbpNroSeqlBenef)"
-            ' With mClasseBD = eOracle, the key index goes to gsTSINDEX and the table to gsTSDADOS.
+            ' With mClasseBD = 1, the key index goes to gsTSINDEX and the table to gsTSDADOS.
             ' Every other class gets only the closing parenthesis. The same rule applies to each
             ' CREATE below.
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -676,7 +676,7 @@ TrataCreate59:
             ' The key is generation date and time, company, Competencia, worker CPF,
             ' ideChavePeriodo and CodPessoa. ideRecPgto and dtPgto are not part of it.
             sSQL = sSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, cpfTrab, ideChavePeriodo,  CodPessoa)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -698,7 +698,7 @@ TrataCreate60:
         sSQL = "CREATE INDEX "
         sSQL = sSQL & "IX1_S1202RRECPA"
         sSQL = sSQL & " ON ESO_S1202_RMRPPS_REC_PA(CodEmpresa, dtPgto)"
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             sSQL = sSQL & " TABLESPACE " & gsTSINDEX
         End If
 
@@ -724,7 +724,7 @@ TrataCreate61:
             ' The key allows one row per tax type and process number for each worker in a
             ' generation.
             sSQL = sSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, cpfTrab, ProcJudTpTrib, ProcJudNrProcJud)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -787,7 +787,7 @@ TrataCreate64:
             ' The key covers the receipt, ideChaveLocal, the person and the rubric. A rubric
             ' appears once per receipt and local key within a generation.
             sSQL = sSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, cpfTrab, ideRecPgto, ideChaveLocal, CodPessoa,codRubr)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -829,7 +829,7 @@ TrataCreate65:
             sSQL = sSQL & "MatrESocial " & fTpDado(TPCHAR, 30, False, 0)
             sSQL = sSQL & "Constraint PK_S1207RCPA "
             sSQL = sSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, cpfTrab, ideChavePeriodo,  CodPessoa)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -848,7 +848,7 @@ TrataCreate66:
         sSQL = "CREATE INDEX "
         sSQL = sSQL & "IX1_S1207RRECPA"
         sSQL = sSQL & " ON ESO_S1207_BEN_PREV_REC_PA(CodEmpresa, dtPgto)"
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             sSQL = sSQL & " TABLESPACE " & gsTSINDEX
         End If
 
@@ -884,7 +884,7 @@ TrataCreate67:
             ' Compared with ESO_S1207_BEN_PREV_REC_ITENS, the key adds ideChavePeriodo and perRef
             ' and drops ideRecPgto. The same rubric may then appear once per reference period.
             sSQL = sSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, cpfTrab, ideChavePeriodo, perRef,ideChaveLocal, CodPessoa,codRubr)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -947,7 +947,7 @@ TrataCreate68:
             ' The key includes the occurrence date, motive code and occurrence type, so one worker
             ' can have several rows in the same generation.
             sSQL = sSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, ChvIdentificacao, DtOcorrencia, CodMotivo, TpOcrAfast)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -966,7 +966,7 @@ TrataCreate68:
 TrataCreate69:
         sProcesso = "Criando Indice ID de ESO_AFAST_CESSAO"
         sSQL = "CREATE INDEX IDX_S2231 ON ESO_AFAST_CESSAO(IdEvento)"
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             sSQL = sSQL & " TABLESPACE " & gsTSINDEX
         End If
 
@@ -1045,7 +1045,7 @@ TrataCreate70:
             ' The key allows one row per worker key and branch in each generation. Dependents live
             ' in ESO_CAD_BENEFICIARIO_DEP under the same key plus NroDependente.
             sSQL = sSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, ChvIdentificacao)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1062,7 +1062,7 @@ TrataCreate70:
 TrataCreate71:
         sProcesso = "Criando Indice ID de ESO_CAD_BENEFICIARIO"
         sSQL = "CREATE INDEX IDX_CADBNF ON ESO_CAD_BENEFICIARIO(IdEvento)"
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             sSQL = sSQL & " TABLESPACE " & gsTSINDEX
         End If
 
@@ -1101,7 +1101,7 @@ TrataCreate72:
             ' The key matches ESO_CAD_BENEFICIARIO plus NroDependente, so each dependent number is
             ' unique per beneficiary row.
             sSQL = sSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, ChvIdentificacao, NroDependente)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1180,7 +1180,7 @@ TrataCreate74:
             ' The three benefit tables share this key shape, with tpBenef and nrBenef as its last
             ' two columns. NroFilial is not part of it, unlike in ESO_AFAST_CESSAO.
             sSQL = sSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, chvIdentificacao, tpBenef, nrBenef)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1197,7 +1197,7 @@ TrataCreate74:
 TrataCreate75:
         sProcesso = "Criando Indice ID de ESO_S2410_BENEF_PREVID"
         sSQL = "CREATE INDEX IDX_S2410 ON ESO_S2410_BENEF_PREVID(IdEvento)"
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             sSQL = sSQL & " TABLESPACE " & gsTSINDEX
         End If
 
@@ -1252,7 +1252,7 @@ TrataCreate76:
 
             sSQL = sSQL & "Constraint PK_S2416BPR "
             sSQL = sSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, chvIdentificacao, tpBenef, nrBenef)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1267,7 +1267,7 @@ TrataCreate76:
 TrataCreate77:
         sProcesso = "Criando Indice ID de ESO_S2416_BENEF_PREVID"
         sSQL = "CREATE INDEX IDX_S2416 ON ESO_S2416_BENEF_PREVID(IdEvento)"
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             sSQL = sSQL & " TABLESPACE " & gsTSINDEX
         End If
 
@@ -1314,7 +1314,7 @@ TrataCreate78:
 
             sSQL = sSQL & "Constraint PK_S2420BPR "
             sSQL = sSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, Competencia, chvIdentificacao, tpBenef, nrBenef)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -1329,7 +1329,7 @@ TrataCreate78:
 TrataCreate79:
         sProcesso = "Criando Indice ID de ESO_S2420_BENEF_PREVID"
         sSQL = "CREATE INDEX IDX_S2420 ON ESO_S2420_BENEF_PREVID(IdEvento)"
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             sSQL = sSQL & " TABLESPACE " & gsTSINDEX
         End If
 
@@ -1468,7 +1468,7 @@ TrataExecSQL:
         ' function. Those statements begin with the searched text, so iPosIni is 1 on a match. The
         ' text between the end of that prefix and the first "(" is trimmed and passed to
         ' sSetPermiteStrNula. ALTER, DROP, DELETE and INSERT statements never reach that call.
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iPosIni = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iPosIni <> 0 Then
                 iPos = InStr(sSQL, "(")

@@ -35,7 +35,7 @@ Partial Module Pack2
 
         ' On class 1 the CREATE statements append both tablespace names, so both must be set
         ' before any SQL is built.
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             lsTabela = "Solicitação Tablespaces"
             SPTablespace.Show(1)
             If Not gfTSStatus Then
@@ -59,7 +59,7 @@ Partial Module Pack2
             lsSQL = lsSQL & "Endereco " & fTpDado(10, 255, True, 0) 'VARCHAR(255)
             lsSQL = lsSQL & "Constraint PK_WEBCPAGPS "
             lsSQL = lsSQL & "Primary Key(CodEmpLotac, CodLotacao)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 lsSQL = lsSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 lsSQL = lsSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -83,7 +83,7 @@ Partial Module Pack2
             lsSQL = lsSQL & "Endereco " & fTpDado(10, 255, True, 0) 'VARCHAR(255)
             lsSQL = lsSQL & "Constraint PK_WEBLOCAL "
             lsSQL = lsSQL & "Primary Key(CodLocal)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 lsSQL = lsSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 lsSQL = lsSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -102,7 +102,7 @@ Partial Module Pack2
             lsSQL = lsSQL & "Cracha " & fTpDado(10, 50, True, 0) 'VARCHAR2(50)
             lsSQL = lsSQL & "Constraint PK_WEBLOCALPES "
             lsSQL = lsSQL & "Primary Key(CodLocal, CodPessoa)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 lsSQL = lsSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 lsSQL = lsSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -139,7 +139,7 @@ ExecutaSql:
         AtualizaPostgres(lsSQL)
         mHdlADO.Execute(lsSQL)
 
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             lIneCR = InStr(lsSQL, "CREATE " & mTableComplemento & " TABLE")
             If lIneCR <> 0 Then
                 liPosParentese = InStr(lsSQL, "(")

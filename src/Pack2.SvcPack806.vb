@@ -52,11 +52,11 @@ Partial Module Pack2
         oProg.CR_SetProgresso("Verificação", sParcial * 1)
         DoEvents6()
 
-        ' mClasseBD = eOracle is the branch that writes TABLESPACE clauses into every CREATE below, so
+        ' mClasseBD = 1 is the branch that writes TABLESPACE clauses into every CREATE below, so
         ' both tablespace names must be known before any statement runs. Show(1, ...) opens the
         ' dialog modally. If gfTSStatus stays False, the function returns without touching the
         ' schema.
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             esComentario = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -215,7 +215,7 @@ Retorno7:
             ' With tablespaces, the primary-key index goes to gsTSINDEX and the table to
             ' gsTSDADOS. In that branch the closing parenthesis of the column list comes before
             ' TABLESPACE; otherwise it is appended alone.
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -234,7 +234,7 @@ Retorno7:
 Retorno8:
         esComentario = "Criando Indice ID de ESO_S1060_TAB_AMB_TRABALHO"
         sSql = "CREATE INDEX IDX_S1060 ON ESO_S1060_TAB_AMB_TRABALHO(IdEvento)"
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             sSql = sSql & " TABLESPACE " & gsTSINDEX
         End If
         Comando.Push(9)
@@ -404,7 +404,7 @@ Retorno14:
 
             sSql = sSql & "Constraint PK_ESO_ACTRA "
             sSql = sSql & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, ChvIdentificacao, DtOcorrencia)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -418,7 +418,7 @@ Retorno14:
 Retorno15:
         esComentario = "Criando Indice ID de ESO_ACID_TRABALHO"
         sSql = "CREATE INDEX IDX_S2210 ON ESO_ACID_TRABALHO(IdEvento)"
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             sSql = sSql & " TABLESPACE " & gsTSINDEX
         End If
         Comando.Push(16)
@@ -503,7 +503,7 @@ Retorno18:
 
             sSql = sSql & "Constraint PK_ESO_MST "
             sSql = sSql & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, ChvIdentificacao, dtAso, tpAso)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -517,7 +517,7 @@ Retorno18:
 Retorno19:
         esComentario = "Criando Indice ID de ESO_MONIT_SAU_TRAB"
         sSql = "CREATE INDEX IDX_S2220 ON ESO_MONIT_SAU_TRAB(IdEvento)"
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             sSql = sSql & " TABLESPACE " & gsTSINDEX
         End If
         Comando.Push(20)
@@ -558,7 +558,7 @@ Retorno20:
 
             sSql = sSql & "Constraint PK_ESO_MSTEXM "
             sSql = sSql & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, ChvIdentificacao, dtASO, tpASO,codExame)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -620,7 +620,7 @@ Retorno21:
 
             sSql = sSql & "Constraint PK_ESO_EXTOX "
             sSql = sSql & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, ChvIdentificacao, dtAso, tpAso)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -634,7 +634,7 @@ Retorno21:
 Retorno22:
         esComentario = "Criando Indice ID de ESO_EXAME_TOX_TRAB"
         sSql = "CREATE INDEX IDX_S2221 ON ESO_EXAME_TOX_TRAB(IdEvento)"
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             sSql = sSql & " TABLESPACE " & gsTSINDEX
         End If
         Comando.Push(23)
@@ -687,7 +687,7 @@ Retorno24:
 
             sSql = sSql & "Constraint PK_ESOCNAMRI "
             sSql = sSql & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, ChvIdentificacao, CodAmbiente, codAgente)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -746,7 +746,7 @@ Retorno26:
 
             sSql = sSql & "Constraint PK_ESOCNAMEP "
             sSql = sSql & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, ChvIdentificacao, CodAmbiente, codAgente, codEquipamento)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -845,10 +845,10 @@ TerminaTransacao:
         AtualizaPostgres(sSql)
         mHdlADO.Execute(sSql)
 
-        ' Applies only when mClasseBD = eAccess and only to CREATE TABLE statements; ALTER, DROP, INDEX,
+        ' Applies only when mClasseBD = 0 and only to CREATE TABLE statements; ALTER, DROP, INDEX,
         ' DELETE and INSERT do not match. The search text repeats mTableComplemento, so it must
         ' stay in step with how the CREATE statements are built.
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iPos = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If iPos Then
                 iPos2 = InStr(sSql, "(")

@@ -40,7 +40,7 @@ Partial Module Pack2
         ' Both tablespace names are needed when mClasseBD is 1. The modal form is shown only if
         ' either name is empty, and the update stops with a message when gfTSStatus is False
         ' afterwards.
-        If CRRotinas.mClasseBD = eOracle And (CRRotinas.gsTSDADOS = "" Or CRRotinas.gsTSINDEX = "") Then
+        If CRRotinas.mClasseBD = 1 And (CRRotinas.gsTSDADOS = "" Or CRRotinas.gsTSINDEX = "") Then
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If CRRotinas.gfTSStatus = False Then
@@ -124,7 +124,7 @@ ATUALIZA_DEPOIS:
         '       o conteúdo do teste é case sensitive, e o create deve
         '       conter apenas um espaço entre create + motor + table
         '
-        If CRRotinas.mClasseBD = eAccess Then
+        If CRRotinas.mClasseBD = 0 Then
             ' This applies only to CREATE statements. This function builds ALTER, DELETE and
             ' INSERT statements.
             iPosTab = InStr(sSQL, "CREATE " & CRRotinas.mTableComplemento & " TABLE")
@@ -193,7 +193,7 @@ ATUALIZA_DEPOIS:
         CRRotinas.oProg.CR_SetProgresso("Verificação", dPercentual * 1)
         VB6Methods.DoEvents6()
 
-        If CRRotinas.mClasseBD = eOracle And (CRRotinas.gsTSDADOS = "" Or CRRotinas.gsTSINDEX = "") Then
+        If CRRotinas.mClasseBD = 1 And (CRRotinas.gsTSDADOS = "" Or CRRotinas.gsTSINDEX = "") Then
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If CRRotinas.gfTSStatus = False Then
@@ -266,7 +266,7 @@ ATUALIZA_DEPOIS:
         '       o conteúdo do teste é case sensitive, e o create deve
         '       conter apenas um espaço entre create + motor + table
         '
-        If CRRotinas.mClasseBD = eAccess Then
+        If CRRotinas.mClasseBD = 0 Then
             iPosTab = InStr(sSQL, "CREATE " & CRRotinas.mTableComplemento & " TABLE")
             If iPosTab <> 0 Then
                 iPosPar = InStr(sSQL, "(")
@@ -327,7 +327,7 @@ ATUALIZA_DEPOIS:
         CRRotinas.oProg.CR_SetProgresso("Verificação", dPercentual * 1)
         VB6Methods.DoEvents6()
 
-        If CRRotinas.mClasseBD = eOracle And (CRRotinas.gsTSDADOS = "" Or CRRotinas.gsTSINDEX = "") Then
+        If CRRotinas.mClasseBD = 1 And (CRRotinas.gsTSDADOS = "" Or CRRotinas.gsTSINDEX = "") Then
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If CRRotinas.gfTSStatus = False Then
@@ -395,7 +395,7 @@ ATUALIZA_DEPOIS:
         '       o conteúdo do teste é case sensitive, e o create deve
         '       conter apenas um espaço entre create + motor + table
         '
-        If CRRotinas.mClasseBD = eAccess Then
+        If CRRotinas.mClasseBD = 0 Then
             iPosTab = InStr(sSQL, "CREATE " & CRRotinas.mTableComplemento & " TABLE")
             If iPosTab <> 0 Then
                 iPosPar = InStr(sSQL, "(")
@@ -461,7 +461,7 @@ ATUALIZA_DEPOIS:
         CRRotinas.oProg.CR_SetProgresso("Verificação", dPercentual * 1)
         VB6Methods.DoEvents6()
 
-        If CRRotinas.mClasseBD = eOracle And (CRRotinas.gsTSDADOS = "" Or CRRotinas.gsTSINDEX = "") Then
+        If CRRotinas.mClasseBD = 1 And (CRRotinas.gsTSDADOS = "" Or CRRotinas.gsTSINDEX = "") Then
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If CRRotinas.gfTSStatus = False Then
@@ -527,7 +527,7 @@ ATUALIZA_DEPOIS:
         '       o conteúdo do teste é case sensitive, e o create deve
         '       conter apenas um espaço entre create + motor + table
         '
-        If CRRotinas.mClasseBD = eAccess Then
+        If CRRotinas.mClasseBD = 0 Then
             iPosTab = InStr(sSQL, "CREATE " & CRRotinas.mTableComplemento & " TABLE")
             If iPosTab <> 0 Then
                 iPosPar = InStr(sSQL, "(")

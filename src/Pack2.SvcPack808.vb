@@ -41,7 +41,7 @@ Partial Module Pack2
         ' Tablespaces are asked for only on mClasseBD 1, and only when either one is still blank.
         ' The dialog must set gfTSStatus before it returns; if it is False, nothing is changed and
         ' a message is returned.
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sMensagem = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -95,7 +95,7 @@ Partial Module Pack2
             sSql = sSql & "Primary Key(ChaveSequencia, nrRecArqBase )"
             ' On mClasseBD 1 the primary key index and the table go to the tablespaces chosen
             ' above. Other databases get a plain closing parenthesis.
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -113,7 +113,7 @@ Partial Module Pack2
 VL0:
         sMensagem = "Criando Indice ID de ESO_S5003_FGTS_TRAB"
         sSql = "CREATE INDEX IDX_S5003 ON ESO_S5003_FGTS_TRAB(IdEvento)"
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             sSql = sSql & " TABLESPACE " & gsTSINDEX
         End If
         stlSql.Push(2)
@@ -142,7 +142,7 @@ VL1:
             sSql = sSql & "GrupoRetorno " & fTpDado(10, 50, False, 0)          '18
             sSql = sSql & "Constraint PK_S5013 "
             sSql = sSql & "Primary Key(ChaveSequencia, nrRecArqBase )"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -157,7 +157,7 @@ VL1:
 VL2:
         sMensagem = "Criando Indice ID de ESO_S5013_FGTS_CONTR"
         sSql = "CREATE INDEX IDX_S5013 ON ESO_S5013_FGTS_CONTR(IdEvento)"
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             sSql = sSql & " TABLESPACE " & gsTSINDEX
         End If
         stlSql.Push(4)
@@ -357,7 +357,7 @@ VL18:
             sSql = sSql & "cadReserva " & fTpDado(10, 20, False, 0)
             sSql = sSql & "Constraint PK_TPCTRPRZ "
             sSql = sSql & "Primary Key(cadCodDetAssunto)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -458,7 +458,7 @@ Executar:
         ' Only on mClasseBD 0 is each newly created table passed to sSetPermiteStrNula. The name
         ' is cut from the text starting after the CREATE prefix up to the first "(" and trimmed, so it
         ' depends on the CREATE prefix built above.
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iIx = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If iIx <> 0 Then
                 iFim = InStr(sSql, "(")

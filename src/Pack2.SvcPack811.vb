@@ -37,7 +37,7 @@ Partial Module Pack2
         DoEvents6()
 
         'Checa se o Tablespace foi informado...
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             ' The user is asked only when mClasseBD is 1 and either tablespace name is still
             ' empty. If gfTSStatus stays False after the modal form, nothing is altered.
             sProcesso = "Solicitação Tablespaces"
@@ -274,7 +274,7 @@ ATUALIZATABELA:
         mHdlADO.Execute(sSQL)
 
         'Para manter as colunas NULAS, e necessario apos o Create Table, setar para nula as colunas
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iPos1 = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If iPos1 Then
                 iPos2 = InStr(sSQL, "(")

@@ -45,9 +45,9 @@ Partial Module Pack2
         ' DoEvents lets the progress window repaint while the SQL runs synchronously.
         VB6Methods.DoEvents6()
 
-        ' With mClasseBD = eOracle, both tablespace names must be known before any ALTER. The dialog is
+        ' With mClasseBD = 1, both tablespace names must be known before any ALTER. The dialog is
         ' modal, and if it is not confirmed the message is returned before any change is made.
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             vProcessando = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -165,7 +165,7 @@ Trata_Erro:
 TrataDet:
         AtualizaPostgres(vSQL)
         mHdlADO.Execute(vSQL)
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             vPos1 = InStr(vSQL, "CREATE " & mTableComplemento & " TABLE")
             If vPos1 <> 0 Then
                 vPos2 = InStr(vSQL, "(")
@@ -229,7 +229,7 @@ TrataDet:
         oProg.CR_SetProgresso("Verificação", vPercInc * 1)
         VB6Methods.DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             vProcessando = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -298,7 +298,7 @@ Trata_Erro:
 TrataDet:
         AtualizaPostgres(vSQL)
         mHdlADO.Execute(vSQL)
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             vPos1 = InStr(vSQL, "CREATE " & mTableComplemento & " TABLE")
             If vPos1 <> 0 Then
                 vPos2 = InStr(vSQL, "(")
@@ -352,7 +352,7 @@ TrataDet:
         oProg.CR_SetProgresso("Verificação", vPercInc * 1)
         VB6Methods.DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             vProcessando = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -423,7 +423,7 @@ TrataDet:
 
         AtualizaPostgres(vSQL)
         mHdlADO.Execute(vSQL)
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             vPos1 = InStr(vSQL, "CREATE " & mTableComplemento & " TABLE")
             If vPos1 <> 0 Then
                 vPos2 = InStr(vSQL, "(")

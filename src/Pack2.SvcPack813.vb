@@ -42,9 +42,9 @@ Dim sFP As String = ""
     ' DoEvents lets the progress window repaint before the database work starts.
     VBLibrary.VB6Methods.DoEvents6()
     
-    ' Only for mClasseBD = eOracle, the operator is asked for tablespaces when either the data or the
+    ' Only for mClasseBD = 1, the operator is asked for tablespaces when either the data or the
     ' index tablespace name is empty. The names are used in every CREATE below.
-    If (CRRotinas.mClasseBD = eOracle) And ((CRRotinas.gsTSDADOS = "") Or (CRRotinas.gsTSINDEX = "")) Then
+    If (CRRotinas.mClasseBD = 1) And ((CRRotinas.gsTSDADOS = "") Or (CRRotinas.gsTSINDEX = "")) Then
         vProcesso = "Solicitação Tablespaces"
         My.Forms.SPTablespace.Show(1, Nothing)
         ' If the tablespaces are not confirmed, the function returns a message and creates
@@ -83,9 +83,9 @@ Dim sFP As String = ""
         TabelaCriar = TabelaCriar & "Constraint PK_SOC_CES_CARGO "
         TabelaCriar = TabelaCriar & "Primary Key(CodEmpresa,CodCargo)"
         
-        ' When mClasseBD = eOracle, the primary key index goes to gsTSINDEX and the table goes to
+        ' When mClasseBD = 1, the primary key index goes to gsTSINDEX and the table goes to
         ' gsTSDADOS. Otherwise only the column list is closed.
-        If CRRotinas.mClasseBD = eOracle Then
+        If CRRotinas.mClasseBD = 1 Then
             TabelaCriar = TabelaCriar & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
             TabelaCriar = TabelaCriar & ") TABLESPACE " & CRRotinas.gsTSDADOS
         Else
@@ -109,7 +109,7 @@ Retorno1:
         TabelaCriar = TabelaCriar & "Constraint PK_SOC_LOTACAO "
         TabelaCriar = TabelaCriar & "Primary Key(lotCodEmpresa,lotCodlotacao)"
         
-        If CRRotinas.mClasseBD = eOracle Then
+        If CRRotinas.mClasseBD = 1 Then
             TabelaCriar = TabelaCriar & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
             TabelaCriar = TabelaCriar & ") TABLESPACE " & CRRotinas.gsTSDADOS
         Else
@@ -145,7 +145,7 @@ Retorno2:
         TabelaCriar = TabelaCriar & "Constraint PK_SOC_FILIAL "
         TabelaCriar = TabelaCriar & "Primary Key(filCodEmpresa,filNroFilial)"
         
-        If CRRotinas.mClasseBD = eOracle Then
+        If CRRotinas.mClasseBD = 1 Then
             TabelaCriar = TabelaCriar & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
             TabelaCriar = TabelaCriar & ") TABLESPACE " & CRRotinas.gsTSDADOS
         Else
@@ -217,7 +217,7 @@ Retorno3:
         TabelaCriar = TabelaCriar & "Constraint PK_SOC_COLABORADOR "
         TabelaCriar = TabelaCriar & "Primary Key(CodEmpresa,CodPessoa)"
         
-        If CRRotinas.mClasseBD = eOracle Then
+        If CRRotinas.mClasseBD = 1 Then
             TabelaCriar = TabelaCriar & " USING INDEX TABLESPACE " & CRRotinas.gsTSINDEX
             TabelaCriar = TabelaCriar & ") TABLESPACE " & CRRotinas.gsTSDADOS
         Else
@@ -280,9 +280,9 @@ fimCase:
     CRRotinas.AtualizaPostgres(TabelaCriar)
     CRRotinas.mHdlADO.Execute(TabelaCriar)
     
-    ' Only for mClasseBD = eAccess. The DELETE and INSERT statements give InStr = 0, so only CREATE
+    ' Only for mClasseBD = 0. The DELETE and INSERT statements give InStr = 0, so only CREATE
     ' TABLE statements reach sSetPermiteStrNula.
-    If CRRotinas.mClasseBD = eAccess Then
+    If CRRotinas.mClasseBD = 0 Then
         
         j = InStr(TabelaCriar, "CREATE " & CRRotinas.mTableComplemento & " TABLE")
         If j <> 0 Then

@@ -56,7 +56,7 @@ Partial Module Pack2
         ' On Oracle every CREATE appends both tablespace names, so they must be known before
         ' any step. If the modal form is refused, the function returns here before any SQL
         ' runs.
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             vPasso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -92,7 +92,7 @@ Partial Module Pack2
             lsSQL = lsSQL & "Constraint PK_HISTMAT "
             lsSQL = lsSQL & "Primary Key(CodEmpresa, NroFilial, CodAmbiente, CodPessoa, HistDtInicio)"
 
-            If mClasseBD = eOracle Then 'Oracle
+            If mClasseBD = 1 Then 'Oracle
                 lsSQL = lsSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 lsSQL = lsSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -155,7 +155,7 @@ L_fSvcPack814_002:
             lsSQL = lsSQL & "Constraint PK_SLCRSEXPESS "
             lsSQL = lsSQL & "Primary Key(sreCodEmpresa, sreNroFilial, sreCodLotacao, sreCodCargo, sreCodGrupoRisco,sreCodRisco,sreDataRegistro,sreCodPessoa,sreCodEquipamento)"
 
-            If mClasseBD = eOracle Then 'Oracle
+            If mClasseBD = 1 Then 'Oracle
                 lsSQL = lsSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 lsSQL = lsSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -252,7 +252,7 @@ Exec_SQL:
 
 
         '29/12/2014 - Se for PostegreSQL, setar para permite que a GPS permita campos nulos.
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             ' Only statements containing the CREATE ... TABLE prefix reach sSetPermiteStrNula.
             ' DROP, ALTER, CREATE INDEX, DELETE and INSERT skip it.
             liInStr = InStr(lsSQL, "CREATE " & mTableComplemento & " TABLE")
@@ -330,7 +330,7 @@ L_SWITCH_Passos_814:
         oProg.CR_SetProgresso("Verificação", vPercentual * 1)
         VB6Methods.DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             vPasso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -368,7 +368,7 @@ L_SWITCH_Passos_814:
             lsSQL = lsSQL & "Constraint PK_ESOSST "
             lsSQL = lsSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, idEvento)"
 
-            If mClasseBD = eOracle Then 'Oracle
+            If mClasseBD = 1 Then 'Oracle
                 lsSQL = lsSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 lsSQL = lsSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -392,7 +392,7 @@ L_fSvcPack815_001:
         lsSQL = "CREATE INDEX IDX_IntSST ON ESO_INTEGRA_SST(idEventoTerc)"
 
         ' On Oracle the index goes to the index tablespace. On PostgreSQL it uses the default.
-        If mClasseBD = eOracle Then 'Oracle
+        If mClasseBD = 1 Then 'Oracle
             lsSQL = lsSQL & " TABLESPACE " & gsTSINDEX
         End If
 
@@ -420,7 +420,7 @@ L_fSvcPack815_002:
             lsSQL = lsSQL & "Constraint PK_ESOSSTLOG "
             lsSQL = lsSQL & "Primary Key(DataGeracao, HoraGeracao, CodEmpresa, NroFilial, indexSeq)"
 
-            If mClasseBD = eOracle Then 'Oracle
+            If mClasseBD = 1 Then 'Oracle
                 lsSQL = lsSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 lsSQL = lsSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -488,7 +488,7 @@ Exec_SQL:
 
 
         '29/12/2014 - Se for PostegreSQL, setar para permite que a GPS permita campos nulos.
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             ' Only CREATE ... TABLE statements get the nullable-string setting. The CREATE
             ' INDEX step skips it.
             liInStr = InStr(lsSQL, "CREATE " & mTableComplemento & " TABLE")
@@ -569,7 +569,7 @@ L_SWITCH_Passos_815:
         oProg.CR_SetProgresso("Verificação", vPercentual * 1)
         VB6Methods.DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             vPasso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -647,7 +647,7 @@ Exec_SQL:
 
 
         '29/12/2014 - Se for PostegreSQL, setar para permite que a GPS permita campos nulos.
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             ' ALTER statements never match, so sSetPermiteStrNula is not called for this
             ' update's column.
             liInStr = InStr(lsSQL, "CREATE " & mTableComplemento & " TABLE")

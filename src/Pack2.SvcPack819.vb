@@ -48,10 +48,10 @@ Partial Module Pack2
         oProg.CR_SetProgresso("Verificação", vPrevisao * 1)
         VB6Methods.DoEvents6()
 
-        ' With mClasseBD = eOracle every CREATE adds tablespace clauses, so both names must be known
+        ' With mClasseBD = 1 every CREATE adds tablespace clauses, so both names must be known
         ' first. If the dialog leaves gfTSStatus False, the pack returns before any statement is
         ' run.
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -83,9 +83,9 @@ Partial Module Pack2
             sSql = sSql & "dtVigFim " & fTpDado(TpBanco8, 0, False, 0)
             sSql = sSql & "Constraint PK_BRGDI "
             sSql = sSql & "Primary Key(CodEmpresa, NroFilial, CodBrigada)"
-            ' For mClasseBD = eOracle the primary-key index and the table go to the tablespaces
+            ' For mClasseBD = 1 the primary-key index and the table go to the tablespaces
             ' collected at the start. Other classes get only the closing parenthesis.
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -114,7 +114,7 @@ NextStep1:
             sSql = sSql & "Obs4 " & fTpDado(TpBanco10, 250, False, 0)
             sSql = sSql & "Constraint PK_BRGDIME "
             sSql = sSql & "Primary Key(CodEmpresa, NroFilial, CodBrigada, dtEngajamento, CodPessoa)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -148,7 +148,7 @@ NextStep2:
             sSql = sSql & "AtivConcluida " & fTpDado(TpBanco3, 0, False, 0)
             sSql = sSql & "Constraint PK_BRGDIATIV "
             sSql = sSql & "Primary Key(CodEmpresa, NroFilial, CodBrigada, CodAtividade, dtInicio)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -183,7 +183,7 @@ NextStep3:
             sSql = sSql & "Assunto8 " & fTpDado(TpBanco10, 250, False, 0)
             sSql = sSql & "Constraint PK_BRGDIREU "
             sSql = sSql & "Primary Key(CodEmpresa, NroFilial, CodBrigada, DataReuniao)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -207,7 +207,7 @@ NextStep4:
             sSql = sSql & "Presenca " & fTpDado(TpBanco3, 0, False, 0)
             sSql = sSql & "Constraint PK_BRGDIPRE "
             sSql = sSql & "Primary Key(CodEmpresa, NroFilial, CodBrigada, DataReuniao, NroReuniao, CodPessoa)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -232,7 +232,7 @@ NextStep5:
             sSql = sSql & "TipoReuniao " & fTpDado(TpBanco3, 0, False, 0)
             sSql = sSql & "Constraint PK_BRGDIROE "
             sSql = sSql & "Primary Key(CodEmpresa, NroFilial, CodBrigada, DataReuniao, NroReuniao)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -256,7 +256,7 @@ NextStep6:
             sSql = sSql & "TextoAta " & fTpDado(TpBanco10, 250, False, 0)
             sSql = sSql & "Constraint PK_BRGDIATA "
             sSql = sSql & "Primary Key(CodEmpresa, NroFilial, CodBrigada, DataReuniao, NroReuniao, Sequencial)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -296,7 +296,7 @@ NextStep8:
             sSql = sSql & "ExtArquivo " & fTpDado(TpBanco10, 10, False, 0)
             sSql = sSql & "Constraint PK_BRGDIANE "
             sSql = sSql & "Primary Key(ChavePrincipal)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -315,7 +315,7 @@ NextStep9:
             sSql = sSql & "Arquivo " & fTpDado(TpBanco1, 0, False, 0)
             sSql = sSql & "Constraint PK_BRGDIARQ "
             sSql = sSql & "Primary Key(ChavePrincipal)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -350,7 +350,7 @@ NextStep10:
             sSql = sSql & "Descricao12 " & fTpDado(TpBanco10, 250, False, 0)
             sSql = sSql & "Constraint PK_BRGDISIM "
             sSql = sSql & "Primary Key(CodEmpresa, NroFilial, CodBrigada, SeqSimulado)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -372,7 +372,7 @@ NextStep11:
             sSql = sSql & "CodPessoa " & fTpDado(TpBanco4, 0, True, 0)
             sSql = sSql & "Constraint PK_BRGDISIPA "
             sSql = sSql & "Primary Key(CodEmpresa, NroFilial, CodBrigada, SeqSimulado, CodPessoa)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -406,7 +406,7 @@ NextStep12:
             sSql = sSql & "DescSum12 " & fTpDado(TpBanco10, 250, False, 0)
             sSql = sSql & "Constraint PK_BRGDICAUX "
             sSql = sSql & "Primary Key(TipoCad, CodDesc, Sequencial)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -472,7 +472,7 @@ TrataSSQL:
         mHdlADO.Execute(sSql)
         ' Runs only for mClasseBD 0 and only for CREATE TABLE statements. The DROP, DELETE and
         ' INSERT statements skip it.
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iFimW = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If iFimW <> 0 Then
                 iPosParentese = InStr(sSql, "(")

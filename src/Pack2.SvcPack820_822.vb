@@ -40,7 +40,7 @@ Partial Module Pack2
         ' Only database class 1 uses tablespace clauses. The user is asked once, in a modal
         ' window, for both names. If they are not confirmed, the function returns before any DDL
         ' runs.
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -64,7 +64,7 @@ Partial Module Pack2
             sSQL = sSQL & "Posicao " & fTpDado(3)
             sSQL = sSQL & "Constraint PK_ELEARNING_SESSAO "
             sSQL = sSQL & "Primary Key(CodEmpresa, CodSessao, CodCurso)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -85,7 +85,7 @@ Partial Module Pack2
             sSQL = sSQL & "Conteudo " & fTpDado(10, 250, False)
             sSQL = sSQL & "Constraint PK_ELRN_SESSAO_CONTEUDO_TEXTO "
             sSQL = sSQL & "Primary Key(CodEmpresa, CodSessao, CodCurso, NroSequencial)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -136,7 +136,7 @@ Partial Module Pack2
             sSQL = sSQL & "Conteudo " & fTpDado(10, 250)
             sSQL = sSQL & "Constraint PK_ELEARNING_QUESTAO "
             sSQL = sSQL & "Primary Key(CodEmpresa, CodQuestao, CodCurso, CodSessao)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " Using INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -159,7 +159,7 @@ Partial Module Pack2
             sSQL = sSQL & "Correta " & fTpDado(3)
             sSQL = sSQL & "Constraint PK_ELEARNING_QUESTAO_RESP "
             sSQL = sSQL & "Primary Key(CodQuestaoResp, CodEmpresa, CodCurso, CodSessao, CodQuestao)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " Using INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -183,7 +183,7 @@ Partial Module Pack2
             sSQL = sSQL & "ProgressoVideo " & fTpDado(10, 10, False)
             sSQL = sSQL & "Constraint PK_ELEARNING_SESSAO_USUARIO "
             sSQL = sSQL & "Primary Key(CodSessaoUsuario, CodEmpresa, CodCurso, CodEvento, CodSessao, CodUsuario)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " Using INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -207,7 +207,7 @@ Partial Module Pack2
             sSQL = sSQL & "CodQuestaoResp " & fTpDado(3)
             sSQL = sSQL & "Constraint PK_ELRN_QUESTAO_RESP_USUARIO "
             sSQL = sSQL & "Primary Key(CodQuestaoUsuarioResp, CodEmpresa, CodCurso, CodEvento, CodUsuario, CodQuestao)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " Using INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -235,7 +235,7 @@ Partial Module Pack2
             sSQL = sSQL & "Reprovado " & fTpDado(3)
             sSQL = sSQL & "Constraint PK_ELEARNING_PROVA_FINAL "
             sSQL = sSQL & "Primary Key(CodEmpresa, CodCurso, CodEvento, CodUsuario)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " Using INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -373,7 +373,7 @@ TrataErro:
         oProg.CR_SetProgresso("Verificação", dPercentual * 1)
         DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -451,7 +451,7 @@ Proximo_Passo:
         AtualizaPostgres(sSQL)
         mHdlADO.Execute(sSQL)
         '-- atualiza a lista dos campos que não sao permitidos receberem string de tamanho 0
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             ' Only statements that contain this CREATE text are used to register their table with
             ' sSetPermiteStrNula. ALTER, DELETE and INSERT statements leave iInicio at 0 and skip
             ' this block.

@@ -57,7 +57,7 @@ Partial Module Pack2
         ' When mClasseBD is 1, every CREATE below appends tablespace clauses, so both tablespace
         ' names must be known first. Without them the step returns the message before running any
         ' SQL.
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -107,7 +107,7 @@ Partial Module Pack2
             sSQL = sSQL & "Finalizada " & fTpDado(3, 0, False, 0)
             sSQL = sSQL & " CONSTRAINT PK_ADC_RESUMO_HEADER"
             sSQL = sSQL & " PRIMARY KEY (NroEstacao, Edicao, ChvAgrup, CodPessoa)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -149,7 +149,7 @@ Etapa2:
             sSQL = sSQL & "Observacao " & fTpDado(10, 250, False, 0)
             sSQL = sSQL & " CONSTRAINT PK_ADC_RESUMO_SUBHEADER"
             sSQL = sSQL & " PRIMARY KEY (NroEstacao, Edicao, ChvAgrup, CodPessoa, TipoFicha)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -183,7 +183,7 @@ Etapa3:
 
             sSQL = sSQL & " CONSTRAINT PK_ADC_RESUMO_SUBHEADERC"
             sSQL = sSQL & " PRIMARY KEY (NroEstacao, Edicao, ChvAgrup, CodPessoa, TipoFicha, TipoComplemento, NroSequencial)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -218,7 +218,7 @@ Etapa4:
 
             sSQL = sSQL & " CONSTRAINT PK_ADC_RESUMO_DET"
             sSQL = sSQL & " PRIMARY KEY (NroEstacao, Edicao, ChvAgrup, CodPessoa, TipoFicha, CodCompetencia)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -254,7 +254,7 @@ Etapa5:
 
             sSQL = sSQL & " CONSTRAINT PK_ADC_RES_DET_ITEM "
             sSQL = sSQL & " PRIMARY KEY (NroEstacao, Edicao, ChvAgrup, CodPessoa, TipoFicha, CodCompetencia, CodItemCompet)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -300,7 +300,7 @@ Etapa6:
 
             sSQL = sSQL & " CONSTRAINT PK_ADC_RES_DET_ITEM_AVAL"
             sSQL = sSQL & " PRIMARY KEY (NroEstacao, Edicao, ChvAgrup, CodPessoa, TipoFicha, CodCompetencia, CodItemCompet, CodAvaliador)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -747,7 +747,7 @@ Etapa9:
             sSQL = sSQL & "TempoIndeterminado " & fTpDado(3, 0, False, 0)
             sSQL = sSQL & "Constraint PK_WAVD_PARAM1 "
             sSQL = sSQL & "Primary Key(Edicao,CodNivel,Periodo)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -826,7 +826,7 @@ Vai:
         ' When mClasseBD is 0, each table created here is passed to sSetPermiteStrNula. The name
         ' is cut from sSQL right after the CREATE prefix, so that prefix must keep the layout
         ' built in the steps above.
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             nPosic = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If nPosic <> 0 Then
                 nPosicFim = InStr(sSQL, "(")

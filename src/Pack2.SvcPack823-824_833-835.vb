@@ -51,7 +51,7 @@ Partial Module Pack2
         DoEvents6()
 
         'Verificacao se Tablespaces foram setadas
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             Processo = "Solicitação Tablespaces"
             ' Show(1) opens the dialog modally, so the check below runs only after it is closed.
             Call My.Forms.SPTablespace.Show(1, Nothing)
@@ -151,7 +151,7 @@ PROXIMO_CMD:
         mHdlADO.Execute(sSQL)
 
         '/////////////////////////////////////////////////////////////////////////////////////////
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             ' Only statements containing a CREATE ... TABLE clause on mClasseBD 0 reach
             ' sSetPermiteStrNula. mInicio is reused here and overwritten by the progress call at
             ' PROX_PASSO.
@@ -229,7 +229,7 @@ PROX_PASSO:
         DoEvents6()
 
         'Verificacao se Tablespaces foram setadas
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             Processo = "Solicitação Tablespaces"
             Call My.Forms.SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -313,7 +313,7 @@ PROXIMO_CMD:
         mHdlADO.Execute(sSQL)
 
         '/////////////////////////////////////////////////////////////////////////////////////////
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             mInicio = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If mInicio Then
                 mFim = InStr(sSQL, "(")
@@ -388,7 +388,7 @@ PROX_PASSO:
         DoEvents6()
 
         'Verificacao se Tablespaces foram setadas
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             Processo = "Solicitação Tablespaces"
             Call My.Forms.SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -473,7 +473,7 @@ PROXIMO_CMD:
         'Atualização dos dados
         mHdlADO.Execute(sSQL)
 
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             mInicio = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If mInicio Then
                 mFim = InStr(sSQL, "(")
@@ -545,7 +545,7 @@ PROX_PASSO:
         DoEvents6()
 
         'Verificacao se Tablespaces foram setadas
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             Processo = "Solicitação Tablespaces"
             Call My.Forms.SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -628,7 +628,7 @@ PROXIMO_CMD:
         'Atualização dos dados
         mHdlADO.Execute(sSQL)
 
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             mInicio = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If mInicio Then
                 mFim = InStr(sSQL, "(")
@@ -702,7 +702,7 @@ PROX_PASSO:
         DoEvents6()
 
         'Verificacao se Tablespaces foram setadas
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             Processo = "Solicitação Tablespaces"
             Call My.Forms.SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -802,7 +802,7 @@ PROXIMO_CMD:
         'Atualização dos dados
         mHdlADO.Execute(sSQL)
 
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             mInicio = InStr(sSQL, "CREATE " & mTableComplemento & " TABLE")
             If mInicio Then
                 mFim = InStr(sSQL, "(")

@@ -45,7 +45,7 @@ Partial Module Pack2
 
         ' When mClasseBD is 1, both tablespace names are needed for the clauses below. Returning
         ' here happens before any table is touched.
-        If mClasseBD = eOracle And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
+        If mClasseBD = 1 And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
             sOperacao = "Solicitação Tablespaces"
             Call SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then CRRotinas.oProg.CR_Termina() : Return "Tablespaces não informadas!"
@@ -73,7 +73,7 @@ Partial Module Pack2
 
             ' Only when mClasseBD is 1 does the statement get index and data tablespace clauses.
             ' The closing parenthesis must come before TABLESPACE.
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL &= " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL &= ") TABLESPACE " & gsTSDADOS
             Else
@@ -106,7 +106,7 @@ RecriaTabela:
         sSQL &= "Constraint PK_cst_SitFunc "
         sSQL &= "Primary Key(CodTpPes,CodCargo,CpUsu)"
 
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             sSQL &= " USING INDEX TABLESPACE " & gsTSINDEX
             sSQL &= ") TABLESPACE " & gsTSDADOS
         Else
@@ -168,7 +168,7 @@ ExecutaSQL:
         ' AtualizaPostgres receives every statement run through ExecutaSQL. The copy and drop
         ' statements in AlteraTabela do not pass through here.
         mHdlADO.Execute(sSQL)
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iPosIni = InStr(sSQL, "CREATE " & CRRotinas.mTableComplemento & " TABLE")
             If iPosIni <> 0 Then
                 iPosFin = InStr(sSQL, "(")
@@ -204,7 +204,7 @@ AlteraTabela:
 
         ' Criando uma tabela temporária e alterando as tabelas para esta.
 
-        If mClasseBD = eOracle Then
+        If mClasseBD = 1 Then
             sSQL = "CREATE " & CRRotinas.mTableComplemento & " TABLE T_" & sNomeTabela & _
                    " AS SELECT * FROM " & sNomeTabela
             CRRotinas.mHdlADO.Execute(sSQL)
@@ -250,7 +250,7 @@ AlteraTabela:
         iTamAtual = 0 : CRRotinas.oProg.CR_SetProgresso("Verificação", CShort(rTamSelect * 1))
         VB6Methods.DoEvents6()
 
-        If mClasseBD = eOracle And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
+        If mClasseBD = 1 And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
             sOperacao = "Solicitação Tablespaces"
             Call SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then CRRotinas.oProg.CR_Termina() : Return "Tablespaces não informadas!"
@@ -278,7 +278,7 @@ AlteraTabela:
             sSQL = sSQL & "Constraint PK_PIRAM_ACAO "
             sSQL = sSQL & "Primary Key(CodEmpresa,CodPiramide,NroControle)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -305,7 +305,7 @@ CriaTabelaOK1:
             sSQL = sSQL & "Constraint PK_PIRAM_CADASTRO "
             sSQL = sSQL & "Primary Key(CodEmpresa,CodPiramide)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -328,7 +328,7 @@ CriaTabelaOK2:
             sSQL = sSQL & "Constraint PK_PIRAM_CLAS "
             sSQL = sSQL & "Primary Key(Codigo)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -351,7 +351,7 @@ CriaTabelaOK3:
             sSQL = sSQL & "Constraint PK_PIRAM_LOCAL "
             sSQL = sSQL & "Primary Key(Codigo)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -374,7 +374,7 @@ CriaTabelaOK4:
             sSQL = sSQL & "Constraint PK_PIRAM_NATUREZA "
             sSQL = sSQL & "Primary Key(Codigo)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -412,7 +412,7 @@ CriaTabelaOK5:
             sSQL = sSQL & "Constraint PK_PIRAM_DET "
             sSQL = sSQL & "Primary Key(CodEmpresa,CodPiramide,NroControle)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -441,7 +441,7 @@ CriaTabelaOK6:
             sSQL = sSQL & "Constraint PK_PIRAM_ANEXO "
             sSQL = sSQL & "Primary Key(ChavePrincipal)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -464,7 +464,7 @@ CriaTabelaOK7:
             sSQL = sSQL & "Constraint PK_PIRAM_ARQ "
             sSQL = sSQL & "Primary Key(ChavePrincipal)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -511,7 +511,7 @@ ExecutaSQL:
         ' Atualiza modelos do postgres..
         Call AtualizaPostgres(sSQL)
         mHdlADO.Execute(sSQL)
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iPosIni = InStr(sSQL, "CREATE " & CRRotinas.mTableComplemento & " TABLE")
             If iPosIni <> 0 Then
                 iPosFin = InStr(sSQL, "(")
@@ -565,7 +565,7 @@ ExecutaSQL:
         iTamAtual = 0 : CRRotinas.oProg.CR_SetProgresso("Verificação", 100 / 2)
         VB6Methods.DoEvents6()
 
-        If mClasseBD = eOracle And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
+        If mClasseBD = 1 And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
             sOperacao = "Solicitação Tablespaces"
             Call SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then CRRotinas.oProg.CR_Termina() : Return "Tablespaces não informadas!"
@@ -641,7 +641,7 @@ ExecutaSQL:
         iTamAtual = 0 : CRRotinas.oProg.CR_SetProgresso("Verificação", 100 / 2)
         VB6Methods.DoEvents6()
 
-        If mClasseBD = eOracle And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
+        If mClasseBD = 1 And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
             sOperacao = "Solicitação Tablespaces"
             Call SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then CRRotinas.oProg.CR_Termina() : Return "Tablespaces não informadas!"
@@ -717,7 +717,7 @@ ExecutaSQL:
         iTamAtual = 0 : CRRotinas.oProg.CR_SetProgresso("Verificação", 100 / 2)
         VB6Methods.DoEvents6()
 
-        If mClasseBD = eOracle And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
+        If mClasseBD = 1 And ((gsTSDADOS = "") Or (gsTSINDEX = "")) Then
             sOperacao = "Solicitação Tablespaces"
             Call SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then CRRotinas.oProg.CR_Termina() : Return "Tablespaces não informadas!"

@@ -40,7 +40,7 @@ Partial Module Pack2
         ' data in gsTSDADOS and the primary-key index in gsTSINDEX. The modal form is expected to
         ' fill them and set gfTSStatus. If it does not, the pack stops and returns the message
         ' text.
-        If mClasseBD = eOracle And _
+        If mClasseBD = 1 And _
             (gsTSDADOS = "" Or gsTSINDEX = "") Then
 
             sProcesso = "Solicitação Tablespaces"
@@ -125,9 +125,9 @@ step2:
 
             sSql &= "Constraint PK_" & sTabela & " "
             sSql &= "Primary Key(CodEmpresa, NroSolicitacao)"
-            ' For mClasseBD = eOracle the closing parenthesis comes after the USING INDEX clause,
+            ' For mClasseBD = 1 the closing parenthesis comes after the USING INDEX clause,
             ' followed by the table's own tablespace.
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql &= " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql &= ") TABLESPACE " & gsTSDADOS
             Else
@@ -193,7 +193,7 @@ step3:
 
             sSql &= "Constraint PK_" & sTabela & " "
             sSql &= "Primary Key(CodEmpresa, NroSolicitacao)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql &= " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql &= ") TABLESPACE " & gsTSDADOS
             Else
@@ -263,7 +263,7 @@ step4:
             ' NroSolic leads the key so one request (CodEmpresa, NroSolicitacao) can hold many
             ' history rows.
             sSql &= "Primary Key(NroSolic, CodEmpresa, NroSolicitacao)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql &= " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql &= ") TABLESPACE " & gsTSDADOS
             Else
@@ -338,10 +338,10 @@ Comum_Prox_Servico:
         AtualizaPostgres(sSql)
         mHdlADO.Execute(sSql)
 
-        ' Only for mClasseBD = eAccess and only after a CREATE TABLE, sSetPermiteStrNula receives a
+        ' Only for mClasseBD = 0 and only after a CREATE TABLE, sSetPermiteStrNula receives a
         ' trimmed slice of the statement. The slice starts right after the CREATE prefix and ends
         ' before the first "(".
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
 
             iPosIni = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If iPosIni > 0 Then
@@ -415,7 +415,7 @@ Comum_Prox_Servico:
         CRRotinas.oProg.CR_SetProgresso("Verificação", dTotal * 1)
         DoEvents6()
 
-        If mClasseBD = eOracle And _
+        If mClasseBD = 1 And _
             (gsTSDADOS = "" Or gsTSINDEX = "") Then
 
             sProcesso = "Solicitação Tablespaces"

@@ -36,7 +36,7 @@ Partial Module Pack2
         ' With mClasseBD 1 the CREATE statements need both tablespace names, and the modal dialog
         ' is shown only while either name is empty. Returning here happens before any SQL runs, so
         ' nothing changes and the step is not recorded.
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -115,7 +115,7 @@ Executa_SQL:
         mHdlADO.Execute(vSQL)
         ' Only CREATE TABLE statements reach sSetPermiteStrNula, and only when mClasseBD is 0. The
         ' ALTER, DELETE and INSERT of this step skip it.
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iPos1 = InStr(vSQL, "CREATE " & mTableComplemento & " TABLE")
             If iPos1 Then
                 iPos2 = InStr(vSQL, "(")
@@ -164,7 +164,7 @@ Executa_SQL:
         oProg.CR_SetProgresso("Verificação", vPerc * 1)
         VB6Methods.DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -193,7 +193,7 @@ Executa_SQL:
             ' With mClasseBD 1 the index tablespace goes inside the column list after the key, and
             ' the closing parenthesis comes before the data tablespace. Moving either clause
             ' breaks the statement.
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vSQL = vSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 vSQL = vSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -215,7 +215,7 @@ Executa_SQL:
             vSQL = vSQL & "Constraint PK_HWEBPESESTCIV "
             ' The key is the pair, so one NroSolic may repeat for different people.
             vSQL = vSQL & "Primary Key(NroSolic, CodPessoa)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vSQL = vSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 vSQL = vSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -284,7 +284,7 @@ Trata_Erro:
         oProg.CR_SetProgresso("Verificação", vPerc * 1)
         VB6Methods.DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -380,7 +380,7 @@ Trata_Erro:
         oProg.CR_SetProgresso("Verificação", vPerc * 1)
         VB6Methods.DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -467,7 +467,7 @@ Trata_Erro:
         oProg.CR_SetProgresso("Verificação", vPerc * 1)
         VB6Methods.DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then
@@ -535,7 +535,7 @@ Executa_SQL:
         mHdlADO.Execute(vSQL)
         ' Only CREATE TABLE statements reach sSetPermiteStrNula, and only when mClasseBD is 0. The
         ' ALTER, DELETE and INSERT of this step skip it.
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iPos1 = InStr(vSQL, "CREATE " & mTableComplemento & " TABLE")
             If iPos1 Then
                 iPos2 = InStr(vSQL, "(")
@@ -577,7 +577,7 @@ Executa_SQL:
         oProg.CR_SetProgresso("Verificação", vPerc * 1)
         VB6Methods.DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If Not gfTSStatus Then

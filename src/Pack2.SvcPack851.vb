@@ -70,7 +70,7 @@ Partial Module Pack2
 
         '------------------------------------------------------------------------------------------------------------------------
 
-        If mClasseBD = eOracle Then 'Oracle
+        If mClasseBD = 1 Then 'Oracle
             ' Only Oracle needs this. The CREATE TABLE statements below put table data in
             ' gsTSDADOS and primary-key indexes in gsTSINDEX, so both must be set. The request is
             ' made whenever either one is empty, even if no table will end up being created.
@@ -588,7 +588,7 @@ Partial Module Pack2
             ' On Oracle the key's index is placed with USING INDEX TABLESPACE before the closing
             ' parenthesis, and the table's own TABLESPACE follows it. Other databases just close
             ' the column list.
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -601,7 +601,7 @@ Partial Module Pack2
             ' This sits inside the same guard as the CREATE TABLE. Once the table exists, a rerun
             ' does not try the index again, so an index that failed here is not retried.
             sSQL = "CREATE INDEX IDX_S2418 ON ESO_S2418_BENEF_PREVID(IdEvento)"
-            If mClasseBD = eOracle Then sSQL = sSQL & " TABLESPACE " & gsTSINDEX
+            If mClasseBD = 1 Then sSQL = sSQL & " TABLESPACE " & gsTSINDEX
             Executa(sSQL, sTabAux, iCont, sProcesso, dProgress)
 
         End If
@@ -617,7 +617,7 @@ Partial Module Pack2
             sSQL = sSQL & "Primary Key(cadCodDetAssunto)"
             ' Same tablespace placement as ESO_S2418_BENEF_PREVID: on Oracle the key index goes to
             ' gsTSINDEX and the table to gsTSDADOS.
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else

@@ -45,7 +45,7 @@ Partial Module Pack2
 		
 		' The storage-area dialog is shown only for database class 1, and only while the data or
 		' the index tablespace is still blank. Once both are set, later steps skip the prompt.
-		If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+		If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
 			sProcesso = "Solicitação Tablespaces"
 			' The dialog is modal, so gfTSStatus is read only after it has closed.
 			SPTablespace.Show(1, Nothing)
@@ -153,7 +153,7 @@ TrataErro:
 		'Apresenta Mensagem na Barra de Status
 		VB6Methods.DoEvents6()
 		
-		If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+		If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
 			sProcesso = "Solicitação Tablespaces"
 			SPTablespace.Show(1, Nothing)
 			
@@ -174,7 +174,7 @@ TrataErro:
 			sSql = sSql & "IDGrafico " & fTpDado(3, 0, True, 0)
 			sSql = sSql & "Constraint PK_DASH_GRAF_FAVORITO "
 			sSql = sSql & "Primary Key(CodPessoa, IDGrafico)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				' Inside the parentheses, USING INDEX places the primary-key index in the index
 				' tablespace. The TABLESPACE after the closing parenthesis places the table data.
 				sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
@@ -199,7 +199,7 @@ TrataErro:
 			' be saved several times with different filter values, but never twice with the same
 			' three.
 			sSql = sSql & "Primary Key(CodPessoa, IDGrafico, IDFiltro, Filtro1, Filtro2, Filtro3)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
 				sSql = sSql & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -217,7 +217,7 @@ TrataErro:
 			sSql = sSql & "Valor " & fTpDado(10, 250, True, 0)
 			sSql = sSql & "Constraint PK_DASH_GRAF_CONFIG_FAVORITO "
 			sSql = sSql & "Primary Key(CodPessoa, IDGrafico, IDConfig)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
 				sSql = sSql & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -234,7 +234,7 @@ TrataErro:
             sSql = sSql & "TipoGrafico " & fTpDado(10, 30, False, 0)
             sSql = sSql & "Constraint PK_DASH_GRAF_TIPO_FAVORITO "
             sSql = sSql & "Primary Key(CodPessoa, IDGrafico)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -321,7 +321,7 @@ TrataErro:
 		'Apresenta Mensagem na Barra de Status
 		VB6Methods.DoEvents6()
 		
-		If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+		If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
 			sProcesso = "Solicitação Tablespaces"
 			SPTablespace.Show(1, Nothing)
 			
@@ -446,7 +446,7 @@ TrataErro:
 		'Apresenta Mensagem na Barra de Status
 		VB6Methods.DoEvents6()
 		
-		If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+		If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
 			sProcesso = "Solicitação Tablespaces"
 			SPTablespace.Show(1, Nothing)
 			
@@ -515,7 +515,7 @@ TrataErro:
 			' The key is request plus person. Competencia and Indice are required but outside the
 			' key, so a request holds only one row per person.
 			sSql = sSql & "Primary Key(NroSolic, CodPessoa)"
-			If mClasseBD = eOracle Then
+			If mClasseBD = 1 Then
 				sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
 				sSql = sSql & ") TABLESPACE " & gsTSDADOS
 			Else
@@ -596,7 +596,7 @@ TrataErro:
 		'Apresenta Mensagem na Barra de Status
 		VB6Methods.DoEvents6()
 		
-		If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+		If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
 			sProcesso = "Solicitação Tablespaces"
 			SPTablespace.Show(1, Nothing)
 			

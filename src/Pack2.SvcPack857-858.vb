@@ -43,7 +43,7 @@ Partial Module Pack2
         VB6Methods.DoEvents6()
 
         '************** Tabelas Cadastrais **************
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             vProcesso = "Solicitação Tablespaces"
 
             SPTablespace.Show(1, Nothing)
@@ -166,7 +166,7 @@ Partial Module Pack2
             ' For class 1, the primary key index goes to gsTSINDEX, and the closing parenthesis is
             ' written before TABLESPACE so the data tablespace clause sits outside the column
             ' list.
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vCmd = vCmd & " USING INDEX TABLESPACE "
                 vCmd = vCmd & gsTSINDEX
                 vCmd = vCmd & ") TABLESPACE "
@@ -209,7 +209,7 @@ Partial Module Pack2
             vCmd = vCmd & "Constraint PK_" & "NVLIDMLE" & " "
             vCmd = vCmd & "Primary Key(" & "cadCodDetAssunto" & ")"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vCmd = vCmd & " USING INDEX TABLESPACE "
                 vCmd = vCmd & gsTSINDEX
                 vCmd = vCmd & ") TABLESPACE "
@@ -248,7 +248,7 @@ Partial Module Pack2
             vCmd = vCmd & "Constraint PK_" & "NVLIDMES" & " "
             vCmd = vCmd & "Primary Key(" & "cadCodDetAssunto" & ")"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vCmd = vCmd & " USING INDEX TABLESPACE "
                 vCmd = vCmd & gsTSINDEX
                 vCmd = vCmd & ") TABLESPACE "
@@ -287,7 +287,7 @@ Partial Module Pack2
             vCmd = vCmd & "Constraint PK_" & "NVLIDMFA" & " "
             vCmd = vCmd & "Primary Key(" & "cadCodDetAssunto" & ")"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 vCmd = vCmd & " USING INDEX TABLESPACE "
                 vCmd = vCmd & gsTSINDEX
                 vCmd = vCmd & ") TABLESPACE "
@@ -393,7 +393,7 @@ Trata_Erro:
         VB6Methods.DoEvents6()
 
         '************** Tabelas Cadastrais **************
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             vProcesso = "Solicitação Tablespaces"
 
             ' The dialog is modal, and gfTSStatus reports whether the names were supplied.

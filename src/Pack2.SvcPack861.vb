@@ -34,7 +34,7 @@ Partial Module Pack2
         VBLibrary.VB6Methods.DoEvents6()
 
         ' Verifica se foram passadas as tablespaces
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             ' The tablespaces are asked for only when mClasseBD is 1 and one of them is blank. If
             ' they are still not given, the step stops before changing anything.
             mPassoProc = "Solicitação Tablespaces"

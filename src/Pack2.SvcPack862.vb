@@ -40,7 +40,7 @@ Partial Module Pack2
         ' Only database class 1 uses tablespace clauses, so both names are required only there. If
         ' either is empty the user is asked. If that still fails, the function returns before
         ' creating anything.
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             mMsg = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
 
@@ -76,7 +76,7 @@ Partial Module Pack2
             ' For class 1, USING INDEX TABLESPACE must come before the closing parenthesis so it
             ' binds to the primary key. The data tablespace goes after it. The same pattern
             ' repeats for every table below.
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -98,7 +98,7 @@ Partial Module Pack2
             mSQL = mSQL & "Constraint PK_PONTOMAIS_DEPARA_UNIDADE "
             mSQL = mSQL & "Primary Key(dp_uniCodEmpresa, dp_uniCodFilial)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -119,7 +119,7 @@ Partial Module Pack2
             mSQL = mSQL & "Constraint PK_PONTOMAIS_DEPARA_CARGO "
             mSQL = mSQL & "Primary Key(dp_carCodEmpresa, dp_carCodEmpresaConta, dp_carCodCargo)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -143,7 +143,7 @@ Partial Module Pack2
             ' can be mapped once per business unit.
             mSQL = mSQL & "Primary Key(dp_lotCodEmpresa, dp_lotCodEmpresaConta, dp_lotCodlotacao, dp_lotIdPMUnidadeNegocio)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -169,7 +169,7 @@ Partial Module Pack2
             ' business unit id combination.
             mSQL = mSQL & "Primary Key(dp_timCodEmpresa, dp_timCodEmpresaConta, dp_timCodlotacao, dp_timCodTime, dp_timIdPMDepartamento, dp_timIdPMUnidadeNegocio)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -190,7 +190,7 @@ Partial Module Pack2
             mSQL = mSQL & "Constraint PK_PONTOMAIS_DEPARA_HORARIO "
             mSQL = mSQL & "Primary Key(dp_horCodEmpresa, dp_horCodEmpresaConta, dp_horCodHorario)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -211,7 +211,7 @@ Partial Module Pack2
             ' or branch they belong to.
             mSQL = mSQL & "Primary Key(dp_colCodPessoa)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -247,7 +247,7 @@ Partial Module Pack2
             mSQL = mSQL & "Constraint PK_PONTOMAIS_UNIDADE_NEGOCIO "
             mSQL = mSQL & "Primary Key(pm_uniCodEmpresa, pm_uniCodFilial)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -271,7 +271,7 @@ Partial Module Pack2
             mSQL = mSQL & "Constraint PK_PONTOMAIS_LOTACAO "
             mSQL = mSQL & "Primary Key(pm_lotCodEmpresa, pm_lotCodEmpresaConta, pm_lotCodlotacao, pm_lotIdPMUnidadeNegocio)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -295,7 +295,7 @@ Partial Module Pack2
             mSQL = mSQL & "Constraint PK_PONTOMAIS_CARGO "
             mSQL = mSQL & "Primary Key(pm_carCodEmpresa, pm_carCodEmpresaConta, pm_carCodCargo)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -321,7 +321,7 @@ Partial Module Pack2
             mSQL = mSQL & "Constraint PK_PONTOMAIS_TIME "
             mSQL = mSQL & "Primary Key(pm_timCodEmpresa, pm_timCodEmpresaConta, pm_timCodlotacao, pm_timCodTime, pm_timIdPMDepartamento, pm_timIdPMUnidadeNegocio)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -360,7 +360,7 @@ Partial Module Pack2
             ' differ.
             mSQL = mSQL & "Primary Key(pm_colCodPessoa)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -403,7 +403,7 @@ Partial Module Pack2
             ' day for the same person is rejected.
             mSQL = mSQL & "Primary Key(pm_asCodPessoa, pm_asDataInicio)"
 
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else

@@ -40,9 +40,9 @@ Partial Module Pack2
         oProg.CR_SetProgresso("Verificação", 1 * xPercent)
         VB6Methods.DoEvents6()
 
-        ' With mClasseBD = eOracle every CREATE below appends both tablespace names, so both must be
+        ' With mClasseBD = 1 every CREATE below appends both tablespace names, so both must be
         ' set. If the dialog is cancelled, the function returns before touching the database.
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             mvarTitulo = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -66,7 +66,7 @@ Partial Module Pack2
             sSql = sSql & "cadReserva " & fTpDado(10, 20, False, 0)
             sSql = sSql & "Constraint PK_CODCBO "
             sSql = sSql & "Primary Key(cadCodDetAssunto)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -157,7 +157,7 @@ TrataErro:
         oProg.CR_SetProgresso("Verificação", 1 * xPercent)
         VB6Methods.DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             mvarTitulo = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -186,7 +186,7 @@ TrataErro:
             ' PK_CONSIGALINX_DEPARA_COLABORADOR would be 33.
             sSql = sSql & "Constraint PK_CONSIGALINX_DEPARA_COLAB "
             sSql = sSql & "Primary Key(dcCodPessoa)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -208,7 +208,7 @@ TrataErro:
             sSql = sSql & "iphTotalNaoConsignado " & fTpDado(7, 0, False, 0)
             sSql = sSql & "Constraint PK_CONSIGALINX_INFORME_HEADER "
             sSql = sSql & "Primary Key(iphCodEmpresa, iphCompetencia, iphIdLote)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -235,7 +235,7 @@ TrataErro:
             ' The parcel id is not part of the key, so there is one row per period, person and
             ' contract.
             sSql = sSql & "Primary Key(ipdCompetencia, ipdCodPessoa, ipdIdContrato)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -255,7 +255,7 @@ TrataErro:
             ' to stay at 30.
             sSql = sSql & "Constraint PK_CONSIGALINX_INFORME_NOTIFIC "
             sSql = sSql & "Primary Key(ipnIdLote, ipnIdParcela)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSql = sSql & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSql = sSql & ") TABLESPACE " & gsTSDADOS
             Else
@@ -363,7 +363,7 @@ TrataErro:
         oProg.CR_SetProgresso("Verificação", 1 * xPercent)
         VB6Methods.DoEvents6()
 
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             mvarTitulo = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -438,7 +438,7 @@ ExecutaSql:
         AtualizaPostgres(sSql)
         mHdlADO.Execute(sSql)
 
-        If mClasseBD = eAccess Then
+        If mClasseBD = 0 Then
             iPosIni = InStr(sSql, "CREATE " & mTableComplemento & " TABLE")
             If iPosIni <> 0 Then
                 iPosFim = InStr(sSql, "(")

@@ -37,7 +37,7 @@ Partial Module Pack2
         DoEvents6()
         ' Only database class 1 uses tablespaces. The prompt appears only while either name is
         ' still empty, so once both globals are filled, later packs in the same session skip it.
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             mProcesso = "Solicitação Tablespaces"
             ' gfTSStatus is read right after this call, so the tablespace form must have set it by
             ' the time Show returns.
@@ -74,7 +74,7 @@ Partial Module Pack2
             ' On class 1 the index clause stays inside the parenthesis because it belongs to the
             ' key constraint. The data tablespace goes after the closing parenthesis, as in
             ' "...Primary Key(...) USING INDEX TABLESPACE X) TABLESPACE Y".
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mTextoSQL &= " USING INDEX TABLESPACE " & gsTSINDEX
                 mTextoSQL &= ") TABLESPACE " & gsTSDADOS
             Else
@@ -351,7 +351,7 @@ ProcedimentoSaida:
         oProg.CR_SetProgresso("Verificação", mPercentual)
         On Error Resume Next
         DoEvents6()
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             mProcesso = "Solicitação Tablespaces"
             My.Forms.SPTablespace.Show(1)
             If gfTSStatus = False Then
@@ -437,7 +437,7 @@ ProcedimentoSaida:
         oProg.CR_SetProgresso("Verificação", mPercentual)
         On Error Resume Next
         DoEvents6()
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             mProcesso = "Solicitação Tablespaces"
             My.Forms.SPTablespace.Show(1)
             If gfTSStatus = False Then
@@ -458,7 +458,7 @@ ProcedimentoSaida:
             mTextoSQL &= "Habilitado " & fTpDado(eTipoDado.Numerico, 0, False)
             mTextoSQL &= "Constraint PK_PROJTIME "
             mTextoSQL &= "Primary Key(CodTime)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mTextoSQL &= " USING INDEX TABLESPACE " & gsTSINDEX
                 mTextoSQL &= ") TABLESPACE " & gsTSDADOS
             Else
@@ -545,7 +545,7 @@ ProcedimentoSaida:
         oProg.CR_SetProgresso("Verificação", mPercentual)
         On Error Resume Next
         DoEvents6()
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             mProcesso = "Solicitação Tablespaces"
             My.Forms.SPTablespace.Show(1)
             If gfTSStatus = False Then

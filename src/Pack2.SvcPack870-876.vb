@@ -46,10 +46,10 @@ Partial Module Pack2
         ' Lets the progress window repaint before the first statement runs.
         VB6Methods.DoEvents6()
         'Seleciona Tablespaces
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sProcesso = "Solicitação Tablespaces"
             ' Shown modally, so nothing below runs until the operator closes the dialog. The
-            ' prompt only appears when mClasseBD = eOracle and one of the global tablespaces is still
+            ' prompt only appears when mClasseBD = 1 and one of the global tablespaces is still
             ' empty, so later steps in the same run skip it once both are filled.
             SPTablespace.Show(1, Nothing)
             ' Leaves before any DDL and before the control row, so this step is not marked as
@@ -72,7 +72,7 @@ Partial Module Pack2
             Select Case mClasseBD
                 ' Classes 1 and 4 use the parenthesized DROP (column) form. Every other class uses
                 ' DROP COLUMN.
-                Case eOracle, eSybase
+                Case 1, 4
                     sSQL = "ALTER TABLE PESSOA_PESS DROP (pesEmailCorporativo)"
                 Case Else
                     sSQL = "ALTER TABLE PESSOA_PESS DROP COLUMN pesEmailCorporativo"
@@ -171,7 +171,7 @@ Upgrade_Error:
         oProg.CR_SetProgresso("Verificação", nPerc * 1)
         VB6Methods.DoEvents6()
         'Seleciona Tablespaces
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -259,7 +259,7 @@ Upgrade_Error:
         oProg.CR_SetProgresso("Verificação", nPerc * 1)
         VB6Methods.DoEvents6()
         'Seleciona Tablespaces
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -348,7 +348,7 @@ Upgrade_Error:
         oProg.CR_SetProgresso("Verificação", nPerc * 1)
         VB6Methods.DoEvents6()
         'Seleciona Tablespaces
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -439,7 +439,7 @@ Upgrade_Error:
         oProg.CR_SetProgresso("Verificação", nPerc * 1)
         VB6Methods.DoEvents6()
         'Seleciona Tablespaces
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -466,7 +466,7 @@ Upgrade_Error:
             sSQL = sSQL & "Primary Key(Codigo)"
             ' The index and data tablespace clauses are added only for class 1, using the globals
             ' filled by the tablespace prompt.
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -560,7 +560,7 @@ Upgrade_Error:
         oProg.CR_SetProgresso("Verificação", nPerc * 1)
         VB6Methods.DoEvents6()
         'Seleciona Tablespaces
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -583,7 +583,7 @@ Upgrade_Error:
             ' missing, so the name is not created twice.
             sSQL = sSQL & "Constraint PK_EMAIL_ASSINATURA "
             sSQL = sSQL & "Primary Key(Id)"
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 sSQL = sSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 sSQL = sSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -686,7 +686,7 @@ Upgrade_Error:
         oProg.CR_SetProgresso("Verificação", nPerc * 1)
         VB6Methods.DoEvents6()
         'Seleciona Tablespaces
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             sProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then

@@ -31,10 +31,10 @@ Partial Module Pack2
         mPercent = 100 / 4
         oProg.CR_SetProgresso("Verificação", mPercent * 1)
         DoEvents6()
-        ' With mClasseBD = eOracle the DDL needs both tablespace names. If either is blank the user is
+        ' With mClasseBD = 1 the DDL needs both tablespace names. If either is blank the user is
         ' asked for them, and if gfTSStatus is still False afterwards the pack stops before
         ' changing anything.
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             mProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -64,9 +64,9 @@ Partial Module Pack2
             mSQL = mSQL & "Constraint PK_CPA_PROC_PENDENTE "
             mSQL = mSQL & "Primary Key(Competencia, CodPessoa, Indice)"
 
-            ' For mClasseBD = eOracle the index tablespace clause must sit inside the parentheses, right
+            ' For mClasseBD = 1 the index tablespace clause must sit inside the parentheses, right
             ' after the primary key. The data tablespace follows the closing parenthesis.
-            If mClasseBD = eOracle Then
+            If mClasseBD = 1 Then
                 mSQL = mSQL & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSQL = mSQL & ") TABLESPACE " & gsTSDADOS
             Else
@@ -152,7 +152,7 @@ TrataErro:
         mPercent = 100 / 3
         oProg.CR_SetProgresso("Verificação", mPercent * 1)
         DoEvents6()
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             mProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -237,7 +237,7 @@ TrataErro:
         mPercent = 100 / 6
         oProg.CR_SetProgresso("Verificação", mPercent * 1)
         DoEvents6()
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             mProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then
@@ -388,7 +388,7 @@ TrataErro:
         mPercent = 100 / 6
         oProg.CR_SetProgresso("Verificação", mPercent * 1)
         DoEvents6()
-        If mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "") Then
+        If mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "") Then
             mProcesso = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
             If gfTSStatus = False Then

@@ -50,7 +50,7 @@ Partial Module Pack2
         
         ' Engine class 1 needs both the data and the index tablespace names. If the dialog does
         ' not confirm them, the pack stops before any statement runs.
-        If (mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "")) Then
+        If (mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "")) Then
             'Tablespace
             mTitulo = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
@@ -322,7 +322,7 @@ ExecSQL:
         oProg.CR_SetProgresso("Verificação", mpIncremento * 1)
         DoEvents6()
         
-        If (mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "")) Then
+        If (mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "")) Then
             'Tablespace
             mTitulo = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
@@ -698,7 +698,7 @@ RetornaGoSub:
         oProg.CR_SetProgresso("Verificação", mpIncremento * 1)
         DoEvents6()
         
-        If (mClasseBD = eOracle And (gsTSDADOS = "" Or gsTSINDEX = "")) Then
+        If (mClasseBD = 1 And (gsTSDADOS = "" Or gsTSINDEX = "")) Then
             'Tablespace
             mTitulo = "Solicitação Tablespaces"
             SPTablespace.Show(1, Nothing)
@@ -740,7 +740,7 @@ RetornaGoSub:
             mSP = mSP & " PRIMARY KEY (csfNomeTela, csfCodConsulta, csfCampoFiltro, csfCampoIndex)"
             ' Class 1 puts the key index in gsTSINDEX and the table in gsTSDADOS. Both were
             ' requested at the start.
-            If (mClasseBD = eOracle) Then
+            If (mClasseBD = 1) Then
                 mSP = mSP & " USING INDEX TABLESPACE " & gsTSINDEX
                 mSP = mSP & ") TABLESPACE " & gsTSDADOS
             Else
