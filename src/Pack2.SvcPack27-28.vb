@@ -547,8 +547,9 @@ RGL_HISTORICO_SINDICATO:
 
 SAU_CAD_RISCO:
 
-        ' This update and the next one are not guarded. They run every time the pack runs and set
-        ' the column to NULL in every row.
+        ' This update and the next one set the column to NULL in every row, once: a database that
+        ' already holds this pack's version row keeps the values entered since.
+        If fSeJaExisteMatricula("SELECT * FROM DB_VERSAO WHERE dbvVersao = '7770SP28'") Then GoTo DB_VERSAO
         mSql = "UPDATE SAU_CAD_RISCO SET "
         mSql = mSql + "srsCodAgenteInsPerPen = NULL"
         With oStack

@@ -105,6 +105,10 @@ Public Class Passos
         Assert.Equal(1L, CLng(Valor(oConn, "SELECT COUNT(*) FROM ESO_S1020_TAB_LOTACAO")))
         Roda(oConn, 749)
         Assert.Equal(1L, CLng(Valor(oConn, "SELECT COUNT(*) FROM ESO_S1020_TAB_LOTACAO")))
+        ' Step 28, already applied by step 1's chain, keeps the risk agent codes entered since.
+        oConn.Execute("INSERT INTO SAU_CAD_RISCO (srsCodAgenteInsPerPen, srsCodAgenteAposEsp) VALUES ('01.01.001', '02.01.001')")
+        Roda(oConn, 28)
+        Assert.Equal(1L, CLng(Valor(oConn, "SELECT COUNT(*) FROM SAU_CAD_RISCO WHERE srsCodAgenteInsPerPen = '01.01.001' AND srsCodAgenteAposEsp = '02.01.001'")))
 
         oConn = BancoBase("vt_passo_641")
         Roda(oConn, 641)
